@@ -1,0 +1,61 @@
+Partial Class frmAdminServeur
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btn_InitBaseServeur As System.Windows.Forms.Button
+    Friend WithEvents btn_SupprLock As System.Windows.Forms.Button
+    Friend WithEvents chk_InitBaseServeur As System.Windows.Forms.CheckBox
+    Friend WithEvents chk_SupprLock As System.Windows.Forms.CheckBox
+    Friend WithEvents ong_Stats As System.Windows.Forms.TabPage
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
+    Friend WithEvents Panel6 As System.Windows.Forms.Panel
+    Friend WithEvents txt_InfoSize As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_InfoSize_Data As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_InfoSize_Index As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_InfoUnallocated As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_InfoUnused As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_InfoReserved As CalreVo.Controls.VSTextBox
+    Friend WithEvents ong_Tables As System.Windows.Forms.TabPage
+    Friend WithEvents gri_ListeTables As CalreVo.Controls.VSDataGrid
+    Friend WithEvents Panel7 As System.Windows.Forms.Panel
+    Friend WithEvents chk_FiltreTableData As System.Windows.Forms.CheckBox
+    Friend WithEvents chk_FiltreTableParam As System.Windows.Forms.CheckBox
+    Friend WithEvents chk_FiltreTableSys As System.Windows.Forms.CheckBox
+    Friend WithEvents gri_ListeFichiers As CalreVo.Controls.VSDataGrid
+    Friend WithEvents txt_InfoFileData As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_InfoFileLog As CalreVo.Controls.VSTextBox
+    Friend WithEvents VsLine1 As CalreVo.Controls.VSLine
+    Friend WithEvents VsLine3 As CalreVo.Controls.VSLine
+    Friend WithEvents VsLine2 As CalreVo.Controls.VSLine
+    Friend WithEvents VsLine4 As CalreVo.Controls.VSLine
+    Friend WithEvents VsLine5 As CalreVo.Controls.VSLine
+    Friend WithEvents VsLine6 As CalreVo.Controls.VSLine
+    Friend WithEvents chk_FiltreTableTech As System.Windows.Forms.CheckBox
+    Friend WithEvents PrintDocument1 As System.Drawing.Printing.PrintDocument
+    Friend WithEvents btn_StatsImprimer As System.Windows.Forms.Button
+    Friend WithEvents Panel8 As System.Windows.Forms.Panel
+    Friend WithEvents Panel9 As System.Windows.Forms.Panel
+    Friend WithEvents btn_TablesImprimer As System.Windows.Forms.Button
+    Friend WithEvents Panel10 As System.Windows.Forms.Panel
+    Friend WithEvents btn_BasesImprimer As System.Windows.Forms.Button
+    Friend WithEvents btn_DropBase As System.Windows.Forms.Button
+    Friend WithEvents chk_DropBase As System.Windows.Forms.CheckBox
+    Friend WithEvents btn_PurgeHisto As System.Windows.Forms.Button
+    Friend WithEvents chk_PurgeHisto As System.Windows.Forms.CheckBox
+    Friend WithEvents lbl_DropBase As System.Windows.Forms.Label
+    Friend WithEvents btn_bar_Session_Modifier As System.Windows.Forms.ToolBarButton
+    Friend WithEvents btn_Administrer As System.Windows.Forms.Button
+    Friend WithEvents ong_Traitement As System.Windows.Forms.TabPage
+    Friend WithEvents ToolBarButton1 As System.Windows.Forms.ToolBarButton
+    Friend WithEvents ToolBarButton2 As System.Windows.Forms.ToolBarButton
+    Friend WithEvents ToolBarButton3 As System.Windows.Forms.ToolBarButton
+    Friend WithEvents ToolBarButton4 As System.Windows.Forms.ToolBarButton
+    Friend WithEvents ToolBarButton5 As System.Windows.Forms.ToolBarButton
+    Friend WithEvents gri_ListeTraitement As CalreVo.Controls.VSDataGrid
+    Friend WithEvents ong_Preferences As System.Windows.Forms.TabPage
+    Friend WithEvents btn_Sauvegarder_Preferences As System.Windows.Forms.Button
+    Friend WithEvents btn_Fermer As System.Windows.Forms.Button
+    Friend WithEvents Panel_bas As System.Windows.Forms.Panel
+    Friend WithEvents popr_ts_ListeBase As ContextMenuStrip
+
+End Class

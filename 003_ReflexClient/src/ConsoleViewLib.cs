@@ -1,0 +1,88 @@
+using System;
+using System.IO;
+
+using CalreVo.Kernel;
+using CalreVo.Wpf;
+
+using ReflexClient.AppLayer;
+using ReflexClient.Common;
+
+/// <summary>
+/// Ouverture des fichiers de log du client dans la visionneuse de texte
+/// </summary>
+internal partial class ConsoleViewLib
+{
+  private claBag p_Fram;
+  private ClaAppLayer p_AppAll;
+
+  public ConsoleViewLib(claBag p_Fram, ClaAppLayer p_AppAll)
+  {
+    this.p_Fram = p_Fram;
+    this.p_AppAll = p_AppAll;
+  }
+
+  public void m_OpenErrorLogFile(ReflexClient.WindowBase p_Owner = null)
+  {
+    try
+    {
+      string l_FullFileName = ClaIniFile.Get_UserAppData_Path();
+
+      l_FullFileName = Path.Combine(l_FullFileName, this.p_AppAll.Nom_BaseClient.Replace(".exe", "") + "_ClientErrorLog.txt");
+
+      string l_Titre = this.p_Fram.Local.GetText(ReflexClient.Asy.IdRes, "Cliquez CTRL + F pour lancer une recherche", "Cliquez CTRL + F pour lancer une recherche", new string[] {});
+
+      this.m_OpenLogFile(l_FullFileName, l_Titre, false, false, true, p_Owner);
+    }
+    catch{}
+  }
+
+  public void m_OpenOldDataCacheFile(ReflexClient.WindowBase p_Owner = null)
+  {
+    try
+    {
+      string l_FullFileName = ClaIniFile.Get_UserAppData_Path();
+
+      l_FullFileName = Path.Combine(l_FullFileName, $"Old{this.p_AppAll.Nom_BaseClient.Substring("Reflex".Length)}File65001_ClientLog.rtx");
+
+      string l_Titre = this.p_Fram.Local.GetText(ReflexClient.Asy.IdRes, "Cliquez CTRL + F pour lancer une recherche", "Cliquez CTRL + F pour lancer une recherche", new string[] {});
+
+      this.m_OpenLogFile(l_FullFileName, l_Titre, false, false, true, p_Owner);
+    }
+    catch{}
+  }
+
+  public void m_OpenCurrentLog()
+  {
+    this.m_OpenCurrentLogFile(true, null);
+  }
+
+  private void m_OpenLogFile(string p_File, string p_Titre, bool p_IsMarkdown, bool p_IsModal = true, bool p_ScrollToEndAtOpening = false, ReflexClient.WindowBase p_Owner = null)
+  {
+    try
+    {
+      vswFileTextViewer l_LogViewerWin = new vswFileTextViewer();
+
+      l_LogViewerWin.Titre = p_Titre;
+      l_LogViewerWin.FilePath = p_File;
+      l_LogViewerWin.IsMarkdown = p_IsMarkdown;
+      l_LogViewerWin.ScrollToEndAtOpening = p_ScrollToEndAtOpening;
+      l_LogViewerWin.Width = 1400d;
+
+      if(p_Owner != null)
+        l_LogViewerWin.Owner = (System.Windows.Window) p_Owner;
+
+      else
+        l_LogViewerWin.WindowState = System.Windows.WindowState.Maximized;
+
+      if(p_IsModal)
+        l_LogViewerWin.ShowDialog();
+
+      else
+      {
+        l_LogViewerWin.Show();
+        l_LogViewerWin.Focus();
+      }
+    }
+    catch{}
+  }
+}

@@ -1,0 +1,56 @@
+using System;
+using System.Windows;
+using System.Windows.Controls;
+using Reflex.Cube;
+using Reflex.Cube.Format;
+
+namespace ReflexClient.Controles.Cube
+{
+    public partial class vswCube
+    {
+		#region Raffraichissement
+
+        /// <summary>
+        /// Returns null when the header chosen for this cell has no style; callers must handle a
+        /// null format.
+        /// </summary>
+        public vswCubeFormat GetCellFormat(int p_idx_row, int p_idx_Column)
+        {
+            vswCubeFormat cf = null;
+            // When f holds for the row and column, the row header wins, and the column header is
+            // never consulted, even if the row has no style.
+            if (f(p_idx_row, p_idx_Column))
+            {
+                if (afh[p_idx_row].Style != null)
+                {
+                    return afh[p_idx_row].Style.Format;
+                }
+            }
+            else if (afi[p_idx_Column].Style != null)
+            {
+                return afi[p_idx_Column].Style.Format;
+            }
+            return cf;
+        }
+
+        public vswCubeStyle GetCellStyle(int p_idx_row, int p_idx_Column)
+        {
+            vswCubeHeader l_HY = null;
+            vswCubeHeader l_HX = null;
+            l_HX = afi.m(p_idx_Column);
+            l_HY = afh.m(p_idx_row);
+            // Unlike GetCellFormat, f gets the headers' own Index values, not the raw positions
+            // passed in.
+            if (f(l_HY.Index, l_HX.Index))
+            {
+                return l_HY.Style;
+            }
+            else
+            {
+                return l_HX.Style;
+            }
+        }
+
+        #endregion
+    }
+}

@@ -1,0 +1,427 @@
+namespace ReflexClient.Controles.Cube
+{
+
+    public partial class vswCube
+    {
+        private bool build_engine(ref vswCubeAxis oAxis, vswCubeAxisLevel[] oLevels, bool bDeleteTopRows)
+        {
+            bool bFirst = true;
+            bool bHeaderLimitControl = true;
+            vswCubeHeader oParentHeader = null;
+            int RuptureRows = 0;
+            int AddRowCount = 0;
+            int AddToAxis = 0;
+            int MaxRows = 0;
+            var Engines = new vswCubeEngineController[3];
+            for (int iEngine = 0; iEngine <= 2; iEngine++)
+                Engines[iEngine] = new vswCubeEngineController();
+            if ((this.afk[1].TopRows) > 0)
+                bHeaderLimitControl = false;
+            AddToAxis = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? this.afi.Count : 1;
+            MaxRows = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? 65 : 55;
+            if (bDeleteTopRows)
+            {
+                for (int iEngine = 0; iEngine <= 2; iEngine++)
+                {
+                    if ((oLevels[iEngine].TopRows) > 0)
+                        Engines[iEngine].HeaderMax = oLevels[iEngine].TopRows;
+                }
+            }
+
+            string DataFilter = this.agx;
+            string SortFilter = this.agy;
+            foreach (System.Data.DataRow r in this.afe.Select(DataFilter, SortFilter))
+            {
+                oParentHeader = null;
+                if (bFirst || !ValuesEqual(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]) || !ValuesEqual(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
+                {
+                    if (!bFirst && ValuesEqual(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]))
+                    {
+                        if (Engines[2].CanAddHeader())
+                        {
+                            if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
+                                return false;
+                            oParentHeader = init_header(ref oAxis, oLevels, r);
+                            oAxis.build_get_index(oParentHeader, Engines[0].Index, Engines[1].Index);
+                            Engines[1].calculs_rupture_faits = false;
+                            if (oParentHeader.Visible)
+                                Engines[2].HeaderCount += 1;
+                            AddRowCount += AddToAxis;
+                        }
+                    }
+                    else
+                    {   // Level 1 is changed, so level 2 is also changed 
+                        if (!bFirst)
+                        {
+                            RuptureRows = get_rupture_rows_count(ref oAxis, oLevels[1].FieldName, Engines, bDeleteTopRows);
+                            Engines[1].calculs_rupture_faits = true;
+                            AddRowCount += AddToAxis * RuptureRows;
+                        }
+
+                        if (!Engines[1].CanAddHeader())
+                            break;
+                        if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
+                            return false;
+                        oParentHeader = init_header(ref oAxis, oLevels, r);
+                        Engines[1].Index = oAxis.build_get_index(oParentHeader, Engines[0].Index, false);
+                        Engines[1].calculs_rupture_faits = false;
+                        if (oParentHeader.Visible)
+                        {
+                            Engines[1].HeaderCount += 1;
+                            Engines[2].HeaderCount = 1;
+                        }
+                        else
+                            Engines[2].HeaderCount = 0;
+                        AddRowCount += AddToAxis;
+                    }
+
+                    Engines[1].Last_CodeValue = r[oLevels[1].FieldName];
+                    Engines[2].Last_CodeValue = r[oLevels[2].FieldName];
+                    if (oParentHeader != null)
+                    {
+                        Engines[1].Last_TextValue = oParentHeader.Group[1].Key.Text;
+                    }
+                    else
+                    {
+                        Engines[1].Last_TextValue = GetDisplayTextFromRow(r, oLevels[1]);
+                    }
+
+                    bFirst = false;
+                }
+            }
+
+            if (!bFirst)
+            {
+                if (!Engines[1].calculs_rupture_faits)
+                    RuptureRows = get_rupture_rows_count(ref oAxis, oLevels[1].FieldName, Engines, bDeleteTopRows);
+                get_rupture_main_rows_count(ref oAxis, oAxis.ReportFieldName, Engines, bDeleteTopRows);
+            }
+
+            return true;
+        }
+
+        private bool build_engineWithoutCalcs(ref vswCubeAxis oAxis, vswCubeAxisLevel[] oLevels, bool bDeleteTopRows)
+        {
+            var Engines = new vswCubeEngineController[3];
+            bool bFirst = true;
+            bool bHeaderLimitControl = true;
+            vswCubeHeader oParentHeader = null;
+            int RuptureRows = 0;
+            int AddRowCount = 0;
+            int AddToAxis = 0;
+            int MaxRows = 0;
+            for (int iEngine = 0; iEngine <= 2; iEngine++)
+                Engines[iEngine] = new vswCubeEngineController();
+            if ((this.afk[0].TopRows) > 0)
+                bHeaderLimitControl = false;
+            AddToAxis = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? this.afi.Count : 1;
+            MaxRows = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? 65 : 55;
+            if (bDeleteTopRows)
+            {
+                for (int iEngine = 0; iEngine <= 2; iEngine++)
+                {
+                    if ((oLevels[iEngine].TopRows) > 0)
+                        Engines[iEngine].HeaderMax = oLevels[iEngine].TopRows;
+                }
+            }
+
+            string DataFilter = this.agx;
+            string SortFilter = this.agy;
+            foreach (System.Data.DataRow row in this.afe.Select(DataFilter, SortFilter))
+            {
+                oParentHeader = null;
+                if (bFirst || !ValuesEqual(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]) || !ValuesEqual(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]) || !ValuesEqual(Engines[2].Last_CodeValue, row[oLevels[2].FieldName]))
+                {
+                    if (!bFirst && ValuesEqual(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]))
+                    {
+                        if (!Engines[1].TopRows_atteint)
+                        {
+
+                            if (ValuesEqual(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]))
+                            {
+                                if (Engines[2].CanAddHeader())
+                                {
+                                    if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
+                                        return false;
+                                    oParentHeader = init_header(ref oAxis, oLevels, row);
+                                    oAxis.build_get_index(oParentHeader, Engines[0].Index, Engines[1].Index);
+                                    Engines[0].calculs_rupture_faits = false;
+                                    Engines[1].calculs_rupture_faits = false;
+                                    if (oParentHeader.Visible)
+                                        Engines[2].HeaderCount += 1;
+                                    AddRowCount += AddToAxis;
+                                }
+                            }
+                            else
+                            {
+                                RuptureRows = get_rupture_rows_count(ref oAxis, oLevels[1].FieldName, Engines, bDeleteTopRows);
+                                Engines[1].calculs_rupture_faits = true;
+                                AddRowCount += AddToAxis * RuptureRows;
+                                if (Engines[1].CanAddHeader())
+                                {
+                                    if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
+                                        return false;
+                                    oParentHeader = init_header(ref oAxis, oLevels, row);
+                                    Engines[1].Index = oAxis.build_get_index(oParentHeader, Engines[0].Index, false);
+                                    Engines[0].calculs_rupture_faits = false;
+                                    Engines[1].calculs_rupture_faits = false;
+                                    if (oParentHeader.Visible)
+                                    {
+                                        Engines[1].HeaderCount += 1;
+                                        Engines[2].HeaderCount = 1;
+                                    }
+                                    else
+                                        Engines[2].HeaderCount = 0;
+                                    AddRowCount += AddToAxis;
+                                }
+                                else
+                                    Engines[1].TopRows_atteint = true;
+                            }
+                        }
+                    }
+                    else
+                    {   // Level 1 is changed, so level 2 is also changed 
+                        if (!bFirst)
+                        {
+                            if (!Engines[1].calculs_rupture_faits)
+                            {
+                                RuptureRows = get_rupture_rows_count(ref oAxis, oLevels[1].FieldName, Engines, bDeleteTopRows);
+                                Engines[1].calculs_rupture_faits = true;
+                                AddRowCount += AddToAxis * RuptureRows;
+                            }
+
+                            RuptureRows = get_rupture_main_rows_count(ref oAxis, oLevels[0].FieldName, Engines, bDeleteTopRows);
+                            Engines[0].calculs_rupture_faits = true;
+                            AddRowCount += AddToAxis * RuptureRows;
+                        }
+
+                        if (!Engines[0].CanAddHeader())
+                            break;
+                        if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
+                            return false;
+                        oParentHeader = init_header(ref oAxis, oLevels, row);
+                        Engines[0].Index = oAxis.build_get_index(oParentHeader, false);
+                        Engines[1].Index = Engines[0].Index;
+                        if (oParentHeader.Visible)
+                        {
+                            Engines[0].HeaderCount += 1;
+                            Engines[1].HeaderCount = 1;
+                            Engines[2].HeaderCount = 1;
+                        }
+                        else
+                        {
+                            Engines[1].HeaderCount = 0;
+                            Engines[2].HeaderCount = 0;
+                        }
+
+                        Engines[0].calculs_rupture_faits = false;
+                        Engines[1].calculs_rupture_faits = false;
+                        Engines[1].TopRows_atteint = false;
+                        AddRowCount += AddToAxis;
+
+                    }
+
+                    Engines[0].Last_CodeValue = row[oLevels[0].FieldName];
+                    Engines[1].Last_CodeValue = row[oLevels[1].FieldName];
+                    Engines[2].Last_CodeValue = row[oLevels[2].FieldName];
+                    if (oParentHeader != null)
+                    {
+                        Engines[0].Last_TextValue = oParentHeader.Group[0].Key.Text;
+                        Engines[1].Last_TextValue = oParentHeader.Group[1].Key.Text;
+                    }
+                    else
+                    {
+                        Engines[0].Last_TextValue = this.GetDisplayTextFromRow(row, oLevels[0]);
+                        Engines[1].Last_TextValue = this.GetDisplayTextFromRow(row, oLevels[1]);
+                    }
+
+                    bFirst = false;
+                }
+            }
+
+            if (!bFirst)
+            {
+                if (!Engines[1].calculs_rupture_faits)
+                    RuptureRows = get_rupture_rows_count(ref oAxis, oLevels[1].FieldName, Engines, bDeleteTopRows);
+                if (!Engines[0].calculs_rupture_faits)
+                    RuptureRows = get_rupture_main_rows_count(ref oAxis, oLevels[0].FieldName, Engines, bDeleteTopRows);
+                rupture_add_last(ref oAxis, Engines, bDeleteTopRows);
+            }
+
+            this.afh.OtherRowVisible = true;
+            return true;
+        }
+
+        private bool _limit_control(ref vswCubeAxis oAxis, ref int AddRowCount, ref bool bHeaderLimitControl, int MaxRows)
+        {
+            if (AddRowCount > this.afu)
+            {
+                if (bHeaderLimitControl)
+                {
+                    this.ahf = (oAxis.Dimension != ReflexClient.Common.eCubeDimension.Dimension2) ? 7 : 8;
+                    if (!ConfirmHeaderLimit(this.ahf))
+                        return false;
+                    this.ahf = 0;
+                    bHeaderLimitControl = false;
+                }
+                else
+                {
+                    if (!CheckMaxRows(MaxRows, this.agh, true))
+                        return false;
+                    AddRowCount = 0;
+                }
+            }
+
+            return true;
+        }
+
+        private vswCubeHeader init_header(ref vswCubeAxis oAxis, vswCubeAxisLevel[] fLevels, System.Data.DataRow r)
+        {
+            int iLevel;
+            vswCubeMeasure cm = null;
+            vswCubeHeader init_header = null;
+            init_header = new vswCubeHeader(oAxis);
+            init_header.ScoreVisible = this.agc;
+            iLevel = oAxis.FirstLevelndex;
+            for (; iLevel <= 2; iLevel++)
+            {
+                if (System.Convert.IsDBNull(r[fLevels[iLevel].FieldName]) == false)
+                    init_header[iLevel].Key.Code = System.Convert.ToString(r[fLevels[iLevel].FieldName]).TrimEnd();
+                if ((fLevels[iLevel].IsMeasure == false))
+                {
+                    init_header[iLevel].Key.Text = this.GetDisplayTextFromRow(r, fLevels[iLevel]);
+                    init_header[iLevel].ToolTipText = fLevels[iLevel].LongName + CstColor.CarReturn + init_header[iLevel].Key.GetLabel(ReflexClient.Common.eCubeTitleDisplay.Code, false, CstColor.defaultColorCodeStyleWinPicker);
+                }
+            }
+            if (! (this.ahb == ReflexClient.Common.eCubeDimension.Dimension1))
+            {
+                for (iLevel = oAxis.FirstLevelndex; iLevel <= 2; iLevel++)
+                {
+                    if ((fLevels[iLevel].IsMeasure == true))
+                    {
+                        cm = this.SearchMeasure(init_header[iLevel].Key.Code);
+                        init_header.SetMeasureLevelAttributes(cm, iLevel);
+                        if (! (cm.IsCalc == true))
+                            break;
+                        init_header.SetCalcMeasureStyle(cm.Calc, iLevel);
+                        break;
+                    }
+                }
+            }
+            if ((this.ahb == ReflexClient.Common.eCubeDimension.Dimension1) && (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3))
+                init_header.AddMeasure(this.afm[0]);
+            return init_header;
+        }
+
+        private void rupture_add_measure(ref vswCubeAxis oAxis, vswCubeEngineController[] Engines, vswCubeCalc Calc, vswCubeHeader oHead)
+        {
+            vswCubeHeader oHeadCalc = new vswCubeHeader(oAxis);
+            vswCubeMeasure CMes = null;
+            string[] aCalcNames = new string[2];
+            var CodeValue = new vswCubeKey();
+            var Name = new vswCubeKey();
+            CodeValue = oHead.Group[1].Key;
+            Name = oHead.Group[2].Key;
+            oHeadCalc.Group[0].Key.Code = Calc.CalcCode;
+            oHeadCalc.Group[1].Key.Code = CodeValue.Code;
+            oHeadCalc.Group[2].Key.Code = Name.Code;
+            oHeadCalc.SetCalc(Calc, 0);
+            if ((oAxis.Level[1].IsMeasure == true))
+            {
+                CMes = this.SearchMeasure(CodeValue.Code);
+                oHeadCalc.SetMeasureLevelAttributes(CMes, 1, Calc.StyleMustBeDuplicated);
+            }
+            else if ((oAxis.Level[2].IsMeasure == true))
+            {
+                CMes = this.SearchMeasure(Name.Code);
+                oHeadCalc.SetMeasureLevelAttributes(CMes, 2, Calc.StyleMustBeDuplicated);
+            }
+
+            oHeadCalc.Calc.OperandA.LevelCode1 = CodeValue.Code;
+            oHeadCalc.Calc.OperandA.LevelCode2 = Name.Code;
+            oHeadCalc.Calc.OperandB.LevelCode1 = CodeValue.Code;
+            oHeadCalc.Calc.OperandB.LevelCode2 = Name.Code;
+            oHeadCalc.SourceIndex = oHead.Index;
+            // add header with calculed value 
+            if ((oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3) && ((this.afj[2].IsMeasure) || (this.afj[1].IsMeasure)))
+            {
+                aCalcNames = new string[0];
+                oHeadCalc.Group[0].Key.BuildText("", "", Calc, Calc.CalcName, aCalcNames);
+                oHeadCalc.Group[1].Key.Text = oHead.Group[1].Key.Text;
+                oHeadCalc.Group[2].Key.Text = oHead.Group[2].Key.Text;
+                if (Engines[0].Last_Index == -1 || System.Convert.ToString(Engines[0].Last_CodeValue) != oHeadCalc.Group[0].Key.Text)
+                {
+                    Engines[0].Last_Index = oAxis.build_get_calc_index(oHeadCalc, -1, -1);
+                    Engines[1].Last_Index = Engines[0].Last_Index;
+                    Engines[0].Last_CodeValue = oHeadCalc.Group[0].Key.Text;
+                    Engines[1].Last_CodeValue = oHeadCalc.Group[1].Key.Text;
+                }
+                else if (System.Convert.ToString(Engines[1].Last_CodeValue) != oHeadCalc.Group[1].Key.Text)
+                {
+                    Engines[1].Last_Index = oAxis.build_get_calc_index(oHeadCalc, Engines[0].Last_Index, -1);
+                    Engines[1].Last_CodeValue = oHeadCalc.Group[1].Key.Text;
+                }
+                else
+                    oAxis.build_get_calc_index(oHeadCalc, Engines[0].Last_Index, Engines[1].Last_Index);
+            }
+            else
+            {
+                aCalcNames = new string[2];
+                aCalcNames[0] = CodeValue.GenericText;
+                aCalcNames[1] = Name.Text;
+                oAxis.build_get_index(oHeadCalc, true);
+                oHeadCalc.Group[0].Key.BuildText("", "", Calc, Calc.CalcName, aCalcNames);
+                oHeadCalc.Group[1].Key.Text = "";
+                oHeadCalc.Group[2].Key.Text = "";
+                oHeadCalc.Group[0].ToolTipText = oHeadCalc.Group[0].Key.GetLabel(ReflexClient.Common.eCubeTitleDisplay.Code, false, CstColor.defaultColorCodeStyleWinPicker);
+            }
+        }
+
+        private void rupture_add_calc(ref vswCubeAxis oAxis, string Prefix, vswCubeEngineController[] Engines, vswCubeCalc Calc)
+        {
+            vswCubeHeader oHeadCalc = new vswCubeHeader(oAxis);
+            vswCubeKey ParentValue = new vswCubeKey();
+            vswCubeKey CodeValue = null;
+            string[] aCalcNames = new string[1];
+            string[] aSegments = null;
+            string Operat;
+            ParentValue.Code = Engines[0].Last_CodeValue_ToString();
+            ParentValue.Text = Engines[0].Last_TextValue_ToString();
+            CodeValue = new vswCubeKey(CstCube.CubeOpPlusText, "");
+            oHeadCalc.Group[0].Key.Code = ParentValue.Code;
+            oHeadCalc.Group[1].Key.Code = Calc.CalcCode;
+            oHeadCalc.Group[2].Key.Code = CodeValue.Code;
+            oHeadCalc.SetCalc(Calc, 1);
+            Operat = Calc.Operat;
+            if ((Operat == CstCube.cstCalcOperatEgal) || (Operat == CstCube.cstCalcOperatEgalInvisible))
+                oHeadCalc.Calc.Style.BackColor = (System.Windows.Media.Color)System.Windows.Media.ColorConverter.ConvertFromString(CstColor.defaultColorTotals);
+            aCalcNames[0] = CodeValue.Text;
+
+            if ((oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3) && (this.afj[2].IsMeasure))
+            {
+                aSegments = Calc.Get_CalcName_2Segments();
+                oHeadCalc.Group[0].Key.Text = ParentValue.Text;
+                oHeadCalc.Group[1].Key.BuildText(Prefix, ParentValue.Code, Calc, aSegments[0], aCalcNames);
+                oHeadCalc.Group[2].Key.BuildText(Prefix, ParentValue.Code, Calc, aSegments[1], aCalcNames);
+                if (Engines[1].Last_Index == -1 || System.Convert.ToString(Engines[1].Last_CodeValue) != oHeadCalc.Group[1].Key.Text)
+                {
+                    Engines[1].Last_Index = oAxis.build_get_calc_index(oHeadCalc, Engines[0].Index, -1);
+                    Engines[1].Last_CodeValue = oHeadCalc.Group[1].Key.Text;
+                }
+                else
+                    oAxis.build_get_calc_index(oHeadCalc, Engines[0].Index, Engines[1].Last_Index);
+            }
+            else
+            {
+                oAxis.build_get_index(oHeadCalc, Engines[0].Index, true);
+                oHeadCalc.Group[0].Key.Text = ParentValue.Text;
+                oHeadCalc.Group[1].Key.BuildText(Prefix, ParentValue.Code, Calc, Calc.CalcName, aCalcNames);
+                oHeadCalc.Group[2].Key.Text = "";
+                if ((Calc.UpFieldName.ToUpper() == oAxis.ReportFieldName))
+                    oHeadCalc.Group[1].ToolTipText = oHeadCalc.Group[1].Key.GetLabel(ReflexClient.Common.eCubeTitleDisplay.Code, false, CstColor.defaultColorCodeStyleWinPicker);
+                else
+                    oHeadCalc.Group[1].ToolTipText = oAxis.Level[1].LongName + CstColor.CarReturn + oHeadCalc[1].Key.GetLabel(ReflexClient.Common.eCubeTitleDisplay.Code, false, CstColor.defaultColorCodeStyleWinPicker);
+            }
+        }
+    }
+}

@@ -1,0 +1,165 @@
+using System;
+using System.Linq;
+using System.Windows;
+using System.Windows.Documents;
+using System.Data;
+using Microsoft.VisualBasic;
+using CalreVo.Kernel;
+using System.Windows.Controls;
+using ReflexClient.ViewModels;
+using ReflexClient.Fenetres;
+
+using ReflexClient.Common;
+
+namespace ReflexClient.Fenetres
+{
+    /// <summary>
+    /// Interaction logic for WinAdminListeProfil.xaml
+    /// </summary>
+    public partial class WinAdminListeProfil : WinListeSimple
+    {
+
+        private CalreVo.Wpf.vswDataGrid _Grid;
+        VM_AdminListeProfil zn;
+        public bool Flag_Recharger_Profil;
+        
+        public WinAdminListeProfil(claBag p_oBag, AppLayer.ClaAppLayer p_oBaseCliente) : base(p_oBag, p_oBaseCliente)
+        {           
+            InitializeComponent();
+
+            // Ajouter toute autre initialisation à la suite de l'appel InitializeComponent
+            
+            Width = 800;
+            Id_Table = eSchemaTable.PROFIL;
+            _Grid = this.pan_ListeStandard.Grid;
+            pan_Description.Visibility = System.Windows.Visibility.Collapsed;
+            chk_voir_annules.Visibility = System.Windows.Visibility.Visible;
+            bar_boutons.btn_OK_est_Visible = false;
+            
+            zn = new VM_AdminListeProfil(this._oBag, this._oBaseCliente);
+            DialogService_Abonner(zn);
+            DataContext = zn;
+
+            pan_ListeStandard.Nom_col_Libelle = "";
+            pan_ListeStandard.Initialiser(this._oBag, this._oBaseCliente, eSchemaTable.PROFIL, null);
+            pan_ListeStandard.btn_Dupliquer_est_visible = true;
+            pan_ListeStandard.Demande_Action_Liste += new ActionRequestEventHandler(ActionEventHandler);
+
+            //restaurer la position de la fenêtre et du splitter
+            Restaurer_Positions();
+
+        }
+
+        private void ActionEventHandler(object sender, ActionRequestEventArgs e)
+        {
+            switch (e.Action)
+            {
+                case eActionRequest.REDIRECTION_LIGNE_AJOUTER:
+                case eActionRequest.REDIRECTION_LIGNE_DETAIL:
+                case eActionRequest.REDIRECTION_LIGNE_DUPLIQUER:
+                    this.ActionEditer(e);
+                    break;
+                case eActionRequest.REDIRECTION_LIGNE_USAGER_DESACTIVER:
+                    ActionSupprimer(e);
+                    break;
+            }
+        }
+        private void ActionEditer(ActionRequestEventArgs a)
+        {
+            WinAdminDetailProfil l_win = new WinAdminDetailProfil(this._oBag, this.zn.BaseCliente);
+            l_win.Top = this.Top + 32;
+            l_win.Left = this.Left + 32;
+            l_win.Owner = this.Owner;
+            l_win.Charger(a);
+
+            var l_retour = l_win.ShowDialog();
+
+
+
+            switch (l_retour)
+            {
+                case true:
+                    this.zn.Charger_vue();
+                    Grille_Positionner((short)a.Id_Selected);
+                    this.Flag_Recharger_Profil = true;
+                    break;
+            }
+
+        }
+        private void ActionSupprimer(ActionRequestEventArgs a)
+        {
+            bool l_retour = zn.Action_Desactiver_Profil(a.Id_Selected, a.Name_Selected);
+            
+            
+            if (l_retour)
+            {
+                this.zn.Charger_vue();
+                this.Flag_Recharger_Profil = true;
+            }
+
+
+        }
+        //recharger le contenu
+        public void Charger()
+        {
+            this.zn.Charger_vue();
+            Configurer_Grille();
+            _Grid.ItemsSource = this.zn.dv_Liste;
+            Grille_Filtrer_Liste();
+
+
+        }
+        
+        protected override void Grille_Filtrer_Liste()
+        {
+        
+            String l_filtre = "";
+            
+            if(this.zn.ds_Liste==null)
+            {
+                return;
+            }
+
+
+            if (this.zn.ds_Liste.Tables.Count == 0 || this.zn.ds_Liste.Tables[0].Columns.Count == 0 || this.zn.ds_Liste.Tables[0].Rows.Count == 0)
+            {
+                return;
+            }
+
+            SqlTools.addAnd(ref l_filtre, this.GetCriteresCouleur());
+
+            _Grid.BuildFilter();
+            if (_Grid.SyntaxError)
+            {
+                this.zn.dv_Liste.RowFilter = "";
+                return;
+            }
+            SqlTools.addAnd(ref l_filtre, _Grid.FilterExpression);
+
+            try
+            {
+                this.zn.dv_Liste.Table.CaseSensitive = false;
+                this.zn.dv_Liste.RowFilter = l_filtre;
+            }
+            catch
+            {
+                this.zn.dv_Liste.RowFilter = "";
+            }
+
+        }
+
+        protected void Grille_Positionner(System.Int16 p_id_profil)
+        {
+
+            try
+            {
+
+                DataRowView drFound = this.zn.dv_Liste.Cast<DataRowView>().FirstOrDefault(a => a.Row.Field<short>("id_prf") == p_id_profil);
+                _Grid.SelectedItem = drFound;
+            }
+            catch
+            { }
+        }
+
+    }
+}

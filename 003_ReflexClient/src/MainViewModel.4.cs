@@ -1,0 +1,308 @@
+using System;
+using System.Windows;
+using MahApps.Metro.Controls.Dialogs;
+using CalreVo.Kernel;
+using ReflexClient.Classes;
+using ReflexClient.Fenetres;
+using ReflexClient.Common;
+
+namespace ReflexClient
+ {
+    /// <summary>
+    /// Représente le ViewModel principal.
+    /// </summary>
+    public partial class MainViewModel : ReflexClient.ViewModels.ViewModelBase
+    {
+        #region Mise à jour...
+
+        public void Application_Verifier_Maj_App_RFX_Effectuee(WindowBase p_winParent=null)
+        {
+            int          li =0;
+            int          lr;
+            string       ls;
+            bool         lh=false;
+
+            switch (0)
+            {
+                default:
+
+                ls = _oBaseCliente.Registry_Version_App_Avant_Maj;
+
+               // premier run de l'app entière
+               if (string.IsNullOrEmpty( ls ))
+               {
+                   lh = true;
+                   break;
+               }
+
+               lr = F_Versionner( ls );
+               li = F_Versionner(claGlobalInfo.Version_Produit);
+
+               // on a des pbs de calcul de la version : on ne fait rien
+               if ((li == -1) || (lr == -1))
+                   break;
+
+               // ok, la version d'avant est plus ancienne : c'est clair que l'utilisateur vient de mettre à jour
+               if (li > lr)
+               {
+                   lh = true;
+                   break;
+               }
+               break;
+            }
+               
+            // si la version utilisateur est plus ancienne c'est qu'on n'a pas besoin de rafraichir
+            if (lh == false) goto FIN;
+
+            // on sauvegarde la version de l'application auquel correspond le cache utilisateur
+            _oBaseCliente.SauvegarderDerniereVersionApp();
+
+            // on affiche une petite notif de bon fonctionnement : informe l'user qu'il a fait une opération réussie
+            AfficherNotificationMajEffectuee( p_winParent );
+
+        FIN:;
+            
+        }
+
+        private void AfficherNotificationMajEffectuee(WindowBase p_winParent = null)
+        {        
+            this.Toaster_Send_Success(_oLocal.GetText( Asy.IdRes, "Main.Recharger.MesgTitre", "{0} a effectué la mise à jour" ,_oBag.ApplicationShortName), "");
+            Fenetres.WinMajPlusInfos wPlus = new Fenetres.WinMajPlusInfos(_oBag, _oBaseCliente);
+            wPlus.f_Afficher( false, p_winParent );
+        }
+
+        /// <summary>
+        /// Retourne les chiffres d'une version String sous format Int32 - plus pratique pour comparer
+        /// </summary>
+        /// <param name="p_version"></param>
+        /// <returns></returns>
+        private int F_Versionner(string p_version)
+        {
+            int          li = -1, lj=0;
+            string[]     lk;
+
+            if (!string.IsNullOrEmpty(p_version)) lk = p_version.Split('.');
+            else goto FIN;
+
+            // version X.X.X.X
+            if ((lk!=null) && (lk.Length == 4))
+            {
+                if (int.TryParse(lk[3], out li) == false) lj=-1;
+            }
+
+            if (lj == -1) li = -1;
+
+        FIN:;
+            return li;
+        }
+
+        #endregion
+
+        #region Synchro...
+
+        /// <summary>
+        /// Contrôler un verrou sur FenetreAgendaCRM : étant donné la nature des appli, pas d'affichage du dlg
+        /// </summary>
+        /// <param name="p_envoyer_toast"></param>
+        /// <returns></returns>
+        public bool Synchronisation_Controler_Verrou_CRM(bool p_envoyer_toast = false)
+        {
+            string       ls="";
+
+            // synchro en cours
+            if (rm.Flag_Synchronisation_en_cours == true)
+            {
+                ls = _oLocal.GetText(Asy.IdRes, "WinCRM.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
+                ls += Environment.NewLine + rm.Message_statut_en_cours;
+                if (p_envoyer_toast==true) this.Toaster_Send_Information(ls, "");
+                goto FIN;
+            }
+
+            return true;
+        FIN:;
+            return false;
+        }
+
+        /// <summary>
+        /// Contrôler un verrou sur FenetreAgendaCRM : étant donné la nature des appli, pas d'affichage du dlg
+        /// </summary>
+        /// <param name="p_envoyer_toast"></param>
+        /// <returns></returns>
+        public bool Synchronisation_Controler_Verrou_Agenda(bool p_envoyer_toast = false)
+        {
+            string ls = "";
+
+            // synchro en cours
+            if ((rn.Flag_Synchronisation_en_cours == true) || (rn.Flag_Operation_en_cours == true) )
+            {
+                ls = _oLocal.GetText(Asy.IdRes, "WinAgenda.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
+                ls += Environment.NewLine + rn.Message_statut_en_cours;
+                if (p_envoyer_toast == true) this.Toaster_Send_Information(ls, "");
+                goto FIN;
+            }
+
+            return true;
+        FIN:;
+            return false;
+        }
+
+        /// <summary>
+        /// Contrôler un verrou sur FenetreContactCRM : étant donné la nature des appli, pas d'affichage du dlg
+        /// </summary>
+        /// <param name="p_envoyer_toast"></param>
+        /// <returns></returns>
+        public bool Synchronisation_Controler_Verrou_Contact(bool p_envoyer_toast = false)
+        {
+            string ls = "";
+
+            // synchro en cours
+            if ((ro.Flag_Synchronisation_en_cours == true) || (ro.Flag_Operation_en_cours == true))
+            {
+                ls = _oLocal.GetText(Asy.IdRes, "WinContact.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
+                ls += Environment.NewLine + ro.Message_statut_en_cours;
+                if (p_envoyer_toast == true) this.Toaster_Send_Information(ls, "");
+                goto FIN;
+            }
+
+            return true;
+        FIN:;
+            return false;
+        }
+
+        /// <summary>
+        /// Sauvegarde tous les paramètres qui concernent la synchro
+        /// - les synchros en cours sont ignorées
+        /// </summary>
+        public void Synchronisation_Sauver_Configuration()
+        {
+            _oBaseCliente.UserBaseSettings.Pref_Synchronisation_CRM_Active    = Model.Synchronisation_Auto_CRM_Active;
+
+            switch (0)
+            {
+                default:
+
+                    Model.Synchronisation_Auto_CRM_Active_SESSION       = Model.Synchronisation_Auto_CRM_Active;
+
+                    Model.Synchronisation_Auto_Agenda_Active_SESSION    = Model.Synchronisation_Auto_Agenda_Active;
+                    _oBaseCliente.UserBaseSettings.Pref_Synchronisation_AGENDA_Active   = Model.Synchronisation_Auto_Agenda_Active;
+                    f_Synchronisation_Raffraichir_Acces_Agenda_SESSION();
+
+                    Model.Synchronisation_Auto_Contact_Active_SESSION   = Model.Synchronisation_Auto_Contact_Active;
+                    _oBaseCliente.UserBaseSettings.Pref_Synchronisation_CONTACTS_Active = Model.Synchronisation_Auto_Contact_Active;
+                    f_Synchronisation_Raffraichir_Acces_Contact_SESSION();
+
+                    _oBaseCliente.UserBaseSettings.Pref_Synchronisation_CUBE_Auto_Start_Disabled = !Model.Synchronisation_Auto_Cubes_Active;
+                    _oBaseCliente.UserBaseSettings.Save_SynchroConfig();
+                break;
+            }
+
+            return;
+        }
+
+        /// <summary>
+        /// une intégration est-elle paramétrée pour l'agenda?
+        /// - s'il faut ouvrir un accès outlook avant d'utiliser la synchro
+        /// </summary>
+        public void f_Synchronisation_Raffraichir_Acces_Agenda_SESSION()
+        {
+            switch (_oBaseCliente.Config_Synchro_Agenda.Source)
+            {
+                case eAgendaSource.Aucune:
+                    this.Model.Acces_Synchro_Agenda = false;
+                    break;
+
+                default:
+                    if (_oBaseCliente.Config_Synchro_Agenda.Id_User != _oBag.UserInfo.Id_User)
+                    {
+                        this.Model.Acces_Synchro_Agenda = false;
+                        break;
+                    }
+
+                    this.Model.Acces_Synchro_Agenda = true;
+                    break;
+            }
+
+            return;
+        }
+
+        /// <summary>
+        /// une intégration est-elle paramétrée pour les contacts?
+        /// - s'il faut ouvrir un accès outlook avant d'utiliser la synchro
+        /// </summary>
+        public void f_Synchronisation_Raffraichir_Acces_Contact_SESSION()
+        {
+            switch (_oBaseCliente.Config_Synchro_Contacts.Source)
+            {
+                case eContactSource.Aucune:
+                    this.Model.Acces_Synchro_Contacts = false;
+                    break;
+
+                default:
+                    if (_oBaseCliente.Config_Synchro_Contacts.Id_User != _oBag.UserInfo.Id_User)
+                    {
+                        this.Model.Acces_Synchro_Contacts = false;
+                        break;
+                    }
+
+                    this.Model.Acces_Synchro_Contacts = true;
+                    break;
+            }
+
+            return;
+        }
+
+        #endregion
+
+
+        /// <summary>
+        /// Raffiner les infos de la différence de temps et renvoyer la phrase que p_date="02/08/2019 09:00" p_reference="06/08/2019 10:00" donne -> il y a 4 jours
+        /// </summary>
+        private string F_TimeSpanToString(DateTime p_date, DateTime p_reference)
+        {
+            int          li=0;
+            int          lh=0;
+            string       ls = _oLocal.GetText(Asy.IdRes, "Common.il-y-a", "Il y a {0}") + " ";
+
+            // si une date est 0 / vide
+            if (p_date <= Constantes.ctDATE_MIN)
+                return "";
+
+            // même jour
+            if (p_date.Date == p_reference.Date)
+            {
+                li = DateTimeTools.DateDiffInMinutes(p_date, p_reference);
+                lh = DateTimeTools.DateDiffInHours(p_date, p_reference);
+
+                // plusieurs heures et plusieurs minutes
+                if ((lh > 0) && (li > 1))
+                {
+                    li -= lh * 60;
+                    ls += _oLocal.GetText(Asy.IdRes,"Common.plusieurs-heures.Minutes", "{0}h et {1}m"   , lh.ToString(), li.ToString());
+                    goto FIN;
+                }
+
+                if (lh>0) ls += _oLocal.GetText(Asy.IdRes, "Common.plusieurs-heures" , "{0} heures"  , lh.ToString());
+                else
+                if (li>1) ls += _oLocal.GetText(Asy.IdRes, "Common.plusieurs-minutes", "{0} minutes" , li.ToString());
+                else      ls  = _oLocal.GetText(Asy.IdRes, "Common.Instant"          , "Instant");
+
+                goto FIN;
+            }
+
+            // jour d'avant : afficher l'heure
+            if (p_date.Date == p_reference.Date.AddDays(-1))
+            {
+                ls += _oLocal.GetText(Asy.IdRes, "Common.il-y-a.Date", "{0} h {1}", p_date.Hour.ToString(), p_date.Minute.ToString("00"));
+                goto FIN;
+            }
+
+            // plusieurs jours
+            li = DateTimeTools.DateDiffInDays(p_date, p_reference);
+            ls += _oLocal.GetText(Asy.IdRes, "Common.jours" , "{0} jours"  , li.ToString());
+
+        FIN:;
+            return ls;
+        }
+   
+    }
+}

@@ -1,0 +1,226 @@
+using ReflexClient.WinForm;
+using System;
+using System.Collections.Generic;
+using System.Windows;
+using CalreVo.Kernel;
+using CalreVo.Wpf;
+
+namespace ReflexClient
+{
+	public partial class MainViewModel : ReflexClient.ViewModels.ViewModelBase
+	{
+		public void Societe_Ouvrir_Detail(ReflexClient.Common.ActionRequestEventArgs p_Selection)
+		{
+			if (!Synchronisation_Controler_Verrou_CRM(false))
+			{
+				return;
+			}
+			Societe_plug_formulaire_detail();
+			if (p_Selection.Action == ReflexClient.Common.eActionRequest.const_Nouveau)
+			{
+				frmDetailSociete.DefInstance._oNavigation.Reset(0);
+				frmDetailSociete.DefInstance._Id_Groupe_Force = p_Selection.Id_Parent;
+				if (!frmDetailSociete.DefInstance.Formulaire_Configurer(eModeSaisie.const_creation, eSchemaTypeRelation.COL_18, p_Selection.Id_Parent > 0))
+				{
+					return;
+				}
+				Societe_show_formulaire_detail();
+				return;
+			}
+			List<ReflexClient.Common.claElement> items = (List<ReflexClient.Common.claElement>)p_Selection.ItemList;
+			frmDetailSociete.DefInstance._oNavigation.Reset(items.Count);
+			int num = -1;
+			if (items.Count <= 0)
+			{
+				frmDetailSociete.DefInstance._oNavigation.Add(p_Selection.Id_Selected);
+				frmDetailSociete.DefInstance._oNavigation.Index = 0;
+			}
+			else
+			{
+				foreach (ReflexClient.Common.claElement claElement in items)
+				{
+					frmDetailSociete.DefInstance._oNavigation.Add(claElement.Id);
+					num++;
+					if (claElement.Id == p_Selection.Id_Selected)
+					{
+						frmDetailSociete.DefInstance._oNavigation.Index = num;
+					}
+				}
+			}
+			if (!frmDetailSociete.DefInstance.Formulaire_Configurer(eModeSaisie.const_modif, eSchemaTypeRelation.COL_18, false))
+			{
+				return;
+			}
+			Societe_show_formulaire_detail();
+		}
+
+		public void Societe_Supprimer(ReflexClient.Common.ActionRequestEventArgs p_Selection)
+		{
+			if (!Synchronisation_Controler_Verrou_CRM(false))
+			{
+				return;
+			}
+			ReflexClient.WinForm.frmDetailSociete defInstance = frmDetailSociete.DefInstance;
+			if (defInstance != null && p_Selection.ItemList.Contains(frmDetailSociete.DefInstance.Id_Societe_Courant))
+			{
+				frmDetailSociete.UnloadDefInstance(true);
+			}
+			rc = new ReflexClient.AppLayer.claAppSociete(_oBag);
+			using (List<ReflexClient.Common.claElement>.Enumerator enumerator = ((List<ReflexClient.Common.claElement>)p_Selection.ItemList).GetEnumerator())
+			{
+				while (enumerator.MoveNext())
+				{
+					ReflexClient.Common.claElement element = enumerator.Current;
+					this.Societe_Supprimer_Element(element);
+				}
+			}
+			rc = null;
+			Societe_Charger_Liste();
+		}
+
+		private bool Societe_Supprimer_Element(ReflexClient.Common.claElement a)
+		{
+			string p_Txt;
+			string caption;
+			eSchemaTypeRelation typeRelation = rc.Get_Type_Relation(a.Id);
+			if (!rb.Profil.TestRegistre_Suppression_Societe(typeRelation))
+			{
+				caption = _oLocal.GetText(Asy.IdRes, ar.a("", 58469), ar.a("", 61275));
+				p_Txt = _oLocal.GetText(Asy.IdRes, ar.a("", 57999), ar.a("", 62862), a.Libelle) + ar.a("", 59280);
+				StringTools.ConcatNewLine(ref p_Txt, _oLocal.GetText(Asy.IdRes, ar.a("", 61419), ar.a("", 58257)));
+				MessageBox_Show(p_Txt, caption, MessageBoxImage.Hand, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+				return false;
+			}
+			caption = _oLocal.GetText(Asy.IdRes, ar.a("", 58469), ar.a("", 61275));
+			p_Txt = _oLocal.GetText(Asy.IdRes, ar.a("", 63404), ar.a("", 62382), a.Libelle);
+			StringTools.ConcatNewLine(ref p_Txt, _oLocal.GetText(Asy.IdRes, ar.a("", 58934), ar.a("", 61373)));
+			if (MessageBox_Show(p_Txt, caption, MessageBoxImage.Exclamation, MessageBoxButton.YesNo, MessageBoxResult.None, MessageBoxOptions.None) == MessageBoxResult.No)
+			{
+				return false;
+			}
+			if (!rc.Remove_Societe(a.Id))
+			{
+				caption = _oLocal.GetText(Asy.IdRes, ar.a("", 58469), ar.a("", 61275));
+				p_Txt = _oLocal.GetText(Asy.IdRes, ar.a("", 57999), ar.a("", 62862), a.Libelle) + ar.a("", 59280);
+				StringTools.ConcatNewLine(ref p_Txt, rc.ErrorMsg);
+				MessageBox_Show(p_Txt, caption, MessageBoxImage.Hand, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+				return false;
+			}
+			Messenger.Default.Send<ReflexClient.Common.claMessengerSelection>(new ReflexClient.Common.claMessengerSelection(eSchemaTable.COL_1, a.Id), ReflexClient.Common.eMessengerContext.const_Fiche_Societe);
+			return true;
+		}
+
+		public void Contact_Charger_Liste()
+		{
+			new ReflexClient.AppLayer.claAppContact(_oBag).Fill_Liste_Contacts(ds_ListeContact);
+		}
+
+		public void Contact_plug_formulaire_detail()
+		{
+			ReflexClient.WinForm.frmDetailContact defInstance = frmDetailContact.DefInstance;
+			if (defInstance == null)
+			{
+				new frmDetailContact().Formulaire_Initialiser(_oBag, rb, _oBaseCliente);
+			}
+			frmDetailContact.DefInstance.ds_ListeSociete = ds_ListeSociete;
+			frmDetailContact.DefInstance.ds_ListeContact = ds_ListeContact;
+		}
+
+		public void Contact_show_formulaire_detail()
+		{
+			if (frmDetailContact.DefInstance.WindowState == System.Windows.Forms.FormWindowState.Minimized)
+			{
+				frmDetailContact.DefInstance.WindowState = System.Windows.Forms.FormWindowState.Normal;
+			}
+			else
+			{
+				frmDetailContact.DefInstance.Show();
+			}
+			frmDetailContact.DefInstance.BringToFront();
+		}
+
+		public void Contact_Ouvrir_Detail(ReflexClient.Common.ActionRequestEventArgs p_Selection)
+		{
+			if (!Synchronisation_Controler_Verrou_CRM(false))
+			{
+				return;
+			}
+			Contact_plug_formulaire_detail();
+			if (p_Selection.Action == ReflexClient.Common.eActionRequest.const_Nouveau)
+			{
+				ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Reset(0);
+				ReflexClient.WinForm.frmDetailContact.DefInstance._Id_Societe_Forcee = p_Selection.Id_Parent;
+				if (!ReflexClient.WinForm.frmDetailContact.DefInstance.Formulaire_Configurer(eModeSaisie.const_creation, p_Selection.Id_Parent > 0))
+				{
+					return;
+				}
+				if (p_Selection.ItemList.Contains(ar.a("", 58231)))
+				{
+					string p_Value = string.Empty;
+					p_Selection.ItemList.TryGetLibelle(ar.a("", 58231), ref p_Value);
+					ReflexClient.WinForm.frmDetailContact.DefInstance.Formulaire_Pre_Renseigner_Par_Email(p_Value);
+				}
+				Contact_show_formulaire_detail();
+				return;
+			}
+			List<ReflexClient.Common.claElement> items = (List<ReflexClient.Common.claElement>)p_Selection.ItemList;
+			ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Reset(items.Count);
+			int num = -1;
+			if (items.Count <= 0)
+			{
+				ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Add(p_Selection.Id_Selected);
+				ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Index = 0;
+			}
+			else
+			{
+				foreach (ReflexClient.Common.claElement claElement in items)
+				{
+					ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Add(claElement.Id);
+					num++;
+					if (claElement.Id == p_Selection.Id_Selected)
+					{
+						ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Index = num;
+					}
+				}
+			}
+			if (!ReflexClient.WinForm.frmDetailContact.DefInstance.Formulaire_Configurer(eModeSaisie.const_modif, false))
+			{
+				return;
+			}
+			Contact_show_formulaire_detail();
+		}
+
+		public void Contact_Supprimer(ReflexClient.Common.ActionRequestEventArgs p_Selection)
+		{
+			if (!Synchronisation_Controler_Verrou_CRM(false))
+			{
+				return;
+			}
+			if (!Synchronisation_Controler_Verrou_Contact(false))
+			{
+				return;
+			}
+			ro.Verrouiller_Operation_en_cours();
+			ReflexClient.WinForm.frmDetailContact defInstance = frmDetailContact.DefInstance;
+			if (defInstance != null && p_Selection.ItemList.Contains(frmDetailContact.DefInstance.Id_Contact_Courant))
+			{
+				frmDetailContact.UnloadDefInstance(true);
+			}
+			rd = new ReflexClient.AppLayer.claAppContact(_oBag);
+			rc = new ReflexClient.AppLayer.claAppSociete(_oBag);
+			ReflexClient.Common.claElement a;
+			using (List<ReflexClient.Common.claElement>.Enumerator enumerator = ((List<ReflexClient.Common.claElement>)p_Selection.ItemList).GetEnumerator())
+			{
+				while (enumerator.MoveNext())
+				{
+					a = enumerator.Current;
+					this.ai(a);
+				}
+			}
+			rd = null;
+			rc = null;
+			Contact_Charger_Liste();
+			ro.Deverrouiller_Operation_en_cours();
+		}
+	}
+}

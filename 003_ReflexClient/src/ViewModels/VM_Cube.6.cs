@@ -1,0 +1,362 @@
+using System;
+using System.Collections.Generic;
+using ReflexClient.AppLayer;
+using ReflexClient.Common;
+using ReflexClient.Controles.Cube;
+using ReflexClient.DataAccess;
+using ReflexClient.Models;
+using ReflexClient.Reporting_Cube;
+
+namespace ReflexClient.ViewModels
+{
+    public partial class VM_Cube : ViewModelBase
+    {
+        #region Cube
+        private void m_CubeConfigSort()
+        {
+            ei.ClearSort();
+
+            if (this._Model.Doc.AxeRow.Cat[1].FieldName.Length == 0)
+            {
+                //'only one row axe
+                var vxa = ei.RowLevel2;
+
+                var cbo_SortName = _Model.Doc.AxeRow.Cat[0].cbo_SortName.Split(new char[] { ';' });
+
+                vxa.SortValue = cbo_SortName;
+                ei.RowLevel2.DescendingSort = _Model.Doc.AxeRow.Cat[0].cbo_SortOrder == 1;
+            }
+            else if (_Model.Doc.AxeRow.Cat[2].FieldName.Length == 0)
+            {
+                //'only two row axes
+                ei.RowLevel1.SortValue = _Model.Doc.AxeRow.Cat[0].cbo_SortName.Split(new char[] { ';' });
+                ei.RowLevel2.SortValue = _Model.Doc.AxeRow.Cat[1].cbo_SortName.Split(new char[] { ';' });
+                ei.RowLevel1.DescendingSort = _Model.Doc.AxeRow.Cat[0].cbo_SortOrder == 1;
+                ei.RowLevel2.DescendingSort = _Model.Doc.AxeRow.Cat[1].cbo_SortOrder == 1;
+            }
+            else
+            {
+                //'now do my three row axe sorting
+                ei.RowLevel0.SortValue = _Model.Doc.AxeRow.Cat[0].cbo_SortName.Split(new char[] { ';' });
+                ei.RowLevel1.SortValue = _Model.Doc.AxeRow.Cat[1].cbo_SortName.Split(new char[] { ';' });
+                ei.RowLevel2.SortValue = _Model.Doc.AxeRow.Cat[2].cbo_SortName.Split(new char[] { ';' });
+
+                ei.RowLevel0.DescendingSort = _Model.Doc.AxeRow.Cat[0].cbo_SortOrder == 1;
+                ei.RowLevel1.DescendingSort = _Model.Doc.AxeRow.Cat[1].cbo_SortOrder == 1;
+                ei.RowLevel2.DescendingSort = _Model.Doc.AxeRow.Cat[2].cbo_SortOrder == 1;
+            }
+
+            if (this._Model.Doc.AxeCol.Cat[1].FieldName.Length == 0)
+            {
+                //'only one column axe
+                ei.ColumnLevel2.DescendingSort = _Model.Doc.AxeCol.Cat[0].cbo_SortOrder == 1;
+                return;
+            }
+
+            if (_Model.Doc.AxeCol.Cat[2].FieldName.Length == 0)
+            {
+                //'only two column axes
+                ei.ColumnLevel1.DescendingSort = _Model.Doc.AxeCol.Cat[0].cbo_SortOrder == 1;
+                ei.ColumnLevel2.DescendingSort = _Model.Doc.AxeCol.Cat[1].cbo_SortOrder == 1;
+                return;
+            }
+
+            //'three column axes
+            ei.ColumnLevel0.DescendingSort = _Model.Doc.AxeCol.Cat[0].cbo_SortOrder == 1;
+            ei.ColumnLevel1.DescendingSort = _Model.Doc.AxeCol.Cat[1].cbo_SortOrder == 1;
+            ei.ColumnLevel2.DescendingSort = _Model.Doc.AxeCol.Cat[2].cbo_SortOrder == 1;
+        }
+
+
+        private void m_CubeConfigCellWidth()
+        {
+            if (_Model.Doc.ConfigTableau.CellWidth == -1)
+            {
+                ei.CellWidth = 80;
+            }
+            else
+            {
+                ei.CellWidth = _Model.Doc.ConfigTableau.CellWidth;
+            }
+        }
+
+        private void m_ConfigLimite()
+        {
+            if (_Model.Doc.AxeRow.Cat[1].IsFilled)
+            {
+                while (_Model.Doc.AxeRow.Cat[2].IsFilled)
+                {
+                    //'3 axes
+                    if (_Model.Doc.ConfigTableau.LimiterLignes)
+                    {
+                        ei.RowLevel0.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes;
+                    }
+                    else
+                    {
+                        ei.RowLevel0.TopRows = 0;
+                    }
+
+
+                    if (_Model.Doc.ConfigTableau.LimiterLignes_1)
+                    {
+                        ei.RowLevel1.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes_1;
+                    }
+
+                    else
+                    {
+                        ei.RowLevel1.TopRows = 0;
+                    }
+
+                    if (_Model.Doc.ConfigTableau.LimiterLignes_2)
+                    {
+                        ei.RowLevel2.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes_2;
+                    }
+                    else
+                    {
+                        ei.RowLevel2.TopRows = 0;
+                    }
+                    return;
+                }
+
+
+
+                if (_Model.Doc.ConfigTableau.LimiterLignes)
+                {
+                    //'2 axes
+                    ei.RowLevel1.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes;
+                }
+
+                else
+                {
+                    ei.RowLevel1.TopRows = 0;
+                }
+
+                if (_Model.Doc.ConfigTableau.LimiterLignes_1)
+                {
+                    ei.RowLevel2.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes_1;
+                }
+                else
+                {
+                    ei.RowLevel2.TopRows = 0;
+                }
+
+
+
+                return;
+            }
+
+            //'1 axe
+            if (_Model.Doc.ConfigTableau.LimiterLignes)
+            {
+                ei.RowLevel2.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes;
+            }
+            else
+            {
+                ei.RowLevel2.TopRows = 0;
+            }
+        }
+
+
+        private void m_Set_Formats_Mesures()
+        {
+            this.fj = new Dictionary<eCubeStyleMesure, vswCubeFormat>();
+
+            foreach (eCubeStyleMesure mtyp in Enum.GetValues(typeof(eCubeStyleMesure)))
+            {
+                this.fj.Add(mtyp, new vswCubeFormat(mtyp));
+            }
+
+            //'taille
+            this.fj[eCubeStyleMesure.cmPoids].DecimalDigits = 2;
+            this.fj[eCubeStyleMesure.cmPoids].Sign = eCubeSign.cmToutesNegatives;
+            this.fj[eCubeStyleMesure.cmPoids].Zero = eCubeZero.cmToujours;
+            this.fj[eCubeStyleMesure.cmPoids].RightUnit = " kg.";
+
+            //'monetaire
+            this.fj[eCubeStyleMesure.cmMonetaire].DecimalDigits = 0;
+            this.fj[eCubeStyleMesure.cmMonetaire].Sign = eCubeSign.cmToutesNegatives;
+            this.fj[eCubeStyleMesure.cmMonetaire].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherDevises) { fj[eCubeStyleMesure.cmMonetaire].RightUnit = el.Parametre_Devise; }
+
+            //'distance
+            this.fj[eCubeStyleMesure.cmNautDistance].DecimalDigits = 3;
+            this.fj[eCubeStyleMesure.cmNautDistance].Sign = eCubeSign.cmToutesNegatives;
+            this.fj[eCubeStyleMesure.cmNautDistance].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmNautDistance].RightUnit = " m."; }
+
+            //'poids (mini)
+            this.fj[eCubeStyleMesure.cmPoidsMin].DecimalDigits = 0;
+            this.fj[eCubeStyleMesure.cmPoidsMin].Sign = eCubeSign.cmToutesNegatives;
+            this.fj[eCubeStyleMesure.cmPoidsMin].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmPoidsMin].RightUnit = " mn kg"; }
+
+            //'poids (max)
+            this.fj[eCubeStyleMesure.cmPoidsMax].DecimalDigits = 0;
+            this.fj[eCubeStyleMesure.cmPoidsMax].Sign = eCubeSign.cmToutesNegatives;
+            this.fj[eCubeStyleMesure.cmPoidsMax].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmPoidsMax].RightUnit = " mx kg"; }
+
+            //'entier
+            this.fj[eCubeStyleMesure.cmEntier].DecimalDigits = 0;
+            this.fj[eCubeStyleMesure.cmEntier].Sign = eCubeSign.cmToutesNegatives;
+            this.fj[eCubeStyleMesure.cmEntier].Zero = eCubeZero.cmToujours;
+
+            //'temps - minutes
+            this.fj[eCubeStyleMesure.cmTimeMinutes].DecimalDigits = 0;
+            this.fj[eCubeStyleMesure.cmTimeMinutes].Sign = eCubeSign.cmToutesNegatives;
+            this.fj[eCubeStyleMesure.cmTimeMinutes].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmTimeMinutes].RightUnit = " mn"; }
+
+            //' distance - nm
+            this.fj[eCubeStyleMesure.cmDistanceNM].DecimalDigits = 2;
+            this.fj[eCubeStyleMesure.cmDistanceNM].Sign = eCubeSign.cmToutesNegatives;
+            this.fj[eCubeStyleMesure.cmDistanceNM].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmDistanceNM].RightUnit = " nm"; }
+
+            //'temps - heures
+            this.fj[eCubeStyleMesure.cmTimeHeures].DecimalDigits = 0;
+            this.fj[eCubeStyleMesure.cmTimeHeures].Sign = eCubeSign.cmToutesNegatives;
+            this.fj[eCubeStyleMesure.cmTimeHeures].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmTimeHeures].RightUnit = _oLocal.GetText(Asy.IdRes, "", " hr"); }
+
+            //'pourcentage
+            this.fj[eCubeStyleMesure.cmPourcentage].DecimalDigits = 0;
+            this.fj[eCubeStyleMesure.cmPourcentage].Sign = eCubeSign.cmToutesNegatives;
+            this.fj[eCubeStyleMesure.cmPourcentage].Zero = eCubeZero.cmToujours;
+
+            foreach (vswCubeFormat fmt in this.fj.Values)
+            {
+                fmt.Set_ExcelFormatString(_ExcelFormatCulture, _ExcelFormatCurrencySymbol);
+            }
+        }
+
+
+        private void m_Add_Measure()
+        {
+            dsCubeConfig.dtCubeMesureRow DirRow = default;
+            vswCubeMeasure val_cubeMesure = null;
+
+            DirRow = (dsCubeConfig.dtCubeMesureRow)_dt_MesureRef.Rows.Find(_Model.Doc.ConfigTableau.DefaultMeasure);
+
+            val_cubeMesure = new vswCubeMeasure();
+            {
+                val_cubeMesure.CubeName = "Score";
+                val_cubeMesure.MeasureName = DirRow.MeasureName;
+
+                val_cubeMesure.LongName = DirRow.CondensedLongName;
+
+                val_cubeMesure.Style.Format = this.fj[(eCubeStyleMesure)DirRow.id_Style].Clone();
+
+                if (DirRow.DecimalDigits > -1)
+                {
+                    val_cubeMesure.Style.Format.DecimalDigits = DirRow.DecimalDigits;
+                    val_cubeMesure.Style.Format.Set_ExcelFormatString(_ExcelFormatCulture, _ExcelFormatCurrencySymbol);
+                }
+
+
+                val_cubeMesure.Style.Colorization = DirRow.Colorization;
+            }
+
+
+            this.m_SetScoreWidth(val_cubeMesure.Score);
+
+            this.ei.AddMeasure(val_cubeMesure);
+
+            mstrTableauMesureEnCours = el.Get_Libelle_Mesure(_Model.Doc.ConfigTableau.DefaultMeasure);
+        }
+
+        private void m_CubeConfigMeasure()
+        {
+            dsCubeConfig.dtCubeMesureSelectRow DirSelect = null;
+            var blnSameTyp = _dt_MesureSelectFull.Contains_OnlyGen_WithSameTyp();
+            var DirArr = _dt_MesureSelectFull.Select("", _dt_MesureSelectFull.PositionColumn.ColumnName);
+
+            string strMainName = "";
+
+            for (var i = 0; i < DirArr.Length; i++)
+            {
+                DirSelect = (dsCubeConfig.dtCubeMesureSelectRow)DirArr[i];
+                if (DirSelect.IsCalc)
+                {
+                    if (this.mintDecimalDigits <= -1) continue;
+                    this.m_Add_MeasureCalc(DirSelect, blnSameTyp);
+                }
+                else
+                {
+                    this.m_Add_Measure(DirSelect, blnSameTyp);
+                }
+                strMainName = DirSelect.FieldName_Typ;
+            }
+
+            //'main
+            if (!blnSameTyp) { this.mstrTableauMesureEnCours = el.Get_Libelle_Mesure(strMainName); }
+        }
+
+        /// <summary>
+        /// cette procédure configure une seule mesure à la fois, de fait, tout (ou presque) de ce
+        /// qui a trait à la configuration de la partie tableau du cube peut être factorisé
+        /// </summary>
+        /// <param name="DirMeasure"></param>
+        /// <param name="blnSameTyp"></param>
+        private void m_Add_Measure(dsCubeConfig.dtCubeMesureSelectRow DirMeasure, bool blnSameTyp)
+        {
+            sbyte intDecimalDigits = 0;
+            dsCubeConfig.dtCubeMesureRow DirMesure = null, DirCst = null;
+
+            var Val_cubeMesure = new vswCubeMeasure();
+
+            _dt_MesureRef.FindSelectedMeasures(DirMeasure, out DirMesure, out DirCst);
+
+            Val_cubeMesure.CubeName = DirMeasure.CubeName;
+            Val_cubeMesure.MeasureName = DirMesure.MeasureName;
+            Val_cubeMesure.LongName = DirMesure.CondensedLongName;
+            Val_cubeMesure.Visible = DirMeasure.Visible;
+
+            if (DirMesure.Generic)
+            {
+                if (!(blnSameTyp == true))
+                {
+                    Val_cubeMesure.MeasureName = Val_cubeMesure.MeasureName + " : " + DirCst.MeasureName;
+                    Val_cubeMesure.LongName = Val_cubeMesure.LongName + " : " + DirCst.CondensedLongName.Trim();
+                }
+
+                if (DirMesure.FieldName.StartsWith("Rec") && !DirMesure.SQLSelect.Contains("avg"))//'sql might be something random, have to inspect actual name
+                {
+                    DirMeasure.id_Style = (short)eCubeStyleMesure.cmEntier;
+                    Val_cubeMesure.Style.Format = this.fj[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
+                    intDecimalDigits = -1;
+                }
+                else
+                {
+                    DirMeasure.id_Style = DirCst.id_Style;
+                    Val_cubeMesure.Style.Format = this.fj[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
+                    intDecimalDigits = DirCst.DecimalDigits;
+                    Val_cubeMesure.Style.Colorization = DirCst.Colorization;
+                }
+            }
+            else
+            {
+                DirMeasure.id_Style = DirMesure.id_Style;
+                Val_cubeMesure.Style.Format = this.fj[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
+                intDecimalDigits = DirMesure.DecimalDigits;
+                Val_cubeMesure.Style.Colorization = DirMesure.Colorization;
+            }
+
+            if (intDecimalDigits > -1)
+            {
+                Val_cubeMesure.Style.Format.DecimalDigits = intDecimalDigits;
+                Val_cubeMesure.Style.Format.Set_ExcelFormatString(_ExcelFormatCulture, _ExcelFormatCurrencySymbol);
+            }
+
+
+            if (DirMeasure.CubeName == _Model.Doc.ConfigTableau.ScoreMeasure)
+            {
+                this.m_SetScoreWidth(Val_cubeMesure.Score);
+                ei.PrimaryMeasureCubeName = DirMeasure.CubeName;
+            }
+
+            this.ei.AddMeasure(Val_cubeMesure);
+        }
+        #endregion
+    }
+}

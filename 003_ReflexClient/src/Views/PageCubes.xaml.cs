@@ -1,0 +1,158 @@
+using System;
+using System.Data;
+using System.Windows;
+using System.Windows.Controls;
+using System.Windows.Input;
+using CalreVo.Wpf;
+using ReflexClient.AppLayer;
+using ReflexClient.ViewModels;
+using ReflexClient.Common;
+using ReflexClient.Classes;
+
+namespace ReflexClient.Views
+{
+    /// <summary>
+    /// Ecran Module Liste des Cube
+    /// </summary>
+    public partial class PageCubes : viewBase
+    {
+        #region Declarations
+
+        #region Propriétés / forçage
+        VM_PageCubes xv;
+        #endregion
+
+        #endregion
+
+        #region Constructeur
+
+        public PageCubes()
+        {
+            InitializeComponent();
+        }
+
+        #endregion
+
+        #region Declenchement
+
+        #region UserControl
+
+        private void UserControl_Unloaded(object sender, RoutedEventArgs e)
+        {
+            try
+            {
+                DialogService_Desabonner(xv);
+
+                xv.ListeCubes_Actualisation -= ListeCubes_Actualisation;
+                xv.ListeCubes_est_Actualisee -= ListeCubes_est_Actualisee;
+            }
+            catch { }
+        }
+
+        #endregion
+
+        #region xv
+
+        void xv_TerminerTraitement()
+        {
+            
+        }
+
+        void ListeCubes_Actualisation(object sender, EventArgs e)
+        {
+            if (!Dispatcher.CheckAccess())
+            {
+                Dispatcher.Invoke((Action)(() => ListeCubes_Actualisation(sender, e)));
+                return;
+            }
+
+            //Effacer les anciennes valeurs de la liste avant une actualisation
+            _Grid.Columns.Clear();
+            _Grid.ItemsSource = null;
+        }
+        #endregion
+
+        #region _Grid
+
+        private void _Grid_PreviewMouseDoubleClick(object sender, MouseButtonEventArgs e)
+        {
+            if (!_Grid.IsMouseOverRow(e))
+                return;
+
+            ChargerListerModelesCube();
+            e.Handled = true;
+        }
+
+        private void _Grid_PreviewKeyDown(object sender, KeyEventArgs e)
+        {
+            if (e.Key == Key.Up || e.Key == Key.Down)
+                e.Handled = true;
+        }
+
+        private void _Grid_KeyDown(object sender, KeyEventArgs e)
+        {
+            if (e.Key == Key.Up || e.Key == Key.Down)
+                e.Handled = true;
+        }
+
+        private void ChargerListerModelesCube()
+        {
+            DataRow l_lignedt = _Grid.GetSelectedRow();
+            if (l_lignedt == null)
+                return;
+
+            if (xv.cmd_Charger_Liste_Modeles.CanExecute((int)l_lignedt["IdCube"]))
+            {
+                xv.cmd_Charger_Liste_Modeles.Execute((int)l_lignedt["IdCube"]);
+            }
+        }
+
+        #endregion
+
+        #endregion
+
+        #region Methode privées
+
+        ///<summary>
+        /// Evolution des colonnes de la liste en fonction des informations de description du dataset
+        ///</summary> 
+        private void _Mise_A_Jour_colonnes()
+        {
+            Common.dsListeDoc l_dscubes = xv.ds_ListeCubes;
+            if (l_dscubes == null)
+                return;
+            if (xv.ds_ListeCubes.Tables.Count == 0)
+                return;
+
+            CalreVo.Wpf.vswDataGridTextColumn dgtcol_code;
+
+            //Actualiser les colonnes de la liste
+            vswDataGridTemplateColumn dgtcol_info_publique = new vswDataGridTemplateColumn("info_publique")
+            {
+                CanUserReorder = false,
+                CanUserSort = true,
+                MinWidth = 30
+            };
+
+            dgtcol_code = new vswDataGridTextColumn("info_publique");
+
+            dgtcol_code.Width = new DataGridLength(1, DataGridLengthUnitType.Star);
+
+            dgtcol_info_publique.SortMemberPath = "info_publique";
+
+            dgtcol_code.Header = "";
+
+            dgtcol_info_publique.Header = "";
+
+            _Grid.Columns.Add(dgtcol_info_publique);
+            _Grid.Columns.Add(dgtcol_code);
+
+            dgtcol_info_publique.CellTemplate = (DataTemplate)_Grid.TryFindResource("DgTemplate_Cube_Info") ;
+            dgtcol_info_publique.Width = new DataGridLength(1, DataGridLengthUnitType.Auto);
+        }
+
+        #endregion
+
+        
+    }
+}

@@ -1,0 +1,12 @@
+using System.Windows.Controls;
+
+namespace ReflexClient.Views
+{
+    public partial class PageVide : UserControl
+    {
+        public PageVide()
+        {
+            this.InitializeComponent();
+        }
+    }
+}

@@ -1,0 +1,167 @@
+Imports CalreVo.Sync
+Imports CalreVo.Kernel
+Imports ReflexClient.Common
+Imports ReflexClient.DataLayer
+
+Partial Public Class claAppSynchroAgenda
+    Inherits claAppRoot
+
+    Private _dsEvt As dsAgendaEvt2
+    Private _list_Uid As List(Of String)
+
+    Private _date_min, _date_max, _date_ref, _date_ref_max As Date
+
+#Region "Evénement"
+    Private Function evt_txtSujet(ByVal x As dsAgendaEvt2.dtEvenementRow) As String
+        Dim r As String
+        Select Case CType(x.id_table, eSchemaTable)
+            Case eSchemaTable.RDV
+                r = claAppAbsence.Construire_Texte_Evenement(True, x.lib_annexe, x.titre, x.titre_prive)
+            Case eSchemaTable.ABSENCE
+                r = dicAppAgendaSynchroRemoteType.Absence
+            Case Else
+                r = x.titre
+        End Select
+        Return r
+    End Function
+
+    Private Function evt_Copier_Participants(ByVal x As dsAgendaEvt2.dtEvenementRow, ByRef participants As List(Of claParticipant)) As Boolean
+        Dim xPart As dsAgendaEvt2.dtEvenement_participRow()
+        Dim rPart As dsAgendaEvt2.dtEvenement_participRow
+        Dim r As Boolean
+        Dim i As Integer
+        Dim participant As claParticipant = Nothing
+
+        'exportation des participants
+        participants.Clear()
+        xPart = CType(x.GetChildRows("Evt_Particip"), dsAgendaEvt2.dtEvenement_participRow())
+        i = 0
+        r = True
+        Do While i < xPart.Length
+
+            rPart = xPart(i)
+            If Not rPart.annule Then
+                If Not String.IsNullOrWhiteSpace(rPart.email) Then
+                    If Not Me.participant_Creer(rPart, eAgendaReponse.Aucun, participant) Then
+                        r = False
+                        Exit Do
+                    Else
+                        participants.Add(participant)
+                    End If
+                Else
+                    _oJournal.AjouterInfo(t.t("", 4671) & Me.RDV_Lib(rPart.dtEvenementRowParent) & String.Format(t.t("", 4670), rPart.id_rdv_particip))
+                End If
+            End If
+            i += 1
+        Loop
+        If r Then
+            r = True
+        Else
+            participants.Clear()
+        End If
+        Return r
+    End Function
+
+    Private Function participant_Creer(ByVal x As dsAgendaEvt2.dtEvenement_participRow, ByVal e As eAgendaReponse,
+                                       ByRef p As claParticipant) As Boolean
+        Dim b As Boolean
+        Dim err As Exception
+        b = False
+        Try
+
+            p = New claParticipant(x.email, e)
+            b = True
+        Catch err
+            _oJournal.AjouterInfo(t.t("", 4662) & Me.RDV_Lib(x.dtEvenementRowParent) & String.Format(t.t("", 4661), x.id_rdv_particip, x.email, err.Message))
+        End Try
+
+        Return b
+    End Function
+
+#End Region
+    Private Sub Liste_Synchro_Agenda_Lire()
+        _oJournal.AjouterInfo(t.t("", 3784))
+
+        _dsEvt = New dsAgendaEvt2
+        Dim blRdv As New claDataRdv(_Id_env, _oBag.UserInfo, j.aan)
+        blRdv.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max, False)
+        blRdv.Fill_Liste_Synchro_Agenda(_dsEvt, _date_ref, _date_ref_max, True)
+        Dim blAbsence As New claDataAbsence(_Id_env, _oBag.UserInfo, j.aan)
+        blAbsence.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max)
+        Dim blTache As New claDataTache(_Id_env, _oBag.UserInfo, j.aan)
+        blTache.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max)
+        Dim blAnnonce As New claDataAnnonce(_Id_env, _oBag.UserInfo, j.aan)
+        blAnnonce.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max)
+
+    End Sub
+
+    Private Function RDVMoinsParticipant_Matcher(ByVal partParticipant() As dsAgendaEvt2.dtEvenement_participRow, adresseMail As String) As Boolean
+
+        adresseMail = adresseMail.Trim.ToLower
+        Dim b As Boolean
+        Dim i As Integer = 0
+        Do While i < partParticipant.Length
+            'C'est lui ?, Boucler sur les participants pour retrouver le contact
+            b = partParticipant(i).email.Trim.ToLower = adresseMail
+            If b Then Exit Do
+            i += 1
+        Loop
+        Return b
+    End Function
+
+    Private Function evt_Find(ByVal x As String) As dsAgendaEvt2.dtEvenementRow
+        Dim xxx() As dsAgendaEvt2.dtEvenementRow
+        Dim r As dsAgendaEvt2.dtEvenementRow
+
+        xxx = CType(_dsEvt.dtEvenement.Select(String.Format("id_rdv_particip='{0}'", x)), dsAgendaEvt2.dtEvenementRow())
+        If xxx.Length > 0 Then
+            r = xxx(0)
+        Else
+            r = Nothing
+        End If
+        Return r
+    End Function
+
+    Private Function evtSynchro_Find(ByVal x As String) As dsAgendaEvt2.dtEvtSynchroniseRow
+        Dim xxx() As dsAgendaEvt2.dtEvtSynchroniseRow
+        Dim r As dsAgendaEvt2.dtEvtSynchroniseRow
+
+        xxx = CType(_dsEvt.dtEvtSynchronise.Select(String.Format("id_synchro='{0}'", x)), dsAgendaEvt2.dtEvtSynchroniseRow())
+        If xxx.Length > 0 Then
+            r = xxx(0)
+        Else
+            r = Nothing
+        End If
+        Return r
+    End Function
+#Region "Evénement"
+    Private Function Evt_SansImportSansExport(ByVal x As Int16, ByVal reflexEvt As claEvt) As Boolean
+        Dim xxx() As dsAgendaEvt2.dtEvenementRow
+        Dim i As Integer
+        Dim evt As dsAgendaEvt2.dtEvenementRow
+
+        '1) pas de d'import et pas d'export
+        'et synchro possible
+
+        xxx = CType(_dsEvt.dtEvenement.Select(String.Format("id_etat<>{1} and date_debut_utc='{0}'",
+            SqlTools.PrepareDateTime(reflexEvt.DateDebUtc), x)), dsAgendaEvt2.dtEvenementRow())
+        If xxx.Length > 0 Then
+            i = 0
+            Do While i < xxx.Length
+                evt = xxx(i)
+                'Test si le titre est identique
+                If Me.evt_txtSujet(evt) = reflexEvt.Titre Then
+                    'On regarde s'il contient un Uid dejà utilisé dans la synchro en cours
+                    If Not _list_Uid.Contains(evt.agenda_uid) Then
+                        'Valide
+                        Return True
+                    End If
+                End If
+                i += 1
+            Loop
+        End If
+        Return False
+    End Function
+
+#End Region
+End Class

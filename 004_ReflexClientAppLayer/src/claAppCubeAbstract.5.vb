@@ -1,0 +1,249 @@
+Option Explicit On
+Option Strict On
+
+Imports System.Data.OleDb
+Imports System.Data.SqlClient
+Imports ReflexClient.Common
+
+Partial Public MustInherit Class claAppCubeAbstract
+    Inherits claAppRoot
+
+    Public Parametre_Code_Stat() As sParametrePrileza
+
+#Region "Get_table_config_Consolidation"
+    Public Function Get_table_config_Consolidation() As dsCubeConfig.dtCubeConsolidationDataTable
+        Dim LstConsolidation As New dsCubeConfig.dtCubeConsolidationDataTable
+        Dim LstChampView As New DataView(_dsCubeSchema.dtCubeChamp)
+
+        LstChampView.RowFilter = "ConsoArbo = " & 2
+        For Each drvChamp As DataRowView In LstChampView
+            Dim rowChamp As dsCubeSchema.dtCubeChampRow = CType(drvChamp.Row, dsCubeSchema.dtCubeChampRow)
+            Dim rowDest As dsCubeConfig.dtCubeConsolidationRow = CType(LstConsolidation.NewRow, dsCubeConfig.dtCubeConsolidationRow)
+            rowDest.id_Table = rowChamp.DisplayTableId
+            If Not String.IsNullOrEmpty(rowChamp.CodParent.Trim) Then
+                rowDest.CodParentColumn = rowChamp.CodParent
+            Else
+                rowDest.CodParentColumn = rowChamp.DisplayParent
+            End If
+            If Not String.IsNullOrEmpty(rowChamp.CodColumn.Trim) Then
+                rowDest.CodColumn = rowChamp.CodColumn
+            Else
+                rowDest.CodColumn = rowChamp.FieldName
+            End If
+            rowDest.Consolidation = rowChamp.Consolidation
+            LstConsolidation.Rows.Add(rowDest)
+        Next
+        LstConsolidation.AcceptChanges()
+        Return LstConsolidation
+    End Function
+#End Region
+#Region "Schema"
+    Private Sub f_Schema_Ajouter_Categories_Base(ByRef p_dtCubeCategorie As dsCubeConfig.dtCubeCategorieDataTable)
+        Dim cRow As dsCubeConfig.dtCubeCategorieRow
+        Dim cPosition As Integer
+
+        If p_dtCubeCategorie.Rows.Count = 0 Then
+            cPosition = 0
+        Else
+            cPosition = CInt(p_dtCubeCategorie.Compute("max([Position])", ""))
+        End If
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "CACHE"
+        cRow.LongName = GetText(Asy.IdRes, Idres.AnaCache, "Anályse de cache")
+        cRow.IsFilterable = True
+        cRow.IsZoomable = True
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "CACHE_LITE"
+        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictCacheMax, "Restriction d'accès par caches (au moins)")
+        cRow.RowAxis = False
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "CACHE_FULL"
+        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictCacheMin, "Restriction d'accès par caches (diffusable)")
+        cRow.RowAxis = False
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "CACHE_GESTION"
+        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictCacheGestionMin, "Restriction d'accès par caches  (Gestion)")
+        cRow.RowAxis = False
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "CACHE_ENQUETE"
+        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictCacheEnqueteMin, "Restriction d'accès par caches  (Enquête)")
+        cRow.RowAxis = False
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "CACHE_SUPER_ADMIN"
+        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictCacheSuperAdminMin, "Restriction d'accès par caches  (Admin)")
+        cRow.RowAxis = False
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = t.bdy("", 62547)
+        cRow.LongName = GetText(Asy.IdRes, t.bdy("", 60943), t.bdy("", 63596))
+        cRow.RowAxis = False
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "SYS_CREV"
+        cRow.LongName = GetText(Asy.IdRes, Idres.AnaRevision, "Anályse de clefs de révision")
+        cRow.GroupName = "Caractérisations"
+        cRow.IsFilterable = True
+        cRow.IsZoomable = True
+        cPosition += 1
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "SYS_CREV_LITE"
+        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevMax, "Restriction d'accès par clefs de révision (au moins)")
+        cRow.GroupName = "Caractérisations"
+        cRow.IsFilterable = True
+        cRow.IsZoomable = True
+        cPosition += 1
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "SYS_CREV_FULL"
+        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevMin, "Restriction d'accès par clefs de révision (diffusable)")
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.IsFilterable = True
+        cRow.IsZoomable = True
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "SYS_CREV_GESTION"
+        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevGestionMin, "Restriction d'accès par clefs de révision  (Gestion)")
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.IsFilterable = True
+        cRow.IsZoomable = True
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "SYS_CREV_INIT"
+        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevInit, "Restriction d'accès par clefs de révision  (Init)")
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.IsFilterable = True
+        cRow.IsZoomable = True
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "SYS_CREV_ENQUETE"
+        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevEnquete, "Restriction d'accès par clefs de révision  (Enquete)")
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.IsFilterable = True
+        cRow.IsZoomable = True
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "SYS_CREV_SUPER_ADMIN"
+        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevSuperAdmin, "Restriction d'accès par clefs de révision  (Admin)")
+        cRow.GroupName = "Caractérisations"
+        cPosition += 1
+        cRow.IsFilterable = True
+        cRow.IsZoomable = True
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+    End Sub
+    Private Sub f_Schema_Ajouter_Categories_Cv(ByRef p_dtCubeCategorie As dsCubeConfig.dtCubeCategorieDataTable)
+        Dim cRow As dsCubeConfig.dtCubeCategorieRow
+        Dim cPosition As Integer
+        If p_dtCubeCategorie.Rows.Count = 0 Then
+            cPosition = 0
+        Else
+            cPosition = CInt(p_dtCubeCategorie.Compute("max([Position])", ""))
+        End If
+        cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
+        cRow.FieldName = "_DOCUMENT_"
+        cRow.LongName = GetText(Asy.IdRes, Idres.Object_Document, "Document")
+        cRow.GroupName = "Caractérisations"
+        cRow.IsZoomable = True
+        cPosition += 1
+        cRow.Position = cPosition
+        p_dtCubeCategorie.Rows.Add(cRow)
+    End Sub
+
+    Protected Sub f_Schema_Ajouter_Categories_Code_Stat(p_after_fieldname As String)
+        f_Schema_Ajouter_Categories_Code_Stat_xxx(p_after_fieldname, "Categorisation", 10, Me.Parametre_Code_Stat, "Autres")
+    End Sub
+    Private Sub f_Schema_Suppression_Champs_Inutiles()
+        For lngMax As Integer = 1 To 10
+            Dim Row As dsCubeSchema.dtCubeChampRow = _dsCubeSchema.dtCubeChamp.FindByFieldName("UDRAP_9D_V" & lngMax)
+            If Row IsNot Nothing Then
+                _dsCubeSchema.dtCubeChamp.Rows.Remove(Row)
+            End If
+        Next
+        _dsCubeSchema.AcceptChanges()
+    End Sub
+    Private Sub f_Schema_Concatener_Categories()
+        Dim NomEnv As String = t.bdy("", 60592) & _Abreviation
+        Dim lngRegPosMax As Integer
+        If _dsCubeSchema.dtCubeChamp.Rows.Count = 0 Then
+            lngRegPosMax = 0
+        Else
+            lngRegPosMax = CInt(_dsCubeSchema.dtCubeChamp.Compute(t.bdy("", 62582), ""))
+        End If
+        For lngIter As Integer = 1 To 10
+            'd'abord, on intégre les champs descriptifs contenus dans la base de registre
+            Dim strUDX_INDEXX As String
+            strUDX_INDEXX = NomEnv & lngIter & t.bdy("", 63293)
+            Dim LibChamp As String = Registre_ReadKey_Env(strUDX_INDEXX, "", False)
+            If String.IsNullOrEmpty(LibChamp) Then
+                Continue For
+            End If
+            lngRegPosMax += 1
+            Dim NewChamp As dsCubeSchema.dtCubeChampRow = _dsCubeSchema.dtCubeChamp.AddNewRow(t.bdy("", 60592) & lngIter, lngRegPosMax)
+            If NewChamp Is Nothing Then Continue For
+
+            NewChamp.RacineCle = NomEnv & lngIter
+            NewChamp.Cube_LongName = LibChamp
+            NewChamp.List_LongName = LibChamp
+            NewChamp.ShortName = LibChamp
+            NewChamp.GroupName = t.bdy("", 57931)
+            NewChamp.Cube_Axis = 1
+            NewChamp.List_Field = True
+            NewChamp.List_GridEnabled = True
+            NewChamp.List_FilterEnabled = True
+            strUDX_INDEXX = NomEnv & lngIter & t.bdy("", 58970)
+            NewChamp.Confidentiel = CBool(Registre_ReadKey_Env(strUDX_INDEXX, t.bdy("", 59939), False))
+        Next
+    End Sub
+#End Region
+
+End Class

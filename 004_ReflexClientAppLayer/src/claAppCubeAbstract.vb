@@ -1,0 +1,236 @@
+Imports System.Data.SqlClient
+Imports ReflexClient.Utility
+
+Imports ReflexClient.DataLayer
+Imports ReflexClient.DataLayer.claDataAccess
+
+
+Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
+
+#Region "Notes"
+    '15/02/2018 : ajout d'une déclaration de result_count (l'objectif est d'avoir de façon indirecte un accès au paramètre de retour des procs stockées)
+#End Region
+
+
+#Region "Propriétés"
+
+#Region "Attributes"
+
+    Protected _oDataCube As claDataCube
+
+    Protected _flag_Methode_Ecriture_Classique As Boolean
+
+    Protected _Result_Count As Integer
+
+    Private _StatusMsg As String
+
+    Private _InfoMsg As String
+
+#End Region
+
+#End Region
+
+#Region "Compte le nombre d'enregistrement renseigné dans une table pour une colonne de type alpha"
+    'on ramène le nombre d'éléments dont le contenu est non vide
+    Public Function Count_NbEnrRenseigne_Colonne_Alpha(p_nom_table As String, p_nom_colonne As String) As Integer
+
+        Count_NbEnrRenseigne_Colonne_Alpha = 0
+
+        If _oDataCube.Count_NbEnrRenseigne_Colonne_Alpha(p_nom_table, p_nom_colonne) Then
+            Count_NbEnrRenseigne_Colonne_Alpha = _oDataCube.Result_Count
+        End If
+
+    End Function
+
+#End Region
+
+#Region "Compte le nombre d'enregistrement renseigné dans une table pour une colonne de type numérique"
+    'on ramène le nombre d'éléments dont le contenu différent de zéro
+    Public Function Count_NbEnrRenseigne_Colonne_Numerique(p_nom_table As String, p_nom_colonne As String) As Integer
+
+        Count_NbEnrRenseigne_Colonne_Numerique = 0
+
+        If _oDataCube.Count_NbEnrRenseigne_Colonne_Numerique(p_nom_table, p_nom_colonne) Then
+            Count_NbEnrRenseigne_Colonne_Numerique = _oDataCube.Result_Count
+        End If
+
+    End Function
+
+#End Region
+
+#Region "Delete_Table"
+
+    Public Function Delete_Table(p_nom_table As String, Optional p_Delete_Aussi_Table_Jumelle As Boolean = False) As Boolean
+        f_Raz_indicateurs()
+
+        If _oDataCube.Delete_Table(p_nom_table, p_Delete_Aussi_Table_Jumelle) = False Then
+            '10/07/2015
+            f_Set_ErrorMsg(g_oTraduction.GetText(Asy.IdRes, "", "Une erreur est survenue au niveau de la suppression des données de la table {0} dans le cube du groupe de base de données.", New String() {p_nom_table}) & _
+                            " " & _
+                            _oDataCube.ErrorMsg)
+            _Result_Count = -1
+            Return False
+        End If
+        _Result_Count = _oDataCube.Result_Count
+        Return True
+
+    End Function
+
+#End Region
+
+#Region "Enregistrer_Dataset"
+    Public Function Enregistrer_Dataset(ds_source As DataSet, p_nom_table As String, Optional p_TableJumelleACreer As Boolean = False, Optional p_Infos_dataset As String = "") As Boolean
+
+        f_Raz_indicateurs()
+        _StatusMsg = String.Empty
+        _InfoMsg = String.Empty
+
+        If _flag_Methode_Ecriture_Classique = True Then
+            Return Enregistrer_Dataset_Classique(ds_source:=ds_source, p_nom_table:=p_nom_table, p_TableJumelleACreer:=p_TableJumelleACreer)
+        End If
+
+        Dim retour As Boolean = False
+
+        Dim compteur As Integer = 0
+        Dim Max_Iteration As Integer = 5
+        Dim delai_temporisation As Integer = 10000
+
+        If _oBag.GlobalInfo.ModeBatch = True Then
+            Do Until (retour = True OrElse compteur >= Max_Iteration)
+                compteur += 1
+                retour = Enregistrer_Dataset_Bulkcopy(ds_source:=ds_source, p_nom_table:=p_nom_table, p_TableJumelleACreer:=p_TableJumelleACreer)
+                If retour Then
+                    If compteur > 1 Then
+                        f_Set_ErrorMsg(String.Format("Une erreur est survenue lors de la {0}ème tentative d'enregistrement des données dans le cube via la méthode bulkcopy.", compteur))
+                    End If
+                Else
+                    _oBag.Batch.Journal.AjouterInfo(String.Format("Succès d'enregistrement des données de la table {0} dans le cube en utilisant la méthode bulkcopy. Nb tentatives : {1}/{2}", p_nom_table, compteur, Max_Iteration) & p_Infos_dataset)
+                    f_Set_ErrorMsg(_ErrorMsg)
+
+                    If compteur >= Max_Iteration Then
+                        _flag_Methode_Ecriture_Classique = True
+                        _oBag.Batch.Journal.AjouterInfo("Echec au niveau de l'enregistrement des données dans le cube selon la méthode bulkload. La méthode classique va être utilisée jusqu'à la fin du traitement.")
+
+                        retour = Enregistrer_Dataset_Classique(ds_source:=ds_source, p_nom_table:=p_nom_table, p_TableJumelleACreer:=p_TableJumelleACreer)
+                        If retour Then
+                            _oBag.Batch.Journal.AjouterInfo("Echec au niveau de la méthode classique utilisée en mode batch")
+                        End If
+                    Else
+                        System.Threading.Thread.Sleep(delai_temporisation)
+                    End If
+                End If
+            Loop
+        Else
+            retour = Enregistrer_Dataset_Bulkcopy(ds_source:=ds_source, p_nom_table:=p_nom_table, p_TableJumelleACreer:=p_TableJumelleACreer)
+            If retour Then
+            Else
+                'on bascule sur le fonctionnement classique jusqu'à la fin de la session
+                _flag_Methode_Ecriture_Classique = True
+
+                _StatusMsg = g_oTraduction.GetText(Asy.IdRes, "", "Echec au niveau de la méthode bulkcopy. Utilisation de la méthode classique.", New String() {})
+                f_Add_MessageJournal_Session(String.Format("Echec au niveau de l'enregistrement des données de la table {0} dans le cube selon la méthode bulkload. La méthode classique va être utilisée jusqu'à la fin du traitement.", p_nom_table) & p_Infos_dataset)
+                f_Add_MessageJournal_Session(_ErrorMsg)
+
+                retour = Enregistrer_Dataset_Classique(ds_source:=ds_source, p_nom_table:=p_nom_table, p_TableJumelleACreer:=p_TableJumelleACreer)
+            End If
+        End If
+        Return retour
+    End Function
+    Public Function Enregistrer_Dataset_Classique(ds_source As DataSet, p_nom_table As String, Optional p_TableJumelleACreer As Boolean = False) As Boolean
+
+        f_Raz_indicateurs()
+
+        Dim retour As Boolean = True  'fixé n'importe comment
+        If ds_source.Tables.Count = 0 Then
+            Return True
+        End If
+        If ds_source.Tables(0).Rows.Count = 0 Then
+            Return True
+        End If
+
+        Select Case True
+            Case Not g_oDataBase.BeginTransaction()
+                f_Set_ErrorMsg("Echec au niveau du démarrage d'une transaction sql. " _
+                               & g_oDataBase.ErrorMsg)
+                Return False
+            Case Else
+
+                Dim dtb_source As New DataSet()
+                dtb_source = ds_source.Clone()
+                dtb_source.Tables(0).TableName = p_nom_table
+                _oDataCube.Init_Adapter_Insert_Bloc(dtb_source, p_nom_table)
+                If dupliquer_structure_dtb_sans_colonnes_containings(ds_source, dtb_source) = False Then
+                    g_oDataBase.Rollback()
+                    Return False
+                End If
+
+                If _oDataCube.Update_Liste_Generique(dtb_source) = False Then
+
+                    Journaliser_Erreur_Dataset(dtb_source, p_nom_table, _oDataCube.ErrorMsg)
+                    g_oDataBase.Rollback()
+                    Return False
+                End If
+
+                If p_TableJumelleACreer Then
+
+                    'table jumelle
+                    Dim dtb_source_TableJumelle As New DataSet()
+                    dtb_source_TableJumelle = ds_source.Clone()
+                    dtb_source_TableJumelle.Tables(0).TableName = p_nom_table & cst_suffix_table_mere_for_DataCube_dtb
+
+                    Dim flag_delete As Boolean = False
+                    Dim dtcols As New ArrayList
+
+                    For Each dtcol_del As DataColumn In dtb_source_TableJumelle.Tables(0).Columns
+
+                        If dtcol_del.ColumnName.ToLower = cst_Nom_Colonne_pk_lng_Num_Enr Then
+                            flag_delete = True
+                            Continue For
+                        End If
+
+                        If flag_delete Then
+
+                            If dtcol_del.ColumnName.ToLower.StartsWith(cst_prefixe_col_Calculee) Then
+                                Exit For
+                            End If
+                            dtcols.Add(dtcol_del.ColumnName)
+
+                        End If
+                    Next
+
+                    For Each col_del As String In dtcols
+                        dtb_source_TableJumelle.Tables(0).Columns.Remove(col_del)
+                    Next
+
+                    _oDataCube.Init_Adapter_Insert_Bloc(dtb_source_TableJumelle,
+                                             dtb_source_TableJumelle.Tables(0).TableName)
+
+                    If dupliquer_structure_dtb_table_jumelle(ds_source, dtb_source_TableJumelle) Then
+
+                    Else
+                        g_oDataBase.Rollback()
+                        Return False
+                    End If
+
+                    If _oDataCube.Update_Liste_Generique(dtb_source_TableJumelle) Then
+
+                    Else
+                        Journaliser_Erreur_Dataset(dtb_source_TableJumelle, dtb_source_TableJumelle.Tables(0).TableName, _oDataCube.ErrorMsg)
+                        g_oDataBase.Rollback()
+                        Return False
+                    End If
+                End If
+
+                If g_oDataBase.Commit() = False Then
+
+                    Journaliser_Erreur_Dataset(ds_source, p_nom_table, g_oDataBase.ErrorMsg)
+                    retour = False
+                End If
+        End Select
+
+        Return retour
+    End Function
+
+#End Region
+
+End Class

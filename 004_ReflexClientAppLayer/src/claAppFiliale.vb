@@ -1,0 +1,193 @@
+Imports ReflexClient.Common
+Imports ReflexClient.DataLayer
+Public Class claAppFiliale
+    'data-layer object
+    Private mv_dlData As DataLayer.claDataFiliale
+    Private mv_appModif As claAppModif
+    'Bag context information
+    Private mv_id_env As Int32
+    'Bag user inforamtion
+    Private mv_id_user As Int32
+
+    Private mv_libelle As String = ""
+    Private mv_code As String
+    Private mv_info_comp As String
+
+    Public Sub New(ByVal p_Bag As Common.claBag)
+        mv_code = ""
+        mv_info_comp = ""
+        mv_id_env = p_Bag.UserInfo.Id_Env
+        mv_id_user = p_Bag.UserInfo.Id_User
+        mv_dlData = New DataLayer.claDataFiliale(CType(mv_id_env, Byte), p_Bag.UserInfo, gs_bag_BaseReflex)
+        mv_appModif = New claAppModif
+    End Sub
+
+    Public ReadOnly Property ErrorMsg() As String
+        Get
+            Return mv_libelle
+        End Get
+    End Property
+
+    Private Sub InitializeData()
+        mv_libelle = ""
+    End Sub
+
+#Region "Fill"
+
+    Public Sub Fill_Liste_Filiale(ByVal ds As dsFiliale1, ByVal p_id_societe As Int32)
+
+        ds.Clear()
+
+        mv_dlData.Fill_Liste_Filiale(ds, p_id_societe)
+
+        For Each drAdrContact As dsFiliale1.crmd_filialeRow In ds.crmd_filiale.Rows
+            If drAdrContact.id_societe_filiale = p_id_societe Then
+                mv_dlData.Count_ByIdSocieteMere(drAdrContact.id_societe_mere)
+                drAdrContact.nb_societe_filiale = mv_dlData.Result_Count
+                mv_dlData.Count_ByIdSocieteFiliale(drAdrContact.id_societe_mere)
+                drAdrContact.nb_societe_mere = mv_dlData.Result_Count
+            Else
+                mv_dlData.Count_ByIdSocieteMere(drAdrContact.id_societe_filiale)
+                drAdrContact.nb_societe_filiale = mv_dlData.Result_Count
+                mv_dlData.Count_ByIdSocieteFiliale(drAdrContact.id_societe_filiale)
+                drAdrContact.nb_societe_mere = mv_dlData.Result_Count
+            End If
+        Next
+    End Sub
+
+#End Region
+
+#Region "Add"
+
+    Public Function Add_Detail_Filiale(ByVal ds As dsFiliale0) As Boolean
+        Dim drFiliale As dsFiliale0.crmd_filialeRow = CType(ds.crmd_filiale.Rows.Item(0), dsFiliale0.crmd_filialeRow)
+
+        InitializeData()
+
+        gs_bag_BaseReflex.BeginTransaction()
+
+        If Not IsValiderAdd(drFiliale) Then
+            gs_bag_BaseReflex.Rollback()
+            Return False
+        End If
+
+        If ValiderPourcentage(drFiliale.id_societe_filiale, drFiliale.pourcentage) = False Then
+            gs_bag_BaseReflex.Rollback()
+            Return False
+        End If
+        'Add Filiale
+        drFiliale.id_filiale = CInt(gs_bag_BaseReflex.GetNextId(eSchemaTable.tfilial))
+        If drFiliale.id_filiale = 0 Then
+            mv_libelle = "" & gs_bag_BaseReflex.ErrorMsg
+            GoTo Rollback
+        End If
+
+        If Not mv_appModif.Trace_Add(eSchemaTable.tfilial, drFiliale.id_filiale) Then
+            mv_libelle = mv_appModif.ErrorMsg
+            GoTo Rollback
+        End If
+        'Add Filiale element
+        If Not mv_dlData.Update_Detail_Filiale(ds) Then
+            gs_bag_BaseReflex.Rollback()
+            Return False
+        End If
+
+        If gs_bag_BaseReflex.Commit = False Then
+            mv_libelle = gs_bag_BaseReflex.ErrorMsg
+            Return False
+        End If
+        Return True
+
+Rollback:
+        gs_bag_BaseReflex.Rollback()
+        Return False
+    End Function
+
+#Region "Is Valider"
+
+    Private Function IsValiderAdd(ByVal drFiliale As dsFiliale0.crmd_filialeRow) As Boolean
+
+        If drFiliale.id_societe_mere = 0 Or drFiliale.id_societe_filiale = 0 Then
+            mv_libelle = gs_bag_Resource.GetText(Asy.IdRes, "Application", "Aucune Société mère et/ou filiale n'est séléctionnée.")
+            GoTo Rollback
+        End If
+        'FICH 57859 la societe mere et filiale  doivent etre differentes
+        If drFiliale.id_societe_mere = drFiliale.id_societe_filiale Then
+            mv_libelle = gs_bag_Resource.GetText(Asy.IdRes, "", "")
+            GoTo Rollback
+        End If
+
+        'FICH 57859 vérifier la cohorence de relation
+        If mv_dlData.GetId_ByIdSociete(drFiliale.id_societe_mere, drFiliale.id_societe_filiale, drFiliale.id_relation) = False Then
+            GoTo Rollback
+        End If
+        If mv_dlData.Result_Id > 0 Then
+            'L'enregistrement existe déjà.
+            mv_libelle = gs_bag_Resource.GetText(Asy.IdRes, "", "")
+            GoTo Rollback
+        End If
+
+        Return True
+Rollback:
+        Return False
+    End Function
+    'la capitalisation d'une societe ne doit pas depasser 100 % 
+    Private Function ValiderPourcentage(ByVal id_societe_filiale As Int32, ByVal pourcentage As Int32) As Boolean
+        Dim pourcentageactuel As Int32
+        If mv_dlData.GetCapitalisation(id_societe_filiale) = False Then
+            Return False
+        End If
+        pourcentageactuel = mv_dlData.Result_Capitalisation
+        Dim total As Int32 = (pourcentageactuel + pourcentage)
+        If total > 100 Then
+            mv_libelle = gs_bag_Resource.GetText(Asy.IdRes, "", "", total.ToString)
+            Return False
+        End If
+
+        Return True
+    End Function
+#End Region
+
+#End Region
+
+#Region "Delete"
+
+    Public Function Remove_Filiale(ByVal p_id_Filiale As Int32) As Boolean
+
+        InitializeData()
+
+        gs_bag_BaseReflex.BeginTransaction()
+
+        If Not IsValiderDelete(p_id_Filiale) Then
+            gs_bag_BaseReflex.Rollback()
+            Return False
+        End If
+
+        If mv_appModif.Trace_Logical_Remove(eSchemaTable.tfilial, p_id_Filiale) = False Then
+            mv_libelle = mv_appModif.ErrorMsg
+            GoTo Rollback
+        End If
+
+        If Not mv_dlData.Remove_Filiale(p_id_Filiale) Then
+            gs_bag_BaseReflex.Rollback()
+            Return False
+        End If
+
+        If gs_bag_BaseReflex.Commit = False Then
+            mv_libelle = gs_bag_BaseReflex.ErrorMsg
+            Return False
+        End If
+        Return True
+
+Rollback:
+        gs_bag_BaseReflex.Rollback()
+        Return False
+    End Function
+
+    Private Function IsValiderDelete(ByVal p_id_Filiale As Int32) As Boolean
+        Return True
+    End Function
+
+#End Region
+
+End Class

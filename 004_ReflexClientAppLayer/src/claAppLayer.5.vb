@@ -1,0 +1,341 @@
+Option Strict Off
+
+Imports ReflexClient.Common
+Imports System.Data.SqlClient
+Imports ReflexClient.DataLayer
+Imports CalreVo.Kernel
+Imports CalreVo.World
+
+
+Partial Public Class ClaAppLayer
+
+#Region "Accès à la base client"
+
+#End Region
+
+#Region "Initialisation DataTables (Mode Serveur)"
+
+    Private abp As String                ' Répertoire du modèle de base
+    Private abq As String                ' Modèle parent
+    Private abr As String                ' Répertoire du modèle parent universel
+    Private acq As String 'Contient le message d'erreur
+
+#End Region
+
+#Region "Mise à jour de la base de données"
+
+    Public Function MiseAJourDataBase() As Boolean
+        Dim l_Comparaison_Version As SByte
+        Dim l_Comparaison_Version_Cube As SByte
+        Dim l_NomBaseDoc As String
+
+1:      STR_ChaineRes()
+
+2:      If acj = False Then
+3:          acq = aao.GetText(Asy.IdRes, STR_ET_SI_TELLE_VIRGULE, STR_Version_non_Concordante_Avec_Setup)
+4:          Return False
+5:      End If
+
+10:     l_Comparaison_Version = StringTools.Comparer_Versions(abl, claDataBaseScripts.VersionBaseMinimaleMAJ, 0)
+11:     l_Comparaison_Version_Cube = StringTools.Comparer_Versions(abm, claDataBaseScripts.VersionBaseCubeMinimaleMAJ, 0)
+
+12:     If l_Comparaison_Version = 1 OrElse l_Comparaison_Version_Cube = 1 Then
+13:         acq = aao.GetText(Asy.IdRes, "", "")
+14:         Return False
+15:     End If
+
+20:     If l_Comparaison_Version = 0 AndAlso l_Comparaison_Version_Cube = 0 Then
+21:         acq = aao.GetText(Asy.IdRes, "", "", aaw)
+22:         Return True
+23:     End If
+
+30:     aaq.Text_NonRenseigne = "" & aao.GetText(Asy.IdRes, "", "") & ""
+
+31:     If Not aaq.Charger_Script_MiseAJourDataBase(Nom_BaseClient, abl, abm) Then
+32:         Return False
+33:     End If
+
+40:     l_NomBaseDoc = "" & Nom_BaseClient
+41:     If Not aaq.ExisteDataBase(l_NomBaseDoc) Then
+42:         If Not aaq.CreateDataBase_Doc(Nom_BaseClient) Then
+43:             acq = aaq.ErrorMsg
+44:             Return False
+45:         End If
+46:     End If
+
+50:     aaq.BeginTransaction()
+51:     If Not aaq.MiseAJourDataBase(Nom_BaseClient) Then
+52:         acq = aaq.ErrorMsg
+53:         aaq.Rollback()
+54:         Return False
+55:     End If
+
+60:     System.Threading.Thread.Sleep(2000)
+61:     Sauvegarder_Version_Base()
+
+62:     If Not aaq.Commit() Then
+63:         Return False
+64:     End If
+
+70:     If aaq.MiseAJourDataBase_HorsTransaction(Nom_BaseClient) Then
+71:         Return True
+72:     End If
+
+        Return False
+
+    End Function
+
+
+#End Region
+
+#Region "Création/Initialisation des DATATABLES (Base Client)"
+
+    ''' ---------------------------------------------------------------------------------------------------
+    ''' <summary>
+    ''' Création/Initialisation des DATATABLES (Base Client)
+    ''' </summary>
+    ''' ---------------------------------------------------------------------------------------------------
+    Public Function InitDataTablesServer(p_SousRepertoire_DataInitServer As String,
+                                         p_ModeleBase As String,
+                                         p_ModeleBaseParent As String,
+                                         p_flag_Init_avec_CRM As Boolean) As Boolean
+        Dim l_vTables As New claTables()
+
+        Dim Str_Table As String
+        Dim l_Num_Table As Int16
+        Dim l_Num_ModeleBase As Int16
+
+        Dim Str_repertoire_Modele_de_base As String = ""
+
+        Dim Str_Message_Init_DataTable As String = aao.GetText(Asy.IdRes, "", "") & ""
+
+1:
+        Do
+            '2/ Vérifier que le dossier modèle de base existe
+2:          abp = System.Windows.Forms.Application.StartupPath & p_SousRepertoire_DataInitServer & STR_ANTISLASH & p_ModeleBase
+3:          abq = ""
+4:          abr = ""
+5:          Str_repertoire_Modele_de_base = System.Windows.Forms.Application.StartupPath & p_SousRepertoire_DataInitServer & ""
+
+            '3/ Vérifier que le dossier modèle parent universel existe
+16:         '/ Si pas de modèle parent
+17:         If String.IsNullOrWhiteSpace(p_ModeleBaseParent) = True Then
+18:             abr = ""
+19:             If p_ModeleBase.LastIndexOf("") > -1 Then
+20:                 abq = System.Windows.Forms.Application.StartupPath & p_SousRepertoire_DataInitServer & STR_ANTISLASH & p_ModeleBase.Remove(p_ModeleBase.LastIndexOf(""))
+21:             Else
+22:                 abq = ""
+23:             End If
+24:         Else
+30:             abr = System.Windows.Forms.Application.StartupPath & STR_SLASH & STR_BASE_MODELE_PARENT_UNIVERSELLE & STR_ANTISLASH & p_ModeleBaseParent
+31:             If p_ModeleBaseParent.LastIndexOf("") > -1 Then
+32:                 abq = System.Windows.Forms.Application.StartupPath & p_SousRepertoire_DataInitServer & STR_ANTISLASH & p_ModeleBaseParent.Remove(p_ModeleBaseParent.LastIndexOf(""))
+33:             Else
+34:                 abq = ""
+35:             End If
+40:         End If
+
+41:         If My.Computer.FileSystem.DirectoryExists(abp) = False Then
+42:             acq = STR_Chemin_directory_invalide & abp
+43:             Return False
+44:         End If
+
+45:         If String.IsNullOrWhiteSpace(abr) = False Then
+46:             If My.Computer.FileSystem.DirectoryExists(abr) = False Then
+47:                 acq = STR_Chemin_directory_invalide & abr
+48:                 Return False
+49:             End If
+50:         End If
+
+51:         If String.IsNullOrWhiteSpace(abq) = False Then
+52:             If My.Computer.FileSystem.DirectoryExists(abq) = False Then
+53:                 abq = ""
+54:             End If
+60:         End If
+
+68:         If My.Computer.FileSystem.DirectoryExists(Str_repertoire_Modele_de_base) = False Then
+69:             acq = STR_Chemin_directory_invalide & Str_repertoire_Modele_de_base
+70:             Return False
+72:         End If
+
+            '4 On récupère les données spécifiques à la base client
+74:         For l_Num_Table = 1 To l_vTables.NbTables
+80:             EnregistreMessageInit(CInt(Int(l_Num_Table / l_vTables.NbTables * 90)), Str_Message_Init_DataTable & l_vTables.Tables(l_Num_Table))
+84:             If l_vTables.Tables(l_Num_Table) = STR_SEG_DU_BUDGET Then
+92:                 If (p_flag_Init_avec_CRM = False) OrElse InitDataTable_viaModeleBase(l_vTables.Tables(l_Num_Table), Str_repertoire_Modele_de_base, String.Empty, String.Empty) Then
+99:                 Else
+100:                    Return False
+102:                End If
+119:            ElseIf l_vTables.Tables(l_Num_Table) <> STR_NOM_DATATABLE_PLAN_COMPTABLE_REFLEX Then
+129:                If InitDataTable_viaModeleBase(l_vTables.Tables(l_Num_Table), abp, abq, abr) Then
+138:                Else
+139:                    Return False
+141:                End If
+147:            End If
+        Next l_Num_Table
+
+153:        EnregistreMessageInit((95), aao.GetText(Asy.IdRes, "", STR_Fin_du_rangement_des_tables_systemes))
+
+154:        l_vTables.InitTablesSysteme()
+
+155:        For l_Num_ModeleBase = 1 To l_vTables.NbTablesSysteme
+156:            If InitDataTable_viaModeleBase(l_vTables.TablesSysteme(l_Num_ModeleBase), abp, abq, abr) Then
+162:            Else
+163:                Return False
+165:            End If
+170:        Next
+
+172:        aaq.UseBaseDoc()
+
+            ' Création des tables de la base Doc 
+174:        l_vTables.InitTablesDoc()
+
+            ' Initialisation des tables de la base Doc
+176:        For Each Str_Table In l_vTables.TablesDoc
+177:            If InitDataTable_viaModeleBase(Str_Table, abp, abq, abr) Then
+183:            Else
+184:                aaq.UseBaseCRM()
+185:                Return False
+186:            End If
+192:        Next
+
+        ' Remise en CRM
+194:        aaq.UseBaseCRM()
+
+            Return True
+        Loop
+    End Function
+
+    ''' ---------------------------------------------------------------------------------------------------
+    ''' <summary>
+    ''' !!!! VERSION N°1 SYNCHRONE !!!!
+    ''' </summary>
+    ''' ---------------------------------------------------------------------------------------------------
+    Public Function InitDataTablesServer_User1() As Boolean
+        Dim l_IDText As String = aao.GetText(Asy.IdRes, STR_Client_User_1, STR_User_1)
+        Dim Str_Message_Init_DataTable As String = l_IDText & STR_Slash
+
+3:      EnregistreMessageInit((99), Str_Message_Init_DataTable & STR_AD_User)
+4:      If Not InitDataTable_viaModeleBase(STR_AD_User, abp, abq, abr) Then
+5:          Return False
+6:      End If
+
+        Return True
+    End Function
+
+#End Region
+
+#Region "Mise à jour des DATATABLES à partir d'un fichier annexe"
+
+    Private Function InitDataTable_viaModeleBase(p_NomTable As String,
+                                                 p_repertoire_Modele_de_base As String,
+                                                 p_repertoire_Modele_parent As String,
+                                                 p_repertoire_Modele_parent_universel As String) As Boolean
+        Dim l_Fichier_Trouve As Boolean = False
+
+        Dim l_Chemin_Fichier_XML As String
+
+3:      Do
+
+            '3 Vérifier que le fichier existe dans le modèle de base.
+19:         l_Chemin_Fichier_XML = p_repertoire_Modele_de_base & STR_ANTISLASH & p_NomTable & STR_tiret_du_8 & STR_EXTENSION_XML
+20:         l_Fichier_Trouve = My.Computer.FileSystem.FileExists(l_Chemin_Fichier_XML)
+
+30:         If l_Fichier_Trouve = False Then
+
+                '3.1 Vérifier que le fichier existe dans le modèle parent universel
+
+40:             If String.IsNullOrWhiteSpace(p_repertoire_Modele_parent_universel) = True Then
+50:             Else
+51:                 l_Chemin_Fichier_XML = p_repertoire_Modele_parent_universel & STR_ANTISLASH & p_NomTable & STR_tiret_du_8 & STR_EXTENSION_XML
+58:                 l_Fichier_Trouve = My.Computer.FileSystem.FileExists(l_Chemin_Fichier_XML)
+66:             End If
+70:         End If
+
+            '3.2 Vérifier que le fichier existe dans le modèle parent
+
+75:         If l_Fichier_Trouve = False Then
+80:             If String.IsNullOrWhiteSpace(p_repertoire_Modele_parent) = True Then
+90:             Else
+91:                 l_Chemin_Fichier_XML = p_repertoire_Modele_parent & STR_ANTISLASH & p_NomTable & STR_tiret_du_8 & STR_EXTENSION_XML
+98:                 l_Fichier_Trouve = My.Computer.FileSystem.FileExists(l_Chemin_Fichier_XML)
+102:            End If
+105:        End If
+
+110:        If Not l_Fichier_Trouve Then
+111:            acq = STR_FICHIER_INTROUVABLE & l_Chemin_Fichier_XML
+112:            Return False
+114:        End If
+
+117:        If aaq.InitDataTable_viaXML(p_NomTable, l_Chemin_Fichier_XML) = False Then
+118:            acq = aaq.ErrorMsg
+119:            Return False
+120:        End If
+
+127:        Return True
+        Loop
+    End Function
+
+#End Region
+
+#Region "Modifications sur les bases de données (Shrink, Reorganize_Or_rebuild)"
+
+    Public Function ExisteDataBase(p_NomBase As String) As Boolean
+        Return aaq.ExisteDataBase(p_NomBase)
+    End Function
+
+    ''' ---------------------------------------------------------------------------------------
+    ''' <summary>
+    ''' Shrink la base de données et reorganizes or rebuilds all of the indexes in the specified database
+    ''' </summary>
+    ''' ---------------------------------------------------------------------------------------
+    Public Function ShrinkBase_and_Reorganize_Or_rebuild_All_Indexes(p_NomBase As String) As Boolean
+
+        Dim l_RepertoireBaseClient As String
+        Dim l_Ok As Boolean
+
+1:      STR_ChaineRes()
+
+        Try
+
+2:          l_Ok = aaq.ShrinkBase(p_NomBase)
+3:          If l_Ok = False Then
+10:             acq = p_NomBase & STR_ShrinkError & aaq.ErrorMsg
+11:             Return False
+20:         End If
+
+31:         If aaq.Reorganize_Or_rebuild_All_Indexes(p_NomBase) = False Then
+41:             acq = p_NomBase & STR_ShrinkError & aaq.ErrorMsg
+42:             Return False
+50:         End If
+
+            ' Traitement identique (shrink et réorganisation des index) sur la base Doc 
+51:         l_RepertoireBaseClient = STR_Client_ & p_NomBase
+53:         If ExisteDataBase(l_RepertoireBaseClient) = True Then
+            '   Si la base Doc n'existe pas sur le serveur alors rien à faire.
+55:             If aaq.ShrinkBase(l_RepertoireBaseClient) = False Then
+60:                 acq = l_RepertoireBaseClient & STR_ShrinkError & aaq.ErrorMsg
+61:                 aaq.UseBase(p_NomBase)
+62:                 Return False
+63:             End If
+64:             If aaq.Reorganize_Or_rebuild_All_Indexes(l_RepertoireBaseClient) = False Then
+70:                 acq = l_RepertoireBaseClient & STR_ShrinkError & aaq.ErrorMsg
+71:                 aaq.UseBase(p_NomBase)
+72:                 Return False
+73:             End If
+74:             aaq.UseBase(p_NomBase)
+75:         End If
+
+110:        aaq.Registre.WriteKey(STR_KEY_DERNIERE_REORGANISATION_BASE, DateTimeTools.DateTimeToISO(Now))
+
+80:     Catch ex As Exception
+81:         acq = p_NomBase & STR_ShrinkError & ex.Message
+82:         Return False
+100:    End Try
+
+        Return True
+    End Function
+
+#End Region
+
+End Class

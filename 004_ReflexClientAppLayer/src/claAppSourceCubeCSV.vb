@@ -1,0 +1,175 @@
+Imports ReflexClient.DataLayer
+''' <summary>
+''' Global class App pour charger les fichiers Cube Module CSV
+''' </summary>
+''' <remarks></remarks>
+Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
+
+    ''' <summary>
+    ''' Lecteur du fichier csv
+    ''' </summary>
+    ''' <remarks></remarks>
+    Dim sz As CalreVo.Kernel.claCsvStreamReader
+
+    ''' <summary>
+    ''' Numéro de ligne courante
+    ''' </summary>
+    ''' <remarks></remarks>
+    Dim ta As Integer
+
+
+    ''' <summary>
+    ''' Constrcuteur pour le chargement des modules cube avec fichier Csv
+    ''' </summary>
+    ''' <param name="p_oBag"></param>
+    ''' <param name="p_AppBaseFichier"></param>
+    ''' <param name="p_Importer"></param>
+    ''' <remarks></remarks>
+    Sub New(ByVal p_oBag As ReflexClient.Common.claBag, ByVal p_AppBaseFichier As claAppBaseCubeFichier, ByVal p_Importer As Boolean)
+        MyBase.new(p_oBag, p_AppBaseFichier, p_Importer)
+    End Sub
+    ''' <summary>
+    ''' Charger les données d'un module cube
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private Sub Charger_oModule(ByVal p_Chemin As String)
+        Dim nomTable As String
+        Dim ligneLue As Boolean = True
+
+        _oSchemaTable = Nothing
+        _dic_columns = New Dictionary(Of Integer, String)
+        Definir_Position(0, 0)
+
+        nomTable = System.IO.Path.GetFileNameWithoutExtension(p_Chemin)
+
+        If nomTable.IndexOf("_snapshot") > -1 Then
+            'Récupérer le nom de la table
+            nomTable = nomTable.Substring(0, nomTable.IndexOf("_snapshot"))
+        End If
+
+        'Récupérer le schéma de la table de données
+        fa_Charger_Schema_Table(nomTable)
+
+        If _oSchemaTable Is Nothing Then
+            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "La table cible n'a pas été trouvée", "Vérifier la technologie utilisée, le plus souvent 1 fichier pour 1 table, vérifier également le type de filière et le nom du fichier"))
+        End If
+
+        'Charger le fichier de données
+        Ecrire_Phase(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Chargement du fichier pour la table", "") & " : " & _oSchemaTable.Nom_Table, 1)
+        If _ds_Source.Tables.Contains(_oSchemaTable.Nom_Table) = False Then
+            Add_Datatable_FromSchema(_ds_Source, _oSchemaTable.Nom_Table)
+        End If
+
+        _dt_Source = _ds_Source.Tables(_oSchemaTable.Nom_Table)
+
+        'Charger la ligne d'entête
+        Ecrire_Phase(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Chargement des colonnes d'entête", ""), 1)
+        ligneLue = sz.ReadLine()
+
+        If ligneLue = False Then
+            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "", ""))
+        End If
+
+        Charger_Entete()
+
+        If _flag_Importer = True Then
+
+            Ecrire_Phase(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Chargement des données du fichier", ""), 1)
+            ligneLue = sz.ReadLine()
+
+            While ligneLue
+
+                'Charger les données ligne par ligne 
+                Charger_Ligne_De_Donnees()
+                ligneLue = sz.ReadLine()
+
+            End While
+
+            _AppBaseFichier.Ecrire_Info_Journal_Parse(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Lignes de données chargées", "") & " : " & ta, 1)
+
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Charger l'entete du fichier csv
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private Sub Charger_Entete()
+        Dim nbColonnes As Integer, colonne As Integer, nomColonne As String = String.Empty
+
+        ta = 1
+        Definir_Position(1, 0)
+        'On parcourt la première ligne de données
+        nbColonnes = sz.Row.Count
+        For colonne = 1 To nbColonnes
+            Definir_Position(ta, colonne)
+
+            nomColonne = sz.GetStringValue(colonne - 1).ToLower()
+
+            fa_Ajouter_Colonne(colonne, nomColonne)
+        Next
+
+        Definir_Position(0, 0)
+        fa_Controler_Colonnes()
+    End Sub
+
+    ''' <summary>
+    ''' Renseigner la phase en cours et l'écrire dans le journal
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private Sub Ecrire_Phase(ByVal p_Phase As String, Optional ByVal p_Niveau As Integer = 0)
+        _Job_Phase = p_Phase
+        _AppBaseFichier.Ecrire_Info_Journal_Parse(p_Phase, p_Niveau)
+    End Sub
+
+    ''' <summary>
+    ''' Lire une valeur texte dans la ligne courante
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private Function Lire_Valeur_Chaine(ByVal p_Ligne As Integer, ByVal p_Colonne As Integer, ByVal p_Longueur As Integer) As String
+        Dim valeur As String
+        Try
+            valeur = sz.GetStringValue(p_Colonne - 1)
+        Catch ex As Exception
+            valeur = String.Empty
+        End Try
+
+        If valeur.Length > p_Longueur AndAlso p_Longueur > 0 Then
+            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "", "", valeur, CStr(p_Longueur)))
+        End If
+
+        Return valeur
+    End Function
+
+    ''' <summary>
+    ''' Lire une valeur booléenne dans la ligne courante
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private Function Lire_Valeur_Booleen(ByVal p_Ligne As Integer, ByVal p_Colonne As Integer) As Boolean
+        Dim valeur As Boolean
+        Try
+            valeur = sz.GetBooleanValue(p_Colonne - 1)
+        Catch ex As Exception
+            valeur = False
+        End Try
+
+        Return valeur
+    End Function
+
+    ''' <summary>
+    ''' Lire une valeur décimale dans la ligne courante
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private Function Lire_Valeur_Decimal(ByVal p_Ligne As Integer, ByVal p_Colonne As Integer) As Decimal
+        Dim valeur As Decimal
+        Try
+            valeur = sz.GetDecimalValue(p_Colonne - 1)
+        Catch ex As Exception
+            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "", "") & " : " & ex.Message)
+        End Try
+
+        Return valeur
+    End Function
+
+End Class

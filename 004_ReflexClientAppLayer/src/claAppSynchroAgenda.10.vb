@@ -1,0 +1,230 @@
+Imports ReflexClient.AppLayer.dicTypeExportFichier
+Imports ReflexClient.Common
+Imports Evmebex.Kernel.CurrentContext
+
+Imports CalreVo.Sync
+Imports CalreVo.Kernel
+Imports dal = Evmebex.DAL
+Imports ReflexClient.CommonApp
+Imports Evmebex.DAL
+
+Partial Public Class claAppSynchroAgenda
+
+  Inherits claAppRoot
+
+  Private _sourceSyncAgenda As ISourceSyncAgenda
+  'Utilisé pour la journalisation, peut changer en cours de traitement
+  Private _info_responsable As String
+  Private _journal_synchro As claJournal
+
+  Private Function CreerEvtOutlook(x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow) As Boolean
+
+    Dim _succes As Boolean
+    Dim detailLog As String = ""
+
+    'DetailLog est passé par référence et contient les messages à ajouter au cas par cas par SourceSyncAgenda
+    Dim _evt = New CalreVo.Sync.claEvt()
+
+    If Not _evt.Initialiser(x.agenda_uid, x.titre, Nothing, x.date_debut, x.date_fin, x.lieu, x.journee_entiere, GetTexteRecurrence(x.id_table, x.occurrence),
+                            True, detailLog, Nothing, Nothing, Nothing, False) _
+                       Then
+
+      _journal_synchro.AjouterInfo(t.bdy("16/01/2009 09:48:09 (ab-pu)", 60684) &
+                   String.Format(t.bdy("02/04/2010 17:19:02 (cd-pu)", 58709), x.id_enreg, _info_responsable))
+      _journal_synchro.AjouterInfo(detailLog)
+      Return False
+
+    End If
+
+    If Not String.IsNullOrWhiteSpace(detailLog) Then _journal_synchro.AjouterInfo(detailLog)
+
+    _succes = _ModifierEvenementDansOutlook(x, _evt, "")
+
+    Return _succes
+
+  End Function
+
+  Private Function _ModifierEvenementDansOutlook(
+                                                  x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow,
+                                                  _evt As claEvt,
+                                                  Optional detailLog As String = ""
+                                                ) As Boolean
+
+    Try
+
+      If Not _sourceSyncAgenda.ModifierDatesDebFinEvt(_evt, True) Then
+
+        _journal_synchro.AjouterInfo(t.bdy("21/09/2010 17:23:47 (Martin)", 60460) &
+                                    String.Format(t.bdy("21/09/2010 17:23:47 (Martin)", 57394), _evt.Titre))
+        _journal_synchro.AjouterInfo(_sourceSyncAgenda.MsgLog)
+        Return False
+
+      End If
+
+      Dim msgLog As String = String.Format(t.bdy(" Réflex:{0} -> Outlook:{1}", 63487),
+                                           iso(_evt.DateDebUtc, _evt.TouteJournee, False),
+                                           iso(_evt.DateFinUtc, _evt.TouteJournee, False))
+
+      _journal_synchro.AjouterInfo(detailLog & t.bdy("06/11/2009 12:52:01 (?-?)", 63553) &
+                                   objncod(x) &
+                                   String.Format(t.bdy("q", 63267), _info_responsable) & msgLog)
+
+    Catch ex As Exception
+
+      _journal_synchro.AjouterInfo(t.bdy("21/09/2010 17:23:47 (Martin)", 60460) &
+                                  String.Format(t.bdy("21/09/2010 17:23:47 (Martin)", 57394), _evt.Titre))
+      _journal_synchro.AjouterInfo(ex.Message)
+
+      Return False
+
+    End Try
+
+    If Not String.IsNullOrWhiteSpace(_sourceSyncAgenda.MsgLog) Then Me._journal_synchro.AjouterInfo(_sourceSyncAgenda.MsgLog)
+
+    Return True
+
+  End Function
+
+  Private Function NettoyerTitreEvt(x As CalreVo.Sync.claEvt) As String
+
+    If String.IsNullOrEmpty(x.Titre) Then
+
+      Return _
+      t.bdy("26/04/2010 10:26:04 (vb-agenda)", 58922) &
+      j.aao.GetText(Asy.IdRes, t.bdy("06/09/2010 14:18:59 (Martin)", 61739), t.bdy("01/09/2010 14:48:30 (Martin)", 60610), New String() {}) &
+      t.bdy("26/04/2010 10:28:50 (vb-agenda)", 62464)
+
+    End If
+
+    If x.Titre.Length > 200 Then Return x.Titre.Substring(0, 200)
+
+    Return x.Titre
+
+  End Function
+
+  Private Function NettoyerLieuEvt(x As CalreVo.Sync.claEvt) As String
+
+    If x.Lieu Is Nothing Then Return ""
+
+    If x.Lieu.Length > 200 Then Return x.Lieu.Substring(0, 200)
+
+    Return x.Lieu
+
+  End Function
+
+  Private Function NettoyerDescriptionEvt(x As CalreVo.Sync.claEvt) As String
+
+    If x.Description Is Nothing Then Return ""
+
+    Return x.Description
+
+  End Function
+
+  Private Function ModifierTitreEvt(x As CalreVo.Sync.claEvt, titre As String) As Boolean
+
+    Try
+      If Not _sourceSyncAgenda.ModifierTitreEvt(x.ICalUid, x.DateDebUtc, titre, False) Then
+
+        _journal_synchro.AjouterInfo(t.bdy("17/01/2009 16:19:32 (ab-pu)", 57853))
+        _journal_synchro.AjouterInfo(_sourceSyncAgenda.MsgLog)
+        Return False
+
+      End If
+
+      _journal_synchro.AjouterInfo(t.bdy("", 59928) &
+                                   String.Format(t.bdy("", 63110), _info_responsable, titre))
+
+    Catch ex As Exception
+
+      _journal_synchro.AjouterInfo(t.bdy("17/01/2009 16:19:32 (ab-pu)", 57853))
+      _journal_synchro.AjouterInfo(ex.Message)
+      Return False
+
+    End Try
+
+    If Not String.IsNullOrWhiteSpace(_sourceSyncAgenda.MsgLog) Then _
+      Me._journal_synchro.AjouterInfo(
+                      t.bdy("10/02/2011 13:20:26 Durand",
+                            63609) &
+                      _sourceSyncAgenda.MsgLog)
+
+    Return True
+
+  End Function
+
+  Private Function _ModifierTitreEvtDansOutlook(x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow,
+                                     dateUTC As Date,
+                                     titreNonTronqué As String) As Boolean
+
+    Try
+
+      Dim modifierPlageHoraire As Boolean = (x.date_debut >= Date.UtcNow.Date)
+      Dim ok As Boolean = _sourceSyncAgenda.ModifierTitreEvt(x.agenda_uid, dateUTC, titreNonTronqué, modifierPlageHoraire)
+
+      If Not ok Then
+
+        _journal_synchro.AjouterInfo(t.bdy("21/09/2010 17:16:43 (Martin)", 63553) &
+                                    String.Format(t.bdy("21/09/2010 17:16:43 (Martin)", 62772), x.id_enreg))
+        _journal_synchro.AjouterInfo(_sourceSyncAgenda.MsgLog)
+
+        Return False
+
+      End If
+
+      _journal_synchro.AjouterInfo(t.bdy("", 58464) &
+                                   objncod(x) &
+                                   String.Format(t.bdy("26/03/2010 16:00:00 (ab-pu)", 62940), _info_responsable, titreNonTronqué))
+
+    Catch ex As Exception
+
+      _journal_synchro.AjouterInfo(t.bdy("06/11/2009 12:52:01 (?-?)", 63553) &
+                                   String.Format(t.bdy("", 63541), _info_responsable, x.id_enreg))
+      _journal_synchro.AjouterInfo(ex.Message)
+
+      Return False
+
+    End Try
+
+    If Not String.IsNullOrWhiteSpace(_sourceSyncAgenda.MsgLog) Then _
+      Me._journal_synchro.AjouterInfo(
+                                       t.bdy("06/11/2009 12:52:01 (?-?)", 63553) &
+                                       _sourceSyncAgenda.MsgLog)
+
+    Return True
+
+  End Function
+
+  Private Function ModifierLieuEvt(x As CalreVo.Sync.claEvt, lieu As String) As Boolean
+
+    Try
+      If Not _sourceSyncAgenda.ModifierLieuEvt(x.ICalUid, x.DateDebUtc, lieu, False) Then
+
+        _journal_synchro.AjouterInfo(t.bdy("06/02/2009 17:29:23 (ab-pu)", 58999) &
+                                     String.Format(t.bdy("", 60616), _info_responsable))
+        _journal_synchro.AjouterInfo(_sourceSyncAgenda.MsgLog)
+        Return False
+
+      End If
+
+      _journal_synchro.AjouterInfo(t.bdy("", 62685) &
+                                   String.Format(t.bdy("", 60749), _info_responsable, lieu))
+
+    Catch ex As Exception
+
+      _journal_synchro.AjouterInfo(t.bdy("06/02/2009 17:29:23 (ab-pu)", 58999) &
+                                   String.Format(t.bdy("", 60616), _info_responsable))
+      _journal_synchro.AjouterInfo(ex.Message)
+      Return False
+
+    End Try
+
+    If Not String.IsNullOrWhiteSpace(_sourceSyncAgenda.MsgLog) Then _
+      Me._journal_synchro.AjouterInfo(
+                                        t.bdy("06/02/2009 17:29:23 (ab-pu)", 58999) &
+                                        _sourceSyncAgenda.MsgLog)
+
+    Return True
+
+  End Function
+
+End Class

@@ -1,0 +1,195 @@
+Imports CalreVo.Kernel
+Imports CalreVo.Sync
+
+Partial Public Class claAppSynchroAgenda
+    Inherits claAppRoot
+
+    Private m_Appli As ClaAppLayer
+    Private m_AppTache As claAppTache
+    Private m_AppConge As claAppAbsence
+
+    'Declaration des cache
+    Private m_uid_traites As List(Of String)
+    Private m_uid_annules As List(Of String)
+
+    Private m_IdEvtModifies As Dictionary(Of eSchemaTable, Common.claMessengerSelection)
+    '==================================================================================
+    'Gestion du journal
+    '==================================================================================
+
+    Private Sub Creer_Abs_De_Evt(x As claEvt, ByVal as_origine As eOrigineCreationEvt, ByVal id_motif_abs As Integer)
+
+        Dim ds_cree As New Common.dsAbsence0
+
+        If x.ICalUid.Length > 2000 Then
+            m_Journal.AjouterInfo(t.bdy("", 62382) & String.Format(t.bdy("", 63120), x.Titre))
+            m_Journal.AjouterInfo(String.Format(t.bdy("", 57421), 2000, x.ICalUid.Length))
+            Exit Sub
+        End If
+
+        Dim tp As String = construire_titre_privé(x)
+
+        'verif sur la creation
+        Dim ok = If(m_AppConge.Can_Add_Absence(tp, x.DateDebUtc), 1, 0)
+        If ok = 0 Then
+            m_Journal.AjouterInfo(t.bdy("", 61235) & m_AppConge.ErrorMsg)
+
+            Exit Sub
+        End If
+
+        m_AppConge.New_Detail_Absence(ds_cree)
+
+        With ds_cree.crmd_absence(0)
+            .id_user_agenda = _Id_user
+
+            If id_motif_abs > 0 Then
+                .id_motif_absence = id_motif_abs
+            Else
+                .id_motif_absence = m_Appli.Cache.ds_MotifAbsence.crmp_motif_absence(0).id_motif_absence
+            End If
+
+            .date_debut = x.DateDebUtc
+            .date_fin = x.DateFinUtc
+            .journee_entiere = x.TouteJournee
+            .agenda_uid = x.ICalUid
+            .titre_prive = tp
+            .complement_public = ""
+            .id_origine_creation = as_origine
+            .sync_titre = claAppAbsence.Construire_Texte_Evenement(True, m_Appli.Cache.Get_Lib_Motif_Absence(.id_motif_absence), .complement_public, .titre_prive)
+            .sync_uid_non_trouve = False
+            .sync_annule = False
+            .sync_date_debut = .date_debut
+            .sync_date_fin = .date_fin
+            .sync_journee_entiere = .journee_entiere
+
+            If .sync_titre <> x.Titre Then
+                Amettre_A_Jour_Le_Titre(x, .sync_titre)
+            End If
+        End With
+
+        Update_Version_Info(x, eTypeEvt.Absence)
+        Desactiver_Garde_Special(ds_cree.crmd_absence(0).agenda_uid)
+        If m_AppConge.Add_Detail_Absence(ds_cree) = False Then
+            m_Journal.AjouterInfo(t.bdy("", 62382) & String.Format(t.bdy("", 63120), x.Titre))
+            m_Journal.AjouterInfo(t.bdy("", 61226) & m_AppConge.ErrorMsg)
+            Exit Sub
+        End If
+        'FIN
+
+        m_Journal.AjouterInfo(t.bdy("", 58003) & String.Format(t.bdy("", 61686), ds_cree.crmd_absence(0).complement_public, ds_cree.crmd_absence(0).id_absence))
+
+        m_IdEvtModifies(eSchemaTable.crmd_absence).ItemList.Add(ds_cree.crmd_absence(0).id_absence, "", False)
+        m_uid_traites.Add(x.ICalUid) 'Evenement traité
+        'apres avoir etudier les evt en conflit on le retire pour ne pas le supprimer ulterieurement
+
+    End Sub
+
+    Private Function Annuler_Une_Abs_Presente(x As Common.dsAgendaEvt2.dtEvenementRow) As Boolean
+
+        Dim trouve As Boolean = False
+        Dim te As eSchemaTable
+        Dim sm As String = ""
+        Dim d_annule As Boolean = False
+
+        te = x.id_table
+
+        Select Case te
+            Case eSchemaTable.crmd_rendezvous
+                d_annule = m_AppRDV.Remove_Rendezvous(x.id_enreg, True)
+                sm = m_AppRDV.ErrorMsg
+            Case eSchemaTable.crmd_tache
+                d_annule = m_AppTache.Remove_Tache(x.id_enreg, True)
+                sm = m_AppTache.ErrorMsg
+            Case eSchemaTable.crmd_absence
+                d_annule = m_AppConge.Remove_Absence(x.id_enreg, True)
+                sm = m_AppConge.ErrorMsg
+            Case eSchemaTable.crmd_annonce
+                d_annule = m_AppAnnonce.Remove_Annonce(x.id_enreg, True)
+                sm = m_AppAnnonce.ErrorMsg
+            Case Else
+                d_annule = False
+                sm = t.bdy("", 61634)
+        End Select
+
+        If d_annule Then
+            m_Journal.AjouterInfo(t.bdy("", 60852) & get_texte_evt_centralise(x) & t.bdy("", 58209))
+            Traiter_Evt_Annule(x)
+            m_uid_annules.Add(x.agenda_uid)
+            m_IdEvtModifies(x.id_table).ItemList.Add(x.id_enreg, "", False)
+            trouve = True
+        Else
+            m_Journal.AjouterInfo(t.bdy("", 58463) & String.Format(t.bdy("", 63364), x.titre))
+            m_Journal.AjouterInfo(sm)
+        End If
+
+        Return trouve
+    End Function
+
+    Private Function Reactiver_Une_Abs_Presente(x As Common.dsAgendaEvt2.dtEvenementRow) As Boolean
+        Dim trouve As Boolean = False
+        Dim te As eSchemaTable
+        Dim sm As String = ""
+        Dim d_annule As Boolean = False
+
+        te = x.id_table
+
+        Select Case te
+            Case eSchemaTable.crmd_rendezvous
+                d_annule = m_AppRDV.Reactivate_Rendezvous(x.id_enreg, True)
+                sm = m_AppRDV.ErrorMsg
+            Case eSchemaTable.crmd_tache
+                d_annule = m_AppTache.Reactivate_Tache(x.id_enreg, True)
+                sm = m_AppTache.ErrorMsg
+            Case eSchemaTable.crmd_absence
+                d_annule = m_AppConge.Reactivate_Absence(x.id_enreg, True)
+                sm = m_AppConge.ErrorMsg
+            Case eSchemaTable.crmd_annonce
+                d_annule = m_AppAnnonce.Reactivate_Annonce(x.id_enreg, True)
+                sm = m_AppAnnonce.ErrorMsg
+            Case Else
+                d_annule = False
+                sm = t.bdy("", 59497)
+        End Select
+
+        If d_annule Then
+            m_Journal.AjouterInfo(t.bdy("", 62627) & get_texte_evt_centralise(x) & t.bdy("", 61872))
+            m_IdEvtModifies(x.id_table).ItemList.Add(x.id_enreg, "", False)
+            trouve = True
+        Else
+            m_Journal.AjouterInfo(t.bdy("", 62499) & String.Format(t.bdy("", 62091), x.titre))
+            m_Journal.AjouterInfo(sm)
+        End If
+        Return trouve
+    End Function
+
+
+    Private Function Modifier_Un_Rdv_Lieu(x As Common.dsAgendaEvt2.dtEvenementRow) As Boolean
+
+        Dim d_fait As Boolean = False
+        Dim te As eSchemaTable
+        Dim sm As String
+
+        sm = ""
+        te = x.id_table
+
+        Select Case te
+            Case eSchemaTable.crmd_rendezvous
+                d_fait = m_AppRDV.Update_Lieu_Rendezvous(x.id_enreg, x.lieu)
+                sm = m_AppRDV.ErrorMsg
+            Case Else
+                d_fait = False
+                sm = t.bdy("", 57425)
+        End Select
+
+        If d_fait Then
+            m_Journal.AjouterInfo(t.bdy("", 57984) & get_texte_evt_centralise(x) & String.Format(t.bdy("", 58518), x.lieu))
+            m_IdEvtModifies(x.id_table).ItemList.Add(x.id_enreg, "", False)
+        Else
+            m_Journal.AjouterInfo(t.bdy("", 58990) & String.Format(t.bdy("", 63200), x.id_enreg))
+            m_Journal.AjouterInfo(sm)
+        End If
+
+        Return d_fait
+    End Function
+
+End Class

@@ -1,0 +1,250 @@
+Imports ReflexClient.Common
+Imports ReflexClient.DataLayer
+Imports CalreVo.Sync
+Imports CalreVo.Kernel
+Imports ReflexClient.Common.dsAgendaEvt2
+Partial Public Class claAppSynchroAgenda
+	Inherits claAppRoot
+
+	Private daRdv As claDataAgenda
+	Private nomCli As String
+	Private jnl As claJournal
+
+#Region "Private"
+	Private Function ComparerTitre(ByVal x As dtEvenementRow, ByVal evt As claEvt) As Boolean
+
+		Dim sujetOutlook As String
+		Dim typeTable As eSchemaTable = CType(x.id_table, eSchemaTable)
+
+		If typeTable = eSchemaTable.AgendaRdv OrElse typeTable = eSchemaTable.AgendaTache OrElse typeTable = eSchemaTable.AgendaRappel Then
+
+			sujetOutlook = SujetEvt(evt)
+
+			If sujetOutlook <> x.titre Then
+
+				If sujetOutlook <> evt.Titre Then
+					If Not x.invitation Then
+						jnl.AjouterInfo("" & IdentificationEnreg(x) & String.Format("", nomCli))
+						AffecterTitreEnreg(evt, sujetOutlook)
+					End If
+				End If
+
+				Return False
+
+			End If
+
+		End If
+
+		Return True
+
+	End Function
+
+	Private Function ComparerLieuSync(ByVal x As dtEvenementRow) As Boolean
+
+		Dim meme As Boolean
+
+		If CType(x.id_table, eSchemaTable) = eSchemaTable.AgendaRdv Then
+
+			If x.Issync_lieuNull Then
+				meme = String.IsNullOrWhiteSpace(x.lieu)
+			ElseIf x.lieu = x.sync_lieu Then
+				meme = True
+			Else
+				meme = False
+			End If
+
+		Else
+
+			meme = True
+
+		End If
+
+		Return meme
+
+	End Function
+
+	Private Function ComparerLieu(ByVal x As dtEvenementRow, ByVal evt As claEvt) As Boolean
+
+		Dim lieuOutlook As String
+
+		If CType(x.id_table, eSchemaTable) = eSchemaTable.AgendaRdv Then
+
+			lieuOutlook = LieuEvt(evt)
+
+			If lieuOutlook <> x.lieu Then
+
+				If lieuOutlook <> evt.Lieu Then
+					If Not x.invitation Then
+						jnl.AjouterInfo("" & IdentificationEnreg(x) & String.Format("", nomCli))
+						AffecterLieuEnreg(evt, lieuOutlook)
+					End If
+				End If
+
+				Return False
+
+			End If
+
+		End If
+
+		Return True
+
+	End Function
+
+	Private Function ComparerDescription(ByVal x As dtEvenementRow, ByVal evt As claEvt) As Boolean
+
+		Dim typeTable As eSchemaTable = CType(x.id_table, eSchemaTable)
+
+		If typeTable = eSchemaTable.AgendaRdv OrElse typeTable = eSchemaTable.AgendaRappel Then
+
+			If DescriptionEvt(evt).Trim(ControlChars.Lf).Trim() <> x.description.Trim(ControlChars.Lf).Trim() Then
+				Return False
+			End If
+
+		End If
+
+		Return True
+
+	End Function
+
+	Private Function ComparerHrsDateDebut(ByVal x As dtEvenementRow) As Boolean
+
+		Dim meme As Boolean = True
+
+		If x.Issync_date_debutNull OrElse
+			x.Issync_date_finNull OrElse
+			x.date_debut <> x.sync_date_debut OrElse
+		   x.date_fin <> x.sync_date_fin OrElse
+		   x.journee_entiere <> x.sync_journee_entiere Then
+
+			meme = False
+
+			'remarque : il n'y a pas d'action
+
+		End If
+
+		Return meme
+
+	End Function
+#End Region
+
+#Region ""
+	Private Function ComparerPlageRdv(ByVal x As dtEvenementRow, ByVal evt As claEvt) As Boolean
+
+		Dim meme As Boolean
+
+		If CType(x.id_table, eSchemaTable) = eSchemaTable.AgendaTache Then
+
+			If Not evt.TouteJournee Then
+				jnl.AjouterInfo("" & IdentificationEnreg(x) & String.Format("", nomCli))
+				evt.ModifierDatesDebFin(evt.DateDebUtc.Date, evt.DateFinUtc.Date.AddDays(1), True)
+				MettreAJourEnregDepuisEvt(x, evt, "")
+			End If
+
+		End If
+
+		If x.date_debut <> evt.DateDebUtc OrElse
+		   x.date_fin <> evt.DateFinUtc OrElse
+		   x.journee_entiere <> evt.TouteJournee Then
+			meme = False
+		Else
+			meme = True
+		End If
+
+		Return meme
+
+	End Function
+#End Region
+
+#Region "Comparer"
+	Private Sub CreerLiaisonParticipantAuRDV(ByVal x As dtEvenementRow)
+
+		Dim partic() As dtEvenement_participRow = x.GetChildRows(constRelEvenement_EvenementParticip)
+
+		If partic.Length = 0 Then
+			Exit Sub
+		End If
+
+		For Each part As dtEvenement_participRow In partic
+
+			If part.annule Then
+				CreerParticipDeBaseAuRDV(part)
+			End If
+
+		Next
+
+	End Sub
+
+	Private Function ComparerTypePartic(ByVal x As dtEvenementRow, ByVal evt As claEvt) As Boolean
+
+		Dim participsLaisLocalAnveau As New List(Of String)
+		Dim part As dtEvenement_participRow
+		Dim evtPart As claParticipant
+		Dim reponseEvt As eReponseRdv
+
+		Dim partic() As dtEvenement_participRow = x.GetChildRows(constRelEvenement_EvenementParticip)
+
+		If partic.Length = 0 Then
+			Return True
+		End If
+
+		For Each part In partic
+
+			If Not part.annule Then
+
+				participsLaisLocalAnveau.Add(part.email.ToLower)
+
+				evtPart = ExtraireParticipantGrpMail(evt, part.email)
+
+				If evtPart IsNot Nothing Then
+
+					reponseEvt = evtPart.Reponse
+
+					If part.reponse <> reponseEvt Then
+
+						If ConfirmerMiseAJourReponse(part, reponseEvt) Then
+							MettreAJourParticipRdvReponse(part.id_enreg)
+						End If
+
+					End If
+
+				Else
+
+					If DejaTrairtementSpecialeParticipant(part) Then
+						Continue For
+					End If
+
+				End If
+
+			End If
+
+		Next
+
+		For Each part In partic
+
+			If part.annule Then
+
+				evtPart = ExtraireParticipantGrpMail(evt, part.email)
+
+				If evtPart IsNot Nothing AndAlso Not participsLaisLocalAnveau.Contains(part.email.ToLower) Then
+
+					If AnnulerParticipantenCoursRdv(part, evtPart.AdresseEmail) Then
+						daRdv.Colonnes_Sync_Positionner_Particip_Annule(part.id_rdv_particip)
+					End If
+
+				Else
+
+					daRdv.Colonnes_Sync_Positionner_Particip_Annule(part.id_rdv_particip)
+
+				End If
+
+			End If
+
+		Next
+
+		Return True
+
+	End Function
+
+#End Region
+
+End Class

@@ -1,0 +1,78 @@
+Imports ReflexClient.Common
+
+Partial Public Class claAppSynchroCRM
+    Inherits claAppRoot
+
+#Region " Enregistrements - Connexion - Paramétrage "
+
+    Private Sub pMiseAJourRegistre()
+        Dim sValeur As String = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        If sValeur.Length > 0 Then arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+        sValeur = ari.Registre.ReadKey("", "")
+        arh.Registre.WriteKey("", sValeur)
+
+        pMiseAJourSchema(eSchemaTable.Utilisateurs)
+        pMiseAJourSchema(eSchemaTable.Clients)
+        pMiseAJourSchema(eSchemaTable.Contacts)
+        pMiseAJourSchema(eSchemaTable.Actions)
+        pMiseAJourSchema(eSchemaTable.Opportunites)
+        pMiseAJourSchema(eSchemaTable.Documents)
+    End Sub
+    Private Sub pMiseAJourReflexParamSystem()
+        Dim dt As New dsRegistre0
+        ari.Registre.Fill_Liste_Registre(dt, "")
+        For Each drw As dsRegistre0.crms_registreRow In dt.crms_registre.Rows
+            arh.Registre.WriteKey(drw.cle, drw.valeur)
+        Next
+    End Sub
+    Private Sub pMiseAJourSchema(ByVal eST As eSchemaTable)
+        Dim sVal As String = ari.Registre.ReadKey("Schema\crms" & CStr(CInt(eST)), "")
+        If sVal.Length > 0 Then arh.Registre.WriteKey("Schema\crms" & CStr(CInt(eST)), sVal)
+    End Sub
+#End Region
+
+End Class

@@ -1,0 +1,184 @@
+Imports ReflexClient.DataLayer.BaseStatic
+Imports ReflexClient.DataLayer.BaseObject
+Imports ReflexClient.AppLayer.BaseStatic
+Imports ReflexClient.AppLayer.BaseObject
+Imports ReflexClient.ComponentLayer
+Imports ReflexClient.ComponentModels.Commun
+Imports ReflexClient.ComponentLayer.BaseObjects
+Imports ReflexClient.ComponentLayer.BaseServices
+Imports ReflexClient.ComponentModels.BaseModels
+Imports ReflexClient.ComponentLayer.Models
+Imports ReflexClient.ComponentLayer.Services
+Imports ReflexClient.ComponentLayer.ViewModels
+
+
+Partial Public Class claAppSynchroCRM
+	Inherits claAppRoot
+
+	Private Sub bad()
+
+		Dim x(3) As String
+
+		x(0) = t.bdy("ExportExchange", 61782)
+
+		x(1) = t.bdy("Sender", 60761)
+
+		x(2) = t.bdy("Recipient", 61292)
+
+		x(3) = t.bdy("Data", 60981)
+
+		For i As Integer = 0 To x.GetUpperBound(0)
+
+			If ayt(x(i)) <> True Then
+
+				atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 62995), t.bdy("ObjectNotFound", 60888))
+
+				atl &= Environment.NewLine & _ErrorMsg
+
+				ath = t.bdy("NoData", 59287)
+
+				atf += 1
+
+				ayh()
+				Exit Sub
+
+			End If
+
+		Next i
+
+		ath = t.bdy("0012426", 61627)
+
+		ayh()
+
+	End Sub
+
+	Private Sub bae(x As Boolean)
+
+		If x = True Then
+
+			If ayk() <> True Then
+
+				atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 58182), t.bdy("NoConnectionDatabase", 62669))
+
+				atl &= Environment.NewLine & _ErrorMsg
+
+				ath = t.bdy("NoData", 57541)
+
+				atf += 1
+
+				ayh()
+				Exit Sub
+
+			End If
+
+		End If
+
+		If bav() = True Then
+
+			ath = t.bdy("0012426", 58582)
+
+		Else
+
+			atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 60117), t.bdy("ObjectNotFound", 58773))
+
+			atl &= Environment.NewLine & _ErrorMsg
+
+			ath = t.bdy("NoData", 58832)
+
+			atf += 1
+
+			ayh()
+			Exit Sub
+
+		End If
+
+		ayh()
+
+	End Sub
+
+	Private Sub baf()
+
+		Dim x(2) As String
+
+		x(0) = t.bdy("EventExchange", 60392)
+
+		x(1) = t.bdy("ExportExchange", 60827)
+
+		x(2) = t.bdy("Data", 62188)
+
+		For i As Integer = 0 To x.GetUpperBound(0)
+
+			If ayt(x(i)) <> True Then
+
+				atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 62796), t.bdy("ObjectNotFound", 62806))
+
+				atl &= Environment.NewLine & _ErrorMsg
+
+				ath = t.bdy("NoData", 59955)
+
+				atf += 1
+
+				ayh()
+				Exit Sub
+
+			End If
+
+		Next i
+
+		ath = t.bdy("0012426", 60120)
+
+		ayh()
+
+	End Sub
+
+	Private Sub bag()
+
+		If ayt(t.bdy("Data", 61788)) = True Then
+
+			ath = t.bdy("0012426", 61979)
+
+		Else
+
+			atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 61144), t.bdy("ObjectNotFound", 59404))
+
+			atl &= Environment.NewLine & _ErrorMsg
+
+			ath = t.bdy("NoData", 60985)
+
+			atf += 1
+
+			ayh()
+			Exit Sub
+
+		End If
+
+		ayh()
+
+	End Sub
+
+	Private Sub bah()
+
+		If ayt(t.bdy("UsersGroup", 61465)) = True Then
+
+			ath = t.bdy("0012426", 63650)
+
+		Else
+
+			atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 61671), t.bdy("ObjectNotFound", 60738))
+
+			atl &= Environment.NewLine & _ErrorMsg
+
+			ath = t.bdy("NoData", 59538)
+
+			atf += 1
+
+			ayh()
+			Exit Sub
+
+		End If
+
+		ayh()
+
+	End Sub
+
+End Class

@@ -1,0 +1,252 @@
+Imports ReflexClient.Common
+
+Partial Public Class claAppSynchroCRM
+    Inherits claAppRoot
+
+    Private _odalServeur As ReflexClient.DataLayer.claDataBaseClient
+    Private _odalClient As ReflexClient.DataLayer.claDataBaseServeur
+    Private _oappPJ As ReflexClient.AppLayer.claAppPJ
+
+    Private _lngTailleBase_Synch_avant_co As Long
+    Private _tbRowsToDelete As Integer
+    Private _tbRowsToInsert As Integer
+    Private _tbRowsInserted As Integer
+    Private _ChaineErreur As String
+    Private _oDad1 As DataLayer.claDataDoc
+    Private _oDad2 As DataLayer.claDataDoc
+
+    Private Function Synchro_Doc_Body() As Boolean
+
+        Dim odsIdBodyManquants As New DataSet
+        Dim dsBody As dsDocBody0
+        Dim drBody As dsDocBody0.crmd_doc_bodyRow
+        Dim lngMaxSpaceBaseClientCRM As Long
+        Dim bytMaxTailleDoc_Mo As Integer
+        Dim lngMaxSpaceBaseClientDOC As Long
+        Dim intNbMaxLignesBodySynchroAvantCommit As Integer
+        Dim bolAlreadyWarning As Boolean = False
+        Dim dr As DataRow
+        Dim iRowCount As Integer
+        Dim nbIdBodyManquant As Integer
+
+        intNbMaxLignesBodySynchroAvantCommit = 5
+
+        ' 1- Connexion à la BD CRM pour récupérer la liste des id_body manquant
+        ' ------------------------------------------------------------------
+        If _oBag.GlobalInfo.ModeBatch Then
+            _oBag.Batch.Journal.AjouterInfo(clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_VERIF_INTEGRITE", "Vérification de l'intégrité des exports des documents..."))
+        End If
+        BatchAfficherCompteurMessageSimple(20, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_VERIF_INTEGRITE", "Vérification de l'intégrité des exports des documents..."))
+        _odalClient.UseBaseCRM()
+        If Not _oDad2.Fill_Liste_Id_Body_Manquant_Serveur(odsIdBodyManquants) Then
+            _ErrorMsg = _oDad2.ErrorMsg
+            Return False
+        End If
+
+        nbIdBodyManquant = odsIdBodyManquants.Tables(0).Rows.Count
+        If nbIdBodyManquant <> 0 Then
+
+
+            ' 2- Paramétrage de la limite maxi de la base client, INDIPENSABLE pour la suite !
+            lngMaxSpaceBaseClientCRM = CLng(_odalClient.CapaciteMax_Mo * 1024 * 0.9)
+            lngMaxSpaceBaseClientDOC = CLng((_odalClient.CapaciteMax_Mo - 100) * 1024) ' Pour base CRM Express pour garder de la marge car pas de partitionnement auto
+            bytMaxTailleDoc_Mo = _odalClient.TailleMaxDoc_Mo * 1024
+
+            ' 3- On rapatrie les documents manquants
+            ' --------------------------------------------------------------------------------
+            _odalServeur.UseBaseDoc()
+            _odalClient.UseBaseDoc()
+
+
+            ' 3B - Boucle sur les documents manquants
+            ' ---------------------------------------
+            iRowCount = 0
+            For Each dr In odsIdBodyManquants.Tables(0).Rows
+                dsBody = New dsDocBody0
+                If Not _oDad1.Fill_Detail_Doc_Body(dsBody, dr("id_doc")) Then
+                    _ErrorMsg = _oDad1.ErrorMsg
+                    Return False
+                Else
+
+                    If dsBody.crmd_doc_body.Rows.Count = 1 Then
+                        drBody = CType(dsBody.crmd_doc_body.Rows(0), dsDocBody0.crmd_doc_bodyRow)
+
+
+                        ' 3C - Calcul du nombre max de lignes body avant le prochain contrôle de taille
+                        ' Si la base finale est trop grosse alors abandon !
+                        ' -------------------------------------------------------------------------------------
+                        iRowCount += 1
+                        BatchAfficherCompteur(iRowCount, nbIdBodyManquant)
+
+                        If _odalClient.SQLServer_IsExpress Then
+                            If iRowCount = 1 OrElse iRowCount Mod intNbMaxLignesBodySynchroAvantCommit = 0 Then
+                                _odalClient.GetDataBaseSizeKo(_lngTailleBase_Synch_avant_co)
+                                If _lngTailleBase_Synch_avant_co > lngMaxSpaceBaseClientDOC Then
+                                    _ChaineErreur = "Espace insuffisant dans la base client"
+                                    If iRowCount = 1 Then
+                                        _ErrorMsg = clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PLEINE", "La base client est pleine, aucun document ne peut être synchronisé")
+                                    Else
+                                        _ErrorMsg = clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PLEINE_INTERROMPUE", "La base client est pleine, la synchronisation des documents a été interrompue")
+                                    End If
+                                    Return False
+                                End If
+                                If _lngTailleBase_Synch_avant_co > lngMaxSpaceBaseClientCRM Then
+                                    If Not bolAlreadyWarning Then
+                                        BatchAfficherWarning(clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PRESQUE_PLEINE", "La base client atteint %1 Mo sur %2 Mo autorisés", CStr(_lngTailleBase_Synch_avant_co \ 1024), CStr(_odalClient.CapaciteMax_Mo)))
+                                        bolAlreadyWarning = True
+                                    End If
+                                    intNbMaxLignesBodySynchroAvantCommit = CInt(Math.Max((lngMaxSpaceBaseClientDOC - _lngTailleBase_Synch_avant_co) \ bytMaxTailleDoc_Mo, 5L))
+                                Else
+                                    intNbMaxLignesBodySynchroAvantCommit = CInt(Math.Max((lngMaxSpaceBaseClientCRM - _lngTailleBase_Synch_avant_co) \ bytMaxTailleDoc_Mo, 10L))
+                                End If
+                            End If
+                        End If
+
+
+                        ' 3C - Mise à jour systématique car les Id_Body sont réutilisés dans certains cas
+                        '      et fin de la synchro pour CE document
+                        ' ------------------------------------------------------------------------------------
+                        drBody.SetAdded()
+                        If Not _oDad2.Update_Detail_Doc_Body(dsBody) Then
+                            _ErrorMsg = _oDad2.ErrorMsg
+                            Return False
+                        Else
+                            _odalClient.UseBaseCRM()
+                            ' Mise à jour systématique pour créer l'enregistement (bug NewRow/GetChanges IDataAdapter)
+                            IDataAdapter_Update(drBody)
+                            _odalClient.UseBaseDoc()
+                            _tbRowsToInsert += 1
+                        End If
+                    End If
+                End If
+            Next
+        End If
+        Return True
+
+    End Function
+
+    Private Function Synchro_Doc_Body_Client(ByVal iFiltre As Short) As Boolean
+
+        _odalServeur.UseBaseCRM()
+        _odalClient.UseBaseDoc()
+
+        ' Synchronisation des documents table par table
+        ' ---------------------------------------------
+        BatchAfficherCompteurMessageSimple(25, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Contacts"))
+        If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.contact, iFiltre) Then
+            Return False
+        End If
+
+        BatchAfficherCompteurMessageSimple(30, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Entreprises"))
+        If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.entreprise, iFiltre) Then
+            Return False
+        End If
+
+        BatchAfficherCompteurMessageSimple(40, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Actions"))
+        If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.action, iFiltre) Then
+            Return False
+        End If
+
+        BatchAfficherCompteurMessageSimple(50, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Adresses"))
+        If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.adresse, iFiltre) Then
+            Return False
+        End If
+
+        BatchAfficherCompteurMessageSimple(60, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Appartenances"))
+        If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.appartenance, iFiltre) Then
+            Return False
+        End If
+
+        BatchAfficherCompteurMessageSimple(70, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Affaires"))
+        If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.affaire, iFiltre) Then
+            Return False
+        End If
+
+        BatchAfficherCompteurMessageSimple(75, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Projets"))
+        If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.projet, iFiltre) Then
+            Return False
+        End If
+
+        BatchAfficherCompteurMessageSimple(75, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Tickets"))
+        If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.ticket, iFiltre) Then
+            Return False
+        End If
+
+        Return True
+
+    End Function
+
+    Private Function Synchro_Doc_Body_Manquant_Client(ByVal x As eSchemaTable, ByVal iFiltre As Short) As Boolean
+
+        Dim dsHeader As New dsDocHeader2
+        Dim dsBody As dsDocBody0
+        Dim iNbLignes As Integer
+        Dim iRowCount As Integer
+        Dim iDernierIdDoc As Integer
+        Dim bolAlreadyWarning As Boolean = False
+
+        ' 1- Liste des documents dont le body manque côté client
+        ' ------------------------------------------------------
+        _odalServeur.UseBaseCRM()
+        _oappPJ = New claAppPJ(_oBag, x)
+        If Not _oDad1.Fill_Liste_Id_Body_Manquant_Client(x, dsHeader) Then
+            _ErrorMsg = _oDad1.ErrorMsg
+            Return False
+        End If
+
+        ' 2- Filtrage des documents selon la table
+        ' ----------------------------------------
+        If x = eSchemaTable.action Then
+            iDernierIdDoc = -1
+            For Each drHeader As dsDocHeader2.crmd_doc_headerRow In dsHeader.Tables(0).Rows
+                If drHeader.id_doc = iDernierIdDoc Then
+                    drHeader.Delete()
+                ElseIf _oappPJ.Filtrer_Synchro_par_Table(CInt(x), drHeader, iFiltre) Then
+                    iDernierIdDoc = drHeader.id_doc
+                Else
+                    drHeader.Delete()
+                End If
+            Next
+        ElseIf x <> eSchemaTable.contact Then
+            For Each drHeader As dsDocHeader2.crmd_doc_headerRow In dsHeader.Tables(0).Rows
+                If Not _oappPJ.Filtrer_Synchro_par_Table(CInt(x), drHeader, iFiltre) Then
+                    drHeader.Delete()
+                End If
+            Next
+        End If
+        dsHeader.AcceptChanges()
+
+        ' 3- On rapatrie les bodies manquants
+        ' -----------------------------------
+        _odalServeur.UseBaseDoc()
+        iNbLignes = dsHeader.crmd_doc_header.Rows.Count
+        iRowCount = 0
+        For Each drHeader As dsDocHeader2.crmd_doc_headerRow In dsHeader.Tables(0).Rows
+            dsBody = New dsDocBody0
+            iRowCount += 1
+            BatchAfficherCompteur(iRowCount, iNbLignes)
+            If _tbRowsInserted Mod _tbRowsToDelete = 0 Then
+                Valider_Synchro_Partielle()
+                _odalServeur.UseBaseDoc()
+            End If
+            If Not _oDad2.Fill_Detail_Doc_Body(dsBody, drHeader.id_doc) Then
+                _ErrorMsg = _oDad2.ErrorMsg
+                Return False
+            End If
+            If dsBody.crmd_doc_body.Rows.Count = 1 Then
+                CType(dsBody.crmd_doc_body.Rows(0), dsDocBody0.crmd_doc_bodyRow).SetAdded()
+                If Not _oDad1.Update_Detail_Doc_Body(dsBody) Then
+                    _ErrorMsg = _oDad1.ErrorMsg
+                    Return False
+                End If
+                _tbRowsInserted += 1
+            ElseIf Not bolAlreadyWarning Then
+                BatchAfficherWarning(clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BODY_INTROUVABLE", "Le document %1 est introuvable sur le serveur", CStr(drHeader.id_doc)))
+                bolAlreadyWarning = True
+            End If
+        Next
+        Return True
+
+    End Function
+
+End Class

@@ -1,0 +1,140 @@
+Imports ReflexClient.DataLayer
+Imports ReflexClient.DialogLayer
+Imports ReflexClient.Common
+
+Partial Public Class claAppSynchroCRM
+    Inherits claAppRoot
+
+    Private Db_client As claDataBaseClient
+    Private dba_serveur As claDataBaseServeur
+    Private dta_synchro As claDataSynchroCRM
+
+    Private Str_Exception As String
+
+    Private bVerifier_Version As Boolean
+
+    Private Nb_Erreurs As Integer
+    Private Str_Message As String
+    Private Str_Complement_Message As String
+
+
+    Private Function Pb_init(ByVal strMessage As String) As Boolean
+        Str_Exception = String.Empty
+
+        If strMessage.Length = 0 Then
+            strMessage = GetText(Asy.IdRes, "Msg_6358", "Connexion_en_cours")
+        End If
+
+        Afficher_Progression(3, strMessage)
+
+        'Init connection base client 
+        If Not Me.Init_Connexion_Client() Then
+            Nb_Erreurs += 1
+            Afficher_Progression(-1, "")
+            Str_Message = GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & _ErrorMsg & "."
+            If Not _oBag.GlobalInfo.ModeBatch Then
+                Str_Message &= Str_Complement_Message
+            End If
+            Return False
+        End If
+
+        'Init connection base CRM
+        If Not Me.Connecter_Serveur() Then
+            Nb_Erreurs += 1
+            Afficher_Progression(-1, "")
+            Str_Message = GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & GetText(Asy.IdRes, "Msg_Connexion_Serveur_Impossible", "Connexion au serveur {0} impossible", dba_serveur.Srv_Machine)
+            If Not _oBag.GlobalInfo.ModeBatch Then
+                Str_Message &= Str_Complement_Message
+            End If
+            Return False
+        End If
+
+        'Lecture de la version de SQL Server
+        dba_serveur.Lire_Version_SQLServer()
+
+        If bVerifier_Version Then
+            Me.Verifier_Version_SQLServer()
+        End If
+
+        Me.dta_synchro = New claDataSynchroCRM(Db_client, Me.dba_serveur)
+
+        Return True
+    End Function
+
+
+    Private Sub Fin_Process(ByVal strMessage As String)
+
+        If strMessage.Length > 0 Then
+            Afficher_Progression(100, strMessage)
+        End If
+        Me.Terminate_SynchroCRM()
+        Afficher_Progression(-1, "")
+
+    End Sub
+
+    Private Function Connecter_Serveur() As Boolean
+
+        Dim StrTimeOutCnx As String
+        If Me.dba_serveur.Srv_Connection_TimeOut = 0 Then
+            StrTimeOutCnx = "Connexion au serveur sans TimeOut"
+        Else
+            StrTimeOutCnx = Me.dba_serveur.Srv_Connection_TimeOut.ToString()
+        End If
+
+        _oBag.AddTrace(String.Format("Serveur : {0} Base : {1} User : {2} Time Out : {3}", Me.dba_serveur.Srv_Host, Me.dba_serveur.Srv_DataBaseName, Me.dba_serveur.Srv_Login, StrTimeOutCnx), 1)
+
+        If Not Me.dba_serveur.Initialize() Then
+            _ErrorMsg = Me.dba_serveur.ErrorMsg
+            _oBag.AddTrace(String.Format("ERREUR SQL : {0}", Me.dba_serveur.ErrorMsg), 1)
+            Me.dba_serveur.Srv_Login = "SA"
+            Me.dba_serveur.Srv_Password = "REFLEX"
+            _oBag.AddTrace(String.Format("Connexion au serveur SQL {0} base {1} avec l'utilisateur {2} : Echec {3}", Me.dba_serveur.Srv_Host, Me.dba_serveur.Srv_DataBaseName, Me.dba_serveur.Srv_Login, StrTimeOutCnx), 1)
+
+            If Not Me.dba_serveur.Initialize() Then
+                _ErrorMsg &= "ERREUR SQL : " & Me.dba_serveur.ErrorMsg
+                _oBag.AddTrace(String.Format("ERREUR SQL : {0}", Me.dba_serveur.ErrorMsg), 1)
+                Me.dba_serveur.Srv_Login = "SA"
+                Me.dba_serveur.Srv_Password = "REFLEX_2013"
+                _oBag.AddTrace(String.Format("Connexion au serveur SQL {0} base {1} avec l'utilisateur {2} : Echec {3}", Me.dba_serveur.Srv_Host, Me.dba_serveur.Srv_DataBaseName, Me.dba_serveur.Srv_Login, StrTimeOutCnx), 1)
+
+                If Not Me.dba_serveur.Initialize() Then
+                    _ErrorMsg &= "ERREUR SQL : " & Me.dba_serveur.ErrorMsg
+                    _oBag.AddTrace(String.Format("ERREUR SQL : {0}", Me.dba_serveur.ErrorMsg), 1)
+                    Return False
+                End If
+            End If
+        End If
+
+        Me.Init_Session_Serveur()
+        _oBag.AddTrace("Connexion au serveur SQL établie", 1)
+        Return True
+    End Function
+
+    Private Sub Terminate_SynchroCRM()
+        Me.dba_serveur.Terminate()
+        _oBag.AddTrace("Fermeture de la connexion à la base SERVEUR ", 1)
+    End Sub
+
+    Private Function Is_Connexion_SynchroCRM_Enabled() As Boolean
+
+        If Not Me.dba_serveur.Srv_Enabled Then
+            Nb_Erreurs += 1
+            Return False
+        End If
+
+        Return True
+    End Function
+
+    Private Function Verifier_Connexion_Serveur() As Boolean
+
+        If Not Me.dba_serveur.Base_est_connectee Then
+            If Not Me.Connecter_Serveur() Then
+                _ErrorMsg = GetText(Asy.IdRes, "Msg_6781", "Connexion_au_serveur") & " " & GetText(Asy.IdRes, "Msg_2609", "impossible") & " " & GetText(Asy.IdRes, "msg_1812", "Serveur : {0}", Me.dba_serveur.Srv_Machine)
+                Return False
+            End If
+        End If
+
+        Return True
+    End Function
+
+End Class

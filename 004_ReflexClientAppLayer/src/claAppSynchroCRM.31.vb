@@ -1,0 +1,421 @@
+Imports ReflexClient.Common
+Imports ReflexClient.DataLayer
+
+Partial Public Class claAppSynchroCRM
+	Inherits claAppRoot
+
+#Region "Variables Membres"
+
+
+#Region "Variables Données"
+
+	Private _oData_Base_Client As DataLayer.claDataBaseClient
+	Private _oData_Base_Serveur As DataLayer.claDataBaseServeur
+
+	Private _oData_Synchro_CRM As DataLayer.claDataSynchroCRM
+
+	Private _Id_Base_Attribue_Remote As Int32
+	Private _Nb_Tentative_Avant_Echec As Int32
+	Private _Phase_En_Cours As String
+	Private _Message_Erreur As String
+	Private _ListeTable_Sync As List(Of eSchemaTable)
+	Private _dsBase As dsBase0
+
+#End Region
+
+#End Region
+
+
+	Private Function Pas_Effectue_Config(ByVal sNom_Base As String, ByVal sNom_Machine As String, ByVal sNom_Source As String, ByVal sType_Client As String) As Boolean
+
+
+		Dim bOk As Boolean = _oData_Base_Serveur.Set_New_Id_Base()
+
+		If bOk = False Then
+
+			_ErrorMsg = _oData_Base_Serveur.ErrorMsg
+
+			Return False
+
+		End If
+
+		_dsBase = New dsBase0
+
+		Dim oRow As dsBase0.crmx_baseRow
+
+		oRow = _dsBase.crmx_base.Newcrmx_baseRow
+
+		_oData_Base_Serveur.Init_Row_Base(oRow)
+
+		oRow.id_base = CShort(_oData_Base_Serveur.ID_Base_Attribue)
+
+		oRow.nom_base = sNom_Base
+
+		oRow.nom_machine = sNom_Machine
+
+		oRow.nom_proprietaire = sType_Client
+
+		oRow.type_client = sType_Client
+
+		oRow.type_moteur = ""
+
+		oRow.datasourcename = sNom_Source
+
+		oRow.databasename = sNom_Base
+
+		oRow.login = ""
+
+		oRow.password = ""
+
+		_dsBase.crmx_base.Addcrmx_baseRow(oRow)
+
+		If _oData_Base_Serveur.Update_Detail_Base(_dsBase) = False Then
+
+			_ErrorMsg = _oData_Base_Serveur.ErrorMsg
+
+			Return False
+
+		End If
+
+		_Id_Base_Attribue_Remote = _oData_Base_Serveur.ID_Base_Attribue
+
+
+		Return True
+
+	End Function
+
+	Private Function Pas_Effectue_Synchro(ByVal iID_Table As Short, ByVal iID_Cle_Table As Int32, ByVal iID_Colonne As Short, ByVal iID_Session As Int32, ByVal iID_Modif As Int32) As Boolean
+
+
+		Dim bPresente As Boolean
+		Dim bRempli As Boolean
+
+		bPresente = _ListeTable_Sync.Contains(CType(iID_Table, eSchemaTable))
+
+		If bPresente = False Then
+
+			Return True
+
+		End If
+
+		Dim dsReference_Erp As New dsReferenceErp0
+
+		bRempli = _oData_Synchro_CRM.Fill_Detail_Reference_ERP(dsReference_Erp, iID_Table, iID_Cle_Table, iID_Colonne)
+
+		If bRempli = False Then
+
+			_ErrorMsg = _oData_Synchro_CRM.ErrorMsg
+			Return False
+
+		End If
+
+		If dsReference_Erp.crms_reference_erp.Rows.Count = 0 Then
+
+			Dim oRow As dsReferenceErp0.crms_reference_erpRow
+
+			oRow = dsReference_Erp.crms_reference_erp.Newcrms_reference_erpRow()
+
+			oRow.id_table = iID_Table
+
+			oRow.id_cle_table = iID_Cle_Table
+
+			oRow.id_colonne = iID_Colonne
+
+			oRow.id_session = iID_Session
+
+			oRow.id_modif = iID_Modif
+
+			dsReference_Erp.crms_reference_erp.Addcrms_reference_erpRow(oRow)
+
+		Else
+
+			Dim oRow_Temp As dsReferenceErp0.crms_reference_erpRow
+			oRow_Temp = dsReference_Erp.crms_reference_erp.Rows(0)
+
+			oRow_Temp.id_session = iID_Session
+
+			oRow_Temp.id_modif = iID_Modif
+
+		End If
+
+		If _oData_Synchro_CRM.Update_Detail_Reference_ERP(dsReference_Erp) = False Then
+
+			_ErrorMsg = _oData_Synchro_CRM.ErrorMsg
+
+			Return False
+
+		End If
+
+
+		Return True
+
+	End Function
+
+	Private Sub test(ByRef sValeur As String)
+
+
+		If sValeur.TrimEnd() <> sValeur Then
+
+			sValeur = sValeur.TrimEnd()
+
+		End If
+
+	End Sub
+
+	Private Function Preparation_Serveur(ByVal sNom_Base As String, ByVal iNombre As Integer, ByVal sNom_Serveur As String, ByVal iCode As Integer) As Boolean
+
+		If iNombre > 0 Then
+
+			Return True
+
+		End If
+
+		_ErrorMsg = "" & sNom_Base & "" & sNom_Serveur & "" & CStr(iCode) & ""
+
+		Return False
+
+	End Function
+
+	Private Function Executer_Synchro_Standard() As Boolean
+
+		Dim b As Boolean
+
+		If ayb() = False Then
+
+			_Nb_Tentative_Avant_Echec += 1
+
+			_Message_Erreur = _ErrorMsg
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		If ayf() = False Then
+
+			_Nb_Tentative_Avant_Echec += 1
+
+			_Message_Erreur = _ErrorMsg
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		bcc(5, j.aao.GetText(Asy.IdRes, "", "", New String() {}))
+
+		_Phase_En_Cours = ""
+
+		If ayg() = False Then
+
+			_Nb_Tentative_Avant_Echec += 1
+
+			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+
+			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		If bbr() = False Then
+
+			_Nb_Tentative_Avant_Echec += 1
+
+			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+
+			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+
+			_Phase_En_Cours = ""
+
+			ayh()
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		If bbt() = False Then
+
+			_Nb_Tentative_Avant_Echec += 1
+
+			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+
+			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+
+			_Phase_En_Cours = ""
+
+			ayh()
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		_Phase_En_Cours = ""
+
+		ayh()
+
+		Return True
+
+	End Function
+
+	Private Function Executer_Synchro_Complete() As Boolean
+
+		Dim b As Boolean
+
+		If ayb() = False Then
+
+			_Nb_Tentative_Avant_Echec += 1
+
+			_Message_Erreur = _ErrorMsg
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		If ayf() = False Then
+
+			_Nb_Tentative_Avant_Echec += 1
+
+			_Message_Erreur = _ErrorMsg
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		bcc(5, j.aao.GetText(Asy.IdRes, "", "", New String() {}))
+
+		_Phase_En_Cours = ""
+
+		If ayg() = False Then
+
+			_Nb_Tentative_Avant_Echec += 1
+
+			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+
+			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		If bbs() = False Then
+
+			_Nb_Tentative_Avant_Echec += 1
+
+			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+
+			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+
+			_Phase_En_Cours = ""
+
+			ayh()
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		If bbu() = False Then
+
+			_Nb_Tentative_Avant_Echec += 1
+
+			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+
+			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+
+			_Phase_En_Cours = ""
+
+			ayh()
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		ayp()
+
+		ayq()
+
+		Mettre_A_Jour_Visibilite_Reconstruction()
+
+		Enregistrer_Version_Produit()
+
+		_Phase_En_Cours = ""
+
+		ayh()
+
+		Return True
+
+	End Function
+
+	Private Sub Mettre_A_Jour_Visibilite_Reconstruction()
+
+		Dim oXmldoc As New claAppXmldoc(_oBag, eDomaineDoc.Aucun, 0)
+
+		oXmldoc.Update_Date_visibilite_Reconstruction_Client()
+
+	End Sub
+
+	Private Sub Enregistrer_Version_Produit()
+
+		_oData_Base_Client.Registre.WriteKey("", claGlobalInfo.Version_Produit)
+
+	End Sub
+
+End Class

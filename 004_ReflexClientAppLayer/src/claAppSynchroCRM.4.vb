@@ -1,0 +1,396 @@
+Imports ReflexClient.Common
+Imports ReflexClient.DataLayer
+Imports CalreVo.Kernel
+
+Partial Public Class claAppSynchroCRM
+    Inherits claAppRoot
+
+
+    Private _oDataBaseClient As claDataBaseClient
+    Private _oDataBaseServeur As claDataBaseServeur
+    Private _oDataSynchroCRM As claDataSynchroCRM
+    Private _oAppLockServeur As claAppLockServeur
+
+    Private _Verifier_Lock_Synchronisation As Boolean
+    Private _Exclusivite_Zone_RefX_To_CRM As Boolean
+    Private _Lock_Synchronisation_Existant As Boolean
+    Private _Bases_Differentes As Boolean
+
+    Private _Nombre_De_Lock_Synchronisation As Integer
+    Private _Type_Session As String
+    Private _Erreur_Synchronisation As String
+    Private _Verification_Lock_Synchronisation As String
+
+    Private _ListeSchTblCreationPossible As List(Of eSchemaTable)
+    Private _ListeTypeCubeAExporter As List(Of eTypeCube)
+    Private _ListeTypeCubeImport As List(Of eTypeCube)
+
+    Private _dsSession_Client As dsSession0
+    Private _dsEnv0 As dsEnv0
+
+    Private Function Init_ConnexionBase_Serveur() As Boolean
+
+        Init_ConnexionBase_Serveur = False
+
+        _oDataBaseServeur = New claDataBaseServeur
+
+
+        With _oDataBaseServeur
+
+            .Srv_Host = _oDataBaseClient.Registre.ReadKey(c_key_CRM_Server_Host, "")
+
+            If .Srv_Host = "" Then
+
+                _ErrorMsg = "ConnexionBd Serveur, Host non renseigné."
+
+                Exit Function
+
+            End If
+
+
+            .Srv_DataBaseName = _oDataBaseClient.Registre.ReadKey(c_key_CRM_Server_DataBaseName, "")
+
+            If .Srv_DataBaseName = "" Then
+
+                _ErrorMsg = "ConnexionBd Serveur, DataBaseName non renseigné."
+
+                Exit Function
+
+            End If
+
+
+            .Srv_Login = c_Login_Integration_Server
+
+            .Srv_Password = c_Password_Integration_Server
+
+
+            .Srv_Connection_TimeOut = _oBag.GlobalInfo.SQLServer_TimeOut_Server
+
+        End With
+
+        Init_ConnexionBase_Serveur = True
+
+    End Function
+
+
+    Private Sub Init_VerifierLockSynchronisation()
+
+        ' KEY_VERIFIER_LOCK_SYNCHRONISATION = Verifier_Lock_Synchronisation
+        ' Autoriser synchronisation ?
+        Me._Verifier_Lock_Synchronisation = CBool(_oDataBaseServeur.Registre.ReadKey(c_key_CRM_Verifier_Lock_Synchronisation, c_SVR_CRM_Verifier_Lock_Synchronisation))
+
+
+        'KEY_EXCLUSIVITE_ZONE_A_SYNC = Exclusivite_Zone_A_Sync
+        ' Seules les lignes du relevé SYNC_LIGNE sont synchronisées 
+        Me._Exclusivite_Zone_RefX_To_CRM = CBool(_oDataBaseServeur.Registre.ReadKey(c_key_CRM_Exclusivite_Zone_A_Sync, c_SVR_CRM_Exclusivite_Zone_A_Sync))
+
+    End Sub
+
+
+    Private Sub Init_ListeTypeCubeAExporter()
+
+        _ListeTypeCubeAExporter = New List(Of eTypeCube)
+
+        For Each eTypeCube_CRM_To_REFX In _ListeTypeCubeImport
+
+            Dim keyName As String = eTypeCubeExt.CRM_To_REFX_Key_TypeCube(eTypeCube_CRM_To_REFX)
+
+            If _oDataBaseServeur.Registre.ReadKey(keyName, c_SVR_CRM_TypeCube_A_Exporter) Then
+
+                _ListeTypeCubeAExporter.Add(eTypeCube_CRM_To_REFX)
+
+            End If
+
+        Next
+
+    End Sub
+
+
+    Private Sub Init_ListeTypeCubeCreationPossible()
+
+        'CREATION_POSSIBLE_ENTREPRISE_IMPORTEE
+        '  Création possible d'entreprises qui sont importées 
+        Dim CREATION_POSSIBLE_ENTREPRISE_IMPORTEE As Boolean = _oDataBaseServeur.ReadBaseRegistry(_oDataBaseClient.Id_Base, c_key_creation_possible_ent_imp, c_SVR_CRM_Creation_Possible_Entreprise)
+
+        If CREATION_POSSIBLE_ENTREPRISE_IMPORTEE Then
+
+            _ListeSchTblCreationPossible.Add(eSchemaTable.ENT0_ORGANISME)
+
+        End If
+
+
+        'CREATION_POSSIBLE_ENTREPRISE_REFX
+        '  Création possible d'entreprises qui ne proviennent pas de l'import Reflex --> Le CRM
+        Dim _CREATION_POSSIBLE_ENTREPRISE_REFX As Boolean = _oDataBaseServeur.ReadBaseRegistry(_oDataBaseClient.Id_Base, c_key_creation_possible_ent_refx, c_SVR_CRM_Creation_Possible_Entreprise)
+
+        If _CREATION_POSSIBLE_ENTREPRISE_REFX Then
+
+            _ListeSchTblCreationPossible.Add(eSchemaTable.REF_ENTITE)
+
+        End If
+
+
+        'CREATION_POSSIBLE_CONTACT
+        '  Creation possible de contacts
+        Dim _CREATION_POSSIBLE_CONTACT As Boolean = _oDataBaseServeur.ReadBaseRegistry(_oDataBaseClient.Id_Base, c_key_creation_possible_contact, c_SVR_CRM_Creation_Possible_Entreprise)
+
+        If _CREATION_POSSIBLE_CONTACT Then
+
+            _ListeSchTblCreationPossible.Add(eSchemaTable.REF_INDIVIDU)
+
+        End If
+
+
+        'CREATION_POSSIBLE_CONTACT_IMPORTE
+        '  Creation possible de contacts importés
+        Dim _CREATION_POSSIBLE_CONTACT_IMPORTE As Boolean = _oDataBaseServeur.ReadBaseRegistry(_oDataBaseClient.Id_Base, c_key_creation_possible_contact_imp, c_SVR_CRM_Creation_Possible_Entreprise)
+
+        If _CREATION_POSSIBLE_CONTACT_IMPORTE Then
+
+            _ListeSchTblCreationPossible.Add(eSchemaTable.REF0_CONTACT)
+
+        End If
+
+    End Sub
+
+
+    Private Sub ChargerListeEnv()
+
+        _dsEnv0 = New dsEnv0
+
+        Dim oDataEnv As New claDataEnv(_oDataBaseServeur)
+
+        oDataEnv.Fill_Liste_Env(_dsEnv0, True, True)
+
+    End Sub
+
+
+    Private Function Verifier_Cohérence_Base_En_Cours() As Boolean
+        Dim NOM_DE_BASE_CLIENT As String
+        Dim NOM_DE_BASE_SERVEUR As String
+
+        Verifier_Cohérence_Base_En_Cours = False
+
+
+        NOM_DE_BASE_CLIENT = _oDataBaseClient.Registre.ReadKey(c_key_CRM_Type_Base_Connectee, c_SVR_CRM_Type_Base_Connectee)
+
+        NOM_DE_BASE_SERVEUR = _oDataBaseServeur.Registre.ReadKey(c_key_CRM_Type_Base_Connectee, c_SVR_CRM_Type_Base_Connectee)
+
+
+        If NOM_DE_BASE_CLIENT <> NOM_DE_BASE_SERVEUR Then
+
+            _Bases_Differentes = True
+
+            _ErrorMsg += Environment.NewLine + GetText(Asy.IdRes, c_idres_ConnexionBd, c_idres_ReflexClient, NOM_DE_BASE_CLIENT, NOM_DE_BASE_SERVEUR)
+            'La base de données connectée [{0}] diffère de la base de données cible [{1}]
+
+            _ErrorMsg = GetText(Asy.IdRes, c_idres_synchro_crm, c_idres_Synchronisation_Impossible)
+
+            Return False
+
+        End If
+
+
+        Verifier_Cohérence_Base_En_Cours = True
+
+    End Function
+
+
+    ' KEY_VERSION_BASE (Verifier que la version de la base serveur est correcte)
+    Private Function Verifier_Cohérence_Version() As Boolean
+        Dim _VersionBase_Serveur As String
+
+        _VersionBase_Serveur = _oDataBaseServeur.Registre.ReadKey(c_key_Version_Base, c_SVR_Version_Base)
+
+        ' VersionBaseActuelle de claDataBaseScripts 
+        Return (StringTools.Comparer_Versions(_VersionBase_Serveur, claDataBaseScripts.VersionBaseActuelle, 0) = 0)
+
+    End Function
+
+
+    Private Function Get_Sessions_Précédentes() As Boolean
+
+        Get_Sessions_Précédentes = False
+
+
+        If Not _oDataBaseServeur.Get_Sessions_Precedentes(CShort(_oDataBaseClient.Id_Base)) Then
+
+            _ErrorMsg = "Recherche de sessions précédentes sur le serveur " + _oDataBaseServeur.ErrorMsg
+
+            Exit Function
+
+        End If
+
+
+        Return True
+
+    End Function
+
+
+    Private Function Verifier_Modifications_Non_Récupérées() As Boolean
+        Dim Resultat_Modif_REFX As Boolean
+
+        Verifier_Modifications_Non_Récupérées = False
+
+
+        'Recherche de modifications non récupérées
+        Resultat_Modif_REFX = _oDataSynchroCRM.Existe_Modifs_Attente_Client()
+
+        If Resultat_Modif_REFX Then
+
+            Return True
+
+        End If
+
+
+        'Aucune session précédente ou aucune mise à jour serveur
+        If _oDataBaseServeur.Id_Session_Precedente = 0 OrElse _oDataBaseServeur.Id_Session_Derniere_Maj_Serveur = 0 Then
+
+            Return True
+
+        End If
+
+
+        Return (_oDataBaseServeur.Id_Session_Derniere_Maj_Serveur > _oDataBaseServeur.Id_Session_Precedente)
+
+    End Function
+
+
+    Public Function Poser_Lock_Synchronisation() As Boolean
+
+        _oAppLockServeur = New claAppLockServeur(_oBag, _oDataBaseServeur)
+
+
+        Poser_Lock_Synchronisation = _oAppLockServeur.Poser_Lock_Synchronisation_Serveur(_Type_Session, _oDataBaseClient.Id_Base)
+
+        If Not Poser_Lock_Synchronisation Then
+
+            _Lock_Synchronisation_Existant = True
+
+            Me._Nombre_De_Lock_Synchronisation += 1
+
+            _Erreur_Synchronisation = _oAppLockServeur.ErrorMsg + vbCrLf + "Fermé par"
+
+            If Not _oBag.GlobalInfo.ModeBatch Then
+
+                _Erreur_Synchronisation += _Verification_Lock_Synchronisation
+
+            End If
+
+            Return False
+
+        End If
+
+        Return True
+
+    End Function
+
+
+    Public Sub Supprimer_Lock_Synchronisation()
+
+        '.. Supprimer Lock_Synchronisation sur le serveur 
+        _oAppLockServeur.Supprimer_Lock_Synchronisation_Serveur()
+
+
+    End Sub
+
+
+    Public Function Creation_Session_Administration_Serveur(Optional ByVal p_Message As String = "") As Boolean
+        Dim oRowSession As dsSession0.crmx_sessionRow
+
+
+        Initialiser_Synchro()
+
+        Me._Type_Session = c_Type_Session_Administration
+
+
+        If String.IsNullOrWhiteSpace(p_Message) Then
+
+            p_Message = "Session d'administration"
+
+        End If
+
+
+        'Sélectionner le prochain identifiant de session disponible
+        If Not _oDataBaseServeur.Get_Next_Id_Session() Then
+
+            _ErrorMsg = _oDataBaseServeur.ErrorMsg
+            'Init_Sessions: Erreur récupération du prochain id. d'export.
+
+            _Erreur_Synchronisation = _ErrorMsg
+
+            Return False
+
+        End If
+
+
+        'Créer une nouvelle session d'export
+        _dsSession_Client = New dsSession0
+
+        oRowSession = _dsSession_Client.crmx_session.Newcrmx_sessionRow
+
+
+        With oRowSession
+
+            '.. Identifiant de session 
+            .id_session = _oDataBaseServeur.Id_Session
+
+            'Identifiant de la base
+            .id_base = CShort(-1)
+
+            'Id.User Reflex
+            .id_user = CShort(0)
+
+
+            '---------------------------------------------------------------------
+            '--- Paramétrage de session -------
+            '---------------------------------------------------------------------
+
+            .type_session = _Type_Session
+
+            .session_terminee = True
+
+            .date_debut = _oDataBaseServeur.Get_Date_Actuelle_Base()
+
+            .date_fin = .date_debut
+
+            'Compte système
+            .user_windows = Environment.UserName
+
+            .duree = 0
+
+            .nb_modifs_in = 0
+
+            .nb_modifs_out = 0
+
+            .message = p_Message
+
+            .nb_erreurs = 0
+
+            .message_erreur = ""
+
+        End With
+
+
+        _dsSession_Client.crmx_session.Addcrmx_sessionRow(oRowSession)
+
+
+        'Créer une nouvelle session sur le serveur
+        If Not _oDataBaseServeur.Update_Detail_Session(_dsSession_Client) Then
+
+            _ErrorMsg = _oDataBaseServeur.ErrorMsg
+
+            _Erreur_Synchronisation = _ErrorMsg
+
+            Return False
+
+        End If
+
+
+        Creation_Session_Administration_Serveur = True
+
+
+    End Function
+
+
+End Class

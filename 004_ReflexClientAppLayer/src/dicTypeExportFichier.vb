@@ -1,0 +1,147 @@
+Imports System.ComponentModel
+Imports System.Drawing
+
+Public Class dicTypeExportFichier
+    Inherits Dictionary(Of eTypeExportFichier, claTypeExportFichier)
+
+    <Flags>
+    Public Enum eProfilExportFichier As Short
+        FichierPlat = 1
+        FichierXLSX = 2
+        Fichiers = 3
+        TableurCOM = 4
+
+        ALL = 7
+    End Enum
+
+    Public Enum eTypeExportFichier As Short
+        Tableur
+        XLSX
+        CSV_pointvirgule
+        CSV_virgule
+        TXT_tab
+    End Enum
+
+    Public Class claTypeExportFichier
+        Public Property Id As eTypeExportFichier
+        Public Property Description As String = ""
+        Public Property Image As Image = Nothing
+
+        Public Property Extension As String = ""
+        Public Property Separator As String = ""
+
+        Public Function GetName() As String
+            Return [Enum].GetName(GetType(eTypeExportFichier), Id)
+        End Function
+
+    End Class
+
+    Public Property Profil As eProfilExportFichier
+
+    Public Property SelectedItem As claTypeExportFichier
+    Public Sub New(p_oBag As ReflexClient.Common.claBag, p_Profil As eProfilExportFichier)
+        Profil = p_Profil
+        _InitDico(p_oBag)
+        SelectFirstItem()
+    End Sub
+
+    Public Sub SelectFirstItem()
+        For Each key In Keys
+            [Select](CType(key, eProfilExportFichier))
+            Return
+        Next
+    End Sub
+    Public Sub [Select](p_TypeExportFichier As eTypeExportFichier)
+        Try
+            _SelectedItem = Item(p_TypeExportFichier)
+        Catch
+            SelectFirstItem()
+        End Try
+    End Sub
+
+    Public Sub [Select](p_TypeExportFichier As Integer)
+        Dim typeExportFichierEnum As eTypeExportFichier
+        If [Enum].TryParse(CStr(p_TypeExportFichier), typeExportFichierEnum) Then
+            [Select](typeExportFichierEnum)
+        Else
+            SelectFirstItem()
+        End If
+    End Sub
+
+    Public Sub [Select](p_Extension As String, p_Separator As String)
+        Dim typeExportFichier As eTypeExportFichier
+        Dim found As Boolean = False
+
+        p_Extension = p_Extension.ToLower
+
+        For Each ttef In Values
+            If ttef.Extension.ToLower <> p_Extension Then
+                Continue For
+            End If
+            If ttef.Separator <> p_Separator Then
+                Continue For
+            End If
+
+            typeExportFichier = ttef.Id
+            found = True
+            Exit For
+        Next
+
+        If found Then
+            [Select](typeExportFichier)
+            Return
+        End If
+
+        ' on n'a pas trouvé de type compatible
+        SelectFirstItem()
+    End Sub
+
+    Public Shadows Sub Add(key As eTypeExportFichier, value As claTypeExportFichier)
+        value.Id = key
+        MyBase.Add(key, value)
+    End Sub
+
+
+    Private Sub _InitDico(x As ReflexClient.Common.claBag)
+        If (Profil.HasFlag(eProfilExportFichier.TableurCOM)) Then
+            Add(eTypeExportFichier.Tableur, New claTypeExportFichier() With {
+                        .Description = Asy.IdRes.GetText(claTranslationKey.FileSourceExport_TypeExportFichier_Tableur_xlsx, "", "")
+                     })
+        End If
+
+        If (Profil.HasFlag(eProfilExportFichier.FichierXLSX)) Then
+            Add(eTypeExportFichier.XLSX, New claTypeExportFichier() With {
+                        .Description = Asy.IdRes.GetText("", ""),
+                        .Image = My.Resources.resAppImages.ExportFichier_Xlsx,
+                        .Extension = ""
+                    })
+        End If
+
+        If (Profil.HasFlag(eProfilExportFichier.FichierPlat)) Then
+            Add(eTypeExportFichier.CSV_pointvirgule, New claTypeExportFichier() With {
+                        .Description = Asy.IdRes.GetText(claTranslationKey.Reflex_Import_Format_CSV_Pointvirgule1, claTranslationKey.Reflex_Import_Format_CSV_Pointvirgule2),
+                        .Image = My.Resources.resAppImages.ExportFichier_CsvPointVirgule,
+                        .Extension = "csv",
+                        .Separator = ";"
+                    })
+
+            Add(eTypeExportFichier.CSV_virgule, New claTypeExportFichier() With {
+                        .Description = Asy.IdRes.GetText(claTranslationKey.Reflex_Import_Format_CSV_Virgule1, claTranslationKey.Reflex_Import_Format_CSV_Virgule2),
+                        .Image = My.Resources.resAppImages.ExportFichier_CsvVirgule,
+                        .Extension = "csv",
+                        .Separator = ","
+                    })
+
+            Add(eTypeExportFichier.TXT_tab, New claTypeExportFichier() With {
+                        .Description = Asy.IdRes.GetText(claTranslationKey.Reflex_Import_Format_TXT_Tabulation1, claTranslationKey.Reflex_Import_Format_TXT_Tabulation2),
+                        .Image = My.Resources.resAppImages.ExportFichier_Txt,
+                        .Extension = "txt",
+                        .Separator = vbTab
+                    })
+        End If
+
+
+
+    End Sub
+
+End Class

@@ -1,0 +1,49 @@
+using ReflexClient.Common;
+using static ReflexClient.Common.dsListeConfig;
+
+namespace ReflexClient.AppLayer;
+
+public class claAppChampsRestrictionEtablis : claAppListeParamRoot
+{
+    private claAppMetaConfig _oMetaConfig1;
+
+    private claAppMetaConfig _oMetaConfig2;
+
+    public claAppChampsRestrictionEtablis(claBag p_oBag, ClaAppLayer p_oBaseCliente)
+        : base(p_oBag, p_oBaseCliente)
+    {
+        _Nom_Fichier = "CHAMPS_RESTRICTION";
+    }
+
+    public override void Initialiser()
+    {
+        base.Initialiser();
+    }
+
+    public override dtListeGroupeDataTable Get_table_Groupes()
+    {
+        dtListeGroupeDataTable dtListeGroupeDataTable = new dtListeGroupeDataTable();
+        dtListeGroupeRow dtListeGroupeRow = null;
+        dtListeGroupeRow = dtListeGroupeDataTable.NewdtListeGroupeRow();
+        dtListeGroupeRow.GroupName = "DroitsPermis";
+        dtListeGroupeRow.LongName = _oLocal.GetText(Asy.IdRes, "CENTRALES", "Permissions d'accès");
+        dtListeGroupeRow.ParentName = "";
+        dtListeGroupeRow.Position = 1;
+        dtListeGroupeDataTable.Rows.Add(dtListeGroupeRow);
+        dtListeGroupeRow = dtListeGroupeDataTable.NewdtListeGroupeRow();
+        dtListeGroupeRow.GroupName = "Organisation";
+        dtListeGroupeRow.LongName = _oLocal.GetText(Asy.IdRes, "TITRE_PLNG_RES", "Organisation");
+        dtListeGroupeRow.ParentName = "";
+        dtListeGroupeRow.Position = 2;
+        dtListeGroupeDataTable.Rows.Add(dtListeGroupeRow);
+        return dtListeGroupeDataTable;
+    }
+
+    protected override void Completer_Table_Categories()
+    {
+    }
+
+    protected override void Fill_DataTable_Primaire(dtListeChampDataTable dt_Champs, eDemandeRequeteSQL p_Demande_Requete)
+    {
+    }
+}

@@ -1,0 +1,35 @@
+using ReflexClient.Common;
+using static ReflexClient.Common.dsListeConfig;
+
+namespace ReflexClient.AppLayer;
+
+public class claAppListeParamGroupes : claAppListeParamRoot
+{
+    public claAppListeParamGroupes(claBag p_oBag, ClaAppLayer p_oBaseCliente)
+        : base(p_oBag, p_oBaseCliente)
+    {
+        _Nom_Fichier = "LISTEPARAM_GROUPES";
+    }
+
+    public override dtListeGroupeDataTable Get_table_Groupes()
+    {
+        dtListeGroupeDataTable dtListeGroupeDataTable = new dtListeGroupeDataTable();
+        dtListeGroupeRow dtListeGroupeRow = null;
+        dtListeGroupeRow = dtListeGroupeDataTable.NewdtListeGroupeRow();
+        dtListeGroupeRow.GroupName = "Principal";
+        dtListeGroupeRow.LongName = _oLocal.GetText(Asy.IdRes, "PROPRIETES_GENERAL", "Principal");
+        dtListeGroupeRow.ParentName = "";
+        dtListeGroupeRow.Position = 1;
+        dtListeGroupeDataTable.Rows.Add(dtListeGroupeRow);
+        return dtListeGroupeDataTable;
+    }
+
+    protected override void Completer_Table_Categories()
+    {
+        f_Completer_table_Champs_Dates_Users(_dsListeConfig.dtListeChamp, p_Avec_Securite: false);
+    }
+
+    protected override void Fill_DataTable_Primaire(dtListeChampDataTable dt_Champs, eDemandeRequeteSQL p_Demande_Requete)
+    {
+    }
+}

@@ -1,0 +1,15 @@
+using Reflex.User;
+using Reflex.MainBase;
+using Reflex.Common;
+
+namespace ReflexClient.Common
+{
+    public partial class claDataBaseScripts
+    {
+        private void AddScript()
+        {
+            string script = k.dai("", 58573);
+            vm.Add(script);
+        }
+    }
+}

@@ -1,0 +1,12 @@
+/// <summary>
+/// Starts at 400, so the members run 400..405; insert only at the end.
+/// </summary>
+public enum eClePrivilegeProfilRegis : short
+{
+	crm_activer = 400,
+	module_crm_1,
+	module_crm_3,
+	geolocalisation_activer,
+	geolocalisation_maj_auto,
+	geolocalisation_saisie_manuelle
+}

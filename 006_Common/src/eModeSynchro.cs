@@ -1,0 +1,18 @@
+using System.ComponentModel;
+
+/// <summary>
+/// Description texts hold the display labels; the byte values 0..4 follow the declared order.
+/// </summary>
+public enum eModeSynchro : byte
+{
+	[Description("Batch")]
+	Batch,
+	[Description("Démarrage Application")]
+	DemarrageAppli,
+	[Description("Arrêt Application")]
+	ArretAppli,
+	[Description("Ponctuel")]
+	Ponctuel,
+	[Description("Timer")]
+	Timer
+}

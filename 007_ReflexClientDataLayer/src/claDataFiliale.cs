@@ -1,0 +1,160 @@
+using System.Linq;
+using ReflexClient.Common;
+using CalreVo.Data;
+
+namespace ReflexClient.DataLayer
+{
+    public partial class claDataFiliale : claDataEntity
+    {
+        private claDataAdapter _DA_Filiale_List;
+        private claDataAdapter _DA_Detail_Filiale;
+
+        private int _Result_Capitalisation;
+
+        public claDataFiliale(byte p_Id_env, claUserInfo p_UserInfo, claDataBaseReflex p_Base)
+            : base(p_Id_env, p_UserInfo, p_Base, eSchemaTable.adlTRFiliale)
+        {
+            Initialize_DA_Detail_Filiale();
+            Initialize_DA_Filiale_List();
+        }
+
+        public int Result_Capitalisation
+        {
+            get { return _Result_Capitalisation; }
+        }
+
+        private void Initialize_DA_Filiale_List()
+        {
+            _DA_Filiale_List = _oDataObjectProvider.NewDataAdapter();
+
+            _DA_Filiale_List.AddTableMappings("Filiale_Info");
+
+            _DA_Filiale_List.SelectText = $@"
+                select 
+                    fil.Id_fil
+                    , prt.code_prt as code_prt
+                    , prt.code_prt as code_prt
+                    , prt.Nom1_prt
+                    , fil.affectationActif_Fil
+                    , fil.pourcentageActif_Fil ";
+
+            _DA_Filiale_List.SelectText += $@"
+                from tyFili fil
+                left outer join adlPartenaire prt on fil.Id_Soc = prt.Id_prt
+                where Id_Soc_Mere = @Id_Soc ";
+
+            _DA_Filiale_List.AddTableMappings("Filiale_Info");
+
+            _DA_Filiale_List.AddSelectParameter("@Id_Soc", "", eDataType.Int, false);
+        }
+
+        public bool Fill_Detail_Filiale(dsFiliale0 ds, int p_id_Filiale)
+        {
+            _DA_Detail_Filiale.SelectParameters["@Id_Filiale"].Value = p_id_Filiale;
+
+            if (_DA_Detail_Filiale.Fill(ds) == false)
+            {
+                f_Catch_Error(_DA_Detail_Filiale.ErrorMsg, "", "sLoadFilialeDetail", p_id_Filiale.ToString());
+                return false;
+            }
+
+            return true;
+        }
+
+        public bool Update_Detail_Filiale(dsFiliale0 ds)
+        {
+            if (_DA_Detail_Filiale.Update(ds) == false)
+            {
+                f_Catch_Error(_DA_Detail_Filiale.ErrorMsg, "", "sSaveFilialeDetail", "");
+                return false;
+            }
+
+            return true;
+        }
+
+        public void Fill_Liste_Filiale(dsFiliale1 ds, int p_Id_Societe)
+        {
+            _DA_Filiale_List.SelectParameters["@Id_Soc"].Value = p_Id_Societe;
+
+            if (_DA_Filiale_List.Fill(ds) == false)
+            {
+                f_Throw_Error(_DA_Filiale_List.ErrorMsg, "", "sLoadFilialeList", p_Id_Societe.ToString());
+            }
+        }
+
+        public bool Update_Pourcentage(int p_id_filiale, byte p_value)
+        {
+            claDataCommand _DCmd = _oDataObjectProvider.NewDataCommand();
+
+            _DCmd.CommandText = $"Update tyFili Set PourcentageActif_fil = {p_value.ToString()} where Id_fil = {p_id_filiale.ToString()}";
+
+            if (_DCmd.ExecuteNonQuery() == false)
+            {
+                f_Catch_Error(_DCmd.ErrorMsg, "", "sUpdate Pourcentage de capital", p_id_filiale.ToString());
+                return false;
+            }
+
+            return true;
+        }
+
+        public bool Remove_Filiale(int p_id_filiale)
+        {
+            claDataCommand _DCmd = _oDataObjectProvider.NewDataCommand();
+
+            _DCmd.CommandText = "Delete from tyFili where Id_fil = " + p_id_filiale.ToString();
+
+            if (_DCmd.ExecuteNonQuery() == false)
+            {
+                f_Catch_Error(_DCmd.ErrorMsg, "", "sDelete Filiale", p_id_filiale.ToString());
+                return false;
+            }
+
+            return true;
+        }
+
+        public bool GetId_ByIdSociete(int Id_Societe_Mere, int Id_Societe_Filiale, int Id_Relation)
+        {
+            claDataCommand _DCmd = _oDataObjectProvider.NewDataCommand();
+
+            _DCmd.CommandText = $@"
+                Select Id_fil from tyFili 
+                where Id_Soc_Mere = {Id_Societe_Mere.ToString()}
+                and Id_Soc = {Id_Societe_Filiale.ToString()}
+                and Id_Rel = {Id_Relation.ToString()}";
+
+            f_Raz_Result();
+
+            if (_DCmd.ExecuteScalar() == false)
+            {
+                f_Catch_Error(_DCmd.ErrorMsg, "", "sLoad Id_Filiale", "");
+                return false;
+            }
+
+            if (_DCmd.NotFound)
+            {
+                return true;
+            }
+
+            _Result_Id = (int)_DCmd.Result;
+
+            return true;
+        }
+
+        public void Count_ByIdSocieteFiliale(int id_Societe_Filiale)
+        {
+            claDataCommand _DCmd = _oDataObjectProvider.NewDataCommand();
+
+            f_Raz_Result();
+
+            _DCmd.CommandText = $"Select count (*) from tyFili where Id_Soc = {id_Societe_Filiale.ToString()}";
+
+            if (_DCmd.ExecuteScalar() == false)
+            {
+                f_Throw_Error(_DCmd.ErrorMsg, "", "sLoad Filiale", id_Societe_Filiale.ToString());
+                return;
+            }
+
+            _Result_Count = (int)_DCmd.Result;
+        }
+    }
+}

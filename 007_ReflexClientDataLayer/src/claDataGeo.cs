@@ -1,0 +1,188 @@
+using System.Data;
+using System.Collections;
+using CalreVo.Kernel;
+using CalreVo.Data;
+using ReflexClient.Common;
+
+namespace ReflexClient.DataLayer
+{
+	/// <summary>
+	/// Description résumée de claDataGeo.
+	/// </summary>
+	public partial class claDataGeo: claDataAccess4
+	{
+
+		private claDataReader _oReaderDepartement;
+		private claDataReader _oReaderDepartementsVoisins;
+		private claDataAdapter _oDtaCommunesByCodePostal;
+		private claDataAdapter _oDtaCommunesByNomCommune;
+		private claDataAdapter _oDtaCommunesByCodePostalAndNomCommune;
+		private string _Cod_Departement_Fr="";           // 2 premiers chiffres du code postal
+		private string _Lib_Departement_Fr="";
+		private string _Cod_Region_Fr="";
+		private string _Lib_Region_Fr="";
+
+		private ArrayList _cod_departement_voisins = new ArrayList();
+
+		//---------------------------------------------------------------
+		public claDataGeo(byte p_Id_env
+			,claDataBaseReflex p_Base
+			): base(p_Id_env
+			,p_Base)
+		{
+			Init_DataReader();
+			Init_DataReaderDepartementsVoisins();
+			Init_DataAdapter();
+		}
+		//************************************************************
+		public string Cod_departement_fr
+		{ 
+			get {return _Cod_Departement_Fr;}
+		}
+		//************************************************************
+		public string Lib_departement_fr
+		{ 
+			get {return _Lib_Departement_Fr;}
+		}
+		//************************************************************
+		public string Cod_region_fr
+		{ 
+			get {return _Cod_Region_Fr;}
+		}
+		//************************************************************
+		public string Lib_region_fr
+		{ 
+			get {return _Lib_Region_Fr;}
+		}
+		//************************************************************
+		public ArrayList Cod_departement_voisins
+		{ 
+			get {return _cod_departement_voisins;}
+		}
+		//************************************************************
+		private void Init_DataReader()
+		{
+			_oReaderDepartement  = (claDataReader) _oDataObjectProvider.NewDataReader();
+			_oReaderDepartement.CommandText = @"
+select
+ commune_fr.cod_departement_fr
+,libelle_departement_fr
+,Cod_Region_Fr
+,libelle_Region_Fr
+from commune_fr with (readpast)
+where commune_fr.cod_departement_fr = @Cod_Departement_Fr
+order by nom_commune
+";
+			_oReaderDepartement.AddParameter("@Cod_Departement_Fr", (string)null, eDataType.Undefined, false );
+			_oReaderDepartement.AddParameter("@Cod_Departement_Fr2", (string)null, eDataType.Undefined, false );
+		}
+		//************************************************************
+		public bool Get_DepartementsVoisins(string p_Code_Postal)
+		{
+			f_Raz_Result();
+
+			_cod_departement_voisins.Clear();
+
+			if (p_Code_Postal==null) return true;
+
+			_oReaderDepartementsVoisins.set_Parameters("@Cod_Departement_Fr",_Cod_Departement_Fr);
+			_oReaderDepartementsVoisins.set_Parameters("@Cod_Departement_Fr2",_Cod_Departement_Fr);
+
+			if (_oReaderDepartementsVoisins.ExecuteReader()==false) 
+			{
+				f_Catch_Error(_oReaderDepartementsVoisins.ErrorMsg,"","Get_DepartementsVoisins","");
+				_oReaderDepartementsVoisins.Close();
+				return false;
+			}
+			if (_oReaderDepartementsVoisins.HasRows) 
+			{
+				while (_oReaderDepartementsVoisins.Read())
+				{
+					_cod_departement_voisins.Add(_oReaderDepartementsVoisins.GetString(0));
+				}
+			}
+
+			_oReaderDepartementsVoisins.Close();
+			return true;
+		}
+		//************************************************************
+		public void Fill_Liste_Communes_ByCodePostal(dsCommuneFr1 ds, string p_Code_Postal)
+		{
+			f_Raz_Result();
+			_oDtaCommunesByCodePostal.set_SelectParameters("@Code_Postal",p_Code_Postal);
+			if (_oDtaCommunesByCodePostal.Fill(ds )==false) 
+			{
+				f_Throw_Error(_oDtaCommunesByCodePostal.ErrorMsg,"","Fill_Liste_Communes_ByCodePostal","");
+			}
+		}
+		//************************************************************
+		public void Fill_Liste_Communes_ByVille(dsCommuneFr1 ds, string p_Ville)
+		{
+			f_Raz_Result();
+			_oDtaCommunesByNomCommune.set_SelectParameters("@Ville",p_Ville);
+			_oDtaCommunesByNomCommune.set_SelectParameters("@Ville2",p_Ville);
+			if (_oDtaCommunesByNomCommune.Fill(ds )==false) 
+			{
+				f_Throw_Error(_oDtaCommunesByNomCommune.ErrorMsg,"","Fill_Liste_Communes_ByVille","");
+			}
+		}
+		//************************************************************
+		public void Fill_Liste_Communes_ByCode_Postal_Ville(dsCommuneFr1 ds, string p_Code_Postal, string p_Ville)
+		{
+			f_Raz_Result();
+			_oDtaCommunesByCodePostalAndNomCommune.set_SelectParameters("@Code_Postal",p_Code_Postal);
+			_oDtaCommunesByCodePostalAndNomCommune.set_SelectParameters("@Ville",p_Ville);
+			_oDtaCommunesByCodePostalAndNomCommune.set_SelectParameters("@Ville2",p_Ville);
+			if (_oDtaCommunesByCodePostalAndNomCommune.Fill(ds ) ==false) 
+			{
+				f_Throw_Error(_oDtaCommunesByCodePostalAndNomCommune.ErrorMsg,"","Fill_Liste_Communes_ByCode_Postal_Ville","");
+			}
+
+		}
+		//************************************************************
+		public void Fill_Liste_CodeLibelle_Departements(DataSet  ds)
+		{
+			claDataAdapter da;
+
+			f_Raz_Result();
+			
+			da = (claDataAdapter)_oDataObjectProvider.NewDataAdapter();
+			da.SelectText  = @"
+select distinct cod_departement ,libelle_departement
+from departements
+order by cod_departement";
+
+			da.AddTableMappings("ReadOnlyMasterDetail1CodeLibelleDepartement");
+
+			if (da.Fill(ds )==false) 
+			{
+				f_Throw_Error(da.ErrorMsg,"","Fill_Liste_CodeLibelle_Departements","");
+			}
+
+		}
+		//************************************************************
+		public string Get_Libelle_Region(string p_code)
+		{
+			CalreVo.Data.claDataCommand cmd;
+			string code;
+
+			f_Raz_Result();
+
+			cmd =(claDataCommand)_oDataObjectProvider.NewDataCommand();
+			cmd.CommandText = "select libelle_Region " +
+				"from REGIONS " +
+				"where cod_region = " + _oDataObjectProvider.SQLvalue_String(p_code);
+   
+			if (false==cmd.ExecuteScalar()) 
+				return "";
+
+			if (cmd.NotFound)
+				return "";
+
+			code =(string) cmd.Result;
+
+			return code;
+		}
+
+	}
+}

@@ -1,0 +1,193 @@
+using CalreVo.Data;
+using System;
+using System.Data;
+using System.Collections.Generic;
+using ReflexClient.Common;
+
+namespace ReflexClient.DataLayer
+{
+    /// <summary>
+    /// Description résumée de claDataOpport.
+    /// </summary>
+    public partial class claDataOpport : claDataEntity
+    {
+        /// <summary>
+        /// Remplit un jeu de données (dsOpport0) avec des informations.
+        /// </summary>
+        /// <param name="ds"></param>
+        public bool Fill_Detail_opport(dsOpport0 ds, int p_id_opport)
+        {
+            CalreVo.Data.claDataAdapter _da = this.di;
+            _da.set_SelectParameters("@id_opport", p_id_opport);
+            if (_da.Fill(ds) == false)
+            {
+                f_Catch_Error(_da.ErrorMsg, _da.SelectText, "Fill_Detail_opport", p_id_opport.ToString());
+                return false;
+            }
+            return true;
+        }
+        /// <summary>
+        /// Met à jour la source de données du dataset en cours 
+        /// </summary>
+        /// <param name="ds"></param>
+        public bool Update_Detail_opport(dsOpport0 ds)
+        {
+            if (di.Update(ds) == false)
+            {
+                f_Catch_Error(di.ErrorMsg, di.SelectText, "Update_Detail_opport", ds.crmd_opport_info[0].id_opport.ToString());
+                return false;
+            }
+            return true;
+        }
+        /// <summary>
+        /// Remplit un jeu de données (dsOpport1) avec une info liée à un groupe
+        /// </summary>
+        /// <param name="ds"></param>
+        public void Fill_Opport_Groupe(dsOpport1 ds, int p_id_groupe)
+        {
+            CalreVo.Data.claDataAdapter _da = this.dj;
+            _da.set_SelectParameters("@id_groupe", p_id_groupe);
+            if (!dj.Fill(ds)) f_Throw_Error(dj.ErrorMsg, dj.SelectText, "Fill_Opport_Groupe", "");
+        }
+        /// <summary>
+        /// Remplit un jeu de données (dsOpport2) avec les infos d'info-bulle d'une opportunité
+        /// </summary>
+        /// <param name="ds"></param>
+        public void Fill_Opport_ToolTip(dsOpport2 ds, int p_id_env, int p_id_opport)
+        {
+            CalreVo.Data.claDataAdapter _da = this.dm;
+            _da.set_SelectParameters("@id_env", p_id_env);
+            dm.set_SelectParameters("@id_opport", p_id_opport);
+            if (!dm.Fill(ds)) f_Throw_Error(dm.ErrorMsg, dm.SelectText, "Fill_Opport_ToolTip", "");
+        }
+        /// <summary>
+        /// Remplit un jeu de données (dsOpport1) avec une info liée à l'entité Société
+        /// </summary>
+        /// <param name="ds"></param>
+        public void Fill_Xref_Societe(dsOpport1 ds, int p_id_societe)
+        {
+            CalreVo.Data.claDataAdapter _da = this.dk;
+            _da.set_SelectParameters("@id_societe", p_id_societe);
+            if (!dk.Fill(ds)) f_Throw_Error(dk.ErrorMsg, dk.SelectText, "Fill_Xref_Societe", "");
+        }
+        /// <summary>
+        /// Remplit un jeu de données (dsOpport1) avec une info liée à l'entité Contact
+        /// </summary>
+        /// <param name="ds"></param>
+        public void Fill_Xref_Contact(dsOpport1 ds, int p_id_contact)
+        {
+            CalreVo.Data.claDataAdapter _da = this.dl;
+            _da.set_SelectParameters("@id_contact", p_id_contact);
+            if (!dl.Fill(ds)) f_Throw_Error(dl.ErrorMsg, dl.SelectText, "Fill_Xref_Contact", "");
+        }
+        /// <summary>
+        /// Remplit un jeu de données (System.Data.DataSet) avec des informations génériques 
+        /// </summary>
+        /// <param name="ds"></param>
+        public void Fill_Liste_CodeLibelle(System.Data.DataSet ds)
+        {
+            string _Restriction = "";
+            string _Liste_Jointures = "";
+            claDataAdapter _da = _oDataObjectProvider.NewDataAdapter();
+            _da.SelectText = "select ";
+            _da.SelectText += "";
+            claDataMeta_VB.Construire_SQL_Liste_Jointures(1, "crmr_opport", _oUserInfo.Restriction_Societe.Liste_TableAliasMeta, ref _Liste_Jointures);
+            _Restriction = string.Format("", _Id_env);
+            fa_Construire_SQL_Restriction_Mes_Societes(ref _Restriction);
+            _da.SelectText = _da.SelectText + "" + _Liste_Jointures + "" + _Restriction + "";
+            _da.AddTableMappings("crmr_opport");
+            if (_da.Fill(ds))
+            {
+                return;
+            }
+            f_Throw_Error(_da.ErrorMsg, _da.SelectText, "Fill_Liste_CodeLibelle", "");
+        }
+        /// <summary>
+        /// Compte les opportunités de la société (résultat dans _Result_Count)
+        /// </summary>
+        /// <param name="id_Societe"></param>
+        /// <returns></returns>
+        public bool Count_ByIdSociete(int id_Societe)
+        {
+            CalreVo.Data.claDataCommand _dc = _oDataObjectProvider.NewDataCommand();
+            _dc.CommandText = "select count(*) from crmd_opport where id_societe = " + id_Societe.ToString() + " and enregistrement = 1";
+
+            // On compte le nb d'occurrences retournées
+            f_Raz_Result();
+            if (_dc.ExecuteScalar() == false)
+            {
+                f_Catch_Error(_dc.ErrorMsg, _dc.CommandText, "Count_ByIdSociete", id_Societe.ToString());
+                return false;
+            }
+            _Result_Count = (int)_dc.Result;
+            return true;
+        }
+        /// <summary>
+        /// Compte les opportunités du contact (résultat dans _Result_Count).
+        /// Retourne 0 en cas d'erreur, -1 sinon.
+        /// </summary>
+        /// <param name="id_Contact"></param>
+        /// <returns></returns>
+        public int Count_ByIdContact(int id_Contact)
+        {
+            CalreVo.Data.claDataCommand _dc = _oDataObjectProvider.NewDataCommand();
+            _dc.CommandText = "select count(*) from crmd_opport where id_contact = " + id_Contact.ToString() + " and enregistrement = 1";
+
+            // On compte le nb d'occurrences retournées
+            f_Raz_Result();
+            if (_dc.ExecuteScalar() == false)
+            {
+                f_Catch_Error(_dc.ErrorMsg, _dc.CommandText, "Count_ByIdContact", id_Contact.ToString());
+                return 0;
+            }
+            _Result_Count = (int)_dc.Result;
+            return -1;
+        }
+        /// <summary>
+        /// Récupère le libellé d'une opportunité par son ID
+        /// </summary>
+        /// <param name="p_id_Opport">Identifiant de l'opportunité recherchée</param>
+        public bool Get_Objet_Opport(int p_id_Opport)
+        {
+            claDataOpport me = this;
+
+            me.f_Raz_Result();
+            CalreVo.Data.claDataCommand _dc = this.dn;
+            _dc.set_Parameters("@id_opport", p_id_Opport);
+            if (_dc.ExecuteScalar() == false)
+            {
+                f_Catch_Error(_dc.ErrorMsg, _dc.CommandText, "Get_Objet_Opport", p_id_Opport.ToString());
+                return false;
+            }
+            if (_dc.NotFound)
+            {
+                return true;
+            }
+            _Result_Libelle = (string)_dc.Result;
+            return true;
+        }
+        /// <summary>
+        /// Ajoute à la liste de sélection les colonnes cochées de la table non encore présentes
+        /// </summary>
+        /// <param name="p_dt">Table dont on parcourt les colonnes</param>
+        /// <param name="p_Liste_Colonnes">Colonnes déjà ajoutées</param>
+        /// <param name="p_Select">Liste de sélection complétée</param>
+        /// <param name="p_Alias">Préfixe ajouté devant chaque colonne</param>
+        private void Ajouter_Champs_Selectionnes(ref System.Data.DataTable p_dt, ref List<string> p_Liste_Colonnes, ref string p_Select, string p_Alias)
+        {
+            foreach (System.Data.DataColumn _col in p_dt.Columns)
+            {
+                if (!_dt_Champs.FieldChecked(_col.ColumnName))
+                {
+                    continue;
+                }
+                if (p_Liste_Colonnes.Contains(_col.ColumnName))
+                {
+                    continue;
+                }
+                p_Select = p_Select + p_Alias + "" + _col.ColumnName + "";
+                p_Liste_Colonnes.Add(_col.ColumnName);
+            }
+        }
+    }
+}

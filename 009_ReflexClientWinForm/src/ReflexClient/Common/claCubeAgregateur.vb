@@ -1,0 +1,5 @@
+Imports ReflexClient.WinForm
+Namespace Global.ReflexClient.Common
+
+
+End Namespace

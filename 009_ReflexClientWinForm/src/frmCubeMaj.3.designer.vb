@@ -1,0 +1,4 @@
+Partial Class frmCubeMaj
+    Inherits System.Windows.Forms.Form
+
+End Class

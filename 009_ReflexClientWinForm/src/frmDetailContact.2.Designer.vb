@@ -1,0 +1,55 @@
+Partial Class frmDetailContact
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Statut As System.Windows.Forms.StatusBar
+    Friend WithEvents ong_Notes As System.Windows.Forms.TabPage
+    Friend WithEvents cbo_Service As CalreVo.Controls.VSComboBox
+    Friend WithEvents cbo_Titre As CalreVo.Controls.VSComboBox
+    Friend WithEvents cbo_Civilite As CalreVo.Controls.VSComboBox
+    Friend WithEvents txt_Prenom As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_Nom As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_Telephone_1 As CalreVo.Controls.VSPhoneTextBox
+    Friend WithEvents txt_Telephone_2 As CalreVo.Controls.VSPhoneTextBox
+    Friend WithEvents txt_Fax As CalreVo.Controls.VSPhoneTextBox
+    Friend WithEvents txt_email_pro As CalreVo.Controls.VSEmailTextBox
+    Friend WithEvents txt_Portable_pro As CalreVo.Controls.VSPhoneTextBox
+    Friend WithEvents txt_Pager As CalreVo.Controls.VSPhoneTextBox
+    Friend WithEvents ongr_Contact As System.Windows.Forms.TabControl
+    Friend WithEvents txt_Prenom_assistant As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_Nom_assistant As CalreVo.Controls.VSTextBox
+    Friend WithEvents ong_ListeOpportunites As System.Windows.Forms.TabPage
+    Friend WithEvents ong_ListeRdv As System.Windows.Forms.TabPage
+    Friend WithEvents mnur_Principal As System.Windows.Forms.MenuStrip
+    Friend WithEvents mnut_Fichier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer_Fermer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer_Nouveau As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Supprimer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Configurer_Impression As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Apercu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Imprimer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Quitter As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Edition As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Couper As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Copier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Coller As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SelectionnerTout As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Affichage As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AllerA As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AllerGeneral As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AllerOpportunites As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Precedent As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Premier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Suivant As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Suivant As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Dernier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_BarreOutils As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Precedent As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Opportunites As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_ModifierOpportunite As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SupprimerOpportunite As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txt_email_perso As CalreVo.Controls.VSEmailTextBox
+    Friend WithEvents txt_Portable_perso As CalreVo.Controls.VSPhoneTextBox
+    Friend WithEvents txt_Telephone_perso As CalreVo.Controls.VSPhoneTextBox
+    Friend WithEvents cbo_Nationalite As CalreVo.Controls.VSComboBox
+End Class

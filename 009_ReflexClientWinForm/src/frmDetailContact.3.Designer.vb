@@ -1,0 +1,50 @@
+Partial Class frmDetailContact
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents lin_Contact_1 As CalreVo.Controls.VSLine
+    Friend WithEvents dat_date_naissance As CalreVo.Controls.VSDateTimeBox
+    Friend WithEvents lin_Contact_2 As CalreVo.Controls.VSLine
+    Friend WithEvents lin_Contact_3 As CalreVo.Controls.VSLine
+    Friend WithEvents chk_Decideur As CalreVo.Controls.VSCheckBox
+    Friend WithEvents chk_Signataire As CalreVo.Controls.VSCheckBox
+    Friend WithEvents chk_Principal As CalreVo.Controls.VSCheckBox
+    Friend WithEvents txt_Lib_Societe As CalreVo.Controls.VSTextBox
+    Friend WithEvents chk_Principal_Etablis As CalreVo.Controls.VSCheckBox
+    Friend WithEvents txt_Lib_Etablis As CalreVo.Controls.VSTextBox
+    Friend WithEvents PrintDocument1 As System.Drawing.Printing.PrintDocument
+    Friend WithEvents mnu_BarreOutlook As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_BarreStatut As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents bar_statut_PanelUser As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents bar_statut_PanelListe As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents gri_ListeOpport As CalreVo.Controls.VSDataGrid
+    Friend WithEvents pan_ListeOpport_1 As System.Windows.Forms.Panel
+    Friend WithEvents chk_FiltreOpport_Cloture As System.Windows.Forms.CheckBox
+    Friend WithEvents popr_ts_ListeOpport As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents pop_ts_ModifierOpport As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pop_ts_SupprimerOpport As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents chk_FiltreOpport_Societe As System.Windows.Forms.CheckBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents chk_FiltreOpport_Conc As System.Windows.Forms.CheckBox
+    Friend WithEvents chk_FiltreOpport_Part As System.Windows.Forms.CheckBox
+    Friend WithEvents pop_ts_NouveauOpport As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_NouveauOpport As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents bar_Statut_PanelMsg As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents mnu_Reactiver As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ong_General As System.Windows.Forms.TabPage
+    Friend WithEvents popr_ts_ListeMemo As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents pop_ts_nouveauMemo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pop_ts_ModifierMemo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pop_ts_SupprimerMemo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Memo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_NouveauMemo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_ModifierMemo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SupprimerMemo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pan_ListeMemo_Haut As System.Windows.Forms.Panel
+    Friend WithEvents gri_ListeMemo As CalreVo.Controls.VSDataGrid
+    Friend WithEvents Split_Memo As System.Windows.Forms.Splitter
+    Friend WithEvents pan_ListeMemo_Bas As System.Windows.Forms.Panel
+    Friend WithEvents cbo_VoirOpport As CalreVo.Controls.VSComboBox
+    Friend WithEvents mnu_sep_Fichier_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Fichier_2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Fichier_3 As System.Windows.Forms.ToolStripSeparator
+End Class

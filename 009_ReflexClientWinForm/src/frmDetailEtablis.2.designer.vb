@@ -1,0 +1,53 @@
+Partial Class frmDetailEtablis
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Statut As System.Windows.Forms.StatusBar
+    Friend WithEvents ong_General As System.Windows.Forms.TabPage
+    Friend WithEvents ong_Notes As System.Windows.Forms.TabPage
+    Friend WithEvents ima_Outlook As System.Windows.Forms.ImageList
+    Friend WithEvents cbo_Ambiance As CalreVo.Controls.VSComboBox
+    Friend WithEvents txt_Teleph_princip As CalreVo.Controls.VSPhoneTextBox
+    Friend WithEvents txt_Teleph_second As CalreVo.Controls.VSPhoneTextBox
+    Friend WithEvents txt_FAx As CalreVo.Controls.VSPhoneTextBox
+    Friend WithEvents txt_email As CalreVo.Controls.VSEmailTextBox
+    Friend WithEvents bar_Statut_PanelUser As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents bar_Statut_PanelListe As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents mnur_Principal As System.Windows.Forms.MenuStrip
+    Friend WithEvents mnut_Fichier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Apercu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Imprimer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Quitter As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Edition As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Couper As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Copier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Coller As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SelectionnerTout As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Affichage As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AllerA As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AllerActions As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_BarreOutils As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Actions As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_NouveauAction As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_ModifierAction As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SupprimerAction As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Contacts As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_NouveauContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_ModifierContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SupprimerContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ong_ListeEtablis As System.Windows.Forms.TabPage
+    Friend WithEvents ong_ListeContacts As System.Windows.Forms.TabPage
+    Friend WithEvents ong_ListeActions As System.Windows.Forms.TabPage
+    Friend WithEvents mnu_AllerGeneral As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer_Fermer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer_Nouveau As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Supprimer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Configurer_Impression As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AjouterFavorisContacts As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_RetirerFavorisContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AllerContacts As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Precedent As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Precedent As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Premier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Suivant As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,59 @@
+Partial Class frmDetailEtablis
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cbo_CategorieMemo As CalreVo.Controls.VSComboBox
+    Friend WithEvents Split_Memo As System.Windows.Forms.Splitter
+    Friend WithEvents pan_ListeMemo_Bas As System.Windows.Forms.Panel
+    Friend WithEvents cbo_VoirOpport As CalreVo.Controls.VSComboBox
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents chk_FiltreAction_Etat3 As System.Windows.Forms.CheckBox
+    Friend WithEvents chk_FiltreAction_Etat2 As System.Windows.Forms.CheckBox
+    Friend WithEvents chk_FiltreAction_Etat1 As System.Windows.Forms.CheckBox
+    Friend WithEvents chk_FiltreAction_Etat0 As System.Windows.Forms.CheckBox
+    Friend WithEvents PictureBox6 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox5 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox4 As System.Windows.Forms.PictureBox
+    Friend WithEvents chk_FiltreAction_Famille4 As System.Windows.Forms.CheckBox
+    Friend WithEvents chk_FiltreAction_Famille5 As System.Windows.Forms.CheckBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents chk_FiltreAction_Famille6 As System.Windows.Forms.CheckBox
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox3 As System.Windows.Forms.PictureBox
+    Friend WithEvents chk_FiltreAction_Famille3 As System.Windows.Forms.CheckBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents chk_FiltreAction_Famille2 As System.Windows.Forms.CheckBox
+    Friend WithEvents PictureBox10 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox9 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox8 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox7 As System.Windows.Forms.PictureBox
+    Friend WithEvents mnu_sep_Fichier_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Fichier_2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Fichier_3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Edition_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Affichage_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Affichage_2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Contacts_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ts_Outils As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_ts_Outils_Enregistrer_Fermer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Enregistrer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Enregistrer_Nouveau As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Outils_Supprimer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Outils_Apercu As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Imprimer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Outils_Couper As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Copier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Coller As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Outils_LivreBord_Precedent As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_LivreBord_Suivant As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Outils_Element_Premier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Element_Precedent As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Element_Suivant As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Element_Dernier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep4 As System.Windows.Forms.ToolStripSeparator
+
+End Class

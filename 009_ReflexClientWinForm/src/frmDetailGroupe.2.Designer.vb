@@ -1,0 +1,54 @@
+Partial Class frmDetailGroupe
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Statut As System.Windows.Forms.StatusBar
+    Friend WithEvents ong_General As System.Windows.Forms.TabPage
+    Friend WithEvents ong_Notes As System.Windows.Forms.TabPage
+    Friend WithEvents ima_Outlook As System.Windows.Forms.ImageList
+    Friend WithEvents bar_Statut_PanelUser As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents bar_Statut_PanelListe As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents mnur_Principal As System.Windows.Forms.MenuStrip
+    Friend WithEvents mnut_Fichier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Apercu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Imprimer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Quitter As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Edition As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Couper As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Copier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Coller As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SelectionnerTout As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Affichage As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AllerA As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AllerActions As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_BarreOutils As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Actions As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_ModifierAction As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SupprimerAction As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ong_ListeActions As System.Windows.Forms.TabPage
+    Friend WithEvents mnu_AllerGeneral As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer_Fermer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer_Nouveau As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Supprimer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Configurer_Impression As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Precedent As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Precedent As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Premier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Suivant As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Suivant As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Dernier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents popr_ts_ListeContact As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents pop_ts_ModifierContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pop_ts_SupprimerContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pop_ts_sep_ListeContact_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents pop_ts_AjouterFavorisContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pop_ts_RetirerFavorisContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ongr_Groupe As System.Windows.Forms.TabControl
+    Friend WithEvents txt_Lib_Groupe As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_nb_Salaries As CalreVo.Controls.VSTextBox
+    Friend WithEvents cbo_Nationalite As CalreVo.Controls.VSComboBox
+    Friend WithEvents txt_site_web As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_nb_Sites As CalreVo.Controls.VSTextBox
+    Friend WithEvents ong_ListeSocietes As System.Windows.Forms.TabPage
+    Friend WithEvents ong_ListeContacts As System.Windows.Forms.TabPage
+End Class

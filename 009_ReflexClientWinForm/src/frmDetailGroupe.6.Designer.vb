@@ -1,0 +1,52 @@
+Partial Class frmDetailGroupe
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btn_ts_Outils_Element_Premier As ToolStripButton
+    Friend WithEvents btn_ts_Outils_Element_Precedent As ToolStripButton
+    Friend WithEvents btn_ts_Outils_Element_Suivant As ToolStripButton
+    Friend WithEvents btn_ts_Outils_Element_Dernier As ToolStripButton
+    Friend WithEvents ts_Action As ToolStrip
+    Friend WithEvents btn_ts_Action_Supprimer As ToolStripButton
+    Friend WithEvents btn_ts_Action_Modifier As ToolStripButton
+    Friend WithEvents btn_ts_Action_Nouveau As ToolStripButton
+    Friend WithEvents lbl_ts_Action_Titre As ToolStripLabel
+    Friend WithEvents ts_Memo As ToolStrip
+    Friend WithEvents btn_ts_Memo_Supprimer As ToolStripButton
+    Friend WithEvents btn_ts_Memo_Modifier As ToolStripButton
+    Friend WithEvents btn_ts_Memo_Nouveau As ToolStripButton
+    Friend WithEvents ts_Opport As ToolStrip
+    Friend WithEvents btn_ts_Opport_Supprimer As ToolStripButton
+    Friend WithEvents btn_ts_Opport_Modifier As ToolStripButton
+    Friend WithEvents btn_ts_Opport_Nouveau As ToolStripButton
+    Friend WithEvents lbl_ts_Opport_Titre As ToolStripLabel
+    Friend WithEvents ts_Contacts As ToolStrip
+    Friend WithEvents btn_ts_Contact_Favoris_Retirer As ToolStripButton
+    Friend WithEvents btn_ts_Contact_Favoris_Ajouter As ToolStripButton
+    Friend WithEvents sep_ts_Contact_1 As ToolStripSeparator
+    Friend WithEvents btn_ts_Contact_Supprimer As ToolStripButton
+    Friend WithEvents btn_ts_Contact_Modifier As ToolStripButton
+    Friend WithEvents btn_ts_Contact_Nouveau As ToolStripButton
+    Friend WithEvents lbl_ts_Contact_Titre As ToolStripLabel
+    Friend WithEvents ts_Societe As ToolStrip
+    Friend WithEvents btn_ts_Societe_Favoris_Retirer As ToolStripButton
+    Friend WithEvents btn_ts_Societe_Favoris_Ajouter As ToolStripButton
+    Friend WithEvents sep_ts_Societe_1 As ToolStripSeparator
+    Friend WithEvents btn_ts_Societe_Supprimer As ToolStripButton
+    Friend WithEvents btn_ts_Societe_Modifier As ToolStripButton
+    Friend WithEvents btn_ts_Societe_Nouveau As ToolStripButton
+    Friend WithEvents lbl_ts_Societe_Titre As ToolStripLabel
+    Friend WithEvents sep_ts_Societe_2 As ToolStripSeparator
+    Friend WithEvents btn_ts_Societe_Exclure As ToolStripButton
+    Friend WithEvents btn_ts_Societe_Inclure As ToolStripButton
+    Friend WithEvents ts_Concurrent As ToolStrip
+    Friend WithEvents btn_ts_Concurrent_Modifier As ToolStripButton
+    Friend WithEvents lbl_ts_Concurrent_Titre As ToolStripLabel
+    Friend WithEvents ts_Partenaire As ToolStrip
+    Friend WithEvents btn_ts_Partenaire_Modifier As ToolStripButton
+    Friend WithEvents lbl_ts_Partenaire_Titre As ToolStripLabel
+    Friend WithEvents Pan_bar_Outlook As Panel
+    Friend WithEvents ts_bar_Outlook As CalreVo.Controls.VSTabControl
+    Friend WithEvents ts_cat_Donnees As TabPage
+    Friend WithEvents ts_Donnees As ToolStrip
+    Friend WithEvents ts_btn_General As ToolStripButton
+End Class

@@ -1,0 +1,49 @@
+Partial Class frmDetailSociete
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnu_ModifierOpportunite As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SupprimerOpportunite As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Etablis As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_NouveauEtablis As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_ModifierEtablis As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SupprimerEtablis As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Filiales As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_NouveauFiliale As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_ModifierFiliale As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Contacts As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_NouveauContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_ModifierContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SupprimerContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ongr_Societe As System.Windows.Forms.TabControl
+    Friend WithEvents mnu_AllerEtablis As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AllerFiliales As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ong_ListeFiliales As System.Windows.Forms.TabPage
+    Friend WithEvents ong_ListeContacts As System.Windows.Forms.TabPage
+    Friend WithEvents ong_ListeRdv As System.Windows.Forms.TabPage
+    Friend WithEvents ong_ListeOpportunites As System.Windows.Forms.TabPage
+    Friend WithEvents mnu_AllerGeneral As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer_Fermer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Enregistrer_Nouveau As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Supprimer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Configurer_Impression As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AjouterFavorisContacts As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SupprimerFiliale As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_RetirerFavorisContact As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_AllerContacts As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Precedent As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Precedent As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Premier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Suivant As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Suivant As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Element_Dernier As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cbo_Pays As CalreVo.Controls.VSComboBox
+    Friend WithEvents txt_Adresse_3 As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_Adresse_1 As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_Adresse_2 As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_Ville As CalreVo.Controls.VSTextBox
+    Friend WithEvents txt_Code_postal As CalreVo.Controls.VSTextBox
+    Friend WithEvents cbo_Suivi_affaire As CalreVo.Controls.VSComboBox
+    Friend WithEvents txt_Memo_Origin_contact As CalreVo.Controls.VSTextBox
+    Friend WithEvents cbo_origine As CalreVo.Controls.VSComboBox
+End Class

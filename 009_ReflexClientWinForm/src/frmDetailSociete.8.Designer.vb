@@ -1,0 +1,52 @@
+Partial Class frmDetailSociete
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnu_ModifierMemo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_SupprimerMemo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnut_Memo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Split_Memo As System.Windows.Forms.Splitter
+    Friend WithEvents pan_ListeMemo_Bas As System.Windows.Forms.Panel
+    Friend WithEvents pan_ListeMemo_Haut As System.Windows.Forms.Panel
+    Friend WithEvents pan_ListeMemo_Entete As System.Windows.Forms.Panel
+    Friend WithEvents cbo_VoirOpport As CalreVo.Controls.VSComboBox
+    Friend WithEvents txt_Cod_fin_siret As CalreVo.Controls.VSTextBox
+    Friend WithEvents VsLine2 As CalreVo.Controls.VSLine
+    Friend WithEvents cbo_Commercial As CalreVo.Controls.VSComboBox
+    Friend WithEvents cbo_Commercial_2 As CalreVo.Controls.VSComboBox
+    Friend WithEvents cbo_Commercial_3 As CalreVo.Controls.VSComboBox
+    Friend WithEvents chk_FiltreRdv_Passe As System.Windows.Forms.CheckBox
+    Friend WithEvents ima_Relation As System.Windows.Forms.ImageList
+    Friend WithEvents btn_Doublons As System.Windows.Forms.Button
+    Friend WithEvents mnu_sep_Fichier_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Fichier_2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Fichier_3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Edition_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Affichage_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Affichage_2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_sep_Filiales_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ts_Outils As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_ts_Outils_Enregistrer_Fermer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Enregistrer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Enregistrer_Nouveau As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Outils_Supprimer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Outils_Apercu As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Imprimer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Outils_Couper As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Copier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Coller As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Outils_LivreBord_Precedent As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_LivreBord_Suivant As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Outils_Element_Premier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Element_Precedent As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Element_Suivant As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Outils_Element_Dernier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Outils_Sep_Action As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Outils_Rdv_Nouveau_Rapide As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Rdv As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_ts_Rdv_Supprimer As System.Windows.Forms.ToolStripButton
+End Class

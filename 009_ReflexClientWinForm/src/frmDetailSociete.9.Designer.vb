@@ -1,0 +1,50 @@
+Partial Class frmDetailSociete
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btn_ts_Rdv_Modifier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Rdv_Nouveau As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lbl_ts_Rdv_Titre As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ts_Notes As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_ts_Memo_Supprimer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Memo_Modifier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Memo_Nouveau As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Opport As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_ts_Opport_Supprimer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Opport_Modifier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Opport_Nouveau As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lbl_ts_Opport_Titre As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ts_Contacts As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_ts_Contact_Favoris_Ajouter As System.Windows.Forms.ToolStripButton
+    Friend WithEvents sep_ts_Contact_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ts_Contact_Supprimer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Contact_Modifier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Contact_Nouveau As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Contact_Favoris_Retirer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lbl_ts_Contact_Titre As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents Pan_bar_Outlook As System.Windows.Forms.Panel
+    Friend WithEvents ts_bar_Outlook As CalreVo.Controls.VSTabControl
+    Friend WithEvents ts_cat_Donnees As System.Windows.Forms.TabPage
+    Friend WithEvents ts_Donnees As System.Windows.Forms.ToolStrip
+    Friend WithEvents ts_btn_General As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_btn_ListeContact As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_btn_ListeOpportunites As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_btn_ListeRdv As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_btn_ListePartenaires As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_btn_ListeConcurrents As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_btn_ListeEtablissements As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_btn_ListeFiliales As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ts_Partenaire As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_ts_Partenaire_Modifier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lbl_ts_Partenaire_Titre As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ts_Concurrent As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_ts_Concurrent_Modifier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lbl_ts_Concurrent_Titre As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ts_Etablis As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_ts_Etablis_Supprimer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Etablis_Modifier As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Etablis_Nouveau As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lbl_ts_Etablis_Titre As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ts_Filiale As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_ts_Filiale_Supprimer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_ts_Filiale_Modifier As System.Windows.Forms.ToolStripButton
+End Class

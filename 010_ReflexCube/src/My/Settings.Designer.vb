@@ -1,0 +1,34 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace My
+
+    <Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(), _
+     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "16.4.0.0"), _
+     Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+    Partial Friend NotInheritable Class MySettings
+        Inherits Global.System.Configuration.ApplicationSettingsBase
+
+        Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()), MySettings)
+
+        Public Shared ReadOnly Property Instance() As MySettings
+            Get
+                Return defaultInstance
+            End Get
+        End Property
+    End Class
+End Namespace
+
+<Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
+ Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+ Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()> _
+Friend Module SettingsAccess
+
+    <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
+    Friend ReadOnly Property Settings() As Global.ReflexCube.My.MySettings
+        Get
+            Return Global.ReflexCube.My.MySettings.Instance
+        End Get
+    End Property
+End Module

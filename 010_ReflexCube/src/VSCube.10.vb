@@ -1,0 +1,339 @@
+Option Strict Off
+Option Explicit On
+
+Partial Public Class VSCube
+	Inherits System.Windows.Forms.UserControl
+
+
+
+	''' <summary>
+	''' Zapis skore a intenzity zvyrazneni do radku datove tabulky
+	''' </summary>
+	Private Sub BuildRowScores()
+
+		Dim value As Integer
+		Dim IsCalc As Boolean
+		Dim MinusMax As Single
+		Dim MinusMin As Single
+		Dim PlusMin As Single
+		Dim PlusMax As Single
+		Dim headerIndexes(_dataTable2.Columns.Count - 12 - 1) As String
+
+		Dim HighlightRow As Boolean
+		Dim HighlightProgr As Boolean
+		Dim scoreIndex As Integer
+		Dim ctIntensity As Single
+		Dim row As DataRow
+		Dim dimName As String
+		Dim MaxIndex As Integer
+		Dim HgrType As ReflexClient.Common.eCubeHighlightType
+		Dim hri As Integer
+		Dim dimScoreProg As Integer
+
+		For value = 0 To _rowAxis.Count - 1
+
+			IsCalc = False
+			If DefaultDimension = ReflexClient.Common.eCubeDimension.eCubeDimension_row Then
+				'prevzeti overovaciho flagu, zda se ma scoreBar 
+				IsCalc = Me._rowAxis.Item(value).ScoreVisible
+			ElseIf DefaultDimension = ReflexClient.Common.eCubeDimension.eCubeDimension_column Then
+				'jde o jedny data, proto overuji jen jeden zvoleny ukazatel vzhledem k fixnuti sloupce
+				IsCalc = True
+			End If
+
+			If Me._rowAxis.Item(value).IsCalc Then
+				HighlightRow = Me._rowAxis.Item(value).Calc.HighlightVisible
+			Else
+				HighlightRow = IsDirty
+			End If
+
+			'pokud neni zapnute skore, nebudu vubec zaznamy projizdet
+			If IsCalc OrElse HighlightRow Then
+				'dohledani aktualne projizdeneho radku
+				row = Me._dataTable2.Rows.Find(CType(_rowAxis.Item(value).GetDataRowKey, Object()))
+
+				If row Is Nothing = False Then
+					MaxIndex = Me._columnAxis.Count - 1
+					For colIndex As Integer = 0 To MaxIndex
+						dimScoreProg = colIndex + 12
+
+						HighlightProgr = False
+						scoreIndex = -1
+						hri = -1
+
+						If IsCalc Then
+							If DefaultDimension = ReflexClient.Common.eCubeDimension.eCubeDimension_column Then
+								scoreIndex = GetProgressionImageIndex(_rowAxis.Item(value), row, colIndex)
+							Else
+								scoreIndex = GetScoreImageIndex(_columnAxis.Item(colIndex), row)
+							End If
+						End If
+
+						If HighlightRow Then
+							If Me._columnAxis.Item(colIndex).IsCalc Then
+								HighlightProgr = Me._columnAxis.Item(colIndex).Calc.HighlightVisible
+							Else
+								HighlightProgr = True
+							End If
+
+							If HighlightProgr Then
+
+								If _dimension = ReflexClient.Common.eCubeDimension.eCubeDimension_column Then
+									dimName = _rowAxis.Item(value).MeasureCubeName
+									MinusMax = CType(Me._columnAxis.Item(colIndex).Highlight_NegativeMax(dimName), Single)
+									MinusMin = CType(Me._columnAxis.Item(colIndex).Highlight_NegativeMin(dimName), Single)
+									PlusMin = CType(Me._columnAxis.Item(colIndex).Highlight_PositiveMin(dimName), Single)
+									PlusMax = CType(Me._columnAxis.Item(colIndex).Highlight_PositiveMax(dimName), Single)
+								Else
+									MinusMax = CType(Me._columnAxis.Item(colIndex).Highlight_NegativeMax("NegativeMax"), Single)
+									MinusMin = CType(Me._columnAxis.Item(colIndex).Highlight_NegativeMin("NegativeMin"), Single)
+									PlusMin = CType(Me._columnAxis.Item(colIndex).Highlight_PositiveMin("PositiveMin"), Single)
+									PlusMax = CType(Me._columnAxis.Item(colIndex).Highlight_PositiveMax("PositiveMax"), Single)
+								End If
+
+#Region "Prepocet hodnot"
+								HgrType = _highlightType
+								If HgrType = ReflexClient.Common.eCubeHighlightType.eCubeHighlightType_Min Then
+									If PlusMax > 0 Then
+										ctIntensity = CType(row.Item(dimScoreProg) / PlusMax * 100, Single)
+									Else
+										ctIntensity = 0
+									End If
+
+								ElseIf HgrType = ReflexClient.Common.eCubeHighlightType.eCubeHighlightType_LMM Then
+									If row.Item(dimScoreProg) < 0 Then
+										If MinusMin = MinusMax Then
+											If MinusMin > -1 Then
+												ctIntensity = 0
+											ElseIf row.Item(dimScoreProg) = MinusMax Then
+												ctIntensity = 100
+											Else
+												ctIntensity = 0
+											End If
+										Else
+											ctIntensity = CType((row.Item(dimScoreProg) - MinusMin) / (MinusMax - MinusMin) * 100, Single)
+										End If
+									Else
+										If PlusMin = PlusMax Then
+											If PlusMax < 1 Then
+												ctIntensity = 0
+											ElseIf row.Item(dimScoreProg) = PlusMax Then
+												ctIntensity = 100
+											Else
+												ctIntensity = 0
+											End If
+										Else
+											ctIntensity = CType((row.Item(dimScoreProg) - PlusMin) / (PlusMax - PlusMin) * 100, Single)
+										End If
+									End If
+								Else
+									ctIntensity = 0
+								End If
+#End Region
+
+								If ctIntensity <= 0 Then
+									hri = 0
+								ElseIf ctIntensity < 2 Then
+									hri = 2
+								ElseIf ctIntensity > 100 Then
+									hri = 100
+								Else
+									hri = CInt(Math.Floor(ctIntensity))
+								End If
+
+							End If
+						End If
+
+						headerIndexes(colIndex) = scoreIndex.ToString(StringCipher.Decode("", 60395)) & Chr(2) & hri.ToString(StringCipher.Decode("", 60395))
+					Next
+
+					row.Item(StringCipher.Decode("JaDtVszGH", 58913)) = String.Join(StringCipher.Decode("yUcaKdSUK", 59671), headerIndexes)
+				End If
+			End If
+		Next
+	End Sub
+
+	''' <summary>
+	''' Vyhleda nastavene skore v parent axis
+	''' </summary>
+	Private Function GetScoreImageIndex(header As VSCubeHeader, datarow As DataRow) As Integer
+
+		Dim headerIndex As Integer = -1
+
+		Dim dimScore As Decimal
+		Dim dimScoreProg As Decimal
+		Dim dimScoreProgIndex As Integer
+		Dim dataIndex As Integer
+
+		If header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.eCubeScoreType_progression Then
+
+			dimScoreProgIndex = header.ScoreProgressionIndex
+			If dimScoreProgIndex <= -1 Then
+				headerIndex = header.Score.BaseImageIndex
+			Else
+				dataIndex = header.Index + 12
+				dimScoreProg = CType(datarow.Item(12 + Me.ColumnAxis.Item(header.Index).ScoreProgressionIndex), Decimal)
+				dimScore = CType(datarow.Item(dataIndex), Decimal)
+
+				headerIndex = header.Score.GetImageIndex(ComputePercentChange(dimScoreProg, dimScore))
+			End If
+		ElseIf header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.eCubeScoreType_value Then
+			dataIndex = header.Index + 12
+			headerIndex = header.Score.GetImageIndex(CType(datarow.Item(dataIndex), Decimal))
+		End If
+
+
+		Return headerIndex
+	End Function
+	''' <summary>
+	''' Vyhleda nastavene skore v child axis
+	''' </summary>
+	Private Function GetProgressionImageIndex(header As VSCubeHeader, datarow As DataRow, ByVal colIndex As Integer) As Integer
+
+		Dim headerIndex As Integer = -1
+
+		Dim dimScore As Decimal
+		Dim dimScoreProg As Decimal
+		Dim dimScoreProgIndex As Integer
+		Dim dataIndex As Integer
+		Dim isVisible As Boolean = Me._columnAxis.Item(colIndex).ScoreVisible
+		If isVisible Then
+			If header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.eCubeScoreType_progression Then
+				dimScoreProgIndex = header.ScoreProgressionIndex
+				If dimScoreProgIndex > -1 Then
+					dataIndex = colIndex + 12
+					dimScoreProg = CType(_dataTable2.Rows(Me._rowAxis.Item(header.Index).ScoreProgressionIndex).Item(dataIndex), Decimal)
+					dimScore = CType(datarow.Item(dataIndex), Decimal)
+					headerIndex = header.Score.GetImageIndex(ComputePercentChange(dimScoreProg, dimScore))
+				End If
+
+			ElseIf header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.eCubeScoreType_value Then
+				dataIndex = colIndex + 12
+				headerIndex = header.Score.GetImageIndex(CType(datarow.Item(dataIndex), Decimal))
+			End If
+		End If
+
+		Return headerIndex
+	End Function
+
+	''' <summary>
+	''' Nastaveni hranic zvyrazneni vsech hlavicek sloupcu
+	''' </summary>
+	Private Function ApplyHighlightGroups() As Boolean
+
+		Dim text As String = ""
+
+		text = GetHighlightScope()
+
+		For index As Integer = 0 To _columnAxis.Count - 1
+			If Not Me._columnAxis.Item(index).IsCalc Then
+				SetHighlightBounds(Me._columnAxis.Item(index), text)
+			Else
+				If Me._columnAxis.Item(index).Calc.HighlightVisible = True Then
+					SetHighlightBounds(Me._columnAxis.Item(index), text)
+				End If
+			End If
+		Next
+
+		Me._columnAxis.EditUpdateScoreIndexes()
+		If Me._columnAxis.Count > 1 Then
+
+			If _dimension = ReflexClient.Common.eCubeDimension.eCubeDimension_row Then
+				Dim MaxIndex As Integer = _columnAxis.Count - 1
+				Dim counter As Integer = 0
+				While counter <= MaxIndex
+					Select Case True
+						Case Me._columnAxis.Item(counter).IsCalc
+						Case Not Me._columnAxis.Item(counter).Highlight_IsEqualized
+							CopyMeasureHighlightsByName(Me._columnAxis.Item(counter).MeasureCubeName)
+					End Select
+
+					If Me._columnAxis.Item(counter).IsCalc = True AndAlso
+				   Me._columnAxis.Item(counter).Calc.HighlightVisible = True AndAlso Me._columnAxis.Item(counter).Highlight_IsEqualized = False Then
+
+						ApplyHighlight(Me._columnAxis.Item(counter).MeasureCubeName, Me._columnAxis.Item(counter).Calc.HighlightGroup)
+
+					End If
+					counter += 1
+				End While
+
+			Else
+				CopyHighlightSettings()
+				For counter As Integer = 0 To _columnAxis.Count - 1
+					If Me._columnAxis.Item(counter).IsCalc AndAlso
+				   Me._columnAxis.Item(counter).Calc.HighlightVisible AndAlso Not Me._columnAxis.Item(counter).Highlight_IsEqualized Then
+						CopyHighlightsByGroup(Me._columnAxis.Item(counter).Calc.HighlightGroup)
+					End If
+				Next
+			End If
+		End If
+
+		Return True
+	End Function
+
+	''' <summary>
+	''' Nastaveni hranic zvyrazneni hlavicky
+	''' </summary>
+	Private Function SetHighlightBounds(header As VSCubeHeader, operation As String) As Boolean
+
+		Dim counter As Integer
+		Dim résultat(3) As Single
+
+		Select Case Me._dimension
+
+			Case ReflexClient.Common.eCubeDimension.eCubeDimension_column
+				For counter = 0 To Me._measures.Count - 1
+					If Not Me._measures.Item(counter).IsCalc Then
+						résultat = ComputeMeasureValues(header, operation, counter)
+						header.Highlight_NegativeMax.Add(Me._measures.Item(counter).CubeName, résultat(0))
+						header.Highlight_NegativeMin.Add(Me._measures.Item(counter).CubeName, résultat(1))
+						header.Highlight_PositiveMin.Add(Me._measures.Item(counter).CubeName, résultat(2))
+						header.Highlight_PositiveMax.Add(Me._measures.Item(counter).CubeName, résultat(3))
+					End If
+				Next
+
+			Case Else
+				If header.IsCalc Then
+					Select Case header.Calc.Operat
+						Case "Meandeviation", "Standarddeviation"
+							résultat = ComputeOperandValues(header)
+						Case Else
+							résultat = ComputeHeaderValues(header, operation)
+					End Select
+				Else
+					résultat = ComputeHeaderValues(header, operation)
+				End If
+
+				header.Highlight_NegativeMax.Add("UNSPECIFIED", résultat(0))
+				header.Highlight_NegativeMin.Add("UNSPECIFIED", résultat(1))
+				header.Highlight_PositiveMin.Add("UNSPECIFIED", résultat(2))
+				header.Highlight_PositiveMax.Add("UNSPECIFIED", résultat(3))
+		End Select
+
+		Return True
+	End Function
+
+	''' <summary>
+	''' Obnoveni zvyrazneni vypoctenych hlavicek
+	''' </summary>
+	Private Function RefreshHighlights() As Boolean
+
+		Dim counter As Integer
+		Dim operation As String = GetHighlightScope()
+
+		For counter = 0 To Me._columnAxis.Count - 1
+
+			If Me._columnAxis.Item(counter).IsCalc Then
+				If (Me._columnAxis.Item(counter).Calc.OperandCumExists) Then
+					If (Me._columnAxis.Item(counter).Calc.HighlightVisible) Then
+						Me._columnAxis.Item(counter).ClearHighlights()
+						SetHighlightBounds(Me._columnAxis.Item(counter), operation)
+					End If
+				End If
+			End If
+
+		Next
+
+		Return True
+	End Function
+End Class

@@ -1,0 +1,304 @@
+Imports ReflexClient.Common
+
+Partial Public Class VSCube
+
+    Inherits UserControl
+
+
+    'Calcul d'En-tête cumulatif
+    Private Function FillMeasureColumns(ByVal i As VSCubeHeader, ByVal n As Boolean) As Boolean
+
+        Dim PrepareColumnName As String
+        Dim InCubeName As String
+        Dim idCalc As DataColumn
+
+        Dim FilterColumnValue As Dictionary(Of String, Double) = New Dictionary(Of String, Double)
+
+        Dim _DataRow As DataRow
+        Dim _expression As String
+        Dim _filter As String
+
+        Dim dictAllTotalSumme As Dictionary(Of String, Double)
+
+        Dim IdxCube As Integer
+        Dim IdxLongdCube As Integer
+
+        Dim bRenvoi As Boolean
+
+        Do
+
+            dictAllTotalSumme = New Dictionary(Of String, Double)
+            _filter = ""
+
+            If Not _columnAxis.ContainsHeaderForKeys(i.Calc.OperandA.LevelKeys) Then
+                MsgBox(StringCipher.Decode("Niveau inconnu:", 61215) & i.Calc.OperandA.LevelCubeName)
+                bRenvoi = False
+                Exit Do
+            End If
+
+            'Nom de la colonne du Cube à Totaliser
+            PrepareColumnName = i.Calc.OperandA.LevelCubeName
+
+            idCalc = _dataTable2.Columns(i.GetDataColumnKey())
+
+            If _dimension = eCubeDimension.colonne_ Then
+                For IdxCube = 0 To _measures.Count - 1
+                    If Not _measures(IdxCube).IsCalc Then
+                        FilterColumnValue.Add(_measures(IdxCube).CubeName, 0)
+
+                        If n Then
+                            _expression = StringCipher.Decode("", 62619) & CalreVo.Kernel.DatasetTools.PrepareColumnName(PrepareColumnName) & StringCipher.Decode("", 58988)
+                            _filter = StringCipher.Decode("", 63707) & WrapText(_measures(IdxCube).CubeName)
+                            dictAllTotalSumme.Add(_measures(IdxCube).CubeName, CDbl(BuildTable.Compute(_expression, _filter)))
+                        End If
+                    End If
+                Next
+            Else
+                FilterColumnValue.Add(StringCipher.Decode("", 63239), 0)
+
+                If n Then
+                    _expression = StringCipher.Decode("", 62619) & CalreVo.Kernel.DatasetTools.PrepareColumnName(PrepareColumnName) & StringCipher.Decode("", 58988)
+                    _filter = StringCipher.Decode("", 57704)
+                    dictAllTotalSumme.Add(StringCipher.Decode("", 63239), CDbl(BuildTable.Compute(_expression, _filter)))
+                End If
+            End If
+
+            For IdxLongdCube = 0 To _rowAxis.Count - 1
+
+                _DataRow = _dataTable2.Rows.Find(_rowAxis(IdxLongdCube).GetDataRowKey())
+
+                If _DataRow Is Nothing Then
+                    MsgBox(StringCipher.Decode("", 60225) & _rowAxis(IdxLongdCube).GetDataColumnKey())
+                    bRenvoi = False
+                    Exit Do
+                End If
+
+                If _dimension = eCubeDimension.colonne_ Then
+                    InCubeName = _rowAxis(IdxLongdCube).MeasureCubeName
+                Else
+                    InCubeName = StringCipher.Decode("", 63239)
+                End If
+
+                If Not _rowAxis(IdxLongdCube).IsCalc OrElse _rowAxis(IdxLongdCube).Calc.Operat = StringCipher.Decode("", 62525) Then
+                    If Not IsDBNull(_DataRow(PrepareColumnName)) Then
+                        FilterColumnValue(InCubeName) += _DataRow(PrepareColumnName)
+                    End If
+                End If
+
+                If n Then
+                    If dictAllTotalSumme(InCubeName) = 0 Then
+                        _DataRow(idCalc) = 0
+                    Else
+                        _DataRow(idCalc) = FilterColumnValue(InCubeName) / dictAllTotalSumme(InCubeName) * 100
+                    End If
+                Else
+                    _DataRow(idCalc) = FilterColumnValue(InCubeName)
+                End If
+
+            Next
+
+            bRenvoi = True
+            Exit Do
+        Loop
+
+        Return bRenvoi
+
+    End Function
+
+    Private Sub AssignRankings()
+
+        Dim LastRowLevel_Index As Integer
+        Dim LastRowLevel_Code As String
+        Dim IdxLevel As Integer
+        Dim iCubeTotalIndex As Integer
+        Dim IdxRow As Integer
+        Dim IdxLigne As Integer
+
+        'Réinitialiser le numéro de groupe
+        LastRowLevel_Index = 0
+
+        'Réinitialiser le niveau précédent
+        LastRowLevel_Code = ""
+
+        iCubeTotalIndex = _columnAxis.RankingColumnIndex + 12
+
+        If _columnAxis.RankingColumnIndex <> -1 Then
+
+            If _rowAxis.NbLevels <= 1 Then
+
+                For IdxLigne = 0 To _dataTable2.Rows.Count - 1
+                    If CBool(_dataTable2.Rows(IdxLigne).Item(StringCipher.Decode("IsHidden", 61526))) Then
+                        _dataTable2.Rows(IdxLigne).Item(iCubeTotalIndex) = ""
+                    Else
+                        LastRowLevel_Index = LastRowLevel_Index + 1
+                        _dataTable2.Rows(IdxLigne).Item(iCubeTotalIndex) = LastRowLevel_Index
+                    End If
+                Next
+
+            Else
+
+                IdxLevel = 3 - _rowAxis.NbLevels
+
+                'Parcourir l'intégralité des lignes
+                For IdxRow = 0 To _dataTable2.Rows.Count - 1
+
+                    If CBool(_dataTable2.Rows(IdxRow).Item(StringCipher.Decode("IsHidden", 61526))) Then
+                        If _dataTable2.Rows(IdxRow).Item(IdxLevel + 1) = _axisLevels(IdxLevel).DefaultKey.Code Then
+                            _dataTable2.Rows(IdxRow).Item(iCubeTotalIndex) = LastRowLevel_Index
+                        Else
+                            _dataTable2.Rows(IdxRow).Item(iCubeTotalIndex) = ""
+                        End If
+                    Else
+                        If _dataTable2.Rows(IdxRow).Item(IdxLevel) <> LastRowLevel_Code Then
+                            LastRowLevel_Index = LastRowLevel_Index + 1
+                        End If
+                        LastRowLevel_Code = CStr(_dataTable2.Rows(IdxRow).Item(IdxLevel))
+                    End If
+
+                Next
+
+            End If
+
+        End If
+
+    End Sub
+
+
+    Private Function FillCalculatedColumns(ByVal i As VSCubeHeader) As Boolean
+
+        Dim bRenvoi As Boolean
+        Dim IndexColCalcul As Integer
+        Dim RowOperandA As DataRow
+        Dim Expression As String
+        Dim Filtre As String = ""
+
+        Do
+
+            If Not TryBuildLabel(i.Index, Filtre) Then
+                bRenvoi = False
+                Exit Do
+            End If
+
+            ' Récupérer la ligne clef de OperandA
+            RowOperandA = _dataTable2.Rows.Find(i.GetDataRowKey())
+
+            If (RowOperandA Is Nothing) Then
+                MsgBox(StringCipher.Decode("Erreur de positionnement de la calculée lors du calcul de sous-total", 62534))
+                bRenvoi = False
+                Exit Do
+            End If
+
+            'Cycle Parcours Colonnes de Calcul
+            For IndexColCalcul = 0 To _columnAxis.Count - 1
+
+                If Not _columnAxis(IndexColCalcul).IsCalc Then
+                    'Expression en cours d'évaluation
+                    Expression = StringCipher.Decode("", 59161) & _columnAxis(IndexColCalcul).GetDataColumnKey_ForExpression() & StringCipher.Decode("", 63553)
+                    'Assigner la valeur du calcul à la cellule
+                    RowOperandA.Item(_columnAxis(IndexColCalcul).GetDataColumnKey()) = _dataTable2.Compute(Expression, Filtre)
+                Else
+                    Select Case _columnAxis(IndexColCalcul).Calc.Operat
+                        Case StringCipher.Decode("", 61473)
+                            Expression = StringCipher.Decode("", 59161) & _columnAxis(IndexColCalcul).GetDataColumnKey_ForExpression() & StringCipher.Decode("", 63553)
+                            RowOperandA.Item(_columnAxis(IndexColCalcul).GetDataColumnKey()) = _dataTable2.Compute(Expression, Filtre)
+                    End Select
+                End If
+            Next
+
+            bRenvoi = True
+            Exit Do
+        Loop
+
+        Return bRenvoi
+
+    End Function
+
+    Private Function FillCalculatedRows(ByVal h As VSCubeHeader) As Boolean
+
+        Dim RowOperandA As DataRow
+        Dim RowOperandB As VSCubeHeader
+        Dim ColOperandByName As String
+        Dim matColCubeKey As String()
+        Dim RowDetailByCode As DataRow
+        Dim bRenvoi As Boolean
+        Dim RowIndexByCode As String = ""
+        Dim Expression As String
+        Dim idxcol As Integer
+
+        Do
+
+            If Not TryBuildLabel(h.Index, RowIndexByCode) Then
+                bRenvoi = False
+                Exit Do
+            End If
+
+            'Trouver la bonne ligne :
+            RowDetailByCode = _dataTable2.Rows.Find(h.GetDataRowKey())
+            If RowDetailByCode Is Nothing Then
+                MsgBox(StringCipher.Decode("Identificateur de ligne inconnue", 62893))
+                bRenvoi = False
+                Exit Do
+            End If
+
+            If h.Calc.Level = h.Axis.FirstLevelndex Then
+                RowOperandB = _rowAxis(_rowAxis.ReportSumFirstIndex)
+                RowOperandA = _dataTable2.Rows.Find(RowOperandB.GetDataRowKey())
+            Else
+                matColCubeKey = h.GetDataRowKey()
+                ColOperandByName = _rowAxis.GetMeasureExpression(h.Calc.Level - 1, h.Calc.MeasureCubeName)
+                matColCubeKey(h.Calc.Level) = ColOperandByName
+                RowOperandA = _dataTable2.Rows.Find(matColCubeKey)
+            End If
+
+            If RowOperandA Is Nothing Then
+                MsgBox(StringCipher.Decode("", 61211))
+                bRenvoi = False
+                Exit Do
+            End If
+
+            For idxcol = 0 To _columnAxis.Count - 1
+                If Not _columnAxis(idxcol).IsCalc OrElse _columnAxis(idxcol).Calc.Operat = StringCipher.Decode("", 59603) Then
+                    Expression = FormatDecimal(CDec(RowOperandA.Item(_columnAxis(idxcol).GetDataColumnKey()))) & StringCipher.Decode("", 59550) & _columnAxis(idxcol).GetDataColumnKey_ForExpression() & StringCipher.Decode("", 61700)
+                    RowDetailByCode.Item(_columnAxis(idxcol).GetDataColumnKey()) = _dataTable2.Compute(Expression, RowIndexByCode)
+                End If
+            Next
+
+            bRenvoi = True
+            Exit Do
+        Loop
+
+        Return bRenvoi
+
+    End Function
+
+    'Calcul par la méthode des 100%
+    Private Function ComputePercentChange(ByVal d As Decimal, ByVal f As Decimal) As Decimal
+
+        Dim CellValue As Decimal
+
+        If d = 0 Then
+            If f = 0 Then
+                CellValue = 0
+            ElseIf f >= 0 Then
+                CellValue = 100
+            Else
+                CellValue = -100
+            End If
+        ElseIf f = 0 Then
+            If d >= 0 Then
+                CellValue = -100
+            Else
+                CellValue = 100
+            End If
+        Else
+            CellValue = (f / d - 1) * 100
+            If d < 0 Then
+                CellValue = CellValue * -1
+            End If
+        End If
+
+        Return CellValue
+
+    End Function
+
+End Class

@@ -1,0 +1,180 @@
+Imports ReflexClient.Common
+
+Partial Public Class claAppCubeLivraison
+    Inherits ReflexClient.AppLayer.claAppCubeAbstract
+
+    Public Sub New(ByVal p_oBag As claBag, _
+                   ByVal p_Id_env As Integer, _
+                   ByVal p_DepuisSynchro As Boolean, _
+                   ByVal p_DepuisFicheSociete As Boolean, _
+                   ByVal p_Lite As Boolean)
+        ' Appel au ncontructeur de la classe mère
+        MyBase.New(p_oBag, p_Id_env, p_DepuisSynchro, p_DepuisFicheSociete, p_Lite)
+        InitialiserInstance()
+        MyBase.Initialiser_Cube()
+    End Sub
+
+    Public Overrides Function Delete_Record_TableCube(ByVal p_datarow As System.Data.DataRow, _
+                                                      Optional ByVal p_Delete_Aussi_Table_Jumelle As Boolean = False) As Boolean
+
+#If Not DEBUG Then
+        Try
+#End If
+        Dim wkey As String
+        Dim wresultat As Boolean
+
+        wkey = "X_PK_HIST = " & p_datarow("X_PK_HIST") _
+               & " AND X_JOUR = " & p_datarow("X_JOUR")
+
+        wresultat = MyBase._oDataCube.Delete_Record_TableCube(wkey, False)
+
+        If wresultat = False Then
+            _Result_Count = -1
+        Else
+            _Result_Count = MyBase._oDataCube.Result_Count
+        End If
+
+        Return wresultat
+
+#If Not DEBUG Then
+        Catch ex As Exception
+            MsgBox(msg004, MsgBoxStyle.Critical, "Désolé, une erreur est survenue..")
+            Return False
+        End Try
+#End If
+    End Function
+
+    '****************************************************************************
+    'Mise à jour des paramètres de configuration
+    '****************************************************************************
+    Overrides Sub MiseAJour_Actualiser_Parametres_Configuration()
+
+#If Not DEBUG Then
+        Try
+#End If
+
+        f_Raz_Parametres_Configuration()
+
+        Filtre_Commerciaux_ou_Acheteurs = Registre_ReadKey_Env(_Cle_Registre_RestrictionCodesERP, "", False)
+
+        Parametre_Devise = Registre_ReadKey_Env("DEVISE")
+
+        MyBase.f_MiseAJour_Actualiser_Parametres_Commande()
+
+        MyBase.f_MiseAJour_Actualiser_Parametres_Client()
+
+        MyBase.f_MiseAJour_Actualiser_Parametres_Code_Stat()
+
+        Parametre_Entete_Livraison.Actif = Registre_ReadKey_Env("entete_livraison_actif", "True", False)
+        Parametre_Entete_Livraison.Libelle = Registre_ReadKey_Env("entete_livraison_libelle")
+
+#If Not DEBUG Then
+        Catch ex As Exception
+            MsgBox(msg004, MsgBoxStyle.Critical, "Désolé, une erreur est survenue...")
+        End Try
+#End If
+
+    End Sub
+
+    '****************************************************************************
+    'Completer_Table_Categories
+    '****************************************************************************
+    Public Overrides Sub Completer_Table_Categories()
+
+#If Not DEBUG Then
+        Try
+#End If
+
+        Dim wdtCubeChamp As dsCubeSchema.dtCubeChampDataTable = _dsCubeSchema.dtCubeChamp
+        Dim wNom_Champ As String
+        Dim wDesactive As Boolean
+        Dim i As Integer
+
+        '## principe
+        ' appeler la fonction  pour ajouter une colonne de la façon suivante:
+        MyBase.f_Schema_Ajouter_Categories_Code_Stat("Categories")
+
+        With Parametre_Client_zpar
+            For i = 1 To _Nombre_Champ_Libre_Client
+                wNom_Champ = "X_CHAMP_LIBRE_" & i.ToString
+                wDesactive = ((.Item(i - 1).Actif = False AndAlso MyBase.f_Accepter_Colonne(wNom_Champ) = True))
+                MyBase.f_Activer_ou_Desactiver_Colonne(wNom_Champ, (CType(Parametre_Client_zpar.Item(i - 1), claCategorie)).Libelle, wDesactive)
+            Next
+
+            For i = 1 To _Nombre_Champ_Libre_LigneCommande
+                wNom_Champ = "X_CMDE_CLI_EXTERNE_L" & i.ToString
+                wDesactive = ((Parametre_Ligne_Commande.Item(i - 1).Actif = False AndAlso MyBase.f_Accepter_Colonne(wNom_Champ) = True))
+                MyBase.f_Activer_ou_Desactiver_Colonne(wNom_Champ, (CType(Parametre_Ligne_Commande.Item(i - 1), claCategorie)).Libelle, wDesactive)
+            Next
+
+            wNom_Champ = "X_CODE_VENDEUR"
+            wDesactive = ((Parametre_Entete_Commande.Actif = False AndAlso MyBase.f_Accepter_Colonne(wNom_Champ) = True))
+            MyBase.f_Activer_ou_Desactiver_Colonne(wNom_Champ, Parametre_Entete_Commande.Libelle, wDesactive)
+
+            wNom_Champ = "X_CODE_ACHETEUR"
+            wDesactive = ((Parametre_Entete_Livraison.Actif = False AndAlso MyBase.f_Accepter_Colonne(wNom_Champ) = True))
+            MyBase.f_Activer_ou_Desactiver_Colonne(wNom_Champ, Parametre_Entete_Livraison.Libelle, wDesactive)
+            If MyBase.f_Accepter_Colonne("X_LIVREUR") = True Then
+                MyBase.f_Desactiver_Colonne("X_CODE_CONTACT")
+            End If
+            If MyBase.f_Accepter_Colonne("X_COMMENTAIRE_LIVRAISON_PAR_DEFAUT") Then
+            Else
+                MyBase.f_Desactiver_Colonne("X_COMMENTAIRE_LIVRAISON")
+            End If
+        End With
+
+#If Not DEBUG Then
+        Catch ex As Exception
+            MsgBox(msg002, MsgBoxStyle.Critical, Application.ProductName)
+        End Try
+#End If
+    End Sub
+
+    '****************************************************************************
+    'Remplissage du cube
+    '****************************************************************************
+    Overrides Sub Fill_Cube(ByVal ds As System.Data.DataSet, _
+                            ByVal p_demande_requete As eDemandeRequeteSQL)
+
+        Filtre_Specifique = ""
+
+        If FiltreInclureAnnules Then
+        Else
+            Filtre_Specifique = str1
+        End If
+
+        If String.IsNullOrEmpty(Filtre_Commerciaux_ou_Acheteurs) Then
+        Else
+            Filtre_Specifique &= MyBase.f_Construire_SQL_Where_Commerciaux_ou_Acheteurs(str2)
+        End If
+
+        MyBase.Fill_Cube(ds, p_demande_requete)
+
+    End Sub
+
+    '****************************************************************************
+    'Override de cette fonction à cause du filtre sur les vendeurs ou acheteurs
+    'et les annulés
+    '****************************************************************************
+    Overrides Sub ListeParam_Fill_Liste(ByVal ds_Liste As DataSet, _
+                                        ByVal dt_Champs As dsListeConfig.dtListeChampDataTable, _
+                                        ByVal p_Demande_Requete As eDemandeRequeteSQL)
+
+        Me.Filtre_Specifique = ""
+
+        If FiltreInclureAnnules Then
+        Else
+            Filtre_Specifique = str3
+        End If
+
+        If String.IsNullOrEmpty(Filtre_Commerciaux_ou_Acheteurs) Then
+        Else
+            Filtre_Specifique &= MyBase.f_Construire_SQL_Where_Commerciaux_ou_Acheteurs(str4)
+        End If
+
+        MyBase.ListeParam_Fill_Liste(ds_Liste, dt_Champs, p_Demande_Requete)
+
+    End Sub
+
+
+End Class

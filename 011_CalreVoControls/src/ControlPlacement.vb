@@ -1,0 +1,43 @@
+Imports System.Windows.Forms
+Imports System.Drawing
+
+Friend Class ControlPlacement
+    Public Shared Sub KeepOnScreen(ByRef control As Control)
+        Dim screenArea As Rectangle = Screen.GetWorkingArea(control)
+        Dim workArea As Rectangle = SystemInformation.WorkingArea
+
+        ' This reduces to Left + Width > 0, so a partly visible control goes fully left: Left -50,
+        ' Width 200 gives -200.
+        If control.Left < 0 Then
+            If screenArea.Width + control.Left + control.Width > screenArea.Width Then
+                control.Left = 0 - control.Width
+            End If
+        ElseIf control.Left > workArea.Width Then
+            If control.Left + control.Width > workArea.Width + screenArea.Width Then
+                control.Left = workArea.Width + screenArea.Width - control.Width
+            End If
+        ElseIf control.Left + control.Width > screenArea.Width Then
+            control.Left = screenArea.Width - control.Width
+        End If
+
+        If control.Top < 0 Then
+            ' This reduces to Top + Height <= 0, so a control fully above stays put.
+            If screenArea.Height + control.Top + control.Height <= screenArea.Height Then
+                Return
+            End If
+            control.Top = 0 - control.Height
+            Return
+        End If
+
+        If control.Top > workArea.Height Then
+            If control.Top + control.Height > workArea.Height + screenArea.Height Then
+                control.Top = workArea.Height + screenArea.Height - control.Height
+            End If
+            Return
+        End If
+
+        If control.Top + control.Height > screenArea.Height Then
+            control.Top = screenArea.Height - control.Height
+        End If
+    End Sub
+End Class

@@ -1,0 +1,316 @@
+Imports System.Drawing
+Imports System.Drawing.Drawing2D
+Imports System.Drawing.Imaging
+Imports System.Windows.Forms
+Imports System.Globalization
+
+Partial Public Class VSDateTimeBox
+    Inherits UserControl
+
+    Private Sub LayoutTextBoxes()
+        ' Horizontal sizes are scaled by _leftPadding; a _boxWidth of 80 with 1.25 gives 100. CInt
+        ' rounds to nearest, with .5 going to even.
+        Dim kebk10 As Integer = CInt(Me._boxLeft * Me._leftPadding)
+        Dim kebk11 As Integer = CInt(Me._boxWidth * Me._leftPadding)
+        Dim kebk12 As Integer = CInt(Me._timeBoxWidth * Me._leftPadding)
+
+        Select Case Me._dataType
+            Case eDateTimeBoxDataType.Date
+                With Me.DateTextBox
+                    .Visible = True
+                    .Top = 0
+                    .Width = kebk11
+                    ' A _boxLeft of -1 or less means no fixed left edge, so the box is placed from
+                    ' the control's right edge.
+                    If Me._boxLeft > -1 Then
+                        .Left = kebk10
+                    Else
+                        .Left = Me.Width - kebk11 - Me._buttonBounds.Width - 3
+                    End If
+                    .Font = Me.Font
+                End With
+                Me.TimeTextBox.Visible = False
+            Case eDateTimeBoxDataType.DateTime
+                With Me.DateTextBox
+                    .Visible = True
+                    .Top = 0
+                    .Width = kebk11
+                    If Me._boxLeft > -1 Then
+                        .Left = kebk10
+                    Else
+                        If Me._rightAligned = True Then
+                            ' Right-aligned layout keeps the date image at the far right, so the
+                            ' date box moves left by its width and 3 more pixels.
+                            .Left = Me.Width - kebk11 - Me._buttonBounds.Width - kebk12 - Me._dateImageBounds.Width - 9
+                        Else
+                            .Left = Me.Width - kebk11 - Me._buttonBounds.Width - kebk12 - 6
+                        End If
+                    End If
+                    .Font = Me.Font
+                End With
+                With Me.TimeTextBox
+                    .Visible = True
+                    .Top = 0
+                    .Width = kebk12
+                    If Me._boxLeft > -1 Then
+                        ' The time box follows the date box, the button and a 6 pixel gap: 10 +
+                        ' 100 + 20 + 6 gives 136.
+                        .Left = kebk10 + kebk11 + Me._buttonBounds.Width + 6
+                    Else
+                        If Me._rightAligned = True Then
+                            ' TimeTextBox.Width was set to kebk12 just above, so that assignment
+                            ' must come first.
+                            .Left = Me.Width - Me.TimeTextBox.Width - Me._dateImageBounds.Width - 3
+                        Else
+                            .Left = Me.Width - Me.TimeTextBox.Width
+                        End If
+                    End If
+                    .Font = Me.Font
+                End With
+            Case eDateTimeBoxDataType.Time
+                Me.DateTextBox.Visible = False
+                With Me.TimeTextBox
+                    .Visible = True
+                    .Top = 0
+                    .Width = kebk12
+                    If Me._boxLeft > -1 Then
+                        .Left = kebk10
+                    Else
+                        If Me._rightAligned = True Then
+                            .Left = Me.Width - Me.TimeTextBox.Width - Me._dateImageBounds.Width - 3
+                        Else
+                            .Left = Me.Width - Me.TimeTextBox.Width
+                        End If
+                    End If
+                    .Font = Me.Font
+                End With
+        End Select
+    End Sub
+
+    Private Sub PaintCaption(ByVal kebk1 As Graphics)
+        Dim kebk3 As Rectangle
+
+        With kebk3
+            Dim kebk2 As New SolidBrush(If(Me.Enabled = True, Me.ForeColor, SystemColors.GrayText))
+
+            .X = 0
+            .Y = 0
+            ' The caption fills the space left of the first visible box, so LayoutTextBoxes must
+            ' have run or this width is stale.
+            .Width = If(Me._dataType = eDateTimeBoxDataType.Time, Me.TimeTextBox.Left, Me.DateTextBox.Left)
+            .Height = Me.Height
+
+            Me._stringFormat.Alignment = Me._captionAlignment
+            Me._stringFormat.LineAlignment = StringAlignment.Center
+
+            ' The caption is drawn whatever _captionVisible is; that flag only adds the underline
+            ' below.
+            kebk1.DrawString(Me._caption, Me._baseFont, kebk2, kebk3, Me._stringFormat)
+
+            If Me._captionVisible = True Then
+                Dim kebk4 As Point = New Point(0, Me.Height - 1)
+                Dim kebk5 As Point = New Point(.Width, Me.Height - 1)
+                Using kebk6 As New Pen(Me._disabledTextColor)
+                    kebk1.DrawLine(kebk6, kebk4, kebk5)
+                End Using
+            End If
+
+            kebk2.Dispose()
+        End With
+    End Sub
+
+    Private Sub PaintDisplayText(ByVal kebk1 As Graphics)
+        Dim kebk4 As Rectangle
+
+        If Me._displayText.Length <> 0 Then
+            With kebk4
+                Dim kebk5 As SizeF = kebk1.MeasureString(Me._displayText, Me.Font)
+
+                ' Rounding up keeps the rectangle at least as wide as the measured text, so the
+                ' last letter is not clipped.
+                .Width = Convert.ToInt32(Math.Ceiling(kebk5.Width))
+                ' The day text ends where the first visible box begins; X goes negative when the
+                ' text is wider than that space.
+                .X = If(Me._dataType = eDateTimeBoxDataType.Time, Me.TimeTextBox.Left, Me.DateTextBox.Left) - .Width
+                .Y = 2
+                .Height = Me.Height - 2
+
+                ' _stringFormat is shared with PaintCaption, so each sets both alignments before
+                ' drawing.
+                Me._stringFormat.Alignment = StringAlignment.Far
+                Me._stringFormat.LineAlignment = StringAlignment.Near
+
+                Using kebk6 As New SolidBrush(Me._disabledBackColor)
+                    kebk1.DrawString(Me._displayText, Me.Font, kebk6, kebk4, Me._stringFormat)
+                End Using
+            End With
+        End If
+    End Sub
+
+    Private Sub LayoutButtons()
+        ' With no image the button is a square of Height - 2, so 22 gives 20 by 20 before scaling.
+        Dim kebk1 As Size = _
+               If(Me._buttonImage Is Nothing, _
+                  New System.Drawing.Size(Me.Height - 2, Me.Height - 2), _
+                  Me._buttonImage.Size)
+
+        kebk1.Width = CInt(kebk1.Width * Me._leftPadding)
+        kebk1.Height = CInt(kebk1.Height * Me._heightScale)
+
+        ' Centred vertically and raised one pixel: with Height 22 and button 20, (22 - 20) \ 2 - 1
+        ' gives 0.
+        Me._buttonBounds.Y = (Me.Height - kebk1.Height) \ 2 - 1
+        Me._buttonBounds.Width = kebk1.Width
+        Me._buttonBounds.Height = kebk1.Height
+
+        Dim kebk2 As Size = _
+               If(Me._altButtonImage Is Nothing, _
+                  New System.Drawing.Size(Me.Height - 2, Me.Height - 2), _
+                  Me._altButtonImage.Size)
+
+        kebk2.Width = CInt(kebk2.Width * Me._leftPadding)
+        kebk2.Height = CInt(kebk2.Height * Me._heightScale)
+
+        Me._dateImageBounds.Y = (Me.Height - kebk2.Height) \ 2 - 1
+        Me._dateImageBounds.Width = kebk2.Width
+        Me._dateImageBounds.Height = kebk2.Height
+    End Sub
+
+    Private Sub SetDate(ByVal kebk1 As DateTime)
+        ' DateChanged is raised only when the value really changes; the text is refreshed either
+        ' way.
+        If Me._dateValue <> kebk1 Then
+            Me._dateValue = kebk1
+            Me.UpdateTextBoxes()
+            ' The delegate is copied first so a handler removed after the check cannot leave it
+            ' Nothing at Invoke.
+            Dim kebk2 As EventHandler = Me._dateChangedHandler
+            If kebk2 IsNot Nothing Then
+                kebk2.Invoke(Me, New EventArgs)
+            End If
+        Else
+            Me.UpdateTextBoxes()
+        End If
+    End Sub
+
+    Private Function FormatDate(ByVal kebk1 As DateTime) As String
+        ' This fixed pattern does not use _dateFormat.
+        Return kebk1.ToString("dd/MM/yyyy")
+    End Function
+
+    Private Sub UpdateTextBoxes()
+        ' A date part equal to this fixed tick value counts as no date. The date box and weekday
+        ' text are cleared, but Time mode still shows the time part.
+        If Me._dateValue.Date = New DateTime(599266080000000000) Then
+            Me._displayText = ""
+            Me.DateTextBox.Text = ""
+            If Me._dataType = eDateTimeBoxDataType.Time Then
+                Me.TimeTextBox.Text = Me._dateValue.ToString(Me._timeFormat)
+            Else
+                Me.TimeTextBox.Text = ""
+            End If
+        Else
+            ' The weekday and month names come from the current culture.
+            Me._displayText = CStr(IIf(Me._dayNameShown, Me._dateValue.ToString("dddd dd MMMM yyyy"), ""))
+            Me.DateTextBox.Text = Me._dateValue.ToString(Me._dateFormat)
+            Me.TimeTextBox.Text = Me._dateValue.ToString(Me._timeFormat)
+        End If
+
+        Me.Invalidate()
+    End Sub
+
+    Private Sub ShowCalendar()
+        ' The calendar is built once and reused, so the handler is attached only once.
+        If Me._calendar Is Nothing Then
+            Me._calendar = New VSPickerCalendar
+
+            AddHandler Me._calendar.DateSelected, AddressOf OnDateRangeChanged
+        End If
+
+        With Me._calendar
+            Dim kebk1 As Rectangle
+
+            .MinDate = Me._minDate
+            .MaxDate = Me._maxDate
+
+            .BackColor = Me._calBackColorValue
+            .ForeColor = Me._calForeColorValue
+            .TitleBackColor = Me._calTitleBackValue
+            .TitleForeColor = Me._calTitleForeValue
+            .TrailingForeColor = Me._calTrailingForeValue
+            .ButtonsVisible = Me._allowEmpty
+            .ShowWeekNumbers = Me._calShowWeekNumbersValue
+
+            ' _buttonBounds is in client coordinates; the popup needs screen coordinates.
+            kebk1 = Me.RectangleToScreen(Me._buttonBounds)
+            .Location = kebk1.Location
+
+            ' Text that will not parse opens the calendar on today instead of raising an error.
+            If Me.DateTextBox.Text.Length <> 0 Then
+                Try
+                    .CurrentDate = DateTime.Parse(Me.DateTextBox.Text, Me._dateFormatInfo, DateTimeStyles.AllowWhiteSpaces)
+                Catch ex As Exception
+                    .CurrentDate = Today
+                End Try
+            Else
+                .CurrentDate = Today
+            End If
+
+            Me._calendarOpen = True
+
+            If .ShowDialog() = DialogResult.OK Then
+                Dim kebk2 As DateTime = Me._calendar.CurrentDate
+
+                If Me._dataType <> eDateTimeBoxDataType.Date Then
+                    ' A picked date at midnight gets the typed time added as minutes; a date that
+                    ' already carries a time keeps it.
+                    If kebk2.TimeOfDay = TimeSpan.Zero Then
+                        Dim kebk3 As Integer
+
+                        If Me.TryParseTimeInput(kebk3) Then kebk2 = kebk2.AddMinutes(kebk3)
+                    End If
+                End If
+
+                Me.SetDate(kebk2)
+
+                If Me._dataType <> eDateTimeBoxDataType.Date Then
+                    Me.TimeTextBox.Focus()
+                Else
+                    Try
+                        ' If there is no parent form or no active control, the exception is caught
+                        ' and focus goes back to the date box.
+                        Me.ParentForm.SelectNextControl(Me, True, True, True, True)
+                        Me.ParentForm.ActiveControl.Focus()
+                    Catch kebk4 As Exception
+                        Me.DateTextBox.Focus()
+                    End Try
+
+                End If
+            Else
+                ' On cancel the value stays as it was and the caret is left with no selection.
+                Me.DateTextBox.Focus()
+                Me.DateTextBox.SelectionLength = 0
+            End If
+        End With
+    End Sub
+
+    Private Sub ShowPopup()
+        ' In Time mode the menu opens only when the value differs from the same fixed tick value
+        ' used as "no date" in UpdateTextBoxes. Date and DateTime modes always open it.
+        If Me._dataType <> eDateTimeBoxDataType.Time OrElse Me._dateValue <> New Date(599266080000000000) Then
+
+            With Me.TimeTextBox
+                .Focus()
+                ' The caret moves to the end of the time text before the menu opens.
+                .SelectionStart = .TextLength
+                .SelectionLength = 0
+                .ScrollToCaret()
+            End With
+
+            Me.ContextMenu.Visible = True
+            Me.ContextMenu.Show(Me, Me._dateImageBounds.X, Me._dateImageBounds.Y - 11)
+            Me.ContextMenu.Focus()
+        End If
+    End Sub
+
+End Class

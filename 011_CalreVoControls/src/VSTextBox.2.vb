@@ -1,0 +1,518 @@
+Option Explicit On
+Option Strict On
+
+Imports System.Drawing
+Imports System.Drawing.Drawing2D
+Imports System.Runtime.InteropServices
+Imports System.Text.RegularExpressions
+Imports System.Globalization
+Imports System.Windows.Forms
+
+Partial Public Class VSTextBox
+    Inherits System.Windows.Forms.UserControl
+
+    Private Sub PaintContent(c As Graphics)
+        Dim e As Rectangle
+        Dim g As SolidBrush
+        Dim m As Pen
+        Dim r As Point
+        Dim x As Point
+        With e
+            If Enabled Then
+                g = New SolidBrush(ForeColor)
+            Else
+                g = New SolidBrush(SystemColors.GrayText)
+            End If
+            .X = 0
+            ' Multiline boxes draw the label from the top at Y = 2, matching the Y = 2 the
+            ' buttons use.
+            If (InnerBox.Multiline = True) Then
+                .Y = 2
+            Else
+                .Y = 0
+            End If
+            ' The label area ends 3 px before the primary button, or at the text box when
+            ' there is none.
+            If (_hasPrimaryButton = True) Then
+                .Width = InnerBox.Left - _leftButtonBounds.Width - 3
+            Else
+                .Width = InnerBox.Left
+            End If
+            .Height = Height
+            _stringFormat.Alignment = _textAlignment
+            If (InnerBox.Multiline = True) Then
+                _stringFormat.LineAlignment = StringAlignment.Near
+            Else
+                _stringFormat.LineAlignment = StringAlignment.Center
+            End If
+            c.DrawString(_displayText, _textFont, g, e, _stringFormat)
+            ' The underline runs along the bottom pixel row and only spans the label area.
+            If (_labelUnderLine = True) Then
+                r = New Point(0, Height - 1)
+                x = New Point(.Width, Height - 1)
+                m = New Pen(_disabledBackColor)
+                c.DrawLine(m, r, x)
+                m.Dispose()
+            End If
+            g.Dispose()
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' The reserved width c reads _clientBounds and _cellBounds, so LayoutButtons must run
+    ''' first. Otherwise the box is sized against the previous button widths.
+    ''' </summary>
+    Private Sub LayoutTextBox()
+        Dim c As Integer
+        Dim e As Integer
+        Dim g As Integer
+        Dim m As Integer
+        e = CInt(_boxLeft * _scaleFactor)
+        g = CInt(_boxWidth * _scaleFactor)
+        m = CInt(_buttonSpacing * _scaleFactor)
+        If (_hasTertiaryButton = True) Then
+            If (_hasSecondaryButton = True OrElse _isScrollable = True) Then
+                c = _clientBounds.Width + 3 + _cellBounds.Width + m
+            Else
+                c = _cellBounds.Width + 3
+            End If
+        Else
+            If (_hasSecondaryButton = True) Then
+                c = _clientBounds.Width + 3
+            Else
+                c = 0
+            End If
+        End If
+        With InnerBox
+            .Font = Font
+            .Top = 0
+            ' A negative _boxLeft anchors the box to the right edge. With Width 200, box width
+            ' 100 and no buttons, Left is 100.
+            If (_boxLeft <= -1) Then
+                .Left = Width - g - c
+                .Width = g
+            Else
+                .Left = e
+                ' The width is capped so the buttons to the right still fit. With Left 80,
+                ' Width 200 and c 27, the box gets at most 93.
+                .Width = Math.Min(g, Width - e - c)
+            End If
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Reads InnerBox.Left, so LayoutTextBox must run before this, or the button lands beside
+    ''' the old box position.
+    ''' </summary>
+    Private Sub LayoutPrimaryButton()
+        With _leftButtonBounds
+            If (_hasPrimaryButton = True) Then
+                Dim e As Size
+                If (_backImage Is Nothing = True) Then
+                    ' With no image the button is a square one pixel short of the control's
+                    ' height on each side.
+                    e = New Size(Height - 2, Height - 2)
+                Else
+                    e = _backImage.Size
+                End If
+                ' Widths scale with _scaleFactor and heights with _scaleHeight.
+                e = New Size(CInt(e.Width * _scaleFactor), CInt(e.Height * _scaleHeight))
+                .X = InnerBox.Left - e.Width - 3
+                If (InnerBox.Multiline = True) Then
+                    .Y = 2
+                Else
+                    ' Vertical centering with a one-pixel lift: Height 24 and a 16-pixel image
+                    ' give Y = 3.
+                    .Y = (Height - e.Height) \ 2 - 1
+                End If
+                .Width = e.Width
+                .Height = e.Height
+            Else
+                _leftButtonBounds = New Rectangle(0, 0, 0, 0)
+            End If
+        End With
+    End Sub
+
+
+    Private Sub LayoutButtons()
+        With _clientBounds
+            Dim g As Size
+            Dim m As Size
+            Dim x As Integer
+            Dim y As Integer
+            Dim n As Integer
+            Dim bm As Integer
+            If (_hasTertiaryButton = True) Then
+                ' A scrollable box reserves the secondary slot even without a secondary
+                ' button. The slot is laid out but only painted when _hasSecondaryButton is
+                ' set.
+                If (_hasSecondaryButton = True OrElse _isScrollable = True) Then
+                    If (_disabledImage Is Nothing = True) Then
+                        g = New Size(Height - 2, Height - 2)
+                    Else
+                        g = _disabledImage.Size
+                    End If
+                    If (_iconImage Is Nothing = True) Then
+                        m = New Size(Height - 2, Height - 2)
+                    Else
+                        m = _iconImage.Size
+                    End If
+                    g = New Size(CInt(g.Width * _scaleFactor), CInt(g.Height * _scaleHeight))
+                    m = New Size(CInt(m.Width * _scaleFactor), CInt(m.Height * _scaleHeight))
+                    bm = CInt(_buttonSpacing * _scaleFactor)
+                    If (_boxLeft > -1) Then
+                        x = CInt(_boxLeft * _scaleFactor)
+                        y = g.Width + 3 + m.Width + bm
+                        ' This repeats LayoutTextBox's width cap, so the buttons sit 3 px
+                        ' after the box's right edge. The two formulas must change together.
+                        n = CInt(Math.Min(_boxWidth * _scaleFactor, Width - x - y))
+                        ' Update the lefts
+                        .X = x + n + 3
+                        _cellBounds.X = .X + g.Width + bm
+                    Else
+                        ' With a right-anchored box the buttons hug the right edge with a 1 px
+                        ' margin. The tertiary button is rightmost, and the secondary sits
+                        ' _buttonSpacing to its left.
+                        .X = Width - g.Width - m.Width - 1 - bm
+                        _cellBounds.X = Width - m.Width - 1
+                    End If
+                    If (InnerBox.Multiline = True) Then
+                        .Y = 2
+                        _cellBounds.Y = 2
+                    Else
+                        .Y = (Height - g.Height) \ 2 - 1
+                        _cellBounds.Y = (Height - m.Height) \ 2 - 1
+                    End If
+                    .Width = g.Width
+                    .Height = g.Height
+                    _cellBounds.Width = m.Width
+                    _cellBounds.Height = m.Height
+                    Return
+                Else
+                    If (_iconImage Is Nothing = True) Then
+                        g = New Size(Height - 2, Height - 2)
+                    Else
+                        g = _iconImage.Size
+                    End If
+                    g = New Size(CInt(g.Width * _scaleFactor), CInt(g.Height * _scaleHeight))
+                    If (_boxLeft > -1) Then
+                        x = CInt(_boxLeft * _scaleFactor)
+                        y = g.Width + 3
+                        bm = CInt(Math.Min(_boxWidth * _scaleFactor, Width - x - y))
+                        _cellBounds.X = x + bm + 3
+                    Else
+                        _cellBounds.X = Width - g.Width - 1
+                    End If
+                    If (InnerBox.Multiline = True) Then
+                        _cellBounds.Y = 2
+                    Else
+                        _cellBounds.Y = (Height - g.Height) \ 2 - 1
+                    End If
+                    _cellBounds.Width = g.Width
+                    _cellBounds.Height = g.Height
+                    Return
+                End If
+            End If
+            If (_hasSecondaryButton = True) Then
+                If (_disabledImage Is Nothing = True) Then
+                    g = New Size(Height - 2, Height - 2)
+                Else
+                    g = _disabledImage.Size
+                End If
+                g = New Size(CInt(g.Width * _scaleFactor), CInt(g.Height * _scaleHeight))
+                If (_boxLeft > -1) Then
+                    x = CInt(_boxLeft * _scaleFactor)
+                    y = g.Width + 3
+                    bm = CInt(Math.Min(_boxWidth * _scaleFactor, Width - x - y))
+                    .X = x + bm + 3
+                Else
+                    .X = Width - g.Width - 1
+                End If
+                If (InnerBox.Multiline = True) Then
+                    .Y = 2
+                Else
+                    .Y = (Height - g.Height) \ 2 - 1
+                End If
+                .Width = g.Width
+                .Height = g.Height
+                Return
+            End If
+            ' No button at all
+            _clientBounds = New Rectangle(0, 0, 0, 0)
+            _cellBounds = New Rectangle(0, 0, 0, 0)
+        End With
+    End Sub
+
+    Private Sub PaintButtons(c As Graphics)
+        Dim e As Pen
+        If (_hasPrimaryButton = True) Then
+            If (_backImage Is Nothing = False) Then
+                ' The highlight is drawn first so the image paints over it.
+                If (_isDirty = True) Then
+                    _colorManager.DrawButtonHighlight(c, _leftButtonBounds, False, VSColorManager.HighlightMode.Pushed)
+                End If
+                ' The image is greyed when either the button's own flag is off or the whole
+                ' control is disabled.
+                If (_isNumeric = True AndAlso Enabled = True) Then
+                    c.DrawImage(_backImage, _leftButtonBounds, New Rectangle(0, 0, _backImage.Width, _backImage.Height), GraphicsUnit.Pixel)
+                Else
+                    _colorManager.DrawImageDisabled(c, _backImage, _leftButtonBounds, BackColor)
+                End If
+            Else
+                e = New Pen(Color.Black, 1)
+                c.DrawRectangle(e, _leftButtonBounds)
+            End If
+        End If
+        If (_hasSecondaryButton = True) Then
+            If (_disabledImage Is Nothing = False) Then
+                If (_isFocused = True) Then
+                    _colorManager.DrawButtonHighlight(c, _clientBounds, False, VSColorManager.HighlightMode.Pushed)
+                End If
+                If (_fourthButtonVisible = True AndAlso Enabled = True) Then
+                    c.DrawImage(_disabledImage, _clientBounds, New Rectangle(0, 0, _disabledImage.Width, _disabledImage.Height), GraphicsUnit.Pixel)
+                Else
+                    _colorManager.DrawImageDisabled(c, _disabledImage, _clientBounds, BackColor)
+                End If
+            Else ' No default button image
+                e = New Pen(Color.Black, 1)
+                c.DrawRectangle(e, _clientBounds)
+            End If
+        End If
+        If (_hasTertiaryButton = True) Then
+            If (_iconImage Is Nothing = False) Then
+                If (_isAutoFocus = True) Then
+                    _colorManager.DrawButtonHighlight(c, _cellBounds, False, VSColorManager.HighlightMode.Pushed)
+                End If
+                If (_isThirdEnabled = True AndAlso Enabled = True) Then
+                    c.DrawImage(_iconImage, _cellBounds)
+                    c.DrawImage(_iconImage, _cellBounds, New Rectangle(0, 0, _iconImage.Width, _iconImage.Height), GraphicsUnit.Pixel)
+                Else
+                    _colorManager.DrawImageDisabled(c, _iconImage, _cellBounds, BackColor)
+                End If
+            Else
+                e = New Pen(Color.Black, 1)
+                c.DrawRectangle(e, _cellBounds)
+            End If
+        End If
+    End Sub
+
+    Private Sub ApplyDataType()
+        With Me
+            Select Case _dataType
+                Case eTextBoxDataType.Integer
+                    _validationRegex = Nothing
+                    If (_isDecimalEnabled = True) Then
+                        _displayFormat = New String(CType(StringTable.cmj(45704), Char()))
+                    Else
+                        _displayFormat = New String(CType(StringTable.cmj(45700), Char()))
+                    End If
+                    ' The unit text goes into the format string itself, so ToString renders it
+                    ' together with the number.
+                    If (_leftUnit.Length > 0) Then
+                        _displayFormat = StringTable.cmj(45698) & _leftUnit & StringTable.cmj(45696) & _displayFormat
+                    End If
+                    If (_rightUnit.Length > 0) Then
+                        _displayFormat &= StringTable.cmj(45725) & _rightUnit & StringTable.cmj(45698)
+                    End If
+                    _displayFormat &= StringTable.cmj(45722)
+                Case eTextBoxDataType.Decimal
+                    _validationRegex = Nothing
+                    If (_isDecimalEnabled = True) Then
+                        ' PadRight pads to a total length, not by a count. The number of zeros
+                        ' added therefore depends on the base pattern's length, and a base
+                        ' pattern longer than the target gets none.
+                        _displayFormat = New String(CType(StringTable.cmj(45720), Char())).PadRight(_decimalPlaces + 4, "0"c)
+                    Else
+                        _displayFormat = New String(CType(StringTable.cmj(45715), Char())).PadRight(_decimalPlaces + 2, "0"c)
+                    End If
+                    If (_leftUnit.Length > 0) Then
+                        _displayFormat = StringTable.cmj(45698) & _leftUnit & StringTable.cmj(45696) & _displayFormat
+                    End If
+                    If (_rightUnit.Length > 0) Then
+                        _displayFormat &= StringTable.cmj(45725) & _rightUnit & StringTable.cmj(45698)
+                    End If
+                    _displayFormat &= StringTable.cmj(45722)
+                Case eTextBoxDataType.MinTimeSpan
+                    ' Only time spans get a validation pattern, and it ignores case. Their
+                    ' display format stays empty.
+                    _validationRegex = New Regex(StringTable.cmj(45712), RegexOptions.IgnoreCase)
+                    _displayFormat = ""
+                Case Else
+                    _validationRegex = Nothing
+                    _displayFormat = ""
+            End Select
+            ' Once this flag is set, ShowIntegerValue stops rebuilding the format. Any change
+            ' to type, units or decimal places must call ApplyDataType again, or the display
+            ' keeps the old format.
+            _formatInitialized = True
+        End With
+    End Sub
+    Private Function LongToText(c As Long) As String
+        Return c.ToString(StringTable.cmj(45656))
+    End Function
+
+    Private Function DoubleToText(c As Double) As String
+        Return c.ToString(StringTable.cmj(45654)).Replace(StringTable.cmj(45609), StringTable.cmj(45607))
+    End Function
+
+    Private Function TextToLong(c As String) As Long
+        ' The text is rounded at _decimalPlaces first, then Convert.ToInt64 rounds half to
+        ' even: 2.5 gives 2 and 3.5 gives 4. A value beyond the Long range throws
+        ' OverflowException here, outside TextToDouble's catch.
+        Return Convert.ToInt64(TextToDouble(c))
+    End Function
+
+    ''' <summary>
+    ''' Null or empty text gives 0. So does any text Double.Parse rejects, because the catch
+    ''' covers both the parse and the rounding.
+    ''' </summary>
+    Private Function TextToDouble(c As String) As Double
+        Dim e As Double
+        If (c Is Nothing = True OrElse c.Length = 0) Then
+            e = 0.0
+        Else
+            ' The text is normalised to _numberFormat's decimal separator before parsing.
+            c = c.Replace(StringTable.cmj(45605), _numberFormat.NumberDecimalSeparator)
+            Try
+                e = Double.Parse(c, NumberStyles.AllowLeadingSign _
+                    Or NumberStyles.AllowDecimalPoint _
+                        Or NumberStyles.AllowThousands)
+                ' Round before sending back
+                e = Math.Round(e, _decimalPlaces)
+            Catch
+                e = 0.0
+            End Try
+        End If
+        Return e
+    End Function
+    Private Sub ParseText(c As String)
+        Select Case _dataType
+            Case eTextBoxDataType.Integer
+                SetIntegerText(StripUnits(c))
+            Case eTextBoxDataType.Decimal
+                SetDecimalText(StripUnits(c))
+            Case Else
+                SetPlainText(c)
+        End Select
+    End Sub
+
+    Private Sub SetIntegerText(c As String)
+        With Me
+            Dim e As Long
+            Dim g As String
+            ' Under ZeroYesHide an empty entry stays empty. Every other mode turns empty text
+            ' into the formatted zero.
+            Select Case _zeroBehavior
+                Case eTextBoxZero.ZeroYesHide
+                    If (c.Length = 0) Then
+                        g = ""
+                    Else
+                        e = TextToLong(c)
+                        g = LongToText(e)
+                    End If
+                Case Else
+                    e = TextToLong(c)
+                    g = LongToText(e)
+            End Select
+            ' Update the text if different
+            If (_BoxText <> g) Then
+                BoxText = g
+            End If
+        End With
+    End Sub
+
+    Private Sub SetDecimalText(c As String)
+        With Me
+            Dim e As Double
+            Dim g As String
+            Select Case _zeroBehavior
+                Case eTextBoxZero.ZeroYesHide
+                    If (c.Length = 0) Then
+                        g = ""
+                    Else
+                        e = TextToDouble(c)
+                        g = DoubleToText(e)
+                    End If
+                Case Else
+                    e = TextToDouble(c)
+                    g = DoubleToText(e)
+            End Select
+            ' Update the text if different
+            If (_BoxText <> g) Then
+                BoxText = g
+            End If
+        End With
+    End Sub
+    Private Sub SetPlainText(c As String)
+        If (_BoxText <> c) Then
+            BoxText = c
+        End If
+    End Sub
+    ''' <summary>
+    ''' Every occurrence of a unit is removed, not only a leading or trailing one. With LeftUnit
+    ''' "$", "1$2" becomes "12".
+    ''' </summary>
+    Private Function StripUnits(c As String) As String
+
+        Dim e As Integer = LeftUnit.Length
+        Dim g As Integer = 0
+
+        If (e > g) Then
+            Dim m As String = c.Replace(LeftUnit, "")
+            c = m
+        End If
+        If (RightUnit.Length > 0) Then
+            c = c.Replace(RightUnit, "")
+        End If
+        ' Trim the spaces at left and right
+        c = c.Trim()
+        Return c
+    End Function
+    Protected Overridable Sub f_Afficher_Valeur()
+        ' Missing text clears the box and skips all formatting.
+        If (_BoxText Is Nothing = True OrElse IsDBNull(_BoxText) = True) Then
+            InnerBox.Text = ""
+            Return
+        End If
+        Select Case _dataType
+            Case eTextBoxDataType.Integer
+                ShowIntegerValue()
+            Case eTextBoxDataType.Decimal
+                FormatDecimalText()
+            Case eTextBoxDataType.MinTimeSpan
+                FormatTimeText()
+            Case Else
+                ApplyTextLimit()
+        End Select
+
+    End Sub
+    Private Sub ShowIntegerValue()
+        With Me
+            Select Case _zeroBehavior
+                Case eTextBoxZero.ZeroYesHide
+                    If (_BoxText.Length = 0) Then
+                        InnerBox.Text = ""
+                        Return
+                    End If
+                Case Else
+            End Select
+            Dim c As Long = TextToLong(_BoxText)
+            ' The format is built on first use, in case no data type was applied yet.
+            If (_formatInitialized = False) Then
+                ApplyDataType()
+            End If
+            ' Under ZeroYesHide a value of 0 shows blank as well as empty text, so "0"
+            ' displays as nothing.
+            If (c <> 0) Then
+                InnerBox.Text = c.ToString(_displayFormat)
+            Else
+                If (_zeroBehavior = eTextBoxZero.ZeroYesHide) Then
+                    InnerBox.Text = ""
+                Else
+                    InnerBox.Text = c.ToString(_displayFormat)
+                End If
+            End If
+        End With
+    End Sub
+
+End Class

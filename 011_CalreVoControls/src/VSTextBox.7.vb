@@ -1,0 +1,305 @@
+Option Explicit On
+
+Imports System.ComponentModel
+
+Partial Public Class VSTextBox
+    Inherits UserControl
+
+#Region " Variables privées "
+#End Region
+
+    ''' <summary>
+    ''' Shadows hides UserControl.TextChanged, so handlers attached through a base-class reference
+    ''' bind to the base event, not this one.
+    ''' </summary>
+    Public Shadows Event TextChanged As System.EventHandler
+
+    Private Sub ResetRedrawFlag(ByVal c As Object, ByVal e As EventArgs)
+        _buttonPressed = False
+        Me.Invalidate()
+    End Sub
+
+    Protected Overrides Sub OnPaint(ByVal pe As System.Windows.Forms.PaintEventArgs)
+        UpdateAutoScale()
+
+        ' LoadImages is skipped while _buttonPressed is set; ResetRedrawFlag clears it.
+        If Not _buttonPressed Then
+            LoadImages()
+        End If
+
+        ' ApplyDataType runs on each paint until _formatInitialized is set.
+        If Not _formatInitialized Then
+            Call ApplyDataType()
+        End If
+
+        ' Single-line: the control's height follows the inner box. Multiline: the inner box
+        ' follows the control.
+        If InnerBox.Multiline Then InnerBox.Height = Height Else Height = InnerBox.Height
+
+        LayoutButtons()
+        LayoutTextBox()
+        LayoutPrimaryButton()
+        PaintContent(pe.Graphics)
+        PaintButtons(pe.Graphics)
+    End Sub
+
+    Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
+        ' Redessin du contrôle
+        Me.Invalidate()
+    End Sub
+
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        MyBase.OnMouseDown(e)
+
+        If Not Me.DesignMode Then
+            If Me.ActiveControl IsNot Nothing Then
+                ' Only one button is armed per press, in the order left, client, cell. A press
+                ' registers only while ActiveControl is set, and the armed action fires on mouse
+                ' up.
+                If _leftButtonBounds.Contains(e.X, e.Y) AndAlso _hasPrimaryButton AndAlso _isNumeric Then _isDirty = True : Me.Invalidate(_leftButtonBounds) : Exit Sub
+                If _clientBounds.Contains(e.X, e.Y) AndAlso _hasSecondaryButton AndAlso _fourthButtonVisible Then _isFocused = True : Me.Invalidate(_clientBounds) : Exit Sub
+                If _cellBounds.Contains(e.X, e.Y) AndAlso _hasTertiaryButton AndAlso _isThirdEnabled Then _isAutoFocus = True : Me.Invalidate(_cellBounds)
+            End If
+        End If
+    End Sub
+
+    Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
+        MyBase.OnMouseUp(e)
+
+        If Not Me.DesignMode Then
+            ' The flag is cleared before the action is called, and the same priority order as
+            ' OnMouseDown is used, so one release fires at most one action.
+            If _isDirty Then
+                _isDirty = False
+                Me.Invalidate(_leftButtonBounds)
+                Me.f_Action_LbtnClic()
+            ElseIf _isFocused Then
+                _isFocused = False
+                Me.Invalidate(_clientBounds)
+                Me.f_Action_RbtnClic()
+            ElseIf _isAutoFocus Then
+                _isAutoFocus = False
+                Me.Invalidate(_cellBounds)
+                Me.f_Action_Rbtn2Clic()
+            End If
+        End If
+    End Sub
+
+    Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
+        MyBase.OnMouseMove(e)
+
+        If _hasPrimaryButton AndAlso _isNumeric Then
+            If _leftButtonBounds.Contains(e.X, e.Y) Then
+                Me.Cursor = Cursors.Hand
+                Exit Sub
+            End If
+        End If
+
+        ' On affiche la main si l'on est sur l'image
+        If _hasSecondaryButton AndAlso _fourthButtonVisible Then
+            If _clientBounds.Contains(e.X, e.Y) Then
+                Me.Cursor = Cursors.Hand
+                Exit Sub
+            End If
+        End If
+
+        If _hasTertiaryButton AndAlso _isThirdEnabled Then
+            If _cellBounds.Contains(e.X, e.Y) Then
+                Me.Cursor = Cursors.Hand
+                Exit Sub
+            End If
+        End If
+
+        Me.Cursor = Cursors.Default
+    End Sub
+
+    Private Sub RaiseKeyDown(ByVal c As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles InnerBox.KeyDown
+        RaiseEvent KeyDown(Me, e)
+        If Not e.Handled Then
+            _decimalPointPressed = False
+
+            ' In read-only mode every key not listed is swallowed. Enter, F7 and F8 still work,
+            ' and Ctrl+A and Ctrl+C only select or copy.
+            If _readOnly Then
+                Select Case e.KeyValue
+                    Case Keys.Control
+
+                    Case 13
+                        Me.ParentForm.SelectNextControl(Me, True, True, True, True)
+                        e.Handled = True
+
+                    Case Keys.A
+                        If e.Control Then InnerBox.SelectAll()
+                        e.Handled = True
+
+                    Case Keys.C
+                        If e.Control Then InnerBox.Copy()
+                        e.Handled = True
+
+                    Case Keys.F7
+                        Me.f_Action_RbtnClic()
+                        e.Handled = True
+
+                    Case Keys.F8
+                        Me.f_Action_LbtnClic()
+                        e.Handled = True
+
+                    Case Else
+                        e.Handled = True
+                End Select
+            Else
+                Select Case e.KeyValue
+                    Case 27
+                        f_Afficher_Valeur()
+                        InnerBox.SelectionLength = 0
+                        e.Handled = True
+
+                    Case 13
+                        ' In multiline mode Enter is left unhandled so the inner box receives it.
+                        ' In single-line mode focus moves on only when f_Valider_Saisie accepts
+                        ' the text.
+                        If Not InnerBox.Multiline Then
+                            If f_Valider_Saisie(InnerBox.Text) Then
+                                Me.ParentForm.SelectNextControl(Me, True, True, True, True)
+                            Else
+                                InnerBox.Focus()
+                            End If
+                            e.Handled = True
+                        End If
+
+                    Case 110
+                        _decimalPointPressed = True
+
+                    Case Keys.A
+                        If e.Control Then
+                            InnerBox.SelectAll()
+                            e.Handled = True
+                        End If
+                    Case Keys.F7
+                        Me.f_Action_RbtnClic()
+                        e.Handled = True
+                    Case Keys.F8
+                        Me.f_Action_LbtnClic()
+                        e.Handled = True
+                End Select
+            End If
+        End If
+    End Sub
+
+    Protected Overridable Sub TextBox1_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles InnerBox.KeyPress
+        ' Si on est en mode lecture seul,
+        If _readOnly Then e.Handled = True : Exit Sub
+        Select Case _dataType
+            Case eTextBoxDataType.Integer
+                ' Control characters such as Backspace must stay allowed, or editing keys would be
+                ' blocked.
+                If Not Char.IsDigit(e.KeyChar) AndAlso Not (e.KeyChar = _numberFormat.NegativeSign) AndAlso Not (e.KeyChar = _numberFormat.NumberGroupSeparator) AndAlso Not Char.IsControl(e.KeyChar) Then
+                    e.Handled = True
+                    Return
+                End If
+            Case eTextBoxDataType.Decimal
+                ' Interdire la saisie de lettre
+                If Not Char.IsDigit(e.KeyChar) AndAlso Not (e.KeyChar = _numberFormat.NegativeSign) AndAlso Not (e.KeyChar = _numberFormat.NumberDecimalSeparator) AndAlso Not (e.KeyChar = _numberFormat.NumberGroupSeparator) AndAlso Not Char.IsControl(e.KeyChar) Then
+                    ' _decimalPointPressed is set only by key value 110 (Keys.Decimal) in the
+                    ' KeyDown just before, so only the keypad decimal key has a rejected character
+                    ' swapped for the first character of the culture's decimal separator.
+                    If _decimalPointPressed Then
+                        e.KeyChar = CChar(_numberFormat.NumberDecimalSeparator)
+                    Else
+                        e.Handled = True
+                        Return
+                    End If
+                End If
+
+            Case eTextBoxDataType.String
+
+            Case Else
+
+        End Select
+
+        ' Si un gestionnaire d'événements est associé à l'événement, on le lance
+        RaiseEvent KeyPress(Me, e)
+    End Sub
+
+    Private Sub RaiseKeyUp(ByVal c As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles InnerBox.KeyUp
+        ' Up and Down key releases are swallowed and never reach KeyUp subscribers.
+        Select Case e.KeyValue
+            Case Keys.Down
+                If e.KeyValue = Keys.Down Then
+                    e.Handled = True
+                    Exit Sub
+                End If
+            Case Keys.Up
+                If e.KeyValue = Keys.Up Then
+                    e.Handled = True
+                    Exit Sub
+                End If
+        End Select
+
+        RaiseEvent KeyUp(Me, e)
+    End Sub
+
+    Private Sub RaiseValidating(ByVal c As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles InnerBox.Validating
+        Dim r As VSCancelEventArgs
+        Dim message As Object = Nothing
+
+        _autoSize = False
+
+        ' In read-only mode no check runs and neither Validating event is raised.
+        If Not _readOnly Then
+            'Permet le déclenchement de 'Cancel = True' suivant un test ...
+            If Not f_Valider_Saisie(InnerBox.Text, message) Then
+                e.Cancel = True
+            Else
+                ' Sinon, on déclenche la routine traitant l'événement Validating 
+                '   associé au contrôle d'origine
+                RaiseEvent Validating(c, e)
+
+                If e.Cancel Then Exit Sub
+
+                ' Si l'on ne doit pas annuler l'événement courant, on déclenche la routine 
+                ' traitant l'événement Validating_Manuel associé au contrôle d'origine
+                r = New VSCancelEventArgs(e.Cancel, message)
+                RaiseEvent Validating_Manuel(Me, r)
+                e.Cancel = r.Cancel
+            End If
+        End If
+    End Sub
+
+    Private Sub RaiseValidated(ByVal c As Object, ByVal e As System.EventArgs) Handles InnerBox.Validated
+        _autoSize = True
+
+        ' ParseText runs even in read-only mode, and before Validated is raised.
+        Call ParseText(InnerBox.Text)
+
+        If Not _readOnly Then
+            ' Si un gestionnaire d'événements est associé à l'événement, on le lance
+            RaiseEvent Validated(Me, e)
+        End If
+    End Sub
+
+    Private Sub ConvertNullToEmpty(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+        ' DBNull from the data source is shown as empty text.
+        If IsDBNull(e.Value) Then e.Value = ""
+
+    End Sub
+
+    Private Sub IgnoreConvert(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    End Sub
+
+    Private Sub ParseValue(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+        ' Empty text becomes 0 even when DesiredType is String, because this test runs before the
+        ' type check. Otherwise Val reads a leading number and always uses a period as the decimal
+        ' point, so Val("12.5abc") gives 12.5 and Val("1,5") gives 1.
+        If e.Value = "" Then
+            e.Value = 0
+            Exit Sub
+        End If
+
+        If e.DesiredType IsNot GetType(String) Then
+            e.Value = Val(e.Value)
+        End If
+
+    End Sub
+
+End Class

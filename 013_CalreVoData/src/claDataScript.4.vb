@@ -1,0 +1,164 @@
+Imports CalreVo.Data, System.Xml
+Imports Microsoft.VisualBasic
+
+
+Partial Public MustInherit Class claDataScript
+
+    '****************************************************************************
+    ' Gestion de la base MASTER
+    '****************************************************************************
+
+    Private Function ValidateScriptXml(ByVal p_bControleProduits As Boolean) As Boolean
+        Dim oDocumentMasterExistant As XmlDocument = New XmlDocument
+        Dim p_str_Repertoire_BASE As String
+        p_str_Repertoire_BASE = _directoryPath & "Master.xml"
+
+        ' Récupération du XML de définition des données
+        oDocumentMasterExistant.Load(p_str_Repertoire_BASE)
+
+        For Each oXmlNodeEnfant1 As XmlNode In oDocumentMasterExistant.ChildNodes
+            Select Case oXmlNodeEnfant1.Name
+                Case "Masters"
+                    For Each oXmlNodeEnfant2 As XmlNode In oXmlNodeEnfant1.ChildNodes
+                        Select Case oXmlNodeEnfant2.Name
+                            Case "Datas"
+                                For Each oXmlElementEnfant As XmlElement In oXmlNodeEnfant2.ChildNodes
+                                    Select Case oXmlElementEnfant.Name
+                                        Case "BASES"
+                                            For Each oXmlNodeEnfantBases As XmlElement In oXmlElementEnfant.ChildNodes
+                                                Select Case oXmlNodeEnfantBases.Name
+                                                    Case "ADD_BASE_SYSTEM"
+                                                        If ParseEntry(oXmlNodeEnfantBases) = False Then
+                                                            Return False
+                                                        End If
+                                                    Case "ADD_BASE_MODULE"
+                                                        If ParseParameters(oXmlNodeEnfantBases) = False Then
+                                                            Return False
+                                                        End If
+                                                    Case "ADD_BASE_DOSSIER"
+                                                        If ParseBaseEntry(oXmlNodeEnfantBases) = False Then
+                                                            Return False
+                                                        End If
+                                                End Select
+                                            Next
+                                        Case "DOMAINES_BUSINESS"
+                                            For Each oXmlNodeEnfantDomaine As XmlElement In oXmlElementEnfant.ChildNodes
+                                                If oXmlNodeEnfantDomaine.Name = "ADD_BASE_MODULE" Then
+                                                    For Each oXmlNodeEnfantType As XmlElement In oXmlNodeEnfantDomaine.ChildNodes
+                                                        Select Case oXmlNodeEnfantType.Name
+                                                            Case "DOMAINE_VAR_TYPE"
+                                                                If ParseEntry2(oXmlNodeEnfantType) = False Then
+                                                                    Return False
+                                                                End If
+                                                            Case "DOMAINE_TABLE_TYPE"
+                                                                If ParseRecordVariant(oXmlNodeEnfantType) = False Then
+                                                                    Return False
+                                                                End If
+                                                            Case "DOMAINE_BASE_TYPE"
+                                                                If ParseExtendedEntry(oXmlNodeEnfantType) = False Then
+                                                                    Return False
+                                                                End If
+                                                            Case "DOMAINE_PROJET_TYPE"
+                                                                If ParseTypeEntry(oXmlNodeEnfantType) = False Then
+                                                                    Return False
+                                                                End If
+                                                            Case "DOMAINE_CHAMP_TYPE"
+                                                                If ParseDomainEntry(oXmlNodeEnfantType) = False Then
+                                                                    Return False
+                                                                End If
+                                                            Case "DOMAINE_DEFINITION"
+                                                                If ParseDefinition(oXmlNodeEnfantType) = False Then
+                                                                    Return False
+                                                                End If
+                                                        End Select
+                                                    Next
+                                                End If
+                                            Next
+                                        Case "TABLES"
+                                            For Each oXmlNodeEnfantTable As XmlElement In oXmlElementEnfant.ChildNodes
+                                                Select Case oXmlNodeEnfantTable.Name
+                                                    Case "ADD_BASE_MODULE"
+                                                        If ParseIndexes(oXmlNodeEnfantTable) = False Then
+                                                            Return False
+                                                        End If
+                                                    Case "ADD_BASE_SYSTEM"
+                                                        If ParseConstraints(oXmlNodeEnfantTable) = False Then
+                                                            Return False
+                                                        End If
+                                                    Case "ADD_BASE_DOSSIER"
+                                                        If ParseDatabaseEntries(oXmlNodeEnfantTable) = False Then
+                                                            Return False
+                                                        End If
+                                                    Case "ADD_KEYS"
+                                                        If ParseKeys(oXmlNodeEnfantTable) = False Then
+                                                            Return False
+                                                        End If
+                                                End Select
+                                            Next
+                                        Case "PRODUCTS"
+                                            If p_bControleProduits Then
+                                                If HasValidItems(oXmlElementEnfant) = False Then
+                                                    Return False
+                                                End If
+                                            End If
+                                    End Select
+                                Next
+                        End Select
+                    Next
+
+                Case Else
+
+            End Select
+        Next
+
+        Return True
+
+    End Function
+
+    Public Function Creation_Base_Master(ByVal p_strNomProduit As String) As Boolean
+
+        Lines = New List(Of String)
+
+        CollectScriptPaths(p_strNomProduit)
+
+        ParseLines()
+
+        Return ExecuteStatements()
+
+    End Function
+
+    Private Sub CollectScriptPaths(ByVal p_strNomProduit As String)
+
+        Dim p_str_Repertoire_Base As String = String.Empty
+        Dim p_str_NomBase As String
+        Dim p_Str_Script As String
+
+        p_str_NomBase = "PRD_" & p_strNomProduit
+
+        DetermineRepertoireBase(_oDataConnection, p_str_Repertoire_Base)
+
+        p_Str_Script = "IF NOT EXISTS (SELECT * FROM sys.databases WHERE name = " & EncadrerLitteralSql(p_str_NomBase) &
+                    ") CREATE DATABASE " & EncadrerIdentifiantSql(p_str_NomBase) &
+                    "; IF OBJECT_ID(" & EncadrerLitteralSql(p_str_Repertoire_Base & EncadrerIdentifiantSql(p_str_NomBase)) &
+                    ") IS NULL PRINT " & EncadrerLitteralSql(p_str_NomBase) &
+                    "; SELECT * FROM " & p_str_Repertoire_Base & EncadrerIdentifiantSql(p_str_NomBase) &
+                    ";"
+        Lines.Add(p_Str_Script)
+
+        p_Str_Script = "ALTER DATABASE " & EncadrerIdentifiantSql(p_str_NomBase) & " SET RECOVERY SIMPLE;"
+        Lines.Add(p_Str_Script)
+
+        p_Str_Script = "USE " & EncadrerIdentifiantSql(p_str_NomBase)
+        Lines.Add(p_Str_Script)
+
+    End Sub
+
+    Private Shared Function EncadrerIdentifiantSql(ByVal p_strNom As String) As String
+        Return "[" & p_strNom.Replace("]", "]]") & "]"
+    End Function
+
+    Private Shared Function EncadrerLitteralSql(ByVal p_strValeur As String) As String
+        Return "'" & p_strValeur.Replace("'", "''") & "'"
+    End Function
+
+End Class
