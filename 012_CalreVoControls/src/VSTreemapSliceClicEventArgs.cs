@@ -1,5 +1,7 @@
 namespace CalreVo.Controls
 {
+    public delegate void VSTreemapSliceClicEventHandler(object sender, VSTreemapSliceClicEventArgs e);
+
     /// <summary>
     /// Event data for a click on a treemap slice: the slice hit, the mouse button used and the
     /// click position.
