@@ -47,6 +47,26 @@ Partial Friend Class CategoryDesigner : Inherits ComponentDesigner
         End With
     End Sub
 
+    ''' <summary>
+    ''' Inserts a new button before (p_After False) or after (True) the button selected in the
+    ''' designer; with no button of this category selected, at the top or at the bottom.
+    ''' </summary>
+    Private Sub AddButtonAt(ByVal p_After As Boolean)
+        Dim mDesignerHost As IDesignerHost = DirectCast(GetService(GetType(IDesignerHost)), IDesignerHost)
+        Dim mSelection As ISelectionService = DirectCast(GetService(GetType(ISelectionService)), ISelectionService)
+        Dim mChangeService As IComponentChangeService = DirectCast(GetService(GetType(IComponentChangeService)), IComponentChangeService)
+        Dim mSelected As VSOutlookButton = TryCast(mSelection?.PrimarySelection, VSOutlookButton)
+        Dim mIndex As Integer = If(p_After, mCategory.Buttons.Count, 0)
+        If mSelected IsNot Nothing AndAlso mCategory.Buttons.Contains(mSelected) Then
+            mIndex = mCategory.Buttons.IndexOf(mSelected) + If(p_After, 1, 0)
+        End If
+        Dim mChangeTransaction As DesignerTransaction = mDesignerHost.CreateTransaction("Inserting VSCategoryButton")
+        mChangeService.OnComponentChanging(mCategory, Nothing)
+        mCategory.Buttons.Insert(mIndex, DirectCast(mDesignerHost.CreateComponent(GetType(VSOutlookButton)), VSOutlookButton))
+        mChangeService.OnComponentChanged(mCategory, Nothing, Nothing, Nothing)
+        mChangeTransaction.Commit()
+    End Sub
+
     Public Overrides ReadOnly Property AssociatedComponents() As System.Collections.ICollection
         Get
             ' Exposing the buttons as associated components lets the designer treat them as

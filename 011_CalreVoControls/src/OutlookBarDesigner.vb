@@ -13,6 +13,26 @@ Partial Friend Class OutlookBarDesigner
     ''' <summary>
     ''' Repaints the whole bar so drawing that depends on the selection is refreshed.
     ''' </summary>
+    Public Overrides Sub Initialize(ByVal component As IComponent)
+        MyBase.Initialize(component)
+        _bar = CType(component, VSOutlookBar)
+        Dim selectionService As ISelectionService = CType(GetService(GetType(ISelectionService)), ISelectionService)
+        Dim changeService As IComponentChangeService = CType(GetService(GetType(IComponentChangeService)), IComponentChangeService)
+        AddHandler selectionService.SelectionChanged, AddressOf OnSelectionChanged
+        AddHandler changeService.ComponentRemoving, AddressOf OnComponentRemoving
+    End Sub
+
+    ''' <summary>Adds a new category to the bar as one undoable designer step.</summary>
+    Private Sub AddCategory(ByVal sender As Object, ByVal e As EventArgs)
+        Dim host As IDesignerHost = CType(GetService(GetType(IDesignerHost)), IDesignerHost)
+        Dim changeService As IComponentChangeService = CType(GetService(GetType(IComponentChangeService)), IComponentChangeService)
+        Dim transaction As DesignerTransaction = host.CreateTransaction("Adding VSOutlookCategory")
+        changeService.OnComponentChanging(_bar, Nothing)
+        _bar.Categories.Add(CType(host.CreateComponent(GetType(VSOutlookCategory)), VSOutlookCategory))
+        changeService.OnComponentChanged(_bar, Nothing, Nothing, Nothing)
+        transaction.Commit()
+    End Sub
+
     Private Sub OnSelectionChanged(sender As Object, e As EventArgs)
         _bar.Invalidate()
     End Sub
@@ -70,8 +90,8 @@ Partial Friend Class OutlookBarDesigner
     End Sub
     Public Overrides ReadOnly Property Verbs() As DesignerVerbCollection
         Get
-            ' A new collection is built on every read, and the verb runs ckl.
-            Return New DesignerVerbCollection() From {New DesignerVerb(StringTable.cmj(41783), AddressOf ckl)}
+            ' A new collection is built on every read, and the verb runs AddCategory.
+            Return New DesignerVerbCollection() From {New DesignerVerb(StringTable.cmj(41783), AddressOf AddCategory)}
         End Get
     End Property
     Public Overrides ReadOnly Property AssociatedComponents() As System.Collections.ICollection
@@ -113,13 +133,13 @@ Partial Friend Class OutlookBarDesigner
                 End If
             Next
         End If
-        ' ciw and cix are tested only when civ is true.
-        If Not _bar.civ Then Return hit
-        bounds = _bar.ciw
+        ' ScrollUpBounds and ScrollDownBounds are tested only when ScrollButtonsVisible is true.
+        If Not _bar.ScrollButtonsVisible Then Return hit
+        bounds = _bar.ScrollUpBounds
         If bounds.Contains(point) Then
             hit = True
         Else
-            bounds = _bar.cix
+            bounds = _bar.ScrollDownBounds
             If bounds.Contains(point) Then hit = True
         End If
         Return hit
@@ -138,9 +158,9 @@ Partial Friend Class OutlookBarDesigner
                     ' A WParam of exactly 1 means only the left button is down. Any other key or
                     ' button combination is passed as None.
                     If param.ToInt32() = 1 Then
-                        _bar.cjz(New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0))
+                        _bar.TrackMouse(New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0))
                     Else
-                        _bar.cjz(New MouseEventArgs(MouseButtons.None, 1, pt.X, pt.Y, 0))
+                        _bar.TrackMouse(New MouseEventArgs(MouseButtons.None, 1, pt.X, pt.Y, 0))
                     End If
                 Else
                     ' Misses go to the default handler so normal designer selecting and dragging

@@ -1,4 +1,4 @@
-Imports System.Windows
+Imports Forms = System.Windows.Forms
 
 Public Class VSCtlManager
     ''' <summary>

@@ -3,16 +3,15 @@ Imports System.Globalization
 Partial Public Class VSDataGrid
     Inherits DataGrid
 
-    Private bAllowEditing As Boolean
 
     Private Function WriteCsvRows(ByRef objCSVWriter As VSCtlCSVStreamWriter) As Boolean
         Dim txtTemp As String
         Dim objColumn As VSDataGridTextBoxColumn
         Dim p As Integer
 
-        ' The header line is written only when editing is allowed. Without it the file starts
-        ' directly with data rows.
-        If bAllowEditing Then
+        ' The header line is written only when ExportColumnHeaders is set. Without it the file
+        ' starts directly with data rows.
+        If _exportColumnHeaders Then
             For p = 0 To _tableStyle.GridColumnStyles.Count - 1
                 objColumn = GetExportableColumn(p)
                 If Not objColumn Is Nothing Then

@@ -6,16 +6,7 @@ Partial Public Class VSDataGrid
     ''' </summary>
     Public Shadows Event DragDrop As VSGridDragEventHandler
     Public Event ColumnMoved As VSGridColumnMovedEventHandler
-    Private _showHeaderTips As Boolean
 
-    Private _cellDoubleClickHandler As VSCellPositionEventHandler
-    Private _backgroundDoubleClickHandler As BackgroundDoubleClickEventHandler
-    Private _backgroundRightClickHandler As VSCellPositionEventHandler
-    Private _cellClickHandler As VSCellPositionEventHandler
-    Private _cellLeaveHandler As VSCellPositionEventHandler
-    Private _cellMouseDownHandler As VSCellPositionEventHandler
-    Private _cellMouseUpHandler As VSCellPositionEventHandler
-    Private _selectionChangedHandler As SelectionChangedEventHandler
 
     Public Delegate Sub BackgroundDoubleClickEventHandler()
 
@@ -43,8 +34,8 @@ Partial Public Class VSDataGrid
                         If e.Clicks = 2 Then
                             Me._anchorRow = info.Row
 
-                            If _cellDoubleClickHandler IsNot Nothing Then
-                                _cellDoubleClickHandler.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
+                            If DoubleClickEvent IsNot Nothing Then
+                                DoubleClickEvent.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
                             End If
 
                         ElseIf e.Clicks = 1 Then
@@ -87,11 +78,11 @@ Partial Public Class VSDataGrid
 
                             MyBase.OnMouseDown(e)
 
-                            If _cellLeaveHandler IsNot Nothing Then
-                                _cellLeaveHandler.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
+                            If LeftClickEvent IsNot Nothing Then
+                                LeftClickEvent.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
                             End If
-                            If _selectionChangedHandler IsNot Nothing Then
-                                _selectionChangedHandler.Invoke()
+                            If SelectionChangedEvent IsNot Nothing Then
+                                SelectionChangedEvent.Invoke()
                             End If
                         End If
                     ElseIf e.Button = MouseButtons.Right Then
@@ -106,11 +97,11 @@ Partial Public Class VSDataGrid
                                 End If
                             End If
                             Me._anchorRow = info.Row
-                            If _cellClickHandler IsNot Nothing Then
-                                _cellClickHandler.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
+                            If RightClickEvent IsNot Nothing Then
+                                RightClickEvent.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
                             End If
-                            If _selectionChangedHandler IsNot Nothing Then
-                                _selectionChangedHandler.Invoke()
+                            If SelectionChangedEvent IsNot Nothing Then
+                                SelectionChangedEvent.Invoke()
                             End If
                         End If
                     End If
@@ -163,12 +154,12 @@ Partial Public Class VSDataGrid
                             Exit Sub
                         End If
 
-                        If _cellMouseDownHandler IsNot Nothing Then
-                            _cellMouseDownHandler.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
+                        If ColumnHeaderLeftClickEvent IsNot Nothing Then
+                            ColumnHeaderLeftClickEvent.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
                         End If
                     ElseIf e.Button = MouseButtons.Right And e.Clicks = 1 Then
-                        If _cellMouseUpHandler IsNot Nothing Then
-                            _cellMouseUpHandler.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
+                        If ColumnHeaderRightClickEvent IsNot Nothing Then
+                            ColumnHeaderRightClickEvent.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
                         End If
                     End If
                     ' Header clicks clear the pending flag so the matching mouse-up reaches the
@@ -179,13 +170,13 @@ Partial Public Class VSDataGrid
                     SetLastColumn(-1)
                     If e.Button = MouseButtons.Left And e.Clicks = 2 Then
                         _dragPending = True
-                        If _backgroundDoubleClickHandler IsNot Nothing Then
-                            _backgroundDoubleClickHandler.Invoke()
+                        If BackgroundDoubleClickEvent IsNot Nothing Then
+                            BackgroundDoubleClickEvent.Invoke()
                         End If
                     ElseIf e.Button = MouseButtons.Right And e.Clicks = 1 Then
                         _dragPending = True
-                        If _backgroundRightClickHandler IsNot Nothing Then
-                            _backgroundRightClickHandler.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
+                        If BackgroundRightClickEvent IsNot Nothing Then
+                            BackgroundRightClickEvent.Invoke(Me, New VSCellPositionEventArgs(info.Row, info.Column, e.X, e.Y))
                         End If
                     Else
                         _dragPending = False
@@ -237,7 +228,7 @@ Partial Public Class VSDataGrid
             Exit Sub
         End If
 
-        If _showHeaderTips = False Then
+        If _showColumnHeaderToolTip = False Then
             Exit Sub
         End If
         Dim ht As DataGrid.HitTestInfo = Me.HitTest(e.X, e.Y)

@@ -65,6 +65,12 @@ Partial Public Class VSDataGrid
             Exit Do
         Loop
     End Function
+    ''' <summary>
+    ''' Returns -1 when nothing is selected or the array is empty.
+    ''' </summary>
+    Public Function GetSelection_LastRowIndex() As Integer
+        Return GetSelection_PrevRowIndex(_selectedRows.GetUpperBound(0) + 1)
+    End Function
     Public Function GetSelection_PrevRowIndex(ByVal Index As Integer) As Integer
         Dim i As Integer
         GetSelection_PrevRowIndex = -1
@@ -158,7 +164,7 @@ Partial Public Class VSDataGrid
                 e.ForeBrush = _currentRowForeBrush
                 Exit Sub
             End If
-            If Me.Item(e.Row) Then
+            If Me.MultiRowSelection(e.Row) Then
                 e.RowState = eDataGridRowState.Selected
                 e.BackBrush = _selectedRowBackBrush
                 ' Selected rows take their foreground from _rowSelectionForeColor.

@@ -3,9 +3,7 @@ Imports System.Globalization
 Partial Public Class VSDataGrid
     Inherits DataGrid
 
-    Private _processingStepHandler As VSProcessingStepEventHandler
 
-    Private _columnMovedHandler As VSGridColumnMovedEventHandler
 
     ''' <summary>
     ''' A DataView gives its visible row count, so filtered-out rows are not counted. For a DataSet,
@@ -164,6 +162,41 @@ Partial Public Class VSDataGrid
     End Function
 
     ''' <summary>
+    ''' The value of one cell as written to a sheet, by column type as in the CSV export. p_AsText
+    ''' tells whether the value must be stored as text rather than converted by the sheet.
+    ''' </summary>
+    Private Function f_Export_Format_CellInfo_of_DataTable(ByVal p_Row As Integer, ByVal p_Column As Integer, ByVal p_GridColumn As VSDataGridTextBoxColumn, ByRef p_AsText As Boolean) As Object
+        Dim value As Object = GetCellValue(_dataTable.Rows(p_Row), p_Column)
+        Dim number As Double
+
+        p_AsText = False
+        If IsDBNull(value) Then
+            Return ""
+        End If
+        Select Case p_GridColumn.ColumnType
+            Case eTextBoxColumnType.Date, eTextBoxColumnType.DateTime
+                If Not IsDate(value) OrElse CDate(value) = p_GridColumn.MinDate Then
+                    Return ""
+                End If
+                If Not String.IsNullOrEmpty(p_GridColumn.ExportFormat) Then
+                    Return CDate(value)
+                End If
+                p_AsText = True
+                Return Format(CDate(value), p_GridColumn.Format)
+            Case eTextBoxColumnType.Pourcent
+                If Double.TryParse(value.ToString(), number) Then
+                    Return number / 100
+                End If
+            Case eTextBoxColumnType.Boolean
+                Return CBool(value)
+            Case eTextBoxColumnType.String, eTextBoxColumnType.Text
+                p_AsText = True
+                Return value.ToString()
+        End Select
+        Return value
+    End Function
+
+    ''' <summary>
     ''' Two DBNull values count as equal, and exactly one DBNull counts as unequal, so DBNull never
     ''' reaches the value comparison.
     ''' </summary>
@@ -198,7 +231,7 @@ Partial Public Class VSDataGrid
         Dim args As New VSProcessingStepEventArgs(stepValue, _processingStepName)
         ' The handler is copied to a local before the Nothing check, so the invoke uses the same
         ' reference that was checked.
-        Dim handler As VSProcessingStepEventHandler = _processingStepHandler
+        Dim handler As VSProcessingStepEventHandler = ProcessingStepEvent
         If handler IsNot Nothing Then
             handler.Invoke(Me, args)
         End If
@@ -314,7 +347,7 @@ Partial Public Class VSDataGrid
                 ' Raised only after the grid has been rebound, with the original old and new
                 ' indices.
                 Dim args As New VSGridColumnMovedEventArgs(oldIndex, newIndex, 0)
-                Dim handler As VSGridColumnMovedEventHandler = _columnMovedHandler
+                Dim handler As VSGridColumnMovedEventHandler = ColumnMovedEvent
                 If handler IsNot Nothing Then
                     handler.Invoke(Me, args)
                 End If

@@ -113,6 +113,57 @@ Partial Public Class VSDataGrid
 
     End Sub
 
+    ''' <summary>
+    ''' Prints the group total row: BreakSumText and the value of the group that ends, then each
+    ''' summed column's group total, which then starts again from 0. RowY moves down by the
+    ''' height used.
+    ''' </summary>
+    Private Sub PrintGroupValue()
+
+        Dim brush As New SolidBrush(Color.Black)
+        Dim cellBounds As New Rectangle(ColumnStartX, 0, _printBounds.Width, 0)
+        Dim rowHeight As Integer
+        Dim format As New StringFormat
+        Dim column As VSDataGridTextBoxColumn
+
+        DrawRowSeparator()
+
+        cellBounds.Y = RowY
+        cellBounds.Height = CInt(CaptionFont.GetHeight(PrintArgs.Graphics))
+        format.Alignment = StringAlignment.Near
+        format.LineAlignment = StringAlignment.Near
+        format.Trimming = StringTrimming.EllipsisCharacter
+        format.FormatFlags = StringFormatFlags.NoWrap
+        PrintArgs.Graphics.DrawString(_breakSumText & " " & _previousGroupValue, HeaderFont, brush, cellBounds, format)
+        rowHeight = cellBounds.Height
+
+        cellBounds = New Rectangle(ColumnStartX, RowY, 0, 0)
+        For columnIndex As Integer = 0 To _tableStyle.GridColumnStyles.Count - 1
+            column = GetTextColumnAt(columnIndex)
+            If column IsNot Nothing Then
+                cellBounds.X = cellBounds.X + cellBounds.Width
+                If cellBounds.X > _printBounds.Right Then
+                    Exit For
+                End If
+                cellBounds.Width = column.Width
+                If cellBounds.X + cellBounds.Width > _printBounds.Right Then
+                    cellBounds.Width = _printBounds.Right - cellBounds.X
+                End If
+                If column.SumVisible Then
+                    column.PrintCell(PrintArgs.Graphics, cellBounds, _columnPositions(columnIndex), 0)
+                End If
+                If cellBounds.Height > rowHeight Then
+                    rowHeight = cellBounds.Height
+                End If
+                _columnPositions(columnIndex) = 0
+            End If
+        Next
+
+        RowY += rowHeight
+        brush.Dispose()
+
+    End Sub
+
 #End Region
 
 #Region "Export Excel"

@@ -107,7 +107,7 @@ Partial Public Class VSDataGrid
             For l_ColsRang As Integer = 0 To _tableStyle.GridColumnStyles.Count - 1
                 l_gcol = GetExportableColumn(l_ColsRang)
                 If Not l_gcol Is Nothing Then
-                    l_Value = crcDataView_GetItem(l_DataRangIdx, l_ColsRang, l_gcol, l_ForceStringData)
+                    l_Value = f_Export_Format_CellInfo_of_DataTable(l_DataRangIdx, l_ColsRang, l_gcol, l_ForceStringData)
                     l_col = l_col + 1
                     p_wks.Cells(l_TitleRow + l_DataRangIdx + 1, l_col).Value = l_Value
                 End If

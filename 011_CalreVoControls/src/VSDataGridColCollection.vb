@@ -54,6 +54,13 @@ Public Class VSDataGridViewColumnCollection
         m_DGV.Clear()
     End Sub
 #End Region
+#Region "Retrait"
+    Public Overloads Function Remove(ByVal item As VSDataGridViewColumn) As Boolean Implements System.Collections.Generic.ICollection(Of VSDataGridViewColumn).Remove
+        If Not m_DGV.Contains(item) Then Return False
+        m_DGV.Remove(item)
+        Return True
+    End Function
+#End Region
 #Region "Contient"
     Public Overloads Function Contains(ByVal item As VSDataGridViewColumn) As Boolean Implements System.Collections.Generic.ICollection(Of VSDataGridViewColumn).Contains
         Return m_DGV.Contains(item)

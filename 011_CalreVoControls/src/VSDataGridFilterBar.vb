@@ -258,7 +258,7 @@ NextColumn:
     objTB = TryCast(p_objThis, VSFilterTextBox)
 
     If Not objTB Is Nothing Then
-      If objTB.ColumnType = eFilterTextBoxColumnType.BooleanColumn Then
+      If objTB.ColumnType = eFilterTextBoxColumnType.Boolean Then
         objTB.Validate()
         Return True
       End If

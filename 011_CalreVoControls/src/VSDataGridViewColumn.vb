@@ -324,11 +324,7 @@ Public Class VSDataGridViewColumn
                     Me.DataColumnType = System.Type.GetType("System.DateTime")
                     Me.CellTemplate.Style.Format = "HH:mm"
                     Return
-                Case eTextBoxColumnType.TimeSpan
-                    Me.DataColumnType = System.Type.GetType("System.DateTime")
-                    Me.CellTemplate.Style.Format = "HH:mm"
-                    Return
-                Case eTextBoxColumnType.intTimeSpan
+                Case eTextBoxColumnType.IntTimeSpan
                     Me.DataColumnType = System.Type.GetType("System.Int32")
                     Me.CellTemplate.Style.Format = "HH:mm"
                     Return

@@ -194,7 +194,7 @@ Partial Public Class VSDataGridViewFilterBar
     Private Function CheckControl(ByVal obj As Object) As Boolean
         CheckControl = False
         Dim col As VSFilterTextBox = TryCast(obj, VSFilterTextBox)
-        If Not col Is Nothing AndAlso col.ColumnType = eFilterTextBoxColumnType.key Then
+        If Not col Is Nothing AndAlso col.ColumnType = eFilterTextBoxColumnType.Boolean Then
             col.Validate()
             Return True
         End If

@@ -44,7 +44,7 @@ Public Class VSOutlookButton
         Set(value As Boolean)
             _enabled = value
             ' Enabled and Pushed only repaint the button's own rectangle, while Visible, Text and
-            ' ImageIndex go through the bar's cjp.
+            ' ImageIndex go through the bar's RefreshLayout.
             If _bar IsNot Nothing Then _bar.Invalidate(_bounds)
         End Set
     End Property
@@ -55,7 +55,7 @@ Public Class VSOutlookButton
         End Get
         Set(value As Boolean)
             _visible = value
-            If _bar IsNot Nothing Then _bar.cjp()
+            If _bar IsNot Nothing Then _bar.RefreshLayout()
         End Set
     End Property
     <Category("Bouton"), DefaultValue(False), Description("Indicates whether the button appears in a toggled state.")> _
@@ -70,12 +70,12 @@ Public Class VSOutlookButton
     End Property
     ''' <summary>
     ''' Click is raised even when there is no bar or the button is already pushed. Only an unpushed
-    ''' button on a bar is handed to ckf.
+    ''' button on a bar is handed to PushButton.
     ''' </summary>
     Public Sub [Select]()
         If _bar IsNot Nothing Then
             If Not _pushed Then
-                _bar.ckf(Me)
+                _bar.PushButton(Me)
             End If
         End If
         RaiseEvent Click()
@@ -103,7 +103,7 @@ Public Class VSOutlookButton
         End Get
         Set(value As String)
             _text = value
-            If ParentBar IsNot Nothing Then ParentBar.cjp()
+            If ParentBar IsNot Nothing Then ParentBar.RefreshLayout()
         End Set
     End Property
     <Browsable(False)> _
@@ -119,7 +119,7 @@ Public Class VSOutlookButton
         End Get
         Set(value As Integer)
             _imageIndex = value
-            If _bar IsNot Nothing Then ParentBar.cjp()
+            If _bar IsNot Nothing Then ParentBar.RefreshLayout()
         End Set
     End Property
 End Class

@@ -46,7 +46,21 @@ Public Class VSOutlookButtonCollection : Inherits CollectionBase
         ' The bar is told only when this category is its selected one; clearing any other
         ' category leaves the bar alone.
         If mCategory.ParentBar.SelectedCategory Is mCategory Then
-            mCategory.ParentBar.cjp()
+            mCategory.ParentBar.RefreshLayout()
+        End If
+    End Sub
+
+    Public Function Add(ByVal Button As VSOutlookButton) As Integer
+        Insert(List.Count, Button)
+        Return List.Count - 1
+    End Function
+
+    Public Sub Insert(ByVal Index As Integer, ByVal Button As VSOutlookButton)
+        List.Insert(Index, Button)
+        Button.ParentCategory = mCategory
+        Button.ParentBar = mOutlookBar
+        If mOutlookBar IsNot Nothing AndAlso mOutlookBar.SelectedCategory Is mCategory Then
+            mOutlookBar.RefreshLayout()
         End If
     End Sub
 
@@ -60,7 +74,7 @@ Public Class VSOutlookButtonCollection : Inherits CollectionBase
 
         If mCategory.ParentBar Is Nothing Then Exit Sub
         If mCategory.ParentBar.SelectedCategory Is mCategory Then
-            mCategory.ParentBar.cjp()
+            mCategory.ParentBar.RefreshLayout()
         End If
     End Sub
 

@@ -39,7 +39,7 @@ Imports System.ComponentModel
             End If
             mButtonSpacing = Value
             If mOutlookBar Is Nothing Then Exit Property
-            mOutlookBar.cjp()
+            mOutlookBar.RefreshLayout()
         End Set
     End Property
 
@@ -83,7 +83,7 @@ Imports System.ComponentModel
             ' Rebuilt at once because the alignment and wrapping depend on the layout type.
             ResetStringFormat()
             If mOutlookBar Is Nothing Then Exit Property
-            mOutlookBar.cjp()
+            mOutlookBar.RefreshLayout()
         End Set
     End Property
 
@@ -105,7 +105,7 @@ Imports System.ComponentModel
         Set(ByVal Value As String)
             mText = Value
             If ParentBar Is Nothing Then Exit Property
-            ' Unlike the other setters this does not call cjp; only the category's own item
+            ' Unlike the other setters this does not call RefreshLayout; only the category's own item
             ' area is repainted.
             ParentBar.Invalidate(_itemBounds)
         End Set
@@ -118,7 +118,7 @@ Imports System.ComponentModel
         Set(ByVal Value As Boolean)
             mVisible = Value
             If mOutlookBar Is Nothing Then Exit Property
-            mOutlookBar.cjp()
+            mOutlookBar.RefreshLayout()
         End Set
     End Property
 

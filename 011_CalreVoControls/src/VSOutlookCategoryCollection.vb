@@ -69,6 +69,18 @@ Partial Public Class VSOutlookCategoryCollection : Inherits CollectionBase
     ''' </summary>
     ''' <param name="Category">The object to locate in the collection.</param>
     ''' <returns>True if the category is contained in the collection; otherwise, false.</returns>
+    Public Sub Insert(ByVal Index As Integer, ByVal Category As VSOutlookCategory)
+        List.Insert(Index, Category)
+        Category.ParentBar = mOutlookBar
+        If mOutlookBar IsNot Nothing Then mOutlookBar.RefreshLayout()
+    End Sub
+
+    Public Sub Remove(ByVal Category As VSOutlookCategory)
+        List.Remove(Category)
+        Category.ParentBar = Nothing
+        If mOutlookBar IsNot Nothing Then mOutlookBar.RefreshLayout()
+    End Sub
+
     Public Function Contains(ByVal Category As VSOutlookCategory) As Boolean
         Return List.Contains(Category)
     End Function

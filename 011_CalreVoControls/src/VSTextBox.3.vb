@@ -285,7 +285,7 @@ Partial Public Class VSTextBox
                 If _readOnly = True Then
                     ' The handler is copied to a local before the Nothing test so the test and the
                     ' call use the same delegate.
-                    Dim lcn As EventHandler = _enterHandler
+                    Dim lcn As EventHandler = LeftButtonClickEvent
                     If lcn Is Nothing Then Exit Sub
                     lcn.Invoke(Me, New EventArgs)
                 Else
@@ -293,7 +293,7 @@ Partial Public Class VSTextBox
                         InnerBox.Focus()
                     Else
                         ParseText(InnerBox.Text)
-                        Dim lcn As EventHandler = _enterHandler
+                        Dim lcn As EventHandler = LeftButtonClickEvent
                         If lcn Is Nothing Then Exit Sub
                         lcn.Invoke(Me, New EventArgs)
                     End If
@@ -307,7 +307,7 @@ Partial Public Class VSTextBox
         If _hasSecondaryButton = True Then
             If _fourthButtonVisible = True Then
                 If _readOnly = True Then
-                    Dim lcn As EventHandler = _leaveHandler
+                    Dim lcn As EventHandler = RightButtonClickEvent
                     If lcn Is Nothing Then Exit Sub
                     lcn.Invoke(Me, New EventArgs)
                 Else
@@ -315,7 +315,7 @@ Partial Public Class VSTextBox
                         InnerBox.Focus()
                     Else
                         ParseText(InnerBox.Text)
-                        Dim lcn As EventHandler = _leaveHandler
+                        Dim lcn As EventHandler = RightButtonClickEvent
                         If lcn Is Nothing Then Exit Sub
                         lcn.Invoke(Me, New EventArgs)
                     End If
@@ -329,7 +329,7 @@ Partial Public Class VSTextBox
         If _hasTertiaryButton = True Then
             If _isThirdEnabled = True Then
                 If _readOnly = True Then
-                    Dim lcn As EventHandler = _rbtn2ClickHandler
+                    Dim lcn As EventHandler = RightButton2ClickEvent
                     If lcn Is Nothing Then Exit Sub
                     lcn.Invoke(Me, New EventArgs)
                 Else
@@ -337,7 +337,7 @@ Partial Public Class VSTextBox
                         InnerBox.Focus()
                     Else
                         ParseText(InnerBox.Text)
-                        Dim lcn As EventHandler = _rbtn2ClickHandler
+                        Dim lcn As EventHandler = RightButton2ClickEvent
                         If lcn Is Nothing Then Exit Sub
                         lcn.Invoke(Me, New EventArgs)
                     End If

@@ -41,7 +41,7 @@ Partial Public Class VSTextBox
                 Catch
                     Me.SetValue(0)
                 End Try
-            Case eTextBoxDataType.Decimal, eTextBoxDataType.DoubleDecimal
+            Case eTextBoxDataType.Decimal
                 'try to set value
                 Try
                     Me.SetValue(CDbl(Value))

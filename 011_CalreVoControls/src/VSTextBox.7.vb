@@ -258,9 +258,9 @@ Partial Public Class VSTextBox
                 If e.Cancel Then Exit Sub
 
                 ' Si l'on ne doit pas annuler l'événement courant, on déclenche la routine 
-                ' traitant l'événement Validating_Manuel associé au contrôle d'origine
+                ' traitant l'événement ValidatingValue associé au contrôle d'origine
                 r = New VSCancelEventArgs(e.Cancel, message)
-                RaiseEvent Validating_Manuel(Me, r)
+                RaiseEvent ValidatingValue(Me, r)
                 e.Cancel = r.Cancel
             End If
         End If
@@ -282,6 +282,15 @@ Partial Public Class VSTextBox
         ' DBNull from the data source is shown as empty text.
         If IsDBNull(e.Value) Then e.Value = ""
 
+    End Sub
+
+    Private Sub MyIntegerConvert(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+        ' DBNull from the data source becomes 0, which then follows the zero display rule.
+        If IsDBNull(e.Value) Then e.Value = 0
+    End Sub
+
+    Private Sub MyDecimalConvert(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+        If IsDBNull(e.Value) Then e.Value = 0D
     End Sub
 
     Private Sub IgnoreConvert(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)

@@ -48,7 +48,7 @@ Partial Public Class VSTextBox
     End Sub
 
     Private Sub MoveCaretToEnd(ByVal c As Object, ByVal e As EventArgs) Handles InnerBox.GotFocus
-        If _dataType = eTextBoxDataType.Normal Then
+        If _dataType = eTextBoxDataType.String Then
             InnerBox.SelectionStart = InnerBox.Text.Length
             InnerBox.SelectionLength = 0
         End If
@@ -77,11 +77,11 @@ Partial Public Class VSTextBox
         Dim handler As EventHandler
 
         ' Only Normal data types update the plain text and raise the text-changed handler.
-        If _dataType = eTextBoxDataType.Normal Then
+        If _dataType = eTextBoxDataType.String Then
             SetPlainText(InnerBox.Text)
 
             ' The handler is copied first so the null check and the call use the same delegate.
-            handler = _textChangedHandler
+            handler = TextChangedEvent
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If

@@ -73,16 +73,12 @@ Partial Public Class VSTextBox
     Private _contextMenu As ContextMenuStrip         ' Short cut menu
     Private _toolTipText As String = String.Empty
     Private Const _defaultTimeout As Integer = 2500
-    Private _enterHandler As EventHandler
-    Private _leaveHandler As EventHandler
-    Private _rbtn2ClickHandler As EventHandler
     Private _keyPressHandler As KeyPressEventHandler
     Private _keyDownHandler As KeyEventHandler
     Private _keyUpHandler As KeyEventHandler
     Private _validatingHandler As CancelEventHandler
     Private _customCancelHandler As VSCancelEventHandler
     Private _validatedHandler As EventHandler
-    Private _textChangedHandler As EventHandler
 
 #End Region ' Private Member
 
@@ -98,6 +94,20 @@ Partial Public Class VSTextBox
     End Sub
 
 #End Region
+
+    Private Sub InitializeComponent()
+        _components = New System.ComponentModel.Container()
+        Me.InnerBox = New System.Windows.Forms.TextBox()
+        Me.SuspendLayout()
+        Me.InnerBox.Location = New System.Drawing.Point(0, 0)
+        Me.InnerBox.Name = "InnerBox"
+        Me.InnerBox.Size = New System.Drawing.Size(100, 20)
+        Me.InnerBox.TabIndex = 0
+        Me.Controls.Add(Me.InnerBox)
+        Me.Name = "VSTextBox"
+        Me.Size = New System.Drawing.Size(200, 20)
+        Me.ResumeLayout(False)
+    End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing AndAlso _components IsNot Nothing Then

@@ -184,7 +184,7 @@ Partial Public Class VsCodeLibellePicker
         ' test and the call cannot leave a null reference. Only TypeString data triggers the
         ' update and notification.
         Dim MesEventHandler As System.EventHandler
-        If Me._dataType = eTextBoxDataType.TypeString Then
+        If Me._dataType = eTextBoxDataType.String Then
             Me.ApplyCodeText(Me.CodeTextBox.Text)
             MesEventHandler = Me._dataTypeChanged
             If MesEventHandler IsNot Nothing Then
@@ -198,7 +198,7 @@ Partial Public Class VsCodeLibellePicker
         Me._codeTextFocused = False
     End Sub
 
-    Private Sub ActivateCodeMode(ByVal c As Object, ByVal e As EventArgs) Handles LibelleTextBox.GotFocus
+    Private Sub ActivateCodeMode(ByVal c As Object, ByVal e As EventArgs) Handles LabelTextBox.GotFocus
         ' _isCodeChanged stays true only while the label box has focus; leaving it clears the
         ' flag.
         Me._isCodeChanged = True
@@ -208,7 +208,7 @@ Partial Public Class VsCodeLibellePicker
         End If
     End Sub
 
-    Private Sub ActivateLibelleMode(ByVal c As Object, ByVal e As EventArgs) Handles LibelleTextBox.Click
+    Private Sub ActivateLibelleMode(ByVal c As Object, ByVal e As EventArgs) Handles LabelTextBox.Click
         Me._isCodeChanged = True
         If Me._autoCheck Then
             Me._checkedOnFocus = True
@@ -216,11 +216,11 @@ Partial Public Class VsCodeLibellePicker
         End If
     End Sub
 
-    Private Sub OnLibelleLeave(ByVal c As Object, ByVal e As EventArgs) Handles LibelleTextBox.Leave
+    Private Sub OnLibelleLeave(ByVal c As Object, ByVal e As EventArgs) Handles LabelTextBox.Leave
         Me._isCodeChanged = False
     End Sub
 
-    Private Sub HandleKeyDown2(ByVal c As Object, ByVal e As KeyEventArgs) Handles CodeTextBox.KeyDown, LibelleTextBox.KeyDown
+    Private Sub HandleKeyDown2(ByVal c As Object, ByVal e As KeyEventArgs) Handles CodeTextBox.KeyDown, LabelTextBox.KeyDown
         Select Case e.KeyCode
 
             Case Keys.F7

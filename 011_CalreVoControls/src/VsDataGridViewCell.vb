@@ -151,7 +151,7 @@ Public Class VsDataGridViewCell
             cs.ForeColor = VsDataGridView.DefaultCellStyle.SelectionForeColor
         End If
         VsDataGridView.getCellFormat(Me, ColumnIndex, rowIndex, value, cs, advancedBorderStyle, cellState)
-        If (OwningColumn.BackgroundColorType = eDataGridViewColorType.CellDefine) Then
+        If (OwningColumn.BackgroundColorType = VSDataGridViewBackGroundColorType.CellDefine) Then
             Dim val As Object = Nothing
             Dim cl As Color
             If (OwningColumn.BackgroundColorReference = VSDataGridViewBackGroundColorReference.Column) Then

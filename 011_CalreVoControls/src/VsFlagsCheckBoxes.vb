@@ -1,5 +1,5 @@
 Option Explicit On
-Imports System.Windows.Forms
+
 Imports System.collections.generic
 
 Partial Public Class VsFlagsCheckBoxes

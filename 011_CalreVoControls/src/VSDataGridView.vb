@@ -1,0 +1,4 @@
+Public Class VSDataGridView
+    Inherits DataGridView
+
+End Class
