@@ -226,6 +226,15 @@ Public Class FormFormat
         End Set
     End Property
 
+    Private WriteOnly Property IsDecimal() As Boolean
+        Set(ByVal value As Boolean)
+            ' Same controls as IsInteger: the decimal places count is shown with the sample.
+            IsDT = Not value
+            lblPostfixZero.Visible = value
+            nudPostfixZero.Visible = value
+        End Set
+    End Property
+
     Private WriteOnly Property IsNumber() As Boolean
         Set(ByVal value As Boolean)
             lblPostfixZero.Visible = value

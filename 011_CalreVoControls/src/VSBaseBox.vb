@@ -23,6 +23,17 @@ Partial Public Class VSBaseBox
 
         Return retval
     End Function
+    ''' <summary>
+    ''' Takes the position, size, selection state and colours of p_Source.
+    ''' </summary>
+    Public Sub Copy(ByVal p_Source As VSBaseBox)
+        Me._rect = p_Source._rect
+        Me._selected = p_Source._selected
+        Me._backcolor = p_Source._backcolor
+        Me._bordercolor = p_Source._bordercolor
+        Me._selectionbordercolor = p_Source._selectionbordercolor
+        Me._containerbackcolor = p_Source._containerbackcolor
+    End Sub
     Public Property SelectedBorderColor() As Color
         Get
             Return Me._selectionbordercolor

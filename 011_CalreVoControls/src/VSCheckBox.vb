@@ -34,6 +34,33 @@ Public Class VSCheckBox
 
     End Sub
 
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.CheckBoxControl = New System.Windows.Forms.CheckBox()
+        Me.SuspendLayout()
+        Me.CheckBoxControl.AutoCheck = False
+        Me.CheckBoxControl.Location = New System.Drawing.Point(2, 1)
+        Me.CheckBoxControl.Name = "CheckBoxControl"
+        Me.CheckBoxControl.Size = New System.Drawing.Size(20, 18)
+        Me.CheckBoxControl.TabIndex = 0
+        Me.Controls.Add(Me.CheckBoxControl)
+        Me.Name = "VSCheckBox"
+        Me.Size = New System.Drawing.Size(150, 20)
+        Me.ResumeLayout(False)
+    End Sub
+
+    ''' <summary>
+    ''' Self-drawn label, left-aligned and centred vertically, as the properties declare.
+    ''' </summary>
+    Private Sub InitializeControl()
+        Me.SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer, True)
+        colorManager = New VSColorManager()
+        sf = New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
+        m_LabelAlignment = StringAlignment.Near
+        m_Line_Color = SystemColors.Window
+        m_ReadOnlyColor = Color.Black
+    End Sub
+
 #Region " methodes "
 
 
@@ -419,9 +446,9 @@ Public Property [ReadOnly]() As Boolean
     Dim LabelBindingBehavior As Binding
 
     Public Sub BindData(ByVal DataSource As Object, ByVal DataMember As String)
-        ' The binding targets Text rather than Checked. The Format and Parse handlers convert
-        ' between stored values and Boolean.
-        LabelBindingBehavior = New Binding("Text", DataSource, DataMember)
+        ' The binding targets Checked. The Format and Parse handlers convert between stored
+        ' values and Boolean.
+        LabelBindingBehavior = New Binding("Checked", DataSource, DataMember)
         Me.DataBindings.Add(LabelBindingBehavior)
         AddHandler LabelBindingBehavior.Format, New ConvertEventHandler(AddressOf Me.CustomFormatFunction)
         AddHandler LabelBindingBehavior.Parse, New ConvertEventHandler(AddressOf Me.CustomParseFunction)

@@ -248,10 +248,10 @@ Partial Public Class VsCodeLibellePicker
                 ' is rejected like any other unparsable text.
                 t_Valeur = Long.Parse(p_Text, Globalization.NumberStyles.AllowThousands Or Globalization.NumberStyles.AllowLeadingSign)
             Catch ex As Exception
-                ' On every rejection the whole text is selected and i_Mettre_A_Jour_Selecteur(1)
+                ' On every rejection the whole text is selected and ShowValidationError(1)
                 ' is called, so the next keystroke replaces the entry.
                 CodeTextBox.Select(0, CodeTextBox.Text.Length)
-                i_Mettre_A_Jour_Selecteur(1)
+                ShowValidationError(1)
                 Return False
             End Try
         End If
@@ -265,7 +265,7 @@ Partial Public Class VsCodeLibellePicker
                 t_Valide = True
             Else
                 CodeTextBox.Select(0, CodeTextBox.Text.Length)
-                i_Mettre_A_Jour_Selecteur(1)
+                ShowValidationError(1)
                 Return False
             End If
         ElseIf t_Valeur < _decimalPlaces Or t_Valeur > _integerDigits Then
@@ -277,7 +277,7 @@ Partial Public Class VsCodeLibellePicker
 
         If t_Valide = False Then
             CodeTextBox.Select(0, CodeTextBox.Text.Length)
-            i_Mettre_A_Jour_Selecteur(1)
+            ShowValidationError(1)
             Return False
         End If
 
@@ -304,7 +304,7 @@ Partial Public Class VsCodeLibellePicker
                 t_Valeur = Double.Parse(p_Text, Globalization.NumberStyles.AllowThousands Or Globalization.NumberStyles.AllowDecimalPoint Or Globalization.NumberStyles.AllowLeadingSign)
             Catch ex As Exception
                 CodeTextBox.Select(0, CodeTextBox.Text.Length)
-                i_Mettre_A_Jour_Selecteur(1)
+                ShowValidationError(1)
                 Return False
             End Try
         End If
@@ -316,7 +316,7 @@ Partial Public Class VsCodeLibellePicker
                 t_Valide = True
             Else
                 CodeTextBox.Select(0, CodeTextBox.Text.Length)
-                i_Mettre_A_Jour_Selecteur(1)
+                ShowValidationError(1)
                 Return False
             End If
         ElseIf t_Valeur < _decimalPlaces Or t_Valeur > _integerDigits Then
@@ -328,12 +328,45 @@ Partial Public Class VsCodeLibellePicker
 
         If t_Valide = False Then
             CodeTextBox.Select(0, CodeTextBox.Text.Length)
-            i_Mettre_A_Jour_Selecteur(1)
+            ShowValidationError(1)
             Return False
         End If
 
         Return True
     End Function
+    ''' <summary>
+    ''' Error message of a refused entry: code 1 for a value out of MinValue..MaxValue or not a
+    ''' number of the type. The shared Msg_MinMax and Msg_IncorrectValue texts are shown.
+    ''' </summary>
+    Private Sub ShowValidationError(ByVal p_Code As Integer)
+        Dim message As String = If(p_Code = 1 AndAlso _defaultLabelText.Length > 0, _defaultLabelText, _defaultCodeText)
+        If message.Length = 0 Then
+            message = _decimalPlaces.ToString() & " - " & _integerDigits.ToString()
+        End If
+        MsgBox(message, MsgBoxStyle.Exclamation, LabelText)
+    End Sub
+
+    ''' <summary>
+    ''' Stores a checked entry as the value, formatted by the data type.
+    ''' </summary>
+    Private Sub f_ChangeValueAfterValidation(ByVal p_Text As String)
+        Select Case _dataType
+            Case eTextBoxDataType.Integer : g_Verifier_Caractere_Autorise_Integer(g_RetirerCaractereNonNumerique(p_Text))
+            Case eTextBoxDataType.Decimal : g_Verifier_Caractere_Autorise_Decimal(g_RetirerCaractereNonNumerique(p_Text))
+            Case eTextBoxDataType.MinTimeSpan : g_Verifier_Caractere_Autorise_MinTtimeSpan(p_Text)
+            Case Else
+                If _BoxText <> p_Text Then BoxText = p_Text
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Text set from code: stored as a checked entry, then its label is looked up.
+    ''' </summary>
+    Private Sub i_Definir_Texte(ByVal p_Text As String)
+        f_ChangeValueAfterValidation(p_Text)
+        LookupLabel()
+    End Sub
+
     ''' <summary>
     ''' Vérifie que la chaine de caractère corresponde à un TimeSpan.
     ''' </summary>

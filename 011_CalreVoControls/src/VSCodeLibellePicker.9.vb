@@ -5,14 +5,6 @@ Partial Public Class VsCodeLibellePicker
 
     Dim nfi As System.Globalization.NumberFormatInfo
 
-    Private _enterHandler As System.EventHandler
-    Private _rightButton2ClickHandler As RightButton2ClickEventHandler
-    Private _keyPressHandler As System.Windows.Forms.KeyPressEventHandler
-    Private _keyDownHandler As System.Windows.Forms.KeyEventHandler
-    Private _keyUpHandler As System.Windows.Forms.KeyEventHandler
-    Private _validatingHandler As System.ComponentModel.CancelEventHandler
-    Private _validatedHandler As System.EventHandler
-    Private _codeDisplayHandler As Affiche_CodeEventHandler
 
 #Region "Affichages"
 
@@ -47,6 +39,26 @@ Partial Public Class VsCodeLibellePicker
     End Sub
 
 #End Region
+
+    ''' <summary>
+    ''' Draws the caption in the room left of the code box (or of the left image), underlined in
+    ''' LineColor when LabelUnderLine is set.
+    ''' </summary>
+    Private Sub AffichageDetail(ByVal g As Graphics)
+        If _isSelectionLocked Then Exit Sub
+        Dim right As Integer = If(_imageVisible, _leftButtonBounds.Left, CodeTextBox.Left)
+        Dim area As New Rectangle(If(_isChecked, SelectRadioButton.Right, 0), 0, 0, Me.Height)
+        area.Width = Math.Max(0, right - area.X)
+        _stringFormat.Alignment = _labelAlign
+        Using brush As New SolidBrush(If(Me.Enabled, Me.ForeColor, SystemColors.GrayText))
+            g.DrawString(_defaultText, Me.Font, brush, area, _stringFormat)
+        End Using
+        If _hasHighlight Then
+            Using pen As New Pen(_backgroundColor)
+                g.DrawLine(pen, area.Left, Me.Height - 1, area.Right, Me.Height - 1)
+            End Using
+        End If
+    End Sub
 
 #Region "Evènements"
 
@@ -119,12 +131,12 @@ Partial Public Class VsCodeLibellePicker
                     _isFiltering = False
                     Me.Invalidate(_leftButtonBounds)
                     If _isBrowseMode = True Then
-                        If Not (_enterHandler Is Nothing) Then
-                            _enterHandler.Invoke(Me, New EventArgs())
+                        If Not (LeftButtonClickEvent Is Nothing) Then
+                            LeftButtonClickEvent.Invoke(Me, New EventArgs())
                         End If
                         ' Evènement Code/libellé choisi
-                        If Not (_codeDisplayHandler Is Nothing) Then
-                            _codeDisplayHandler.Invoke(Me, New eventCodeLibelle(Me.GetCode, Me.GetLibelle))
+                        If Not (Affiche_CodeEvent Is Nothing) Then
+                            Affiche_CodeEvent.Invoke(Me, New eventCodeLibelle(Me.GetCode, Me.GetLibelle))
                         End If
                     Else
                         ' Outside browse mode the typed code must pass validation and be stored
@@ -132,12 +144,12 @@ Partial Public Class VsCodeLibellePicker
                         ' invoked.
                         If Me.f_Valider_Saisie(Me.CodeTextBox.Text) Then
                             Me.f_ChangeValueAfterValidation(Me.CodeTextBox.Text)
-                            If Not (_enterHandler Is Nothing) Then
-                                _enterHandler.Invoke(Me, New EventArgs())
+                            If Not (LeftButtonClickEvent Is Nothing) Then
+                                LeftButtonClickEvent.Invoke(Me, New EventArgs())
                             End If
                             ' Evènement Code/libellé choisi
-                            If Not (_codeDisplayHandler Is Nothing) Then
-                                _codeDisplayHandler.Invoke(Me, New eventCodeLibelle(Me.GetCode, Me.GetLibelle))
+                            If Not (Affiche_CodeEvent Is Nothing) Then
+                                Affiche_CodeEvent.Invoke(Me, New eventCodeLibelle(Me.GetCode, Me.GetLibelle))
                             End If
                         Else
                             Me.CodeTextBox.Focus()
@@ -165,14 +177,14 @@ Partial Public Class VsCodeLibellePicker
                             _isButton2Pressed = False
                             Me.Invalidate(_clientBounds)
                             If _isBrowseMode = True Then
-                                If Not (_rightButton2ClickHandler Is Nothing) Then
-                                    _rightButton2ClickHandler.Invoke()
+                                If Not (RightButton2ClickEvent Is Nothing) Then
+                                    RightButton2ClickEvent.Invoke()
                                 End If
                             Else
                                 If Me.f_Valider_Saisie(Me.CodeTextBox.Text) Then
                                     Me.f_ChangeValueAfterValidation(Me.CodeTextBox.Text)
-                                    If Not (_rightButton2ClickHandler Is Nothing) Then
-                                        _rightButton2ClickHandler.Invoke()
+                                    If Not (RightButton2ClickEvent Is Nothing) Then
+                                        RightButton2ClickEvent.Invoke()
                                     End If
                                 Else
                                     Me.CodeTextBox.Focus()
@@ -220,8 +232,8 @@ Partial Public Class VsCodeLibellePicker
     ''' KeyPress that follows this same key.
     ''' </summary>
     Private Sub HandleKeyDown(ByVal c As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CodeTextBox.KeyDown
-        If Not (_keyDownHandler Is Nothing) Then
-            _keyDownHandler.Invoke(Me, e)
+        If Not (KeyDownEvent Is Nothing) Then
+            KeyDownEvent.Invoke(Me, e)
         End If
         If e.Handled = True Then
             Exit Sub
@@ -328,8 +340,8 @@ Partial Public Class VsCodeLibellePicker
 
         ' The outside handler only sees characters that survived the type filter, including the
         ' swapped decimal separator.
-        If Not (_keyPressHandler Is Nothing) Then
-            _keyPressHandler.Invoke(Me, e)
+        If Not (KeyPressEvent Is Nothing) Then
+            KeyPressEvent.Invoke(Me, e)
         End If
     End Sub
 
@@ -343,8 +355,8 @@ Partial Public Class VsCodeLibellePicker
                 e.Handled = True
                 Exit Sub
         End Select
-        If Not (_keyUpHandler Is Nothing) Then
-            _keyUpHandler.Invoke(Me, e)
+        If Not (KeyUpEvent Is Nothing) Then
+            KeyUpEvent.Invoke(Me, e)
         End If
     End Sub
 
@@ -357,8 +369,8 @@ Partial Public Class VsCodeLibellePicker
             If f_Valider_Saisie(Me.CodeTextBox.Text) Then
                 Call LookupLabel()
                 If _hasCustomValidation Then
-                    If Not (_validatingHandler Is Nothing) Then
-                        _validatingHandler.Invoke(Me, e)
+                    If Not (ValidatingEvent Is Nothing) Then
+                        ValidatingEvent.Invoke(Me, e)
                     End If
                 Else
                     e.Cancel = True
@@ -377,8 +389,8 @@ Partial Public Class VsCodeLibellePicker
         _entryValidated = True
         Me.f_Afficher_Valeur()
         Me.f_ChangeValueAfterValidation(Me.CodeTextBox.Text)
-        If Not (_validatedHandler Is Nothing) Then
-            _validatedHandler.Invoke(Me, e)
+        If Not (ValidatedEvent Is Nothing) Then
+            ValidatedEvent.Invoke(Me, e)
         End If
     End Sub
 

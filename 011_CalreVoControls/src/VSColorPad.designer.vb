@@ -19,4 +19,21 @@ Partial Class VSColorPad
 
   Private WithEvents ColorToolStrip As System.Windows.Forms.ToolStrip
 
+  Private Sub InitializeComponent()
+    Me.components = New System.ComponentModel.Container()
+    Me.ColorToolStrip = New System.Windows.Forms.ToolStrip()
+    Me.SuspendLayout()
+    Me.ColorToolStrip.Dock = System.Windows.Forms.DockStyle.None
+    Me.ColorToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+    Me.ColorToolStrip.Location = New System.Drawing.Point(100, 0)
+    Me.ColorToolStrip.Name = "ColorToolStrip"
+    Me.ColorToolStrip.RenderMode = System.Windows.Forms.ToolStripRenderMode.System
+    Me.ColorToolStrip.TabIndex = 0
+    Me.Controls.Add(Me.ColorToolStrip)
+    Me.Name = "VSColorPad"
+    Me.Size = New System.Drawing.Size(200, 25)
+    Me.ResumeLayout(False)
+    Me.PerformLayout()
+  End Sub
+
 End Class

@@ -171,6 +171,27 @@ Public Class VSColorPad
     InitializeColorPad()
   End Sub
 
+  ''' <summary>
+  ''' The colour button goes in the tool strip with its default palette; the caption is drawn
+  ''' left-aligned and centred vertically.
+  ''' </summary>
+  Private Sub InitializeColorPad()
+    sf = New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
+    sc = StringAlignment.Near
+    lnc = SystemColors.Window
+    ColorToolStrip.Items.Add(tcp)
+    AddHandler tcp.ColorClick, AddressOf tcp_ColorClick
+    InitializeColorPicker()
+    SelectedColorARGB = 16777215
+  End Sub
+
+  Public Sub BindData(ByVal DataSource As Object, ByVal DataMember As String)
+    _BindData = New Binding("SelectedColorARGB", DataSource, DataMember)
+    Me.DataBindings.Add(_BindData)
+    AddHandler _BindData.Format, AddressOf Convir_DataBinding
+    AddHandler _BindData.Parse, AddressOf Convert_BindingComplete
+  End Sub
+
   Private Sub InitializeColorPicker()
     tcp.RowCount = 3
     tcp.ColumnCount = 4

@@ -152,7 +152,7 @@ Partial Public Class VSColorSplitButton
         Return img
     End Function
     Public Overrides Sub BindData(ByVal DataSource As Object, ByVal DataMember As String)
-        Me._BindData = New Binding("SelectedColorAsARGB", DataSource, DataMember)
+        Me._BindData = New Binding("SelectedColorARGB", DataSource, DataMember)
         Me.DataBindings.Add(_BindData)
         AddHandler Me._BindData.Format, AddressOf _BindData_Format
         AddHandler Me._BindData.Parse, AddressOf _BindData_Parse
@@ -176,6 +176,14 @@ Partial Public Class VSColorSplitButton
     End Sub
     Public Sub AddDefaultColorItem(ByVal p_colorARGB As Integer, ByVal p_LabelText As String)
         AddDefaultColorItem(Color.FromArgb(p_colorARGB), p_LabelText)
+    End Sub
+    ''' <summary>
+    ''' Adds a first menu item that stands for "no colour chosen", shown with p_color.
+    ''' </summary>
+    Public Sub AddDefaultColorItem(ByVal p_color As Color, ByVal p_LabelText As String)
+        Me._DefaultColor = p_color
+        Me._DefaultItemText = p_LabelText
+        Me._stateSelected = True
     End Sub
     Public Sub AddCustomColorItem(ByVal p_LabelText As String)
         Me._addCustomColor = True

@@ -814,6 +814,19 @@ Public Class VSComboBox
     ''' Both pop-up positions use the button rectangles from the last paint, so they are empty
     ''' until the control has painted with that button visible.
     ''' </summary>
+    ''' <summary>
+    ''' The pop-up opens at the button's top-left corner, in screen coordinates, pulled back so
+    ''' it stays inside the working area.
+    ''' </summary>
+    Private Function f_Calculer_PopUp_Location(ByVal FormSize As Size, ByVal BtnBounds As Rectangle) As Point
+        Dim screenBounds As Rectangle = Me.RectangleToScreen(BtnBounds)
+        Dim workingArea As Rectangle = SystemInformation.WorkingArea
+        Dim location As Point
+        location.X = If(screenBounds.Left + FormSize.Width > workingArea.Width, workingArea.Width - FormSize.Width, screenBounds.Left)
+        location.Y = If(screenBounds.Top + FormSize.Height > workingArea.Height, workingArea.Height - FormSize.Height, screenBounds.Top)
+        Return location
+    End Function
+
     Public Function Get_LeftPopUp_Location(ByVal FormSize As Size) As Point
         Return f_Calculer_PopUp_Location(FormSize, ButtonLeft_Rect)
     End Function

@@ -405,6 +405,19 @@ Partial Public Class VSCustomTabControl
         End If
     End Sub
 
+    Private Sub ColorTabDefault(ByVal g As Graphics, ByVal index As Integer, ByVal path As GraphicsPath)
+        Using b As New SolidBrush(If(index = Me.SelectedIndex, SystemColors.ControlLightLight, SystemColors.Control))
+            g.FillPath(b, path)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A hidden page keeps its place in TabPages; only its tab stops being painted.
+    ''' </summary>
+    Private Sub TabControl_VisibilityChange(ByRef sender As Object, ByVal p_blnVisible As Boolean)
+        Me.Invalidate()
+    End Sub
+
     Private Sub ColorTabWindowsThemed(ByVal g As Graphics, ByVal index As Integer, ByVal path As GraphicsPath)
         Dim tabrect As Rectangle = Me.GetTabRect(index)
         Dim myBrush As Brush

@@ -29,6 +29,15 @@ Partial Public Class VSDataGridFilterBar
   Public Event FilterChanged()
 
   ''' <summary>
+  ''' The bar starts with no box and no filter, until a grid is attached.
+  ''' </summary>
+  Private Sub InitializeFilterBar()
+    ReDim marrFilterTextBoxes(-1)
+    mstrFilter = ""
+    mfSyntaxError = False
+  End Sub
+
+  ''' <summary>
   ''' Setting Nothing removes all boxes. Setting a grid rebuilds them for its first table style.
   ''' </summary>
   <System.ComponentModel.DefaultValue(GetType(VSDataGrid), Nothing)> Public Property DataGrid() As VSDataGrid

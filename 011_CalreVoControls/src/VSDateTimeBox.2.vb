@@ -508,6 +508,17 @@ Partial Public Class VSDateTimeBox
 
     End Sub
 
+    ''' <summary>
+    ''' Sets the display formats and the time input pattern of the data type.
+    ''' </summary>
+    Private Sub ApplyBoxDataType()
+        _dateFormat = "dd/MM/yyyy"
+        _timeFormat = "HH:mm"
+        _dateFormat2 = _dateFormat & " " & _timeFormat
+        ' Hours and minutes, written 9:30, 930 or 9, or minutes alone after the separator.
+        _inputPattern = New System.Text.RegularExpressions.Regex("^\s*(?<heures>\d{1,4}(:\d{0,2})?)?\s*(?<minutes>:\d{1,2})?\s*$")
+    End Sub
+
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
             If _components IsNot Nothing Then

@@ -184,7 +184,7 @@ Partial Public Class VSDateTimeBox
             Me.UpdateTextBoxes()
             ' The delegate is copied first so a handler removed after the check cannot leave it
             ' Nothing at Invoke.
-            Dim kebk2 As EventHandler = Me._dateChangedHandler
+            Dim kebk2 As EventHandler = Me.DateChangedEvent
             If kebk2 IsNot Nothing Then
                 kebk2.Invoke(Me, New EventArgs)
             End If

@@ -99,7 +99,7 @@ Partial Public Class VSDateTimeBox
             newDate = baseDate.AddMinutes(minutes)
         ElseIf Me.DateTextBox.Text.Trim.Length > 0 Then
             Try
-                bio()
+                CompleteDateText()
                 newDate = DateTime.Parse(Me.DateTextBox.Text, Me._dateFormatInfo, System.Globalization.DateTimeStyles.AllowWhiteSpaces)
             Catch ex As Exception
                 Me.DateTextBox.Select(0, Me.DateTextBox.Text.Length)
@@ -139,6 +139,26 @@ Partial Public Class VSDateTimeBox
         isValid = True
         Return isValid
     End Function
+
+    ''' <summary>
+    ''' Completes a date typed in short form before it is parsed: digits alone are split into day,
+    ''' month and year (0512, 051224, 05122024), and a day and month alone get the current year.
+    ''' </summary>
+    Private Sub CompleteDateText()
+        Dim text As String = Me.DateTextBox.Text.Trim
+        Dim separator As String = Me._dateFormatInfo.DateSeparator
+        If text.Length > 0 AndAlso text.All(AddressOf Char.IsDigit) Then
+            Select Case text.Length
+                Case 4
+                    text = text.Substring(0, 2) & separator & text.Substring(2, 2) & separator & Today.Year
+                Case 6, 8
+                    text = text.Substring(0, 2) & separator & text.Substring(2, 2) & separator & text.Substring(4)
+            End Select
+        ElseIf text.Split(separator.ToCharArray()).Length = 2 Then
+            text = text & separator & Today.Year
+        End If
+        Me.DateTextBox.Text = text
+    End Sub
 
     Private Function TryParseTimeInput(ByRef minutes As Integer) As Boolean
         Dim match As System.Text.RegularExpressions.Match

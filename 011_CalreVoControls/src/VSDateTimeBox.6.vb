@@ -37,6 +37,40 @@ Partial Public Class VSDateTimeBox
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' The calendar button sits right of the date box, the time menu button right of the time
+    ''' box; each is highlighted while pressed and greyed when its box is read-only.
+    ''' </summary>
+    Private Sub PaintButtons(ByVal g As Graphics)
+        If _dataType <> eDateTimeBoxDataType.Time Then
+            _buttonBounds.X = DateTextBox.Right + 2
+            PaintButton(g, _buttonImage, _buttonBounds, _dateClicked, DateTextBox.ReadOnly)
+        Else
+            _buttonBounds.X = -_buttonBounds.Width
+        End If
+        If _dataType <> eDateTimeBoxDataType.Date Then
+            _dateImageBounds.X = TimeTextBox.Right + 2
+            PaintButton(g, _altButtonImage, _dateImageBounds, _showDropDown, TimeTextBox.ReadOnly)
+        Else
+            _dateImageBounds.X = -_dateImageBounds.Width
+        End If
+    End Sub
+
+    Private Sub PaintButton(ByVal g As Graphics, ByVal image As Image, ByVal bounds As Rectangle, ByVal pressed As Boolean, ByVal disabled As Boolean)
+        If pressed Then
+            _colorManager.DrawButtonHighlight(g, bounds, False, VSColorManager.HighlightMode.Pushed)
+        End If
+        If image Is Nothing Then
+            Using p As New Pen(Color.Black, 1)
+                g.DrawRectangle(p, bounds)
+            End Using
+        ElseIf disabled OrElse Not Enabled Then
+            _colorManager.DrawImageDisabled(g, image, bounds, BackColor)
+        Else
+            g.DrawImage(image, bounds)
+        End If
+    End Sub
+
 #Region "Redimensionnement"
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
         ' Resizing only invalidates; layout is recomputed in OnPaint.

@@ -52,7 +52,7 @@ Partial Public Class VSDateTimeBox
         Else
             ' The plain CancelEventHandler runs first. The VSCancelEventHandler is reached only if
             ' that one did not cancel, and its Cancel result replaces e.Cancel.
-            Dim vh As System.ComponentModel.CancelEventHandler = _validatingHandler
+            Dim vh As System.ComponentModel.CancelEventHandler = ValidatingEvent
             If vh Is Nothing Then
             Else
                 vh(c, e)
@@ -60,7 +60,7 @@ Partial Public Class VSDateTimeBox
             If e.Cancel = True Then
             Else
                 ei = New VSCancelEventArgs(e.Cancel, v)
-                eh = _cancelHandler
+                eh = ValidatingValueEvent
                 If eh Is Nothing Then
                 Else
                     eh(Me, ei)
@@ -81,7 +81,7 @@ Partial Public Class VSDateTimeBox
             e.Cancel = True
         ElseIf bActive Then
         Else
-            Dim vh As System.ComponentModel.CancelEventHandler = _validatingHandler
+            Dim vh As System.ComponentModel.CancelEventHandler = ValidatingEvent
             If vh Is Nothing Then
             Else
                 vh(c, e)
@@ -89,7 +89,7 @@ Partial Public Class VSDateTimeBox
             If e.Cancel = True Then
             Else
                 ei = New VSCancelEventArgs(e.Cancel, v)
-                eh = _cancelHandler
+                eh = ValidatingValueEvent
                 If eh Is Nothing Then
                 Else
                     eh(Me, ei)
@@ -102,7 +102,7 @@ Partial Public Class VSDateTimeBox
     Private Sub NotifyFirstBoxLeave(ByVal c As Object, ByVal e As System.EventArgs) Handles DateTextBox.Validated
         ' Validated is raised only when focus leaves the pair, not on a move to the time box.
         If Me.ActiveControl IsNot TimeTextBox Then
-            Dim eh As EventHandler = _validatedHandler
+            Dim eh As EventHandler = ValidatedEvent
             If eh Is Nothing Then
             Else
                 eh(Me, e)
@@ -112,7 +112,7 @@ Partial Public Class VSDateTimeBox
 
     Private Sub NotifySecondBoxLeave(ByVal c As Object, ByVal e As System.EventArgs) Handles TimeTextBox.Validated
         If Me.ActiveControl IsNot DateTextBox Then
-            Dim eh As EventHandler = _validatedHandler
+            Dim eh As EventHandler = ValidatedEvent
             If eh Is Nothing Then
             Else
                 eh(Me, e)
@@ -145,7 +145,7 @@ Partial Public Class VSDateTimeBox
     End Sub
 
     Private Sub OnBeforeValidate(ByVal c As Object, ByVal e As System.ComponentModel.CancelEventArgs)
-        biu(c, e)
+        RaiseValidatingEndBox(c, e)
     End Sub
 
     Private Sub OnMenuMouseWheel(ByVal c As Object, ByVal e As MouseEventArgs)

@@ -146,10 +146,6 @@ Partial Public Class VSDateTimeBox
     Private _keyPressHandler As KeyPressEventHandler
     Private _keyDownHandler As KeyEventHandler
     Private _keyUpHandler As KeyEventHandler
-    Private _validatingHandler As CancelEventHandler
-    Private _cancelHandler As VSCancelEventHandler
-    Private _validatedHandler As EventHandler
-    Private _dateChangedHandler As EventHandler
 #End Region
 
 #End Region

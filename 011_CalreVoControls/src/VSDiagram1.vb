@@ -847,6 +847,92 @@ Public Class VSDiagram1
         Loop
     End Sub
 
+    ''' <summary>
+    ''' Removes every box and link, so the diagram can be filled again.
+    ''' </summary>
+    Public Sub Clear()
+        mc_Boxes.Clear()
+        mc_StackBoxes.Clear()
+        mc_Links.Clear()
+        mc_StackLinks.Clear()
+        FX_Id_Box_CentralBox = -1
+        DX_HasStack = False
+        SetMaxRelation(FX_Max_Id_Relation)
+        Draw_Painted = False
+        Me.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Relations 0 to p_Max_Id_Relation stack their boxes under the first box of the relation;
+    ''' higher relations give ordinary boxes.
+    ''' </summary>
+    Public Sub SetMaxRelation(ByVal p_Max_Id_Relation As Integer)
+        FX_Max_Id_Relation = p_Max_Id_Relation
+        FX_Top_StackHeaders = New Integer(Math.Max(p_Max_Id_Relation, -1)) {}
+        FX_Bottom_StackHeaders = New Integer(Math.Max(p_Max_Id_Relation, -1)) {}
+    End Sub
+
+    ''' <summary>
+    ''' A click on empty space: nothing stays selected and DiagramClick is raised.
+    ''' </summary>
+    Public Sub ClickInDiagram()
+        rf_UnSelectAll()
+        Me.Invalidate()
+        RaiseEvent DiagramClick()
+    End Sub
+
+    ''' <summary>
+    ''' The box under the point, stacked boxes included, or Nothing.
+    ''' </summary>
+    Private Function f_BoxAt(ByVal p_Location As Point) As VSDiagramBox
+        For Each v_Collection As SortedList In New SortedList() {mc_Boxes, mc_StackBoxes}
+            For Each v_B As VSDiagramBox In v_Collection.Values
+                If v_B.Rect.Contains(p_Location) Then Return v_B
+            Next
+        Next
+        Return Nothing
+    End Function
+
+    Private Function f_LinkAt(ByVal p_Location As Point) As VSDiagramLink
+        For Each v_L As VSDiagramLink In mc_Links.Values
+            If v_L.Selectable AndAlso v_L.Contains(p_Location.X, p_Location.Y) Then Return v_L
+        Next
+        Return Nothing
+    End Function
+
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        MyBase.OnMouseDown(e)
+        Dim v_B As VSDiagramBox = f_BoxAt(e.Location)
+        Dim v_L As VSDiagramLink = If(v_B Is Nothing, f_LinkAt(e.Location), Nothing)
+        If v_B Is Nothing AndAlso v_L Is Nothing Then
+            ClickInDiagram()
+            Return
+        End If
+        rf_UnSelectAll()
+        If v_B IsNot Nothing Then
+            v_B.Selected = True
+            Me.Invalidate()
+            RaiseEvent BoxClick(Me, New VSDiagramBoxClicEventArgs(v_B, e.Button, e.Location))
+        Else
+            v_L.Selected = True
+            Me.Invalidate()
+            RaiseEvent LinkClick(Me, New VSDiagramLinkClicEventArgs(v_L, e.Button, e.Location))
+        End If
+    End Sub
+
+    Protected Overrides Sub OnMouseDoubleClick(ByVal e As MouseEventArgs)
+        MyBase.OnMouseDoubleClick(e)
+        Dim v_B As VSDiagramBox = f_BoxAt(e.Location)
+        If v_B IsNot Nothing Then
+            RaiseEvent BoxDoubleClick(Me, New VSDiagramBoxClicEventArgs(v_B, e.Button, e.Location))
+            Return
+        End If
+        Dim v_L As VSDiagramLink = f_LinkAt(e.Location)
+        If v_L IsNot Nothing Then
+            RaiseEvent LinkDoubleClick(Me, New VSDiagramLinkClicEventArgs(v_L, e.Button, e.Location))
+        End If
+    End Sub
+
     Private Sub rf_BoxEvent(ByVal p_Box As VSDiagramBox)
     End Sub
 

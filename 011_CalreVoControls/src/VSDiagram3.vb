@@ -209,6 +209,35 @@ Partial Public Class VSDiagramBox
     End Sub
 
     ''' <summary>
+    ''' Diagram with stacks: the links of the stacked boxes count as shown links too.
+    ''' </summary>
+    Private Sub DrawStack(ByVal g As Graphics)
+        DrawExternLinks(g, _MaxLinksIn - _NbLinksIn - _NbStackLinksIn, _MaxLinksOut - _NbLinksOut - _NbStackLinksOut)
+    End Sub
+
+    Private Sub DrawNoStack(ByVal g As Graphics)
+        DrawExternLinks(g, _MaxLinksIn - _NbLinksIn, _MaxLinksOut - _NbLinksOut)
+    End Sub
+
+    ''' <summary>
+    ''' Links of the box that lead outside the diagram: a short stub in LinkExternColor above the
+    ''' box for incoming ones and below it for outgoing ones, with their count when above one.
+    ''' </summary>
+    Private Sub DrawExternLinks(ByVal g As Graphics, ByVal p_In As Integer, ByVal p_Out As Integer)
+        Dim x As Integer = Me.Rect.Right - 10
+        Using p As New Pen(_LinkExternColor, 1), b As New SolidBrush(_LinkExternColor)
+            If p_In > 0 Then
+                g.DrawLine(p, x, Me.Rect.Top - 8, x, Me.Rect.Top)
+                If p_In > 1 Then g.DrawString(p_In.ToString(), Me.Font, b, x + 2, Me.Rect.Top - 8 - Me.Font.Height \ 2)
+            End If
+            If p_Out > 0 Then
+                g.DrawLine(p, x, Me.Rect.Bottom, x, Me.Rect.Bottom + 8)
+                If p_Out > 1 Then g.DrawString(p_Out.ToString(), Me.Font, b, x + 2, Me.Rect.Bottom + 8 - Me.Font.Height \ 2)
+            End If
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' These counters only ever increase here. Each call adds one to the count reported by the
     ''' matching NbLinks or NbStack property.
     ''' </summary>
@@ -431,10 +460,10 @@ Partial Public Class VSDiagramLink
 
     Public Property LabelText() As String
         Get
-            Return _Label.Item(0)
+            Return _Label.Text(0)
         End Get
         Set(ByVal Value As String)
-            _Label.Item(0) = Value
+            _Label.Text(0) = Value
         End Set
     End Property
 
@@ -701,6 +730,15 @@ Partial Public Class VSDiagramLink
 
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Draws the label image in the margin left free at the start of the label.
+    ''' </summary>
+    Private Sub DrawLabelImage(ByVal g As Graphics)
+        If _LabelImageIndex >= _Diagram.ImageList.Images.Count Then Return
+        Dim size As Size = _Diagram.ImageList.ImageSize
+        g.DrawImage(_Diagram.ImageList.Images(_LabelImageIndex), _Label.X + 1, _Label.Y + (_Label.Height - size.Height) \ 2, size.Width, size.Height)
     End Sub
 
     ''' <summary>

@@ -624,9 +624,9 @@ Public Class VSDurationBox
 #Region " Autres methodes "
     'Methode Bind d'acces aux donnees de l'objet qui suivra la colonne source
     Public Sub BindData(ByVal DataSource As Object, ByVal DataMember As String)
-        ' The binding targets the control's DurationValue member and reads DataMember from
+        ' The binding targets the control's BoxDuration member and reads DataMember from
         ' DataSource. The Format handler below converts null values.
-        objBinding = New Binding("DurationValue", DataSource, DataMember)
+        objBinding = New Binding("BoxDuration", DataSource, DataMember)
 
         ' Add binding
         Me.DataBindings.Add(Me.objBinding)
@@ -755,6 +755,27 @@ Public Class VSDurationBox
             End Select
         End If
     End Sub
+
+    ''' <summary>
+    ''' Reads the typed boxes back into the duration in minutes. A total outside the bounds is
+    ''' refused and the stored duration kept. In days, the minutes beyond whole days are kept.
+    ''' </summary>
+    Private Function ValidatesDestinationAreas() As Boolean
+        Dim minutes As Integer
+        Select Case _boxUnit
+            Case eDurationBoxUnit.HourMinute
+                minutes = CInt(Me.FirstValueBox.Value) * 60 + CInt(Me.SecondValueBox.Value)
+            Case eDurationBoxUnit.Day
+                minutes = CInt(Me.FirstValueBox.Value) * 1440 + _duration Mod 1440
+            Case Else
+                minutes = _duration
+        End Select
+        If minutes < _minDuration OrElse minutes > _maxDuration Then
+            Return False
+        End If
+        _duration = minutes
+        Return True
+    End Function
 
     Private Sub FirstValueBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles FirstValueBox.Validating
         ' A failed check cancels validation and keeps focus. The outer Validating is raised only

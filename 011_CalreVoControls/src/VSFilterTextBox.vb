@@ -922,6 +922,64 @@ Partial Public Class VSFilterTextBox
 
     End Function
 
+    ''' <summary>
+    ''' Filter of one criterion, by the column type: yes/no for booleans, a pattern for texts,
+    ''' comparisons and ranges for numbers, dates and durations.
+    ''' </summary>
+    Private Function BuildComparisonFilter(ByVal c_p_strExpression As String, ByVal c_p_strColumn As String) As String
+
+        Select Case _eColumnType
+
+            Case eFilterTextBoxColumnType.Boolean
+
+                Return BuildBooleanFilter(c_p_strExpression, c_p_strColumn)
+
+            Case eFilterTextBoxColumnType.String, _
+                eFilterTextBoxColumnType.Text
+
+                Return BuildLikeFilter(c_p_strExpression, c_p_strColumn)
+
+            Case eFilterTextBoxColumnType.Date, _
+                eFilterTextBoxColumnType.DateTime
+
+                Return BuildRangeFilter(NormalizeDateExpression(c_p_strExpression), c_p_strColumn)
+
+            Case Else
+
+                Return BuildRangeFilter(c_p_strExpression, c_p_strColumn)
+
+        End Select
+
+    End Function
+
+    ''' <summary>
+    ''' With a space separator, each word of the entry is a criterion of its own; all must hold.
+    ''' </summary>
+    Private Function BuildSpaceSeparatedFilter(ByVal c_p_strExpression As String, ByVal c_p_strColumn As String) As String
+
+        Dim astrFilters As New List(Of String)
+        Dim strFilter As String
+
+        For Each strWord As String In c_p_strExpression.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+
+            strFilter = BuildStandardFilter(strWord, c_p_strColumn)
+
+            If strFilter = StringTable.cmj(46173) Then
+                Return strFilter
+            End If
+
+            astrFilters.Add(strFilter)
+
+        Next
+
+        If astrFilters.Count = 1 Then
+            Return astrFilters(0)
+        End If
+
+        Return "(" & String.Join(" AND ", astrFilters.ToArray) & ")"
+
+    End Function
+
     Private Function BuildRangeFilter(ByVal c_p_strExpression As String, ByVal c_p_strColumn As String) As String
 
         Dim strResult As String = ""
@@ -1932,6 +1990,56 @@ Partial Public Class VSFilterTextBox
         strResult &= StringTable.cmj(45280)
 
         Return strResult
+
+    End Function
+
+    ''' <summary>
+    ''' List of dates, built as the list of numbers with each value read as a date.
+    ''' </summary>
+    Private Function BuildDateListFilter(ByVal c_p_strExpression As String, ByVal c_p_strColumn As String) As String
+
+        Dim strNot As String = ""
+        Dim astrDates As New List(Of String)
+        Dim dteValue As Date
+
+        If c_p_strExpression.StartsWith(StringTable.cmj(46866)) Then
+
+            strNot = StringTable.cmj(45295)
+            c_p_strExpression = c_p_strExpression.Substring(2).TrimStart
+
+        End If
+
+        For Each strValue As String In c_p_strExpression.Split(";"c)
+
+            If Not Date.TryParse(strValue.Trim, dteValue) Then
+                Return StringTable.cmj(45290)
+            End If
+
+            astrDates.Add(If(_eColumnType = eFilterTextBoxColumnType.DateTime, FormatSqlDateTime(dteValue), FormatSqlDate(dteValue)))
+
+        Next
+
+        Return c_p_strColumn & strNot & StringTable.cmj(45288) & String.Join(StringTable.cmj(45282), astrDates.ToArray) & StringTable.cmj(45280)
+
+    End Function
+
+    ''' <summary>
+    ''' Number of wildcards in the value.
+    ''' </summary>
+    Private Function CountJokers(ByVal c_p_strValue As String) As Integer
+
+        If String.IsNullOrEmpty(_strWildcard) Then Return 0
+        Return (c_p_strValue.Length - c_p_strValue.Replace(_strWildcard, "").Length) \ _strWildcard.Length
+
+    End Function
+
+    ''' <summary>
+    ''' A number as the filter writes it: digits, an optional sign and a point for decimals.
+    ''' </summary>
+    Private Function IsNumericValue(ByVal c_p_strValue As String) As Boolean
+
+        Dim dblValue As Double
+        Return Double.TryParse(c_p_strValue.Trim, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dblValue)
 
     End Function
 

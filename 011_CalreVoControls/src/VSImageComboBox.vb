@@ -24,6 +24,15 @@ Public Class VSImageComboBox
         InitializeDrawing()
     End Sub
 
+    ''' <summary>
+    ''' Item text is drawn on one line, centred vertically, in the item 0 colour set to the
+    ''' control's fore colour until Item0ForeColor is given.
+    ''' </summary>
+    Private Sub InitializeDrawing()
+        sf = New StringFormat With {.LineAlignment = StringAlignment.Center, .Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
+        m_Item0ForeColor = Me.ForeColor
+    End Sub
+
 #Region "Propriétés"
     <System.ComponentModel.Category("Images"), _
     System.ComponentModel.Description("Le contrôle ImageList associé.")> _

@@ -15,6 +15,19 @@ Partial Public Class VSListView : Inherits ListView
     End Sub
     Private Sub initializing()
     End Sub
+    ''' <summary>
+    ''' The client point of a mouse message: x in the low word of LParam, y in the high word, both
+    ''' signed.
+    ''' </summary>
+    Private Shared Function GetMousePosition(ByVal m As System.Windows.Forms.Message) As Point
+        Dim lParam As Long = m.LParam.ToInt64()
+        Dim x As Integer = CInt(lParam And &HFFFFL)
+        Dim y As Integer = CInt((lParam >> 16) And &HFFFFL)
+        If x > &H7FFF Then x -= &H10000
+        If y > &H7FFF Then y -= &H10000
+        Return New Point(x, y)
+    End Function
+
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         Select Case m.Msg
             Case WM_LBUTTONDOWN

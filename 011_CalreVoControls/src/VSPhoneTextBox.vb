@@ -148,6 +148,20 @@ Partial Public Class VSPhoneTextBox
         End Select
     End Sub
 
+    ''' <summary>
+    ''' Writes the current calling code, as "+33 ", in front of the number typed, in place of the
+    ''' code the text started with.
+    ''' </summary>
+    Private Sub ShowCallingCode()
+        If String.IsNullOrEmpty(_CallingCode) Then Exit Sub
+        Dim number As String = Me.InnerBox.Text.Trim
+        If number.StartsWith("+") Then
+            Dim sepIndex As Integer = number.IndexOf(" "c)
+            number = If(sepIndex > -1, number.Substring(sepIndex + 1).TrimStart, "")
+        End If
+        Me.InnerBox.Text = "+" & _CallingCode & " " & number
+    End Sub
+
     Private Sub ResetLangageInfos()
         _CountryCode = ""
         _CallingCode = ""

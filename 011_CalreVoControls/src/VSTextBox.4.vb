@@ -98,16 +98,18 @@ Partial Public Class VSTextBox
     End Property
 
     ''' <summary>
-    ''' Read-only: the limit is whatever InnerBox holds, and the 2500 default serves only as a
-    ''' designer hint.
+    ''' The limit is the one InnerBox holds.
     ''' </summary>
     <System.ComponentModel.Category("Box"), _
     System.ComponentModel.DefaultValue(2500), _
     System.ComponentModel.Description("Longueur maximale du texte saisi (tous types de données).")> _
-    Public ReadOnly Property MaxLength() As Integer
+    Public Property MaxLength() As Integer
         Get
             Return InnerBox.MaxLength
         End Get
+        Set(ByVal Value As Integer)
+            InnerBox.MaxLength = Value
+        End Set
     End Property
 
     <System.ComponentModel.Category("Box"), _

@@ -116,6 +116,61 @@ Partial Public Class VSTriStateTreeview
         End If
     End Sub
 
+    ''' <summary>
+    ''' The three check states are the three images of the list, in eCheckState order.
+    ''' </summary>
+    Private Sub InitializeComponent()
+        components = New Container()
+        m_imgLstData = New ImageList(components)
+        m_imgLstData.ImageSize = New Size(16, 16)
+        For Each state As ButtonState In New ButtonState() {ButtonState.Checked Or ButtonState.Inactive, ButtonState.Normal, ButtonState.Checked}
+            Dim bmp As New Bitmap(16, 16)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                ControlPaint.DrawCheckBox(g, New Rectangle(1, 1, 13, 13), state Or ButtonState.Flat)
+            End Using
+            m_imgLstData.Images.Add(bmp)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A click on the check image of a node toggles it, as the Spacebar does.
+    ''' </summary>
+    Protected Overrides Sub OnNodeMouseClick(ByVal e As TreeNodeMouseClickEventArgs)
+        MyBase.OnNodeMouseClick(e)
+        If e.Button = MouseButtons.Left AndAlso e.X < e.Node.Bounds.Left Then
+            Me.ToggleCheckState(e.Node, TreeViewAction.ByMouse)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A checked node becomes unchecked; an unchecked or grey one becomes checked.
+    ''' </summary>
+    Public Sub ToggleCheckState(ByVal node As TreeNode, ByVal Action As TreeViewAction)
+        If node Is Nothing Then Exit Sub
+        If GetNodeCheckState(node) = eCheckState.Checked Then
+            ChangeCheckState(node, eCheckState.Unchecked, Action)
+        Else
+            ChangeCheckState(node, eCheckState.Checked, Action)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Sets the node and its subtree, then brings its ancestors in line with their children.
+    ''' </summary>
+    Private Sub ChangeCheckState(ByVal node As TreeNode, ByVal state As eCheckState, ByVal Action As TreeViewAction)
+        InternalToggleCheckState(node, state, Action)
+        CheckRecursiveDownOnParents(node.Parent)
+    End Sub
+
+    ''' <summary>
+    ''' The state a node shows: its image index, or Unchecked (the control's default image) when it
+    ''' has none of its own.
+    ''' </summary>
+    Private Function GetNodeCheckState(ByVal node As TreeNode) As eCheckState
+        If node Is Nothing OrElse node.ImageIndex < 0 Then Return eCheckState.Unchecked
+        Return CType(node.ImageIndex, eCheckState)
+    End Function
+
 #Region "The Helper and toggle functions"
     ''' <summary>
     ''' Sets the state of the node and of all its children, then raises the AfterCheck event.

@@ -156,6 +156,49 @@ Partial Public Class VSUniteTextBox
         Call f_InitData()
         AddHandler InnerTextBox.KeyUp, AddressOf TextBox1_KeyUp
     End Sub
+
+    ''' <summary>
+    ''' Default values of the control, as its properties declare them.
+    ''' </summary>
+    Private Sub f_InitData()
+        Me.SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer, True)
+        ColorMng = New VSColorManager()
+        _nfi = System.Globalization.CultureInfo.CurrentCulture.NumberFormat
+        _LabelStringFormat = New StringFormat With {.LineAlignment = StringAlignment.Center, .Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
+        _LabelAlignement = StringAlignment.Near
+        _LabelFont = Me.Font
+        _BoxBackColor = SystemColors.Window
+        _BoxForeColor = SystemColors.WindowText
+        _BoxReadOnlyBackColor = Color.LemonChiffon
+        _BoxReadOnlyForeColor = Color.Black
+        _LineColor = SystemColors.Window
+        _BoxDataType = eUniteBoxDataType.String
+        _BoxDecimalDigits = 2
+        _BoxMinValue = 0
+        _BoxMaxValue = Integer.MaxValue
+        _ZeroValue = eTextBoxZero.ZeroYesHide
+        ' Digits and control keys pass anyway; these are the separators of a typed duration.
+        _BoxDataDurationAllowsChars = New List(Of Char)(New Char() {" "c, ":"c, "j"c, "h"c, "m"c})
+        If _Msg_IncorrectValue Is Nothing Then _Msg_IncorrectValue = ""
+        If _Msg_IncorrectDuree Is Nothing Then _Msg_IncorrectDuree = ""
+        If _Msg_MinMax Is Nothing Then _Msg_MinMax = ""
+        If _Msg_Copy Is Nothing Then _Msg_Copy = ""
+        InnerTextBox.BackColor = _BoxBackColor
+        InnerTextBox.ForeColor = _BoxForeColor
+    End Sub
+
+    ''' <summary>
+    ''' Moves the focus on to the next control of the form.
+    ''' </summary>
+    Private Sub f_GoNextControl()
+        If Me.ParentForm IsNot Nothing Then
+            Me.ParentForm.SelectNextControl(Me, True, True, True, True)
+        End If
+    End Sub
+
+    Private Sub TextBox1_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs)
+        RaiseEvent KeyUp(Me, e)
+    End Sub
 #End Region
 #Region "PROPRIETES SPECIFIQUES DU CONTROLE"
     ''' <summary>
@@ -2225,6 +2268,21 @@ LabelError:
         If IsDBNull(e.Value) Then
             e.Value = ""
         End If
+    End Sub
+
+    ''' <summary>
+    ''' A database null is shown as a zero, which then follows the zero display rule.
+    ''' </summary>
+    Private Sub f_BindingFormat_Integer(ByVal sender As Object, ByVal e As ConvertEventArgs)
+        If IsDBNull(e.Value) Then e.Value = 0
+    End Sub
+
+    Private Sub f_BindingFormat_Decimal(ByVal sender As Object, ByVal e As ConvertEventArgs)
+        If IsDBNull(e.Value) Then e.Value = 0D
+    End Sub
+
+    Private Sub f_BindingFormat_Duree(ByVal sender As Object, ByVal e As ConvertEventArgs)
+        If IsDBNull(e.Value) Then e.Value = 0
     End Sub
 
     Private Sub f_BindingParse_String(ByVal sender As Object, ByVal e As ConvertEventArgs)

@@ -120,7 +120,6 @@ Partial Public Class VsCodeLibellePicker
 
 #Region " Variables privées pour gestion propriétés "
 
-    Private _dataTypeChanged As System.EventHandler
 
 #End Region
 
@@ -178,6 +177,15 @@ Partial Public Class VsCodeLibellePicker
 
     ' Evènement exécuté quand le Text de la textbox est modifié
 
+    ''' <summary>
+    ''' Keeps the stored value in step with the typed text.
+    ''' </summary>
+    Private Sub ApplyCodeText(ByVal p_Text As String)
+        If _BoxText <> p_Text Then
+            BoxText = p_Text
+        End If
+    End Sub
+
     Private Sub HandleDataTypeChanged(ByVal c As Object, ByVal e As EventArgs) Handles CodeTextBox.TextChanged
 
         ' The handler is copied to a local before the null test, so a listener removed between the
@@ -186,7 +194,7 @@ Partial Public Class VsCodeLibellePicker
         Dim MesEventHandler As System.EventHandler
         If Me._dataType = eTextBoxDataType.String Then
             Me.ApplyCodeText(Me.CodeTextBox.Text)
-            MesEventHandler = Me._dataTypeChanged
+            MesEventHandler = Me.TextChangedEvent
             If MesEventHandler IsNot Nothing Then
                 MesEventHandler.Invoke(Me, e)
             End If
@@ -243,7 +251,7 @@ Partial Public Class VsCodeLibellePicker
         If Me._imageVisible Then
             If Me._isDirty2 Then
                 ' Same local-copy pattern as the text-changed notification.
-                Dim MonHandler As Affiche_CodeEventHandler = Me._codeDisplayHandler
+                Dim MonHandler As Affiche_CodeEventHandler = Me.Affiche_CodeEvent
                 If MonHandler IsNot Nothing Then
                     MonHandler.Invoke(Me, New eventCodeLibelle(Me.GetCode(), Me.GetLibelle()))
                 End If

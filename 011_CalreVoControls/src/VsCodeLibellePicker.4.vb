@@ -14,6 +14,9 @@ Partial Public Class VsCodeLibellePicker
 
 #Region "Public Properties"
 
+    ' Caption of the copy menu of a read-only box, unless Msg_Copy gives one.
+    Private Const sCopy As String = "Copier"
+
     <Category("Box")> _
     <Localizable(True)> _
     <DefaultValue("")> _

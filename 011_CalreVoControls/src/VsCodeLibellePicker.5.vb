@@ -19,12 +19,12 @@ Partial Public Class VsCodeLibellePicker
 
             Case eTextBoxDataType.Integer
 
-                AddHandler Me._dataBinding.Format, AddressOf ConvertirEnInteger
+                AddHandler Me._dataBinding.Format, AddressOf FormatIntegerValue
                 AddHandler Me._dataBinding.Parse, AddressOf ParseFormattedValue
 
             Case eTextBoxDataType.Decimal
 
-                AddHandler Me._dataBinding.Format, AddressOf ConvertirDecEnNumerique
+                AddHandler Me._dataBinding.Format, AddressOf FormatDecimalValue
                 AddHandler Me._dataBinding.Parse, AddressOf ParseBoundValue
 
             Case Else
@@ -35,6 +35,17 @@ Partial Public Class VsCodeLibellePicker
         End Select
     End Sub
 
+
+    ''' <summary>
+    ''' A database null shows as zero, which then follows the zero display rule.
+    ''' </summary>
+    Private Sub FormatIntegerValue(ByVal c As Object, ByVal e As ConvertEventArgs)
+        If IsDBNull(e.Value) Then e.Value = 0
+    End Sub
+
+    Private Sub FormatDecimalValue(ByVal c As Object, ByVal e As ConvertEventArgs)
+        If IsDBNull(e.Value) Then e.Value = 0D
+    End Sub
 
     Function Get_LeftPopUp_Location(ByVal FormSize As Size) As Point
 

@@ -7,6 +7,9 @@ Partial Public Class VsCodeLibellePicker
 
 #Region " Private methods w/ friend access "
 
+	' Joins the requested filter to the permanent one in the picker's grid filter.
+	Private Const cvf As String = " AND "
+
 	' Cette méthode est appellée lorsque l'utilisateur clique sur le bouton de choix de code.
 	Private Sub ShowPicker()
 

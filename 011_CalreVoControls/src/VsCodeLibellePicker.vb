@@ -218,6 +218,36 @@ Partial Public Class VsCodeLibellePicker
     End Sub
 
     ''' <summary>
+    ''' Default values of the properties, as they declare them, and the handlers of the child
+    ''' controls.
+    ''' </summary>
+    Private Sub InitializeDefaults()
+        Me.SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer, True)
+        _colorManager = New VSColorManager()
+        _numberFormat = CultureInfo.CurrentCulture.NumberFormat
+        nfi = _numberFormat
+        _stringFormat = New StringFormat With {.LineAlignment = StringAlignment.Center, .Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
+        _labelAlign = StringAlignment.Near
+        _borderColor = SystemColors.Window
+        _boxForeColor = SystemColors.WindowText
+        _boxRoBackColor = Color.LemonChiffon
+        _boxRoForeColor = Color.Black
+        _backgroundColor = SystemColors.Window
+        _dataType = eTextBoxDataType.String
+        _zeroDisplay = eTextBoxZero.ZeroYesHide
+        _decimalPlaces = 0
+        _integerDigits = Int32.MaxValue
+        CodeTextBox.BackColor = _borderColor
+        CodeTextBox.ForeColor = _boxForeColor
+        AddHandler SelectRadioButton.CheckedChanged, AddressOf OnCheckBoxCheckedChanged
+        For Each child As Control In New Control() {CodeTextBox, LabelTextBox, SelectRadioButton}
+            AddHandler child.MouseDown, AddressOf HandleMouseDown
+            AddHandler child.MouseUp, AddressOf HandleMouseUp
+        Next
+        AddHandler Me.EnabledChanged, AddressOf ResetAndRepaint
+    End Sub
+
+    ''' <summary>
     ''' Clears the caches, the color manager and the binding handlers. It does not call the base
     ''' Dispose, so the control itself still has to be disposed on its own.
     ''' </summary>

@@ -28,6 +28,24 @@ Partial Public Class VsFlagsCheckBoxes
         nb()
     End Sub
 
+    Private Sub na()
+        mi = New System.ComponentModel.Container()
+        Me.SuspendLayout()
+        Me.Name = "VsFlagsCheckBoxes"
+        Me.Size = New Size(300, 24)
+        Me.ResumeLayout(False)
+    End Sub
+
+    ''' <summary>
+    ''' Default caption drawing: left-aligned, centred vertically on one line, in the control's font.
+    ''' </summary>
+    Private Sub nb()
+        mm = StringAlignment.Near
+        mn = New StringFormat With {.Alignment = mm, .LineAlignment = StringAlignment.Center, .Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
+        mp = Me.Font
+        mq = SystemColors.Window
+    End Sub
+
 #Region "Propriétés"
 #Region "Libellé"
     <ComponentModel.Category("Libellé"), _
@@ -251,6 +269,21 @@ ComponentModel.Description("Fonte du libellé.")> _
 
     Public Sub Add(ByVal p_Texte As String)
         Add(p_Texte, ms)
+    End Sub
+
+    ''' <summary>
+    ''' Adds a box at position p_Index; it stands for the flag bit 2 ^ p_Index.
+    ''' </summary>
+    Public Sub Add(ByVal p_Texte As String, ByVal p_Index As Int32)
+        Dim lChk As New VSCheckBox
+        lChk.LabelText = p_Texte
+        lChk.TabIndex = p_Index
+        lChk.Tag = 1 << p_Index
+        AddHandler lChk.CheckedChanged, AddressOf FC_ValueChange
+        mv(p_Index) = lChk
+        Me.Controls.Add(lChk)
+        ms = p_Index + 1
+        Invalidate()
     End Sub
 
     Public Sub SetValue(ByVal p_Flags As Int32)
