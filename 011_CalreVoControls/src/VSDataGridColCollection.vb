@@ -35,6 +35,14 @@ Public Class VSDataGridViewColumnCollection
             m_DGV = value
         End Set
     End Property
+    ''' <summary>
+    ''' The column at this index, or Nothing when it is not a VSDataGridViewColumn.
+    ''' </summary>
+    Default Public ReadOnly Property ColumnAt(ByVal index As Integer) As VSDataGridViewColumn
+        Get
+            Return TryCast(m_DGV(index), VSDataGridViewColumn)
+        End Get
+    End Property
 #Region "Ajout"
     Public Overloads Sub Add(ByVal item As VSDataGridViewColumn) Implements System.Collections.Generic.ICollection(Of VSDataGridViewColumn).Add
         m_DGV.Add(item)

@@ -18,6 +18,33 @@ Partial Public Class VSDataGridViewFilterBar
 
     Friend WithEvents FilterButton As System.Windows.Forms.Button
 
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(VSDataGridFilterBar))
+        Me.components = New System.ComponentModel.Container()
+        Me.FilterButton = New System.Windows.Forms.Button()
+        Me.SuspendLayout()
+        '
+        'FilterButton
+        '
+        Me.FilterButton.Anchor = System.Windows.Forms.AnchorStyles.Right
+        Me.FilterButton.BackColor = System.Drawing.Color.Gold
+        Me.FilterButton.Image = CType(resources.GetObject("btnRemoveFilters.Image"), System.Drawing.Image)
+        Me.FilterButton.Location = New System.Drawing.Point(280, 2)
+        Me.FilterButton.Name = "btnRemoveFilters"
+        Me.FilterButton.Size = New System.Drawing.Size(20, 20)
+        Me.FilterButton.TabIndex = 0
+        Me.FilterButton.UseVisualStyleBackColor = False
+        '
+        'VSDataGridViewFilterBar
+        '
+        Me.Controls.Add(Me.FilterButton)
+        Me.Name = "VSDataGridViewFilterBar"
+        Me.Size = New System.Drawing.Size(312, 24)
+        Me.ResumeLayout(False)
+    End Sub
+
+
 #End Region
 
 End Class

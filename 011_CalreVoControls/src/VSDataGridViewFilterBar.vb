@@ -191,6 +191,59 @@ Partial Public Class VSDataGridViewFilterBar
         AddHandler m_DataGridView.ColumnDisplayIndexChanged, AddressOf Me.f_OnColumnWidthChanged
     End Sub
 
+    ''' <summary>
+    ''' Unhooks the bar from the grid, so a rebuild or a new grid never leaves handlers twice.
+    ''' </summary>
+    Private Sub RemoveDataGridEventHandlers()
+        If m_DataGridView Is Nothing Then Exit Sub
+        RemoveHandler m_DataGridView.Resize, AddressOf Me.OnDataGridViewChanged
+        RemoveHandler m_DataGridView.Scroll, AddressOf Me.f_OnScroll
+        RemoveHandler m_DataGridView.ColumnWidthChanged, AddressOf Me.f_OnColumnWidthChanged
+        RemoveHandler m_DataGridView.ColumnDisplayIndexChanged, AddressOf Me.f_OnColumnWidthChanged
+        RemoveHandler m_DataGridView.ColumnDisplayIndexChanged, AddressOf Me.f_OnDataGridColumnMoved
+    End Sub
+
+    ''' <summary>
+    ''' A column changed width or place: every box follows its column again.
+    ''' </summary>
+    Public Sub f_OnColumnWidthChanged(ByVal Sender As Object, ByVal e As System.Windows.Forms.DataGridViewColumnEventArgs)
+        OnDataGridViewChanged(Sender, e)
+        ResetLeftEnabled()
+    End Sub
+
+    ''' <summary>
+    ''' Builds the grid filter from the boxes, as "(A AND B)". A syntax error in any box leaves the
+    ''' whole filter empty. FilterChanging may cancel; FilterChanged follows a real change.
+    ''' </summary>
+    Private Sub DoFilter()
+        Dim previousFilter As String = m_strFilter
+        Dim changing As New CancelEventArgs()
+        RaiseEvent FilterChanging(Me, changing)
+        If changing.Cancel Then Exit Sub
+
+        Dim filters As New List(Of String)
+        m_Syntax_Error = False
+        m_keystroke_triggered = False
+        For Each box As VSFilterTextBox In m_arrFilterTextBoxes
+            If box Is Nothing OrElse box.BoxText.Length = 0 Then Continue For
+            If box.BuildFilter() Then
+                If box.Filter.Length > 0 Then filters.Add(box.Filter)
+            Else
+                m_Syntax_Error = True
+            End If
+        Next
+        If m_Syntax_Error OrElse filters.Count = 0 Then
+            m_strFilter = ""
+        ElseIf filters.Count = 1 Then
+            m_strFilter = filters(0)
+        Else
+            m_strFilter = "(" & String.Join(" AND ", filters.ToArray) & ")"
+        End If
+        If previousFilter <> m_strFilter Then
+            RaiseEvent FilterChanged(Me, EventArgs.Empty)
+        End If
+    End Sub
+
     Private Function CheckControl(ByVal obj As Object) As Boolean
         CheckControl = False
         Dim col As VSFilterTextBox = TryCast(obj, VSFilterTextBox)

@@ -61,6 +61,28 @@ Partial Public Class VSDataGridViewLite
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' Row selection by row, no letter search under way, and a title font for printing.
+    ''' </summary>
+    Private Sub InitializeProperties()
+        m_SearchColumnIndex = -1
+        m_SearchRowIndex = -1
+        m_TitleFont = New Font(Me.Font.FontFamily, 12.0F, FontStyle.Bold)
+        Me.SelectionMode = DataGridViewSelectionMode.FullRowSelect
+        Me.AllowUserToAddRows = False
+    End Sub
+
+    ''' <summary>
+    ''' Number of columns shown, the ones an export writes.
+    ''' </summary>
+    Private Function GetVisibleColumnsCount() As Integer
+        Dim count As Integer = 0
+        For Each column As DataGridViewColumn In Me.Columns
+            If column.Visible Then count += 1
+        Next
+        Return count
+    End Function
+
 #Region "PUBLICS : Propriétés"
     '///
     '/// Titre du rapport

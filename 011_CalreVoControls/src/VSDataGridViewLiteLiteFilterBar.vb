@@ -303,10 +303,10 @@ Partial Public Class VSDataGridViewLiteLiteFilterBar
     '   When a textbox is validated, build the filter
     Private Sub f_Validated(ByVal sender As Object, ByVal e As System.EventArgs)
         ' If we can validate the data
-        Dim bSuccess As Boolean = m_SettingText
+        Dim bSuccess As Boolean = Not m_SettingText
 
-        ' The filter is rebuilt here only while SetFilterText is assigning text and a key has been
-        ' typed since the last reset.
+        ' The filter is rebuilt here only when the text was not set by SetFilterText and a key has
+        ' been typed since the last reset.
         If bSuccess Then
             If m_Active Then
                 Call f_BuildFilter()
@@ -340,6 +340,67 @@ Partial Public Class VSDataGridViewLiteLiteFilterBar
             End If
         End If
 
+    End Sub
+
+    '
+    ' EVENT: f_OnDataGridResize
+    '   Keeps the bar flush above the grid, as wide as it, with the clear button on the right.
+    '
+    Private Sub f_OnDataGridResize(ByVal Sender As Object, ByVal e As EventArgs)
+        Me.Width = m_Grid.Width
+        Me.Height = 23
+        Me.Top = m_Grid.Top - Me.Height
+        Me.Left = m_Grid.Left
+        ClearButton.Top = 2
+        ClearButton.Left = Me.Width - ClearButton.Width - 1
+    End Sub
+
+    '
+    ' EVENT: f_OnScroll
+    '   Each box follows its column when the grid scrolls; a box whose column is out of sight is
+    '   hidden.
+    '
+    Private Sub f_OnScroll(ByVal Sender As Object, ByVal e As ScrollEventArgs)
+        For fl As Integer = 0 To m_TextBoxes.GetUpperBound(0)
+            If m_TextBoxes(fl) Is Nothing Then Continue For
+            Dim rect As Rectangle = m_Grid.GetColumnDisplayRectangle(fl, False)
+            m_TextBoxes(fl).Visible = rect.Width > 0
+            If rect.Width > 0 Then
+                m_TextBoxes(fl).Left = rect.Left + 2
+                m_TextBoxes(fl).Width = rect.Width - 1
+                m_TextBoxes(fl).BoxWidth = m_TextBoxes(fl).Width
+            End If
+        Next
+    End Sub
+
+    '
+    ' METHOD: f_BuildFilter
+    '   Joins the box filters as "(A AND B)". A syntax error in any box leaves the whole filter
+    '   empty. FilterChanged is raised only when the filter text changes.
+    '
+    Private Sub f_BuildFilter()
+        Dim previousFilter As String = m_Filter
+        Dim filters As New List(Of String)
+        m_SyntaxError = False
+        m_Active = False
+        For Each box As VSFilterTextBox In m_TextBoxes
+            If box Is Nothing OrElse box.BoxText.Length = 0 Then Continue For
+            If box.BuildFilter() Then
+                If box.Filter.Length > 0 Then filters.Add(box.Filter)
+            Else
+                m_SyntaxError = True
+            End If
+        Next
+        If m_SyntaxError OrElse filters.Count = 0 Then
+            m_Filter = ""
+        ElseIf filters.Count = 1 Then
+            m_Filter = filters(0)
+        Else
+            m_Filter = "(" & String.Join(" AND ", filters.ToArray) & ")"
+        End If
+        If previousFilter <> m_Filter Then
+            RaiseEvent FilterChanged()
+        End If
     End Sub
 
     '

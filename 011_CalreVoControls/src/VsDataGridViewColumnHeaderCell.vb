@@ -192,9 +192,9 @@ Partial Public Class VsDataGridViewColumnHeaderCell
             If VSDataGridView.ActivateColumnSelectionOnClick = False Then Exit Sub
             ' Ctrl adds this column to the selection, Shift extends a range to it, otherwise the
             ' selection is replaced by this column.
-            If AppServiceLocator.Computer.Keyboard.CtrlKeyDown Then
+            If My.Computer.Keyboard.CtrlKeyDown Then
                 VSDataGridView.ColumnSelectionAdd(ColumnIndex)
-            ElseIf AppServiceLocator.Computer.Keyboard.ShiftKeyDown Then
+            ElseIf My.Computer.Keyboard.ShiftKeyDown Then
                 VSDataGridView.ColumnSelectionRange(ColumnIndex)
 
             Else
@@ -207,7 +207,7 @@ Partial Public Class VsDataGridViewColumnHeaderCell
 
         MyBase.OnClick(e)
 
-        Dim lbnAltKeyPressed As Boolean = AppServiceLocator.Computer.Keyboard.AltKeyDown
+        Dim lbnAltKeyPressed As Boolean = My.Computer.Keyboard.AltKeyDown
 
 
         ' A SizeWE cursor means the click ended a column resize, so neither sorting nor selection
@@ -217,7 +217,7 @@ Partial Public Class VsDataGridViewColumnHeaderCell
         End If
         ' Ctrl or Shift turns the click into a pure selection gesture; only a plain or Alt click
         ' sorts.
-        If Not AppServiceLocator.Computer.Keyboard.CtrlKeyDown AndAlso Not AppServiceLocator.Computer.Keyboard.ShiftKeyDown Then
+        If Not My.Computer.Keyboard.CtrlKeyDown AndAlso Not My.Computer.Keyboard.ShiftKeyDown Then
             'Does the column have sorting?
             If Not OwningColumn.SortMode = DataGridViewColumnSortMode.NotSortable Then
                 'If in a RelationScreen Deactivate Sort
@@ -273,9 +273,9 @@ Partial Public Class VsDataGridViewColumnHeaderCell
         ' Column selection runs after sorting for header-body clicks, with the same Ctrl/Shift
         ' rules as the group band.
         If VSDataGridView.ActivateColumnSelectionOnClick = False Then Exit Sub
-        If AppServiceLocator.Computer.Keyboard.CtrlKeyDown Then
+        If My.Computer.Keyboard.CtrlKeyDown Then
             VSDataGridView.ColumnSelectionAdd(ColumnIndex)
-        ElseIf AppServiceLocator.Computer.Keyboard.ShiftKeyDown Then
+        ElseIf My.Computer.Keyboard.ShiftKeyDown Then
             VSDataGridView.ColumnSelectionRange(ColumnIndex)
 
         Else
@@ -807,6 +807,42 @@ Partial Public Class VsDataGridViewColumnHeaderCell
         End Using
     End Sub
 
+
+    ''' <summary>
+    ''' The add button while pressed: the same 16 px square as DrawButton, filled in the pressed
+    ''' colours with a shadow along its top edge.
+    ''' </summary>
+    Public Sub DrawButtonPressed(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal corners__1 As Corners)
+
+        If bounds.Height <= 0 OrElse bounds.Width <= 0 Then Exit Sub
+
+        Dim BtnBounds As New Rectangle(bounds.Right - 18, bounds.Bottom - 18, 16, 16)
+        Dim faceRect As Rectangle = Rectangle.FromLTRB(BtnBounds.Left, BtnBounds.Top, BtnBounds.Right - 1, BtnBounds.Bottom - 1)
+        Dim innerRect As Rectangle = Rectangle.FromLTRB(BtnBounds.Left + 1, BtnBounds.Top + 1, BtnBounds.Right - 2, BtnBounds.Bottom - 2)
+
+        Using frontPath As GraphicsPath = RoundRectangle(faceRect, 3, corners__1)
+            Using bgBrush As New LinearGradientBrush(faceRect, ButtonPressedBgOut, ButtonPressedBgCenter, 90)
+                g.FillPath(bgBrush, frontPath)
+            End Using
+            Using glossyBrush As New LinearGradientBrush(faceRect, ButtonPressedGlossyNorth, ButtonPressedGlossySouth, 90)
+                Using glossyPath As GraphicsPath = RoundRectangle(Rectangle.FromLTRB(innerRect.Left, innerRect.Top, innerRect.Right, innerRect.Top + innerRect.Height \ 2), 3, corners__1 And Corners.North)
+                    g.FillPath(glossyBrush, glossyPath)
+                End Using
+            End Using
+            Using outPen As New Pen(ButtonPressedBorderOut)
+                g.DrawPath(outPen, frontPath)
+            End Using
+            Using innerPath As GraphicsPath = RoundRectangle(innerRect, 3, corners__1), inPen As New Pen(ButtonPressedBorderIn)
+                g.DrawPath(inPen, innerPath)
+            End Using
+        End Using
+        DrawPressedShadow(g, faceRect)
+
+        BtnBounds.Inflate(0, 2)
+        Using symbolFont As New Font("Wingdings 2", 12)
+            g.DrawString(m_ToolTipText, symbolFont, Brushes.Black, BtnBounds)
+        End Using
+    End Sub
 
 #Region "Headers Data"
     ''' <summary>
