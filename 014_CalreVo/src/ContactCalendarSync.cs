@@ -147,7 +147,7 @@ internal class ContactCalendarSync
 
             resultat = false;
             msg = "erreur conversion claParticipant -> objet EventAttendee" + ex.Message;
-            Log.Add(LogLevel.Error, msg);
+            Log.Add(LogLevel.ErreurControleable, msg);
 
 
         }
@@ -561,7 +561,7 @@ internal class ContactCalendarSync
 
             ConvertiContact = null;
             msg = "erreur convertion objet claContact -> GDATA objet Contact : " + ex.Message;
-            Log.Add(LogLevel.Error, msg);
+            Log.Add(LogLevel.ErreurControleable, msg);
 
             resultat = false;
 
@@ -706,7 +706,7 @@ internal class ContactCalendarSync
         {
 
             msg = "erreur convertion objet GDATA Contact l-> claContact: " + ex.Message;
-            Log.Add(LogLevel.Error, msg);
+            Log.Add(LogLevel.ErreurControleable, msg);
 
             resultat = false;
 
@@ -765,7 +765,7 @@ internal class ContactCalendarSync
 
             ConvertiGroupe = null;
             msg = "erreur convertion claGroupeContact -> Google groupe contact  : "+ ex.Message;
-            Log.Add(LogLevel.Error, msg);
+            Log.Add(LogLevel.ErreurControleable, msg);
 
             resultat = false;
      
@@ -821,7 +821,7 @@ internal class ContactCalendarSync
             ConvertiClaGroupe = null;
 
             msg = "erreur convertion google groupe contact -> claGroupeContact : "+ ex.Message;
-            Log.Add(LogLevel.Error, msg);
+            Log.Add(LogLevel.ErreurControleable, msg);
 
             resultat = false;
 
@@ -843,26 +843,26 @@ internal class ContactCalendarSync
     {
 
 
-        // Inactif, Non_repondu and any unlisted value all map to "NoResponseStatus"; this text is
+        // Aucun, Non_repondu and any unlisted value all map to "NoResponseStatus"; this text is
         // sent as the attendee response status.
         string resultat = "NoResponseStatus" ;
 
         switch (action)
         {
-            case eAgendaReponse.Inactif:
+            case eAgendaReponse.Aucun:
                 resultat = "NoResponseStatus";
                 break;
             case eAgendaReponse.Non_repondu:
                 resultat =  "NoResponseStatus";
                 break;
             case eAgendaReponse.Peut_etre:
-                 resultat =  "Tentative";
+                 resultat =  "tentative";
                  break;
             case eAgendaReponse.OUI:
-                resultat =  "Accepted";
+                resultat =  "accepted";
                 break;
             case eAgendaReponse.NON:
-                 resultat =  "Declined";
+                 resultat =  "declined";
                  break;
             default:
                  resultat =  "NoResponseStatus";
@@ -916,7 +916,7 @@ internal class ContactCalendarSync
         {
 
             msg = "erreur convertion  claCalend : " + ex.Message;
-            Log.Add(LogLevel.Error, msg);
+            Log.Add(LogLevel.ErreurControleable, msg);
 
             resultat = false;
 
@@ -1046,7 +1046,7 @@ internal class ContactCalendarSync
                     if (!string.IsNullOrEmpty(EventGD.Id))
                         msg = msg + " id : " + EventGD.Id;
 
-                    Log.Add(LogLevel.Warning, msg);
+                    Log.Add(LogLevel.EffacerApresSync, msg);
 
                 }
 
@@ -1062,7 +1062,7 @@ internal class ContactCalendarSync
                 TouteJournee, eTypeEvt.Inconnu, MaitreRdv, out CoupleParam, Organiser, UpdateUtc, DateOccurrenceInitiale, false))
             {
 
-                Log.Add(LogLevel.Error, CoupleParam);
+                Log.Add(LogLevel.ErreurControleable, CoupleParam);
                 return false;
 
             }
@@ -1106,7 +1106,7 @@ internal class ContactCalendarSync
         {
 
             msg = "erreur convertion objet EVENT - GDATA -> claEvt extrait complet :" + ex.Message;
-            Log.Add(LogLevel.Error, msg);
+            Log.Add(LogLevel.ErreurControleable, msg);
 
             resultat = false;
 
@@ -1205,7 +1205,7 @@ internal class ContactCalendarSync
           catch (Exception ex)
         {
             msg = "erreur convertion informations claEvt - > EVENT - GDATA : " + ex.Message;
-            Log.Add(LogLevel.Error, msg);
+            Log.Add(LogLevel.ErreurControleable, msg);
 
             resultat = false;
 

@@ -15,6 +15,9 @@ namespace CalreVo.Sync
       /// <summary>Format des dates utilisé par les UID des événements récurrents.</summary>
       private const string cFmtUidRecurr = "yyyy-MM-ddTHH:mm";
 
+      /// <summary>Séparateur entre l'UID parent et la date dans l'UID d'une occurrence.</summary>
+      private const string cSepUidOcc = "@CybeNo_CEI_";
+
       /// <summary>Liste d'objet de type <seealso cref="claParticipant"/>.</summary>
       private List<claParticipant> mListeParticipant;
 
@@ -630,7 +633,7 @@ namespace CalreVo.Sync
          // Example: parent UID "abc" with an occurrence at 09:30 gives "abc@CybeNo_CEI_"
          // followed by the date in yyyy-MM-ddTHH:mm. Seconds are dropped, so two occurrences in
          // the same minute share a UID.
-         return p_icalUid + "@CybeNo_CEI_" + p_recurDT.ToString(cFmtUidRecurr);
+         return p_icalUid + cSepUidOcc + p_recurDT.ToString(cFmtUidRecurr);
       }
 
       /// <summary>
@@ -664,8 +667,9 @@ namespace CalreVo.Sync
          // a null result.
          if (p_uidCybeno.Contains("_CEI_"))
          {
-            // On bris les informations dans 2 index différents d'un tableau.
-            var vString = p_uidCybeno.Split("_CEI_".ToCharArray());
+            // On bris les informations dans 2 index différents d'un tableau, de part et d'autre du
+            // séparateur.
+            var vString = p_uidCybeno.Split(new[] { cSepUidOcc }, StringSplitOptions.None);
             vUidScinder = vString[0];
 
             // Le découpage doit donner exactement deux parties et la date doit être lisible.

@@ -5,7 +5,7 @@ namespace CalreVo.Sync
 	/// </summary>
 	public enum eAgendaReponse : byte
 	{
-		Inactif = 0,
+		Aucun = 0,
 		Non_repondu = 1,
 		Peut_etre = 2,
 		OUI = 3,

@@ -154,7 +154,7 @@ namespace CalreVo.Sync.Google
 		#endregion
 
 		#region initialisation
-		public claSourceGoogle(string p_adrEmailGoogleUser, claSourceGoogle.eGoogleService p_service)
+		public claSourceGoogle(string p_adrEmailGoogleUser, claSourceGoogle.eGoogleService p_service = eGoogleService.Calendar)
 		{
 			// An empty address is rejected as well, because it names the token owner during
 			// authorisation.
@@ -192,7 +192,7 @@ namespace CalreVo.Sync.Google
 				AdrEmailCalend = p_adrEmailGoogleUser;
 		}
 
-		internal claSourceGoogle(string p_adrEmailGoogleUser, claCalend p_calendConfig)
+		public claSourceGoogle(string p_adrEmailGoogleUser, claCalend p_calendConfig)
 			: this(p_adrEmailGoogleUser, p_calendConfig, eGoogleService.Calendar)
 		{
 		}
@@ -221,7 +221,7 @@ namespace CalreVo.Sync.Google
 			// message logged below.
 			if (!PbVerifListAttribCouleur())
 			{
-				m_messageLog.Add(LogLevel.Error, "Il n'est pas possible de se connecter à Google Calendar.");
+				m_messageLog.Add(LogLevel.ErreurControleable, "Il n'est pas possible de se connecter à Google Calendar.");
 				return c_retOk;
 			}
 
@@ -238,7 +238,7 @@ namespace CalreVo.Sync.Google
 						else
 						{
 							c_msg = string.Format("ATTENTION ! : Impossible de récupérer l'identifiant de la couleur pour le type d'événement {0}", p_evt.TypeEvt);
-							m_messageLog.Add(LogLevel.Warning, c_msg);
+							m_messageLog.Add(LogLevel.EffacerApresSync, c_msg);
 						}
 					}
 
@@ -259,7 +259,7 @@ namespace CalreVo.Sync.Google
 			catch (Exception ex)
 			{
 				c_retOk = false;
-				m_messageLog.Add(LogLevel.Error, "AjouterEvt - Erreur : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "AjouterEvt - Erreur : " + ex.Message);
 			}
 			return c_retOk;
 		}
@@ -308,19 +308,19 @@ namespace CalreVo.Sync.Google
 						c_updRequest.Execute();
 						return true;
 					}
-					m_messageLog.Add(LogLevel.Warning, "Synchronisation - le participant " + p_adrEmailPartic + " a été ajouté au RDV " + p_icalUIDOutlookEvt);
+					m_messageLog.Add(LogLevel.EffacerApresSync, "Synchronisation - le participant " + p_adrEmailPartic + " a été ajouté au RDV " + p_icalUIDOutlookEvt);
 					return false;
 				}
 				else
 				{
-					m_messageLog.Add(LogLevel.Error, "Synchronisation - Tentative d'ajout d'un participant à un RDV distant non trouvé : " + p_icalUIDOutlookEvt);
+					m_messageLog.Add(LogLevel.ErreurControleable, "Synchronisation - Tentative d'ajout d'un participant à un RDV distant non trouvé : " + p_icalUIDOutlookEvt);
 					return false;
 				}
 			}
 			catch (Exception ex)
 			{
 				string c_msg = "Synchronisation - Erreur d'ajout du participant " + p_adrEmailPartic + " au RDV " + p_icalUIDOutlookEvt + " : " + ex.Message;
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 				return false;
 			}
 		}
@@ -357,13 +357,13 @@ namespace CalreVo.Sync.Google
 				else
 				{
 					c_msg = "Impossible de récupérer l'évènement GOOGLE avec l'IcalUID.";
-					m_messageLog.Add(LogLevel.Error, c_msg);
+					m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 					return false;
 				}
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "Something wrong : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "Something wrong : " + ex.Message);
 				return false;
 			}
 		}
@@ -396,13 +396,13 @@ namespace CalreVo.Sync.Google
 				else
 				{
 					c_msg = "Impossible de récupérer l'évènement GOOGLE avec l'IcalUID.";
-					m_messageLog.Add(LogLevel.Error, c_msg);
+					m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 					return false;
 				}
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "Something wrong : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "Something wrong : " + ex.Message);
 				return false;
 			}
 		}
@@ -435,13 +435,13 @@ namespace CalreVo.Sync.Google
 				else
 				{
 					c_msg = "Impossible de récupérer l'évènement GOOGLE avec l'IcalUID.";
-					m_messageLog.Add(LogLevel.Error, c_msg);
+					m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 					return false;
 				}
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "Something wrong : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "Something wrong : " + ex.Message);
 				return false;
 			}
 		}
@@ -474,13 +474,13 @@ namespace CalreVo.Sync.Google
 				else
 				{
 					c_msg = "Impossible de récupérer l'évènement GOOGLE avec l'IcalUID.";
-					m_messageLog.Add(LogLevel.Error, c_msg);
+					m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 					return false;
 				}
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "Something wrong : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "Something wrong : " + ex.Message);
 				return false;
 			}
 		}
@@ -522,15 +522,15 @@ namespace CalreVo.Sync.Google
 						c_updRequest.Execute();
 						return true;
 					}
-					m_messageLog.Add(LogLevel.Error, "Synchronisation - L'évènement Google ID_ICAL : " + p_icalUID + " n'a pas été trouvé");
+					m_messageLog.Add(LogLevel.ErreurControleable, "Synchronisation - L'évènement Google ID_ICAL : " + p_icalUID + " n'a pas été trouvé");
 					return false;
 				}
-				m_messageLog.Add(LogLevel.Error, "Synchronisation - Impossible de récupérer l'évènement Google.");
+				m_messageLog.Add(LogLevel.ErreurControleable, "Synchronisation - Impossible de récupérer l'évènement Google.");
 				return false;
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "Something wrong : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "Something wrong : " + ex.Message);
 				return false;
 			}
 		}
@@ -552,7 +552,7 @@ namespace CalreVo.Sync.Google
 				return false;
 			if (!PbVerifListAttribCouleur())
 			{
-				m_messageLog.Add(LogLevel.Error, "ModifierTypeEvt - Vous devez utiliser la méthode RecupererListCalend avant d'appeler cette méthode !");
+				m_messageLog.Add(LogLevel.ErreurControleable, "ModifierTypeEvt - Vous devez utiliser la méthode RecupererListCalend avant d'appeler cette méthode !");
 				return false;
 			}
 
@@ -579,7 +579,7 @@ namespace CalreVo.Sync.Google
 			else
 			{
 				c_msg = "ModifierTypeEvt - Impossible de récupérer l'évènement GOOGLE avec l'IcalUID.";
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 				return false;
 			}
 		}
@@ -592,7 +592,7 @@ namespace CalreVo.Sync.Google
 			if (!PbRet_RecupColorIdGoogleByTypeEvtOutlook(p_nouvTypeEvt, out c_colorId))
 			{
 				c_msg = string.Format("Impossible de récupérer l'identifiant de la couleur pour le type d'événement {0}", p_nouvTypeEvt);
-				m_messageLog.Add(LogLevel.Warning, c_msg);
+				m_messageLog.Add(LogLevel.EffacerApresSync, c_msg);
 				return false;
 			}
 
@@ -605,7 +605,7 @@ namespace CalreVo.Sync.Google
 			catch (Exception e)
 			{
 				c_msg = "PbMajColorIdEvt - " + string.Format("La mise à jour de l'événement {0} ({1}) a échoué : {2}", p_evtGoogleAMaj.Summary, p_evtGoogleAMaj.Start, e.Message);
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 				return false;
 			}
 		}
@@ -661,7 +661,7 @@ namespace CalreVo.Sync.Google
 			if (CalendarEvent.EstRecurrentParId(p_icalUIDEvt))
 			{
 				c_msg = "SupprimerEvt - L'identifiant pour Google doit être le Master et pas l'inst seule, laquelle sera trouvée par le référentiel.";
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 				return false;
 			}
 
@@ -682,14 +682,14 @@ namespace CalreVo.Sync.Google
 				else
 				{
 					c_msg = "L'événement d'UID ICAL " + p_icalUIDEvt + " n'existe pas.";
-					m_messageLog.Add(LogLevel.Warning, c_msg);
+					m_messageLog.Add(LogLevel.EffacerApresSync, c_msg);
 					return false;
 				}
 			}
 			catch (Exception ex)
 			{
 				c_msg = "Impossible de supprimer l'évènement avec l'ICal UID : " + p_icalUIDEvt + Environment.NewLine + "Détail : " + ex.Message;
-				m_messageLog.Add(LogLevel.Warning, c_msg);
+				m_messageLog.Add(LogLevel.EffacerApresSync, c_msg);
 				return false;
 			}
 		}
@@ -713,7 +713,7 @@ namespace CalreVo.Sync.Google
 			{
 				if (!PbRecupEvtFuturForUpdate(p_icalUIDOutlookEvt, out c_eventToFind))
 				{
-					m_messageLog.Add(LogLevel.Error, "Evènement introuvable ...");
+					m_messageLog.Add(LogLevel.ErreurControleable, "Evènement introuvable ...");
 					return false;
 				}
 
@@ -731,7 +731,7 @@ namespace CalreVo.Sync.Google
 			catch (Exception ex)
 			{
 				c_msg = "Synchronisation - erreur de suppression de RDV ou de participant : " + ex.Message;
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 			}
 			return c_retOk;
 		}
@@ -761,7 +761,7 @@ namespace CalreVo.Sync.Google
 			catch (Exception ex)
 			{
 				string c_msg = "RecupererCalendrierListe - Something wrong : " + ex.Message;
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 				c_retCalendlist.Clear();
 			}
 
@@ -870,7 +870,7 @@ namespace CalreVo.Sync.Google
 					c_msg = "PbRecupererPlageEvt (récurrents) - Something wrong : " + ex.Message;
 				else
 					c_msg = "PbRecupererPlageEvt - Something wrong : " + ex.Message;
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 			}
 			return c_retOk;
 		}
@@ -932,17 +932,17 @@ namespace CalreVo.Sync.Google
 			// Tokens stored on disk by an earlier run are not revoked.
 			if (!m_estConnecte || m_userCredential == null)
 			{
-				m_messageLog.Add(LogLevel.Warning, "Action inutile : vous n'étiez pas connecté.");
+				m_messageLog.Add(LogLevel.EffacerApresSync, "Action inutile : vous n'étiez pas connecté.");
 				return;
 			}
 
-			m_messageLog.Add(LogLevel.Info, "Vous allez révoquer une autorisation d'accès");
+			m_messageLog.Add(LogLevel.EffacerApresSync, "Vous allez révoquer une autorisation d'accès");
 			// Blocks until the revoke call finishes. An exception from the call propagates to the
 			// caller.
 			if (m_userCredential.RevokeTokenAsync(CancellationToken.None).Result)
-				m_messageLog.Add(LogLevel.Info, "Autorisation révoquée avec succès. Pour commencer une nouvelle autorisation relancez l'appplication");
+				m_messageLog.Add(LogLevel.EffacerApresSync, "Autorisation révoquée avec succès. Pour commencer une nouvelle autorisation relancez l'appplication");
 			else
-				m_messageLog.Add(LogLevel.Warning, "Problème de révocation. Pour commencer une nouvelle autorisation relancez l'appplication");
+				m_messageLog.Add(LogLevel.EffacerApresSync, "Problème de révocation. Pour commencer une nouvelle autorisation relancez l'appplication");
 		}
 
 		private string PsRet_RecupRepertoireStockageSToken()
@@ -1041,7 +1041,7 @@ namespace CalreVo.Sync.Google
 			{
 				c_retOk = false;
 				string c_msg = "RecupererEvtByIcalUid - Something wrong : " + ex.Message;
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 			}
 			return c_retOk;
 		}
@@ -1096,7 +1096,7 @@ namespace CalreVo.Sync.Google
 			{
 				c_retOk = false;
 				c_msg = "PbRecupInstanceEvtRecurr - Impossible de récupérer l'occurrence " + p_icalUIDEvt + " : " + ex.Message;
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 			}
 			return c_retOk;
 		}
@@ -1136,7 +1136,7 @@ namespace CalreVo.Sync.Google
 			{
 				c_retOk = false;
 				string c_msg = "PbRecupSerieEvts - Something wrong : " + ex.Message;
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 			}
 			return c_retOk;
 		}
@@ -1194,7 +1194,7 @@ namespace CalreVo.Sync.Google
 				// waits at most about that long before giving up, unless the task itself throws.
 				if (Task.WhenAny(autTask, Task.Delay(TimeOutMsAuthUser)).Result != autTask)
 				{
-					m_messageLog.Add(LogLevel.Warning, "InitCnxGoogleCalendar - NE PEUT PAS RECUPERER UN TOKEN VALIDE. Appuyer sur STOP ou PAUSE sur votre débugger !!!");
+					m_messageLog.Add(LogLevel.EffacerApresSync, "InitCnxGoogleCalendar - NE PEUT PAS RECUPERER UN TOKEN VALIDE. Appuyer sur STOP ou PAUSE sur votre débugger !!!");
 					c_authOk = false;
 				}
 				else
@@ -1209,22 +1209,22 @@ namespace CalreVo.Sync.Google
 				// accepted.
 				if (c_authOk && c_userCredential.Token.IsExpired(c_userCredential.Flow.Clock))
 				{
-					m_messageLog.Add(LogLevel.Info, "It is the first time that we tried a try on Google");
+					m_messageLog.Add(LogLevel.EffacerApresSync, "It is the first time that we tried a try on Google");
 
 					if (c_userCredential.RefreshTokenAsync(CancellationToken.None).Result)
 					{
-						m_messageLog.Add(LogLevel.Info, "The first try to Google calendar is successfull. we need to try a second time");
+						m_messageLog.Add(LogLevel.EffacerApresSync, "The first try to Google calendar is successfull. we need to try a second time");
 						c_accesOk = true;
 					}
 					else
 					{
-						m_messageLog.Add(LogLevel.Error, "Cannot access to the user Google Calendar after the first time. (Is the user connected to Google website ?)");
+						m_messageLog.Add(LogLevel.ErreurControleable, "Cannot access to the user Google Calendar after the first time. (Is the user connected to Google website ?)");
 						c_accesOk = false;
 					}
 				}
 				else if (c_authOk)
 				{
-					m_messageLog.Add(LogLevel.Info, "Second try to google calendar was successfull");
+					m_messageLog.Add(LogLevel.EffacerApresSync, "Second try to google calendar was successfull");
 					switch (CurrentService)
 					{
 						case eGoogleService.Calendar:
@@ -1239,7 +1239,7 @@ namespace CalreVo.Sync.Google
 			catch (Exception googleEx)
 			{
 				string c_msg = "InitCnxGoogleCalendar - Something wrong : " + googleEx.Message;
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 				c_accesOk = false;
 			}
 
@@ -1282,7 +1282,7 @@ namespace CalreVo.Sync.Google
 				return true;
 
 			string c_msg = "Non connecté : appelez SeConnecter avant cette méthode.";
-			m_messageLog.Add(LogLevel.Error, c_msg);
+			m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 			throw new Exception(c_msg);
 		}
 
@@ -1292,7 +1292,7 @@ namespace CalreVo.Sync.Google
 				return true;
 
 			string c_msg = "Assignez un calendrier avant d'appeler cette méthode.";
-			m_messageLog.Add(LogLevel.Error, c_msg);
+			m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 			throw new Exception(c_msg);
 		}
 
@@ -1310,7 +1310,7 @@ namespace CalreVo.Sync.Google
 				TimeOutMsAuthUser > 0)
 				return true;
 
-			m_messageLog.Add(LogLevel.Error, "Paramètres de connexion incomplets (répertoire des jetons, application cliente ou délai d'authentification).");
+			m_messageLog.Add(LogLevel.ErreurControleable, "Paramètres de connexion incomplets (répertoire des jetons, application cliente ou délai d'authentification).");
 			return false;
 		}
 
@@ -1334,7 +1334,7 @@ namespace CalreVo.Sync.Google
 
 			// The null check lets this be called safely even if the log has not been created.
 			if (m_messageLog != null)
-				m_messageLog.Add(LogLevel.Error, "Les dates d'horizon doivent être définies (SetDatesHorizon) avant d'appeler cette méthode.");
+				m_messageLog.Add(LogLevel.ErreurControleable, "Les dates d'horizon doivent être définies (SetDatesHorizon) avant d'appeler cette méthode.");
 			return false;
 		}
 
@@ -1367,7 +1367,7 @@ namespace CalreVo.Sync.Google
 			catch (Exception ex)
 			{
 				string c_msg = "PbTestAccesCalendar - Something wrong : " + ex.Message;
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 			}
 			return c_retOk;
 		}
@@ -1386,7 +1386,7 @@ namespace CalreVo.Sync.Google
 			catch (Exception ex)
 			{
 				string c_msg = "PbTestAccesContact - Something wrong : " + ex.Message;
-				m_messageLog.Add(LogLevel.Error, c_msg);
+				m_messageLog.Add(LogLevel.ErreurControleable, c_msg);
 			}
 			return c_retOk;
 		}
@@ -1417,7 +1417,7 @@ namespace CalreVo.Sync.Google
 			// is created.
 			if (!RecupererListGroupeContact(out c_listGrpFetched))
 			{
-				m_messageLog.Add(LogLevel.Error, "AjouterGroupeContact - ALERTE : retour de liste null !");
+				m_messageLog.Add(LogLevel.ErreurControleable, "AjouterGroupeContact - ALERTE : retour de liste null !");
 				return c_retOk;
 			}
 
@@ -1449,7 +1449,7 @@ namespace CalreVo.Sync.Google
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "AjouterGroupeContact - ERREUR lors de l'ajout du groupe " + p_nomGrpContact + " : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "AjouterGroupeContact - ERREUR lors de l'ajout du groupe " + p_nomGrpContact + " : " + ex.Message);
 				c_retOk = false;
 			}
 			return c_retOk;
@@ -1491,7 +1491,7 @@ namespace CalreVo.Sync.Google
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, string.Format("AjouterContact - ERREUR lors de l'ajout du contact ({0}) {1}", p_contact, ex.Message));
+				m_messageLog.Add(LogLevel.ErreurControleable, string.Format("AjouterContact - ERREUR lors de l'ajout du contact ({0}) {1}", p_contact, ex.Message));
 				c_retOk = false;
 			}
 			return c_retOk;
@@ -1524,7 +1524,7 @@ namespace CalreVo.Sync.Google
 				}
 				catch (Exception ex)
 				{
-					m_messageLog.Add(LogLevel.Error, "ModifierContact - Erreur sur le contact " + p_claContactModifie.Id + " (" + ex.Message + ")");
+					m_messageLog.Add(LogLevel.ErreurControleable, "ModifierContact - Erreur sur le contact " + p_claContactModifie.Id + " (" + ex.Message + ")");
 					c_retOk = false;
 				}
 			}
@@ -1551,14 +1551,14 @@ namespace CalreVo.Sync.Google
 					if (m_objConvert.TryReadContact(c_grContact, out p_retClaContact, false))
 						return true;
 
-					m_messageLog.Add(LogLevel.Error, "Pb lors de la conversion en contact.");
+					m_messageLog.Add(LogLevel.ErreurControleable, "Pb lors de la conversion en contact.");
 					m_messageLog += m_objConvert.Log;
 					p_retClaContact = null;
 				}
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "RecupererContactById - Il y a un problème pour récupérer le contact ID=" + p_idContact + " avec l'erreur : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "RecupererContactById - Il y a un problème pour récupérer le contact ID=" + p_idContact + " avec l'erreur : " + ex.Message);
 				c_retOk = false;
 			}
 			return c_retOk;
@@ -1599,7 +1599,7 @@ namespace CalreVo.Sync.Google
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "RecupererContactList - Something wrong : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "RecupererContactList - Something wrong : " + ex.Message);
 				return false;
 			}
 		}
@@ -1625,7 +1625,7 @@ namespace CalreVo.Sync.Google
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "SupprimerGroupeContact Erreur sur " + p_claGroupeContact.Nom + "(" + ex.Message + ")");
+				m_messageLog.Add(LogLevel.ErreurControleable, "SupprimerGroupeContact Erreur sur " + p_claGroupeContact.Nom + "(" + ex.Message + ")");
 			}
 			return c_success;
 		}
@@ -1654,7 +1654,7 @@ namespace CalreVo.Sync.Google
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "Erreur de suppresion du contact d'IDGoogle=" + p_idContact + " - " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "Erreur de suppresion du contact d'IDGoogle=" + p_idContact + " - " + ex.Message);
 				c_success = false;
 			}
 			return c_success;
@@ -1685,7 +1685,7 @@ namespace CalreVo.Sync.Google
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "RecupererListGroupeContact - Something wrong : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "RecupererListGroupeContact - Something wrong : " + ex.Message);
 				c_retOk = false;
 			}
 			return c_retOk;
@@ -1739,7 +1739,7 @@ namespace CalreVo.Sync.Google
 				// pas d'id => contact vide recherché => ignoré
 				if (string.IsNullOrEmpty(c_trimIDint))
 				{
-					m_messageLog.Add(LogLevel.Error, "PbRecupContactOutDuGoogle - Identifiant de contact vide.");
+					m_messageLog.Add(LogLevel.ErreurControleable, "PbRecupContactOutDuGoogle - Identifiant de contact vide.");
 					return false;
 				}
 
@@ -1754,7 +1754,7 @@ namespace CalreVo.Sync.Google
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "PbRecupContactOutDuGoogle - Erreur sur le contact " + p_googleIdContactStr + " : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "PbRecupContactOutDuGoogle - Erreur sur le contact " + p_googleIdContactStr + " : " + ex.Message);
 			}
 
 			return c_estTrv;
@@ -1778,7 +1778,7 @@ namespace CalreVo.Sync.Google
 				// pas d'id => groupe vide recherché => ignoré
 				if (string.IsNullOrEmpty(c_trimIDint))
 				{
-					m_messageLog.Add(LogLevel.Error, "PbRecupGroupeOutDuGoogle - Identifiant de groupe vide.");
+					m_messageLog.Add(LogLevel.ErreurControleable, "PbRecupGroupeOutDuGoogle - Identifiant de groupe vide.");
 					return false;
 				}
 
@@ -1793,7 +1793,7 @@ namespace CalreVo.Sync.Google
 			}
 			catch (Exception ex)
 			{
-				m_messageLog.Add(LogLevel.Error, "PbRecupGroupeOutDuGoogle - Erreur sur le groupe " + p_googleIdGroupStr + " : " + ex.Message);
+				m_messageLog.Add(LogLevel.ErreurControleable, "PbRecupGroupeOutDuGoogle - Erreur sur le groupe " + p_googleIdGroupStr + " : " + ex.Message);
 			}
 			return ret_estTrv;
 		}

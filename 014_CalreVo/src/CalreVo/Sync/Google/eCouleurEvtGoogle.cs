@@ -6,14 +6,14 @@ namespace CalreVo.Sync.Google
 	public enum eCouleurEvtGoogle
 	{
 		Pale_Blue = 1,
-		Pale_Green = 2,
+		Sage = 2,
 		Mauve = 3,
-		Pale_Red = 4,
-		Yellow = 5,
+		Flamingo = 4,
+		Banana = 5,
 		Orange = 6,
-		Cyan = 7,
+		Peacock = 7,
 		Gray = 8,
-		Blue = 9,
+		Blueberry = 9,
 		Green = 10,
 		Red = 11
 	}

@@ -184,7 +184,7 @@ namespace CalreVo.Sync.Outlook_Local
             String v_msgLog;
             bool v_reussiAgenda = false;
             this.mLog.Clear();
-            this.mLog.Add(LogLevel.TRACE, StringTable.sj(3449));
+            this.mLog.Add(LogLevel.EffacerApresSync, StringTable.sj(3449));
             v_reussiAgenda = this.ConnecterAppliOutlook();
             if (v_reussiAgenda)
             {
@@ -201,7 +201,7 @@ namespace CalreVo.Sync.Outlook_Local
                     {
                         v_reussiAgenda = false;
                         v_msgLog = "[SeConnecter-Exception:" + v_ex.Message;
-                        this.mLog.Add(LogLevel.ERREUR, v_msgLog);
+                        this.mLog.Add(LogLevel.ErreurControleable, v_msgLog);
                     }
                     // Inconsistent categories fail the connection, because later lookups by type
                     // or name would be ambiguous.
@@ -209,7 +209,7 @@ namespace CalreVo.Sync.Outlook_Local
                     {
                         v_reussiAgenda = false;
                         v_msgLog = "[SeConnecter-]->Appel à 'ModifierAppelHorizonLocal' non réussi)";
-                        this.mLog.Add(LogLevel.ERREUR, v_msgLog);
+                        this.mLog.Add(LogLevel.ErreurControleable, v_msgLog);
                     }
 
 
@@ -270,8 +270,8 @@ namespace CalreVo.Sync.Outlook_Local
             {
                 if (this.TryFindByIcalUid(p_icalUid,out v_evenement))
                 {
-                    bool v_estConvOk = v_conv.hw(ref this.CurrentEmailAccount, v_evenement, v_evenement.GlobalAppointmentID, out p_ret_claEvt, null, false);
-                    this.mLog += v_conv.xc;
+                    bool v_estConvOk = v_conv.TryReadEvent(ref this.CurrentEmailAccount, v_evenement, v_evenement.GlobalAppointmentID, out p_ret_claEvt, null, false);
+                    this.mLog += v_conv.Log;
                     if (v_estConvOk==true)
                     {
                         v_reussi = true;
@@ -286,7 +286,7 @@ namespace CalreVo.Sync.Outlook_Local
             catch (System.Exception v_ex)
             {
                 v_reussi = false;
-                mLog.Add(LogLevel.ERREUR, ("[RecupererEvtByIcalUid->Exception:" + v_ex.Message));
+                mLog.Add(LogLevel.ErreurControleable, ("[RecupererEvtByIcalUid->Exception:" + v_ex.Message));
             }
             return v_reussi;
         }
@@ -317,7 +317,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.ERREUR, v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, v_ex.Message);
                 return false;
             }
             if (!this.DatesHorizonSontDefinies())
@@ -376,7 +376,7 @@ namespace CalreVo.Sync.Outlook_Local
             {
                 v_reussi = false;
                 string v_logErr = "[RecupererLevenementNonrecur->" + v_ex.Message;
-                this.mLog.Add(LogLevel.ERREUR, v_logErr);                
+                this.mLog.Add(LogLevel.ErreurControleable, v_logErr);                
             }
             return v_reussi;
         }
@@ -433,7 +433,7 @@ namespace CalreVo.Sync.Outlook_Local
             {
                 v_reussi = false;
                 string v_log = "[RecupererEvtRecur->" + v_ex.Message;
-                this.mLog.Add(LogLevel.ERREUR, v_log);
+                this.mLog.Add(LogLevel.ErreurControleable, v_log);
             }
             return v_reussi;
         }
@@ -460,10 +460,10 @@ namespace CalreVo.Sync.Outlook_Local
             catch (System.Exception v_ex)
             {
                 v_reussi = false;
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(648) + v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(648) + v_ex.Message);
                 return v_reussi;
             }
-            bool v_convOk = v_conv.hx(ref this.CurrentEmailAccount, ref p_evt, ref v_appointmentItemAAdd);
+            bool v_convOk = v_conv.ApplyToAppointment(ref this.CurrentEmailAccount, ref p_evt, ref v_appointmentItemAAdd);
             // Checked after conversion because StartUTC is set by it. An event that starts in the
             // past gets no reminder.
             if (v_appointmentItemAAdd.StartUTC < DateTime.UtcNow)
@@ -473,7 +473,7 @@ namespace CalreVo.Sync.Outlook_Local
             if (!v_convOk)
             {
                 v_reussi = false;
-                this.mLog += v_conv.xc;
+                this.mLog += v_conv.Log;
                 return v_reussi;
             }
             // Category tagging applies only when categories are configured. A missing mapping is
@@ -483,7 +483,7 @@ namespace CalreVo.Sync.Outlook_Local
                 v_nomCateg = this.GetCategoryName(p_evt.TypeEvt);
                 if (string.IsNullOrEmpty(v_nomCateg))
                 {
-                    this.mLog.Add(LogLevel.ERREUR, StringTable.sj(554));
+                    this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(554));
                 }
                 else
                 {
@@ -505,7 +505,7 @@ namespace CalreVo.Sync.Outlook_Local
             catch (System.Exception v_ex)
             {
                 v_reussi = false;
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(627) + v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(627) + v_ex.Message);
             }
             return v_reussi;
         }
@@ -520,7 +520,7 @@ namespace CalreVo.Sync.Outlook_Local
             if (string.IsNullOrEmpty(p_icalUIDOutlookEvt))
             {
                 string v_log = "[SupprimerEvt-p_icalUIDOutlookEvt null ou vide]";
-                this.mLog.Add(LogLevel.ERREUR, v_log);
+                this.mLog.Add(LogLevel.ErreurControleable, v_log);
                 throw new ArgumentNullException(v_log);
             }
             if (!this.DatesHorizonSontDefinies())
@@ -532,7 +532,7 @@ namespace CalreVo.Sync.Outlook_Local
             if (CalendarEvent.EstRecurrentParId(p_icalUIDOutlookEvt))
             {
                 string v_log2 = "[SupprimerEvt-Evt recurrent non suppr]";
-                this.mLog.Add(LogLevel.ERREUR, v_log2);
+                this.mLog.Add(LogLevel.ErreurControleable, v_log2);
                 return v_reussi;
             }
             if (this.TryFindByIcalUid(p_icalUIDOutlookEvt, out v_evenement))
@@ -550,7 +550,7 @@ namespace CalreVo.Sync.Outlook_Local
                     catch (System.Exception v_ex)
                     {
                         string v_log3 = "[SupprEvt-Préav annul Réu ctxt Exc]" + v_ex.Message;
-                        this.mLog.Add(LogLevel.ERREUR, v_log3);
+                        this.mLog.Add(LogLevel.ErreurControleable, v_log3);
                     }
                 }
                 try
@@ -560,12 +560,12 @@ namespace CalreVo.Sync.Outlook_Local
                 }
                 catch (System.Exception v_ex)
                 {                    
-                    this.mLog.Add(LogLevel.ERREUR, "[SupprEvt-Exc]" + v_ex.Message);                    
+                    this.mLog.Add(LogLevel.ErreurControleable, "[SupprEvt-Exc]" + v_ex.Message);                    
                 }
             }
            else
             {
-                this.mLog.Add(LogLevel.INFO, "[SupprHvt-Evt non trouvé]");
+                this.mLog.Add(LogLevel.EffacerApresSync, "[SupprHvt-Evt non trouvé]");
             }
 
 
@@ -598,7 +598,7 @@ namespace CalreVo.Sync.Outlook_Local
                     }
                     catch (System.Exception v_ex)
                     {
-                        this.mLog.Add(LogLevel.INFO, "[RecupListCompteMailOutlook->" + v_ex.Message);
+                        this.mLog.Add(LogLevel.EffacerApresSync, "[RecupListCompteMailOutlook->" + v_ex.Message);
                     }
                 }
 
@@ -613,12 +613,12 @@ namespace CalreVo.Sync.Outlook_Local
                     }
                     catch (System.Exception v_ex)
                     {
-                        this.mLog.Add(LogLevel.INFO, ("[RecupListCompteMail- No Store->" + v_ex.Message));
+                        this.mLog.Add(LogLevel.EffacerApresSync, ("[RecupListCompteMail- No Store->" + v_ex.Message));
                         v_actImage = null;
                     }
                     if (v_actImage == null)
                     {
-                        this.mLog.Add(LogLevel.INFO, "RecupListCompteMail->else dossier '" + v_folder.Name + "' considéré comme Spam (pas assoc avec Delivery Store).");
+                        this.mLog.Add(LogLevel.EffacerApresSync, "RecupListCompteMail->else dossier '" + v_folder.Name + "' considéré comme Spam (pas assoc avec Delivery Store).");
                         this.DossiersRacineOutlookNonCompteEmail = this.DossiersRacineOutlookNonCompteEmail + v_folder.Name + ",";
                         continue;
                     }
@@ -635,7 +635,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.ERREUR, ("[RecupListCompteOutlook-Exc->" + v_ex.Message));
+                this.mLog.Add(LogLevel.ErreurControleable, ("[RecupListCompteOutlook-Exc->" + v_ex.Message));
                 // Unlike most methods, this one rethrows after logging.
                 throw new System.Exception("[RecupListCompteOutlook-Exc->" + v_ex.Message);
             }
@@ -665,12 +665,12 @@ namespace CalreVo.Sync.Outlook_Local
             this.RechRecursCalendRecur(ref v_retListCalend, v_defaultAgendaFolder.Folders, v_defaultAgendaFolder.EntryID, ref v_idPremCalend, ref v_listIdCalendParDefaut);
             if (v_retListCalend.Count<=0)
             {
-                this.mLog.Add(LogLevel.ERREUR, "[RecListCalend-Aucun Calend trouvé]");
+                this.mLog.Add(LogLevel.ErreurControleable, "[RecListCalend-Aucun Calend trouvé]");
                 throw new System.Exception("[RecListCalend-Aucun Calend trouvé]");
             }
             if (!v_retListCalend.Exists((claCalend v_calend) => v_calend.EstPrincipal))
             {
-                this.mLog.Add(LogLevel.INFO, StringTable.sj(1822));
+                this.mLog.Add(LogLevel.EffacerApresSync, StringTable.sj(1822));
             }
             return v_retListCalend;
             
@@ -694,7 +694,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             if (p_dateDebUtc.Kind!=DateTimeKind.Utc)
             {
-                this.mLog.Add(LogLevel.TRACE, "[ModifierTitreEvt-p_dateDebLocale.kind non UTC]");
+                this.mLog.Add(LogLevel.EffacerApresSync, "[ModifierTitreEvt-p_dateDebLocale.kind non UTC]");
                 return v_reussi;
             }
             try
@@ -738,13 +738,13 @@ namespace CalreVo.Sync.Outlook_Local
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, "[ModifierTitreEvt-Un seul Evt a trouver = false]");
+                    this.mLog.Add(LogLevel.ErreurControleable, "[ModifierTitreEvt-Un seul Evt a trouver = false]");
                 }
             }
             catch (System.Exception v_ex)
             {
                 v_reussi = false;
-                this.mLog.Add(LogLevel.ERREUR, "[ModifierTitreEvt-Exception:'"+v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, "[ModifierTitreEvt-Exception:'"+v_ex.Message);
                 // The temporary stopwatch is reset so that the final trace is not mixed with a
                 // step that was cut short.
                 v_chronoTemp.Stop();
@@ -768,7 +768,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             if (p_dateDebUtc.Kind!=DateTimeKind.Utc)
             {
-                this.mLog.Add(LogLevel.TRACE, "[ModifDesc-p_dateDebLocale non utc]");
+                this.mLog.Add(LogLevel.EffacerApresSync, "[ModifDesc-p_dateDebLocale non utc]");
                 return v_reussi;
             }
             try
@@ -785,14 +785,14 @@ namespace CalreVo.Sync.Outlook_Local
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, "[ModifDesc-Bien un evt trouvé = false]");
+                    this.mLog.Add(LogLevel.ErreurControleable, "[ModifDesc-Bien un evt trouvé = false]");
                 }
 
             }
             catch(System.Exception v_ex)
             {
                 v_reussi = false;
-                this.mLog.Add(LogLevel.ERREUR, "[ModifDecs-ctxtExcet:" + v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, "[ModifDecs-ctxtExcet:" + v_ex.Message);
             }
             return v_reussi;
         }
@@ -807,7 +807,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             if (p_dateDebUtc.Kind!=DateTimeKind.Utc)
             {
-                this.mLog.Add(LogLevel.TRACE, "[ModifierLieuEvt-p_dateDebLocale != Utc]");
+                this.mLog.Add(LogLevel.EffacerApresSync, "[ModifierLieuEvt-p_dateDebLocale != Utc]");
                 return v_reussi;
             }
             try
@@ -824,13 +824,13 @@ namespace CalreVo.Sync.Outlook_Local
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, "[ModifierLieu-Bien un seul evt trouvé = false]");
+                    this.mLog.Add(LogLevel.ErreurControleable, "[ModifierLieu-Bien un seul evt trouvé = false]");
                 }
             }
             catch(System.Exception v_ex)
             {
                 v_reussi = false;
-                this.mLog.Add(LogLevel.ERREUR, "[ModifierLieu-ctxt exception:'"+v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, "[ModifierLieu-ctxt exception:'"+v_ex.Message);
             }
             return v_reussi;
         }
@@ -854,7 +854,7 @@ namespace CalreVo.Sync.Outlook_Local
                 {
                     // The converter writes the new start, end and all-day flag onto the item. Save
                     // then persists them.
-                    v_convCMinOutlook.ih(ref v_evt, p_evtModifiee.TouteJournee, p_evtModifiee.DateDebUtc, p_evtModifiee.DateFinUtc);
+                    v_convCMinOutlook.SetAppointmentTimes(ref v_evt, p_evtModifiee.TouteJournee, p_evtModifiee.DateDebUtc, p_evtModifiee.DateFinUtc);
                     v_evt.Save();
                     if (this.DoitEnvoyerAuxParticipants(p_envMailPartic, ref v_evt))
                     {
@@ -864,13 +864,13 @@ namespace CalreVo.Sync.Outlook_Local
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, ("[ModifierDatDebFinEvt->Evt non trouvé));"));
+                    this.mLog.Add(LogLevel.ErreurControleable, ("[ModifierDatDebFinEvt->Evt non trouvé));"));
                 }
             }
             catch (System.Exception v_ex)
             {
                 v_reussi = false;
-                this.mLog.Add(LogLevel.ERREUR, ("[ModifDatDebFinEvt->Exc ctxt :" + v_ex.Message));
+                this.mLog.Add(LogLevel.ErreurControleable, ("[ModifDatDebFinEvt->Exc ctxt :" + v_ex.Message));
             }
             return v_reussi;
         }
@@ -896,7 +896,7 @@ namespace CalreVo.Sync.Outlook_Local
                     // A reply is possible only when the current account is among the recipients.
                     if (this.RecupPositionParticipantDansRecipient(v_evenement, this.CurrentEmailAccount.AdrEmail) != -1)
                     {
-                        if (v_convCMinOutlook.hz(p_nouvStatutReponsePartic, out OlMeetingResponse v_statutOutRep))
+                        if (v_convCMinOutlook.TryGetMeetingResponse(p_nouvStatutReponsePartic, out OlMeetingResponse v_statutOutRep))
                         {
                             // Respond is called without showing any dialog. The returned reply is
                             // saved, and it is sent only on request.
@@ -910,26 +910,26 @@ namespace CalreVo.Sync.Outlook_Local
                         }
                         else
                         {
-                            this.mLog.Add(LogLevel.ERREUR, StringTable.sj(15257));
+                            this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(15257));
                         }
                     }
                     else
                     {
                         v_log = StringTable.sj(15324) + p_icalUID + StringTable.sj(15134);
-                        this.mLog.Add(LogLevel.ERREUR, v_log);
+                        this.mLog.Add(LogLevel.ErreurControleable, v_log);
                     }
                 }
                 else
                 {
                     v_log = StringTable.sj(15120) + p_icalUID;
-                    this.mLog.Add(LogLevel.ERREUR, v_log);
+                    this.mLog.Add(LogLevel.ErreurControleable, v_log);
                 }
             }
             catch (System.Exception v_ex)
             {
                 v_reussi = false;
                 v_log = "[ModifStatutRepondUserSync->Exc ctxt :" + v_ex.Message;
-                this.mLog.Add(LogLevel.ERREUR, v_log);
+                this.mLog.Add(LogLevel.ErreurControleable, v_log);
             }
             return v_reussi;
         }
@@ -954,7 +954,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             if (p_dateDebUtc.Kind!=DateTimeKind.Utc)
             {
-                this.mLog.Add(LogLevel.TRACE, "[ModifierTypeEvt-p_dateDebLocale non utc]");
+                this.mLog.Add(LogLevel.EffacerApresSync, "[ModifierTypeEvt-p_dateDebLocale non utc]");
                 return v_reussi;
             }
             try
@@ -990,19 +990,19 @@ namespace CalreVo.Sync.Outlook_Local
                     if (EnableTraceMode)
                     {
                         v_chronoTemps.Stop();
-                        this.mLog.Add(LogLevel.TRACE, string.Format(StringTable.sj(14908), v_chronoTemps.ElapsedMilliseconds));
+                        this.mLog.Add(LogLevel.EffacerApresSync, string.Format(StringTable.sj(14908), v_chronoTemps.ElapsedMilliseconds));
                         v_chronoTemps.Reset();
                     }
                     if (string.IsNullOrEmpty(v_categgAAjouter))
                     {
-                        this.mLog.Add(LogLevel.ERREUR, "[ModifTypeEvt-Erreur config dans interface[predefini Type Evt=indispo]");
+                        this.mLog.Add(LogLevel.ErreurControleable, "[ModifTypeEvt-Erreur config dans interface[predefini Type Evt=indispo]");
                     }
                     else
                     {
                         if (!string.IsNullOrEmpty(v_evtPourPropCategue.Categories) && !string.IsNullOrEmpty(this.mStrSeparListe))
                         {
-                            this.mLog.Add(LogLevel.TRACE,"v_evt.Categories="+v_evtPourPropCategue.Categories);
-                            this.mLog.Add(LogLevel.TRACE,"v_categgAAjouter="+v_categgAAjouter);
+                            this.mLog.Add(LogLevel.EffacerApresSync,"v_evt.Categories="+v_evtPourPropCategue.Categories);
+                            this.mLog.Add(LogLevel.EffacerApresSync,"v_categgAAjouter="+v_categgAAjouter);
                             // Categories are stored as one string joined with the culture list
                             // separator. It is split on that separator's first character and the
                             // parts are trimmed. Example: "A, B" with ',' gives "A" and "B".
@@ -1019,7 +1019,7 @@ namespace CalreVo.Sync.Outlook_Local
                             }
                             else
                             {
-                                this.mLog.Add(LogLevel.TRACE,"[ModTypeEvt-Evt a déjà la categ type appropr]");
+                                this.mLog.Add(LogLevel.EffacerApresSync,"[ModTypeEvt-Evt a déjà la categ type appropr]");
                                 // The type is already present, so true is returned at once without
                                 // saving and without the final duration trace.
                                 return true;
@@ -1046,14 +1046,14 @@ namespace CalreVo.Sync.Outlook_Local
                 else
                 {
                     v_log = "[ModifTypeEvt-Evt pas trouvé ICalUIDOutlook=" + p_icalUID;
-                    this.mLog.Add(LogLevel.ERREUR, v_log);
+                    this.mLog.Add(LogLevel.ErreurControleable, v_log);
                 }
             }
             catch (System.Exception v_ex)
             {
                 v_reussi = false;
                 v_log = "[ModifTypeEvt-Exc:" + v_ex.Message;
-                this.mLog.Add(LogLevel.ERREUR, v_log);
+                this.mLog.Add(LogLevel.ErreurControleable, v_log);
                 v_chronoTemps.Stop();
                 v_chronoTemps.Reset();
             }
@@ -1086,7 +1086,7 @@ namespace CalreVo.Sync.Outlook_Local
                 {
                     if (this.RecupPositionParticipantDansRecipient(v_evt, p_adrEmailPartic) != -1)
                     {
-                        this.mLog.Add(LogLevel.INFO,"[AjoutPartic-Adr mail exist déjà]");
+                        this.mLog.Add(LogLevel.EffacerApresSync,"[AjoutPartic-Adr mail exist déjà]");
                     }
                     else
                     {
@@ -1106,19 +1106,19 @@ namespace CalreVo.Sync.Outlook_Local
                         }
                         else
                         {
-                            this.mLog.Add(LogLevel.ERREUR, "[AjoutPartic-RafrecptisonAdrPartNonReussie]");
+                            this.mLog.Add(LogLevel.ErreurControleable, "[AjoutPartic-RafrecptisonAdrPartNonReussie]");
                         }
                     }
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, "[ModifDescEvt-Evt non trouvé]");
+                    this.mLog.Add(LogLevel.ErreurControleable, "[ModifDescEvt-Evt non trouvé]");
                 }
             }
             catch(System.Exception v_ex)
             {
                 v_reussi = false;
-                this.mLog.Add(LogLevel.ERREUR, ("[AjoutPartic-exception:" + v_ex.Message));
+                this.mLog.Add(LogLevel.ErreurControleable, ("[AjoutPartic-exception:" + v_ex.Message));
             }
             return v_reussi;
         }
@@ -1157,23 +1157,23 @@ namespace CalreVo.Sync.Outlook_Local
                         }
                         else
                         {
-                            this.mLog.Add(LogLevel.ERREUR,"[SupprPartic-Rafraichissement adr non reussi]");
+                            this.mLog.Add(LogLevel.ErreurControleable,"[SupprPartic-Rafraichissement adr non reussi]");
                         }
                     }
                     else
                     {
-                        this.mLog.Add(LogLevel.INFO, "[SuprPartic-Adr mail partic pas trouvée {0}]");
+                        this.mLog.Add(LogLevel.EffacerApresSync, "[SuprPartic-Adr mail partic pas trouvée {0}]");
                     }
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, "[SupprPartic-Evt pas trouvé]");
+                    this.mLog.Add(LogLevel.ErreurControleable, "[SupprPartic-Evt pas trouvé]");
                 }
             }
             catch (System.Exception v_ex)
             {
                 v_reussi = false;
-                this.mLog.Add(LogLevel.ERREUR, ("[SupprPartic-exception:" + v_ex.Message));
+                this.mLog.Add(LogLevel.ErreurControleable, ("[SupprPartic-exception:" + v_ex.Message));
             }
             return v_reussi;
         }
@@ -1238,14 +1238,14 @@ namespace CalreVo.Sync.Outlook_Local
                         // Only traced, so one unreadable occurrence does not stop the others of
                         // the same series.
                         string v_log = StringTable.sj(15943) + Environment.NewLine + StringTable.sj(15749) + v_ex.Message + StringTable.sj(15851) + p_evtRecur.Subject + StringTable.sj(15859) + string.Format(StringTable.sj(15862), v_paire.Key) + string.Format(StringTable.sj(15659), v_paire.Value);
-                        this.mLog.Add(LogLevel.TRACE, v_log);
+                        this.mLog.Add(LogLevel.EffacerApresSync, v_log);
                     }
                 }
             }
             else
             {
                 string v_log = StringTable.sj(15631) + string.Format(StringTable.sj(15709), p_evtRecur.Subject, p_evtRecur.StartUTC);
-                this.mLog.Add(LogLevel.INFO, v_log);
+                this.mLog.Add(LogLevel.EffacerApresSync, v_log);
             }
         }
 
@@ -1370,7 +1370,7 @@ namespace CalreVo.Sync.Outlook_Local
                 // Callers must check the return value, because the list is null on failure.
                 p_ret_dates = null;
                 string v_jsonSer = Newtonsoft.Json.JsonConvert.SerializeObject(v_param, Newtonsoft.Json.Formatting.None);
-                this.mLog.Add(LogLevel.INFO, StringTable.sj(15551) + v_ex.Message + StringTable.sj(15563) + v_jsonSer);
+                this.mLog.Add(LogLevel.EffacerApresSync, StringTable.sj(15551) + v_ex.Message + StringTable.sj(15563) + v_jsonSer);
                 v_reussi = false;
             }
             return v_reussi;
@@ -1401,7 +1401,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.INFO, StringTable.sj(15566) + v_ex.Message);
+                this.mLog.Add(LogLevel.EffacerApresSync, StringTable.sj(15566) + v_ex.Message);
                 v_reussi = false;
             }
             return v_reussi;
@@ -1437,7 +1437,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.INFO, StringTable.sj(15376) + v_ex.Message);
+                this.mLog.Add(LogLevel.EffacerApresSync, StringTable.sj(15376) + v_ex.Message);
                 v_reussi = false;
             }
             return v_reussi;
@@ -1451,25 +1451,25 @@ namespace CalreVo.Sync.Outlook_Local
             string v_log;
             try
             {
-                bool v_reussConv = v_conv.hw(ref this.CurrentEmailAccount, p_appointment, p_globalApptID, out v_claEvtConv, p_dateOccurrence, p_touteJournee);
+                bool v_reussConv = v_conv.TryReadEvent(ref this.CurrentEmailAccount, p_appointment, p_globalApptID, out v_claEvtConv, p_dateOccurrence, p_touteJournee);
                 if (v_reussConv == true)
                 {
-                    this.mLog += v_conv.xc;
+                    this.mLog += v_conv.Log;
                     ref_listEvt.Add(v_claEvtConv);
                 }
                 else
                 {
-                    this.mLog += v_conv.xc;
+                    this.mLog += v_conv.Log;
                     ref_nbErreurConv++;
                 }
             }
             catch (System.Exception v_ex)
             {
                 v_log = StringTable.sj(13194) + v_ex.Message;                
-                this.mLog.Add(LogLevel.ERREUR, v_log);
-                if (v_conv != null && v_conv.xc != null)
+                this.mLog.Add(LogLevel.ErreurControleable, v_log);
+                if (v_conv != null && v_conv.Log != null)
                 {
-                    this.mLog += v_conv.xc;
+                    this.mLog += v_conv.Log;
                 }
             }
 
@@ -1485,24 +1485,24 @@ namespace CalreVo.Sync.Outlook_Local
             // one.
             if (Process.GetProcessesByName(StringTable.sj(13077)).Length <= 0)
             {
-                this.mLog.Add(LogLevel.TRACE, StringTable.sj(13018));
+                this.mLog.Add(LogLevel.EffacerApresSync, StringTable.sj(13018));
                 if (this.ReessayerInstancierAppliOutlook())
                 {
                     v_reussi = true;
                 }
                 return v_reussi;
             }
-            this.mLog.Add(LogLevel.TRACE, StringTable.sj(13165));
+            this.mLog.Add(LogLevel.EffacerApresSync, StringTable.sj(13165));
             try
             {
                 // Attaches to the running instance. If that fails, a new instance is created.
                 this.mApplication = System.Runtime.InteropServices.Marshal.GetActiveObject("Outlook.Application") as Microsoft.Office.Interop.Outlook.Application;
-                this.mLog.Add(LogLevel.TRACE, StringTable.sj(13140));
+                this.mLog.Add(LogLevel.EffacerApresSync, StringTable.sj(13140));
                 v_reussi = true;
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.TRACE, StringTable.sj(12958) + v_ex.Message);
+                this.mLog.Add(LogLevel.EffacerApresSync, StringTable.sj(12958) + v_ex.Message);
                 if (this.ReessayerInstancierAppliOutlook())
                 {
                     v_reussi = true;
@@ -1516,17 +1516,35 @@ namespace CalreVo.Sync.Outlook_Local
             bool v_reussi = false;
             try
             {
-                this.mLog.Add(LogLevel.TRACE, StringTable.sj(12813));
+                this.mLog.Add(LogLevel.EffacerApresSync, StringTable.sj(12813));
                 // Creates the COM object from its class id.
-                this.mApplication = (Microsoft.Office.Interop.Outlook.Application)Activator.CreateInstance(Marshal.GetTypeFromCLSID(new Guid("0006F03A-0000-0000-C000-000000000046")));
+                this.mApplication = (Microsoft.Office.Interop.Outlook.Application)Activator.CreateInstance(TypeFromClsid(new Guid("0006F03A-0000-0000-C000-000000000046")));
                 v_reussi = true;
-                this.mLog.Add(LogLevel.TRACE, StringTable.sj(12924));
+                this.mLog.Add(LogLevel.EffacerApresSync, StringTable.sj(12924));
             }
             catch (System.Exception)
             {
-                this.mLog.Add(LogLevel.ERREUR,"[ReassayInstancOutlookApp-Exc] ");
+                this.mLog.Add(LogLevel.ErreurControleable,"[ReassayInstancOutlookApp-Exc] ");
             }            
             return v_reussi;
+        }
+
+        /// <summary>
+        /// La classe enregistrée sous un identifiant de classe COM; là où la plateforme n'a pas de
+        /// registre COM, c'est la classe qui porte ce Guid parmi les assemblys chargés du programme.
+        /// </summary>
+        private static Type TypeFromClsid(Guid p_clsid)
+        {
+            try
+            {
+                return Marshal.GetTypeFromCLSID(p_clsid);
+            }
+            catch (PlatformNotSupportedException)
+            {
+                return AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic)
+                    .SelectMany(a => { try { return a.GetExportedTypes(); } catch (System.Exception) { return Type.EmptyTypes; } })
+                    .First(t => t.IsClass && t.IsDefined(typeof(GuidAttribute), false) && t.GUID == p_clsid);
+            }
         }
 
         private void RechRecursCalendRecur(ref List<claCalend> p_ref_listCalend, Folders p_folders, string p_mailboxEntryId, ref string p_idPremCalend, ref List<string> p_listIdCalendParDefaut)
@@ -1578,7 +1596,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(12596) + v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(12596) + v_ex.Message);
                 // The failure is logged and rethrown, so RecupererListCalend and
                 // RecupererListGroupeContact fail as a whole.
                 throw new System.Exception(StringTable.sj(12596) + v_ex.Message);
@@ -1605,7 +1623,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(12663) + v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(12663) + v_ex.Message);
                 throw new System.Exception(StringTable.sj(12663) + v_ex.Message);
             }
             return v_listId;
@@ -1623,8 +1641,8 @@ namespace CalreVo.Sync.Outlook_Local
             // The position is 1-based, as the Recipients indexer and Recipients.Remove expect.
             for (int v_cpt = 1; v_cpt <= p_evt.Recipients.Count; v_cpt++)
             {
-                bool v_convOk = v_conv.ic(p_evt.Recipients[v_cpt], out string v_adrEmailRecip);
-                this.mLog += v_conv.xc;
+                bool v_convOk = v_conv.TryReadRecipientAddress(p_evt.Recipients[v_cpt], out string v_adrEmailRecip);
+                this.mLog += v_conv.Log;
                 if (v_convOk)
                 {
                     // The comparison is exact and case-sensitive on the address returned by the
@@ -1637,7 +1655,7 @@ namespace CalreVo.Sync.Outlook_Local
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, StringTable.sj(12471));
+                    this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(12471));
                 }
             }
             return v_position;
@@ -1662,8 +1680,8 @@ namespace CalreVo.Sync.Outlook_Local
             {
                 return true;
             }
-            bool v_convOk = v_conv.ic(p_evt.Recipients[1], out string v_adrEmail);
-            this.mLog += v_conv.xc;
+            bool v_convOk = v_conv.TryReadRecipientAddress(p_evt.Recipients[1], out string v_adrEmail);
+            this.mLog += v_conv.Log;
             if (!v_convOk)
             {
                 // A recipient whose address cannot be read counts as no send.
@@ -1680,7 +1698,7 @@ namespace CalreVo.Sync.Outlook_Local
             {
                 return this.mEstConnecte;
             }
-            this.mLog.Add(LogLevel.ERREUR, StringTable.sj(12531));
+            this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(12531));
             throw new System.Exception(StringTable.sj(12333));
         }
 
@@ -1688,7 +1706,7 @@ namespace CalreVo.Sync.Outlook_Local
         {
             if (this.CompteEmailActuel == null && this.CalendActuel == null)
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(12289));
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(12289));
                 throw new System.Exception(StringTable.sj(12289));
             }
             return true;
@@ -1698,7 +1716,7 @@ namespace CalreVo.Sync.Outlook_Local
         {
             if (this.CompteEmailActuel == null)
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(12376));
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(12376));
                 throw new System.Exception(StringTable.sj(12376));
             }
             return true;
@@ -1748,8 +1766,8 @@ namespace CalreVo.Sync.Outlook_Local
             {
                 return v_reussi;
             }
-            v_convOk = v_conv.ic(p_evt.Recipients[1], out v_adrEmail);
-            this.mLog += v_conv.xc;
+            v_convOk = v_conv.TryReadRecipientAddress(p_evt.Recipients[1], out v_adrEmail);
+            this.mLog += v_conv.Log;
             if (v_convOk && v_adrEmail != this.CurrentEmailAccount.AdrEmail)
             {
                 p_evt.MeetingStatus = OlMeetingStatus.olMeeting;
@@ -1764,7 +1782,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             // The single recipient's address could not be read, so the meeting status is left as
             // it was and false is returned.
-            this.mLog.Add(LogLevel.ERREUR, StringTable.sj(14209));
+            this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(14209));
             return v_reussi;
         }
 
@@ -1799,7 +1817,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             if (this.mLog != null)
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(14285));
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(14285));
             }
             return false;
         }
@@ -1869,7 +1887,7 @@ namespace CalreVo.Sync.Outlook_Local
             catch (System.Exception v_ex)
             {
                 string v_log = StringTable.sj(14143) + p_icalUid + StringTable.sj(14158) + v_ex.Message;
-                this.mLog.Add(LogLevel.ERREUR, v_log);
+                this.mLog.Add(LogLevel.ErreurControleable, v_log);
             }
             return v_reussi;
         }
@@ -1905,7 +1923,7 @@ namespace CalreVo.Sync.Outlook_Local
             // occurrence (Item2).
             if (!CalendarEvent.DecomposeUidRecurr(p_icalUid, out v_uidEtDate))
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(13849) + p_icalUid);
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(13849) + p_icalUid);
                 return v_reussi;
             }
             string v_filtre = this.ConstruireFiltreRecur();
@@ -1927,7 +1945,7 @@ namespace CalreVo.Sync.Outlook_Local
                     if (v_occurrences.Count == 0)
                     {
                         string v_log = StringTable.sj(13703) + v_item.Subject + StringTable.sj(13764) + v_item.GlobalAppointmentID + StringTable.sj(13789);
-                        this.mLog.Add(LogLevel.ERREUR, v_log);
+                        this.mLog.Add(LogLevel.ErreurControleable, v_log);
                         // No occurrence means the pattern could not be expanded. The search stops
                         // instead of trying other items.
                         break;
@@ -1942,13 +1960,13 @@ namespace CalreVo.Sync.Outlook_Local
                         break;
                     }
                     string v_log2 = StringTable.sj(13703) + v_item.Subject + StringTable.sj(13764) + v_item.GlobalAppointmentID + StringTable.sj(13670) + string.Format(StringTable.sj(13689), v_uidEtDate.Item2);
-                    this.mLog.Add(LogLevel.ERREUR, v_log2);
+                    this.mLog.Add(LogLevel.ErreurControleable, v_log2);
                 }
             }
             catch (System.Exception v_ex)
             {
                 string v_log = StringTable.sj(13475) + p_icalUid + StringTable.sj(13566) + v_ex.Message;
-                this.mLog.Add(LogLevel.ERREUR, v_log);
+                this.mLog.Add(LogLevel.ErreurControleable, v_log);
             }
             return v_reussi;
         }
@@ -1995,7 +2013,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(13533) + v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(13533) + v_ex.Message);
                 v_reussi = false;
             }
             return v_reussi;
@@ -2032,7 +2050,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(13366) + p_nomGrpContact + StringTable.sj(13335) + v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(13366) + p_nomGrpContact + StringTable.sj(13335) + v_ex.Message);
                 v_reussi = false;
             }
             return v_reussi;
@@ -2056,7 +2074,7 @@ namespace CalreVo.Sync.Outlook_Local
                 if (this.mFolderContactActuel != null)
                 {
                     v_contactOut = (ContactItem)this.mFolderContactActuel.Items.Add(Type.Missing);
-                    if (v_conv.ii(p_contact, ref v_contactOut))
+                    if (v_conv.ApplyToContact(p_contact, ref v_contactOut))
                     {
                         try
                         {
@@ -2064,7 +2082,7 @@ namespace CalreVo.Sync.Outlook_Local
                         }
                         catch (System.Exception v_ex)
                         {
-                            this.mLog.Add(LogLevel.ERREUR, StringTable.sj(13420) + v_ex.Message);
+                            this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(13420) + v_ex.Message);
                             v_reussi = false;
                         }
                         // EntryID is read even if Save threw. The call succeeds only when an id is
@@ -2077,17 +2095,17 @@ namespace CalreVo.Sync.Outlook_Local
                     }
                     else
                     {
-                        this.mLog += v_conv.xc;
+                        this.mLog += v_conv.Log;
                     }
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, StringTable.sj(13389) + this.mGroupeContactActuel.Nom + StringTable.sj(11197));
+                    this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(13389) + this.mGroupeContactActuel.Nom + StringTable.sj(11197));
                 }
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(11148) + v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(11148) + v_ex.Message);
                 v_reussi = false;
             }
             return v_reussi;
@@ -2115,7 +2133,7 @@ namespace CalreVo.Sync.Outlook_Local
                 {
                     if (this.TryFindContact(p_contactModifie.Id, out ContactItem v_contactOut))
                     {
-                        if (v_conv.ii(p_contactModifie, ref v_contactOut))
+                        if (v_conv.ApplyToContact(p_contactModifie, ref v_contactOut))
                         {
                             try
                             {
@@ -2124,28 +2142,28 @@ namespace CalreVo.Sync.Outlook_Local
                             }
                             catch (System.Exception v_ex)
                             {
-                                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(11240) + v_ex.Message);
+                                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(11240) + v_ex.Message);
                                 v_reussi = false;
                             }
                         }
                         else
                         {
-                            this.mLog += v_conv.xc;
+                            this.mLog += v_conv.Log;
                         }
                     }
                     else
                     {
-                        this.mLog.Add(LogLevel.ERREUR, StringTable.sj(11206) + p_contactModifie.Id + StringTable.sj(11219));
+                        this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(11206) + p_contactModifie.Id + StringTable.sj(11219));
                     }
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, StringTable.sj(11043) + this.mGroupeContactActuel.Nom + StringTable.sj(11026));
+                    this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(11043) + this.mGroupeContactActuel.Nom + StringTable.sj(11026));
                 }
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(11105) + v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(11105) + v_ex.Message);
                 v_reussi = false;
             }
             return v_reussi;
@@ -2175,8 +2193,8 @@ namespace CalreVo.Sync.Outlook_Local
                     if (this.TryFindContact(p_idContact, out ContactItem v_contactOut))
                     {
                         p_retClaContact = new claContact();
-                        bool v_convOk = v_conv.ik(v_contactOut, ref p_retClaContact);
-                        this.mLog += v_conv.xc;
+                        bool v_convOk = v_conv.TryReadContact(v_contactOut, ref p_retClaContact);
+                        this.mLog += v_conv.Log;
                         if (v_convOk)
                         {
                             v_reussi = true;
@@ -2190,13 +2208,13 @@ namespace CalreVo.Sync.Outlook_Local
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, StringTable.sj(11096) + p_idContact + StringTable.sj(10916) + this.mGroupeContactActuel.Nom + StringTable.sj(10894));
+                    this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(11096) + p_idContact + StringTable.sj(10916) + this.mGroupeContactActuel.Nom + StringTable.sj(10894));
                 }
             }
             catch (System.Exception v_ex)
             {
                 string v_log = StringTable.sj(10909) + p_idContact + StringTable.sj(11003) + v_ex.Message;
-                this.mLog.Add(LogLevel.ERREUR, v_log);
+                this.mLog.Add(LogLevel.ErreurControleable, v_log);
             }
             return v_reussi;
         }
@@ -2230,23 +2248,23 @@ namespace CalreVo.Sync.Outlook_Local
                         claContact v_contact = new claContact();
                         Row v_ligne = v_table.GetNextRow();
                         // Rows the converter rejects are skipped without any count.
-                        if (v_conv.ij(v_ligne, ref v_contact, p_idSeulement))
+                        if (v_conv.TryReadContactRow(v_ligne, ref v_contact, p_idSeulement))
                         {
                             p_retListContact.Add(v_contact);
                         }
                     }
-                    this.mLog += v_conv.xc;
+                    this.mLog += v_conv.Log;
                     v_reussi = true;
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, StringTable.sj(10992) + this.mGroupeContactActuel.Nom + StringTable.sj(10786));
+                    this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(10992) + this.mGroupeContactActuel.Nom + StringTable.sj(10786));
                 }
             }
             catch (System.Exception v_ex)
             {
                 string v_log = StringTable.sj(10802) + v_ex.Message;
-                this.mLog.Add(LogLevel.ERREUR, v_log);
+                this.mLog.Add(LogLevel.ErreurControleable, v_log);
             }
             return v_reussi;
         }
@@ -2271,7 +2289,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(10872) + p_claGroupeContact.Nom + StringTable.sj(10683) + v_ex.Message + StringTable.sj(10673));
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(10872) + p_claGroupeContact.Nom + StringTable.sj(10683) + v_ex.Message + StringTable.sj(10673));
             }
             if (v_folderGrp != null)
             {
@@ -2282,7 +2300,7 @@ namespace CalreVo.Sync.Outlook_Local
                 }
                 catch (System.Exception v_ex)
                 {
-                    this.mLog.Add(LogLevel.ERREUR, StringTable.sj(10675) + p_claGroupeContact.Nom + StringTable.sj(10683) + v_ex.Message + StringTable.sj(10673));
+                    this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(10675) + p_claGroupeContact.Nom + StringTable.sj(10683) + v_ex.Message + StringTable.sj(10673));
                 }
             }
             return v_reussi;
@@ -2313,18 +2331,18 @@ namespace CalreVo.Sync.Outlook_Local
                     }
                     else
                     {
-                        this.mLog.Add(LogLevel.ERREUR, StringTable.sj(10740) + p_idContact + StringTable.sj(10707));
+                        this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(10740) + p_idContact + StringTable.sj(10707));
                     }
                 }
                 else
                 {
-                    this.mLog.Add(LogLevel.ERREUR, StringTable.sj(10740) + p_idContact + StringTable.sj(10558) + this.mGroupeContactActuel.Nom + StringTable.sj(10520));
+                    this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(10740) + p_idContact + StringTable.sj(10558) + this.mGroupeContactActuel.Nom + StringTable.sj(10520));
                 }
             }
             catch (System.Exception v_ex)
             {
                 string v_log = StringTable.sj(10519) + p_idContact + StringTable.sj(10568) + v_ex.Message;
-                this.mLog.Add(LogLevel.ERREUR, v_log);
+                this.mLog.Add(LogLevel.ErreurControleable, v_log);
             }
             return v_reussi;
         }
@@ -2355,7 +2373,7 @@ namespace CalreVo.Sync.Outlook_Local
             }
             catch (System.Exception v_ex)
             {
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(10562) + v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(10562) + v_ex.Message);
                 v_reussi = false;
             }
             return v_reussi;
@@ -2387,7 +2405,7 @@ namespace CalreVo.Sync.Outlook_Local
             catch (System.Exception v_ex)
             {
                 v_reussi = false;
-                this.mLog.Add(LogLevel.ERREUR, StringTable.sj(12119) + v_ex.Message);
+                this.mLog.Add(LogLevel.ErreurControleable, StringTable.sj(12119) + v_ex.Message);
             }
             return v_reussi;
         }
@@ -2437,7 +2455,7 @@ namespace CalreVo.Sync.Outlook_Local
             catch (System.Exception v_ex)
             {
                 string v_log = StringTable.sj(12015) + p_idContact + StringTable.sj(11816) + v_ex.Message;
-                this.mLog.Add(LogLevel.ERREUR, v_log);
+                this.mLog.Add(LogLevel.ErreurControleable, v_log);
             }
             return v_reussi;
         }
@@ -2449,7 +2467,7 @@ namespace CalreVo.Sync.Outlook_Local
         private void TracerChrono(Stopwatch p_chrono, string p_format)
         {
             p_chrono.Stop();
-            this.mLog.Add(LogLevel.TRACE, string.Format(p_format, p_chrono.Elapsed.TotalSeconds));
+            this.mLog.Add(LogLevel.EffacerApresSync, string.Format(p_format, p_chrono.Elapsed.TotalSeconds));
             p_chrono.Reset();
         }
     }

@@ -12,7 +12,6 @@ namespace Microsoft.Office.Interop.Outlook
 	/// </summary>
 	[ComImport]
 	[Guid("000630E4-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
 	[DefaultMember("Item")]
 	public interface _Categories : IEnumerable
 	{
@@ -32,7 +31,6 @@ namespace Microsoft.Office.Interop.Outlook
 	[ComImport]
 	[DefaultMember("Item")]
 	[Guid("00063040-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
 	public interface _Folders : IEnumerable
 	{
 		[DispId(80)]
@@ -54,7 +52,6 @@ namespace Microsoft.Office.Interop.Outlook
 	/// </summary>
 	[ComImport]
 	[Guid("00063041-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
 	public interface _Items : IEnumerable
 	{
 		[DispId(80)]
@@ -94,7 +91,6 @@ namespace Microsoft.Office.Interop.Outlook
 	}
 	[ComImport]
 	[Guid("00063002-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
 	public interface _NameSpace
 	{
 		[DispId(8451)]
@@ -135,7 +131,6 @@ namespace Microsoft.Office.Interop.Outlook
 	/// </summary>
 	[ComImport]
 	[Guid("00063033-0000-0000-C000-000000000046")]
-	[TypeIdentifier]
 	public interface _AppointmentItem
 	{
 		[DispId(61441)]
