@@ -1,0 +1,12 @@
+''' <summary>Resource id of the texts of the kernel.</summary>
+Public NotInheritable Class Asylum
+    Public Shared Property IdRes As Integer = 0
+End Class
+
+''' <summary>Texts shared by the tooltips of the client.</summary>
+Public NotInheritable Class AsyLib
+    Public NotInheritable Class ConstRes
+        Public Const Txt_Groupe As String = "Groupe"
+        Public Const Txt_Pourcentage_de_reussite As String = "Pourcentage de réussite"
+    End Class
+End Class
