@@ -43,7 +43,7 @@ Public NotInheritable Class StringTools
         Dim l_Nb As Integer = Math.Max(l_V1.Length, l_V2.Length)
         If p_NbNiveaux > 0 Then l_Nb = Math.Min(l_Nb, p_NbNiveaux)
         For i As Integer = 0 To l_Nb - 1
-            Dim l_N1, l_N2 As Long
+            Dim l_N1 As Long = 0, l_N2 As Long = 0
             If i < l_V1.Length Then Long.TryParse(l_V1(i), l_N1)
             If i < l_V2.Length Then Long.TryParse(l_V2(i), l_N2)
             If l_N1 > l_N2 Then Return 1
