@@ -23,13 +23,13 @@ Public Class claXmlIniManager
 
     ''' <summary>The user's folder of the application (created when missing).</summary>
     Public Shared Function Get_UserAppData_Path() As String
-        Return f_Dossier(Environment.SpecialFolder.ApplicationData)
+        Dim l_Chemin As String = f_Dossier(Environment.SpecialFolder.ApplicationData)
+        Directory.CreateDirectory(l_Chemin)
+        Return l_Chemin
     End Function
 
     Private Shared Function f_Dossier(ByVal p_Dossier As Environment.SpecialFolder) As String
-        Dim l_Chemin As String = Path.Combine(Environment.GetFolderPath(p_Dossier), "CalreVo", "ReflexClient")
-        Directory.CreateDirectory(l_Chemin)
-        Return l_Chemin
+        Return Path.Combine(Environment.GetFolderPath(p_Dossier), "CalreVo", "ReflexClient")
     End Function
 
 #Region "Document"
