@@ -12,11 +12,15 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 Public Class ClaLocalisation
 
-    Private ReadOnly _Ressources As New Dictionary(Of Integer, String)
-
     Public Sub New()
-        Language = CultureInfo.CurrentUICulture.TwoLetterISOLanguageName
+        Language = f_Langue_Systeme()
     End Sub
+
+    ''' <summary>The language of the system; English when the system has none (invariant culture).</summary>
+    Private Shared Function f_Langue_Systeme() As String
+        Dim l_Langue As String = CultureInfo.CurrentUICulture.TwoLetterISOLanguageName
+        Return If(l_Langue = "iv", "en", l_Langue)
+    End Function
 
     ''' <summary>Two-letter code of the language of the texts ("fr", "en"...).</summary>
     Public Property Language As String
@@ -55,13 +59,13 @@ Public Class ClaLocalisation
         Catch
             Language = ""
         End Try
-        If Language = "" OrElse Language = "iv" Then Language = CultureInfo.CurrentUICulture.TwoLetterISOLanguageName
+        If Language = "" OrElse Language = "iv" Then Language = f_Langue_Systeme()
         Return l_Ok
     End Function
 
-    ''' <summary>Registers the resource set of a part (its id, title and description).</summary>
+    ' Registers the translations of a part (its resource id, title and description). No
+    ' language file is shipped, so there is nothing to load: the calls keep their own texts.
     Public Sub AddRessource(ByVal p_IdRes As Integer, ByVal p_Titre As String, ByVal p_Description As String, ByRef p_Assemblies As Assembly())
-        _Ressources(p_IdRes) = p_Titre
     End Sub
 
     ''' <summary>A key without its text: the key itself.</summary>
