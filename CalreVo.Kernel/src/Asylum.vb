@@ -10,3 +10,9 @@ Public NotInheritable Class AsyLib
         Public Const Txt_Pourcentage_de_reussite As String = "Pourcentage de réussite"
     End Class
 End Class
+
+''' <summary>Ids of the texts of the application's domains (GetText keys).</summary>
+Public Enum eLocal
+    MODULE_COMMERCIAL = 1
+    QUERIES_ET_CUBES = 2
+End Enum

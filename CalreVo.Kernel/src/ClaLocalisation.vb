@@ -90,6 +90,11 @@ Public Class ClaLocalisation
         Return f_Remplir(If(p_Texte, ""), p_Parametres)
     End Function
 
+    ' A domain key (eLocal) and its text.
+    Public Function GetText(ByVal p_IdRes As Integer, ByVal p_Cle As eLocal, ByVal p_Texte As String, ByVal ParamArray p_Parametres() As Object) As String
+        Return f_Remplir(If(p_Texte, ""), p_Parametres)
+    End Function
+
     Private Shared Function f_Remplir(ByVal p_Texte As String, ByVal p_Parametres() As Object) As String
         Dim l_Texte As String = p_Texte.Replace("%/", Environment.NewLine)
         If p_Parametres Is Nothing OrElse p_Parametres.Length = 0 Then Return l_Texte
