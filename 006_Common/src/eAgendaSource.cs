@@ -6,5 +6,14 @@ public enum eAgendaSource : byte
 	Inconnue,
 	ReflexClient,
 	Outlook,
-	Google
+	Google,
+	// Other names the parts give these values, and values they add
+	Aucune = Inconnue,
+	NAucune = Inconnue,
+	eAgendaSource_Aucune = Inconnue,
+	eSourceAgenda_Aucune = Inconnue,
+	OUTLOOK = Outlook,
+	outlook_local = Outlook,
+	OutlookComposant = Outlook,
+	GoogleCalendar = Google,
 }

@@ -5,5 +5,9 @@ public enum eAutorisationProfilChamp : byte
 {
 	modification,
 	consultation,
-	invisible
+	invisible,
+	// Other names the parts give these values, and values they add
+	AutorisationComplete = modification,
+	AutorisationConsultation = consultation,
+	AutorisationInvisible = invisible,
 }

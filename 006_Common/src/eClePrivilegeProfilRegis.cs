@@ -8,5 +8,9 @@ public enum eClePrivilegeProfilRegis : short
 	module_crm_3,
 	geolocalisation_activer,
 	geolocalisation_maj_auto,
-	geolocalisation_saisie_manuelle
+	geolocalisation_saisie_manuelle,
+	// Other names the parts give these values, and values they add
+	masquer_opport,
+	ConsulterPersonnes,
+	crm_activee = crm_activer,
 }

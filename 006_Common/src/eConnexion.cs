@@ -4,5 +4,17 @@
 public enum eConnexion : short
 {
 	Serveur,
-	Client
+	Client,
+	// Other names the parts give these values, and values they add
+	Admin,
+	Cube,
+	DOCUMENT,
+	eNone,
+	Server = Serveur,
+	AdminServeur = Serveur,
+	Defaut = Serveur,
+	CRM = Client,
+	LocalUser = Client,
+	AdminUser = Client,
+	eAdministrateur = Admin,
 }

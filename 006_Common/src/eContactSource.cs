@@ -5,5 +5,14 @@ public enum eContactSource : byte
 {
 	Inconnue,
 	Outlook,
-	Google
+	Google,
+	// Other names the parts give these values, and values they add
+	BD_CLIENT,
+	Aucune = Inconnue,
+	NAucune = Inconnue,
+	tNone = Inconnue,
+	eUnknown = Inconnue,
+	OUTLOOK_LOCAL = Outlook,
+	GOOGLE_CONTACTS = Google,
+	GoogleContacts = Google,
 }

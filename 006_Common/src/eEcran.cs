@@ -22,5 +22,11 @@ public enum eEcran : short
 	ADMIN,
 	CUBES,
 	NOTES,
-	RDV
+	RDV,
+	// Other names the parts give these values, and values they add
+	PRT_OPPORTUNITES_saisie,
+	PRT_OPPORTUNITES_DETAIL_saisie,
+	PRT_OPPORTUNITES_PART_liste,
+	PRT_OPPORTUNITES_CONC_liste,
+	PRT_OPPORTUNITES_CONTACTS_liste,
 }

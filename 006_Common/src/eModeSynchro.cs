@@ -14,5 +14,14 @@ public enum eModeSynchro : byte
 	[Description("Ponctuel")]
 	Ponctuel,
 	[Description("Timer")]
-	Timer
+	Timer,
+	// Other names the parts give these values, and values they add
+	Synchro_Complete,
+	Synchro_Ped,
+	Synchro_Postevente,
+	eSynchroAcceptFull,
+	mcDescendante,
+	tLocalCollecteSiG,
+	Session = Ponctuel,
+	Synchro_Timer = Timer,
 }

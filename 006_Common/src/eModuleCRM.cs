@@ -4,5 +4,14 @@
 public enum eModuleCRM : byte
 {
 	AGENDA = 1,
-	OPPORTUNITES = 3
+	OPPORTUNITES = 3,
+	// Other names the parts give these values, and values they add
+	OFFRE_GROUPEE,
+	Agenda = AGENDA,
+	Rdv = AGENDA,
+	Tache = AGENDA,
+	Opportunites = OPPORTUNITES,
+	crmd_opport = OPPORTUNITES,
+	Opport = OPPORTUNITES,
+	Opportunite = OPPORTUNITES,
 }

@@ -5,5 +5,12 @@ public enum eModuleReflex : byte
 {
 	Aucun,
 	CRM,
-	CUBES
+	CUBES,
+	// Other names the parts give these values, and values they add
+	ADM,
+	DES,
+	SOCIETE = CRM,
+	ModuleDossier = CRM,
+	CUBE = CUBES,
+	Cubes = CUBES,
 }

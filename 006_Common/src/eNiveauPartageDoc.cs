@@ -5,5 +5,13 @@ public enum eNiveauPartageDoc : byte
 {
 	Prive,
 	Partage,
-	Reference
+	Reference,
+	// Other names the parts give these values, and values they add
+	prt_Prive = Prive,
+	partage_doc_en_priv = Prive,
+	Particulier = Prive,
+	peut_lire = Partage,
+	lecture = Partage,
+	Societe = Partage,
+	document_de_ref_en_vue_effort = Reference,
 }

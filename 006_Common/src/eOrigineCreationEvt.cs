@@ -8,5 +8,11 @@ public enum eOrigineCreationEvt : byte
 	RdvInvite,
 	RdvDesigne,
 	TacheDesignee,
-	AbsenceDesignee
+	AbsenceDesignee,
+	// Other names the parts give these values, and values they add
+	RdvReel_ODMReelle,
+	evt_demat_modifie_dans_reflex,
+	evt_demat_annule_dans_reflex,
+	cours_reel_annule,
+	evt_demat_creee_reflex = ReflexClient,
 }

@@ -6,5 +6,8 @@ public enum eProfilTable : byte
 	aucun,
 	societe,
 	etablissement = 3,
-	meta_societe = 50
+	meta_societe = 50,
+	// Other names the parts give these values, and values they add
+	soc = societe,
+	etab = etablissement,
 }

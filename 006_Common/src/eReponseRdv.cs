@@ -7,5 +7,17 @@ public enum eReponseRdv : byte
 	Non_repondu,
 	Peut_etre,
 	OUI,
-	NON
+	NON,
+	// Other names the parts give these values, and values they add
+	Aucune = Inconnue,
+	None = Inconnue,
+	Indefini = Inconnue,
+	EnAttente = Non_repondu,
+	AttenteReponses = Non_repondu,
+	Sans_reponse = Non_repondu,
+	Incertain = Peut_etre,
+	Accepte = OUI,
+	Accepté = OUI,
+	Refus = NON,
+	Refuse = NON,
 }

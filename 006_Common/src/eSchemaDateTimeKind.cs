@@ -6,5 +6,9 @@ public enum eSchemaDateTimeKind
 	Locale,
 	UTC,
 	CalendarStart,
-	CalendarEnd
+	CalendarEnd,
+	// Other names the parts give these values, and values they add
+	utc = UTC,
+	debut_agenda = CalendarStart,
+	fin_agenda = CalendarEnd,
 }

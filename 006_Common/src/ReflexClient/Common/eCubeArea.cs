@@ -1,0 +1,13 @@
+namespace ReflexClient.Common
+{
+	public enum eCubeArea
+	{
+		None,
+		RowHeader,
+		ColumnHeader,
+		Datacell,
+		ROW_HEADER = RowHeader,
+		COLUMN_HEADER = ColumnHeader,
+		CELL = Datacell,
+	}
+}

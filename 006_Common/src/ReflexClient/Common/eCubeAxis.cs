@@ -1,0 +1,9 @@
+namespace ReflexClient.Common
+{
+	public enum eCubeAxis
+	{
+		NoAxis,
+		Rows,
+		Columns,
+	}
+}

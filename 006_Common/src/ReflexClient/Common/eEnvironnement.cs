@@ -1,0 +1,7 @@
+namespace ReflexClient.Common
+{
+	public enum eEnvironnement : byte
+	{
+		Production = 1,
+	}
+}

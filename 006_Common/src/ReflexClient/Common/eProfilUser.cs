@@ -1,0 +1,7 @@
+namespace ReflexClient.Common
+{
+	public enum eProfilUser : short
+	{
+		Administrator,
+	}
+}

@@ -1,0 +1,22 @@
+public enum eStatutTache : byte
+{
+	Aucun,
+	Ouvert,
+	Commence,
+	EnAttente,
+	Termine,
+	Annule,
+	Anonymise,
+	NON_COMMENCE = Ouvert,
+	NonRealisee = Ouvert,
+	EN_COURS = Commence,
+	EnCours = Commence,
+	ATTENTE = EnAttente,
+	TERMINE = Termine,
+	Terminee = Termine,
+	Valide = Termine,
+	chOK = Termine,
+	ABANDONNE = Annule,
+	Annulee = Annule,
+	SansSuite = Annule,
+}

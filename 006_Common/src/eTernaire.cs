@@ -1,0 +1,6 @@
+public enum eTernaire
+{
+	vrNone,
+	vrFalse,
+	vrTrue,
+}

@@ -1,0 +1,5 @@
+public enum eTypeCle : byte
+{
+	Compteur,
+	CLE_ID_BASE_IDENTITY,
+}
