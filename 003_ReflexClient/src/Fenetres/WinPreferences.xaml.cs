@@ -507,7 +507,7 @@ namespace ReflexClient.Fenetres
 
         private void btn_test_cnx_VMC_Click(object sender, RoutedEventArgs e)
         {
-            claClientVMC v_vmc = null;
+            claClientVMCTableur v_vmc = null;
 
             string message_retour = null;
 
@@ -521,7 +521,7 @@ namespace ReflexClient.Fenetres
             this.WindowIsBusy = true;
             btn_test_cnx_VMC.IsEnabled = false;
 
-            v_vmc = new claClientVMC("Preferences");
+            v_vmc = new claClientVMCTableur("Preferences");
 
             if (v_vmc.Connexion_Serveur(int.Parse(txt_Num_Port_VMC.Text)) == false)
             {

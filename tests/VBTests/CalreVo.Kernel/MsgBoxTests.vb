@@ -1,0 +1,33 @@
+Imports CalreVo.Kernel
+
+Public Class MsgBoxTests
+
+    ' Shows the box and clicks the button that bears p_Texte once it is open.
+    Private Shared Function Cliquer(ByVal p_Texte As String) As eMsgBoxResult
+        Dim oTimer As New Timer With {.Interval = 100}
+        AddHandler oTimer.Tick, Sub()
+                                    For Each oForm As Form In Application.OpenForms
+                                        If TypeOf oForm Is frmMsgBox Then
+                                            Dim oBouton = oForm.Controls.OfType(Of FlowLayoutPanel)().SelectMany(Function(p) p.Controls.OfType(Of Button)()).
+                                                                    First(Function(b) b.Text = p_Texte)
+                                            oTimer.Stop()
+                                            oBouton.PerformClick()
+                                            Return
+                                        End If
+                                    Next
+                                End Sub
+        oTimer.Start()
+        Return frmMsgBox.ShowMsg("Message", "", "Excel", "Continuer", "Annuler", eMsgBoxIcon.Question, "Test")
+    End Function
+
+    <Fact>
+    Public Sub EachButtonAnswersWithItsPosition()
+        ' The callers rely on: 2nd text = eYes/Choice1, 3rd text = eNo/Choice2 (value 3), last text = Cancel.
+        Assert.Equal(eMsgBoxResult.eYes, Cliquer("Excel"))
+        Dim r = Cliquer("Continuer")
+        Assert.Equal(eMsgBoxResult.eNo, r)
+        Assert.Equal(3, CInt(r))
+        Assert.Equal(eMsgBoxResult.Cancel, Cliquer("Annuler"))
+    End Sub
+
+End Class
