@@ -1,0 +1,580 @@
+#pragma warning disable 1591
+// Generated from the parts' uses of dsContact0.
+namespace ReflexClient.Common {
+    
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsContact0")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
+    public partial class dsContact0 : global::System.Data.DataSet {
+        
+        private crmd_contactDataTable tablecrmd_contact;
+        
+        public dsContact0() {
+            this.BeginInit();
+            this.InitClass();
+            this.EndInit();
+        }
+        
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public crmd_contactDataTable crmd_contact {
+            get {
+                return this.tablecrmd_contact;
+            }
+        }
+        
+        public override global::System.Data.DataSet Clone() {
+            dsContact0 cln = ((dsContact0)(base.Clone()));
+            cln.InitVars();
+            return cln;
+        }
+        
+        internal void InitVars() {
+            this.tablecrmd_contact = ((crmd_contactDataTable)(base.Tables["crmd_contact"]));
+            if ((this.tablecrmd_contact != null)) {
+                this.tablecrmd_contact.InitVars();
+            }
+        }
+        
+        private void InitClass() {
+            this.DataSetName = "dsContact0";
+            this.EnforceConstraints = true;
+            this.tablecrmd_contact = new crmd_contactDataTable();
+            base.Tables.Add(this.tablecrmd_contact);
+        }
+        
+        public delegate void crmd_contactRowChangeEventHandler(object sender, crmd_contactRowChangeEvent e);
+        
+        /// <summary>
+        ///Represents the strongly named DataTable class.
+        ///</summary>
+        public partial class crmd_contactDataTable : global::System.Data.TypedTableBase<crmd_contactRow> {
+            
+            private global::System.Data.DataColumn columnannule;
+            
+            private global::System.Data.DataColumn columnemail_perso;
+            
+            private global::System.Data.DataColumn columnemail_pro;
+            
+            private global::System.Data.DataColumn columnfavori;
+            
+            private global::System.Data.DataColumn columnid_contact;
+            
+            private global::System.Data.DataColumn columnid_etablissement;
+            
+            private global::System.Data.DataColumn columnid_societe;
+            
+            private global::System.Data.DataColumn columnnom;
+            
+            private global::System.Data.DataColumn columnportable_perso;
+            
+            private global::System.Data.DataColumn columnportable_pro;
+            
+            private global::System.Data.DataColumn columnprenom;
+            
+            private global::System.Data.DataColumn columnprincipal;
+            
+            private global::System.Data.DataColumn columnprincipal_etablis;
+            
+            private global::System.Data.DataColumn columnsoundex;
+            
+            private global::System.Data.DataColumn columntelephone_1;
+            
+            private global::System.Data.DataColumn columntelephone_2;
+            
+            private global::System.Data.DataColumn columntelephone_perso;
+            
+            public crmd_contactDataTable() {
+                this.TableName = "crmd_contact";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+            
+            public global::System.Data.DataColumn annuleColumn {
+                get {
+                    return this.columnannule;
+                }
+            }
+            
+            public global::System.Data.DataColumn email_persoColumn {
+                get {
+                    return this.columnemail_perso;
+                }
+            }
+            
+            public global::System.Data.DataColumn email_proColumn {
+                get {
+                    return this.columnemail_pro;
+                }
+            }
+            
+            public global::System.Data.DataColumn favoriColumn {
+                get {
+                    return this.columnfavori;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_contactColumn {
+                get {
+                    return this.columnid_contact;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_etablissementColumn {
+                get {
+                    return this.columnid_etablissement;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_societeColumn {
+                get {
+                    return this.columnid_societe;
+                }
+            }
+            
+            public global::System.Data.DataColumn nomColumn {
+                get {
+                    return this.columnnom;
+                }
+            }
+            
+            public global::System.Data.DataColumn portable_persoColumn {
+                get {
+                    return this.columnportable_perso;
+                }
+            }
+            
+            public global::System.Data.DataColumn portable_proColumn {
+                get {
+                    return this.columnportable_pro;
+                }
+            }
+            
+            public global::System.Data.DataColumn prenomColumn {
+                get {
+                    return this.columnprenom;
+                }
+            }
+            
+            public global::System.Data.DataColumn principalColumn {
+                get {
+                    return this.columnprincipal;
+                }
+            }
+            
+            public global::System.Data.DataColumn principal_etablisColumn {
+                get {
+                    return this.columnprincipal_etablis;
+                }
+            }
+            
+            public global::System.Data.DataColumn soundexColumn {
+                get {
+                    return this.columnsoundex;
+                }
+            }
+            
+            public global::System.Data.DataColumn telephone_1Column {
+                get {
+                    return this.columntelephone_1;
+                }
+            }
+            
+            public global::System.Data.DataColumn telephone_2Column {
+                get {
+                    return this.columntelephone_2;
+                }
+            }
+            
+            public global::System.Data.DataColumn telephone_persoColumn {
+                get {
+                    return this.columntelephone_perso;
+                }
+            }
+            
+            [global::System.ComponentModel.Browsable(false)]
+            public int Count {
+                get {
+                    return this.Rows.Count;
+                }
+            }
+            
+            public crmd_contactRow this[int index] {
+                get {
+                    return ((crmd_contactRow)(this.Rows[index]));
+                }
+            }
+            
+            public void Addcrmd_contactRow(crmd_contactRow row) {
+                this.Rows.Add(row);
+            }
+            
+            public crmd_contactRow Newcrmd_contactRow() {
+                return ((crmd_contactRow)(this.NewRow()));
+            }
+            
+            public override global::System.Data.DataTable Clone() {
+                crmd_contactDataTable cln = ((crmd_contactDataTable)(base.Clone()));
+                cln.InitVars();
+                return cln;
+            }
+            
+            protected override global::System.Data.DataTable CreateInstance() {
+                return new crmd_contactDataTable();
+            }
+            
+            internal void InitVars() {
+                this.columnannule = base.Columns["annule"];
+                this.columnemail_perso = base.Columns["email_perso"];
+                this.columnemail_pro = base.Columns["email_pro"];
+                this.columnfavori = base.Columns["favori"];
+                this.columnid_contact = base.Columns["id_contact"];
+                this.columnid_etablissement = base.Columns["id_etablissement"];
+                this.columnid_societe = base.Columns["id_societe"];
+                this.columnnom = base.Columns["nom"];
+                this.columnportable_perso = base.Columns["portable_perso"];
+                this.columnportable_pro = base.Columns["portable_pro"];
+                this.columnprenom = base.Columns["prenom"];
+                this.columnprincipal = base.Columns["principal"];
+                this.columnprincipal_etablis = base.Columns["principal_etablis"];
+                this.columnsoundex = base.Columns["soundex"];
+                this.columntelephone_1 = base.Columns["telephone_1"];
+                this.columntelephone_2 = base.Columns["telephone_2"];
+                this.columntelephone_perso = base.Columns["telephone_perso"];
+            }
+            
+            private void InitClass() {
+                this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnannule);
+                this.columnemail_perso = new global::System.Data.DataColumn("email_perso", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnemail_perso);
+                this.columnemail_pro = new global::System.Data.DataColumn("email_pro", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnemail_pro);
+                this.columnfavori = new global::System.Data.DataColumn("favori", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnfavori);
+                this.columnid_contact = new global::System.Data.DataColumn("id_contact", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_contact);
+                this.columnid_etablissement = new global::System.Data.DataColumn("id_etablissement", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_etablissement);
+                this.columnid_societe = new global::System.Data.DataColumn("id_societe", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_societe);
+                this.columnnom = new global::System.Data.DataColumn("nom", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnom);
+                this.columnportable_perso = new global::System.Data.DataColumn("portable_perso", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnportable_perso);
+                this.columnportable_pro = new global::System.Data.DataColumn("portable_pro", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnportable_pro);
+                this.columnprenom = new global::System.Data.DataColumn("prenom", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnprenom);
+                this.columnprincipal = new global::System.Data.DataColumn("principal", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnprincipal);
+                this.columnprincipal_etablis = new global::System.Data.DataColumn("principal_etablis", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnprincipal_etablis);
+                this.columnsoundex = new global::System.Data.DataColumn("soundex", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnsoundex);
+                this.columntelephone_1 = new global::System.Data.DataColumn("telephone_1", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columntelephone_1);
+                this.columntelephone_2 = new global::System.Data.DataColumn("telephone_2", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columntelephone_2);
+                this.columntelephone_perso = new global::System.Data.DataColumn("telephone_perso", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columntelephone_perso);
+            }
+            
+            protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
+                return new crmd_contactRow(builder);
+            }
+            
+            protected override global::System.Type GetRowType() {
+                return typeof(crmd_contactRow);
+            }
+            
+        }
+        
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class crmd_contactRow : global::System.Data.DataRow {
+            
+            private crmd_contactDataTable tablecrmd_contact;
+            
+            internal crmd_contactRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tablecrmd_contact = ((crmd_contactDataTable)(this.Table));
+            }
+            
+            public bool annule {
+                get {
+                    try {
+                        return ((bool)(this[this.tablecrmd_contact.annuleColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'annule\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.annuleColumn] = value;
+                }
+            }
+            
+            public string email_perso {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.email_persoColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'email_perso\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.email_persoColumn] = value;
+                }
+            }
+            
+            public string email_pro {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.email_proColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'email_pro\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.email_proColumn] = value;
+                }
+            }
+            
+            public bool favori {
+                get {
+                    try {
+                        return ((bool)(this[this.tablecrmd_contact.favoriColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'favori\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.favoriColumn] = value;
+                }
+            }
+            
+            public int id_contact {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_contact.id_contactColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_contact\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.id_contactColumn] = value;
+                }
+            }
+            
+            public int id_etablissement {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_contact.id_etablissementColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_etablissement\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.id_etablissementColumn] = value;
+                }
+            }
+            
+            public int id_societe {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_contact.id_societeColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_societe\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.id_societeColumn] = value;
+                }
+            }
+            
+            public string nom {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.nomColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'nom\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.nomColumn] = value;
+                }
+            }
+            
+            public string portable_perso {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.portable_persoColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'portable_perso\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.portable_persoColumn] = value;
+                }
+            }
+            
+            public string portable_pro {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.portable_proColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'portable_pro\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.portable_proColumn] = value;
+                }
+            }
+            
+            public string prenom {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.prenomColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'prenom\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.prenomColumn] = value;
+                }
+            }
+            
+            public bool principal {
+                get {
+                    try {
+                        return ((bool)(this[this.tablecrmd_contact.principalColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'principal\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.principalColumn] = value;
+                }
+            }
+            
+            public string principal_etablis {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.principal_etablisColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'principal_etablis\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.principal_etablisColumn] = value;
+                }
+            }
+            
+            public string soundex {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.soundexColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'soundex\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.soundexColumn] = value;
+                }
+            }
+            
+            public string telephone_1 {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.telephone_1Column]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'telephone_1\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.telephone_1Column] = value;
+                }
+            }
+            
+            public string telephone_2 {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.telephone_2Column]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'telephone_2\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.telephone_2Column] = value;
+                }
+            }
+            
+            public string telephone_perso {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.telephone_persoColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'telephone_perso\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.telephone_persoColumn] = value;
+                }
+            }
+            
+        }
+        
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        public class crmd_contactRowChangeEvent : global::System.EventArgs {
+            
+            private crmd_contactRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            public crmd_contactRowChangeEvent(crmd_contactRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            public crmd_contactRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
+        }
+        
+    }
+}
+#pragma warning restore 1591

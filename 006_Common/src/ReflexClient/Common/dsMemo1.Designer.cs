@@ -1,0 +1,406 @@
+#pragma warning disable 1591
+// Generated from the parts' uses of dsMemo1.
+namespace ReflexClient.Common {
+    
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsMemo1")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
+    public partial class dsMemo1 : global::System.Data.DataSet {
+        
+        private crmd_doc_headerDataTable tablecrmd_doc_header;
+        
+        private crmd_memoDataTable tablecrmd_memo;
+        
+        public dsMemo1() {
+            this.BeginInit();
+            this.InitClass();
+            this.EndInit();
+        }
+        
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public crmd_doc_headerDataTable crmd_doc_header {
+            get {
+                return this.tablecrmd_doc_header;
+            }
+        }
+        
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public crmd_memoDataTable crmd_memo {
+            get {
+                return this.tablecrmd_memo;
+            }
+        }
+        
+        public override global::System.Data.DataSet Clone() {
+            dsMemo1 cln = ((dsMemo1)(base.Clone()));
+            cln.InitVars();
+            return cln;
+        }
+        
+        internal void InitVars() {
+            this.tablecrmd_doc_header = ((crmd_doc_headerDataTable)(base.Tables["crmd_doc_header"]));
+            if ((this.tablecrmd_doc_header != null)) {
+                this.tablecrmd_doc_header.InitVars();
+            }
+            this.tablecrmd_memo = ((crmd_memoDataTable)(base.Tables["crmd_memo"]));
+            if ((this.tablecrmd_memo != null)) {
+                this.tablecrmd_memo.InitVars();
+            }
+        }
+        
+        private void InitClass() {
+            this.DataSetName = "dsMemo1";
+            this.EnforceConstraints = true;
+            this.tablecrmd_doc_header = new crmd_doc_headerDataTable();
+            base.Tables.Add(this.tablecrmd_doc_header);
+            this.tablecrmd_memo = new crmd_memoDataTable();
+            base.Tables.Add(this.tablecrmd_memo);
+        }
+        
+        public delegate void crmd_doc_headerRowChangeEventHandler(object sender, crmd_doc_headerRowChangeEvent e);
+        
+        public delegate void crmd_memoRowChangeEventHandler(object sender, crmd_memoRowChangeEvent e);
+        
+        /// <summary>
+        ///Represents the strongly named DataTable class.
+        ///</summary>
+        public partial class crmd_doc_headerDataTable : global::System.Data.TypedTableBase<crmd_doc_headerRow> {
+            
+            private global::System.Data.DataColumn columnid_doc;
+            
+            private global::System.Data.DataColumn columnnom_fichier;
+            
+            private global::System.Data.DataColumn columntaille_zip_body;
+            
+            public crmd_doc_headerDataTable() {
+                this.TableName = "crmd_doc_header";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+            
+            public global::System.Data.DataColumn id_docColumn {
+                get {
+                    return this.columnid_doc;
+                }
+            }
+            
+            public global::System.Data.DataColumn nom_fichierColumn {
+                get {
+                    return this.columnnom_fichier;
+                }
+            }
+            
+            public global::System.Data.DataColumn taille_zip_bodyColumn {
+                get {
+                    return this.columntaille_zip_body;
+                }
+            }
+            
+            [global::System.ComponentModel.Browsable(false)]
+            public int Count {
+                get {
+                    return this.Rows.Count;
+                }
+            }
+            
+            public crmd_doc_headerRow this[int index] {
+                get {
+                    return ((crmd_doc_headerRow)(this.Rows[index]));
+                }
+            }
+            
+            public void Addcrmd_doc_headerRow(crmd_doc_headerRow row) {
+                this.Rows.Add(row);
+            }
+            
+            public crmd_doc_headerRow Newcrmd_doc_headerRow() {
+                return ((crmd_doc_headerRow)(this.NewRow()));
+            }
+            
+            public crmd_doc_headerRow FindByid_doc(int id_doc) {
+                return ((crmd_doc_headerRow)(this.Rows.Find(new object[] {
+                            id_doc})));
+            }
+            
+            public override global::System.Data.DataTable Clone() {
+                crmd_doc_headerDataTable cln = ((crmd_doc_headerDataTable)(base.Clone()));
+                cln.InitVars();
+                return cln;
+            }
+            
+            protected override global::System.Data.DataTable CreateInstance() {
+                return new crmd_doc_headerDataTable();
+            }
+            
+            internal void InitVars() {
+                this.columnid_doc = base.Columns["id_doc"];
+                this.columnnom_fichier = base.Columns["nom_fichier"];
+                this.columntaille_zip_body = base.Columns["taille_zip_body"];
+            }
+            
+            private void InitClass() {
+                this.columnid_doc = new global::System.Data.DataColumn("id_doc", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_doc);
+                this.columnnom_fichier = new global::System.Data.DataColumn("nom_fichier", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnom_fichier);
+                this.columntaille_zip_body = new global::System.Data.DataColumn("taille_zip_body", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columntaille_zip_body);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnid_doc}, true));
+                this.columnid_doc.AllowDBNull = false;
+            }
+            
+            protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
+                return new crmd_doc_headerRow(builder);
+            }
+            
+            protected override global::System.Type GetRowType() {
+                return typeof(crmd_doc_headerRow);
+            }
+            
+        }
+        
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class crmd_doc_headerRow : global::System.Data.DataRow {
+            
+            private crmd_doc_headerDataTable tablecrmd_doc_header;
+            
+            internal crmd_doc_headerRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tablecrmd_doc_header = ((crmd_doc_headerDataTable)(this.Table));
+            }
+            
+            public int id_doc {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_doc_header.id_docColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_doc\' in table \'crmd_doc_header\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_doc_header.id_docColumn] = value;
+                }
+            }
+            
+            public string nom_fichier {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_doc_header.nom_fichierColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'nom_fichier\' in table \'crmd_doc_header\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_doc_header.nom_fichierColumn] = value;
+                }
+            }
+            
+            public string taille_zip_body {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_doc_header.taille_zip_bodyColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'taille_zip_body\' in table \'crmd_doc_header\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_doc_header.taille_zip_bodyColumn] = value;
+                }
+            }
+            
+        }
+        
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        public class crmd_doc_headerRowChangeEvent : global::System.EventArgs {
+            
+            private crmd_doc_headerRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            public crmd_doc_headerRowChangeEvent(crmd_doc_headerRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            public crmd_doc_headerRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
+        }
+        
+        /// <summary>
+        ///Represents the strongly named DataTable class.
+        ///</summary>
+        public partial class crmd_memoDataTable : global::System.Data.TypedTableBase<crmd_memoRow> {
+            
+            private global::System.Data.DataColumn columnid_memo;
+            
+            private global::System.Data.DataColumn columntitre;
+            
+            public crmd_memoDataTable() {
+                this.TableName = "crmd_memo";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+            
+            public global::System.Data.DataColumn id_memoColumn {
+                get {
+                    return this.columnid_memo;
+                }
+            }
+            
+            public global::System.Data.DataColumn titreColumn {
+                get {
+                    return this.columntitre;
+                }
+            }
+            
+            [global::System.ComponentModel.Browsable(false)]
+            public int Count {
+                get {
+                    return this.Rows.Count;
+                }
+            }
+            
+            public crmd_memoRow this[int index] {
+                get {
+                    return ((crmd_memoRow)(this.Rows[index]));
+                }
+            }
+            
+            public void Addcrmd_memoRow(crmd_memoRow row) {
+                this.Rows.Add(row);
+            }
+            
+            public crmd_memoRow Newcrmd_memoRow() {
+                return ((crmd_memoRow)(this.NewRow()));
+            }
+            
+            public override global::System.Data.DataTable Clone() {
+                crmd_memoDataTable cln = ((crmd_memoDataTable)(base.Clone()));
+                cln.InitVars();
+                return cln;
+            }
+            
+            protected override global::System.Data.DataTable CreateInstance() {
+                return new crmd_memoDataTable();
+            }
+            
+            internal void InitVars() {
+                this.columnid_memo = base.Columns["id_memo"];
+                this.columntitre = base.Columns["titre"];
+            }
+            
+            private void InitClass() {
+                this.columnid_memo = new global::System.Data.DataColumn("id_memo", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_memo);
+                this.columntitre = new global::System.Data.DataColumn("titre", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columntitre);
+            }
+            
+            protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
+                return new crmd_memoRow(builder);
+            }
+            
+            protected override global::System.Type GetRowType() {
+                return typeof(crmd_memoRow);
+            }
+            
+        }
+        
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class crmd_memoRow : global::System.Data.DataRow {
+            
+            private crmd_memoDataTable tablecrmd_memo;
+            
+            internal crmd_memoRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tablecrmd_memo = ((crmd_memoDataTable)(this.Table));
+            }
+            
+            public int id_memo {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_memo.id_memoColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_memo\' in table \'crmd_memo\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_memo.id_memoColumn] = value;
+                }
+            }
+            
+            public string titre {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_memo.titreColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'titre\' in table \'crmd_memo\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_memo.titreColumn] = value;
+                }
+            }
+            
+        }
+        
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        public class crmd_memoRowChangeEvent : global::System.EventArgs {
+            
+            private crmd_memoRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            public crmd_memoRowChangeEvent(crmd_memoRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            public crmd_memoRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
+        }
+        
+    }
+}
+#pragma warning restore 1591

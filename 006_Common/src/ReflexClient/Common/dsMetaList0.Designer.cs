@@ -1,0 +1,37 @@
+#pragma warning disable 1591
+// Generated from the parts' uses of dsMetaList0.
+namespace ReflexClient.Common {
+    
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsMetaList0")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
+    public partial class dsMetaList0 : global::System.Data.DataSet {
+        
+        public dsMetaList0() {
+            this.BeginInit();
+            this.InitClass();
+            this.EndInit();
+        }
+        
+        public override global::System.Data.DataSet Clone() {
+            dsMetaList0 cln = ((dsMetaList0)(base.Clone()));
+            cln.InitVars();
+            return cln;
+        }
+        
+        internal void InitVars() {
+        }
+        
+        private void InitClass() {
+            this.DataSetName = "dsMetaList0";
+            this.EnforceConstraints = true;
+        }
+        
+    }
+}
+#pragma warning restore 1591

@@ -1,0 +1,180 @@
+#pragma warning disable 1591
+// Generated from the parts' uses of dsOpport2.
+namespace ReflexClient.Common {
+    
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsOpport2")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
+    public partial class dsOpport2 : global::System.Data.DataSet {
+        
+        private crmd_opport_infoDataTable tablecrmd_opport_info;
+        
+        public dsOpport2() {
+            this.BeginInit();
+            this.InitClass();
+            this.EndInit();
+        }
+        
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public crmd_opport_infoDataTable crmd_opport_info {
+            get {
+                return this.tablecrmd_opport_info;
+            }
+        }
+        
+        public override global::System.Data.DataSet Clone() {
+            dsOpport2 cln = ((dsOpport2)(base.Clone()));
+            cln.InitVars();
+            return cln;
+        }
+        
+        internal void InitVars() {
+            this.tablecrmd_opport_info = ((crmd_opport_infoDataTable)(base.Tables["crmd_opport_info"]));
+            if ((this.tablecrmd_opport_info != null)) {
+                this.tablecrmd_opport_info.InitVars();
+            }
+        }
+        
+        private void InitClass() {
+            this.DataSetName = "dsOpport2";
+            this.EnforceConstraints = true;
+            this.tablecrmd_opport_info = new crmd_opport_infoDataTable();
+            base.Tables.Add(this.tablecrmd_opport_info);
+        }
+        
+        public delegate void crmd_opport_infoRowChangeEventHandler(object sender, crmd_opport_infoRowChangeEvent e);
+        
+        /// <summary>
+        ///Represents the strongly named DataTable class.
+        ///</summary>
+        public partial class crmd_opport_infoDataTable : global::System.Data.TypedTableBase<crmd_opport_infoRow> {
+            
+            private global::System.Data.DataColumn columnlib_etat_opport;
+            
+            public crmd_opport_infoDataTable() {
+                this.TableName = "crmd_opport_info";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+            
+            public global::System.Data.DataColumn lib_etat_opportColumn {
+                get {
+                    return this.columnlib_etat_opport;
+                }
+            }
+            
+            [global::System.ComponentModel.Browsable(false)]
+            public int Count {
+                get {
+                    return this.Rows.Count;
+                }
+            }
+            
+            public crmd_opport_infoRow this[int index] {
+                get {
+                    return ((crmd_opport_infoRow)(this.Rows[index]));
+                }
+            }
+            
+            public void Addcrmd_opport_infoRow(crmd_opport_infoRow row) {
+                this.Rows.Add(row);
+            }
+            
+            public crmd_opport_infoRow Newcrmd_opport_infoRow() {
+                return ((crmd_opport_infoRow)(this.NewRow()));
+            }
+            
+            public override global::System.Data.DataTable Clone() {
+                crmd_opport_infoDataTable cln = ((crmd_opport_infoDataTable)(base.Clone()));
+                cln.InitVars();
+                return cln;
+            }
+            
+            protected override global::System.Data.DataTable CreateInstance() {
+                return new crmd_opport_infoDataTable();
+            }
+            
+            internal void InitVars() {
+                this.columnlib_etat_opport = base.Columns["lib_etat_opport"];
+            }
+            
+            private void InitClass() {
+                this.columnlib_etat_opport = new global::System.Data.DataColumn("lib_etat_opport", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_etat_opport);
+            }
+            
+            protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
+                return new crmd_opport_infoRow(builder);
+            }
+            
+            protected override global::System.Type GetRowType() {
+                return typeof(crmd_opport_infoRow);
+            }
+            
+        }
+        
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class crmd_opport_infoRow : global::System.Data.DataRow {
+            
+            private crmd_opport_infoDataTable tablecrmd_opport_info;
+            
+            internal crmd_opport_infoRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tablecrmd_opport_info = ((crmd_opport_infoDataTable)(this.Table));
+            }
+            
+            public string lib_etat_opport {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_opport_info.lib_etat_opportColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_etat_opport\' in table \'crmd_opport_info\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_info.lib_etat_opportColumn] = value;
+                }
+            }
+            
+        }
+        
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        public class crmd_opport_infoRowChangeEvent : global::System.EventArgs {
+            
+            private crmd_opport_infoRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            public crmd_opport_infoRowChangeEvent(crmd_opport_infoRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            public crmd_opport_infoRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
+        }
+        
+    }
+}
+#pragma warning restore 1591

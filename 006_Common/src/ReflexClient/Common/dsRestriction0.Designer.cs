@@ -1,0 +1,363 @@
+#pragma warning disable 1591
+// Generated from the parts' uses of dsRestriction0.
+namespace ReflexClient.Common {
+    
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsRestriction0")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
+    public partial class dsRestriction0 : global::System.Data.DataSet {
+        
+        private crmp_restrictionDataTable tablecrmp_restriction;
+        
+        public dsRestriction0() {
+            this.BeginInit();
+            this.InitClass();
+            this.EndInit();
+        }
+        
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public crmp_restrictionDataTable crmp_restriction {
+            get {
+                return this.tablecrmp_restriction;
+            }
+        }
+        
+        public override global::System.Data.DataSet Clone() {
+            dsRestriction0 cln = ((dsRestriction0)(base.Clone()));
+            cln.InitVars();
+            return cln;
+        }
+        
+        internal void InitVars() {
+            this.tablecrmp_restriction = ((crmp_restrictionDataTable)(base.Tables["crmp_restriction"]));
+            if ((this.tablecrmp_restriction != null)) {
+                this.tablecrmp_restriction.InitVars();
+            }
+        }
+        
+        private void InitClass() {
+            this.DataSetName = "dsRestriction0";
+            this.EnforceConstraints = true;
+            this.tablecrmp_restriction = new crmp_restrictionDataTable();
+            base.Tables.Add(this.tablecrmp_restriction);
+        }
+        
+        public delegate void crmp_restrictionRowChangeEventHandler(object sender, crmp_restrictionRowChangeEvent e);
+        
+        /// <summary>
+        ///Represents the strongly named DataTable class.
+        ///</summary>
+        public partial class crmp_restrictionDataTable : global::System.Data.TypedTableBase<crmp_restrictionRow> {
+            
+            private global::System.Data.DataColumn columnChange_status_to_Added;
+            
+            private global::System.Data.DataColumn columnactif;
+            
+            private global::System.Data.DataColumn columnid_rest_etablis;
+            
+            private global::System.Data.DataColumn columnid_rest_societe;
+            
+            private global::System.Data.DataColumn columnid_restriction;
+            
+            private global::System.Data.DataColumn columnlib_restriction;
+            
+            private global::System.Data.DataColumn columnrequete_sql;
+            
+            private global::System.Data.DataColumn columnserial;
+            
+            public crmp_restrictionDataTable() {
+                this.TableName = "crmp_restriction";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+            
+            public global::System.Data.DataColumn Change_status_to_AddedColumn {
+                get {
+                    return this.columnChange_status_to_Added;
+                }
+            }
+            
+            public global::System.Data.DataColumn actifColumn {
+                get {
+                    return this.columnactif;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_rest_etablisColumn {
+                get {
+                    return this.columnid_rest_etablis;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_rest_societeColumn {
+                get {
+                    return this.columnid_rest_societe;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_restrictionColumn {
+                get {
+                    return this.columnid_restriction;
+                }
+            }
+            
+            public global::System.Data.DataColumn lib_restrictionColumn {
+                get {
+                    return this.columnlib_restriction;
+                }
+            }
+            
+            public global::System.Data.DataColumn requete_sqlColumn {
+                get {
+                    return this.columnrequete_sql;
+                }
+            }
+            
+            public global::System.Data.DataColumn serialColumn {
+                get {
+                    return this.columnserial;
+                }
+            }
+            
+            [global::System.ComponentModel.Browsable(false)]
+            public int Count {
+                get {
+                    return this.Rows.Count;
+                }
+            }
+            
+            public crmp_restrictionRow this[int index] {
+                get {
+                    return ((crmp_restrictionRow)(this.Rows[index]));
+                }
+            }
+            
+            public void Addcrmp_restrictionRow(crmp_restrictionRow row) {
+                this.Rows.Add(row);
+            }
+            
+            public crmp_restrictionRow Newcrmp_restrictionRow() {
+                return ((crmp_restrictionRow)(this.NewRow()));
+            }
+            
+            public crmp_restrictionRow FindByid_restriction(int id_restriction) {
+                return ((crmp_restrictionRow)(this.Rows.Find(new object[] {
+                            id_restriction})));
+            }
+            
+            public override global::System.Data.DataTable Clone() {
+                crmp_restrictionDataTable cln = ((crmp_restrictionDataTable)(base.Clone()));
+                cln.InitVars();
+                return cln;
+            }
+            
+            protected override global::System.Data.DataTable CreateInstance() {
+                return new crmp_restrictionDataTable();
+            }
+            
+            internal void InitVars() {
+                this.columnChange_status_to_Added = base.Columns["Change_status_to_Added"];
+                this.columnactif = base.Columns["actif"];
+                this.columnid_rest_etablis = base.Columns["id_rest_etablis"];
+                this.columnid_rest_societe = base.Columns["id_rest_societe"];
+                this.columnid_restriction = base.Columns["id_restriction"];
+                this.columnlib_restriction = base.Columns["lib_restriction"];
+                this.columnrequete_sql = base.Columns["requete_sql"];
+                this.columnserial = base.Columns["serial"];
+            }
+            
+            private void InitClass() {
+                this.columnChange_status_to_Added = new global::System.Data.DataColumn("Change_status_to_Added", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnChange_status_to_Added);
+                this.columnactif = new global::System.Data.DataColumn("actif", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnactif);
+                this.columnid_rest_etablis = new global::System.Data.DataColumn("id_rest_etablis", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_rest_etablis);
+                this.columnid_rest_societe = new global::System.Data.DataColumn("id_rest_societe", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_rest_societe);
+                this.columnid_restriction = new global::System.Data.DataColumn("id_restriction", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_restriction);
+                this.columnlib_restriction = new global::System.Data.DataColumn("lib_restriction", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_restriction);
+                this.columnrequete_sql = new global::System.Data.DataColumn("requete_sql", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnrequete_sql);
+                this.columnserial = new global::System.Data.DataColumn("serial", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnserial);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnid_restriction}, true));
+                this.columnid_restriction.AllowDBNull = false;
+            }
+            
+            protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
+                return new crmp_restrictionRow(builder);
+            }
+            
+            protected override global::System.Type GetRowType() {
+                return typeof(crmp_restrictionRow);
+            }
+            
+        }
+        
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class crmp_restrictionRow : global::System.Data.DataRow {
+            
+            private crmp_restrictionDataTable tablecrmp_restriction;
+            
+            internal crmp_restrictionRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tablecrmp_restriction = ((crmp_restrictionDataTable)(this.Table));
+            }
+            
+            public string Change_status_to_Added {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_restriction.Change_status_to_AddedColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'Change_status_to_Added\' in table \'crmp_restriction\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_restriction.Change_status_to_AddedColumn] = value;
+                }
+            }
+            
+            public bool actif {
+                get {
+                    try {
+                        return ((bool)(this[this.tablecrmp_restriction.actifColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'actif\' in table \'crmp_restriction\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_restriction.actifColumn] = value;
+                }
+            }
+            
+            public int id_rest_etablis {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_restriction.id_rest_etablisColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_rest_etablis\' in table \'crmp_restriction\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_restriction.id_rest_etablisColumn] = value;
+                }
+            }
+            
+            public int id_rest_societe {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_restriction.id_rest_societeColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_rest_societe\' in table \'crmp_restriction\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_restriction.id_rest_societeColumn] = value;
+                }
+            }
+            
+            public int id_restriction {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_restriction.id_restrictionColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_restriction\' in table \'crmp_restriction\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_restriction.id_restrictionColumn] = value;
+                }
+            }
+            
+            public string lib_restriction {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_restriction.lib_restrictionColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_restriction\' in table \'crmp_restriction\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_restriction.lib_restrictionColumn] = value;
+                }
+            }
+            
+            public string requete_sql {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_restriction.requete_sqlColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'requete_sql\' in table \'crmp_restriction\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_restriction.requete_sqlColumn] = value;
+                }
+            }
+            
+            public string serial {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_restriction.serialColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'serial\' in table \'crmp_restriction\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_restriction.serialColumn] = value;
+                }
+            }
+            
+        }
+        
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        public class crmp_restrictionRowChangeEvent : global::System.EventArgs {
+            
+            private crmp_restrictionRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            public crmp_restrictionRowChangeEvent(crmp_restrictionRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            public crmp_restrictionRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
+        }
+        
+    }
+}
+#pragma warning restore 1591

@@ -1,0 +1,155 @@
+#pragma warning disable 1591
+// Generated from the parts' uses of dsSession1.
+namespace ReflexClient.Common {
+    
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsSession1")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
+    public partial class dsSession1 : global::System.Data.DataSet {
+        
+        private crmx_sessionDataTable tablecrmx_session;
+        
+        public dsSession1() {
+            this.BeginInit();
+            this.InitClass();
+            this.EndInit();
+        }
+        
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public crmx_sessionDataTable crmx_session {
+            get {
+                return this.tablecrmx_session;
+            }
+        }
+        
+        public override global::System.Data.DataSet Clone() {
+            dsSession1 cln = ((dsSession1)(base.Clone()));
+            cln.InitVars();
+            return cln;
+        }
+        
+        internal void InitVars() {
+            this.tablecrmx_session = ((crmx_sessionDataTable)(base.Tables["crmx_session"]));
+            if ((this.tablecrmx_session != null)) {
+                this.tablecrmx_session.InitVars();
+            }
+        }
+        
+        private void InitClass() {
+            this.DataSetName = "dsSession1";
+            this.EnforceConstraints = true;
+            this.tablecrmx_session = new crmx_sessionDataTable();
+            base.Tables.Add(this.tablecrmx_session);
+        }
+        
+        public delegate void crmx_sessionRowChangeEventHandler(object sender, crmx_sessionRowChangeEvent e);
+        
+        /// <summary>
+        ///Represents the strongly named DataTable class.
+        ///</summary>
+        public partial class crmx_sessionDataTable : global::System.Data.TypedTableBase<crmx_sessionRow> {
+            
+            public crmx_sessionDataTable() {
+                this.TableName = "crmx_session";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+            
+            [global::System.ComponentModel.Browsable(false)]
+            public int Count {
+                get {
+                    return this.Rows.Count;
+                }
+            }
+            
+            public crmx_sessionRow this[int index] {
+                get {
+                    return ((crmx_sessionRow)(this.Rows[index]));
+                }
+            }
+            
+            public void Addcrmx_sessionRow(crmx_sessionRow row) {
+                this.Rows.Add(row);
+            }
+            
+            public crmx_sessionRow Newcrmx_sessionRow() {
+                return ((crmx_sessionRow)(this.NewRow()));
+            }
+            
+            public override global::System.Data.DataTable Clone() {
+                crmx_sessionDataTable cln = ((crmx_sessionDataTable)(base.Clone()));
+                cln.InitVars();
+                return cln;
+            }
+            
+            protected override global::System.Data.DataTable CreateInstance() {
+                return new crmx_sessionDataTable();
+            }
+            
+            internal void InitVars() {
+            }
+            
+            private void InitClass() {
+            }
+            
+            protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
+                return new crmx_sessionRow(builder);
+            }
+            
+            protected override global::System.Type GetRowType() {
+                return typeof(crmx_sessionRow);
+            }
+            
+        }
+        
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class crmx_sessionRow : global::System.Data.DataRow {
+            
+            private crmx_sessionDataTable tablecrmx_session;
+            
+            internal crmx_sessionRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tablecrmx_session = ((crmx_sessionDataTable)(this.Table));
+            }
+            
+        }
+        
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        public class crmx_sessionRowChangeEvent : global::System.EventArgs {
+            
+            private crmx_sessionRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            public crmx_sessionRowChangeEvent(crmx_sessionRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            public crmx_sessionRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
+        }
+        
+    }
+}
+#pragma warning restore 1591
