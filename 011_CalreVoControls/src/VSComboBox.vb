@@ -704,10 +704,13 @@ Public Class VSComboBox
         End Set
     End Property
     <Category("Boutons"), DefaultValue(True), Description("Indique si le bouton gauche doit etre Enabled.")> _
-    Public ReadOnly Property LbtnButtonEnabled() As Boolean
+    Public Property LbtnButtonEnabled() As Boolean
         Get
             Return _ButtonLeft_Enabled
         End Get
+        Set(ByVal Value As Boolean)
+            _ButtonLeft_Enabled = Value : _ButtonImages_Built = False : Invalidate()
+        End Set
     End Property
     <Category("Boutons"), DefaultValue(True), Description("Indique si le bouton droit doit etre Enabled.")> _
     Public Property RbtnButtonEnabled() As Boolean

@@ -404,18 +404,20 @@ Partial Public Class VSDataGrid
             MessageFilterHost.Unregister()
 
             'Libération de la mémoire
+            ' Only COM objects have a reference count to release; an application found among the
+            ' program's own classes is simply dropped.
             If Not (oSheets Is Nothing) Then
-                Marshal.ReleaseComObject(oSheets)
+                If Marshal.IsComObject(oSheets) Then Marshal.ReleaseComObject(oSheets)
                 oSheets = Nothing
             End If
 
             If Not (oBooks Is Nothing) Then
-                Marshal.ReleaseComObject(oBooks)
+                If Marshal.IsComObject(oBooks) Then Marshal.ReleaseComObject(oBooks)
                 oBooks = Nothing
             End If
 
             If Not (oApp Is Nothing) Then
-                Marshal.ReleaseComObject(oApp)
+                If Marshal.IsComObject(oApp) Then Marshal.ReleaseComObject(oApp)
                 oApp = Nothing
             End If
 

@@ -467,20 +467,29 @@ System.ComponentModel.Description("Indique la couleur du texte de la valeur dans
     <System.ComponentModel.Category("Boutons"), _
     System.ComponentModel.DefaultValue(GetType(System.Drawing.Image), "nothing"), _
     System.ComponentModel.Description("Image du deuxième bouton droit.")> _
-    Public ReadOnly Property Rbtn2Image() As System.Drawing.Image
+    Public Property Rbtn2Image() As System.Drawing.Image
         Get
             Return _iconImage
         End Get
+        Set(ByVal Value As System.Drawing.Image)
+            _iconImage = Value
+            Me._buttonPressed = False
+            Me.Invalidate()
+        End Set
     End Property
 
     <System.ComponentModel.Category("Boutons"), _
     System.ComponentModel.DefaultValue(False), _
     System.ComponentModel.Description("Indique si le bouton gauche doit etre visible.")> _
-    Public ReadOnly Property LbtnVisible() As Boolean
+    Public Property LbtnVisible() As Boolean
         Get
             Return Me._hasPrimaryButton
         End Get
-
+        Set(ByVal Value As Boolean)
+            Me._hasPrimaryButton = Value
+            Me._buttonPressed = False
+            Me.Invalidate()
+        End Set
     End Property
 
     <System.ComponentModel.Category("Boutons"), _
@@ -501,12 +510,15 @@ System.ComponentModel.Description("Indique la couleur du texte de la valeur dans
     <System.ComponentModel.Category("Boutons"), _
 System.ComponentModel.DefaultValue(False), _
 System.ComponentModel.Description("Indique si le deuxième bouton droit doit être visible.")> _
-    Public ReadOnly Property Rbtn2Visible() As Boolean
+    Public Property Rbtn2Visible() As Boolean
         Get
             Return Me._hasTertiaryButton
-
         End Get
-
+        Set(ByVal Value As Boolean)
+            Me._hasTertiaryButton = Value
+            Me._buttonPressed = False
+            Me.Invalidate()
+        End Set
     End Property
 
     <System.ComponentModel.Category("Boutons"), _
@@ -577,12 +589,15 @@ System.ComponentModel.Description("Indique si le deuxième bouton droit doit êt
     <System.ComponentModel.Category("Boutons"), _
 system.ComponentModel.DefaultValue(True), _
 system.ComponentModel.Description("Indique si le deuxième bouton droit doit être Enabled.")> _
-    Public ReadOnly Property Rbtn2Enabled() As Boolean
+    Public Property Rbtn2Enabled() As Boolean
         Get
             Return Me._isThirdEnabled
-
         End Get
-
+        Set(ByVal Value As Boolean)
+            Me._isThirdEnabled = Value
+            Me._buttonPressed = False
+            Me.Invalidate()
+        End Set
     End Property
 
     <System.ComponentModel.Browsable(False), _

@@ -186,9 +186,9 @@ Partial Public Class VsCodeLibellePicker
 
 	' Renvoi une séquence de caractères encadrée et échappée.
 	Public Shared Function PrepareString(ByVal p_String As String) As String
-		' Wraps the value in quotes and doubles inner quotes, so ab"c becomes "ab""c". A Nothing
-		' argument throws.
-		Return """" & p_String.Replace("""", """""") & """"
+		' Wraps the value in single quotes and doubles inner ones, as a DataTable expression reads
+		' them, so ab'c becomes 'ab''c'. A Nothing argument throws.
+		Return "'" & p_String.Replace("'", "''") & "'"
 	End Function
 
 #End Region
