@@ -169,7 +169,7 @@ Public Class claOraAdapter : Inherits claDataAdapter
 
         '-- PARCHE INAPROPIADO PERO NECESARIO
         '   EN ESTE CONTEXTO SE PIERDE EL CARACTER EURO...
-        If CType(_Connection, claOraConnection).DataContext = eDataContext.TalreZo Then
+        If CType(_Connection, claOraConnection).DataContext = eDataContext.DDBB Then
             ' Runs only in the TalreZo data context and after the blank-to-space step. Each euro
             ' sign in a non-null string of an added or modified row becomes Chr(199).
             For Each oDataRow In oDataTable.Rows
@@ -286,7 +286,7 @@ Public Class claOraAdapter : Inherits claDataAdapter
         Dim o_Whr As New claBagParameter
         With o_Whr
             .Name = Name.Trim.ToLower.Replace("@", "")
-            .type = Type
+            .DataType = Type
             .Column = Column.Trim
             .Original = Original
         End With
@@ -381,7 +381,7 @@ Public Class claOraAdapter : Inherits claDataAdapter
                 o_Parameter = New OracleParameter
                 With o_Parameter
                     .ParameterName = oWhrPam.Name
-                    .OracleDbType = claOraConnection.OracleDataType(oWhrPam.type)
+                    .OracleDbType = claOraConnection.OracleDataType(oWhrPam.DataType)
                     .SourceColumn = oWhrPam.Column
                     ' With Original set, the row is matched on its value before editing, so a
                     ' changed key column still finds the stored row.
@@ -430,7 +430,7 @@ Public Class claOraAdapter : Inherits claDataAdapter
                 o_Parameter = New OracleParameter
                 With o_Parameter
                     .ParameterName = oWhrPam.Name
-                    .OracleDbType = claOraConnection.OracleDataType(oWhrPam.type)
+                    .OracleDbType = claOraConnection.OracleDataType(oWhrPam.DataType)
                     .SourceColumn = oWhrPam.Column
                     .SourceVersion = IIf(oWhrPam.Original, DataRowVersion.Original, DataRowVersion.Current)
                 End With

@@ -153,7 +153,7 @@ Public Class claOraCommand
 
 
                 Select Case CType(_Connection, claOraConnection).DataContext
-                    Case eDataContext.Xml
+                    Case eDataContext.DDBB
                         ' Xml context only: after the space substitution, each "€" in a string
                         ' value becomes Chr(199), which depends on the current ANSI code page.
                         If TypeOf _oOracleCommand.Parameters.Item(Key).value Is String AndAlso Not IsDBNull(_oOracleCommand.Parameters.Item(Key).value) Then _oOracleCommand.Parameters.Item(Key).value = _oOracleCommand.Parameters.Item(Key).value.ToString.Replace("€", Chr(199))

@@ -276,6 +276,22 @@ Public Class SQLServerTool
 
     End Sub
 
+    'Création d'une table ayant les colonnes et la clé primaire d'une DataTable
+    Public Shared Sub LoadScript_CreateTable_FromDatatable(ByVal p_DataTable As DataTable, ByVal p_TableName As String, ByVal p_IgnoreDuplicateKeys As Boolean)
+        Dim l_Colonnes As New List(Of String)
+
+        al_ScriptTool = New ArrayList
+        For Each l_Colonne As DataColumn In p_DataTable.Columns
+            l_Colonnes.Add("[" & Escape_Identifier(l_Colonne.ColumnName) & "] " & Get_SQLServer_DataType(l_Colonne) & If(l_Colonne.AllowDBNull, " NULL", " NOT NULL"))
+        Next
+        If p_DataTable.PrimaryKey.Length > 0 Then
+            l_Colonnes.Add("PRIMARY KEY (" & String.Join(", ", p_DataTable.PrimaryKey.Select(Function(c) "[" & Escape_Identifier(c.ColumnName) & "]")) & ")" _
+                           & If(p_IgnoreDuplicateKeys, " WITH (IGNORE_DUP_KEY = ON)", ""))
+        End If
+        al_ScriptTool.Add("CREATE TABLE [" & Escape_Identifier(p_TableName) & "] (" & String.Join(", ", l_Colonnes) & ")")
+
+    End Sub
+
     Public Shared Function Get_SQLServer_DataType(ByVal p_DataColumn As DataColumn) As String
         Return Get_SQLServer_DataType(p_DataColumn.DataType, p_DataColumn.MaxLength, -1, -1)
     End Function

@@ -269,7 +269,7 @@ Public Class claDataAdapter
       Dim v_DataRow, v_OriginalRow As DataRow
       Dim v_WhereValues As New Generic.List(Of Object)
       '----------------------------------------
-      If p_Add_Option = eAdapterUpdateOption.[Nothing] Then Exit Sub
+      If p_Add_Option = eAdapterUpdateOption.Ignore Then Exit Sub
       For Each v_DataRow In v_Changes.Copy.Rows
          '-- Construire la clef à rechercher
          v_WhereValues.Clear()
@@ -297,7 +297,7 @@ Public Class claDataAdapter
       Dim v_DataRow, v_OriginalRow As DataRow
       Dim v_WhereValues As New Generic.List(Of Object)
       '----------------------------------------
-      If p_Update_Option = eAdapterUpdateOption.[Nothing] Then Exit Sub
+      If p_Update_Option = eAdapterUpdateOption.Ignore Then Exit Sub
       For Each v_DataRow In v_Changes.Copy.Rows
          '-- Construire la clef à rechercher
          v_WhereValues.Clear()

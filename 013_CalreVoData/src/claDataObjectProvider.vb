@@ -6,6 +6,8 @@ Partial Public Class claDataObjectProvider
     Private evg_AssemblyLoaded As System.Reflection.Assembly
     Private evg_LoadedTypes() As System.Type
     Private svg_LoadedTypesMessage As String = ""
+    ' Préfixe des classes du driver, lu sur sa classe de connexion (claOraConnection donne "claora")
+    Private svg_DriverClassPrefix As String = ""
 
     Public Const ctOracleDriver_ODP As String = "odp"
     Public Const ctOracleDriver_ManagedDataAccess As String = "omda"
@@ -39,7 +41,7 @@ Partial Public Class claDataObjectProvider
         vl_DataEngine = p_DataEngine
 
         Select Case vl_DataEngine
-            Case eDataEngine.MS_SQLServer
+            Case eDataEngine.SQLServer
                 _DataConnection = New CalreVo.Data.claSQLConnection
             Case eDataEngine.MySQL
                 _DataConnection = CType(CreateDriverObject("MySql.Data", "Connection", Nothing), claDataConnection)
@@ -60,18 +62,18 @@ Partial Public Class claDataObjectProvider
 
     Public Function NewDataReader() As CalreVo.Data.claDataReader
         Select Case _DataConnection.DataEngine
-            Case eDataEngine.MS_SQLServer
+            Case eDataEngine.SQLServer
                 NewDataReader = New CalreVo.Data.claSQLReader(_DataConnection)
             Case eDataEngine.Oracle
                 If _DataConnection.DriverName = ctOracleDriver_ODP Then
-                    NewDataReader = CType(CreateDriverObject(ctOracleDriver_ODP, "DataReader", _DataConnection), claDataReader)
+                    NewDataReader = CType(CreateDriverObject(ctOracleDriver_ODP, "Reader", _DataConnection), claDataReader)
                 ElseIf _DataConnection.DriverName = ctOracleDriver_ManagedDataAccess Then
-                    NewDataReader = CType(CreateDriverObject("Oracle.ManagedDataAccess", "DataReader", _DataConnection), claDataReader)
+                    NewDataReader = CType(CreateDriverObject("Oracle.ManagedDataAccess", "Reader", _DataConnection), claDataReader)
                 Else
-                    NewDataReader = CType(CreateDriverObject(ctOracleDriver_ODP, "DataReader", _DataConnection), claDataReader)
+                    NewDataReader = CType(CreateDriverObject(ctOracleDriver_ODP, "Reader", _DataConnection), claDataReader)
                 End If
             Case eDataEngine.MySQL
-                NewDataReader = CType(CreateDriverObject("MySql.Data", "DataReader", _DataConnection), claDataReader)
+                NewDataReader = CType(CreateDriverObject("MySql.Data", "Reader", _DataConnection), claDataReader)
             Case Else
                 Return Nothing 'Not Supported or Not Tested for this DataEngine
         End Select
@@ -79,7 +81,7 @@ Partial Public Class claDataObjectProvider
 
     Public Function NewDataCommand() As CalreVo.Data.claDataCommand
         Select Case _DataConnection.DataEngine
-            Case eDataEngine.MS_SQLServer
+            Case eDataEngine.SQLServer
                 NewDataCommand = New CalreVo.Data.claSQLCommand(_DataConnection)
             Case eDataEngine.Oracle
                 If _DataConnection.DriverName = ctOracleDriver_ODP Then
@@ -98,17 +100,17 @@ Partial Public Class claDataObjectProvider
 
     Public Function NewDataAdapter() As claDataAdapter
         Select Case _DataConnection.DataEngine
-            Case eDataEngine.MS_SQLServer
+            Case eDataEngine.SQLServer
                 NewDataAdapter = New claSQLAdapter(_DataConnection)
             Case eDataEngine.MySQL
-                NewDataAdapter = CType(CreateDriverObject("MySql.Data", "DataAdapter", _DataConnection), claDataAdapter)
+                NewDataAdapter = CType(CreateDriverObject("MySql.Data", "Adapter", _DataConnection), claDataAdapter)
             Case eDataEngine.Oracle
                 If _DataConnection.DriverName = ctOracleDriver_ODP Then
-                    NewDataAdapter = CType(CreateDriverObject(ctOracleDriver_ODP, "DataAdapter", _DataConnection), claDataAdapter)
+                    NewDataAdapter = CType(CreateDriverObject(ctOracleDriver_ODP, "Adapter", _DataConnection), claDataAdapter)
                 ElseIf _DataConnection.DriverName = ctOracleDriver_ManagedDataAccess Then
-                    NewDataAdapter = CType(CreateDriverObject("Oracle.ManagedDataAccess", "DataAdapter", _DataConnection), claDataAdapter)
+                    NewDataAdapter = CType(CreateDriverObject("Oracle.ManagedDataAccess", "Adapter", _DataConnection), claDataAdapter)
                 Else
-                    NewDataAdapter = CType(CreateDriverObject(ctOracleDriver_ODP, "DataAdapter", _DataConnection), claDataAdapter)
+                    NewDataAdapter = CType(CreateDriverObject(ctOracleDriver_ODP, "Adapter", _DataConnection), claDataAdapter)
                 End If
             Case Else
                 Return Nothing 'Not Supported or Not Tested for this DataEngine
@@ -117,21 +119,51 @@ Partial Public Class claDataObjectProvider
 
     Public Function NewFillAdapter() As claDataAdapter
         Select Case _DataConnection.DataEngine
-            Case eDataEngine.MS_SQLServer
+            Case eDataEngine.SQLServer
                 NewFillAdapter = New CalreVo.Data.claSQLFillAdapter(_DataConnection)
             Case eDataEngine.Oracle
                 If _DataConnection.DriverName = ctOracleDriver_ODP Then
                     NewFillAdapter = CType(CreateDriverObject(ctOracleDriver_ODP, "FillAdapter", _DataConnection), claDataAdapter)
                 ElseIf _DataConnection.DriverName = ctOracleDriver_ManagedDataAccess Then
-                    NewFillAdapter = CType(CreateDriverObject("Oracle.ManagedDataAccess", "FillAdapterDriver", _DataConnection), claDataAdapter)
+                    NewFillAdapter = CType(CreateDriverObject("Oracle.ManagedDataAccess", "FillAdapter", _DataConnection), claDataAdapter)
                 Else
                     NewFillAdapter = CType(CreateDriverObject(ctOracleDriver_ODP, "FillAdapter", _DataConnection), claDataAdapter)
                 End If
             Case eDataEngine.MySQL
-                NewFillAdapter = CType(CreateDriverObject("MySql.Data", "FillAdapterDriver", _DataConnection), claDataAdapter)
+                NewFillAdapter = CType(CreateDriverObject("MySql.Data", "FillAdapter", _DataConnection), claDataAdapter)
             Case Else
                 Return Nothing 'Not Supported or Not Tested for this DataEngine
         End Select
+    End Function
+
+    Public Function NewGenericDataAdapter(ByVal p_Table As System.Data.DataTable) As CalreVo.Data.claDataAdapter
+        Dim vl_DataAdapter As claDataAdapter
+        Dim vl_KeyColumns() As DataColumn
+        Dim vl_Column As DataColumn
+
+        vl_DataAdapter = NewDataAdapter()
+        If vl_DataAdapter Is Nothing Then Return Nothing
+
+        ' Clé primaire de la table, sinon sa première colonne
+        vl_KeyColumns = p_Table.PrimaryKey
+        If vl_KeyColumns.Length = 0 AndAlso p_Table.Columns.Count > 0 Then vl_KeyColumns = {p_Table.Columns(0)}
+
+        With vl_DataAdapter
+            .AddTableMappings(p_Table.TableName)
+            .TableName = p_Table.TableName
+            .SelectText = "SELECT * FROM " & p_Table.TableName
+            For Each vl_Column In p_Table.Columns
+                If Array.IndexOf(vl_KeyColumns, vl_Column) >= 0 Then
+                    .AddInsertParameter(vl_Column)
+                    .AddWhereParameter(vl_Column)
+                Else
+                    .AddWriteParameter(vl_Column)
+                End If
+            Next
+            .BuildWriteCommands()
+            .BuildDeleteCommand()
+        End With
+        NewGenericDataAdapter = vl_DataAdapter
     End Function
 
     Public Function NewGenericFillAdapter(ByVal p_Table As System.Data.DataTable) As CalreVo.Data.claDataAdapter
@@ -153,7 +185,7 @@ Partial Public Class claDataObjectProvider
     'Only Supported for SQL Data Engine
     Public Function NewBulkCopy() As claDataBulkCopy
         Select Case _DataConnection.DataEngine
-            Case eDataEngine.MS_SQLServer
+            Case eDataEngine.SQLServer
                 NewBulkCopy = New claSQLBulkCopy(_DataConnection)
             Case Else
                 Return Nothing 'Not Supported or Not Tested for this DataEngine
@@ -164,7 +196,7 @@ Partial Public Class claDataObjectProvider
         Dim vl_Value As String
 
         Select Case _DataConnection.DataEngine
-            Case eDataEngine.MS_SQLServer
+            Case eDataEngine.SQLServer
                 Return "'" & p_Date.ToString("yyyy'-'MM'-'dd") & "'"
             Case Else
                 vl_Value = p_Date.ToString("yyyy'-'MM'-'dd")
@@ -176,7 +208,7 @@ Partial Public Class claDataObjectProvider
         Dim vl_Value As String
 
         Select Case _DataConnection.DataEngine
-            Case eDataEngine.MS_SQLServer
+            Case eDataEngine.SQLServer
                 Return "'" & p_Date.ToString("yyyy'-'MM'-'dd' 'HH':'mm':'ss'.'fff") & "'"
             Case Else
                 vl_Value = p_Date.ToString("yyyy'-'MM'-'dd' 'HH':'mm':'ss'.'fff")
@@ -188,7 +220,7 @@ Partial Public Class claDataObjectProvider
         Dim vl_Value As String
 
         Select Case _DataConnection.DataEngine
-            Case eDataEngine.MS_SQLServer
+            Case eDataEngine.SQLServer
                 Return "'" & p_Date.ToString("yyyy'-'MM'-'dd' 'HH':'mm':'ss'.'fff zzz") & "'"
             Case Else
                 vl_Value = p_Date.ToString("yyyy'-'MM'-'dd' 'HH':'mm':'ss'.'fff zzz")
@@ -203,11 +235,45 @@ Partial Public Class claDataObjectProvider
 
     Public Function SQLvalue_String(ByVal p_String As String) As String
         Select Case _DataConnection.DataEngine
-            Case eDataEngine.MS_SQLServer
+            Case eDataEngine.SQLServer
                 SQLvalue_String = "N'" & p_String.Replace("'", "''") & "'"
             Case Else
                 SQLvalue_String = "'" & p_String.Replace("'", "''") & "'"
         End Select
+    End Function
+
+    Public Shared Function Get_eDataType_DataColumn(ByVal p_DataColumn As System.Data.DataColumn) As eDataType
+        Select Case Type.GetTypeCode(p_DataColumn.DataType)
+            Case TypeCode.DateTime : Return eDataType.Date
+            Case TypeCode.Boolean : Return eDataType.Boolean
+            Case TypeCode.Byte : Return eDataType.Tinyint
+            Case TypeCode.Int16 : Return eDataType.Smallint
+            Case TypeCode.Int32 : Return eDataType.Integer
+            Case TypeCode.Int64 : Return eDataType.Bigint
+            Case TypeCode.Decimal : Return eDataType.Decimal
+            Case TypeCode.Double, TypeCode.Single : Return eDataType.Double
+        End Select
+        If p_DataColumn.DataType Is GetType(Byte()) Then Return eDataType.Binary
+        If p_DataColumn.DataType Is GetType(TimeSpan) Then Return eDataType.Time
+        If p_DataColumn.DataType Is GetType(DateTimeOffset) Then Return eDataType.DateTimeOffset
+        Return eDataType.String
+    End Function
+
+    ' Charge l'assembly du driver "CalreVo.Data.<nom court>" (CalreVo.Data.odp pour claOra*)
+    Private Function LoadDriverAssembly(ByVal p_AssemblyFileShortName As String) As Boolean
+        Dim vl_Type As System.Type
+
+        evg_AssemblyLoaded = System.Reflection.Assembly.Load("CalreVo.Data." & p_AssemblyFileShortName)
+        evg_LoadedTypes = evg_AssemblyLoaded.GetTypes()
+        svg_DriverClassPrefix = ""
+        svg_LoadedTypesMessage = "Types of " & evg_AssemblyLoaded.FullName & ":"
+        For Each vl_Type In evg_LoadedTypes
+            svg_LoadedTypesMessage &= " " & vl_Type.Name
+            If vl_Type.IsSubclassOf(GetType(claDataConnection)) AndAlso vl_Type.Name.EndsWith("Connection") Then
+                svg_DriverClassPrefix = vl_Type.Name.Substring(0, vl_Type.Name.Length - "Connection".Length).ToLower
+            End If
+        Next
+        Return svg_DriverClassPrefix.Length > 0
     End Function
 
     Private Function CreateDriverObject(ByVal p_AssemblyFileShortName As String, ByVal p_ClassFullName As String, ByVal p_Parameter As Object) As Object
@@ -217,7 +283,7 @@ Partial Public Class claDataObjectProvider
         Dim vl_Exeption As System.Exception
         Dim vl_AssemblyFileShortName As String
 
-        vl_AssemblyFileShortName = "CreateDriverObject from " & p_AssemblyFileShortName.ToLower & p_ClassFullName.ToLower
+        vl_AssemblyFileShortName = "CreateDriverObject from " & p_AssemblyFileShortName.ToLower & " " & p_ClassFullName.ToLower
         vl_Found = False
         vl_Type = Nothing
 
@@ -232,7 +298,7 @@ Partial Public Class claDataObjectProvider
         End If
 
         For Each vl_Type In evg_LoadedTypes
-            If vl_Type.Name.ToLower = vl_AssemblyFileShortName Then
+            If vl_Type.Name.ToLower = svg_DriverClassPrefix & p_ClassFullName.ToLower Then
                 vl_Found = True
                 Exit For
             End If

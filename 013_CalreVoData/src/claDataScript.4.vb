@@ -11,7 +11,7 @@ Partial Public MustInherit Class claDataScript
     Private Function ValidateScriptXml(ByVal p_bControleProduits As Boolean) As Boolean
         Dim oDocumentMasterExistant As XmlDocument = New XmlDocument
         Dim p_str_Repertoire_BASE As String
-        p_str_Repertoire_BASE = _directoryPath & "Master.xml"
+        p_str_Repertoire_BASE = _directoryPath & gc_strSeparateurDossier & "Master.xml"
 
         ' Récupération du XML de définition des données
         oDocumentMasterExistant.Load(p_str_Repertoire_BASE)

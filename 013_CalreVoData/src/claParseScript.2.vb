@@ -168,7 +168,7 @@ Partial Public Class claParseScript
             End If
 
             RaiseEvent Progression(New ScriptProgressionEventArg(60))
-            If Not Ecrire_Contenu_Micro_Shortcuts(eleEntete) Then
+            If Not Ecrire_Contenu_Micro_Liste(eleEntete) Then
                 Return False
             End If
 

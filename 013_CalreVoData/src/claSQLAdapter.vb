@@ -307,6 +307,19 @@ sk1:
 
     End Sub
 
+    Public Overrides Sub AddInsertParameter(Name As String, Column As String, Type As eDataType, Optional Original As Boolean = False)
+
+        Dim l_Parameter As SqlClient.SqlParameter
+
+        l_Parameter = New SqlClient.SqlParameter
+        l_Parameter.ParameterName = Name.Trim.ToLower
+        l_Parameter.SourceColumn = Column.Trim
+        l_Parameter.SourceVersion = CType(IIf(Original, DataRowVersion.Original, DataRowVersion.Current), DataRowVersion)
+        l_Parameter.SqlDbType = claSQLConnection.SQLDataType(Type)
+        m_InsertCommand.Parameters.Add(l_Parameter)
+
+    End Sub
+
     Public Overrides Sub AddUpdateParameter(Name As String, Column As String, Type As eDataType, Optional Original As Boolean = False)
 
         Dim l_Parameter As SqlClient.SqlParameter
@@ -362,13 +375,13 @@ sk1:
             l_Param = New SqlClient.SqlParameter
             l_Param.SourceColumn = Column.Trim
             l_Param.ParameterName = Name.Trim.ToLower
-            l_Param.SqlDbType = claSQLConnection.SQLDataType(eDataType.ciInteger)
+            l_Param.SqlDbType = claSQLConnection.SQLDataType(eDataType.Integer)
             l_Param.SourceVersion = DataRowVersion.Current
             m_InsertCommand.Parameters.Add(l_Param)
 
             l_Param = New SqlClient.SqlParameter
             l_Param.ParameterName = ""
-            l_Param.SqlDbType = claSQLConnection.SQLDataType(eDataType.ciInteger)
+            l_Param.SqlDbType = claSQLConnection.SQLDataType(eDataType.Integer)
             l_Param.Direction = ParameterDirection.Output
             m_InsertCommand.Parameters.Add(l_Param)
 

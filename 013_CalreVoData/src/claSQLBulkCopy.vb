@@ -119,6 +119,8 @@ Public Class claSQLBulkCopy
 
         If String.IsNullOrWhiteSpace(p_TempTableName) Then Exit Sub
 
+        ' Le nom gardé par Write_New_dbTempTable commence par # : le script l'ajoute lui-même
+        p_TempTableName = p_TempTableName.TrimStart("#"c)
         SQLServerTool.LoadScript_DropTempTable(p_TempTableName)
 
         Dim cmd As New claSQLCommand(CType(_Connection, claSQLConnection))
@@ -128,7 +130,7 @@ Public Class claSQLBulkCopy
             Exit Sub
         End If
 
-        If _dbTempTableName <> p_TempTableName Then
+        If _dbTempTableName.TrimStart("#"c) <> p_TempTableName Then
             Exit Sub
         End If
 

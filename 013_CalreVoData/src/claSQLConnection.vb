@@ -749,6 +749,17 @@ Public Class claSQLConnection
 
   End Function
 
+  ''' <summary>
+  ''' Formate le message d'une erreur SQL Server et garde son code dans ErrorCode.
+  ''' </summary>
+  Public Function SetErrorMsg(ByVal e As SqlException) As String
+
+    _ErrorCode = e.ErrorCode
+
+    Return e.Message & ControlChars.NewLine & "Code    : " & e.ErrorCode
+
+  End Function
+
 #End Region
 
 End Class

@@ -78,6 +78,18 @@ Public Class claSQLReader
         End Try
     End Function
 
+    Public Overrides Sub AddParameter(ByVal Name As String, ByVal Column As String, ByVal Type As eDataType, Optional ByVal Original As Boolean = False)
+        Dim l_Parameter As New SqlParameter
+
+        l_Parameter.ParameterName = Name.Trim.ToLower
+        l_Parameter.SqlDbType = claSQLConnection.SQLDataType(Type)
+        l_Parameter.SourceColumn = Column
+        l_Parameter.SourceVersion = CType(IIf(Original, DataRowVersion.Original, DataRowVersion.Current), DataRowVersion)
+        sqlCM.Parameters.Add(l_Parameter)
+
+        _ValParameters.Add(Name.Trim, "")
+    End Sub
+
     Public Overrides Function Read() As Boolean
         Read = sqlDR.Read()
     End Function

@@ -33,7 +33,7 @@ Partial Public Class dsDataInfo0
     Protected Sub New(ByVal info As Global.System.Runtime.Serialization.SerializationInfo, ByVal context As Global.System.Runtime.Serialization.StreamingContext)
         MyBase.New(info, context, false)
         If (Me.IsBinarySerialized(info, context) = true) Then
-            Me.InitClass(false)
+            Me.InitVars(false)
             Dim schemaChangedHandler1 As Global.System.ComponentModel.CollectionChangeEventHandler = AddressOf Me.SchemaChanged
             AddHandler Me.Tables.CollectionChanged, schemaChangedHandler1
             AddHandler Me.Relations.CollectionChanged, schemaChangedHandler1
@@ -155,17 +155,28 @@ Partial Public Class dsDataInfo0
     
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
     Friend Overloads Sub InitVars()
-        Me.InitClass(true)
+        Me.InitVars(true)
     End Sub
     
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
-    Friend Sub InitClass(ByVal initTable As Boolean)
+    Friend Overloads Sub InitVars(ByVal initTable As Boolean)
         Me.tabledatainfo = CType(MyBase.Tables("datainfo"),datainfoDataTable)
         If (initTable = true) Then
             If (Not (Me.tabledatainfo) Is Nothing) Then
                 Me.tabledatainfo.InitVars
             End If
         End If
+    End Sub
+    
+    <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
+    Private Sub InitClass()
+        Me.DataSetName = "dsDataInfo0"
+        Me.Prefix = ""
+        Me.Namespace = "http://tempuri.org/dsDataInfo0.xsd"
+        Me.EnforceConstraints = true
+        Me.SchemaSerializationMode = Global.System.Data.SchemaSerializationMode.IncludeSchema
+        Me.tabledatainfo = New datainfoDataTable()
+        MyBase.Tables.Add(Me.tabledatainfo)
     End Sub
     
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _

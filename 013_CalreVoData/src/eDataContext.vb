@@ -2,6 +2,6 @@
 Public Enum eDataContext
 
  None = 0
- PrileZa = 1
+ DDBB = 1
 
 End Enum
