@@ -52,7 +52,7 @@ Public Class claDataAdapter
    Protected _BagUpdateParameters As Hashtable
    Protected _BagDeleteParameters As Hashtable
    Protected _BagWhereParameters As ArrayList
-   Default Property SelectParameters(ByVal Key As Object) As Object
+   Property SelectParameters(ByVal Key As Object) As Object
       Get
          Return _ValSelectParameters(Key)
       End Get

@@ -31,10 +31,10 @@ Public Class claDataCommand
     End Property
 
     ''' <summary>
-    ''' Unlike the reader's indexer, this one is not Overridable. Values go straight into
+    ''' Unlike the reader's, this one is not Overridable. Values go straight into
     ''' _ValParameters, keyed by any object.
     ''' </summary>
-    Default Public Property Parameters(ByVal Key As Object) As Object
+    Public Property Parameters(ByVal Key As Object) As Object
         Get
             Return _ValParameters.Item(Key)
         End Get

@@ -32,7 +32,7 @@ Public Class claDataReader
     ''' Reading a key that was never set returns Nothing, not an error. Setting a key that already
     ''' exists replaces its value.
     ''' </summary>
-    Default Public Overridable Property Parameters(ByVal Key As Object) As Object
+    Public Overridable Property Parameters(ByVal Key As Object) As Object
         Get
             Return _ValParameters.Item(Key)
         End Get

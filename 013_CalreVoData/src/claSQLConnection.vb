@@ -419,6 +419,55 @@ Public Class claSQLConnection
 
   End Function
 
+  ''' <summary>
+  ''' Remplit un DataSet avec l'espace occupé par la base de données (sp_spaceused) : taille et espace
+  ''' libre en Mo, puis espace réservé, données, index et inutilisé en Ko.
+  ''' </summary>
+  ''' <param name="ds">Reference du DataSet à remplir.</param>
+  ''' <returns>True si opération réussie, False sinon.</returns>
+  Public Overrides Function FillInfosBase(ByRef ds As DataSet) As Boolean
+
+    Dim Reader As New claSQLReader(Me)
+    Dim drinfo As dsDataInfo0.datainfoRow
+
+    f_Raz_Result()
+
+    ds.Clear()
+
+    With Reader
+
+      .CommandText = "exec sp_spaceused"
+
+      If .ExecuteReader = False Then
+        _ErrorMsg = .ErrorMsg
+        Return False
+      End If
+
+      drinfo = CType(ds, dsDataInfo0).datainfo.NewdatainfoRow
+      drinfo.name = _DataBaseName
+
+      If .Read Then
+        drinfo.size_base = Val(.GetString(1))
+        drinfo.unallocated_base = Val(.GetString(2))
+      End If
+
+      If .NextResult AndAlso .Read Then
+        drinfo.reserved = Val(.GetString(0))
+        drinfo.size_data = Val(.GetString(1))
+        drinfo.size_index = Val(.GetString(2))
+        drinfo.unused = Val(.GetString(3))
+      End If
+
+      .Close()
+
+    End With
+
+    CType(ds, dsDataInfo0).datainfo.AdddatainfoRow(drinfo)
+
+    Return True
+
+  End Function
+
   Private Function FillTableInfo(ByRef drinfo As dsDataInfo0.datainfoRow) As Boolean
 
     Dim Reader As claDataReader

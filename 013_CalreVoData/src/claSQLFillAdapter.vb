@@ -118,6 +118,11 @@ Public Class claSQLFillAdapter
 		End With
 	End Sub
 
+	Public Overrides Sub AddTableMappings(ByVal DatasetTable As String)
+		_IdxTableMappings += 1
+		m_SqlDataAdapter.TableMappings.Add(CStr(IIf(_IdxTableMappings = 0, "TABLE", "TABLE" & _IdxTableMappings.ToString)), DatasetTable)
+	End Sub
+
 	Public Overrides Sub Cancel()
 		MyBase.Cancel()
 		If Not Me.m_SelectCommand Is Nothing Then Me.m_SelectCommand.Cancel()

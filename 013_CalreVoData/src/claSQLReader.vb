@@ -107,6 +107,15 @@ Public Class claSQLReader
         End If
     End Sub
 
+    Public Overrides Function GetByte(ByVal i As Integer) As Byte
+        GetByte = 0
+        If i < sqlDR.FieldCount Then
+            If Not sqlDR.IsDBNull(i) Then
+                GetByte = sqlDR.GetByte(i)
+            End If
+        End If
+    End Function
+
     Public Overrides Function GetInt16(ByVal i As Integer) As Short
         GetInt16 = 0
         If i < sqlDR.FieldCount Then

@@ -27,7 +27,7 @@ Public Class SqlConnectionErrorTests
         Dim command = provider.NewDataCommand()
         command.CommandText = "DELETE FROM sys_registre WHERE chapitre = @chapitre"
         command.AddParameter("@chapitre", "chapitre", eDataType.String)
-        command("@chapitre") = "general"
+        command.Parameters("@chapitre") = "general"
         Dim reader = provider.NewDataReader()
         reader.CommandText = "SELECT 1"
 
