@@ -120,7 +120,6 @@ Partial Public Class VsCodeLibellePicker
 
 #Region " Variables privées pour gestion propriétés "
 
-    Private _dataTypeChanged As System.EventHandler
 
 #End Region
 
@@ -178,15 +177,24 @@ Partial Public Class VsCodeLibellePicker
 
     ' Evènement exécuté quand le Text de la textbox est modifié
 
+    ''' <summary>
+    ''' Keeps the stored value in step with the typed text.
+    ''' </summary>
+    Private Sub ApplyCodeText(ByVal p_Text As String)
+        If _BoxText <> p_Text Then
+            BoxText = p_Text
+        End If
+    End Sub
+
     Private Sub HandleDataTypeChanged(ByVal c As Object, ByVal e As EventArgs) Handles CodeTextBox.TextChanged
 
         ' The handler is copied to a local before the null test, so a listener removed between the
         ' test and the call cannot leave a null reference. Only TypeString data triggers the
         ' update and notification.
         Dim MesEventHandler As System.EventHandler
-        If Me._dataType = eTextBoxDataType.TypeString Then
+        If Me._dataType = eTextBoxDataType.String Then
             Me.ApplyCodeText(Me.CodeTextBox.Text)
-            MesEventHandler = Me._dataTypeChanged
+            MesEventHandler = Me.TextChangedEvent
             If MesEventHandler IsNot Nothing Then
                 MesEventHandler.Invoke(Me, e)
             End If
@@ -198,7 +206,7 @@ Partial Public Class VsCodeLibellePicker
         Me._codeTextFocused = False
     End Sub
 
-    Private Sub ActivateCodeMode(ByVal c As Object, ByVal e As EventArgs) Handles LibelleTextBox.GotFocus
+    Private Sub ActivateCodeMode(ByVal c As Object, ByVal e As EventArgs) Handles LabelTextBox.GotFocus
         ' _isCodeChanged stays true only while the label box has focus; leaving it clears the
         ' flag.
         Me._isCodeChanged = True
@@ -208,7 +216,7 @@ Partial Public Class VsCodeLibellePicker
         End If
     End Sub
 
-    Private Sub ActivateLibelleMode(ByVal c As Object, ByVal e As EventArgs) Handles LibelleTextBox.Click
+    Private Sub ActivateLibelleMode(ByVal c As Object, ByVal e As EventArgs) Handles LabelTextBox.Click
         Me._isCodeChanged = True
         If Me._autoCheck Then
             Me._checkedOnFocus = True
@@ -216,11 +224,11 @@ Partial Public Class VsCodeLibellePicker
         End If
     End Sub
 
-    Private Sub OnLibelleLeave(ByVal c As Object, ByVal e As EventArgs) Handles LibelleTextBox.Leave
+    Private Sub OnLibelleLeave(ByVal c As Object, ByVal e As EventArgs) Handles LabelTextBox.Leave
         Me._isCodeChanged = False
     End Sub
 
-    Private Sub HandleKeyDown2(ByVal c As Object, ByVal e As KeyEventArgs) Handles CodeTextBox.KeyDown, LibelleTextBox.KeyDown
+    Private Sub HandleKeyDown2(ByVal c As Object, ByVal e As KeyEventArgs) Handles CodeTextBox.KeyDown, LabelTextBox.KeyDown
         Select Case e.KeyCode
 
             Case Keys.F7
@@ -243,7 +251,7 @@ Partial Public Class VsCodeLibellePicker
         If Me._imageVisible Then
             If Me._isDirty2 Then
                 ' Same local-copy pattern as the text-changed notification.
-                Dim MonHandler As Affiche_CodeEventHandler = Me._codeDisplayHandler
+                Dim MonHandler As Affiche_CodeEventHandler = Me.Affiche_CodeEvent
                 If MonHandler IsNot Nothing Then
                     MonHandler.Invoke(Me, New eventCodeLibelle(Me.GetCode(), Me.GetLibelle()))
                 End If
