@@ -18,8 +18,8 @@ namespace CalreVo.Wpf
     {
         #region PROPERTY_DEPENDANCE
 
-        public static readonly DependencyProperty AnchorOffsetProperty = DependencyProperty.Register(_as.TraduireMessageLocal("#REGISTER#"), typeof(int), typeof(MetroBasePopup), new FrameworkPropertyMetadata(7, FrameworkPropertyMetadataOptions.AffectsRender | FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, OnAnchorOffsetChanged));
-        public static readonly DependencyProperty AnchorVisibilityProperty = DependencyProperty.Register(_as.TraduireMessageLocal("#REGISTER#"), typeof(Visibility), typeof(MetroBasePopup), new FrameworkPropertyMetadata(Visibility.Visible, FrameworkPropertyMetadataOptions.AffectsRender | FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, OnAnchorVisibilityChanged));
+        public static readonly DependencyProperty AnchorOffsetProperty = DependencyProperty.Register(nameof(AnchorOffset), typeof(int), typeof(MetroBasePopup), new FrameworkPropertyMetadata(7, FrameworkPropertyMetadataOptions.AffectsRender | FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, OnAnchorOffsetChanged));
+        public static readonly DependencyProperty AnchorVisibilityProperty = DependencyProperty.Register(nameof(AnchorVisibility), typeof(Visibility), typeof(MetroBasePopup), new FrameworkPropertyMetadata(Visibility.Visible, FrameworkPropertyMetadataOptions.AffectsRender | FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, OnAnchorVisibilityChanged));
 
         #endregion PROPERTY_DEPENDANCE
 

@@ -33,6 +33,18 @@ namespace CalreVo.Wpf
         #region Methods
 
         /// <summary>
+        /// The image of the icon kind held by value, drawn with the brush given as parameter (black
+        /// without one); null when value is no kind of this pack.
+        /// </summary>
+        public object Convert(object value, Type targetType, object parameter, CultureInfo culture)
+        {
+            if (!(value is TKind))
+                return null;
+            var foregroundBrush = parameter as Brush ?? Brushes.Black;
+            return CreateImageSource(value, foregroundBrush, Thickness);
+        }
+
+        /// <summary>
         /// One-way only, so a binding that writes back throws.
         /// </summary>
         public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture)

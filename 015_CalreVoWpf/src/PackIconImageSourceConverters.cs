@@ -15,6 +15,22 @@ namespace CalreVo.Wpf
         }
 
         /// <summary>
+        /// The image of any pack's icon kind, drawn by that pack's converter with this Thickness.
+        /// </summary>
+        public object Convert(object value, Type targetType, object parameter, System.Globalization.CultureInfo culture)
+        {
+            System.Windows.Data.IValueConverter converter;
+            if (value is PackIconMaterialKind) converter = new PackIconMaterialImageSourceConverter { Thickness = Thickness };
+            else if (value is PackIconMaterialLightKind) converter = new PackIconMaterialLightImageSourceConverter { Thickness = Thickness };
+            else if (value is PackIconFontAwesomeKind) converter = new PackIconFontAwesomeImageSourceConverter { Thickness = Thickness };
+            else if (value is PackIconEntypoKind) converter = new PackIconEntypoImageSourceConverter { Thickness = Thickness };
+            else if (value is PackIconModernKind) converter = new PackIconModernImageSourceConverter { Thickness = Thickness };
+            else if (value is PackIconOcticonsKind) converter = new PackIconOcticonsImageSourceConverter { Thickness = Thickness };
+            else return null;
+            return converter.Convert(value, targetType, parameter, culture);
+        }
+
+        /// <summary>
         /// One-way only, so writing back through a binding throws.
         /// </summary>
         public object ConvertBack(object value, Type targetType, object parameter, System.Globalization.CultureInfo culture)
@@ -136,5 +152,18 @@ namespace CalreVo.Wpf
 
     public partial class PackIconModernImageSourceConverter : PackIconImageSourceConverterBase<PackIconModernKind>
     {
+        protected override ImageSource CreateImageSource(object value, Brush foregroundBrush, double penThickness)
+        {
+            var pack = new PackIconModern { Kind = (PackIconModernKind)value };
+
+            var newGeometry = new GeometryDrawing
+            {
+                Geometry = Geometry.Parse(pack.Data),
+                Brush = foregroundBrush,
+                Pen = new Pen(foregroundBrush, penThickness)
+            };
+
+            return new DrawingImage { Drawing = new DrawingGroup { Children = { newGeometry } } };
+        }
     }
 }

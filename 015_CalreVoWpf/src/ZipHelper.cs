@@ -17,7 +17,7 @@ namespace CalreVo.Wpf
             using (var zippedStream = new MemoryStream())
             {
                 using (var archive = new ZipArchive(zippedStream, ZipArchiveMode.Create, true))
-                using (var file = archive.CreateEntry("").Open())
+                using (var file = archive.CreateEntry("data").Open())
                 using (var oFichier = new MemoryStream(arrayToZip))
                 {
                     oFichier.CopyTo(file);

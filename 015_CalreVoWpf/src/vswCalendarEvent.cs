@@ -88,6 +88,9 @@ namespace CalreVo.Wpf
 
         internal int GroupIndex { get => _GroupIndex; set => _GroupIndex = value; }
 
+        /// <summary>Row of the entry in the week it is drawn in, kept between layouts.</summary>
+        public int DisplayRowIndex { get; set; }
+
 
 
         public event EventHandler Dirty = null;
@@ -156,7 +159,7 @@ namespace CalreVo.Wpf
             switch (p_direction)
             {
 
-                case eCalendarSide.eTopSide:
+                case eCalendarSide.Left:
                 default:
 
                     // The new first day may not pass the last shown day, and the same day is not a
@@ -173,7 +176,7 @@ namespace CalreVo.Wpf
 
                     break;
 
-                case eCalendarSide.eBottomSide:
+                case eCalendarSide.Right:
 
                     // The new last day may not come before the first shown day, and the same day
                     // is not a change. Neither case raises Dirty.
@@ -319,6 +322,19 @@ namespace CalreVo.Wpf
         
 
 
+
+        /// <summary>
+        /// Sets the entry's UTC start and end and whether it lasts whole days, and derives its local
+        /// and displayed times. False when either time is unset (MinValue).
+        /// </summary>
+        public bool SetDateTimeUTC(DateTime p_UTC_StartDate, DateTime p_UTC_EndDate, bool p_isAllDay)
+        {
+            this._UTC_StartDate = p_UTC_StartDate;
+            this._UTC_EndDate = p_UTC_EndDate;
+            this._isAllDay = p_isAllDay;
+
+            return SetDateTimeUTC();
+        }
 
         private bool SetDateTimeUTC()
         {

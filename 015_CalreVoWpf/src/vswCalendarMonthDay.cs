@@ -160,12 +160,12 @@ namespace CalreVo.Wpf {
 		
 		private void ev_MonthDay_DragEnter(object sender, DragEventArgs e)
 		{
-			if (e.Data.GetDataPresent("vswCalendarMonthItem"))
+			if (e.Data.GetDataPresent("vswCalendarMonthItemDragMove"))
 			{
-				vswCalendarMonthItem oItem = (vswCalendarMonthItem)(e.Data.GetData("vswCalendarMonthItem"));
+				vswCalendarMonthItem oItem = (vswCalendarMonthItem)(e.Data.GetData("vswCalendarMonthItemDragMove"));
 				if (oItem != null)
 				{
-					if (oItem.ResizingSide == vswCalendarResizingItemSide.None)
+					if (oItem.ResizingSide == eCalendarSide.None)
 					{
 						oItem.Event.MoveAtDay(this.DayDate.AddDays(-oItem.DragDays));
 					}
@@ -178,6 +178,20 @@ namespace CalreVo.Wpf {
 			}
 		}
 		
+		/// <summary>
+		/// The arrow shows when the day has more entries than fit: it opens the day's box listing them all.
+		/// </summary>
+		private void ev_Arrow_Click(object sender, RoutedEventArgs e)
+		{
+			foreach (vswCalendarMonthOverlayBox oBox in oWeekSlot.OverlayBoxes)
+			{
+				if (oBox.IndexOfWeek != this.IndexOfWeek)
+					continue;
+				oBox.Charger_Items();
+				oBox.Visibility = Visibility.Visible;
+			}
+		}
+
 		private void ev_MonthDay_Drop(object sender, DragEventArgs e)
 		{
 		}

@@ -430,7 +430,7 @@ namespace CalreVo.Wpf
             this.BorderBrush = this.ItemForeground;
         }
 
-        internal override void h()
+        internal override void OnSelectionChanged()
         {
             if (IsSelected)
             {

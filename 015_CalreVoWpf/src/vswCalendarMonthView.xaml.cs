@@ -330,6 +330,13 @@ namespace CalreVo.Wpf
             handler(sender, e);
             return;
         }
+        /// <summary>
+        /// The add button of a day was clicked: asks for a new entry on that day.
+        /// </summary>
+        internal void Btn_Plus_Clicked(object sender)
+        {
+            this.Surr_AddButtonClick(WpfHelper.FindParent<vswCalendarMonthDay>(sender as DependencyObject));
+        }
         #endregion
 
         #region public private event handler
@@ -676,6 +683,28 @@ namespace CalreVo.Wpf
             }
 
             this.HighlighCurrentMonthText();
+        }
+
+        /// <summary>
+        /// Builds the column headers: the names of the days, from the calendar's first day of the week.
+        /// </summary>
+        private void f_Initialiser_Controle()
+        {
+            var culture = this.objet_Calendar.UserCultureInfo ?? System.Globalization.CultureInfo.CurrentCulture;
+
+            this.stack_ColumnHeaders.Children.Clear();
+
+            for (int index = 0; index < 7; index++)
+            {
+                var day = (DayOfWeek)(((int)this.objet_Calendar.FirstDayOfWeek + index) % 7);
+
+                if (this.mWorkWeekMode && !this.objet_Calendar.WorkDays.Contains(day))
+                    continue;
+
+                this.stack_ColumnHeaders.Children.Add(new vswCalendarMonthColumnHeader { Content = culture.DateTimeFormat.GetDayName(day) });
+            }
+
+            this.mResourcesLoaded = true;
         }
 
         /// <summary>

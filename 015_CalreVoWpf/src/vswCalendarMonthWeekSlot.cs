@@ -547,6 +547,16 @@ namespace CalreVo.Wpf
         }
 
 
+        /// <summary>
+        /// Detaches the week from the view's handlers before the view drops it.
+        /// </summary>
+        public void Decharger()
+        {
+            Free_Elements_Overlay();
+            Free_Elements_Event();
+            Free_Elements_Day();
+        }
+
         #region Day
 
         private void Free_Elements_Day()
@@ -755,7 +765,7 @@ namespace CalreVo.Wpf
             Week_Slot_Column visuals_cols = null;
             for (int x = 0; x < oMonthView.NbDays; x++)
             {
-                foreach (vswCalendarMonthItem child in Items.Where(b => b.StartDayIndex == x).OrderByDescending(a => a.Event.isAllDay).ThenBy(b => b.Event.z).ThenBy(c => c.Event.StartDate).ThenByDescending(d => d.Event.EndDate))
+                foreach (vswCalendarMonthItem child in Items.Where(b => b.StartDayIndex == x).OrderByDescending(a => a.Event.isAllDay).ThenBy(b => b.Event.DisplayRowIndex).ThenBy(c => c.Event.StartDate).ThenByDescending(d => d.Event.EndDate))
                 {
 
 
@@ -781,7 +791,7 @@ namespace CalreVo.Wpf
 
                     child.DisplayRowIndex = iColVisual;
 
-                    child.Event.z = iColVisual;
+                    child.Event.DisplayRowIndex = iColVisual;
 
 
 

@@ -6,15 +6,8 @@ using System.Windows.Controls;
 using System.Windows.Documents;
 using MahApps.Metro.Controls;
 using MahApps.Metro.IconPacks;
-using VSCalendar;
-using VSCalendar.TimeControl;
 using CalreVo.Kernel;
-using CalreVo.Kernel.SQLServerProvider;
-using VSCalendar.DayView;
-using VSCalendar.WeekView;
-using VSCalendar.Month;
 using CalreVo.Wpf;
-using CalreVo.StandardModules;
 using System.Windows.Threading;
 
 namespace CalreVo.Wpf
@@ -259,7 +252,7 @@ namespace CalreVo.Wpf
 		//   A méthodes
 		public void Go_Today() { this.Go_ToDate(DateTime.Today); }
 		public void Go_ToDate(DateTime p_date) { 	
-			this.f_Display(p_date.GetFirstDayOfMonth()); 
+			this.f_Display(DateTimeTools.GetFirstDayOfMonth(p_date)); 
 		}
 		public void Go_ToPreviousPage()
 		{

@@ -84,6 +84,9 @@ namespace CalreVo.Wpf
             _ExportStartStepMessage = "Traitement de début ...";
             _ExportLinesStepMessage = "Ecriture des lignes ...";
             _ExportWriteStepMessage = "Sauvegarde du fichier ...";
+
+            // Header filters and the cell style of number columns.
+            Resources.MergedDictionaries.Add(new vswDataGridStyles());
         }
 
         private void OnPreviewMouseUp(object sender, MouseEventArgs e)
@@ -488,6 +491,52 @@ namespace CalreVo.Wpf
 
         }
 
+
+        /// <summary>
+        /// AddCheckBoxColumn
+        /// </summary>
+        public vswDataGridCheckBoxColumn AddCheckBoxColumn(string p_FieldName)
+        {
+            vswDataGridCheckBoxColumn vdgcbcAdded = new vswDataGridCheckBoxColumn(p_FieldName);
+
+            this.Columns.Add(vdgcbcAdded);
+
+            return vdgcbcAdded;
+        }
+
+        /// <summary>
+        /// AddTemplateColumn
+        /// </summary>
+        public vswDataGridTemplateColumn AddTemplateColumn(string p_FieldName)
+        {
+            vswDataGridTemplateColumn vdgtcAdded = new vswDataGridTemplateColumn(p_FieldName);
+
+            this.Columns.Add(vdgtcAdded);
+
+            return vdgtcAdded;
+        }
+
+        /// <summary>
+        /// Builds the filter of every column and joins them with AND into FilterExpression;
+        /// SyntaxError tells that a column's filter text could not be read.
+        /// </summary>
+        public bool BuildFilter()
+        {
+            string filter = "";
+            bool valid = true;
+
+            foreach (IvswDataGridColumn column in Columns.OfType<IvswDataGridColumn>())
+            {
+                if (column.BuildFilter())
+                    SqlTools.addAnd(ref filter, column.FilterExpression);
+                else
+                    valid = false;
+            }
+
+            FilterExpression = filter;
+            SyntaxError = !valid;
+            return valid;
+        }
 
         /// <summary>
         /// Retourne la ligne sous le mouse.
@@ -983,6 +1032,43 @@ namespace CalreVo.Wpf
             return true;
         }
 
+        /// <summary>
+        /// Export du contenu de la liste en CSV (";"), en Unicode pour les formats "csv_unicode" et
+        /// "csv_avec_format_unicode", sinon dans le codage Windows du poste.
+        /// </summary>
+        public bool ExportCSV(string p_Path, string p_Format)
+        {
+            ErrorMsg = "";
+
+            if (ProcessStepLever(5, _ExportStartStepMessage) == false)
+            {
+                return true;
+            }
+
+            try
+            {
+                _ExportCurrentStep = "Ecriture du fichier CSV";
+                var encoding = p_Format.EndsWith("unicode") ? System.Text.Encoding.Unicode : System.Text.Encoding.Default;
+
+                using (var writer = new claCsvStreamWriter(p_Path, ";", false, encoding))
+                {
+                    if (WriteInExportCsv(writer) == false)
+                    {
+                        return true;
+                    }
+                }
+
+                ProcessStepLever(95, _ExportWriteStepMessage);
+            }
+            catch (Exception ex)
+            {
+                ErrorMsg = _ExportCurrentStep + Environment.NewLine + ex.Message;
+                return false;
+            }
+
+            return true;
+        }
+
         #endregion Export/Csv
 
         #region Export/VMC
@@ -1124,6 +1210,14 @@ namespace CalreVo.Wpf
 
 
 
+
+        /// <summary>
+        /// Titres des colonnes exportées au format VMC, dans l'ordre des données.
+        /// </summary>
+        public List<string> ExportVMCColumns()
+        {
+            return GetOrdoneddShowedColumns().Select(c => c.HeaderText).ToList();
+        }
 
         #endregion Export/VMC
 

@@ -215,6 +215,16 @@ namespace CalreVo.Wpf
         }
 
         /// <summary>
+        /// Valeur exportée: la case cochée ou non (une colonne texte "1"/"0" est lue comme un booléen).
+        /// </summary>
+        public object GetValeur_Export(object p_oValeur_brute)
+        {
+            if (p_oValeur_brute is bool)
+                return p_oValeur_brute;
+            return new vswDataGridStringToBooleanConverter().Convert(p_oValeur_brute, typeof(bool), null, System.Globalization.CultureInfo.InvariantCulture);
+        }
+
+        /// <summary>
         /// Reconstruit le filtre de la colonne à partir de l'état du check box
         /// </summary>
         public bool BuildFilter()

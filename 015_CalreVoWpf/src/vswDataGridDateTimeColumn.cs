@@ -198,6 +198,26 @@ namespace CalreVo.Wpf
             return ret;
         }
 
+        /// <summary>
+        /// Donne le type (date seule, date et heure) et les formats de la colonne et de son filtre, et
+        /// construit la liaison de ses cellules: les dates de début/fin d'agenda suivent la colonne
+        /// journée entière.
+        /// </summary>
+        public void SetFormat(eVswDataType p_Type, string p_Format_DateTime, string p_Format_DateOnly)
+        {
+            this.ft = p_Type;
+            this.fr.ColumnType = p_Type;
+            this.fu = p_Format_DateTime ?? "";
+            this.e = p_Format_DateOnly ?? "";
+
+            if ((this.i || this.j) && !string.IsNullOrWhiteSpace(this.k))
+                BuildBinding_Calendar();
+            else if (p_Type == eVswDataType.Date)
+                BuildBinding();
+            else
+                BuildBinding_Date();
+        }
+
         private void BuildBinding()
         {
             this.Binding = new System.Windows.Data.Binding(this.fs);

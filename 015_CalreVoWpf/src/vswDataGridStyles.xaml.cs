@@ -10,6 +10,11 @@ namespace CalreVo.Wpf
     {
         string value = "";
 
+        public vswDataGridStyles()
+        {
+            InitializeComponent();
+        }
+
         private void SearchTextBox_TextChanged(object sender)
         {
             if (sender is TextBox tb)
@@ -131,7 +136,7 @@ namespace CalreVo.Wpf
             {
                 if (dgrCellHeader.Column is vswDataGridTextColumn col)
                 {
-                    if (col.ColumnType == vswDataGridColumnTypeText.Default)
+                    if (col.ColumnType == eVswDataType.String)
                     {
                         SearchTextBox_TextChanged(sender);
                     }

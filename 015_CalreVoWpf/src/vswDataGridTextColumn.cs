@@ -228,6 +228,34 @@ namespace CalreVo.Wpf
             return v_ReturnValue;
         }
         /// <summary>
+        /// Donne le type et le format de la colonne (et de son filtre) et met en forme ses cellules.
+        /// </summary>
+        public void SetFormat(eVswDataType p_Type, string p_Format)
+        {
+            this.vColumnType = p_Type;
+            this.vFormat = p_Format ?? string.Empty;
+            this.vFilter.ColumnType = p_Type;
+
+            switch (p_Type)
+            {
+                case eVswDataType.Integer:
+                    SetStringFormat_Int();
+                    break;
+                case eVswDataType.Decimal:
+                case eVswDataType.Pourcent:
+                    SetStringFormat_Double();
+                    break;
+                case eVswDataType.MinTimeSpan:
+                case eVswDataType.IntTimeSpan:
+                    SetStringFormat_Duration();
+                    break;
+                case eVswDataType.Text:
+                    SetStringFormat_Text();
+                    break;
+            }
+        }
+
+        /// <summary>
         /// La cellule est de type String. S'affiche sans format
         /// </summary>
         public void SetFormat_String_NR()

@@ -108,6 +108,37 @@ namespace CalreVo.Wpf
         #region Méthodes Publiques
 
         /// <summary>
+        /// Recopie les données dans la propriété Contenu; p_blnEstCompresse dit si elles sont déjà
+        /// compressées. Calcule leur MD5.
+        /// </summary>
+        public bool ChargerDonnees(byte[] p_Donnees, bool p_blnEstCompresse)
+        {
+            _erreur = "";
+            if (p_Donnees.Length > _limite_taille_contenu * 1024)
+            {
+                _erreur = "Les données dépassent la limite autorisée !";
+                return false;
+            }
+
+            _contenu = p_Donnees;
+            _termine = p_blnEstCompresse;
+            _md5 = this.f_CalculerCrc();
+            return true;
+        }
+
+        private static CalreVo.Kernel.claFileIcons _FileIcons;
+
+        /// <summary>
+        /// Image (32x32) du type de fichier de l'extension donnée.
+        /// </summary>
+        public static System.Drawing.Image GetImage(string p_Extension)
+        {
+            if (_FileIcons == null)
+                _FileIcons = new CalreVo.Kernel.claFileIcons();
+            return _FileIcons.LargeImageList.Images[_FileIcons.GetIndexOfLargeImage(p_Extension)];
+        }
+
+        /// <summary>
         /// Recopie le flux de données dans la propriété Contenu.
         /// </summary>
         public bool ChargerDonnees(Stream p_stmData, bool p_blnEstCompresse)

@@ -244,6 +244,32 @@ namespace CalreVo.Wpf
             m_filterExpression = "";
         }
 
+        /// <summary>
+        /// Builds FilterExpression from the filter text typed for the column (trimmed in place). An
+        /// empty text clears the filter; false when the text cannot be read (FilterExpression then
+        /// stays empty).
+        /// </summary>
+        public bool BuildFilter(ref string p_FilterText)
+        {
+            SetEngineLiterals();
+            m_filterExpression = "";
+            p_FilterText = (p_FilterText ?? "").Trim();
+
+            if (p_FilterText.Length == 0)
+            {
+                m_oldFilterText = "";
+                return true;
+            }
+
+            string condition = GetCondition(p_FilterText);
+            if (condition == m_errorFlag)
+                return false;
+
+            m_filterExpression = condition;
+            m_oldFilterText = p_FilterText;
+            return true;
+        }
+
         #endregion
 
         /// <summary>
@@ -327,7 +353,7 @@ namespace CalreVo.Wpf
                 return GetTypedCondition(p_search, p_column);
             }
 
-            return e(p_search, p_column);
+            return GetTermCondition(p_search, p_column);
         }
 
         /// <summary>
@@ -347,15 +373,15 @@ namespace CalreVo.Wpf
                 {
                     if (count == 0)
                     {
-                        condition = e(words[index], p_column);
+                        condition = GetTermCondition(words[index], p_column);
                     }
                     else if (count == 1)
                     {
-                        condition = DB.vswFilter.a(355) + condition + DB.vswFilter.a(356) + e(words[index], p_column) + DB.vswFilter.a(357);
+                        condition = DB.vswFilter.a(355) + condition + DB.vswFilter.a(356) + GetTermCondition(words[index], p_column) + DB.vswFilter.a(357);
                     }
                     else
                     {
-                        condition = condition + DB.vswFilter.a(358) + e(words[index], p_column) + DB.vswFilter.a(357);
+                        condition = condition + DB.vswFilter.a(358) + GetTermCondition(words[index], p_column) + DB.vswFilter.a(357);
                     }
 
                     count = count + 1;
@@ -363,6 +389,24 @@ namespace CalreVo.Wpf
             }
 
             return condition;
+        }
+
+        /// <summary>
+        /// Condition of one search term, by column type: true/false words for booleans, text
+        /// matching for strings, values and bounds for numbers, dates and durations.
+        /// </summary>
+        private string GetTermCondition(string p_search, string p_column)
+        {
+            switch (m_dataType)
+            {
+                case eVswDataType.Boolean:
+                    return GetBooleanCondition(p_search, p_column);
+                case eVswDataType.String:
+                case eVswDataType.Text:
+                    return GetLikeCondition(p_search, p_column);
+                default:
+                    return GetSimpleCondition(p_search, p_column);
+            }
         }
 
         /// <summary>
@@ -873,7 +917,7 @@ namespace CalreVo.Wpf
             {
                 if (m_dataType == default(eVswDataType))
                 {
-                    result = h(p_search, p_column);
+                    result = GetSimpleCondition(p_search, p_column);
                 }
                 else
                 {
@@ -934,7 +978,7 @@ namespace CalreVo.Wpf
                     case eVswFilterOperator.StartsWithNumber_LikeString:
                         {
                             // String containing a Number
-                            if (y(p_search))
+                            if (NumericHelper.IsNumeric(p_search))
                             {
                                 result = notText + DB.vswFilter.a(100) + p_column + DB.vswFilter.a(101) + p_search + m_wildcard + DB.vswFilter.a(102) + p_column + DB.vswFilter.a(103) + m_wildcard + DB.vswFilter.a(104) + p_search + m_wildcard + DB.vswFilter.a(105);
                             }
@@ -1270,7 +1314,7 @@ namespace CalreVo.Wpf
 
             values = p_search.Split(';');
 
-            if (!y(values[0]))
+            if (!NumericHelper.IsNumeric(values[0]))
             {
                 return DB.vswFilter.a(246);
             }
@@ -1279,7 +1323,7 @@ namespace CalreVo.Wpf
 
             for (int index = 1; index <= values.GetUpperBound(0); index++)
             {
-                if (!y(values[index]))
+                if (!NumericHelper.IsNumeric(values[index]))
                 {
                     return DB.vswFilter.a(246);
                 }
@@ -1556,7 +1600,7 @@ namespace CalreVo.Wpf
                 }
 
                 if (p_value.Length < 5)
-                    return u(ref p_column, ref p_operator, ref p_value);
+                    return ConvertRelativeDate(ref p_column, ref p_operator, ref p_value);
 
                 return ConvertDate(ref p_operator, ref p_value);
             }
@@ -1573,8 +1617,41 @@ namespace CalreVo.Wpf
 
             p_value = p_value.Substring(1);
 
-            return u(ref p_column, ref p_operator, ref p_value);
+            return ConvertRelativeDate(ref p_column, ref p_operator, ref p_value);
 
+        }
+
+        /// <summary>
+        /// A bound given relative to today, in the unit of the date prefix typed before it (A/Y years,
+        /// M months, S/W weeks, days otherwise), becomes that date.
+        /// </summary>
+        private bool ConvertRelativeDate(ref string p_column, ref string p_operator, ref string p_value)
+        {
+            int offset;
+            if (!int.TryParse(p_value, out offset))
+                return false;
+
+            DateTime date;
+            switch (m_datePrefix)
+            {
+                case 'A':
+                case 'Y':
+                    date = DateTime.Today.AddYears(offset);
+                    break;
+                case 'M':
+                    date = DateTime.Today.AddMonths(offset);
+                    break;
+                case 'S':
+                case 'W':
+                    date = DateTime.Today.AddDays(7 * offset);
+                    break;
+                default:
+                    date = DateTime.Today.AddDays(offset);
+                    break;
+            }
+
+            p_value = date.ToShortDateString();
+            return ConvertDate(ref p_operator, ref p_value);
         }
 
         private bool ConvertDate(ref string p_operator, ref string p_value)

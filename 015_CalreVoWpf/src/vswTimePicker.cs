@@ -35,8 +35,8 @@ namespace CalreVo.Wpf
         public vswTimePicker()
         {
             this.InitializeComponent();
-            this.timeRegex = new Regex("(?<hour>\\d{1,2})(.*(?<min>\\d{0,2}))|(?<hour>\\d{0,2})", RegexOptions.IgnoreCase);
-            this.timeFormat = "hh:mm";
+            this.timeRegex = new Regex("(?<hour>\\d{1,2}:\\d{0,2})|(?<min>\\d{1,4})", RegexOptions.IgnoreCase);
+            this.timeFormat = "hh\\:mm";
             this.interval = 60;
             this.FillStringValue();
         }
@@ -273,6 +273,20 @@ namespace CalreVo.Wpf
             FillSelectedTime();
         }
 
+        /// <summary>
+        /// Opens (or closes) the list of the hours to pick from.
+        /// </summary>
+        private void RightButton_Click(object sender, RoutedEventArgs e)
+        {
+            if (pop_Time.IsOpen)
+            {
+                pop_Time.IsOpen = false;
+                return;
+            }
+            FillCombo();
+            pop_Time.IsOpen = true;
+        }
+
         private void lst_Hours_Opened(object sender, EventArgs e)
         {
             if (lst_Hours.SelectedItem != null)
@@ -364,7 +378,7 @@ namespace CalreVo.Wpf
             {
                 case 1:
                 case 2:
-                    minutes = minutes + "00";
+                    minutes = minutes + ":00";
                     break;
                 case 3:
                     minutes = minutes.Substring(0, 1) + ":" + minutes.Substring(1);

@@ -3,7 +3,7 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Media;
 
-namespace CalreVo.Wpf.Controls
+namespace CalreVo.Wpf
 {
     /// <summary>
     /// Interaction logic for MetroToolColorButton.xaml
