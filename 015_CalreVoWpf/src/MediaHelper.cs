@@ -31,6 +31,21 @@ namespace CalreVo.Wpf
 			return image;
 		}
 
+		public static BitmapImage GetBitmapImageFromBytes(byte[] p_Bytes)
+		{
+			BitmapImage image;
+			using (MemoryStream memory = new MemoryStream(p_Bytes))
+			{
+				image = new BitmapImage();
+				image.BeginInit();
+				image.CacheOption = BitmapCacheOption.OnLoad;
+				image.StreamSource = memory;
+				image.EndInit();
+				image.Freeze();
+			}
+			return image;
+		}
+
 		public static byte[] GetBytesFromImage(System.Drawing.Image p_Image)
 		{
 			byte[] bytes;

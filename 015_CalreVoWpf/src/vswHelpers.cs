@@ -157,3 +157,26 @@ namespace DB
         }
     }
 }
+
+namespace CalreVo.Wpf
+{
+    /// <summary>A titled separator between groups of fields: its Text above a line.</summary>
+    public class vswSeparator : UserControl
+    {
+        public static readonly System.Windows.DependencyProperty TextProperty = System.Windows.DependencyProperty.Register(
+            nameof(Text), typeof(string), typeof(vswSeparator), new System.Windows.PropertyMetadata(string.Empty));
+
+        public vswSeparator()
+        {
+            var title = new TextBlock();
+            title.SetBinding(TextBlock.TextProperty, new Binding(nameof(Text)) { Source = this });
+            Content = new StackPanel { Children = { title, new Separator() } };
+        }
+
+        public string Text
+        {
+            get { return (string)GetValue(TextProperty); }
+            set { SetValue(TextProperty, value); }
+        }
+    }
+}

@@ -341,7 +341,7 @@ namespace CalreVo.Wpf
                 items.Add(new KeyValuePair<TimeSpan, string>(lastTime, lastTime.ToString(this.timeFormat)));
             }
             lst_Hours.ItemsSource = items;
-            lst_Hours.Width = showDuration ? 100 : 1;
+            lst_Hours.Width = showDuration ? 100 : double.NaN;
         }
 
         private void FillStringValue()
