@@ -55,8 +55,8 @@ Public Class frmMsgBox
         AutoSizeMode = AutoSizeMode.GrowAndShrink
         Padding = New Padding(12)
 
-        Dim pnlBoutons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .FlowDirection = FlowDirection.RightToLeft,
-                                                    .AutoSize = True, .Padding = New Padding(0, 12, 0, 0)}
+        Dim pnlBoutons As New FlowLayoutPanel With {.FlowDirection = FlowDirection.RightToLeft, .AutoSize = True,
+                                                    .WrapContents = False, .Anchor = AnchorStyles.Right, .Padding = New Padding(0, 12, 0, 0)}
         ' Ajoutés de droite à gauche : Annuler, puis les textes 3, 2 et 1.
         For i As Integer = p_Boutons.Length - 1 To 0 Step -1
             If String.IsNullOrEmpty(p_Boutons(i)) Then Continue For
@@ -68,7 +68,7 @@ Public Class frmMsgBox
             AcceptButton = btn
         Next
 
-        Dim pnlMessage As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoSize = True, .WrapContents = False}
+        Dim pnlMessage As New FlowLayoutPanel With {.AutoSize = True, .WrapContents = False}
         Dim oIcone As Icon = If(p_Icone = eMsgBoxIcon.Question, SystemIcons.Question,
                                 If(p_Icone = 0, Nothing, SystemIcons.Error))
         If oIcone IsNot Nothing Then
@@ -77,8 +77,10 @@ Public Class frmMsgBox
         pnlMessage.Controls.Add(New Label With {.Text = p_Message, .AutoSize = True, .MaximumSize = New Size(520, 0),
                                                 .Padding = New Padding(6, 10, 0, 0)})
 
-        Controls.Add(pnlMessage)
-        Controls.Add(pnlBoutons)
+        Dim tlp As New TableLayoutPanel With {.AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink, .ColumnCount = 1, .RowCount = 2}
+        tlp.Controls.Add(pnlMessage, 0, 0)
+        tlp.Controls.Add(pnlBoutons, 0, 1)
+        Controls.Add(tlp)
     End Sub
 
     Private Sub f_Bouton_Click(ByVal sender As Object, ByVal e As EventArgs)
