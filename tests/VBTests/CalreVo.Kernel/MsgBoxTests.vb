@@ -2,14 +2,17 @@ Imports CalreVo.Kernel
 
 Public Class MsgBoxTests
 
+    Private Shared Function Boutons(ByVal p_Parent As Control) As IEnumerable(Of Button)
+        Return p_Parent.Controls.OfType(Of Button)().Concat(p_Parent.Controls.Cast(Of Control)().SelectMany(AddressOf Boutons))
+    End Function
+
     ' Shows the box and clicks the button that bears p_Texte once it is open.
     Private Shared Function Cliquer(ByVal p_Texte As String) As eMsgBoxResult
         Dim oTimer As New Timer With {.Interval = 100}
         AddHandler oTimer.Tick, Sub()
                                     For Each oForm As Form In Application.OpenForms
                                         If TypeOf oForm Is frmMsgBox Then
-                                            Dim oBouton = oForm.Controls.OfType(Of FlowLayoutPanel)().SelectMany(Function(p) p.Controls.OfType(Of Button)()).
-                                                                    First(Function(b) b.Text = p_Texte)
+                                            Dim oBouton = Boutons(oForm).First(Function(b) b.Text = p_Texte)
                                             oTimer.Stop()
                                             oBouton.PerformClick()
                                             Return
