@@ -22,6 +22,15 @@ namespace ReflexClient.Common
             }
         }
 
+        public bool Contains(int p_Id)
+        {
+            foreach (claElement l_Element in this)
+            {
+                if (l_Element.Id == p_Id) return true;
+            }
+            return false;
+        }
+
         public bool Contains(string p_Code)
         {
             int lintIndex = default;

@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using CalreVo.Kernel;
+using CalreVo.Wpf;
 
 namespace ReflexClient.Common
 {
@@ -1217,7 +1218,8 @@ namespace ReflexClient.Common
             var Lst_Items = Lecture_XML();
             foreach (string Item in Lst_Items)
             {
-                Index = System.Convert.ToInt32(NumericHelper.Val(Item));
+                // The section also holds the Chk_ keys of Ecriture_XML_Config_Onglets: only numbered keys are filters.
+                if (!int.TryParse(Item, out Index)) continue;
                 Valeurs = Item;
                 var tabval = Lecture_XML_Triplet(ref Valeurs);
                 if (Index >= 0)
@@ -1244,6 +1246,83 @@ namespace ReflexClient.Common
                     ReecrireXML_Cat(i.ToString(), tab_txt_filtre[i].Key, tab_txt_filtre[i].Value);
                 }
             }
+        }
+
+        /// <summary>
+        /// Lecture_XML_Config_Tableau : the keys written by Ecriture_XML_Config_Tableau; a missing key keeps the
+        /// value the configuration already has.
+        /// </summary>
+        private void Lecture_XML_Config_Tableau()
+        {
+            string cle = "";
+            Sectionsp = ctSection_Selection;
+
+            cle = "AxeTemporelName";
+            isp_ConfigTableau.AxeTemporelName = Lecture_XML(ref cle, isp_ConfigTableau.AxeTemporelName);
+            cle = "Numerotation_Jours";
+            isp_ConfigTableau.Numerotation_Jours = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.Numerotation_Jours.ToString()));
+            cle = "Exercice_Mois";
+            isp_ConfigTableau.Exercice_Mois = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.Exercice_Mois.ToString()));
+            cle = "CellWidth";
+            isp_ConfigTableau.CellWidth = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.CellWidth.ToString()));
+            cle = "TitleFontSize";
+            isp_ConfigTableau.TitleFontSize = (short)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.TitleFontSize.ToString()));
+            cle = "ColumnAxisFontSize";
+            isp_ConfigTableau.ColumnAxisFontSize = (short)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.ColumnAxisFontSize.ToString()));
+            cle = "CellFontSize";
+            isp_ConfigTableau.CellFontSize = (short)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.CellFontSize.ToString()));
+            cle = "DefaultMeasure";
+            isp_ConfigTableau.DefaultMeasure = Lecture_XML(ref cle, isp_ConfigTableau.DefaultMeasure);
+            cle = "ScoreMeasure";
+            isp_ConfigTableau.ScoreMeasure = Lecture_XML(ref cle, isp_ConfigTableau.ScoreMeasure);
+            cle = "Classement";
+            isp_ConfigTableau.Classement = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.Classement.ToString()));
+            cle = "LimiterLignes";
+            isp_ConfigTableau.LimiterLignes = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.LimiterLignes.ToString()));
+            cle = "Limite_NbLignes";
+            isp_ConfigTableau.Limite_NbLignes = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.Limite_NbLignes.ToString()));
+            cle = "DecomposerAutres";
+            isp_ConfigTableau.DecomposerAutres = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.DecomposerAutres.ToString()));
+            cle = "LimiterLignes_1";
+            isp_ConfigTableau.LimiterLignes_1 = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.LimiterLignes_1.ToString()));
+            cle = "Limite_NbLignes_1";
+            isp_ConfigTableau.Limite_NbLignes_1 = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.Limite_NbLignes_1.ToString()));
+            cle = "DecomposerAutres_1";
+            isp_ConfigTableau.DecomposerAutres_1 = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.DecomposerAutres_1.ToString()));
+            cle = "LimiterLignes_2";
+            isp_ConfigTableau.LimiterLignes_2 = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.LimiterLignes_2.ToString()));
+            cle = "Limite_NbLignes_2";
+            isp_ConfigTableau.Limite_NbLignes_2 = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.Limite_NbLignes_2.ToString()));
+            cle = "CacherDevises";
+            isp_ConfigTableau.CacherDevises = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.CacherDevises.ToString()));
+            cle = "CacherUnites";
+            isp_ConfigTableau.CacherUnites = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.CacherUnites.ToString()));
+            cle = "ColorisationBarres";
+            isp_ConfigTableau.ColorisationBarres = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.ColorisationBarres.ToString()));
+            cle = "AnneeRef_Forcee";
+            isp_ConfigTableau.AnneeRef_Forcee = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.AnneeRef_Forcee.ToString()));
+            cle = "AnneeRef";
+            isp_ConfigTableau.AnneeRef = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.AnneeRef.ToString()));
+            cle = "DateRef_Choix";
+            isp_ConfigTableau.DateRef_Choix = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.DateRef_Choix.ToString()));
+            cle = "DateRef_Nombre";
+            isp_ConfigTableau.DateRef_Nombre = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.DateRef_Nombre.ToString()));
+            cle = "DateRef_Date";
+            isp_ConfigTableau.DateRef_Date = DateTime.Parse(Lecture_XML(ref cle, DateTimeTools.DateTimeToISO(isp_ConfigTableau.DateRef_Date)));
+            cle = "Score_CompAnnee";
+            isp_ConfigTableau.Score_CompAnnee = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.Score_CompAnnee.ToString()));
+            cle = "Score_Progression2";
+            isp_ConfigTableau.Score_Progression2 = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.Score_Progression2.ToString()));
+            cle = "Score_Progression3";
+            isp_ConfigTableau.Score_Progression3 = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.Score_Progression3.ToString()));
+            cle = "Score_Progression4";
+            isp_ConfigTableau.Score_Progression4 = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.Score_Progression4.ToString()));
+            cle = "Score_Progression5";
+            isp_ConfigTableau.Score_Progression5 = (int)NumericHelper.Val(Lecture_XML(ref cle, isp_ConfigTableau.Score_Progression5.ToString()));
+            cle = "Activer_ComplementSQL";
+            isp_ConfigTableau.Activer_ComplementSQL = bool.Parse(Lecture_XML(ref cle, isp_ConfigTableau.Activer_ComplementSQL.ToString()));
+            cle = "Filtre_ComplementSQL";
+            isp_ConfigTableau.Filtre_ComplementSQL = Lecture_XML(ref cle, "").Replace("\\n", Environment.NewLine);
         }
 
         /// <summary>

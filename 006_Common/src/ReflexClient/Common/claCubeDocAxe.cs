@@ -23,6 +23,33 @@ namespace ReflexClient.Common
 		}
 
 
+        public bool Existe_Categorie(string p_code)
+        {
+            foreach (claXMLCubeDocCat cat in all)
+            {
+                if (cat.FieldName == p_code) return true;
+            }
+            return false;
+        }
+
+        public bool Existe_Categorie_Mesure()
+        {
+            foreach (claXMLCubeDocCat cat in all)
+            {
+                if (cat.IsFilled && cat.IsMeasureField) return true;
+            }
+            return false;
+        }
+
+        public bool Existe_Categorie_Date()
+        {
+            foreach (claXMLCubeDocCat cat in all)
+            {
+                if (cat.IsFilled && cat.IsDateField) return true;
+            }
+            return false;
+        }
+
         public Boolean Cube_Existe_Categories_Semaine_Jour()
         {
             return (Existe_Categorie("Jour") && Existe_Categorie("Semaine"));

@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using CalreVo.Kernel;
+using CalreVo.Wpf;
 
 namespace ReflexClient.Common
 {
@@ -226,6 +227,21 @@ namespace ReflexClient.Common
             Fichier_XML_Lire_PrintSettings(ref _Tableau_PrintSettings, "PRINTTABLEAU");
             Fichier_XML_Lire_PrintSettings(ref _Graph_PrintSettings, "PRINTGRAPH");
         }
+        public void Fichier_XML_Ecrire()
+        {
+            Fichier_XML_Ecrire_Reglages();
+            Fichier_XML_Ecrire_Document();
+            Fichier_XML_Ecrire_Tableau();
+            Fichier_XML_Ecrire_Categories();
+            Fichier_XML_Ecrire_Mesures();
+            Fichier_XML_Ecrire_Opportunites();
+            Fichier_XML_Ecrire_Filtres();
+            Fichier_XML_Ecrire_Config();
+            Fichier_XML_Ecrire_Sources();
+            Fichier_XML_Ecrire_Graphique();
+            Fichier_XML_Ecrire_PrintSettings(_Tableau_PrintSettings, "PRINTTABLEAU");
+            Fichier_XML_Ecrire_PrintSettings(_Graph_PrintSettings, "PRINTGRAPH");
+        }
         public bool Existe_Categorie(string p_code)
         {
             return AxeCol.Existe_Categorie(p_code) || AxeRow.Existe_Categorie(p_code);
@@ -266,6 +282,12 @@ namespace ReflexClient.Common
         {
             _Section = ctCstSectionDoc;
             Fichier_XML_Sys_SetValue("Onglet", _Onglet_Ouvert.ToString());
+        }
+
+        private void Fichier_XML_Lire_Document()
+        {
+            _Section = ctCstSectionDoc;
+            _Onglet_Ouvert = (int)NumericHelper.Val(Fichier_XML_Sys_GetValue("Onglet", "0"));
         }
 
         // Onglet Tableau
@@ -470,6 +492,18 @@ namespace ReflexClient.Common
             }
         }
 
+        private void Fichier_XML_Lire_Filtres()
+        {
+            _Section = ctCstSectionTableau;
+            for (int _loopIdx2_ = 0; _loopIdx2_ <= _tab_kvp_txt_filtre.GetUpperBound(0); _loopIdx2_++)
+            {
+                string[] l_Valeurs = Fichier_XML_Sys_GetTriplet(_loopIdx2_.ToString());
+                _tab_kvp_txt_filtre[_loopIdx2_] = string.IsNullOrEmpty(l_Valeurs[0])
+                    ? default(KeyValuePair<string, string>)
+                    : new KeyValuePair<string, string>(l_Valeurs[0], l_Valeurs[1]);
+            }
+        }
+
         // Onglet Configuration
         private void Fichier_XML_Ecrire_Config()
         {
@@ -563,6 +597,23 @@ namespace ReflexClient.Common
         }
 
         // Onglet Graphique
+        private void Fichier_XML_Ecrire_Graphique()
+        {
+            _Section = ctCstSectionGraph;
+            Fichier_XML_Sys_SetValue("IdGraphique", _ConfigGraphique.Id_Graphique.ToString());
+            Fichier_XML_Sys_SetValue("AxeAbscisse", _ConfigGraphique.Axe_Abscisse.Code);
+            Fichier_XML_Sys_SetValue("AxeDetaille", _ConfigGraphique.Axe_Detaille.Code);
+            Fichier_XML_Sys_SetValue("Mesure1", _ConfigGraphique.Mesure1);
+            Fichier_XML_Sys_SetValue("Mesure2", _ConfigGraphique.Mesure2);
+            Fichier_XML_Sys_SetValue("IgnorerAutres", _ConfigGraphique.IgnorerAutres.ToString());
+            Fichier_XML_Sys_SetValue("Interpolation", _ConfigGraphique.chk_Graph_Interpol.ToString());
+            Fichier_XML_Sys_SetValue("Etiquettes", _ConfigGraphique.chk_Graph_Etiquettes.ToString());
+            Fichier_XML_Sys_SetValue("EtiquettesDetail", _ConfigGraphique.chk_Graph_EtiquettesDetail.ToString());
+            Fichier_XML_Sys_SetValue("Total", _ConfigGraphique.chk_Graph_Total.ToString());
+            Fichier_XML_Sys_SetValue("Groupement", _ConfigGraphique.chk_Graph_Groupement.ToString());
+            Fichier_XML_Sys_SetValue("Pourcentages", _ConfigGraphique.chk_Graph_Pourcentages.ToString());
+        }
+
         private void Fichier_XML_Lire_Graphique()
         {
             _Section = ctCstSectionGraph;

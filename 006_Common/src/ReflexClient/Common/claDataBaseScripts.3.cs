@@ -1,6 +1,3 @@
-using Reflex.User;
-using Reflex.MainBase;
-using Reflex.Common;
 
 namespace ReflexClient.Common
 {

@@ -32,9 +32,9 @@ public partial class claDataBaseScripts
         xj(k.dai(string.Empty, 62963));
 
         xj(k.dai(string.Empty, 63401));
-        xi(k.dai(string.Empty, 62499), 15);
+        TableCreatePrim(k.dai(string.Empty, 62499), 15);
 
-        xi(k.dai(string.Empty, 59499), 15);
+        TableCreatePrim(k.dai(string.Empty, 59499), 15);
         suffix = k.dai(string.Empty, 57986);
 
         script = k.dai(string.Empty, 57945) + suffix;

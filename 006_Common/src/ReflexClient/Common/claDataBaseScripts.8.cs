@@ -17,8 +17,8 @@ namespace ReflexClient.Common
             for (int i = 5; i <= 10; i++)
             {
                 string test = "Dim" + i.ToString();
-                xi(test, 15);
-                xi("" + i.ToString(), 15);
+                TableCreatePrim(test, 15);
+                TableCreatePrim("" + i.ToString(), 15);
             }
 
             string clePrefixe = "INSERT INTO CUBE_CHAMP (CCH_GROUPE, CCH_CHAMP, CCH_LIBELLE, CCH_TYPE, CCH_LIAISON, CCH_EDITION, CCH_EXPORT, CCH_SANS_MESURE, CCH_PRIORITE, ";

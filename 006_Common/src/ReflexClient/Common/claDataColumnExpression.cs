@@ -4,6 +4,12 @@ namespace ReflexClient.Common
 {
     public partial class claDataColumnExpression
     {
+        /// <summary>Operations of a cube calculation the grids handle themselves (sums and averages).</summary>
+        public const string SumAbsolute = "Sum";
+        public const string SumRelative = "SumRelative";
+        public const string AvgMove = "AvgMove";
+        public const string AvgYear = "AvgYear";
+
         private string _Operat = string.Empty;
         private string _OperandA = string.Empty;
         private string _OperandB = string.Empty;
@@ -115,6 +121,18 @@ namespace ReflexClient.Common
             }
 
             return this._DataColumnExpression;
+        }
+
+        /// <summary>
+        /// No expression is known for the TASK and PB operations: like an unknown operation, they leave
+        /// the expression empty.
+        /// </summary>
+        private void Construire_APwApTPaAPeATC()
+        {
+        }
+
+        private void Construire_Vendeur()
+        {
         }
 
         private void Construire_Complement()

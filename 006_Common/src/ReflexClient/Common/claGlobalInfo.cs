@@ -1,6 +1,5 @@
 using System.Windows;
 using CalreVo.Kernel;
-using CalreVo.ReflexCommon;
 
 namespace ReflexClient.Common
 {

@@ -69,6 +69,14 @@ namespace ReflexClient.Common
             Select += p_select + " as " + p_alias + ",";
         }
 
+        /// <summary>
+        /// Adds a column (with its own alias if any) to the select list only, not to the group by.
+        /// </summary>
+        public void AddSelect(string p_select)
+        {
+            Select += SupprimerMulti(p_select) + ",";
+        }
+
         public void AddJoin(string p_sql)
         {
             Join += " " + SupprimerMulti(p_sql) + " ";

@@ -1,5 +1,6 @@
 using System;
 using CalreVo.Kernel;
+using CalreVo.Wpf;
 
 namespace ReflexClient.Common {
 
@@ -161,13 +162,13 @@ namespace ReflexClient.Common {
 
 			bool val = false;
 
-			if (!m_XmlManager.KeyExists("sqlserver_instance", "timeout_server")) {
-				m_XmlManager.SetValue("sqlserver_instance", "timeout_server", "15");
+			if (!m_XmlManager.KeyExists(SECTION_COMMUTATEURS, KEY_SQLSERVER_TIMEOUT_SERVER)) {
+				m_XmlManager.SetValue(SECTION_COMMUTATEURS, KEY_SQLSERVER_TIMEOUT_SERVER, "15");
 				val = true;
 			}
 
-			if (!m_XmlManager.KeyExists("sqlserver_instance", "false")) {
-				m_XmlManager.SetValue("sqlserver_instance", "false", "true");
+			if (!m_XmlManager.KeyExists(SECTION_COMMUTATEURS, KEY_SQLSERVER_INSTANCE)) {
+				m_XmlManager.SetValue(SECTION_COMMUTATEURS, KEY_SQLSERVER_INSTANCE, "");
 				val = true;
 			}
 
@@ -179,6 +180,20 @@ namespace ReflexClient.Common {
 			if (val) {
 				m_XmlManager.Save();
 			}
+
+		}
+
+		/// <summary>
+		/// Enregistre les préférences (jours des récents et des nouveaux, tableur) dans USERFOLDER
+		/// </summary>
+		public void Save_Preferences() {
+
+			m_XmlManager.SetValue(SECTION_PREFERENCES, KEY_PREF_NB_JOURS_RECENT, m_NbJours_Recent.ToString());
+			m_XmlManager.SetValue(SECTION_PREFERENCES, KEY_PREF_NB_JOURS_NOUVEAU, m_NbJours_Nouveau.ToString());
+			if (m_Tableur != null) {
+				m_Tableur.Save();
+			}
+			m_XmlManager.Save();
 
 		}
 

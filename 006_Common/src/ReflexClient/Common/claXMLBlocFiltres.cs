@@ -80,5 +80,9 @@ namespace ReflexClient.Common
         }
     }
 
-
+    /// <summary>Version of a saved filter block.</summary>
+    public class claXMLBlocFiltresHeader
+    {
+        public int Version { get; set; }
+    }
 }

@@ -1,6 +1,4 @@
 using ReflexClient.Common;
-using ReflexClient.Wpf.Datamart;
-using ReflexClient.Wpf.Forms;
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;

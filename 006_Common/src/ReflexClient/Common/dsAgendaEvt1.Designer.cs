@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsAgendaEvt1.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsAgendaEvt1")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsAgendaEvt1 : global::System.Data.DataSet {
         
         private dtEvenementDataTable tabledtEvenement;
@@ -171,6 +163,11 @@ namespace ReflexClient.Common {
                 return ((dtEvenementRow)(this.NewRow()));
             }
             
+            public dtEvenementRow FindByid_event(int id_event) {
+                return ((dtEvenementRow)(this.Rows.Find(new object[] {
+                            id_event})));
+            }
+            
             public override global::System.Data.DataTable Clone() {
                 dtEvenementDataTable cln = ((dtEvenementDataTable)(base.Clone()));
                 cln.InitVars();
@@ -218,6 +215,9 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnreponse_max);
                 this.columntitre = new global::System.Data.DataColumn("titre", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columntitre);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnid_event}, true));
+                this.columnid_event.AllowDBNull = false;
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsAgendaEvt2.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsAgendaEvt2")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsAgendaEvt2 : global::System.Data.DataSet {
         
         private dtEvenementDataTable tabledtEvenement;
@@ -162,8 +154,6 @@ namespace ReflexClient.Common {
             private global::System.Data.DataColumn columnEstRecurrence;
             
             private global::System.Data.DataColumn columnICalUid;
-            
-            private global::System.Data.DataColumn columnLength;
             
             private global::System.Data.DataColumn columnLieu;
             
@@ -400,12 +390,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn LengthColumn {
-                get {
-                    return this.columnLength;
-                }
-            }
-            
             public global::System.Data.DataColumn LieuColumn {
                 get {
                     return this.columnLieu;
@@ -520,8 +504,6 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnEstRecurrence);
                 this.columnICalUid = new global::System.Data.DataColumn("ICalUid", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnICalUid);
-                this.columnLength = new global::System.Data.DataColumn("Length", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLength);
                 this.columnLieu = new global::System.Data.DataColumn("Lieu", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnLieu);
                 this.columnListeParticipant = new global::System.Data.DataColumn("ListeParticipant", typeof(string), null, global::System.Data.MappingType.Element);
@@ -1072,20 +1054,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string Length {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtEvenement.LengthColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Length\' in table \'dtEvenement\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtEvenement.LengthColumn] = value;
-                }
-            }
-            
             public string Lieu {
                 get {
                     try {
@@ -1180,8 +1148,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class dtEvenement_participDataTable : global::System.Data.TypedTableBase<dtEvenement_participRow> {
             
-            private global::System.Data.DataColumn columnLength;
-            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columndtEvenementRowParent;
@@ -1195,12 +1161,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn LengthColumn {
-                get {
-                    return this.columnLength;
-                }
             }
             
             public global::System.Data.DataColumn annuleColumn {
@@ -1259,7 +1219,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnLength = base.Columns["Length"];
                 this.columnannule = base.Columns["annule"];
                 this.columndtEvenementRowParent = base.Columns["dtEvenementRowParent"];
                 this.columnemail = base.Columns["email"];
@@ -1267,8 +1226,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnLength = new global::System.Data.DataColumn("Length", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLength);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columndtEvenementRowParent = new global::System.Data.DataColumn("dtEvenementRowParent", typeof(string), null, global::System.Data.MappingType.Element);
@@ -1299,20 +1256,6 @@ namespace ReflexClient.Common {
             internal dtEvenement_participRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tabledtEvenement_particip = ((dtEvenement_participDataTable)(this.Table));
-            }
-            
-            public string Length {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtEvenement_particip.LengthColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Length\' in table \'dtEvenement_particip\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtEvenement_particip.LengthColumn] = value;
-                }
             }
             
             public bool annule {
@@ -1405,8 +1348,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class dtEvtSynchroniseDataTable : global::System.Data.TypedTableBase<dtEvtSynchroniseRow> {
             
-            private global::System.Data.DataColumn columnLength;
-            
             private global::System.Data.DataColumn columnid_table;
             
             private global::System.Data.DataColumn columnid_user_agenda;
@@ -1418,12 +1359,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn LengthColumn {
-                get {
-                    return this.columnLength;
-                }
             }
             
             public global::System.Data.DataColumn id_tableColumn {
@@ -1476,15 +1411,12 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnLength = base.Columns["Length"];
                 this.columnid_table = base.Columns["id_table"];
                 this.columnid_user_agenda = base.Columns["id_user_agenda"];
                 this.columnplanifie = base.Columns["planifie"];
             }
             
             private void InitClass() {
-                this.columnLength = new global::System.Data.DataColumn("Length", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLength);
                 this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_table);
                 this.columnid_user_agenda = new global::System.Data.DataColumn("id_user_agenda", typeof(short), null, global::System.Data.MappingType.Element);
@@ -1513,20 +1445,6 @@ namespace ReflexClient.Common {
             internal dtEvtSynchroniseRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tabledtEvtSynchronise = ((dtEvtSynchroniseDataTable)(this.Table));
-            }
-            
-            public string Length {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtEvtSynchronise.LengthColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Length\' in table \'dtEvtSynchronise\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtEvtSynchronise.LengthColumn] = value;
-                }
             }
             
             public short id_table {

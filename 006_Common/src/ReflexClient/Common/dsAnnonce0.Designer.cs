@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsAnnonce0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsAnnonce0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsAnnonce0 : global::System.Data.DataSet {
         
         private crmd_annonceDataTable tablecrmd_annonce;
@@ -55,8 +47,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_annonceDataTable : global::System.Data.TypedTableBase<crmd_annonceRow> {
             
-            private global::System.Data.DataColumn columnChange_status_to_Added;
-            
             private global::System.Data.DataColumn columnagenda_annule;
             
             private global::System.Data.DataColumn columnagenda_uid;
@@ -84,12 +74,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn Change_status_to_AddedColumn {
-                get {
-                    return this.columnChange_status_to_Added;
-                }
             }
             
             public global::System.Data.DataColumn agenda_annuleColumn {
@@ -195,7 +179,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnChange_status_to_Added = base.Columns["Change_status_to_Added"];
                 this.columnagenda_annule = base.Columns["agenda_annule"];
                 this.columnagenda_uid = base.Columns["agenda_uid"];
                 this.columnannule = base.Columns["annule"];
@@ -210,8 +193,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnChange_status_to_Added = new global::System.Data.DataColumn("Change_status_to_Added", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnChange_status_to_Added);
                 this.columnagenda_annule = new global::System.Data.DataColumn("agenda_annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnagenda_annule);
                 this.columnagenda_uid = new global::System.Data.DataColumn("agenda_uid", typeof(string), null, global::System.Data.MappingType.Element);
@@ -259,20 +240,6 @@ namespace ReflexClient.Common {
             internal crmd_annonceRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmd_annonce = ((crmd_annonceDataTable)(this.Table));
-            }
-            
-            public string Change_status_to_Added {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_annonce.Change_status_to_AddedColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Change_status_to_Added\' in table \'crmd_annonce\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_annonce.Change_status_to_AddedColumn] = value;
-                }
             }
             
             public bool agenda_annule {

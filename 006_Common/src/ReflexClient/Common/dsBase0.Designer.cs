@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsBase0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsBase0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsBase0 : global::System.Data.DataSet {
         
         private crmx_baseDataTable tablecrmx_base;
@@ -55,8 +47,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmx_baseDataTable : global::System.Data.TypedTableBase<crmx_baseRow> {
             
-            private global::System.Data.DataColumn columnOriginal;
-            
             private global::System.Data.DataColumn columnToDataBaseInfo;
             
             private global::System.Data.DataColumn columnactif;
@@ -98,12 +88,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn OriginalColumn {
-                get {
-                    return this.columnOriginal;
-                }
             }
             
             public global::System.Data.DataColumn ToDataBaseInfoColumn {
@@ -246,7 +230,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnOriginal = base.Columns["Original"];
                 this.columnToDataBaseInfo = base.Columns["ToDataBaseInfo"];
                 this.columnactif = base.Columns["actif"];
                 this.columndatabasename = base.Columns["databasename"];
@@ -268,8 +251,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnOriginal = new global::System.Data.DataColumn("Original", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnOriginal);
                 this.columnToDataBaseInfo = new global::System.Data.DataColumn("ToDataBaseInfo", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnToDataBaseInfo);
                 this.columnactif = new global::System.Data.DataColumn("actif", typeof(bool), null, global::System.Data.MappingType.Element);
@@ -328,20 +309,6 @@ namespace ReflexClient.Common {
             internal crmx_baseRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmx_base = ((crmx_baseDataTable)(this.Table));
-            }
-            
-            public string Original {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmx_base.OriginalColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Original\' in table \'crmx_base\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmx_base.OriginalColumn] = value;
-                }
             }
             
             public string ToDataBaseInfo {

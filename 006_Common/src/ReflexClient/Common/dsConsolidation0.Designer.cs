@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsConsolidation0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsConsolidation0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsConsolidation0 : global::System.Data.DataSet {
         
         private crmks_consolidationDataTable tablecrmks_consolidation;
@@ -57,6 +49,14 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columncod_consolidation;
             
+            private global::System.Data.DataColumn columncod_parent_source;
+            
+            private global::System.Data.DataColumn columncod_source;
+            
+            private global::System.Data.DataColumn columnid_env_source;
+            
+            private global::System.Data.DataColumn columnid_table;
+            
             private global::System.Data.DataColumn columnlib_consolidation;
             
             public crmks_consolidationDataTable() {
@@ -69,6 +69,30 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn cod_consolidationColumn {
                 get {
                     return this.columncod_consolidation;
+                }
+            }
+            
+            public global::System.Data.DataColumn cod_parent_sourceColumn {
+                get {
+                    return this.columncod_parent_source;
+                }
+            }
+            
+            public global::System.Data.DataColumn cod_sourceColumn {
+                get {
+                    return this.columncod_source;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_env_sourceColumn {
+                get {
+                    return this.columnid_env_source;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_tableColumn {
+                get {
+                    return this.columnid_table;
                 }
             }
             
@@ -111,12 +135,24 @@ namespace ReflexClient.Common {
             
             internal void InitVars() {
                 this.columncod_consolidation = base.Columns["cod_consolidation"];
+                this.columncod_parent_source = base.Columns["cod_parent_source"];
+                this.columncod_source = base.Columns["cod_source"];
+                this.columnid_env_source = base.Columns["id_env_source"];
+                this.columnid_table = base.Columns["id_table"];
                 this.columnlib_consolidation = base.Columns["lib_consolidation"];
             }
             
             private void InitClass() {
                 this.columncod_consolidation = new global::System.Data.DataColumn("cod_consolidation", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columncod_consolidation);
+                this.columncod_parent_source = new global::System.Data.DataColumn("cod_parent_source", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columncod_parent_source);
+                this.columncod_source = new global::System.Data.DataColumn("cod_source", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columncod_source);
+                this.columnid_env_source = new global::System.Data.DataColumn("id_env_source", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env_source);
+                this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_table);
                 this.columnlib_consolidation = new global::System.Data.DataColumn("lib_consolidation", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlib_consolidation);
             }
@@ -154,6 +190,62 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmks_consolidation.cod_consolidationColumn] = value;
+                }
+            }
+            
+            public string cod_parent_source {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmks_consolidation.cod_parent_sourceColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'cod_parent_source\' in table \'crmks_consolidation\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmks_consolidation.cod_parent_sourceColumn] = value;
+                }
+            }
+            
+            public string cod_source {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmks_consolidation.cod_sourceColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'cod_source\' in table \'crmks_consolidation\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmks_consolidation.cod_sourceColumn] = value;
+                }
+            }
+            
+            public int id_env_source {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmks_consolidation.id_env_sourceColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env_source\' in table \'crmks_consolidation\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmks_consolidation.id_env_sourceColumn] = value;
+                }
+            }
+            
+            public short id_table {
+                get {
+                    try {
+                        return ((short)(this[this.tablecrmks_consolidation.id_tableColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_table\' in table \'crmks_consolidation\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmks_consolidation.id_tableColumn] = value;
                 }
             }
             

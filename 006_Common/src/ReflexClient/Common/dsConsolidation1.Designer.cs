@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsConsolidation1.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsConsolidation1")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsConsolidation1 : global::System.Data.DataSet {
         
         private crmks_consolidationDataTable tablecrmks_consolidation;
@@ -69,8 +61,6 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnlib_source;
             
-            private global::System.Data.DataColumn columntrim;
-            
             public crmks_consolidationDataTable() {
                 this.TableName = "crmks_consolidation";
                 this.BeginInit();
@@ -117,12 +107,6 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn lib_sourceColumn {
                 get {
                     return this.columnlib_source;
-                }
-            }
-            
-            public global::System.Data.DataColumn trimColumn {
-                get {
-                    return this.columntrim;
                 }
             }
             
@@ -176,7 +160,6 @@ namespace ReflexClient.Common {
                 this.columnid_env_source = base.Columns["id_env_source"];
                 this.columnlib_consolidation = base.Columns["lib_consolidation"];
                 this.columnlib_source = base.Columns["lib_source"];
-                this.columntrim = base.Columns["trim"];
             }
             
             private void InitClass() {
@@ -194,8 +177,6 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnlib_consolidation);
                 this.columnlib_source = new global::System.Data.DataColumn("lib_source", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlib_source);
-                this.columntrim = new global::System.Data.DataColumn("trim", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columntrim);
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_env_source,
                                 this.columncod_parent_source,
@@ -322,20 +303,6 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmks_consolidation.lib_sourceColumn] = value;
-                }
-            }
-            
-            public string trim {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmks_consolidation.trimColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'trim\' in table \'crmks_consolidation\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmks_consolidation.trimColumn] = value;
                 }
             }
             

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsCubeConfig.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsCubeConfig")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsCubeConfig : global::System.Data.DataSet {
         
         private dtCubeAxeTemporelDataTable tabledtCubeAxeTemporel;
@@ -1095,7 +1087,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnCodParentColumn);
                 this.columnConsolidation = new global::System.Data.DataColumn("Consolidation", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnConsolidation);
-                this.columnid_Table = new global::System.Data.DataColumn("id_Table", typeof(int), null, global::System.Data.MappingType.Element);
+                this.columnid_Table = new global::System.Data.DataColumn("id_Table", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_Table);
             }
             
@@ -1163,10 +1155,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public int id_Table {
+            public short id_Table {
                 get {
                     try {
-                        return ((int)(this[this.tabledtCubeConsolidation.id_TableColumn]));
+                        return ((short)(this[this.tabledtCubeConsolidation.id_TableColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'id_Table\' in table \'dtCubeConsolidation\' is DBNull.", e);
@@ -1227,8 +1219,6 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnGroupName;
             
-            private global::System.Data.DataColumn columnLength;
-            
             private global::System.Data.DataColumn columnLongName;
             
             private global::System.Data.DataColumn columnMeasureName;
@@ -1248,8 +1238,6 @@ namespace ReflexClient.Common {
             private global::System.Data.DataColumn columnSchemaShortName;
             
             private global::System.Data.DataColumn columnStandard;
-            
-            private global::System.Data.DataColumn column_WinCube;
             
             private global::System.Data.DataColumn columnid_Style;
             
@@ -1305,12 +1293,6 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn GroupNameColumn {
                 get {
                     return this.columnGroupName;
-                }
-            }
-            
-            public global::System.Data.DataColumn LengthColumn {
-                get {
-                    return this.columnLength;
                 }
             }
             
@@ -1374,12 +1356,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn _WinCubeColumn {
-                get {
-                    return this.column_WinCube;
-                }
-            }
-            
             public global::System.Data.DataColumn id_StyleColumn {
                 get {
                     return this.columnid_Style;
@@ -1431,7 +1407,6 @@ namespace ReflexClient.Common {
                 this.columnFieldName = base.Columns["FieldName"];
                 this.columnGeneric = base.Columns["Generic"];
                 this.columnGroupName = base.Columns["GroupName"];
-                this.columnLength = base.Columns["Length"];
                 this.columnLongName = base.Columns["LongName"];
                 this.columnMeasureName = base.Columns["MeasureName"];
                 this.columnOperandCumExists = base.Columns["OperandCumExists"];
@@ -1442,7 +1417,6 @@ namespace ReflexClient.Common {
                 this.columnSchemaLongName = base.Columns["SchemaLongName"];
                 this.columnSchemaShortName = base.Columns["SchemaShortName"];
                 this.columnStandard = base.Columns["Standard"];
-                this.column_WinCube = base.Columns["_WinCube"];
                 this.columnid_Style = base.Columns["id_Style"];
             }
             
@@ -1463,13 +1437,11 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnGeneric);
                 this.columnGroupName = new global::System.Data.DataColumn("GroupName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnGroupName);
-                this.columnLength = new global::System.Data.DataColumn("Length", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLength);
                 this.columnLongName = new global::System.Data.DataColumn("LongName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnLongName);
                 this.columnMeasureName = new global::System.Data.DataColumn("MeasureName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnMeasureName);
-                this.columnOperandCumExists = new global::System.Data.DataColumn("OperandCumExists", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnOperandCumExists = new global::System.Data.DataColumn("OperandCumExists", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnOperandCumExists);
                 this.columnOperat = new global::System.Data.DataColumn("Operat", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnOperat);
@@ -1485,8 +1457,6 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnSchemaShortName);
                 this.columnStandard = new global::System.Data.DataColumn("Standard", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnStandard);
-                this.column_WinCube = new global::System.Data.DataColumn("_WinCube", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.column_WinCube);
                 this.columnid_Style = new global::System.Data.DataColumn("id_Style", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_Style);
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
@@ -1628,20 +1598,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string Length {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtCubeMesure.LengthColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Length\' in table \'dtCubeMesure\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtCubeMesure.LengthColumn] = value;
-                }
-            }
-            
             public string LongName {
                 get {
                     try {
@@ -1670,10 +1626,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string OperandCumExists {
+            public bool OperandCumExists {
                 get {
                     try {
-                        return ((string)(this[this.tabledtCubeMesure.OperandCumExistsColumn]));
+                        return ((bool)(this[this.tabledtCubeMesure.OperandCumExistsColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'OperandCumExists\' in table \'dtCubeMesure\' is DBNull.", e);
@@ -1782,20 +1738,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string _WinCube {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtCubeMesure._WinCubeColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'_WinCube\' in table \'dtCubeMesure\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtCubeMesure._WinCubeColumn] = value;
-                }
-            }
-            
             public short id_Style {
                 get {
                     try {
@@ -1847,10 +1789,6 @@ namespace ReflexClient.Common {
             private global::System.Data.DataColumn columnData;
             
             private global::System.Data.DataColumn columnIsCalc;
-            
-            private global::System.Data.DataColumn columnName;
-            
-            private global::System.Data.DataColumn column_WinCube;
             
             public dtCubeMesureSelectDataTable() {
                 this.TableName = "dtCubeMesureSelect";
@@ -1955,18 +1893,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn NameColumn {
-                get {
-                    return this.columnName;
-                }
-            }
-            
-            public global::System.Data.DataColumn _WinCubeColumn {
-                get {
-                    return this.column_WinCube;
-                }
-            }
-            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -2024,8 +1950,6 @@ namespace ReflexClient.Common {
                 this.columnExternal = base.Columns["External"];
                 this.columnExternalDatamart = base.Columns["ExternalDatamart"];
                 this.columnIsCalc = base.Columns["IsCalc"];
-                this.columnName = base.Columns["Name"];
-                this.column_WinCube = base.Columns["_WinCube"];
             }
             
             private void InitClass() {
@@ -2061,10 +1985,6 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnExternalDatamart);
                 this.columnIsCalc = new global::System.Data.DataColumn("IsCalc", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnIsCalc);
-                this.columnName = new global::System.Data.DataColumn("Name", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnName);
-                this.column_WinCube = new global::System.Data.DataColumn("_WinCube", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.column_WinCube);
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnCubeName}, true));
                 this.columnCubeName.AllowDBNull = false;
@@ -2302,34 +2222,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string Name {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtCubeMesureSelect.NameColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Name\' in table \'dtCubeMesureSelect\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtCubeMesureSelect.NameColumn] = value;
-                }
-            }
-            
-            public string _WinCube {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtCubeMesureSelect._WinCubeColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'_WinCube\' in table \'dtCubeMesureSelect\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtCubeMesureSelect._WinCubeColumn] = value;
-                }
-            }
-            
         }
         
         /// <summary>
@@ -2366,6 +2258,8 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnCatEnfant;
             
+            private global::System.Data.DataColumn columnCatParent;
+            
             public dtCubeZoomDataTable() {
                 this.TableName = "dtCubeZoom";
                 this.BeginInit();
@@ -2376,6 +2270,12 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn CatEnfantColumn {
                 get {
                     return this.columnCatEnfant;
+                }
+            }
+            
+            public global::System.Data.DataColumn CatParentColumn {
+                get {
+                    return this.columnCatParent;
                 }
             }
             
@@ -2400,6 +2300,12 @@ namespace ReflexClient.Common {
                 return ((dtCubeZoomRow)(this.NewRow()));
             }
             
+            public dtCubeZoomRow FindByCatParentCatEnfant(string CatParent, string CatEnfant) {
+                return ((dtCubeZoomRow)(this.Rows.Find(new object[] {
+                            CatParent,
+                            CatEnfant})));
+            }
+            
             public override global::System.Data.DataTable Clone() {
                 dtCubeZoomDataTable cln = ((dtCubeZoomDataTable)(base.Clone()));
                 cln.InitVars();
@@ -2412,11 +2318,19 @@ namespace ReflexClient.Common {
             
             internal void InitVars() {
                 this.columnCatEnfant = base.Columns["CatEnfant"];
+                this.columnCatParent = base.Columns["CatParent"];
             }
             
             private void InitClass() {
                 this.columnCatEnfant = new global::System.Data.DataColumn("CatEnfant", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnCatEnfant);
+                this.columnCatParent = new global::System.Data.DataColumn("CatParent", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnCatParent);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnCatParent,
+                                this.columnCatEnfant}, true));
+                this.columnCatParent.AllowDBNull = false;
+                this.columnCatEnfant.AllowDBNull = false;
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -2452,6 +2366,20 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tabledtCubeZoom.CatEnfantColumn] = value;
+                }
+            }
+            
+            public string CatParent {
+                get {
+                    try {
+                        return ((string)(this[this.tabledtCubeZoom.CatParentColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'CatParent\' in table \'dtCubeZoom\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtCubeZoom.CatParentColumn] = value;
                 }
             }
             

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsCubeSchema.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsCubeSchema")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsCubeSchema : global::System.Data.DataSet {
         
         private dtCubeChampDataTable tabledtCubeChamp;
@@ -248,8 +240,6 @@ namespace ReflexClient.Common {
             private global::System.Data.DataColumn columnData;
             
             private global::System.Data.DataColumn columnCondensedShortName;
-            
-            private global::System.Data.DataColumn columnCriteres;
             
             private global::System.Data.DataColumn columnDeactive;
             
@@ -641,12 +631,6 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn CondensedShortNameColumn {
                 get {
                     return this.columnCondensedShortName;
-                }
-            }
-            
-            public global::System.Data.DataColumn CriteresColumn {
-                get {
-                    return this.columnCriteres;
                 }
             }
             
@@ -1567,20 +1551,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string Criteres {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtCubeChamp.CriteresColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Criteres\' in table \'dtCubeChamp\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtCubeChamp.CriteresColumn] = value;
-                }
-            }
-            
             public string Deactive {
                 get {
                     try {
@@ -1701,8 +1671,6 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnGroupName;
             
-            private global::System.Data.DataColumn columnLength;
-            
             private global::System.Data.DataColumn columnLongName;
             
             private global::System.Data.DataColumn columnParent;
@@ -1723,12 +1691,6 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn GroupNameColumn {
                 get {
                     return this.columnGroupName;
-                }
-            }
-            
-            public global::System.Data.DataColumn LengthColumn {
-                get {
-                    return this.columnLength;
                 }
             }
             
@@ -1800,7 +1762,6 @@ namespace ReflexClient.Common {
             
             internal void InitVars() {
                 this.columnGroupName = base.Columns["GroupName"];
-                this.columnLength = base.Columns["Length"];
                 this.columnLongName = base.Columns["LongName"];
                 this.columnParent = base.Columns["Parent"];
                 this.columnParentName = base.Columns["ParentName"];
@@ -1811,8 +1772,6 @@ namespace ReflexClient.Common {
             private void InitClass() {
                 this.columnGroupName = new global::System.Data.DataColumn("GroupName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnGroupName);
-                this.columnLength = new global::System.Data.DataColumn("Length", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLength);
                 this.columnLongName = new global::System.Data.DataColumn("LongName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnLongName);
                 this.columnParent = new global::System.Data.DataColumn("Parent", typeof(string), null, global::System.Data.MappingType.Element);
@@ -1861,20 +1820,6 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tabledtCubeGroupe.GroupNameColumn] = value;
-                }
-            }
-            
-            public string Length {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtCubeGroupe.LengthColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Length\' in table \'dtCubeGroupe\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtCubeGroupe.LengthColumn] = value;
                 }
             }
             
@@ -2022,8 +1967,6 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnValuesArray;
             
-            private global::System.Data.DataColumn columnNom_Table;
-            
             private dtCubeInfoRowChangeEventHandler cuc;
             
             private dtCubeInfoRowChangeEventHandler cud;
@@ -2157,12 +2100,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn Nom_TableColumn {
-                get {
-                    return this.columnNom_Table;
-                }
-            }
-            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -2221,8 +2158,6 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnSuffixeMesureERP);
                 this.columnValuesArray = new global::System.Data.DataColumn("ValuesArray", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnValuesArray);
-                this.columnNom_Table = new global::System.Data.DataColumn("Nom_Table", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnNom_Table);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -2545,20 +2480,6 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tabledtCubeInfo.ValuesArrayColumn] = value;
-                }
-            }
-            
-            public string Nom_Table {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtCubeInfo.Nom_TableColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Nom_Table\' in table \'dtCubeInfo\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtCubeInfo.Nom_TableColumn] = value;
                 }
             }
             

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsDocHeader1.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsDocHeader1")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsDocHeader1 : global::System.Data.DataSet {
         
         private crmd_doc_headerDataTable tablecrmd_doc_header;
@@ -55,10 +47,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_doc_headerDataTable : global::System.Data.TypedTableBase<crmd_doc_headerRow> {
             
-            private global::System.Data.DataColumn columnId_doc;
-            
-            private global::System.Data.DataColumn columnLength;
-            
             private global::System.Data.DataColumn columndate_creation;
             
             private global::System.Data.DataColumn columnextension_doc;
@@ -82,18 +70,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn Id_docColumn {
-                get {
-                    return this.columnId_doc;
-                }
-            }
-            
-            public global::System.Data.DataColumn LengthColumn {
-                get {
-                    return this.columnLength;
-                }
             }
             
             public global::System.Data.DataColumn date_creationColumn {
@@ -187,8 +163,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnId_doc = base.Columns["Id_doc"];
-                this.columnLength = base.Columns["Length"];
                 this.columndate_creation = base.Columns["date_creation"];
                 this.columnextension_doc = base.Columns["extension_doc"];
                 this.columnid_doc = base.Columns["id_doc"];
@@ -201,10 +175,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnId_doc = new global::System.Data.DataColumn("Id_doc", typeof(int), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnId_doc);
-                this.columnLength = new global::System.Data.DataColumn("Length", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLength);
                 this.columndate_creation = new global::System.Data.DataColumn("date_creation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columndate_creation);
                 this.columnextension_doc = new global::System.Data.DataColumn("extension_doc", typeof(string), null, global::System.Data.MappingType.Element);
@@ -248,34 +218,6 @@ namespace ReflexClient.Common {
             internal crmd_doc_headerRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmd_doc_header = ((crmd_doc_headerDataTable)(this.Table));
-            }
-            
-            public int Id_doc {
-                get {
-                    try {
-                        return ((int)(this[this.tablecrmd_doc_header.Id_docColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Id_doc\' in table \'crmd_doc_header\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_doc_header.Id_docColumn] = value;
-                }
-            }
-            
-            public string Length {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_doc_header.LengthColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Length\' in table \'crmd_doc_header\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_doc_header.LengthColumn] = value;
-                }
             }
             
             public global::System.DateTime date_creation {

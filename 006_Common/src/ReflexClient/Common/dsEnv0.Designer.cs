@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsEnv0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsEnv0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsEnv0 : global::System.Data.DataSet {
         
         private crmp_envDataTable tablecrmp_env;
@@ -55,8 +47,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_envDataTable : global::System.Data.TypedTableBase<crmp_envRow> {
             
-            private global::System.Data.DataColumn columnSelectedValueMember;
-            
             private global::System.Data.DataColumn columncod_env_consolidation;
             
             private global::System.Data.DataColumn columncod_erp;
@@ -70,12 +60,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn SelectedValueMemberColumn {
-                get {
-                    return this.columnSelectedValueMember;
-                }
             }
             
             public global::System.Data.DataColumn cod_env_consolidationColumn {
@@ -139,7 +123,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnSelectedValueMember = base.Columns["SelectedValueMember"];
                 this.columncod_env_consolidation = base.Columns["cod_env_consolidation"];
                 this.columncod_erp = base.Columns["cod_erp"];
                 this.columnid_env = base.Columns["id_env"];
@@ -147,8 +130,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnSelectedValueMember = new global::System.Data.DataColumn("SelectedValueMember", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnSelectedValueMember);
                 this.columncod_env_consolidation = new global::System.Data.DataColumn("cod_env_consolidation", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columncod_env_consolidation);
                 this.columncod_erp = new global::System.Data.DataColumn("cod_erp", typeof(string), null, global::System.Data.MappingType.Element);
@@ -182,20 +163,6 @@ namespace ReflexClient.Common {
             internal crmp_envRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmp_env = ((crmp_envDataTable)(this.Table));
-            }
-            
-            public string SelectedValueMember {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmp_env.SelectedValueMemberColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'SelectedValueMember\' in table \'crmp_env\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_env.SelectedValueMemberColumn] = value;
-                }
             }
             
             public string cod_env_consolidation {

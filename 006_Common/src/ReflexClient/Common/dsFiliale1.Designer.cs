@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsFiliale1.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsFiliale1")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsFiliale1 : global::System.Data.DataSet {
         
         private crmd_filialeDataTable tablecrmd_filiale;
@@ -55,12 +47,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_filialeDataTable : global::System.Data.TypedTableBase<crmd_filialeRow> {
             
-            private global::System.Data.DataColumn column_Id_Filiale;
-            
-            private global::System.Data.DataColumn columnfk_potentiel;
-            
-            private global::System.Data.DataColumn columni_statut_geocodage;
-            
             private global::System.Data.DataColumn columnid_filiale;
             
             private global::System.Data.DataColumn columnid_groupe;
@@ -83,37 +69,13 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnnb_societe_mere;
             
-            private global::System.Data.DataColumn columnpotentiel;
-            
             private global::System.Data.DataColumn columnpourcentage;
-            
-            private global::System.Data.DataColumn columnstatut_geocodage;
-            
-            private global::System.Data.DataColumn columntype_relation;
             
             public crmd_filialeDataTable() {
                 this.TableName = "crmd_filiale";
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn _Id_FilialeColumn {
-                get {
-                    return this.column_Id_Filiale;
-                }
-            }
-            
-            public global::System.Data.DataColumn fk_potentielColumn {
-                get {
-                    return this.columnfk_potentiel;
-                }
-            }
-            
-            public global::System.Data.DataColumn i_statut_geocodageColumn {
-                get {
-                    return this.columni_statut_geocodage;
-                }
             }
             
             public global::System.Data.DataColumn id_filialeColumn {
@@ -182,27 +144,9 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn potentielColumn {
-                get {
-                    return this.columnpotentiel;
-                }
-            }
-            
             public global::System.Data.DataColumn pourcentageColumn {
                 get {
                     return this.columnpourcentage;
-                }
-            }
-            
-            public global::System.Data.DataColumn statut_geocodageColumn {
-                get {
-                    return this.columnstatut_geocodage;
-                }
-            }
-            
-            public global::System.Data.DataColumn type_relationColumn {
-                get {
-                    return this.columntype_relation;
                 }
             }
             
@@ -243,9 +187,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.column_Id_Filiale = base.Columns["_Id_Filiale"];
-                this.columnfk_potentiel = base.Columns["fk_potentiel"];
-                this.columni_statut_geocodage = base.Columns["i_statut_geocodage"];
                 this.columnid_filiale = base.Columns["id_filiale"];
                 this.columnid_groupe = base.Columns["id_groupe"];
                 this.columnid_relation = base.Columns["id_relation"];
@@ -257,19 +198,10 @@ namespace ReflexClient.Common {
                 this.columnlib_type_relation = base.Columns["lib_type_relation"];
                 this.columnnb_societe_filiale = base.Columns["nb_societe_filiale"];
                 this.columnnb_societe_mere = base.Columns["nb_societe_mere"];
-                this.columnpotentiel = base.Columns["potentiel"];
                 this.columnpourcentage = base.Columns["pourcentage"];
-                this.columnstatut_geocodage = base.Columns["statut_geocodage"];
-                this.columntype_relation = base.Columns["type_relation"];
             }
             
             private void InitClass() {
-                this.column_Id_Filiale = new global::System.Data.DataColumn("_Id_Filiale", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.column_Id_Filiale);
-                this.columnfk_potentiel = new global::System.Data.DataColumn("fk_potentiel", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnfk_potentiel);
-                this.columni_statut_geocodage = new global::System.Data.DataColumn("i_statut_geocodage", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columni_statut_geocodage);
                 this.columnid_filiale = new global::System.Data.DataColumn("id_filiale", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_filiale);
                 this.columnid_groupe = new global::System.Data.DataColumn("id_groupe", typeof(int), null, global::System.Data.MappingType.Element);
@@ -292,14 +224,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnnb_societe_filiale);
                 this.columnnb_societe_mere = new global::System.Data.DataColumn("nb_societe_mere", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnnb_societe_mere);
-                this.columnpotentiel = new global::System.Data.DataColumn("potentiel", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnpotentiel);
                 this.columnpourcentage = new global::System.Data.DataColumn("pourcentage", typeof(decimal), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnpourcentage);
-                this.columnstatut_geocodage = new global::System.Data.DataColumn("statut_geocodage", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnstatut_geocodage);
-                this.columntype_relation = new global::System.Data.DataColumn("type_relation", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columntype_relation);
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_filiale}, true));
                 this.columnid_filiale.AllowDBNull = false;
@@ -325,48 +251,6 @@ namespace ReflexClient.Common {
             internal crmd_filialeRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmd_filiale = ((crmd_filialeDataTable)(this.Table));
-            }
-            
-            public string _Id_Filiale {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_filiale._Id_FilialeColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'_Id_Filiale\' in table \'crmd_filiale\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_filiale._Id_FilialeColumn] = value;
-                }
-            }
-            
-            public string fk_potentiel {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_filiale.fk_potentielColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'fk_potentiel\' in table \'crmd_filiale\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_filiale.fk_potentielColumn] = value;
-                }
-            }
-            
-            public string i_statut_geocodage {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_filiale.i_statut_geocodageColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'i_statut_geocodage\' in table \'crmd_filiale\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_filiale.i_statut_geocodageColumn] = value;
-                }
             }
             
             public int id_filiale {
@@ -523,20 +407,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string potentiel {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_filiale.potentielColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'potentiel\' in table \'crmd_filiale\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_filiale.potentielColumn] = value;
-                }
-            }
-            
             public decimal pourcentage {
                 get {
                     try {
@@ -548,34 +418,6 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmd_filiale.pourcentageColumn] = value;
-                }
-            }
-            
-            public string statut_geocodage {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_filiale.statut_geocodageColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'statut_geocodage\' in table \'crmd_filiale\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_filiale.statut_geocodageColumn] = value;
-                }
-            }
-            
-            public string type_relation {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_filiale.type_relationColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'type_relation\' in table \'crmd_filiale\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_filiale.type_relationColumn] = value;
                 }
             }
             

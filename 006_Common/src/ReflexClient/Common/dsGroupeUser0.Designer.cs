@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsGroupeUser0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsGroupeUser0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsGroupeUser0 : global::System.Data.DataSet {
         
         private crmp_groupe_userDataTable tablecrmp_groupe_user;
@@ -73,8 +65,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_groupe_userDataTable : global::System.Data.TypedTableBase<crmp_groupe_userRow> {
             
-            private global::System.Data.DataColumn columnChange_status_to_Added;
-            
             private global::System.Data.DataColumn columnid_groupe_user;
             
             private global::System.Data.DataColumn columnlib_groupe_user;
@@ -84,12 +74,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn Change_status_to_AddedColumn {
-                get {
-                    return this.columnChange_status_to_Added;
-                }
             }
             
             public global::System.Data.DataColumn id_groupe_userColumn {
@@ -136,14 +120,11 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnChange_status_to_Added = base.Columns["Change_status_to_Added"];
                 this.columnid_groupe_user = base.Columns["id_groupe_user"];
                 this.columnlib_groupe_user = base.Columns["lib_groupe_user"];
             }
             
             private void InitClass() {
-                this.columnChange_status_to_Added = new global::System.Data.DataColumn("Change_status_to_Added", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnChange_status_to_Added);
                 this.columnid_groupe_user = new global::System.Data.DataColumn("id_groupe_user", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_groupe_user);
                 this.columnlib_groupe_user = new global::System.Data.DataColumn("lib_groupe_user", typeof(string), null, global::System.Data.MappingType.Element);
@@ -170,20 +151,6 @@ namespace ReflexClient.Common {
             internal crmp_groupe_userRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmp_groupe_user = ((crmp_groupe_userDataTable)(this.Table));
-            }
-            
-            public string Change_status_to_Added {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmp_groupe_user.Change_status_to_AddedColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Change_status_to_Added\' in table \'crmp_groupe_user\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_groupe_user.Change_status_to_AddedColumn] = value;
-                }
             }
             
             public int id_groupe_user {

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsGroupeUser2.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsGroupeUser2")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsGroupeUser2 : global::System.Data.DataSet {
         
         private groupes_et_usersDataTable tablegroupes_et_users;
@@ -55,9 +47,9 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class groupes_et_usersDataTable : global::System.Data.TypedTableBase<groupes_et_usersRow> {
             
-            private global::System.Data.DataColumn columnId_Enreg;
+            private global::System.Data.DataColumn columnid_enreg;
             
-            private global::System.Data.DataColumn columnItem2;
+            private global::System.Data.DataColumn columnid_table;
             
             private global::System.Data.DataColumn columnlibelle;
             
@@ -72,15 +64,15 @@ namespace ReflexClient.Common {
                 this.EndInit();
             }
             
-            public global::System.Data.DataColumn Id_EnregColumn {
+            public global::System.Data.DataColumn id_enregColumn {
                 get {
-                    return this.columnId_Enreg;
+                    return this.columnid_enreg;
                 }
             }
             
-            public global::System.Data.DataColumn Item2Column {
+            public global::System.Data.DataColumn id_tableColumn {
                 get {
-                    return this.columnItem2;
+                    return this.columnid_table;
                 }
             }
             
@@ -127,6 +119,12 @@ namespace ReflexClient.Common {
                 this.Rows.Remove(row);
             }
             
+            public groupes_et_usersRow FindByid_enregid_table(int id_enreg, int id_table) {
+                return ((groupes_et_usersRow)(this.Rows.Find(new object[] {
+                            id_enreg,
+                            id_table})));
+            }
+            
             public override global::System.Data.DataTable Clone() {
                 groupes_et_usersDataTable cln = ((groupes_et_usersDataTable)(base.Clone()));
                 cln.InitVars();
@@ -138,24 +136,29 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnId_Enreg = base.Columns["Id_Enreg"];
-                this.columnItem2 = base.Columns["Item2"];
+                this.columnid_enreg = base.Columns["id_enreg"];
+                this.columnid_table = base.Columns["id_table"];
                 this.columnlibelle = base.Columns["libelle"];
                 this.columnselected = base.Columns["selected"];
                 this.columnselected_origin = base.Columns["selected_origin"];
             }
             
             private void InitClass() {
-                this.columnId_Enreg = new global::System.Data.DataColumn("Id_Enreg", typeof(int), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnId_Enreg);
-                this.columnItem2 = new global::System.Data.DataColumn("Item2", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnItem2);
+                this.columnid_enreg = new global::System.Data.DataColumn("id_enreg", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_enreg);
+                this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_table);
                 this.columnlibelle = new global::System.Data.DataColumn("libelle", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlibelle);
                 this.columnselected = new global::System.Data.DataColumn("selected", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnselected);
                 this.columnselected_origin = new global::System.Data.DataColumn("selected_origin", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnselected_origin);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnid_enreg,
+                                this.columnid_table}, true));
+                this.columnid_enreg.AllowDBNull = false;
+                this.columnid_table.AllowDBNull = false;
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -180,31 +183,31 @@ namespace ReflexClient.Common {
                 this.tablegroupes_et_users = ((groupes_et_usersDataTable)(this.Table));
             }
             
-            public int Id_Enreg {
+            public int id_enreg {
                 get {
                     try {
-                        return ((int)(this[this.tablegroupes_et_users.Id_EnregColumn]));
+                        return ((int)(this[this.tablegroupes_et_users.id_enregColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Id_Enreg\' in table \'groupes_et_users\' is DBNull.", e);
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_enreg\' in table \'groupes_et_users\' is DBNull.", e);
                     }
                 }
                 set {
-                    this[this.tablegroupes_et_users.Id_EnregColumn] = value;
+                    this[this.tablegroupes_et_users.id_enregColumn] = value;
                 }
             }
             
-            public string Item2 {
+            public int id_table {
                 get {
                     try {
-                        return ((string)(this[this.tablegroupes_et_users.Item2Column]));
+                        return ((int)(this[this.tablegroupes_et_users.id_tableColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Item2\' in table \'groupes_et_users\' is DBNull.", e);
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_table\' in table \'groupes_et_users\' is DBNull.", e);
                     }
                 }
                 set {
-                    this[this.tablegroupes_et_users.Item2Column] = value;
+                    this[this.tablegroupes_et_users.id_tableColumn] = value;
                 }
             }
             

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsListeConfig.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsListeConfig")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsListeConfig : global::System.Data.DataSet {
         
         private dtListeChampDataTable tabledtListeChamp;
@@ -112,10 +104,6 @@ namespace ReflexClient.Common {
             private global::System.Data.DataColumn columnJoinTable;
             
             private global::System.Data.DataColumn columnLongName;
-            
-            private global::System.Data.DataColumn columnMappingName;
-            
-            private global::System.Data.DataColumn columnName;
             
             private global::System.Data.DataColumn columnNum_Champ;
             
@@ -274,18 +262,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn MappingNameColumn {
-                get {
-                    return this.columnMappingName;
-                }
-            }
-            
-            public global::System.Data.DataColumn NameColumn {
-                get {
-                    return this.columnName;
-                }
-            }
-            
             public global::System.Data.DataColumn Num_ChampColumn {
                 get {
                     return this.columnNum_Champ;
@@ -433,8 +409,6 @@ namespace ReflexClient.Common {
                 this.columnJoinParent = base.Columns["JoinParent"];
                 this.columnJoinTable = base.Columns["JoinTable"];
                 this.columnLongName = base.Columns["LongName"];
-                this.columnMappingName = base.Columns["MappingName"];
-                this.columnName = base.Columns["Name"];
                 this.columnNum_Champ = base.Columns["Num_Champ"];
                 this.columnOperandA = base.Columns["OperandA"];
                 this.columnOperandB = base.Columns["OperandB"];
@@ -463,19 +437,19 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnColumnCast);
                 this.columnColumnName = new global::System.Data.DataColumn("ColumnName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnColumnName);
-                this.columnDateTimeKind = new global::System.Data.DataColumn("DateTimeKind", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                this.columnDateTimeKind = new global::System.Data.DataColumn("DateTimeKind", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnDateTimeKind);
-                this.columnDecimalDigits = new global::System.Data.DataColumn("DecimalDigits", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnDecimalDigits = new global::System.Data.DataColumn("DecimalDigits", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnDecimalDigits);
                 this.columnExpression = new global::System.Data.DataColumn("Expression", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnExpression);
                 this.columnFieldName = new global::System.Data.DataColumn("FieldName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnFieldName);
-                this.columnFilterEnabled = new global::System.Data.DataColumn("FilterEnabled", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnFilterEnabled = new global::System.Data.DataColumn("FilterEnabled", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnFilterEnabled);
                 this.columnFilterText = new global::System.Data.DataColumn("FilterText", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnFilterText);
-                this.columnGridEnabled = new global::System.Data.DataColumn("GridEnabled", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnGridEnabled = new global::System.Data.DataColumn("GridEnabled", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnGridEnabled);
                 this.columnGroupName = new global::System.Data.DataColumn("GroupName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnGroupName);
@@ -493,10 +467,6 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnJoinTable);
                 this.columnLongName = new global::System.Data.DataColumn("LongName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnLongName);
-                this.columnMappingName = new global::System.Data.DataColumn("MappingName", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnMappingName);
-                this.columnName = new global::System.Data.DataColumn("Name", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnName);
                 this.columnNum_Champ = new global::System.Data.DataColumn("Num_Champ", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnNum_Champ);
                 this.columnOperandA = new global::System.Data.DataColumn("OperandA", typeof(string), null, global::System.Data.MappingType.Element);
@@ -507,9 +477,9 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnOperat);
                 this.columnOrder = new global::System.Data.DataColumn("Order", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnOrder);
-                this.columnPickerPosition = new global::System.Data.DataColumn("PickerPosition", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnPickerPosition = new global::System.Data.DataColumn("PickerPosition", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnPickerPosition);
-                this.columnRequired = new global::System.Data.DataColumn("Required", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnRequired = new global::System.Data.DataColumn("Required", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnRequired);
                 this.columnSQLFalse = new global::System.Data.DataColumn("SQLFalse", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnSQLFalse);
@@ -517,13 +487,13 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnSQLSelect);
                 this.columnSQLTrue = new global::System.Data.DataColumn("SQLTrue", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnSQLTrue);
-                this.columnSumVisible = new global::System.Data.DataColumn("SumVisible", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnSumVisible = new global::System.Data.DataColumn("SumVisible", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnSumVisible);
                 this.columnTableAlias = new global::System.Data.DataColumn("TableAlias", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnTableAlias);
                 this.columnTyp_Generique = new global::System.Data.DataColumn("Typ_Generique", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnTyp_Generique);
-                this.columnWidth = new global::System.Data.DataColumn("Width", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnWidth = new global::System.Data.DataColumn("Width", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnWidth);
                 this.columnid_Style = new global::System.Data.DataColumn("id_Style", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_Style);
@@ -624,10 +594,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.DateTime DateTimeKind {
+            public int DateTimeKind {
                 get {
                     try {
-                        return ((global::System.DateTime)(this[this.tabledtListeChamp.DateTimeKindColumn]));
+                        return ((int)(this[this.tabledtListeChamp.DateTimeKindColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'DateTimeKind\' in table \'dtListeChamp\' is DBNull.", e);
@@ -638,10 +608,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string DecimalDigits {
+            public int DecimalDigits {
                 get {
                     try {
-                        return ((string)(this[this.tabledtListeChamp.DecimalDigitsColumn]));
+                        return ((int)(this[this.tabledtListeChamp.DecimalDigitsColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'DecimalDigits\' in table \'dtListeChamp\' is DBNull.", e);
@@ -680,10 +650,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string FilterEnabled {
+            public bool FilterEnabled {
                 get {
                     try {
-                        return ((string)(this[this.tabledtListeChamp.FilterEnabledColumn]));
+                        return ((bool)(this[this.tabledtListeChamp.FilterEnabledColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'FilterEnabled\' in table \'dtListeChamp\' is DBNull.", e);
@@ -708,10 +678,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string GridEnabled {
+            public bool GridEnabled {
                 get {
                     try {
-                        return ((string)(this[this.tabledtListeChamp.GridEnabledColumn]));
+                        return ((bool)(this[this.tabledtListeChamp.GridEnabledColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'GridEnabled\' in table \'dtListeChamp\' is DBNull.", e);
@@ -834,34 +804,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string MappingName {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtListeChamp.MappingNameColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'MappingName\' in table \'dtListeChamp\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtListeChamp.MappingNameColumn] = value;
-                }
-            }
-            
-            public string Name {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtListeChamp.NameColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Name\' in table \'dtListeChamp\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtListeChamp.NameColumn] = value;
-                }
-            }
-            
             public int Num_Champ {
                 get {
                     try {
@@ -932,10 +874,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string PickerPosition {
+            public int PickerPosition {
                 get {
                     try {
-                        return ((string)(this[this.tabledtListeChamp.PickerPositionColumn]));
+                        return ((int)(this[this.tabledtListeChamp.PickerPositionColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'PickerPosition\' in table \'dtListeChamp\' is DBNull.", e);
@@ -946,10 +888,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string Required {
+            public bool Required {
                 get {
                     try {
-                        return ((string)(this[this.tabledtListeChamp.RequiredColumn]));
+                        return ((bool)(this[this.tabledtListeChamp.RequiredColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'Required\' in table \'dtListeChamp\' is DBNull.", e);
@@ -1002,10 +944,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string SumVisible {
+            public bool SumVisible {
                 get {
                     try {
-                        return ((string)(this[this.tabledtListeChamp.SumVisibleColumn]));
+                        return ((bool)(this[this.tabledtListeChamp.SumVisibleColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'SumVisible\' in table \'dtListeChamp\' is DBNull.", e);
@@ -1044,10 +986,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string Width {
+            public int Width {
                 get {
                     try {
-                        return ((string)(this[this.tabledtListeChamp.WidthColumn]));
+                        return ((int)(this[this.tabledtListeChamp.WidthColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'Width\' in table \'dtListeChamp\' is DBNull.", e);

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsListeDoc.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsListeDoc")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsListeDoc : global::System.Data.DataSet {
         
         private crmd_xmldoc_partDataTable tablecrmd_xmldoc_part;
@@ -259,6 +251,9 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_doc);
                 this.columnlibelle_doc = new global::System.Data.DataColumn("libelle_doc", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlibelle_doc);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnid_doc}, true));
+                this.columnid_doc.AllowDBNull = false;
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsMemo0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsMemo0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsMemo0 : global::System.Data.DataSet {
         
         private crmd_memoDataTable tablecrmd_memo;
@@ -55,8 +47,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_memoDataTable : global::System.Data.TypedTableBase<crmd_memoRow> {
             
-            private global::System.Data.DataColumn columnChange_status_to_Added;
-            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columncode_couleur;
@@ -86,12 +76,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn Change_status_to_AddedColumn {
-                get {
-                    return this.columnChange_status_to_Added;
-                }
             }
             
             public global::System.Data.DataColumn annuleColumn {
@@ -198,7 +182,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnChange_status_to_Added = base.Columns["Change_status_to_Added"];
                 this.columnannule = base.Columns["annule"];
                 this.columncode_couleur = base.Columns["code_couleur"];
                 this.columndate_creation = base.Columns["date_creation"];
@@ -214,8 +197,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnChange_status_to_Added = new global::System.Data.DataColumn("Change_status_to_Added", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnChange_status_to_Added);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columncode_couleur = new global::System.Data.DataColumn("code_couleur", typeof(string), null, global::System.Data.MappingType.Element);
@@ -262,20 +243,6 @@ namespace ReflexClient.Common {
             internal crmd_memoRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmd_memo = ((crmd_memoDataTable)(this.Table));
-            }
-            
-            public string Change_status_to_Added {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_memo.Change_status_to_AddedColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Change_status_to_Added\' in table \'crmd_memo\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_memo.Change_status_to_AddedColumn] = value;
-                }
             }
             
             public bool annule {

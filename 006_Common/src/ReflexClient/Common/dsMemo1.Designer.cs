@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsMemo1.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsMemo1")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsMemo1 : global::System.Data.DataSet {
         
         private crmd_doc_headerDataTable tablecrmd_doc_header;
@@ -62,6 +54,9 @@ namespace ReflexClient.Common {
             base.Tables.Add(this.tablecrmd_doc_header);
             this.tablecrmd_memo = new crmd_memoDataTable();
             base.Tables.Add(this.tablecrmd_memo);
+            this.Relations.Add(new global::System.Data.DataRelation("crmd_memo_crmd_doc_header", new global::System.Data.DataColumn[] {
+                        this.tablecrmd_memo.id_memoColumn}, new global::System.Data.DataColumn[] {
+                        this.tablecrmd_doc_header.id_memoColumn}, false));
         }
         
         public delegate void crmd_doc_headerRowChangeEventHandler(object sender, crmd_doc_headerRowChangeEvent e);
@@ -74,6 +69,8 @@ namespace ReflexClient.Common {
         public partial class crmd_doc_headerDataTable : global::System.Data.TypedTableBase<crmd_doc_headerRow> {
             
             private global::System.Data.DataColumn columnid_doc;
+            
+            private global::System.Data.DataColumn columnid_memo;
             
             private global::System.Data.DataColumn columnnom_fichier;
             
@@ -89,6 +86,12 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn id_docColumn {
                 get {
                     return this.columnid_doc;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_memoColumn {
+                get {
+                    return this.columnid_memo;
                 }
             }
             
@@ -142,6 +145,7 @@ namespace ReflexClient.Common {
             
             internal void InitVars() {
                 this.columnid_doc = base.Columns["id_doc"];
+                this.columnid_memo = base.Columns["id_memo"];
                 this.columnnom_fichier = base.Columns["nom_fichier"];
                 this.columntaille_zip_body = base.Columns["taille_zip_body"];
             }
@@ -149,6 +153,8 @@ namespace ReflexClient.Common {
             private void InitClass() {
                 this.columnid_doc = new global::System.Data.DataColumn("id_doc", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_doc);
+                this.columnid_memo = new global::System.Data.DataColumn("id_memo", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_memo);
                 this.columnnom_fichier = new global::System.Data.DataColumn("nom_fichier", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnnom_fichier);
                 this.columntaille_zip_body = new global::System.Data.DataColumn("taille_zip_body", typeof(string), null, global::System.Data.MappingType.Element);
@@ -194,6 +200,20 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public int id_memo {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_doc_header.id_memoColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_memo\' in table \'crmd_doc_header\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_doc_header.id_memoColumn] = value;
+                }
+            }
+            
             public string nom_fichier {
                 get {
                     try {
@@ -219,6 +239,12 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmd_doc_header.taille_zip_bodyColumn] = value;
+                }
+            }
+            
+            public crmd_memoRow crmd_memoRow {
+                get {
+                    return ((crmd_memoRow)(this.GetParentRow(this.Table.ParentRelations["crmd_memo_crmd_doc_header"])));
                 }
             }
             
@@ -320,6 +346,9 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_memo);
                 this.columntitre = new global::System.Data.DataColumn("titre", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columntitre);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnid_memo}, true));
+                this.columnid_memo.AllowDBNull = false;
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -370,6 +399,10 @@ namespace ReflexClient.Common {
                 set {
                     this[this.tablecrmd_memo.titreColumn] = value;
                 }
+            }
+            
+            public crmd_doc_headerRow[] Getcrmd_doc_headerRows() {
+                return ((crmd_doc_headerRow[])(base.GetChildRows(this.Table.ChildRelations["crmd_memo_crmd_doc_header"])));
             }
             
         }

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsMesureConfig.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsMesureConfig")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsMesureConfig : global::System.Data.DataSet {
         
         private dtGroupeDataTable tabledtGroupe;
@@ -203,6 +195,9 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnRacineCle);
                 this.columnStandard = new global::System.Data.DataColumn("Standard", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnStandard);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnGroupName}, true));
+                this.columnGroupName.AllowDBNull = false;
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -425,12 +420,6 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnExternal;
             
-            private global::System.Data.DataColumn columnSetFieldName_Mesure_Agregee;
-            
-            private global::System.Data.DataColumn columnSetFieldName_Mesure_Calc;
-            
-            private global::System.Data.DataColumn columnSetFieldName_Mesure_ERP;
-            
             private dtMesureRowChangeEventHandler cxa;
             
             private dtMesureRowChangeEventHandler cxb;
@@ -598,24 +587,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn SetFieldName_Mesure_AgregeeColumn {
-                get {
-                    return this.columnSetFieldName_Mesure_Agregee;
-                }
-            }
-            
-            public global::System.Data.DataColumn SetFieldName_Mesure_CalcColumn {
-                get {
-                    return this.columnSetFieldName_Mesure_Calc;
-                }
-            }
-            
-            public global::System.Data.DataColumn SetFieldName_Mesure_ERPColumn {
-                get {
-                    return this.columnSetFieldName_Mesure_ERP;
-                }
-            }
-            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -686,12 +657,6 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnConfidentiel);
                 this.columnExternal = new global::System.Data.DataColumn("External", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnExternal);
-                this.columnSetFieldName_Mesure_Agregee = new global::System.Data.DataColumn("SetFieldName_Mesure_Agregee", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnSetFieldName_Mesure_Agregee);
-                this.columnSetFieldName_Mesure_Calc = new global::System.Data.DataColumn("SetFieldName_Mesure_Calc", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnSetFieldName_Mesure_Calc);
-                this.columnSetFieldName_Mesure_ERP = new global::System.Data.DataColumn("SetFieldName_Mesure_ERP", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnSetFieldName_Mesure_ERP);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -1091,48 +1056,6 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tabledtMesure.ExternalColumn] = value;
-                }
-            }
-            
-            public string SetFieldName_Mesure_Agregee {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtMesure.SetFieldName_Mesure_AgregeeColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'SetFieldName_Mesure_Agregee\' in table \'dtMesure\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtMesure.SetFieldName_Mesure_AgregeeColumn] = value;
-                }
-            }
-            
-            public string SetFieldName_Mesure_Calc {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtMesure.SetFieldName_Mesure_CalcColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'SetFieldName_Mesure_Calc\' in table \'dtMesure\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtMesure.SetFieldName_Mesure_CalcColumn] = value;
-                }
-            }
-            
-            public string SetFieldName_Mesure_ERP {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtMesure.SetFieldName_Mesure_ERPColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'SetFieldName_Mesure_ERP\' in table \'dtMesure\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtMesure.SetFieldName_Mesure_ERPColumn] = value;
                 }
             }
             

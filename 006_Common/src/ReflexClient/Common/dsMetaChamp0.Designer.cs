@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsMetaChamp0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsMetaChamp0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsMetaChamp0 : global::System.Data.DataSet {
         
         private crmp_meta_champDataTable tablecrmp_meta_champ;
@@ -55,10 +47,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_meta_champDataTable : global::System.Data.TypedTableBase<crmp_meta_champRow> {
             
-            private global::System.Data.DataColumn columnGet_ColumnName_Champ;
-            
-            private global::System.Data.DataColumn columnGet_Num_Bloc;
-            
             private global::System.Data.DataColumn columnRow;
             
             private global::System.Data.DataColumn columnactif;
@@ -92,18 +80,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn Get_ColumnName_ChampColumn {
-                get {
-                    return this.columnGet_ColumnName_Champ;
-                }
-            }
-            
-            public global::System.Data.DataColumn Get_Num_BlocColumn {
-                get {
-                    return this.columnGet_Num_Bloc;
-                }
             }
             
             public global::System.Data.DataColumn RowColumn {
@@ -222,8 +198,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnGet_ColumnName_Champ = base.Columns["Get_ColumnName_Champ"];
-                this.columnGet_Num_Bloc = base.Columns["Get_Num_Bloc"];
                 this.columnRow = base.Columns["Row"];
                 this.columnactif = base.Columns["actif"];
                 this.columncod_couleur = base.Columns["cod_couleur"];
@@ -241,10 +215,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnGet_ColumnName_Champ = new global::System.Data.DataColumn("Get_ColumnName_Champ", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnGet_ColumnName_Champ);
-                this.columnGet_Num_Bloc = new global::System.Data.DataColumn("Get_Num_Bloc", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnGet_Num_Bloc);
                 this.columnRow = new global::System.Data.DataColumn("Row", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnRow);
                 this.columnactif = new global::System.Data.DataColumn("actif", typeof(bool), null, global::System.Data.MappingType.Element);
@@ -295,34 +265,6 @@ namespace ReflexClient.Common {
             internal crmp_meta_champRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmp_meta_champ = ((crmp_meta_champDataTable)(this.Table));
-            }
-            
-            public string Get_ColumnName_Champ {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmp_meta_champ.Get_ColumnName_ChampColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Get_ColumnName_Champ\' in table \'crmp_meta_champ\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_meta_champ.Get_ColumnName_ChampColumn] = value;
-                }
-            }
-            
-            public string Get_Num_Bloc {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmp_meta_champ.Get_Num_BlocColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Get_Num_Bloc\' in table \'crmp_meta_champ\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_meta_champ.Get_Num_BlocColumn] = value;
-                }
             }
             
             public string Row {

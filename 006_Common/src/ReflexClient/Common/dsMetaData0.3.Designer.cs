@@ -49,12 +49,6 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnData;
             
-            private global::System.Data.DataColumn columnGet_Valeur_Champ;
-            
-            private global::System.Data.DataColumn columnNum_Bloc;
-            
-            private global::System.Data.DataColumn columnSet_Valeur_Champ;
-            
             public crmd_meta_dataDataTable() {
                 this.TableName = "crmd_meta_data";
                 this.BeginInit();
@@ -698,24 +692,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn Get_Valeur_ChampColumn {
-                get {
-                    return this.columnGet_Valeur_Champ;
-                }
-            }
-            
-            public global::System.Data.DataColumn Num_BlocColumn {
-                get {
-                    return this.columnNum_Bloc;
-                }
-            }
-            
-            public global::System.Data.DataColumn Set_Valeur_ChampColumn {
-                get {
-                    return this.columnSet_Valeur_Champ;
-                }
-            }
-            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -825,10 +801,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public byte num_bloc_centaine {
+            public int num_bloc_centaine {
                 get {
                     try {
-                        return ((byte)(this[this.tablecrmd_meta_data.num_bloc_centaineColumn]));
+                        return ((int)(this[this.tablecrmd_meta_data.num_bloc_centaineColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'num_bloc_centaine\' in table \'crmd_meta_data\' is DBNull.", e);
@@ -2250,48 +2226,6 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmd_meta_data.val_champ_100Column] = value;
-                }
-            }
-            
-            public string Get_Valeur_Champ {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_meta_data.Get_Valeur_ChampColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Get_Valeur_Champ\' in table \'crmd_meta_data\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_meta_data.Get_Valeur_ChampColumn] = value;
-                }
-            }
-            
-            public int Num_Bloc {
-                get {
-                    try {
-                        return ((int)(this[this.tablecrmd_meta_data.Num_BlocColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Num_Bloc\' in table \'crmd_meta_data\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_meta_data.Num_BlocColumn] = value;
-                }
-            }
-            
-            public string Set_Valeur_Champ {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_meta_data.Set_Valeur_ChampColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Set_Valeur_Champ\' in table \'crmd_meta_data\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_meta_data.Set_Valeur_ChampColumn] = value;
                 }
             }
             

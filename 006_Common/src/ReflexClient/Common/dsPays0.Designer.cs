@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsPays0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsPays0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsPays0 : global::System.Data.DataSet {
         
         private crmp_paysDataTable tablecrmp_pays;
@@ -55,6 +47,8 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_paysDataTable : global::System.Data.TypedTableBase<crmp_paysRow> {
             
+            private global::System.Data.DataColumn columncod_pays;
+            
             private global::System.Data.DataColumn columnlib_pays;
             
             public crmp_paysDataTable() {
@@ -62,6 +56,12 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
+            }
+            
+            public global::System.Data.DataColumn cod_paysColumn {
+                get {
+                    return this.columncod_pays;
+                }
             }
             
             public global::System.Data.DataColumn lib_paysColumn {
@@ -91,6 +91,11 @@ namespace ReflexClient.Common {
                 return ((crmp_paysRow)(this.NewRow()));
             }
             
+            public crmp_paysRow FindBycod_pays(string cod_pays) {
+                return ((crmp_paysRow)(this.Rows.Find(new object[] {
+                            cod_pays})));
+            }
+            
             public override global::System.Data.DataTable Clone() {
                 crmp_paysDataTable cln = ((crmp_paysDataTable)(base.Clone()));
                 cln.InitVars();
@@ -102,12 +107,18 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columncod_pays = base.Columns["cod_pays"];
                 this.columnlib_pays = base.Columns["lib_pays"];
             }
             
             private void InitClass() {
+                this.columncod_pays = new global::System.Data.DataColumn("cod_pays", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columncod_pays);
                 this.columnlib_pays = new global::System.Data.DataColumn("lib_pays", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlib_pays);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columncod_pays}, true));
+                this.columncod_pays.AllowDBNull = false;
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -130,6 +141,20 @@ namespace ReflexClient.Common {
             internal crmp_paysRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmp_pays = ((crmp_paysDataTable)(this.Table));
+            }
+            
+            public string cod_pays {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_pays.cod_paysColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'cod_pays\' in table \'crmp_pays\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_pays.cod_paysColumn] = value;
+                }
             }
             
             public string lib_pays {

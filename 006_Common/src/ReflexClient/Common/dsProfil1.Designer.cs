@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsProfil1.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsProfil1")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsProfil1 : global::System.Data.DataSet {
         
         private crmp_profilDataTable tablecrmp_profil;
@@ -126,6 +118,12 @@ namespace ReflexClient.Common {
             base.Tables.Add(this.tabledata_Table);
             this.tabledata_Type_Relation = new data_Type_RelationDataTable();
             base.Tables.Add(this.tabledata_Type_Relation);
+            this.Relations.Add(new global::System.Data.DataRelation("crmp_profil_crmp_profil_champ", new global::System.Data.DataColumn[] {
+                        this.tablecrmp_profil.id_profilColumn}, new global::System.Data.DataColumn[] {
+                        this.tablecrmp_profil_champ.id_profilColumn}, false));
+            this.Relations.Add(new global::System.Data.DataRelation("crmp_profil_crmp_profil_regis", new global::System.Data.DataColumn[] {
+                        this.tablecrmp_profil.id_profilColumn}, new global::System.Data.DataColumn[] {
+                        this.tablecrmp_profil_regis.id_profilColumn}, false));
         }
         
         public delegate void crmp_profilRowChangeEventHandler(object sender, crmp_profilRowChangeEvent e);
@@ -147,8 +145,6 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnactif;
             
-            private global::System.Data.DataColumn columndrUser;
-            
             private global::System.Data.DataColumn columnid_profil;
             
             private global::System.Data.DataColumn columnlib_profil;
@@ -163,12 +159,6 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn actifColumn {
                 get {
                     return this.columnactif;
-                }
-            }
-            
-            public global::System.Data.DataColumn drUserColumn {
-                get {
-                    return this.columndrUser;
                 }
             }
             
@@ -222,7 +212,6 @@ namespace ReflexClient.Common {
             
             internal void InitVars() {
                 this.columnactif = base.Columns["actif"];
-                this.columndrUser = base.Columns["drUser"];
                 this.columnid_profil = base.Columns["id_profil"];
                 this.columnlib_profil = base.Columns["lib_profil"];
             }
@@ -230,8 +219,6 @@ namespace ReflexClient.Common {
             private void InitClass() {
                 this.columnactif = new global::System.Data.DataColumn("actif", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnactif);
-                this.columndrUser = new global::System.Data.DataColumn("drUser", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columndrUser);
                 this.columnid_profil = new global::System.Data.DataColumn("id_profil", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_profil);
                 this.columnlib_profil = new global::System.Data.DataColumn("lib_profil", typeof(string), null, global::System.Data.MappingType.Element);
@@ -277,20 +264,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string drUser {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmp_profil.drUserColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'drUser\' in table \'crmp_profil\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_profil.drUserColumn] = value;
-                }
-            }
-            
             public int id_profil {
                 get {
                     try {
@@ -317,6 +290,14 @@ namespace ReflexClient.Common {
                 set {
                     this[this.tablecrmp_profil.lib_profilColumn] = value;
                 }
+            }
+            
+            public crmp_profil_champRow[] Getcrmp_profil_champRows() {
+                return ((crmp_profil_champRow[])(base.GetChildRows(this.Table.ChildRelations["crmp_profil_crmp_profil_champ"])));
+            }
+            
+            public crmp_profil_regisRow[] Getcrmp_profil_regisRows() {
+                return ((crmp_profil_regisRow[])(base.GetChildRows(this.Table.ChildRelations["crmp_profil_crmp_profil_regis"])));
             }
             
         }
@@ -353,11 +334,7 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_profil_champDataTable : global::System.Data.TypedTableBase<crmp_profil_champRow> {
             
-            private global::System.Data.DataColumn columnInitialise;
-            
             private global::System.Data.DataColumn columnInvisible;
-            
-            private global::System.Data.DataColumn columnLength;
             
             private global::System.Data.DataColumn columnhabilitation;
             
@@ -378,21 +355,9 @@ namespace ReflexClient.Common {
                 this.EndInit();
             }
             
-            public global::System.Data.DataColumn InitialiseColumn {
-                get {
-                    return this.columnInitialise;
-                }
-            }
-            
             public global::System.Data.DataColumn InvisibleColumn {
                 get {
                     return this.columnInvisible;
-                }
-            }
-            
-            public global::System.Data.DataColumn LengthColumn {
-                get {
-                    return this.columnLength;
                 }
             }
             
@@ -469,9 +434,7 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnInitialise = base.Columns["Initialise"];
                 this.columnInvisible = base.Columns["Invisible"];
-                this.columnLength = base.Columns["Length"];
                 this.columnhabilitation = base.Columns["habilitation"];
                 this.columnid_profil = base.Columns["id_profil"];
                 this.columnid_profil_champ = base.Columns["id_profil_champ"];
@@ -481,13 +444,9 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnInitialise = new global::System.Data.DataColumn("Initialise", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnInitialise);
-                this.columnInvisible = new global::System.Data.DataColumn("Invisible", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnInvisible = new global::System.Data.DataColumn("Invisible", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnInvisible);
-                this.columnLength = new global::System.Data.DataColumn("Length", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLength);
-                this.columnhabilitation = new global::System.Data.DataColumn("habilitation", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnhabilitation = new global::System.Data.DataColumn("habilitation", typeof(byte), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnhabilitation);
                 this.columnid_profil = new global::System.Data.DataColumn("id_profil", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_profil);
@@ -526,24 +485,10 @@ namespace ReflexClient.Common {
                 this.tablecrmp_profil_champ = ((crmp_profil_champDataTable)(this.Table));
             }
             
-            public string Initialise {
+            public bool Invisible {
                 get {
                     try {
-                        return ((string)(this[this.tablecrmp_profil_champ.InitialiseColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Initialise\' in table \'crmp_profil_champ\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_profil_champ.InitialiseColumn] = value;
-                }
-            }
-            
-            public string Invisible {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmp_profil_champ.InvisibleColumn]));
+                        return ((bool)(this[this.tablecrmp_profil_champ.InvisibleColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'Invisible\' in table \'crmp_profil_champ\' is DBNull.", e);
@@ -554,24 +499,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string Length {
+            public byte habilitation {
                 get {
                     try {
-                        return ((string)(this[this.tablecrmp_profil_champ.LengthColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Length\' in table \'crmp_profil_champ\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_profil_champ.LengthColumn] = value;
-                }
-            }
-            
-            public string habilitation {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmp_profil_champ.habilitationColumn]));
+                        return ((byte)(this[this.tablecrmp_profil_champ.habilitationColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'habilitation\' in table \'crmp_profil_champ\' is DBNull.", e);
@@ -649,6 +580,12 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmp_profil_champ.num_champColumn] = value;
+                }
+            }
+            
+            public crmp_profilRow crmp_profilRow {
+                get {
+                    return ((crmp_profilRow)(this.GetParentRow(this.Table.ParentRelations["crmp_profil_crmp_profil_champ"])));
                 }
             }
             
@@ -770,7 +707,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_profil);
                 this.columnid_profil_regis = new global::System.Data.DataColumn("id_profil_regis", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_profil_regis);
-                this.columnvaleur = new global::System.Data.DataColumn("valeur", typeof(decimal), null, global::System.Data.MappingType.Element);
+                this.columnvaleur = new global::System.Data.DataColumn("valeur", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnvaleur);
             }
             
@@ -838,10 +775,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public decimal valeur {
+            public string valeur {
                 get {
                     try {
-                        return ((decimal)(this[this.tablecrmp_profil_regis.valeurColumn]));
+                        return ((string)(this[this.tablecrmp_profil_regis.valeurColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'valeur\' in table \'crmp_profil_regis\' is DBNull.", e);
@@ -849,6 +786,12 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmp_profil_regis.valeurColumn] = value;
+                }
+            }
+            
+            public crmp_profilRow crmp_profilRow {
+                get {
+                    return ((crmp_profilRow)(this.GetParentRow(this.Table.ParentRelations["crmp_profil_crmp_profil_regis"])));
                 }
             }
             

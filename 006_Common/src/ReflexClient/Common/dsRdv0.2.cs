@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsRdv0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsRdv0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsRdv0 : global::System.Data.DataSet {
         
         private complementDataTable tablecomplement;
@@ -321,8 +313,6 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnData;
             
-            private global::System.Data.DataColumn columnChange_status_to_Added;
-            
             private crmd_rdvRowChangeEventHandler da;
             
             private crmd_rdvRowChangeEventHandler cz;
@@ -573,12 +563,6 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn DataColumn {
                 get {
                     return this.columnData;
-                }
-            }
-            
-            public global::System.Data.DataColumn Change_status_to_AddedColumn {
-                get {
-                    return this.columnChange_status_to_Added;
                 }
             }
             
@@ -1188,20 +1172,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string Change_status_to_Added {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_rdv.Change_status_to_AddedColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Change_status_to_Added\' in table \'crmd_rdv\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_rdv.Change_status_to_AddedColumn] = value;
-                }
-            }
-            
             public bool Isdate_prevue_occurrenceNull() {
                 return this.IsNull(this.tablecrmd_rdv.date_prevue_occurrenceColumn);
             }
@@ -1244,11 +1214,11 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_rdv_participDataTable : global::System.Data.TypedTableBase<crmd_rdv_participRow> {
             
-            private global::System.Data.DataColumn column_rowRdv;
-            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columnemail;
+            
+            private global::System.Data.DataColumn columnid_env;
             
             private global::System.Data.DataColumn columnid_rdv;
             
@@ -1265,12 +1235,6 @@ namespace ReflexClient.Common {
                 this.EndInit();
             }
             
-            public global::System.Data.DataColumn _rowRdvColumn {
-                get {
-                    return this.column_rowRdv;
-                }
-            }
-            
             public global::System.Data.DataColumn annuleColumn {
                 get {
                     return this.columnannule;
@@ -1280,6 +1244,12 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn emailColumn {
                 get {
                     return this.columnemail;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
                 }
             }
             
@@ -1344,9 +1314,9 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.column_rowRdv = base.Columns["_rowRdv"];
                 this.columnannule = base.Columns["annule"];
                 this.columnemail = base.Columns["email"];
+                this.columnid_env = base.Columns["id_env"];
                 this.columnid_rdv = base.Columns["id_rdv"];
                 this.columnid_rdv_particip = base.Columns["id_rdv_particip"];
                 this.columnid_user = base.Columns["id_user"];
@@ -1354,12 +1324,12 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.column_rowRdv = new global::System.Data.DataColumn("_rowRdv", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.column_rowRdv);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columnemail = new global::System.Data.DataColumn("email", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnemail);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
                 this.columnid_rdv = new global::System.Data.DataColumn("id_rdv", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_rdv);
                 this.columnid_rdv_particip = new global::System.Data.DataColumn("id_rdv_particip", typeof(int), null, global::System.Data.MappingType.Element);
@@ -1395,20 +1365,6 @@ namespace ReflexClient.Common {
                 this.tablecrmd_rdv_particip = ((crmd_rdv_participDataTable)(this.Table));
             }
             
-            public string _rowRdv {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_rdv_particip._rowRdvColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'_rowRdv\' in table \'crmd_rdv_particip\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_rdv_particip._rowRdvColumn] = value;
-                }
-            }
-            
             public bool annule {
                 get {
                     try {
@@ -1434,6 +1390,20 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmd_rdv_particip.emailColumn] = value;
+                }
+            }
+            
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_rdv_particip.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_rdv_particip\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_rdv_particip.id_envColumn] = value;
                 }
             }
             

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsRegistre0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsRegistre0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsRegistre0 : global::System.Data.DataSet {
         
         private CommandTextDataTable tableCommandText;
@@ -327,27 +319,11 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class ReadKeyDataTable : global::System.Data.TypedTableBase<ReadKeyRow> {
             
-            private global::System.Data.DataColumn columnCube_LongName;
-            
-            private global::System.Data.DataColumn columnRacineCle;
-            
             public ReadKeyDataTable() {
                 this.TableName = "ReadKey";
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn Cube_LongNameColumn {
-                get {
-                    return this.columnCube_LongName;
-                }
-            }
-            
-            public global::System.Data.DataColumn RacineCleColumn {
-                get {
-                    return this.columnRacineCle;
-                }
             }
             
             [global::System.ComponentModel.Browsable(false)]
@@ -382,15 +358,9 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnCube_LongName = base.Columns["Cube_LongName"];
-                this.columnRacineCle = base.Columns["RacineCle"];
             }
             
             private void InitClass() {
-                this.columnCube_LongName = new global::System.Data.DataColumn("Cube_LongName", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnCube_LongName);
-                this.columnRacineCle = new global::System.Data.DataColumn("RacineCle", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnRacineCle);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -413,34 +383,6 @@ namespace ReflexClient.Common {
             internal ReadKeyRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tableReadKey = ((ReadKeyDataTable)(this.Table));
-            }
-            
-            public string Cube_LongName {
-                get {
-                    try {
-                        return ((string)(this[this.tableReadKey.Cube_LongNameColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Cube_LongName\' in table \'ReadKey\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tableReadKey.Cube_LongNameColumn] = value;
-                }
-            }
-            
-            public string RacineCle {
-                get {
-                    try {
-                        return ((string)(this[this.tableReadKey.RacineCleColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'RacineCle\' in table \'ReadKey\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tableReadKey.RacineCleColumn] = value;
-                }
             }
             
         }
@@ -577,8 +519,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crms_registreDataTable : global::System.Data.TypedTableBase<crms_registreRow> {
             
-            private global::System.Data.DataColumn columnLength;
-            
             private global::System.Data.DataColumn columncle;
             
             private global::System.Data.DataColumn columnvaleur;
@@ -588,12 +528,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn LengthColumn {
-                get {
-                    return this.columnLength;
-                }
             }
             
             public global::System.Data.DataColumn cleColumn {
@@ -645,14 +579,11 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnLength = base.Columns["Length"];
                 this.columncle = base.Columns["cle"];
                 this.columnvaleur = base.Columns["valeur"];
             }
             
             private void InitClass() {
-                this.columnLength = new global::System.Data.DataColumn("Length", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLength);
                 this.columncle = new global::System.Data.DataColumn("cle", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columncle);
                 this.columnvaleur = new global::System.Data.DataColumn("valeur", typeof(decimal), null, global::System.Data.MappingType.Element);
@@ -682,20 +613,6 @@ namespace ReflexClient.Common {
             internal crms_registreRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrms_registre = ((crms_registreDataTable)(this.Table));
-            }
-            
-            public string Length {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrms_registre.LengthColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Length\' in table \'crms_registre\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrms_registre.LengthColumn] = value;
-                }
             }
             
             public string cle {

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsRestriction0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsRestriction0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsRestriction0 : global::System.Data.DataSet {
         
         private crmp_restrictionDataTable tablecrmp_restriction;
@@ -55,13 +47,7 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_restrictionDataTable : global::System.Data.TypedTableBase<crmp_restrictionRow> {
             
-            private global::System.Data.DataColumn columnChange_status_to_Added;
-            
             private global::System.Data.DataColumn columnactif;
-            
-            private global::System.Data.DataColumn columnid_rest_etablis;
-            
-            private global::System.Data.DataColumn columnid_rest_societe;
             
             private global::System.Data.DataColumn columnid_restriction;
             
@@ -78,27 +64,9 @@ namespace ReflexClient.Common {
                 this.EndInit();
             }
             
-            public global::System.Data.DataColumn Change_status_to_AddedColumn {
-                get {
-                    return this.columnChange_status_to_Added;
-                }
-            }
-            
             public global::System.Data.DataColumn actifColumn {
                 get {
                     return this.columnactif;
-                }
-            }
-            
-            public global::System.Data.DataColumn id_rest_etablisColumn {
-                get {
-                    return this.columnid_rest_etablis;
-                }
-            }
-            
-            public global::System.Data.DataColumn id_rest_societeColumn {
-                get {
-                    return this.columnid_rest_societe;
                 }
             }
             
@@ -163,10 +131,7 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnChange_status_to_Added = base.Columns["Change_status_to_Added"];
                 this.columnactif = base.Columns["actif"];
-                this.columnid_rest_etablis = base.Columns["id_rest_etablis"];
-                this.columnid_rest_societe = base.Columns["id_rest_societe"];
                 this.columnid_restriction = base.Columns["id_restriction"];
                 this.columnlib_restriction = base.Columns["lib_restriction"];
                 this.columnrequete_sql = base.Columns["requete_sql"];
@@ -174,14 +139,8 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnChange_status_to_Added = new global::System.Data.DataColumn("Change_status_to_Added", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnChange_status_to_Added);
                 this.columnactif = new global::System.Data.DataColumn("actif", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnactif);
-                this.columnid_rest_etablis = new global::System.Data.DataColumn("id_rest_etablis", typeof(int), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnid_rest_etablis);
-                this.columnid_rest_societe = new global::System.Data.DataColumn("id_rest_societe", typeof(int), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnid_rest_societe);
                 this.columnid_restriction = new global::System.Data.DataColumn("id_restriction", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_restriction);
                 this.columnlib_restriction = new global::System.Data.DataColumn("lib_restriction", typeof(string), null, global::System.Data.MappingType.Element);
@@ -217,20 +176,6 @@ namespace ReflexClient.Common {
                 this.tablecrmp_restriction = ((crmp_restrictionDataTable)(this.Table));
             }
             
-            public string Change_status_to_Added {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmp_restriction.Change_status_to_AddedColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Change_status_to_Added\' in table \'crmp_restriction\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_restriction.Change_status_to_AddedColumn] = value;
-                }
-            }
-            
             public bool actif {
                 get {
                     try {
@@ -242,34 +187,6 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmp_restriction.actifColumn] = value;
-                }
-            }
-            
-            public int id_rest_etablis {
-                get {
-                    try {
-                        return ((int)(this[this.tablecrmp_restriction.id_rest_etablisColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'id_rest_etablis\' in table \'crmp_restriction\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_restriction.id_rest_etablisColumn] = value;
-                }
-            }
-            
-            public int id_rest_societe {
-                get {
-                    try {
-                        return ((int)(this[this.tablecrmp_restriction.id_rest_societeColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'id_rest_societe\' in table \'crmp_restriction\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_restriction.id_rest_societeColumn] = value;
                 }
             }
             

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsSectGeo0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsSectGeo0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsSectGeo0 : global::System.Data.DataSet {
         
         private crmp_sect_geoDataTable tablecrmp_sect_geo;
@@ -55,6 +47,8 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_sect_geoDataTable : global::System.Data.TypedTableBase<crmp_sect_geoRow> {
             
+            private global::System.Data.DataColumn columnid_sect_geo;
+            
             private global::System.Data.DataColumn columnlib_sect_geo;
             
             public crmp_sect_geoDataTable() {
@@ -62,6 +56,12 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
+            }
+            
+            public global::System.Data.DataColumn id_sect_geoColumn {
+                get {
+                    return this.columnid_sect_geo;
+                }
             }
             
             public global::System.Data.DataColumn lib_sect_geoColumn {
@@ -91,6 +91,11 @@ namespace ReflexClient.Common {
                 return ((crmp_sect_geoRow)(this.NewRow()));
             }
             
+            public crmp_sect_geoRow FindByid_sect_geo(int id_sect_geo) {
+                return ((crmp_sect_geoRow)(this.Rows.Find(new object[] {
+                            id_sect_geo})));
+            }
+            
             public override global::System.Data.DataTable Clone() {
                 crmp_sect_geoDataTable cln = ((crmp_sect_geoDataTable)(base.Clone()));
                 cln.InitVars();
@@ -102,12 +107,18 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_sect_geo = base.Columns["id_sect_geo"];
                 this.columnlib_sect_geo = base.Columns["lib_sect_geo"];
             }
             
             private void InitClass() {
+                this.columnid_sect_geo = new global::System.Data.DataColumn("id_sect_geo", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_sect_geo);
                 this.columnlib_sect_geo = new global::System.Data.DataColumn("lib_sect_geo", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlib_sect_geo);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnid_sect_geo}, true));
+                this.columnid_sect_geo.AllowDBNull = false;
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -130,6 +141,20 @@ namespace ReflexClient.Common {
             internal crmp_sect_geoRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmp_sect_geo = ((crmp_sect_geoDataTable)(this.Table));
+            }
+            
+            public int id_sect_geo {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_sect_geo.id_sect_geoColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_sect_geo\' in table \'crmp_sect_geo\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_sect_geo.id_sect_geoColumn] = value;
+                }
             }
             
             public string lib_sect_geo {

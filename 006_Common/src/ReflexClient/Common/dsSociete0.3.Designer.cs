@@ -217,8 +217,6 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnData;
             
-            private global::System.Data.DataColumn columncrmd_societe;
-            
             public event crmd_societeRowChangeEventHandler crmd_societeRowChanging;
             
             public event crmd_societeRowChangeEventHandler crmd_societeRowChanged;
@@ -653,12 +651,6 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn favoriColumn {
                 get {
                     return this.columnfavori;
-                }
-            }
-            
-            public global::System.Data.DataColumn crmd_societeColumn {
-                get {
-                    return this.columncrmd_societe;
                 }
             }
             
@@ -1699,20 +1691,6 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmd_societe.favoriColumn] = value;
-                }
-            }
-            
-            public string crmd_societe {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_societe.crmd_societeColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'crmd_societe\' in table \'crmd_societe\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_societe.crmd_societeColumn] = value;
                 }
             }
             

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsSociete1.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsSociete1")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsSociete1 : global::System.Data.DataSet {
         
         private crmd_societeDataTable tablecrmd_societe;
@@ -55,8 +47,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_societeDataTable : global::System.Data.TypedTableBase<crmd_societeRow> {
             
-            private global::System.Data.DataColumn columnRow_DetailSociete;
-            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columncod_pays;
@@ -78,10 +68,6 @@ namespace ReflexClient.Common {
             private global::System.Data.DataColumn columnid_groupe;
             
             private global::System.Data.DataColumn columnid_societe;
-            
-            private global::System.Data.DataColumn columnid_societe_filiale;
-            
-            private global::System.Data.DataColumn columnid_societe_mere;
             
             private global::System.Data.DataColumn columnid_type_relation;
             
@@ -110,12 +96,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn Row_DetailSocieteColumn {
-                get {
-                    return this.columnRow_DetailSociete;
-                }
             }
             
             public global::System.Data.DataColumn annuleColumn {
@@ -181,18 +161,6 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn id_societeColumn {
                 get {
                     return this.columnid_societe;
-                }
-            }
-            
-            public global::System.Data.DataColumn id_societe_filialeColumn {
-                get {
-                    return this.columnid_societe_filiale;
-                }
-            }
-            
-            public global::System.Data.DataColumn id_societe_mereColumn {
-                get {
-                    return this.columnid_societe_mere;
                 }
             }
             
@@ -299,7 +267,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnRow_DetailSociete = base.Columns["Row_DetailSociete"];
                 this.columnannule = base.Columns["annule"];
                 this.columncod_pays = base.Columns["cod_pays"];
                 this.columnfavori = base.Columns["favori"];
@@ -311,8 +278,6 @@ namespace ReflexClient.Common {
                 this.columnid_commercial_3 = base.Columns["id_commercial_3"];
                 this.columnid_groupe = base.Columns["id_groupe"];
                 this.columnid_societe = base.Columns["id_societe"];
-                this.columnid_societe_filiale = base.Columns["id_societe_filiale"];
-                this.columnid_societe_mere = base.Columns["id_societe_mere"];
                 this.columnid_type_relation = base.Columns["id_type_relation"];
                 this.columnlib_categorie = base.Columns["lib_categorie"];
                 this.columnlib_commercial = base.Columns["lib_commercial"];
@@ -327,8 +292,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnRow_DetailSociete = new global::System.Data.DataColumn("Row_DetailSociete", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnRow_DetailSociete);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columncod_pays = new global::System.Data.DataColumn("cod_pays", typeof(string), null, global::System.Data.MappingType.Element);
@@ -351,10 +314,6 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_groupe);
                 this.columnid_societe = new global::System.Data.DataColumn("id_societe", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_societe);
-                this.columnid_societe_filiale = new global::System.Data.DataColumn("id_societe_filiale", typeof(int), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnid_societe_filiale);
-                this.columnid_societe_mere = new global::System.Data.DataColumn("id_societe_mere", typeof(int), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnid_societe_mere);
                 this.columnid_type_relation = new global::System.Data.DataColumn("id_type_relation", typeof(byte), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_type_relation);
                 this.columnlib_categorie = new global::System.Data.DataColumn("lib_categorie", typeof(string), null, global::System.Data.MappingType.Element);
@@ -402,20 +361,6 @@ namespace ReflexClient.Common {
             internal crmd_societeRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmd_societe = ((crmd_societeDataTable)(this.Table));
-            }
-            
-            public string Row_DetailSociete {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_societe.Row_DetailSocieteColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Row_DetailSociete\' in table \'crmd_societe\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_societe.Row_DetailSocieteColumn] = value;
-                }
             }
             
             public bool annule {
@@ -569,34 +514,6 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmd_societe.id_societeColumn] = value;
-                }
-            }
-            
-            public int id_societe_filiale {
-                get {
-                    try {
-                        return ((int)(this[this.tablecrmd_societe.id_societe_filialeColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'id_societe_filiale\' in table \'crmd_societe\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_societe.id_societe_filialeColumn] = value;
-                }
-            }
-            
-            public int id_societe_mere {
-                get {
-                    try {
-                        return ((int)(this[this.tablecrmd_societe.id_societe_mereColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'id_societe_mere\' in table \'crmd_societe\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_societe.id_societe_mereColumn] = value;
                 }
             }
             

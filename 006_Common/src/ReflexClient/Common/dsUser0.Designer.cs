@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsUser0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsUser0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsUser0 : global::System.Data.DataSet {
         
         private crmp_userDataTable tablecrmp_user;
@@ -73,8 +65,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_userDataTable : global::System.Data.TypedTableBase<crmp_userRow> {
             
-            private global::System.Data.DataColumn columnChange_status_to_Added;
-            
             private global::System.Data.DataColumn columnactif;
             
             private global::System.Data.DataColumn columndate_maj_password;
@@ -114,12 +104,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn Change_status_to_AddedColumn {
-                get {
-                    return this.columnChange_status_to_Added;
-                }
             }
             
             public global::System.Data.DataColumn actifColumn {
@@ -256,7 +240,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnChange_status_to_Added = base.Columns["Change_status_to_Added"];
                 this.columnactif = base.Columns["actif"];
                 this.columndate_maj_password = base.Columns["date_maj_password"];
                 this.columnemail = base.Columns["email"];
@@ -277,8 +260,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnChange_status_to_Added = new global::System.Data.DataColumn("Change_status_to_Added", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnChange_status_to_Added);
                 this.columnactif = new global::System.Data.DataColumn("actif", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnactif);
                 this.columndate_maj_password = new global::System.Data.DataColumn("date_maj_password", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
@@ -335,20 +316,6 @@ namespace ReflexClient.Common {
             internal crmp_userRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmp_user = ((crmp_userDataTable)(this.Table));
-            }
-            
-            public string Change_status_to_Added {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmp_user.Change_status_to_AddedColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Change_status_to_Added\' in table \'crmp_user\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_user.Change_status_to_AddedColumn] = value;
-                }
             }
             
             public bool actif {
@@ -703,7 +670,7 @@ namespace ReflexClient.Common {
             private void InitClass() {
                 this.columnid_enreg = new global::System.Data.DataColumn("id_enreg", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_enreg);
-                this.columnid_module = new global::System.Data.DataColumn("id_module", typeof(int), null, global::System.Data.MappingType.Element);
+                this.columnid_module = new global::System.Data.DataColumn("id_module", typeof(byte), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_module);
                 this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_table);
@@ -747,10 +714,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public int id_module {
+            public byte id_module {
                 get {
                     try {
-                        return ((int)(this[this.tablecrmp_user_part.id_moduleColumn]));
+                        return ((byte)(this[this.tablecrmp_user_part.id_moduleColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'id_module\' in table \'crmp_user_part\' is DBNull.", e);

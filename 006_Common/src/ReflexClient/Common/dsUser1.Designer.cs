@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsUser1.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsUser1")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsUser1 : global::System.Data.DataSet {
         
         private crmp_userDataTable tablecrmp_user;
@@ -55,8 +47,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_userDataTable : global::System.Data.TypedTableBase<crmp_userRow> {
             
-            private global::System.Data.DataColumn columnC_COLNAME_USER_CdIsSelect;
-            
             private global::System.Data.DataColumn columnid_user;
             
             private global::System.Data.DataColumn columnnom_prenom_user;
@@ -66,12 +56,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn C_COLNAME_USER_CdIsSelectColumn {
-                get {
-                    return this.columnC_COLNAME_USER_CdIsSelect;
-                }
             }
             
             public global::System.Data.DataColumn id_userColumn {
@@ -123,14 +107,11 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnC_COLNAME_USER_CdIsSelect = base.Columns["C_COLNAME_USER_CdIsSelect"];
                 this.columnid_user = base.Columns["id_user"];
                 this.columnnom_prenom_user = base.Columns["nom_prenom_user"];
             }
             
             private void InitClass() {
-                this.columnC_COLNAME_USER_CdIsSelect = new global::System.Data.DataColumn("C_COLNAME_USER_CdIsSelect", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnC_COLNAME_USER_CdIsSelect);
                 this.columnid_user = new global::System.Data.DataColumn("id_user", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_user);
                 this.columnnom_prenom_user = new global::System.Data.DataColumn("nom_prenom_user", typeof(string), null, global::System.Data.MappingType.Element);
@@ -160,20 +141,6 @@ namespace ReflexClient.Common {
             internal crmp_userRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmp_user = ((crmp_userDataTable)(this.Table));
-            }
-            
-            public string C_COLNAME_USER_CdIsSelect {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmp_user.C_COLNAME_USER_CdIsSelectColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'C_COLNAME_USER_CdIsSelect\' in table \'crmp_user\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmp_user.C_COLNAME_USER_CdIsSelectColumn] = value;
-                }
             }
             
             public short id_user {

@@ -2,14 +2,6 @@
 // Generated from the parts' uses of dsXmldoc0.
 namespace ReflexClient.Common {
     
-    /// <summary>
-    ///Represents a strongly typed in-memory cache of data.
-    ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsXmldoc0")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsXmldoc0 : global::System.Data.DataSet {
         
         private crmd_xmldocDataTable tablecrmd_xmldoc;
@@ -73,10 +65,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_xmldocDataTable : global::System.Data.TypedTableBase<crmd_xmldocRow> {
             
-            private global::System.Data.DataColumn columnChange_status_to_Added;
-            
-            private global::System.Data.DataColumn column_ds_DetailDoc;
-            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columndate_creation;
@@ -86,6 +74,8 @@ namespace ReflexClient.Common {
             private global::System.Data.DataColumn columndate_visibilite;
             
             private global::System.Data.DataColumn columnid_domaine;
+            
+            private global::System.Data.DataColumn columnid_env;
             
             private global::System.Data.DataColumn columnid_sous_domaine;
             
@@ -116,18 +106,6 @@ namespace ReflexClient.Common {
                 this.EndInit();
             }
             
-            public global::System.Data.DataColumn Change_status_to_AddedColumn {
-                get {
-                    return this.columnChange_status_to_Added;
-                }
-            }
-            
-            public global::System.Data.DataColumn _ds_DetailDocColumn {
-                get {
-                    return this.column_ds_DetailDoc;
-                }
-            }
-            
             public global::System.Data.DataColumn annuleColumn {
                 get {
                     return this.columnannule;
@@ -155,6 +133,12 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn id_domaineColumn {
                 get {
                     return this.columnid_domaine;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
                 }
             }
             
@@ -256,13 +240,12 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnChange_status_to_Added = base.Columns["Change_status_to_Added"];
-                this.column_ds_DetailDoc = base.Columns["_ds_DetailDoc"];
                 this.columnannule = base.Columns["annule"];
                 this.columndate_creation = base.Columns["date_creation"];
                 this.columndate_maj_data = base.Columns["date_maj_data"];
                 this.columndate_visibilite = base.Columns["date_visibilite"];
                 this.columnid_domaine = base.Columns["id_domaine"];
+                this.columnid_env = base.Columns["id_env"];
                 this.columnid_sous_domaine = base.Columns["id_sous_domaine"];
                 this.columnid_user_prop = base.Columns["id_user_prop"];
                 this.columnid_xmldoc = base.Columns["id_xmldoc"];
@@ -277,10 +260,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnChange_status_to_Added = new global::System.Data.DataColumn("Change_status_to_Added", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnChange_status_to_Added);
-                this.column_ds_DetailDoc = new global::System.Data.DataColumn("_ds_DetailDoc", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.column_ds_DetailDoc);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columndate_creation = new global::System.Data.DataColumn("date_creation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
@@ -291,6 +270,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columndate_visibilite);
                 this.columnid_domaine = new global::System.Data.DataColumn("id_domaine", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_domaine);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
                 this.columnid_sous_domaine = new global::System.Data.DataColumn("id_sous_domaine", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_sous_domaine);
                 this.columnid_user_prop = new global::System.Data.DataColumn("id_user_prop", typeof(short), null, global::System.Data.MappingType.Element);
@@ -335,34 +316,6 @@ namespace ReflexClient.Common {
             internal crmd_xmldocRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmd_xmldoc = ((crmd_xmldocDataTable)(this.Table));
-            }
-            
-            public string Change_status_to_Added {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_xmldoc.Change_status_to_AddedColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Change_status_to_Added\' in table \'crmd_xmldoc\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_xmldoc.Change_status_to_AddedColumn] = value;
-                }
-            }
-            
-            public string _ds_DetailDoc {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_xmldoc._ds_DetailDocColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'_ds_DetailDoc\' in table \'crmd_xmldoc\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_xmldoc._ds_DetailDocColumn] = value;
-                }
             }
             
             public bool annule {
@@ -432,6 +385,20 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmd_xmldoc.id_domaineColumn] = value;
+                }
+            }
+            
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_xmldoc.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_xmldoc\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_xmldoc.id_envColumn] = value;
                 }
             }
             
@@ -631,11 +598,11 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_xmldoc_partDataTable : global::System.Data.TypedTableBase<crmd_xmldoc_partRow> {
             
-            private global::System.Data.DataColumn columnItem1;
-            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columnid_enreg;
+            
+            private global::System.Data.DataColumn columnid_env;
             
             private global::System.Data.DataColumn columnid_table;
             
@@ -650,12 +617,6 @@ namespace ReflexClient.Common {
                 this.EndInit();
             }
             
-            public global::System.Data.DataColumn Item1Column {
-                get {
-                    return this.columnItem1;
-                }
-            }
-            
             public global::System.Data.DataColumn annuleColumn {
                 get {
                     return this.columnannule;
@@ -665,6 +626,12 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn id_enregColumn {
                 get {
                     return this.columnid_enreg;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
                 }
             }
             
@@ -718,21 +685,21 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnItem1 = base.Columns["Item1"];
                 this.columnannule = base.Columns["annule"];
                 this.columnid_enreg = base.Columns["id_enreg"];
+                this.columnid_env = base.Columns["id_env"];
                 this.columnid_table = base.Columns["id_table"];
                 this.columnid_xmldoc = base.Columns["id_xmldoc"];
                 this.columnid_xmldoc_part = base.Columns["id_xmldoc_part"];
             }
             
             private void InitClass() {
-                this.columnItem1 = new global::System.Data.DataColumn("Item1", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnItem1);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columnid_enreg = new global::System.Data.DataColumn("id_enreg", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_enreg);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
                 this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_table);
                 this.columnid_xmldoc = new global::System.Data.DataColumn("id_xmldoc", typeof(int), null, global::System.Data.MappingType.Element);
@@ -763,20 +730,6 @@ namespace ReflexClient.Common {
                 this.tablecrmd_xmldoc_part = ((crmd_xmldoc_partDataTable)(this.Table));
             }
             
-            public string Item1 {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_xmldoc_part.Item1Column]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Item1\' in table \'crmd_xmldoc_part\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_xmldoc_part.Item1Column] = value;
-                }
-            }
-            
             public bool annule {
                 get {
                     try {
@@ -802,6 +755,20 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmd_xmldoc_part.id_enregColumn] = value;
+                }
+            }
+            
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_xmldoc_part.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_xmldoc_part\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_xmldoc_part.id_envColumn] = value;
                 }
             }
             
