@@ -7,7 +7,7 @@
 Public Class claNavigation
 
     Private _Keys As New List(Of Integer)
-    Private _Index As Integer = -1
+    Private _Index As Integer = 0
 
     Private _LivreBord As New List(Of Integer)
     Private _LivreBord_Index As Integer = -1
@@ -15,10 +15,13 @@ Public Class claNavigation
     ' Clé affichée par la fiche (dernière clé rendue par GetCurrentKey).
     Private _CurrentKey As Integer = -1
 
-    ''' <summary>Vide la liste des clés ; p_Capacite est le nombre de clés qui vont être ajoutées.</summary>
+    ''' <summary>
+    ''' Vide la liste des clés et revient en première position ; p_Capacite est le nombre de clés
+    ''' qui vont être ajoutées.
+    ''' </summary>
     Public Sub Reset(ByVal p_Capacite As Integer)
         _Keys = New List(Of Integer)(Math.Max(p_Capacite, 0))
-        _Index = -1
+        _Index = 0
     End Sub
 
     ''' <summary>Ajoute une clé en fin de liste et renvoie sa position.</summary>

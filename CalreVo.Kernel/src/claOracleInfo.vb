@@ -22,9 +22,7 @@ Public Class claOracleInfo
     Public Function Controler_Installation(ByVal p_DriverName As String) As String
         Dim sAssembly As String = If(p_DriverName = "omda", "Oracle.ManagedDataAccess", "Oracle.DataAccess")
         Try
-#Disable Warning BC40000
             If Reflection.Assembly.LoadWithPartialName(sAssembly) IsNot Nothing Then Return ""
-#Enable Warning BC40000
             Return "Le pilote Oracle '" & sAssembly & "' n'est pas installé sur ce poste."
         Catch ex As Exception
             Return "Le pilote Oracle '" & sAssembly & "' ne peut pas être chargé : " & ex.Message

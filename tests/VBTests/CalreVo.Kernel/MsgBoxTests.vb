@@ -6,21 +6,20 @@ Public Class MsgBoxTests
         Return p_Parent.Controls.OfType(Of Button)().Concat(p_Parent.Controls.Cast(Of Control)().SelectMany(AddressOf Boutons))
     End Function
 
-    ' Shows the box and clicks the button that bears p_Texte once it is open.
+    ' Shows the box and clicks the button that bears p_Texte once the box is on screen.
     Private Shared Function Cliquer(ByVal p_Texte As String) As eMsgBoxResult
-        Dim oTimer As New Timer With {.Interval = 100}
-        AddHandler oTimer.Tick, Sub()
-                                    For Each oForm As Form In Application.OpenForms
-                                        If TypeOf oForm Is frmMsgBox Then
-                                            Dim oBouton = Boutons(oForm).First(Function(b) b.Text = p_Texte)
-                                            oTimer.Stop()
-                                            oBouton.PerformClick()
-                                            Return
-                                        End If
-                                    Next
-                                End Sub
-        oTimer.Start()
-        Return frmMsgBox.ShowMsg("Message", "", "Excel", "Continuer", "Annuler", eMsgBoxIcon.Question, "Test")
+        Using oTimer As New Timer With {.Interval = 100}
+            AddHandler oTimer.Tick, Sub()
+                                        For Each oForm As Form In Application.OpenForms
+                                            If TypeOf oForm Is frmMsgBox AndAlso oForm.Visible Then
+                                                Boutons(oForm).First(Function(b) b.Text = p_Texte).PerformClick()
+                                                Return
+                                            End If
+                                        Next
+                                    End Sub
+            oTimer.Start()
+            Return frmMsgBox.ShowMsg("Message", "", "Excel", "Continuer", "Annuler", eMsgBoxIcon.Question, "Test")
+        End Using
     End Function
 
     <Fact>

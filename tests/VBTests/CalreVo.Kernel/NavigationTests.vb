@@ -32,6 +32,11 @@ Public Class NavigationTests
         Assert.Equal(30, oNav.GetCurrentKey(False))
         oNav.RemoveKey(10)
         Assert.False(oNav.RemoveCurrentKey())
+
+        ' A form opened on a single record: reset, one key, no position set.
+        oNav.Reset(0)
+        oNav.Add(40)
+        Assert.Equal(40, oNav.GetCurrentKey(False))
     End Sub
 
 End Class
