@@ -229,6 +229,7 @@ namespace ReflexClient.Common
         }
         public void Fichier_XML_Ecrire()
         {
+            _iniFile.Init_ThisPath(_PathFileXml);
             Fichier_XML_Ecrire_Reglages();
             Fichier_XML_Ecrire_Document();
             Fichier_XML_Ecrire_Tableau();

@@ -2,6 +2,14 @@
 // Generated from the parts' uses of dsCubeConfig.
 namespace ReflexClient.Common {
     
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsCubeConfig")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsCubeConfig : global::System.Data.DataSet {
         
         private dtCubeAxeTemporelDataTable tabledtCubeAxeTemporel;
@@ -580,7 +588,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnAutoFilterOld);
                 this.columnCodColumn = new global::System.Data.DataColumn("CodColumn", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnCodColumn);
-                this.columnColumnType = new global::System.Data.DataColumn("ColumnType", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnColumnType = new global::System.Data.DataColumn("ColumnType", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnColumnType);
                 this.columnDisplayAlias = new global::System.Data.DataColumn("DisplayAlias", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnDisplayAlias);
@@ -689,10 +697,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string ColumnType {
+            public int ColumnType {
                 get {
                     try {
-                        return ((string)(this[this.tabledtCubeCategorie.ColumnTypeColumn]));
+                        return ((int)(this[this.tabledtCubeCategorie.ColumnTypeColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'ColumnType\' in table \'dtCubeCategorie\' is DBNull.", e);

@@ -2,6 +2,14 @@
 // Generated from the parts' uses of dsGroupeUser2.
 namespace ReflexClient.Common {
     
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsGroupeUser2")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsGroupeUser2 : global::System.Data.DataSet {
         
         private groupes_et_usersDataTable tablegroupes_et_users;

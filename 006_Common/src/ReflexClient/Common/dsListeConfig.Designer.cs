@@ -2,6 +2,14 @@
 // Generated from the parts' uses of dsListeConfig.
 namespace ReflexClient.Common {
     
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsListeConfig")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsListeConfig : global::System.Data.DataSet {
         
         private dtListeChampDataTable tabledtListeChamp;
@@ -433,7 +441,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnCodColumn);
                 this.columnCodParent = new global::System.Data.DataColumn("CodParent", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnCodParent);
-                this.columnColumnCast = new global::System.Data.DataColumn("ColumnCast", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnColumnCast = new global::System.Data.DataColumn("ColumnCast", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnColumnCast);
                 this.columnColumnName = new global::System.Data.DataColumn("ColumnName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnColumnName);
@@ -566,10 +574,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string ColumnCast {
+            public bool ColumnCast {
                 get {
                     try {
-                        return ((string)(this[this.tabledtListeChamp.ColumnCastColumn]));
+                        return ((bool)(this[this.tabledtListeChamp.ColumnCastColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'ColumnCast\' in table \'dtListeChamp\' is DBNull.", e);

@@ -2,6 +2,14 @@
 // Generated from the parts' uses of dsMemo2.
 namespace ReflexClient.Common.Datasets_dérivés {
     
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsMemo2")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsMemo2 : global::System.Data.DataSet {
         
         private crmd_memoDataTable tablecrmd_memo;

@@ -2,6 +2,14 @@
 // Generated from the parts' uses of dsMetaOnglet0.
 namespace ReflexClient.Common {
     
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsMetaOnglet0")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsMetaOnglet0 : global::System.Data.DataSet {
         
         private crmp_meta_ongletDataTable tablecrmp_meta_onglet;

@@ -2,6 +2,14 @@
 // Generated from the parts' uses of dsOpport1.
 namespace ReflexClient.Common {
     
+    /// <summary>
+    ///Represents a strongly typed in-memory cache of data.
+    ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsOpport1")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsOpport1 : global::System.Data.DataSet {
         
         private crmd_opport_infoDataTable tablecrmd_opport_info;
