@@ -1116,6 +1116,11 @@ namespace ReflexClient.Common {
                 return ((dtListeGroupeRow)(this.NewRow()));
             }
             
+            public dtListeGroupeRow FindByGroupName(string GroupName) {
+                return ((dtListeGroupeRow)(this.Rows.Find(new object[] {
+                            GroupName})));
+            }
+            
             public override global::System.Data.DataTable Clone() {
                 dtListeGroupeDataTable cln = ((dtListeGroupeDataTable)(base.Clone()));
                 cln.InitVars();
@@ -1142,6 +1147,9 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnParentName);
                 this.columnPosition = new global::System.Data.DataColumn("Position", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnPosition);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnGroupName}, true));
+                this.columnGroupName.AllowDBNull = false;
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {

@@ -12,6 +12,8 @@ namespace ReflexClient.Common {
     [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsPersonne : global::System.Data.DataSet {
         
+        private crmp_groupe_userDataTable tablecrmp_groupe_user;
+        
         private crmp_groupe_user_detDataTable tablecrmp_groupe_user_det;
         
         private dtPersonneDataTable tabledtPersonne;
@@ -20,6 +22,14 @@ namespace ReflexClient.Common {
             this.BeginInit();
             this.InitClass();
             this.EndInit();
+        }
+        
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public crmp_groupe_userDataTable crmp_groupe_user {
+            get {
+                return this.tablecrmp_groupe_user;
+            }
         }
         
         [global::System.ComponentModel.Browsable(false)]
@@ -45,6 +55,10 @@ namespace ReflexClient.Common {
         }
         
         internal void InitVars() {
+            this.tablecrmp_groupe_user = ((crmp_groupe_userDataTable)(base.Tables["crmp_groupe_user"]));
+            if ((this.tablecrmp_groupe_user != null)) {
+                this.tablecrmp_groupe_user.InitVars();
+            }
             this.tablecrmp_groupe_user_det = ((crmp_groupe_user_detDataTable)(base.Tables["crmp_groupe_user_det"]));
             if ((this.tablecrmp_groupe_user_det != null)) {
                 this.tablecrmp_groupe_user_det.InitVars();
@@ -58,15 +72,119 @@ namespace ReflexClient.Common {
         private void InitClass() {
             this.DataSetName = "dsPersonne";
             this.EnforceConstraints = true;
+            this.tablecrmp_groupe_user = new crmp_groupe_userDataTable();
+            base.Tables.Add(this.tablecrmp_groupe_user);
             this.tablecrmp_groupe_user_det = new crmp_groupe_user_detDataTable();
             base.Tables.Add(this.tablecrmp_groupe_user_det);
             this.tabledtPersonne = new dtPersonneDataTable();
             base.Tables.Add(this.tabledtPersonne);
         }
         
+        public delegate void crmp_groupe_userRowChangeEventHandler(object sender, crmp_groupe_userRowChangeEvent e);
+        
         public delegate void crmp_groupe_user_detRowChangeEventHandler(object sender, crmp_groupe_user_detRowChangeEvent e);
         
         public delegate void dtPersonneRowChangeEventHandler(object sender, dtPersonneRowChangeEvent e);
+        
+        /// <summary>
+        ///Represents the strongly named DataTable class.
+        ///</summary>
+        public partial class crmp_groupe_userDataTable : global::System.Data.TypedTableBase<crmp_groupe_userRow> {
+            
+            public crmp_groupe_userDataTable() {
+                this.TableName = "crmp_groupe_user";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+            
+            [global::System.ComponentModel.Browsable(false)]
+            public int Count {
+                get {
+                    return this.Rows.Count;
+                }
+            }
+            
+            public crmp_groupe_userRow this[int index] {
+                get {
+                    return ((crmp_groupe_userRow)(this.Rows[index]));
+                }
+            }
+            
+            public void Addcrmp_groupe_userRow(crmp_groupe_userRow row) {
+                this.Rows.Add(row);
+            }
+            
+            public crmp_groupe_userRow Newcrmp_groupe_userRow() {
+                return ((crmp_groupe_userRow)(this.NewRow()));
+            }
+            
+            public override global::System.Data.DataTable Clone() {
+                crmp_groupe_userDataTable cln = ((crmp_groupe_userDataTable)(base.Clone()));
+                cln.InitVars();
+                return cln;
+            }
+            
+            protected override global::System.Data.DataTable CreateInstance() {
+                return new crmp_groupe_userDataTable();
+            }
+            
+            internal void InitVars() {
+            }
+            
+            private void InitClass() {
+            }
+            
+            protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
+                return new crmp_groupe_userRow(builder);
+            }
+            
+            protected override global::System.Type GetRowType() {
+                return typeof(crmp_groupe_userRow);
+            }
+            
+        }
+        
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class crmp_groupe_userRow : global::System.Data.DataRow {
+            
+            private crmp_groupe_userDataTable tablecrmp_groupe_user;
+            
+            internal crmp_groupe_userRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tablecrmp_groupe_user = ((crmp_groupe_userDataTable)(this.Table));
+            }
+            
+        }
+        
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        public class crmp_groupe_userRowChangeEvent : global::System.EventArgs {
+            
+            private crmp_groupe_userRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            public crmp_groupe_userRowChangeEvent(crmp_groupe_userRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            public crmp_groupe_userRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
+        }
         
         /// <summary>
         ///Represents the strongly named DataTable class.
