@@ -74,5 +74,30 @@ namespace ReflexClient.Tests
             Assert.Equal("", l_Suivant.GlobalInfo.SQLServer_Instance);
             Assert.Equal("Base_1", l_Suivant.UserGlobalSettings.Lastbase);
         }
+
+        [Fact]
+        public void TheSettingsOfABaseAreKeptInTheirOwnFile()
+        {
+            claUserBaseSettings l_Reglages = new claUserBaseSettings();
+            l_Reglages.Load_File_Of_Base("crm_test");
+            l_Reglages.Load_User(true);
+            Assert.Equal(DateTime.Today, l_Reglages.Date_jour_base);
+            l_Reglages.Save_Login("martin", "secret");
+            l_Reglages.Set_Date_jour_base(new DateTime(2019, 12, 31));
+            l_Reglages.Pref_Agenda_Heure_Debut_Travail = new TimeSpan(7, 30, 0);
+            l_Reglages.Save_Preferences();
+
+            claUserBaseSettings l_Relu = new claUserBaseSettings();
+            l_Relu.Load_File_Of_Base("crm_test");
+            l_Relu.Load_User(true);
+            Assert.Equal("martin", l_Relu.Login);
+            Assert.Equal(new DateTime(2019, 12, 31), l_Relu.Date_jour_base);
+            Assert.Equal(new TimeSpan(7, 30, 0), l_Relu.Pref_Agenda_Heure_Debut_Travail);
+
+            l_Relu.Kill_File_Of_Base();
+            claUserBaseSettings l_Vide = new claUserBaseSettings();
+            l_Vide.Load_File_Of_Base("crm_test");
+            Assert.Equal("", l_Vide.Login);
+        }
     }
 }
