@@ -35,14 +35,14 @@ Partial Public Class VSCube
 			IsCalc = False
 			If DefaultDimension = ReflexClient.Common.eCubeDimension.eCubeDimension_row Then
 				'prevzeti overovaciho flagu, zda se ma scoreBar 
-				IsCalc = Me._rowAxis.Item(value).ScoreVisible
+				IsCalc = Me._rowAxis(value).ScoreVisible
 			ElseIf DefaultDimension = ReflexClient.Common.eCubeDimension.eCubeDimension_column Then
 				'jde o jedny data, proto overuji jen jeden zvoleny ukazatel vzhledem k fixnuti sloupce
 				IsCalc = True
 			End If
 
-			If Me._rowAxis.Item(value).IsCalc Then
-				HighlightRow = Me._rowAxis.Item(value).Calc.HighlightVisible
+			If Me._rowAxis(value).IsCalc Then
+				HighlightRow = Me._rowAxis(value).Calc.HighlightVisible
 			Else
 				HighlightRow = IsDirty
 			End If
@@ -50,7 +50,7 @@ Partial Public Class VSCube
 			'pokud neni zapnute skore, nebudu vubec zaznamy projizdet
 			If IsCalc OrElse HighlightRow Then
 				'dohledani aktualne projizdeneho radku
-				row = Me._dataTable2.Rows.Find(CType(_rowAxis.Item(value).GetDataRowKey, Object()))
+				row = Me._dataTable2.Rows.Find(CType(_rowAxis(value).GetDataRowKey, Object()))
 
 				If row Is Nothing = False Then
 					MaxIndex = Me._columnAxis.Count - 1
@@ -63,15 +63,15 @@ Partial Public Class VSCube
 
 						If IsCalc Then
 							If DefaultDimension = ReflexClient.Common.eCubeDimension.eCubeDimension_column Then
-								scoreIndex = GetProgressionImageIndex(_rowAxis.Item(value), row, colIndex)
+								scoreIndex = GetProgressionImageIndex(_rowAxis(value), row, colIndex)
 							Else
-								scoreIndex = GetScoreImageIndex(_columnAxis.Item(colIndex), row)
+								scoreIndex = GetScoreImageIndex(_columnAxis(colIndex), row)
 							End If
 						End If
 
 						If HighlightRow Then
-							If Me._columnAxis.Item(colIndex).IsCalc Then
-								HighlightProgr = Me._columnAxis.Item(colIndex).Calc.HighlightVisible
+							If Me._columnAxis(colIndex).IsCalc Then
+								HighlightProgr = Me._columnAxis(colIndex).Calc.HighlightVisible
 							Else
 								HighlightProgr = True
 							End If
@@ -79,16 +79,16 @@ Partial Public Class VSCube
 							If HighlightProgr Then
 
 								If _dimension = ReflexClient.Common.eCubeDimension.eCubeDimension_column Then
-									dimName = _rowAxis.Item(value).MeasureCubeName
-									MinusMax = CType(Me._columnAxis.Item(colIndex).Highlight_NegativeMax(dimName), Single)
-									MinusMin = CType(Me._columnAxis.Item(colIndex).Highlight_NegativeMin(dimName), Single)
-									PlusMin = CType(Me._columnAxis.Item(colIndex).Highlight_PositiveMin(dimName), Single)
-									PlusMax = CType(Me._columnAxis.Item(colIndex).Highlight_PositiveMax(dimName), Single)
+									dimName = _rowAxis(value).MeasureCubeName
+									MinusMax = CType(Me._columnAxis(colIndex).Highlight_NegativeMax(dimName), Single)
+									MinusMin = CType(Me._columnAxis(colIndex).Highlight_NegativeMin(dimName), Single)
+									PlusMin = CType(Me._columnAxis(colIndex).Highlight_PositiveMin(dimName), Single)
+									PlusMax = CType(Me._columnAxis(colIndex).Highlight_PositiveMax(dimName), Single)
 								Else
-									MinusMax = CType(Me._columnAxis.Item(colIndex).Highlight_NegativeMax("NegativeMax"), Single)
-									MinusMin = CType(Me._columnAxis.Item(colIndex).Highlight_NegativeMin("NegativeMin"), Single)
-									PlusMin = CType(Me._columnAxis.Item(colIndex).Highlight_PositiveMin("PositiveMin"), Single)
-									PlusMax = CType(Me._columnAxis.Item(colIndex).Highlight_PositiveMax("PositiveMax"), Single)
+									MinusMax = CType(Me._columnAxis(colIndex).Highlight_NegativeMax("NegativeMax"), Single)
+									MinusMin = CType(Me._columnAxis(colIndex).Highlight_NegativeMin("NegativeMin"), Single)
+									PlusMin = CType(Me._columnAxis(colIndex).Highlight_PositiveMin("PositiveMin"), Single)
+									PlusMax = CType(Me._columnAxis(colIndex).Highlight_PositiveMax("PositiveMax"), Single)
 								End If
 
 #Region "Prepocet hodnot"
@@ -172,7 +172,7 @@ Partial Public Class VSCube
 				headerIndex = header.Score.BaseImageIndex
 			Else
 				dataIndex = header.Index + 12
-				dimScoreProg = CType(datarow.Item(12 + Me.ColumnAxis.Item(header.Index).ScoreProgressionIndex), Decimal)
+				dimScoreProg = CType(datarow.Item(12 + Me.ColumnAxis(header.Index).ScoreProgressionIndex), Decimal)
 				dimScore = CType(datarow.Item(dataIndex), Decimal)
 
 				headerIndex = header.Score.GetImageIndex(ComputePercentChange(dimScoreProg, dimScore))
@@ -196,13 +196,13 @@ Partial Public Class VSCube
 		Dim dimScoreProg As Decimal
 		Dim dimScoreProgIndex As Integer
 		Dim dataIndex As Integer
-		Dim isVisible As Boolean = Me._columnAxis.Item(colIndex).ScoreVisible
+		Dim isVisible As Boolean = Me._columnAxis(colIndex).ScoreVisible
 		If isVisible Then
 			If header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.eCubeScoreType_progression Then
 				dimScoreProgIndex = header.ScoreProgressionIndex
 				If dimScoreProgIndex > -1 Then
 					dataIndex = colIndex + 12
-					dimScoreProg = CType(_dataTable2.Rows(Me._rowAxis.Item(header.Index).ScoreProgressionIndex).Item(dataIndex), Decimal)
+					dimScoreProg = CType(_dataTable2.Rows(Me._rowAxis(header.Index).ScoreProgressionIndex).Item(dataIndex), Decimal)
 					dimScore = CType(datarow.Item(dataIndex), Decimal)
 					headerIndex = header.Score.GetImageIndex(ComputePercentChange(dimScoreProg, dimScore))
 				End If
@@ -226,11 +226,11 @@ Partial Public Class VSCube
 		text = GetHighlightScope()
 
 		For index As Integer = 0 To _columnAxis.Count - 1
-			If Not Me._columnAxis.Item(index).IsCalc Then
-				SetHighlightBounds(Me._columnAxis.Item(index), text)
+			If Not Me._columnAxis(index).IsCalc Then
+				SetHighlightBounds(Me._columnAxis(index), text)
 			Else
-				If Me._columnAxis.Item(index).Calc.HighlightVisible = True Then
-					SetHighlightBounds(Me._columnAxis.Item(index), text)
+				If Me._columnAxis(index).Calc.HighlightVisible = True Then
+					SetHighlightBounds(Me._columnAxis(index), text)
 				End If
 			End If
 		Next
@@ -243,15 +243,15 @@ Partial Public Class VSCube
 				Dim counter As Integer = 0
 				While counter <= MaxIndex
 					Select Case True
-						Case Me._columnAxis.Item(counter).IsCalc
-						Case Not Me._columnAxis.Item(counter).Highlight_IsEqualized
-							CopyMeasureHighlightsByName(Me._columnAxis.Item(counter).MeasureCubeName)
+						Case Me._columnAxis(counter).IsCalc
+						Case Not Me._columnAxis(counter).Highlight_IsEqualized
+							CopyMeasureHighlightsByName(Me._columnAxis(counter).MeasureCubeName)
 					End Select
 
-					If Me._columnAxis.Item(counter).IsCalc = True AndAlso
-				   Me._columnAxis.Item(counter).Calc.HighlightVisible = True AndAlso Me._columnAxis.Item(counter).Highlight_IsEqualized = False Then
+					If Me._columnAxis(counter).IsCalc = True AndAlso
+				   Me._columnAxis(counter).Calc.HighlightVisible = True AndAlso Me._columnAxis(counter).Highlight_IsEqualized = False Then
 
-						ApplyHighlight(Me._columnAxis.Item(counter).MeasureCubeName, Me._columnAxis.Item(counter).Calc.HighlightGroup)
+						ApplyHighlight(Me._columnAxis(counter).MeasureCubeName, Me._columnAxis(counter).Calc.HighlightGroup)
 
 					End If
 					counter += 1
@@ -260,9 +260,9 @@ Partial Public Class VSCube
 			Else
 				CopyHighlightSettings()
 				For counter As Integer = 0 To _columnAxis.Count - 1
-					If Me._columnAxis.Item(counter).IsCalc AndAlso
-				   Me._columnAxis.Item(counter).Calc.HighlightVisible AndAlso Not Me._columnAxis.Item(counter).Highlight_IsEqualized Then
-						CopyHighlightsByGroup(Me._columnAxis.Item(counter).Calc.HighlightGroup)
+					If Me._columnAxis(counter).IsCalc AndAlso
+				   Me._columnAxis(counter).Calc.HighlightVisible AndAlso Not Me._columnAxis(counter).Highlight_IsEqualized Then
+						CopyHighlightsByGroup(Me._columnAxis(counter).Calc.HighlightGroup)
 					End If
 				Next
 			End If
@@ -323,11 +323,11 @@ Partial Public Class VSCube
 
 		For counter = 0 To Me._columnAxis.Count - 1
 
-			If Me._columnAxis.Item(counter).IsCalc Then
-				If (Me._columnAxis.Item(counter).Calc.OperandCumExists) Then
-					If (Me._columnAxis.Item(counter).Calc.HighlightVisible) Then
-						Me._columnAxis.Item(counter).ClearHighlights()
-						SetHighlightBounds(Me._columnAxis.Item(counter), operation)
+			If Me._columnAxis(counter).IsCalc Then
+				If (Me._columnAxis(counter).Calc.OperandCumExists) Then
+					If (Me._columnAxis(counter).Calc.HighlightVisible) Then
+						Me._columnAxis(counter).ClearHighlights()
+						SetHighlightBounds(Me._columnAxis(counter), operation)
 					End If
 				End If
 			End If

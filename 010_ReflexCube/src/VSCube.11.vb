@@ -12,17 +12,17 @@ Partial Public Class VSCube : Inherits System.Windows.Forms.UserControl
         Dim values(3) As Single
         Dim expressions() As String = New String(3) {}
         Dim filters() As String = New String(3) {}
-        expressions(0) = "" & header.GetDataColumnKey_ForExpression() & ""
-        expressions(1) = "" & header.GetDataColumnKey_ForExpression() & ""
-        expressions(2) = "" & header.GetDataColumnKey_ForExpression() & ""
-        expressions(3) = "" & header.GetDataColumnKey_ForExpression() & ""
-        filters(0) = header.GetDataColumnKey_ForExpression() & ""
-        filters(1) = header.GetDataColumnKey_ForExpression() & ""
-        filters(2) = header.GetDataColumnKey_ForExpression() & ""
-        filters(3) = header.GetDataColumnKey_ForExpression() & ""
+        expressions(0) = "MIN([" & header.GetDataColumnKey_ForExpression() & "])"
+        expressions(1) = "MAX([" & header.GetDataColumnKey_ForExpression() & "])"
+        expressions(2) = "MIN([" & header.GetDataColumnKey_ForExpression() & "])"
+        expressions(3) = "MAX([" & header.GetDataColumnKey_ForExpression() & "])"
+        filters(0) = "[" & header.GetDataColumnKey_ForExpression() & "] < 0"
+        filters(1) = "[" & header.GetDataColumnKey_ForExpression() & "] < 0"
+        filters(2) = "[" & header.GetDataColumnKey_ForExpression() & "] > 0"
+        filters(3) = "[" & header.GetDataColumnKey_ForExpression() & "] > 0"
         If filter.Length > 0 Then
             For index As Int32 = 0 To 3
-                filters(index) &= "" & filter
+                filters(index) &= " AND " & filter
             Next index
         End If
         For index As Int32 = 0 To 3
@@ -43,18 +43,18 @@ Partial Public Class VSCube : Inherits System.Windows.Forms.UserControl
         Dim filters() As String = Nothing
         expressions = New String(3) {}
         filters = New String(3) {}
-        expressions(0) = "" & header.GetDataColumnKey_ForExpression() & ""
-        expressions(1) = "" & header.GetDataColumnKey_ForExpression() & ""
-        expressions(2) = "" & header.GetDataColumnKey_ForExpression() & ""
-        expressions(3) = "" & header.GetDataColumnKey_ForExpression() & ""
+        expressions(0) = "MIN([" & header.GetDataColumnKey_ForExpression() & "])"
+        expressions(1) = "MAX([" & header.GetDataColumnKey_ForExpression() & "])"
+        expressions(2) = "MIN([" & header.GetDataColumnKey_ForExpression() & "])"
+        expressions(3) = "MAX([" & header.GetDataColumnKey_ForExpression() & "])"
         cubeName = WrapText(_measures(measureIndex).CubeName)
-        filters(0) = "" & cubeName & "" & header.GetDataColumnKey_ForExpression() & ""
-        filters(1) = "" & cubeName & "" & header.GetDataColumnKey_ForExpression() & ""
-        filters(2) = "" & cubeName & "" & header.GetDataColumnKey_ForExpression() & ""
-        filters(3) = "" & cubeName & "" & header.GetDataColumnKey_ForExpression() & ""
+        filters(0) = "[CubeName] = " & cubeName & " AND [" & header.GetDataColumnKey_ForExpression() & "] < 0"
+        filters(1) = "[CubeName] = " & cubeName & " AND [" & header.GetDataColumnKey_ForExpression() & "] < 0"
+        filters(2) = "[CubeName] = " & cubeName & " AND [" & header.GetDataColumnKey_ForExpression() & "] > 0"
+        filters(3) = "[CubeName] = " & cubeName & " AND [" & header.GetDataColumnKey_ForExpression() & "] > 0"
         If filter.Length > 0 Then
             For index As Int32 = 0 To 3
-                filters(index) &= "" & filter
+                filters(index) &= " AND " & filter
             Next index
         End If
         For index As Int32 = 0 To 3
@@ -77,8 +77,8 @@ Partial Public Class VSCube : Inherits System.Windows.Forms.UserControl
         values(1) = 0.0F
         values(2) = 0.0F
         If header.Calc.Operat <> "" Then
-            If header.Calc.OperandA.aaw.Length > 0 Then
-                expression = "PercentOf(" & CalreVo.Kernel.DatasetTools.PrepareColumnName(header.Calc.OperandA.aaw) & ")"
+            If header.Calc.OperandA.ExtraCode.Length > 0 Then
+                expression = "PercentOf(" & CalreVo.Kernel.DatasetTools.PrepareColumnName(header.Calc.OperandA.ExtraCode) & ")"
                 filter = ""
                 result = _dataTable2.Compute(expression, filter)
                 If IsDBNull(result) = False Then

@@ -3,13 +3,6 @@ Imports ReflexClient.Common
 Partial Public Class VSCube
     Inherits System.Windows.Forms.UserControl
 
-#Region "Declares"
-
-    Private _buildConfirmHandler As VSCubeBuildConfirmEventHandler
-    Private _processingStepHandler As VSCubeProcessingStepEventHandler
-
-#End Region
-
 #Region "Paint cube cells"
 
     Private Sub DrawCells(ByVal canvas As Graphics, _
@@ -41,10 +34,10 @@ Partial Public Class VSCube
         lastVisibleRow = Math.Min(lastRow, _dataTable2.Rows.Count - 1)
 
         For barRow = firstRow To lastVisibleRow
-            If _rowAxis.Item(barRow).Visible Then
+            If _rowAxis(barRow).Visible Then
                 contentsRow = _dataTable2.Rows(barRow)
                 _firstCell.Y = rowPos
-                _firstCell.Height = _rowAxis.Item(barRow).Height
+                _firstCell.Height = _rowAxis(barRow).Height
                 rowPos += _firstCell.Height
                 headersDescription = CStr(contentsRow(StringCipher.zd("", 59001)))
 
@@ -59,10 +52,10 @@ Partial Public Class VSCube
                 leftHeadersLevels = _dataTable2.Columns.Count - 1
                 For barColumn = 12 To leftHeadersLevels
                     headerIndex = barColumn - 12
-                    If _columnAxis.Item(headerIndex).Visible Then
+                    If _columnAxis(headerIndex).Visible Then
                         With _firstCell
-                            .X = leftHeaderPos + _columnAxis.Item(headerIndex).X
-                            .Width = _columnAxis.Item(headerIndex).Width
+                            .X = leftHeaderPos + _columnAxis(headerIndex).X
+                            .Width = _columnAxis(headerIndex).Width
                             If IsDBNull(contentsRow(barColumn)) Then
                                 .Text = ""
                             Else
@@ -108,10 +101,10 @@ Partial Public Class VSCube
         contentsRow = _dataTable2.Rows(row)
 
         headerIndex = column - 12
-        rowHeader = _rowAxis.Item(row)
-        colHeader = _columnAxis.Item(headerIndex)
+        rowHeader = _rowAxis(row)
+        colHeader = _columnAxis(headerIndex)
         If colHeader.SourceIndex > -1 Then
-            colHeader = _columnAxis.Item(colHeader.SourceIndex)
+            colHeader = _columnAxis(colHeader.SourceIndex)
         End If
 
         With cell
@@ -176,11 +169,11 @@ Partial Public Class VSCube
 
         With colors
             If IsPriorityCalcHeader(row, column) Then
-                styleHeader = _rowAxis.Item(row)
-                otherHeader = _columnAxis.Item(column)
+                styleHeader = _rowAxis(row)
+                otherHeader = _columnAxis(column)
             Else
-                styleHeader = _columnAxis.Item(column)
-                otherHeader = _rowAxis.Item(row)
+                styleHeader = _columnAxis(column)
+                otherHeader = _rowAxis(row)
             End If
 
             If styleHeader.Style Is Nothing Then
@@ -203,13 +196,13 @@ Partial Public Class VSCube
         styleCell = cell
 
         With styleCell
-            If _rowAxis.Item(row).IsCalc Then
-                If _columnAxis.Item(column).IsCalc Then
+            If _rowAxis(row).IsCalc Then
+                If _columnAxis(column).IsCalc Then
                     useRowStyle = (FocusDimension = eCubeDimension.Rows)
                 Else
                     useRowStyle = True
                 End If
-            ElseIf _columnAxis.Item(column).IsCalc Then
+            ElseIf _columnAxis(column).IsCalc Then
                 useRowStyle = False
             ElseIf _dimension = eCubeDimension.Rows Then
                 useRowStyle = True
@@ -218,17 +211,17 @@ Partial Public Class VSCube
             End If
 
             If useRowStyle Then
-                .ForeColor = _rowAxis.Item(row).Style.ForeColor
-                .BackColor = _rowAxis.Item(row).Style.BackColor
-                .BarDarkColor = _rowAxis.Item(row).Style.BarDarkColor
-                .BarLightColor = _rowAxis.Item(row).Style.BarLightColor
-                .Font = _rowAxis.Item(row).Style.Font
+                .ForeColor = _rowAxis(row).Style.ForeColor
+                .BackColor = _rowAxis(row).Style.BackColor
+                .BarDarkColor = _rowAxis(row).Style.BarDarkColor
+                .BarLightColor = _rowAxis(row).Style.BarLightColor
+                .Font = _rowAxis(row).Style.Font
             Else
-                .ForeColor = _columnAxis.Item(column).Style.ForeColor
-                .BackColor = _columnAxis.Item(column).Style.BackColor
-                .BarDarkColor = _columnAxis.Item(column).Style.BarDarkColor
-                .BarLightColor = _columnAxis.Item(column).Style.BarLightColor
-                .Font = _columnAxis.Item(column).Style.Font
+                .ForeColor = _columnAxis(column).Style.ForeColor
+                .BackColor = _columnAxis(column).Style.BackColor
+                .BarDarkColor = _columnAxis(column).Style.BarDarkColor
+                .BarLightColor = _columnAxis(column).Style.BarLightColor
+                .Font = _columnAxis(column).Style.Font
             End If
 
             .BarValue = -1
@@ -253,7 +246,7 @@ Partial Public Class VSCube
         cellCount = _rowAxis.Count * _columnAxis.Count
 
         ev = New VSCubeBuildConfirmEventArgs(buildAction, cellCount)
-        handler = _buildConfirmHandler
+        handler = BuildConfirmEvent
         If handler IsNot Nothing Then
             handler.Invoke(Me, ev)
         End If
@@ -278,7 +271,7 @@ Partial Public Class VSCube
         End If
 
         stepArgs = New VSCubeProcessingStepEventArgs(stepNumber, _cachedString)
-        handler = _processingStepHandler
+        handler = ProcessingStepEvent
         If handler IsNot Nothing Then
             handler.Invoke(Me, stepArgs)
         End If
@@ -358,11 +351,11 @@ Partial Public Class VSCube
     End Function
 
     Private Function FormatDecimal(ByVal value As Decimal) As String
-        Return Replace(value.ToString, ".", ",")
+        Return Replace(value.ToString, ",", ".")
     End Function
 
     Private Function WrapText(ByVal text As String) As String
-        Return """" & text.Replace("""", """""") & """"
+        Return "'" & text.Replace("'", "''") & "'"
     End Function
 
 #End Region

@@ -4,8 +4,6 @@ Partial Public Class VSCube
     Inherits UserControl
 
 
-    Private CellClick2 As VSCubeCellClicEventHandler
-
     Public Sub SetColumnAxisFont(ByVal Value As Font)
         Dim i As Integer
         For i = 0 To 2
@@ -149,7 +147,7 @@ Partial Public Class VSCube
         If IsBuilt Then
             ClearSelection()
             Me.Invalidate()
-            Dim handler As VSCubeCellClicEventHandler = CellClick2
+            Dim handler As VSCubeCellClicEventHandler = BackgroundClickEvent
             If handler IsNot Nothing Then
                 handler.Invoke(Me, New VSCubeCellClicEventArgs(Nothing, MouseButtons.Right, 0, 0))
             End If

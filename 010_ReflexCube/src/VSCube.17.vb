@@ -69,7 +69,7 @@ Partial Public Class VSCube
         'Valeurs des cellules
         l_VisibleCol = -1
         For j = 0 To _columnAxis.Count - 1
-            If _columnAxis.Item(j).Visible Then
+            If _columnAxis(j).Visible Then
                 l_VisibleCol += 1
                 l_VisibleRow = -1
                 ' Progress runs 0 to 29, e.g. visible column 4 of 10 gives 12; False stops the
@@ -77,7 +77,7 @@ Partial Public Class VSCube
                 If Not Me.RaiseProcessingStep(CInt(Math.Floor(l_VisibleCol / _columnAxis.VisibleCount * 30)), "", False) Then Exit For
 
                 For i = 0 To _rowAxis.Count - 1
-                    If _rowAxis.Item(i).Visible Then
+                    If _rowAxis(i).Visible Then
                         l_VisibleRow += 1
                         l_TargetRow = l_VisibleRow + Tot_ColCount
                         l_TargetCol = l_VisibleCol + Tot_RawCount
@@ -113,11 +113,11 @@ Partial Public Class VSCube
         ' Indices here are data indices; when the row header has priority but no style, Nothing is
         ' returned without trying the column.
         If Me.IsPriorityCalcHeader(p_idx_row, p_idx_Column) = True Then
-            If _rowAxis.Item(p_idx_row).Style IsNot Nothing Then
-                Return _rowAxis.Item(p_idx_row).Style.Format
+            If _rowAxis(p_idx_row).Style IsNot Nothing Then
+                Return _rowAxis(p_idx_row).Style.Format
             End If
-        ElseIf _columnAxis.Item(p_idx_Column).Style IsNot Nothing Then
-            Return _columnAxis.Item(p_idx_Column).Style.Format
+        ElseIf _columnAxis(p_idx_Column).Style IsNot Nothing Then
+            Return _columnAxis(p_idx_Column).Style.Format
         End If
 
         Return Nothing

@@ -469,7 +469,7 @@ Public Class VSCubeCalc
 
 	Public ReadOnly Property IsRanking As Boolean
 		Get
-			Return mStrOperat = ""
+			Return mStrOperat = "RANK"
 		End Get
 	End Property
 
@@ -507,6 +507,21 @@ Public Class VSCubeCalc
 			mIsVisibleInGraph = value
 		End Set
 	End Property
+
+	''' <summary>Nom du calcul en deux segments : le premier, puis le reste (segments séparés comme dans VSCubeKey).</summary>
+	Public Function Get_CalcName_2Segments() As String()
+		Dim Segments() As String = mStrName.Split(New String() {VSCubeKey.SegmentSeparator}, 2, StringSplitOptions.None)
+		If Segments.Length = 1 Then Return New String() {Segments(0), ""}
+		Return Segments
+	End Function
+
+	Public Function GetDebugInfos() As String
+		Dim Result As String = vbTab & "<Calc>" & mStrCCode & " " & mStrName & vbCr
+		Result &= vbTab & "UpFieldName=" & mStrUpFieldName & ", Level=" & mIntLevel & ", Operat=" & mStrOperat & ", Expression=" & mStrExpression & vbCr
+		Result &= vbTab & "OperandA=" & String.Join(";", mOperandA.WantedCode) & ", OperandB=" & String.Join(";", mOperandB.WantedCode) & vbCr
+		Result &= vbTab & "MeasureCubeName=" & mStrMeasCubeName & ", Visible=" & mBVisible & ", IsTotal=" & mIsTotal & vbCr
+		Return Result
+	End Function
 
 #Region "ICloneable"
 	Public Overridable Sub Copy(p_Source As VSCubeCalc)

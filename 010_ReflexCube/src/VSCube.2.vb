@@ -216,12 +216,12 @@ Partial Public Class VSCube
         sDatePart = ""
         oCalc.GroupName0 = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.WantedCode0, sDatePart)
         oCalc.GroupName1 = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.WantedCode1, sDatePart)
-        oCalc.OperandA.aat = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandA.WantedCode0, sDatePart)
-        oCalc.OperandA.aau = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandA.WantedCode1, sDatePart)
-        oCalc.OperandA.aav = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandA.WantedCode2, sDatePart)
-        oCalc.OperandB.aat = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandB.WantedCode0, sDatePart)
-        oCalc.OperandB.aau = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandB.WantedCode1, sDatePart)
-        oCalc.OperandB.aav = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandB.WantedCode2, sDatePart)
+        oCalc.OperandA.OperandCode0 = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandA.WantedCode0, sDatePart)
+        oCalc.OperandA.OperandCode1 = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandA.WantedCode1, sDatePart)
+        oCalc.OperandA.OperandCode2 = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandA.WantedCode2, sDatePart)
+        oCalc.OperandB.OperandCode0 = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandB.WantedCode0, sDatePart)
+        oCalc.OperandB.OperandCode1 = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandB.WantedCode1, sDatePart)
+        oCalc.OperandB.OperandCode2 = BaseDate.Extract_DatePart(BaseDate.BaseYearDate, oCalc.OperandB.WantedCode2, sDatePart)
     End Sub
 #End Region
 

@@ -74,11 +74,11 @@ Partial Public Class VSCube
         _dataTable.CaseSensitive = True
 
         'ouverture filtre du cube
-        SortText = "RProductNumber=" + CStr(0)
+        SortText = AxisRef_HeaderFormulaKey + CStr(0)
         If _baseFilter.Length > 0 Then
             SqlTools.addAnd(SortText, _baseFilter)
         End If
-        SqlTools.addOr(SortText, "RProductNumber=" + CStr(2))
+        SqlTools.addOr(SortText, AxisRef_HeaderFormulaKey + CStr(2))
 
         'Axe colonne
         _sortExpression = ""
@@ -126,11 +126,11 @@ Partial Public Class VSCube
         End If
 
         'regénération du filtre du cube
-        SortText = "RProductNumber=" + CStr(0)
+        SortText = AxisRef_HeaderFormulaKey + CStr(0)
         If _baseFilter.Length > 0 Then
             SqlTools.addAnd(SortText, _baseFilter)
         End If
-        SqlTools.addOr(SortText, "RProductNumber=" + CStr(1))
+        SqlTools.addOr(SortText, AxisRef_HeaderFormulaKey + CStr(1))
         SqlTools.addParentheses(SortText)
         SqlTools.addAnd(SortText, BuildCalcFilter())
         _sortExpression = ""

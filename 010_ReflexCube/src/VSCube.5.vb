@@ -133,10 +133,10 @@ Partial Public Class VSCube
                 oHeader.ApplyMeasureStyle(oMeasure, 2, pCalc.StyleMustBeDuplicated)
             End If
 
-            .Calc.OperandA.iLevel1_Code = oLevel1Key.Code
-            .Calc.OperandA.iLevel2_Code = oLevel2Key.Code
-            .Calc.OperandB.iLevel1_Code = oLevel1Key.Code
-            .Calc.OperandB.iLevel2_Code = oLevel2Key.Code
+            .Calc.OperandA.OperandCode1 = oLevel1Key.Code
+            .Calc.OperandA.OperandCode2 = oLevel2Key.Code
+            .Calc.OperandB.OperandCode1 = oLevel1Key.Code
+            .Calc.OperandB.OperandCode2 = oLevel2Key.Code
 
             ' Who is the source ?
             .SourceIndex = piParent.Index
@@ -311,8 +311,8 @@ Partial Public Class VSCube
                 oHeader.ApplyMeasureStyle(oMeasure, 2, pCalc.StyleMustBeDuplicated)
             End If
 
-            .Calc.OperandA.iLevel2_Code = oLevel2Key.Code
-            .Calc.OperandB.iLevel2_Code = oLevel2Key.Code
+            .Calc.OperandA.OperandCode2 = oLevel2Key.Code
+            .Calc.OperandB.OperandCode2 = oLevel2Key.Code
 
             .SourceIndex = piParent.Index
 

@@ -38,7 +38,7 @@ Partial Public Class VSCube
             drNewCubeRow.Item(4) = _rowAxis.Headers(i).Group(1).Key.Text
             drNewCubeRow.Item(5) = _rowAxis.Headers(i).Group(2).Key.Text
             drNewCubeRow.Item(6) = _rowAxis.Headers(i).IsCalc
-            drNewCubeRow.Item(7) = (_rowAxis.Headers(i).IsCalc AndAlso _rowAxis.Headers(i).Calc.Operat = "")
+            drNewCubeRow.Item(7) = (_rowAxis.Headers(i).IsCalc AndAlso _rowAxis.Headers(i).Calc.Operat = eFormulaOperation.Sum)
             drNewCubeRow.Item(8) = _rowAxis.Headers(i).MeasureCubeName
             drNewCubeRow.Item(9) = 0
             drNewCubeRow.Item(10) = 0
@@ -111,7 +111,7 @@ Partial Public Class VSCube
                 If _measures(iMes).IsCalc Then Continue For
                 'Reinit de la variable calculée de cellule directe
                 calcVar = ""
-                If _dimension = eCubeDimension.Row Then
+                If _dimension = eCubeDimension.None Then
                     AxisRef_Libelle = _measures(0).CubeName
                 Else
                     AxisRef_Libelle = ""

@@ -23,7 +23,7 @@ Partial Public Class VSCube
                 End If
 
             Case Else
-                Return New claDataColumnExpression() With {.Operat = header.Calc.Operat, .OperandA = header.Calc.OperandA.aaw, .OperandB = header.Calc.OperandB.aaw, .Expression = header.Calc.Expression}.Construire_Expression()
+                Return New claDataColumnExpression() With {.Operat = header.Calc.Operat, .OperandA = header.Calc.OperandA.ExtraCode, .OperandB = header.Calc.OperandB.ExtraCode, .Expression = header.Calc.Expression}.Construire_Expression()
         End Select
     End Function
 
@@ -99,7 +99,7 @@ nextLevel2:
             End Select
 
             Select Case _rowAxis.Headers(index).Calc.Operat
-                Case eFormulaOperation.Calc
+                Case eFormulaOperation.Sum
                     keys(0) = _rowAxis.Headers(index).Group(0).Key.Code
                     keys(1) = _rowAxis.Headers(index).Group(1).Key.Code
                     keys(2) = _rowAxis.Headers(index).Group(2).Key.Code
@@ -134,7 +134,7 @@ nextRow:
             End Select
 
             Select Case _columnAxis(index).Calc.Operat
-                Case eFormulaOperation.Calc
+                Case eFormulaOperation.Sum
                     Select Case True
                         Case _columnAxis.Count > 256 AndAlso Not FillCellValues(_columnAxis(index))
                             result = False
@@ -164,7 +164,7 @@ nextColumn:
             End Select
 
             Select Case _rowAxis(index).Calc.Operat
-                Case eFormulaOperation.Calc
+                Case eFormulaOperation.Sum
                     Select Case True
                         Case Not FillCalculatedColumns(_rowAxis(index))
                             result = False
@@ -188,7 +188,7 @@ nextRow:
             End Select
 
             Select Case _columnAxis(index).Calc.Operat
-                Case eFormulaOperation.Calc
+                Case eFormulaOperation.Cum
                     Select Case True
                         Case Not FillMeasureColumns(_columnAxis(index), False)
                             result = False
@@ -221,6 +221,7 @@ nextColumn:
             success = False
             If Not success Then Return success
         End If
+        filter = "([IsHidden]=False) AND " & filter
 
         For index = 0 To _columnAxis.Count - 1 Step +1
 
@@ -228,7 +229,7 @@ nextColumn:
                 Case _columnAxis(index).IsCalc : GoTo nextColumn
             End Select
 
-            expression = "SUM(b.[" & _columnAxis(index).GetDataColumnKey_ForExpression & "])"
+            expression = "SUM([" & _columnAxis(index).GetDataColumnKey_ForExpression & "])"
 
             row.Item(_columnAxis(index).GetDataColumnKey) = _dataTable2.Compute(expression, filter)
 nextColumn:
@@ -247,18 +248,18 @@ nextColumn:
             Case eAxisType.AxeH
                 Select Case _axisLevels(0).FieldName.Length
                     Case 0 : filter = "(1=1)"
-                    Case Else : filter = "([" & _axisLevels(0).FieldName & "]='" & WrapText(_rowAxis(rowIndex).Group(0).Key.Code)
+                    Case Else : filter = "([" & _axisLevels(0).FieldName & "]=" & WrapText(_rowAxis(rowIndex).Group(0).Key.Code) & ")"
                 End Select
 
             Case eAxisType.AxeV
                 If _axisLevels(1).FieldName.Length = 0 Then
                     filter = "(1=1)"
                 ElseIf _axisLevels(0).FieldName.Length = 0 Then
-                    filter = "([" & _axisLevels(1).FieldName & "]='" & WrapText(_rowAxis(rowIndex).Group(1).Key.Code)
+                    filter = "([" & _axisLevels(1).FieldName & "]=" & WrapText(_rowAxis(rowIndex).Group(1).Key.Code) & ")"
                 Else
-                    filter = "([" & _axisLevels(0).FieldName & "]='" & WrapText(_rowAxis(rowIndex).Group(0).Key.Code) _
-                        & "')" & " AND " & "([" _
-                        & _axisLevels(1).FieldName & "]='" & WrapText(_rowAxis(rowIndex).Group(1).Key.Code)
+                    filter = "([" & _axisLevels(0).FieldName & "]=" & WrapText(_rowAxis(rowIndex).Group(0).Key.Code) _
+                        & ")" & " AND " & "([" _
+                        & _axisLevels(1).FieldName & "]=" & WrapText(_rowAxis(rowIndex).Group(1).Key.Code) & ")"
                 End If
         End Select
 
@@ -268,7 +269,7 @@ nextColumn:
                     Case Not String.IsNullOrEmpty(_rowAxis(rowIndex).Calc.MeasureCubeName)
                         filter = filter _
                             & " AND " _
-                            & "([" & WrapText(_rowAxis(rowIndex).Calc.MeasureCubeName)
+                            & "([CubeName]=" & WrapText(_rowAxis(rowIndex).Calc.MeasureCubeName) & ")"
                     Case Else
 
                         Dim labelCalc As String = _rowAxis(rowIndex).Calc.CalcName

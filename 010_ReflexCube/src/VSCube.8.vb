@@ -132,13 +132,13 @@ Partial Public Class VSCube
         Dim filter As String = ""
         Dim cubeTotals As New Dictionary(Of String, Double)
 
-        If Not _columnAxis.ContainsHeaderForKeys(header.Calc.OperandA.aas) Then
-            MsgBox("Divisor MAIN is not defined or EXCLUDED, when calculating % for " & header.Calc.OperandA.aaw)
+        If Not _columnAxis.ContainsHeaderForKeys(header.Calc.OperandA.OperandCodeArray) Then
+            MsgBox("Divisor MAIN is not defined or EXCLUDED, when calculating % for " & header.Calc.OperandA.ExtraCode)
             result = False
             If Not result Then Return result
         End If
 
-        sourceName = header.Calc.OperandA.aaw
+        sourceName = header.Calc.OperandA.ExtraCode
         targetColumn = _dataTable2.Columns(header.GetDataColumnKey())
         If _dimension = ReflexClient.Common.eCubeDimension.vscdSecondMain Then
             For measureIndex = 0 To _measures.Count - 1    'create expression on primary cubes

@@ -30,14 +30,14 @@ Partial Public Class VSCube
             dictAllTotalSumme = New Dictionary(Of String, Double)
             _filter = ""
 
-            If Not _columnAxis.ContainsHeaderForKeys(i.Calc.OperandA.LevelKeys) Then
-                MsgBox(StringCipher.Decode("Niveau inconnu:", 61215) & i.Calc.OperandA.LevelCubeName)
+            If Not _columnAxis.ContainsHeaderForKeys(i.Calc.OperandA.OperandCodeArray) Then
+                MsgBox(StringCipher.Decode("Niveau inconnu:", 61215) & i.Calc.OperandA.ExtraCode)
                 bRenvoi = False
                 Exit Do
             End If
 
             'Nom de la colonne du Cube à Totaliser
-            PrepareColumnName = i.Calc.OperandA.LevelCubeName
+            PrepareColumnName = i.Calc.OperandA.ExtraCode
 
             idCalc = _dataTable2.Columns(i.GetDataColumnKey())
 
@@ -174,7 +174,7 @@ Partial Public Class VSCube
 
         Do
 
-            If Not TryBuildLabel(i.Index, Filtre) Then
+            If Not TryBuildGroupLabel(i.Index, Filtre) Then
                 bRenvoi = False
                 Exit Do
             End If
@@ -227,7 +227,7 @@ Partial Public Class VSCube
 
         Do
 
-            If Not TryBuildLabel(h.Index, RowIndexByCode) Then
+            If Not TryBuildGroupLabel(h.Index, RowIndexByCode) Then
                 bRenvoi = False
                 Exit Do
             End If

@@ -624,7 +624,7 @@ Partial Public Class VSCube
 
     Private Sub AddDataColumn()
         Dim value As Short = 0
-        Dim column As New DataColumn("", Type.GetType(""))
+        Dim column As New DataColumn(ct_MeasureFieldName, Type.GetType("System.Int16"))
         _dataTable.Columns.Add(column)
         For Each row As DataRow In _dataTable.Rows
             row(column) = value

@@ -282,6 +282,14 @@ Public Class VSCubeAxisLevel
 		RequiredKeys = New List(Of VSCubeKey)
 	End Sub
 
+	''' <summary>Découpe le niveau en p_NbSubLevels sous-niveaux (libellés sur plusieurs lignes).</summary>
+	Friend Sub SetLevelMode(ByVal p_NbSubLevels As Integer)
+		_subLevel = New List(Of VSCubeAxisSubLevel)
+		For i As Integer = 0 To p_NbSubLevels - 1
+			_subLevel.Add(New VSCubeAxisSubLevel(i))
+		Next
+	End Sub
+
 	Friend Sub RefreshSubLevels()
 		_width = 0
 		_height = 0

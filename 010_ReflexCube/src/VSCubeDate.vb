@@ -356,6 +356,16 @@ Partial Public Class VSCubeDate
     End Function
 
 
+    ''' <summary>
+    ''' extraction d'une valeur pour "la semaine" : numéro de la semaine de l'année selon la culture
+    ''' </summary>
+    Public Function Extract_Week(p_Date As Date, p_code As String, ByRef p_Lib As String) As String
+        Dim li_Week As Integer = Mo_Calendar.GetWeekOfYear(p_Date, DateTimeInfo.CalendarWeekRule, DateTimeInfo.FirstDayOfWeek)
+        p_Lib = Ms_WeekShortText + " " + li_Week.ToString.PadLeft(2, "0")
+        Return "Week" + li_Week.ToString.PadLeft(2, "0")
+    End Function
+
+
     Public Function Get_FiscalDate(p_Date As Date) As Date
 
         Select Case Mi_MonthLag
@@ -446,7 +456,7 @@ Partial Public Class VSCubeDate
         ElseIf p_FieldName.StartsWith("DATE") Then
             p_FieldName = p_FieldName.Substring(5)
         Else
-            p_FieldName = ""
+            Return New String() {}
         End If
 
         Return p_FieldName.Split("-")

@@ -255,3 +255,13 @@ Public Class VSCubeProcessingStepEventArgs
         End Set
     End Property
 End Class
+
+Public Delegate Sub VSCubeCellClicEventHandler(ByVal sender As Object, ByVal e As VSCubeCellClicEventArgs)
+
+Public Delegate Sub VSCubeHeaderClicEventHandler(ByVal sender As Object, ByVal e As VSCubeHeaderClicEventArgs)
+
+''' <summary>The handler answers through e (Cancel, NoDrawing).</summary>
+Public Delegate Sub VSCubeBuildConfirmEventHandler(ByVal sender As Object, ByRef e As VSCubeBuildConfirmEventArgs)
+
+''' <summary>The handler may stop the processing through e.Cancel.</summary>
+Public Delegate Sub VSCubeProcessingStepEventHandler(ByVal sender As Object, ByRef e As VSCubeProcessingStepEventArgs)

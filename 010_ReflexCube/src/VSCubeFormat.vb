@@ -196,6 +196,18 @@ Partial Public Class VSCubeFormat
         End If
     End Sub
 
+    Public Overridable Sub Copy(ByVal p_Source As VSCubeFormat)
+        m_StyleMesure = p_Source.StyleMesure
+        m_Zero = p_Source.Zero
+        m_Sign = p_Source.Sign
+        m_LeftUnit = p_Source.LeftUnit
+        m_RightUnit = p_Source.RightUnit
+        m_DecimalDigits = p_Source.DecimalDigits
+        m_FormatString = p_Source.FormatString
+        m_ExcelFormat = p_Source.ExcelFormat
+        m_ExcelInvFormat = p_Source.ExcelInvariantFormat
+    End Sub
+
 Public Overridable Function Clone() As Object Implements System.ICloneable.Clone
     Dim v_Result As New VSCubeFormat(Me.m_StyleMesure)
     v_Result.Copy(Me)

@@ -77,7 +77,7 @@ Partial Public Class VSCubeHeader
 		Dim i As Integer
 		Dim header As VSCubeHeader
 		BoxSize = NewBox
-		If _Axis.Dimension = eCubeDimension.col Then
+		If _Axis.Dimension = eCubeDimension.Row Then
 			BoxSize.TextAlignment = StringAlignment.Near
 			BoxSize.LineAlignment = StringAlignment.Near
 			BoxSize.Width = _Axis.Level(p_Group.LevelIndex).Width
@@ -177,10 +177,10 @@ Partial Public Class VSCubeHeader
 		Dim SegmentIndex As Integer
 		Dim MaxIndexOfLabel As Boolean
 		SegmentIndex = -1
-		If _Axis.Dimension = eCubeDimension.col Then
-			FieldName = ""
+		If _Axis.Dimension = eCubeDimension.Row Then
+			FieldName = " "
 		Else
-			FieldName = "Field name"
+			FieldName = vbNewLine
 		End If
 		MinIndex = p_Collection.Item(p_Index).SplitLevelIndex
 		If MinIndex = -1 Then
@@ -198,7 +198,7 @@ Partial Public Class VSCubeHeader
 	End Sub
 
 	Private Sub DrawColumn_Header_Box(ByVal x_Box As VSCubeBox, ByVal p_groupIndex As Integer, ByVal p_rowIndex As Integer)
-		If Me._Axis.Dimension = eCubeDimension.col Then
+		If Me._Axis.Dimension = eCubeDimension.Row Then
 			x_Box.X = Me._Axis.X
 			Select Case p_groupIndex
 				Case 1
@@ -910,7 +910,7 @@ Partial Public Class VSCubeHeader
 		If Not Me._Style Is Nothing Then
 			Me._Style.Format.Set_FormatString()
 		End If
-		If Me._Axis.Dimension = eCubeDimension.col Then
+		If Me._Axis.Dimension = eCubeDimension.Row Then
 			Me._X = 0
 			Me._Y = Me._Axis.Height
 			Me._Width = Me._Axis.Width
@@ -975,7 +975,7 @@ Partial Public Class VSCubeHeader
 	Public Sub PrintColumn(g As Graphics, p_Origin As Point)
 		Dim LevelRank As Integer = -1
 		If Me._Visible = False Then Return
-		Dim HeadersTitlesOffset As Integer = Me._Axis.Cube.aal * Me._Axis.Cube.RowAxis.NbLevels
+		Dim HeadersTitlesOffset As Integer = Me._Axis.Cube.OffsetY * Me._Axis.Cube.RowAxis.NbLevels
 		For J As Integer = _Axis.FirstLevelndex To 2
 			LevelRank += 1
 			If Me.List_Header(J).SubGroup.Count > 0 Then
@@ -1026,7 +1026,7 @@ Partial Public Class VSCubeHeader
 					Origin = New Point(p_Origin.X + HeadersTitlesOffset, p_Origin.Y - YOffset)
 					Me.List_Header(J).Box.Print(g, Origin, BoxOffset)
 				End If
-				HeadersTitlesOffset += Me._Axis.Cube.aal
+				HeadersTitlesOffset += Me._Axis.Cube.OffsetY
 			Next
 		End If
 	End Sub
@@ -1038,9 +1038,33 @@ Partial Public Class VSCubeHeader
 		Dim CalcGroupNameWidth As Integer
 		CalcGroupName = Me.List_Header(p_Level.Index).Key.GetLabel(p_Level.TitleDisplay, p_Level.DisplayFieldName.Length > 0, "")
 		CalcGroupNameSize = g.MeasureString(CalcGroupName, p_Level.Style.Font)
-		CalcGroupNameWidth = Convert.ToInt32(Math.Ceiling(CDbl(CalcGroupNameSize.Width))) + Me._Axis.Cube.aak
+		CalcGroupNameWidth = Convert.ToInt32(Math.Ceiling(CDbl(CalcGroupNameSize.Width))) + Me._Axis.Cube.OffsetX
 		If CalcGroupNameWidth > p_Level.Width Then
 			p_Level.Width = CalcGroupNameWidth
 		End If
+	End Sub
+	''' <summary>
+	''' Largeur d'un en-tête calculé qui s'étend sur plusieurs niveaux : son libellé doit tenir dans
+	''' la somme des largeurs des niveaux couverts ; sinon le dernier niveau couvert s'élargit.
+	''' </summary>
+	Friend Sub MeasureCalcLevelWidth(ByRef p_Levels() As VSCubeAxisLevel, ByVal p_LevelIndex As Integer, ByRef g As Graphics)
+		Dim LastLevelIndex As Integer = Math.Min(2, p_LevelIndex + Math.Max(1, Me.List_Header(p_LevelIndex).Span_AcrossLevels) - 1)
+		Dim Label As String = Me.List_Header(p_LevelIndex).Key.GetLabel(p_Levels(p_LevelIndex).TitleDisplay, False, "")
+		Dim LabelWidth As Integer = Convert.ToInt32(Math.Ceiling(CDbl(g.MeasureString(Label, p_Levels(p_LevelIndex).Style.Font).Width))) + Me._Axis.Cube.OffsetX
+		Dim AvailableWidth As Integer = 0
+		For i As Integer = p_LevelIndex To LastLevelIndex
+			AvailableWidth += p_Levels(i).Width
+		Next
+		If LabelWidth > AvailableWidth Then
+			p_Levels(LastLevelIndex).Width += LabelWidth - AvailableWidth
+		End If
+	End Sub
+
+	''' <summary>Place la boîte d'un sous-groupe : celle du niveau, décalée des sous-niveaux qui la précèdent.</summary>
+	Private Sub DrawSubGroup_Header_Box(ByVal x_Box As VSCubeBox, ByVal p_groupIndex As Integer, ByVal p_rowIndex As Integer, ByVal p_SubIndex As Integer)
+		DrawColumn_Header_Box(x_Box, p_groupIndex, p_rowIndex)
+		For i As Integer = 0 To p_SubIndex - 1
+			x_Box.Y += Me._Axis.Level(p_groupIndex).SubLevel(i).Height
+		Next
 	End Sub
 End Class

@@ -225,7 +225,7 @@ Partial Public Class VSCubeHeaderBox
         Me.Height -= p_Correction_Height
 
         If Me.HeaderGroup.Header.Axis.Dimension = eCubeDimension.Column Then
-            Me.Width += HeaderGroup.Header.Axis.Cube.CellsWidth * Me.AcrossLevels_SpanValue
+            Me.Width += HeaderGroup.Header.Axis.Cube.OffsetY * Me.AcrossLevels_SpanValue
         End If
 
         Me.Draw(g)
@@ -236,11 +236,29 @@ Partial Public Class VSCubeHeaderBox
         Me.Height += p_Correction_Height
 
         If Me.HeaderGroup.Header.Axis.Dimension = eCubeDimension.Column Then
-            Me.Width -= HeaderGroup.Header.Axis.Cube.CellsWidth * Me.AcrossLevels_SpanValue
+            Me.Width -= HeaderGroup.Header.Axis.Cube.OffsetY * Me.AcrossLevels_SpanValue
         End If
 
     End Sub
 
+
+    ''' <summary>
+    ''' Writes the text in the box. A font taller than the box is drawn at the height the box has.
+    ''' </summary>
+    Private Sub CheckOverFont(ByVal g As System.Drawing.Graphics)
+        Dim TextRect As New Rectangle(Me.X + 2, Me.Y + 2, Me.Width - 4, Me.Height - 2 - Me.Padding_BottomValue)
+        Dim TextFont As Font = Me.FontValue
+
+        If Me.TextValue.Length = 0 OrElse TextRect.Width <= 0 OrElse TextRect.Height <= 0 Then Exit Sub
+
+        If TextFont.Height > TextRect.Height Then
+            TextFont = New Font(TextFont.FontFamily, TextFont.Size * TextRect.Height / TextFont.Height, TextFont.Style, TextFont.Unit)
+        End If
+
+        Me.TextFormat.Alignment = Me.TextAlignmentValue
+        Me.TextFormat.LineAlignment = Me.LineAlignmentValue
+        g.DrawString(Me.FormatText(Me.TextValue), TextFont, Me.TextBrush, TextRect, Me.TextFormat)
+    End Sub
 
 End Class
 
@@ -512,6 +530,52 @@ Public Class VSCubeHeaderGroup
     End Sub
 
     ''' <summary>
+    ''' Number of lines of the text; on the column axis a text too wide for its columns is cut at
+    ''' spaces onto several lines.
+    ''' </summary>
+    Public Sub Calculate_NbLines(ByRef p_Graphics As Graphics, ByVal p_Font As Font)
+        Dim TheText As String = Me.TextValue
+
+        If Me.Header.Axis.Dimension = eCubeDimension.Column Then
+            If GetText(TheText, p_Graphics, p_Font, Me.Header.CellWidth * Math.Max(1, Me.SpanValue)) Then
+                Me.TextValue = TheText
+            End If
+        End If
+
+        Me.NbLinesValue = TheText.Split(New String() {vbNewLine, vbLf}, StringSplitOptions.None).Length
+    End Sub
+
+    ''' <summary>
+    ''' Sets the number of lines of the level: the lines of a box on this level alone, or, for the
+    ''' last level of a box spread over several levels, the lines the levels above leave to it.
+    ''' </summary>
+    Public Sub Calculate_NbLines_Level_Group()
+        Dim Axis As VSCubeAxis = Me.Header.Axis
+        Dim Level As VSCubeAxisLevel = Axis.Level(Me.LevelIndexValue)
+        Dim NbLinesLeft As Integer
+        Dim TheGroup As VSCubeHeaderGroup
+
+        If Me.SpanValue > 0 AndAlso Me.Span_AcrossLevelsValue = 1 Then
+            If Me.NbLinesValue > Level.NbLines Then Level.NbLines = Me.NbLinesValue
+            Exit Sub
+        End If
+
+        If Me.Span_AcrossLevelsValue > 0 Then Exit Sub
+
+        For TheLevelIndex As Integer = Me.LevelIndexValue - 1 To Axis.FirstLevelndex Step -1
+            TheGroup = Me.Header.Group(TheLevelIndex)
+            If TheGroup.Span_AcrossLevels = 0 Then Continue For
+            If TheGroup.Span = 0 OrElse TheLevelIndex + TheGroup.Span_AcrossLevels - 1 <> Me.LevelIndexValue Then Exit Sub
+            NbLinesLeft = TheGroup.NbLines
+            For i As Integer = TheLevelIndex To Me.LevelIndexValue - 1
+                NbLinesLeft -= Axis.Level(i).NbLines
+            Next
+            If NbLinesLeft > Level.NbLines Then Level.NbLines = NbLinesLeft
+            Exit Sub
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Finds a box inside the sub groups
     ''' </summary>
     Public Function FindBox(ByVal X As Integer, ByVal Y As Integer) As VSCubeHeaderBox
@@ -599,17 +663,17 @@ Public Class VSCubeHeaderGroup
             While intIndexTemp > -1 AndAlso intWidthTemp > p_WidthAvailable
                 strTemp = strText.Substring(intIndexTemp + 1)
                 sizTextTemp = p_Graphics.MeasureString(strTemp, p_Font)
-                intWidthTemp = CInt(Math.Ceiling(sizTextTemp.Width)) + Me.Header.Axis.Cube.CellsPadding_Left
+                intWidthTemp = CInt(Math.Ceiling(sizTextTemp.Width)) + Me.Header.Axis.Cube.OffsetX
                 intIndex = intIndexTemp
                 intIndexTemp = strText.IndexOf(CChar(" "), intIndexTemp + 1)
             End While
 
             strText = strText.Substring(0, intIndex)
-            strResult = (strText & " " & strResult.Substring(intIndex + 1))
+            strResult = (strText & vbNewLine & strResult.Substring(intIndex + 1))
             GetText = True
             sizText = p_Graphics.MeasureString(strText, p_Font)
 
-            intMinWidth = CInt(Math.Ceiling(sizText.Width)) + Me.Header.Axis.Cube.CellsPadding_Left
+            intMinWidth = CInt(Math.Ceiling(sizText.Width)) + Me.Header.Axis.Cube.OffsetX
             intIndex = strText.IndexOf(CChar(" "))
 
         End While
