@@ -29,23 +29,23 @@ namespace ReflexClient.DataLayer
 		{
 			_Adapter_Detail = _oDataObjectProvider.NewDataAdapter();
 			_Adapter_Detail.AddTableMappings("VUE_CRMD_META_DATA");
-			_Adapter_Detail.AddSelectParameter("ID_ENV", "ID_ENV", eDataType.cByte);
+			_Adapter_Detail.AddSelectParameter("ID_ENV", "ID_ENV", eDataType.Tinyint);
 			_Adapter_Detail.SelectText = "select * from VUE_CRMD_META_DATA where RID = ? and ID_ENV = ?";
 
-			_Adapter_Detail.AddWriteParameter("rid", "id_meta_data", eDataType.cInt);
+			_Adapter_Detail.AddWriteParameter("rid", "id_meta_data", eDataType.Integer);
 
 			for(int w_Iter = 1;w_Iter <= 100;w_Iter++)
 			{
-				_Adapter_Detail.AddWriteParameter("cc" + w_Iter.ToString(), "nom_col_grid" + w_Iter.ToString(), eDataType.cString);
+				_Adapter_Detail.AddWriteParameter("cc" + w_Iter.ToString(), "nom_col_grid" + w_Iter.ToString(), eDataType.String);
 			}
 			
-			_Adapter_Detail.AddInsertParameter("ID_ENV", "ID_ENV", eDataType.cByte);
+			_Adapter_Detail.AddInsertParameter("ID_ENV", "ID_ENV", eDataType.Tinyint);
 			
-			_Adapter_Detail.AddInsertParameter("id_table","ID_TABLE",eDataType.cNumber);
-			_Adapter_Detail.AddInsertParameter("id_cle_table","ID_CLE_TABLE",eDataType.cByte);
-			_Adapter_Detail.AddInsertParameter("num_bloc","NUM_BLOC",eDataType.cByte);
+			_Adapter_Detail.AddInsertParameter("id_table","ID_TABLE",eDataType.Decimal);
+			_Adapter_Detail.AddInsertParameter("id_cle_table","ID_CLE_TABLE",eDataType.Tinyint);
+			_Adapter_Detail.AddInsertParameter("num_bloc","NUM_BLOC",eDataType.Tinyint);
 			
-			_Adapter_Detail.AddWhereParameter("ID_ENV", "ID_ENV", eDataType.cByte);
+			_Adapter_Detail.AddWhereParameter("ID_ENV", "ID_ENV", eDataType.Tinyint);
 			
 			_Adapter_Detail.BuildWriteCommands();
 		}
@@ -57,9 +57,9 @@ namespace ReflexClient.DataLayer
 			
 			_Adapter_Config_Grid.AddTableMappings("VUE_CRMD_COL_GRID");
 			
-			_Adapter_Config_Grid.AddSelectParameter("id_table","ID_TABLE",eDataType.cNumber);
-			_Adapter_Config_Grid.AddSelectParameter("id_cle_table","ID_CLE_TABLE",eDataType.cByte);
-			_Adapter_Config_Grid.AddSelectParameter("ID_ENV", "ID_ENV", eDataType.cByte);
+			_Adapter_Config_Grid.AddSelectParameter("id_table","ID_TABLE",eDataType.Decimal);
+			_Adapter_Config_Grid.AddSelectParameter("id_cle_table","ID_CLE_TABLE",eDataType.Tinyint);
+			_Adapter_Config_Grid.AddSelectParameter("ID_ENV", "ID_ENV", eDataType.Tinyint);
 			
 			_Adapter_Config_Grid.SelectText = "select * from VUE_CRMD_COL_GRID where ID_TABLE = ? and ID_CLE_TABLE = ?";
 		}
@@ -70,7 +70,7 @@ namespace ReflexClient.DataLayer
 			_Adapter_All_Of_Cle = _oDataObjectProvider.NewDataAdapter();
 			
 			_Adapter_All_Of_Cle.AddTableMappings("VUE_CRMD_DATA");
-			_Adapter_All_Of_Cle.AddSelectParameter("id_cle_table","ID_CLE_TABLE",eDataType.cByte);
+			_Adapter_All_Of_Cle.AddSelectParameter("id_cle_table","ID_CLE_TABLE",eDataType.Tinyint);
 			_Adapter_All_Of_Cle.SelectText = "select * from vue_crmd_" + Convert.ToInt16(_Id_Table).ToString() + "_data where ID_CLE_TABLE = ?";
 		}
 

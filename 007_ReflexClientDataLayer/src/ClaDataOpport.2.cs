@@ -1,13 +1,9 @@
 using System;
 using System.Runtime.InteropServices;
 
-using VB = CalreVo.Basic;
 using CalreVo.Data;
 
-using CalreVo.Globalization;
 using ReflexClient.Common;
-using ReflexClient.BusinessLayer;
-using ReflexClient.Presentation;
 
 namespace ReflexClient.DataLayer
 {

@@ -57,7 +57,7 @@ namespace ReflexClient.DataLayer
             // Réussite Init
             _Id_env = p_Id_env;
             _oBase = p_Base;
-            _oCnx = _oBase.Cnx;
+            _oCnx = _oBase.Connection;
             _oDataObjectProvider = new claDataObjectProvider(_oCnx);
         }
 
@@ -155,6 +155,18 @@ namespace ReflexClient.DataLayer
                 p_requete.AddSelectAlias(sLib, p_nom_colonne, true);
             }
 
+        }
+
+        /// <summary>
+        /// Ajoute la restriction pour accéder aux sociétés de l'utilisateur connecté à une clause where
+        /// </summary>
+        /// <param name="p_sql_where">la clause where en cours de construction</param>
+        protected void fa_Construire_SQL_Restriction_Mes_Societes(ref string p_sql_where)
+        {
+            claRequeteSQL sqlRequete = new claRequeteSQL();
+
+            fa_Construire_SQL_Restriction_Mes_Societes(ref sqlRequete);
+            SqlTools.addAnd(ref p_sql_where, sqlRequete.Where);
         }
 
         /// <summary>

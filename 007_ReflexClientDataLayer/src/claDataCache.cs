@@ -88,7 +88,7 @@ namespace ReflexClient.DataLayer
 
             _daPersonnes4.SelectText = sqlCommand + PIC00582 + _Id_env.ToString() + PIC00547;
             _daDetailUser.SelectText = sqlCommand + PIC00527;
-            _daDetailUser.AddSelectParameter(PIC00476, eDataType.Int16, false);
+            _daDetailUser.AddSelectParameter(PIC00476, eDataType.Smallint, false);
             _daDetailUser.AddTableMappings(PIC00007);
 
             //INNER JOIN de la jointure TIERSGROUPE
@@ -104,7 +104,7 @@ namespace ReflexClient.DataLayer
             _daPersonnes4.AddTableMappings(PIC00007);
 
             _daDetailContact.SelectText = InnerJoinGroupe + PIC00386;
-            _daDetailContact.AddSelectParameter(PIC00317, eDataType.Int32, false);
+            _daDetailContact.AddSelectParameter(PIC00317, eDataType.Integer, false);
             _daDetailContact.AddTableMappings(PIC00007);
         }
 

@@ -57,7 +57,7 @@ namespace ReflexClient.DataLayer
         {
             if (_DernierNomTable_Update != p_nom_table)
             {
-                _oCnx.FillColumnList(p_nom_table, ref _al_NomColonnes, eDataLetterCase.AsIs);
+                _oCnx.FillColumnList(p_nom_table, ref _al_NomColonnes, eDataLetterCase.ToUpper);
 
                 _DernierNomTable_Update = p_nom_table;
             }
@@ -432,7 +432,7 @@ namespace ReflexClient.DataLayer
             ArrayList _alColonnes = new ArrayList();
             int _ResultDeNbr = 0;
 
-            _oCnx.FillColumnList(_NomTableBase, ref _alColonnes, eDataLetterCase.AsIs);
+            _oCnx.FillColumnList(_NomTableBase, ref _alColonnes, eDataLetterCase.Unchanged);
 
             al_Structure_TableCube = new ArrayList();
             foreach (string sNomCol in _alColonnes)
@@ -608,7 +608,7 @@ namespace ReflexClient.DataLayer
 
 
             _oad = _oDataObjectProvider.NewDataAdapter();
-            Set_Parameters_Ado_Pour_DataUpdates(ds, p_nom_table, _oad);
+            Set_Parameters_Ado_Pour_DataUpdates_Simple(ds, p_nom_table, _oad);
 
             if (!_oad.Update(ds))
             {

@@ -40,7 +40,7 @@ namespace ReflexClient.DataLayer
         {
             // Initialisation des données
             m_Criteres = new claStrCriteresDate();
-            m_ClaDataObjectProvider = new claDataObjectProvider(p_Base.Cnx);
+            m_ClaDataObjectProvider = new claDataObjectProvider(p_Base.Connection);
             // Paramètres par défault
             m_NomSQL_AxeTemporel = "";
             m_TextNull_AxeTemporel = "";
@@ -325,6 +325,29 @@ namespace ReflexClient.DataLayer
                 t_Date = Appliquer_Decalage(m_Date_Reference, -p_Decalage, teSourceDate.Annee);
             }
             return t_Date;
+        }
+
+        /// <summary>
+        /// Fonction retournant le dernier instant de la période (unité) contenant la date.
+        /// Si la source est le mois, le trimestre ou l'année, le deuxième décalage y est appliqué puis remis à 0
+        /// </summary>
+        private DateTime Calculer_Fin_Periode_Date(DateTime p_Date, teSourceDate p_Unite, ref int r_Decalage2, teSourceDate p_SourceDate)
+        {
+            DateTime t_Date = Convertir_Date_MatchRapModele(Appliquer_Decalage(p_Date, 1, p_Unite), p_Unite);
+            if ((p_SourceDate == teSourceDate.Mois || p_SourceDate == teSourceDate.Trimestre || p_SourceDate == teSourceDate.Annee) && r_Decalage2 != 0)
+            {
+                t_Date = Appliquer_Decalage(t_Date, r_Decalage2, p_SourceDate);
+                r_Decalage2 = 0;
+            }
+            return DateTimeTools.GetDayBeforeAtMidnight(t_Date);
+        }
+
+        /// <summary>
+        /// Applique le deuxième décalage à la date, dans l'unité source ou à défaut dans l'unité cible
+        /// </summary>
+        private DateTime Ajuster_Date_Source(DateTime p_Date, int p_Decalage2, teSourceDate p_SourceDate, teSourceDate p_UniteCible)
+        {
+            return Appliquer_Decalage(p_Date, p_Decalage2, p_SourceDate == teSourceDate.Undefined ? p_UniteCible : p_SourceDate);
         }
 
         private DateTime Calculer_Debut_Semaine(int p_Decalage, ref int r_Decalage2, teSourceDate p_SourceDate)

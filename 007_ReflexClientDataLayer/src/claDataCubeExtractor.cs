@@ -4,7 +4,6 @@ using CalreVo.Data;
 using ReflexClient.Common;
 using System.Collections;
 using System.Collections.Generic;
-using GarmeNex;
 using System.Diagnostics;
 
 namespace ReflexClient.DataLayer
@@ -326,7 +325,7 @@ namespace ReflexClient.DataLayer
             da_C2.SelectText += " and StatutId=" + _Id_env.ToString();
             da_C2.SelectText += " and " + t_PrimaryKey + " = " + t_Parametre;
 
-            da_C2.AddSelectParameter(t_Parametre, t_PrimaryKey, eDataType.db_Int, false);
+            da_C2.AddSelectParameter(t_Parametre, t_PrimaryKey, eDataType.Integer, false);
             da_C2.AddTableMappings(t_NomTableBase);
 
             p_oDatamart_XML.Sort(p_column_cle_push);

@@ -1,7 +1,5 @@
 using System;
-using CalreVo.Capabilities;
 using CalreVo.Data;
-using CalreVo.Exceptions;
 using ReflexClient.Common;
 
 namespace ReflexClient.DataLayer

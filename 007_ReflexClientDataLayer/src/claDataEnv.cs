@@ -40,38 +40,38 @@ namespace ReflexClient.DataLayer
             _oDA_Base.AddSelectParameter(
                 "ID_ENV",
                 "p_id_env",
-                eDataType.TINYINT,
+                eDataType.Tinyint,
                 false);
             //------------------------------
             _oDA_Base.AddInsertParameter(
                 "ID_ENV",
                 "p_id_env",
-                eDataType.TINYINT,
+                eDataType.Tinyint,
                 false);
             _oDA_Base.AddWriteParameter(
                 "WRITE_COL_1",
                 "p_write_col_1",
-                eDataType.VARCHAR,
+                eDataType.String,
                 false);
             _oDA_Base.AddWriteParameter(
                 "WRITE_COL_2",
                 "p_write_col_2",
-                eDataType.VARCHAR,
+                eDataType.String,
                 false);
             _oDA_Base.AddWriteParameter(
                 "WRITE_COL_3",
                 "p_write_col_3",
-                eDataType.BIT,
+                eDataType.Boolean,
                 false);
             _oDA_Base.AddWriteParameter(
                 "WRITE_COL_4",
                 "p_write_col_4",
-                eDataType.INT,
+                eDataType.Integer,
                 false);
             _oDA_Base.AddWhereParameter(
                 "ID_ENV",
                 "p_id_env",
-                eDataType.TINYINT,
+                eDataType.Tinyint,
                 false);
             //------------------------------
 

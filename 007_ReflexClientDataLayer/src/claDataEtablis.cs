@@ -62,7 +62,7 @@ public partial class claDataEtablis : claDataEntity
       _oDA_Liste.SelectText = _oDA_Liste.SelectText + StringTable.Get("", 62165) + lib_Champs_For_Where + StringTable.Get("", 59694);
 
       _oDA_Liste.AddTableMappings(StringTable.Get("", 58067));
-      _oDA_Liste.AddSelectParameter(StringTable.Get("", 58020), StringTable.Get("", 59680), eDataType.Int, false);
+      _oDA_Liste.AddSelectParameter(StringTable.Get("", 58020), StringTable.Get("", 59680), eDataType.Integer, false);
       //--------------------------//
    }
 
@@ -162,9 +162,9 @@ public partial class claDataEtablis : claDataEntity
 
       _oDA_Critere.SelectText = strSelectText;
       if (_bolFicheEtab == true)
-         _oDA_Critere.AddSelectParameter(StringTable.Get("", 63129), StringTable.Get("", 58360), eDataType.Int, false);
+         _oDA_Critere.AddSelectParameter(StringTable.Get("", 63129), StringTable.Get("", 58360), eDataType.Integer, false);
       else
-         _oDA_Critere.AddSelectParameter(StringTable.Get("", 62015), StringTable.Get("", 61224), eDataType.Int, false);
+         _oDA_Critere.AddSelectParameter(StringTable.Get("", 62015), StringTable.Get("", 61224), eDataType.Integer, false);
       _oDA_Critere.AddSelectParameter(StringTable.Get("", 58528), StringTable.Get("", 62683), eDataType.String, false);
 
       _oDA_Critere.AddTableMappings(StringTable.Get("", 59872));

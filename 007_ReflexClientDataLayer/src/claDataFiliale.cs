@@ -45,7 +45,7 @@ namespace ReflexClient.DataLayer
 
             _DA_Filiale_List.AddTableMappings("Filiale_Info");
 
-            _DA_Filiale_List.AddSelectParameter("@Id_Soc", "", eDataType.Int, false);
+            _DA_Filiale_List.AddSelectParameter("@Id_Soc", "", eDataType.Integer, false);
         }
 
         public bool Fill_Detail_Filiale(dsFiliale0 ds, int p_id_Filiale)

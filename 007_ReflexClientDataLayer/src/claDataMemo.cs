@@ -100,8 +100,8 @@ namespace ReflexClient.DataLayer
             this._daSelect = _oDataObjectProvider.NewDataAdapter();
 
             _daSelect.SelectText = "" + ctNB_CHAR_MEMO.ToString() + "" + _Id_env.ToString() + "" + Convert.ToInt32(_Id_Table).ToString() + "";
-            _daSelect.AddSelectParameter("", "", eDataType.Int32, false);
-            _daSelect.AddSelectParameter("", "", eDataType.Int16, false);
+            _daSelect.AddSelectParameter("", "", eDataType.Integer, false);
+            _daSelect.AddSelectParameter("", "", eDataType.Smallint, false);
             _daSelect.AddTableMappings(new dsMemo0.crmd_memoDataTable().TableName);
         }
 

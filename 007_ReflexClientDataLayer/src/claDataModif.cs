@@ -1,6 +1,5 @@
 using  ReflexClient.Common;
 using  CalreVo.Data;
-using  CalreVo.Data.Pages;
 namespace  ReflexClient.DataLayer
 {
   public  class  claDataModif:claDataAccess4

@@ -26,16 +26,16 @@ namespace ReflexClient.DataLayer
             _Adapter4_Conc_Write.AddTableMappings("crmd_Opport_Conc");
             _Adapter4_Conc_Write.AddSelectParameter("@wid_Opport_Conc", "Id_Opport_Conc", CalreVo.Data.eDataType.Decimal, false);
             _Adapter4_Conc_Write.SelectText = "SELECT id_Env, Id_Opport_Conc, id_opport, id_contact, Keydate_conc, id_societe, id_niv_concur, memo_conc, montant_eval, objet_conc, annule FROM crmd_Opport_Conc WHERE id_env = @wid_env AND id_Opport_Conc = @wid_Opport_Conc";
-            _Adapter4_Conc_Write.AddWriteParameter("w_Keydate_conc__WhrOf_", "Keydate_conc", CalreVo.Data.eDataType.DateTime, false);
+            _Adapter4_Conc_Write.AddWriteParameter("w_Keydate_conc__WhrOf_", "Keydate_conc", CalreVo.Data.eDataType.Date, false);
             _Adapter4_Conc_Write.AddWriteParameter("w_objet_conc__WhrOf_", "objet_conc", CalreVo.Data.eDataType.String, false);
             _Adapter4_Conc_Write.AddWriteParameter("w_montant_eval__WhrOf_", "montant_eval", CalreVo.Data.eDataType.Decimal, false);
-            _Adapter4_Conc_Write.AddWriteParameter("w_annule__WhrOf_", "annule", CalreVo.Data.eDataType.Bit, false);
-            _Adapter4_Conc_Write.AddWriteParameter("w_id_niv_concur__WhrOf_", "id_niv_concur", CalreVo.Data.eDataType.Byte, false);
+            _Adapter4_Conc_Write.AddWriteParameter("w_annule__WhrOf_", "annule", CalreVo.Data.eDataType.Boolean, false);
+            _Adapter4_Conc_Write.AddWriteParameter("w_id_niv_concur__WhrOf_", "id_niv_concur", CalreVo.Data.eDataType.Tinyint, false);
             _Adapter4_Conc_Write.AddWriteParameter("w_id_Opport_Conc__WhrOf_", "id_Opport_Conc", CalreVo.Data.eDataType.Decimal, false);
             _Adapter4_Conc_Write.AddWriteParameter("w_memo_conc__WhrOf_", "memo_conc", CalreVo.Data.eDataType.Decimal, false);
             _Adapter4_Conc_Write.AddInsertParameter("@wid_Opport_Conc", "Id_Opport_Conc", CalreVo.Data.eDataType.Decimal, false);
             _Adapter4_Conc_Write.AddInsertParameter("id_opport", "id_opport", CalreVo.Data.eDataType.Decimal, false);
-            _Adapter4_Conc_Write.AddInsertParameter("id_Env", "id_Env", CalreVo.Data.eDataType.Byte, false);
+            _Adapter4_Conc_Write.AddInsertParameter("id_Env", "id_Env", CalreVo.Data.eDataType.Tinyint, false);
             _Adapter4_Conc_Write.AddWhereParameter("@wid_Opport_Conc", "Id_Opport_Conc", CalreVo.Data.eDataType.Decimal, false);
             _Adapter4_Conc_Write.BuildWriteCommands();
 

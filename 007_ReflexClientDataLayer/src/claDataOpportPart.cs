@@ -67,7 +67,7 @@ namespace ReflexClient.DataLayer
                         "FROM crmd_opport_part " +
                         "WHERE id_opport_part IS NULL) ";
             oAdapterliste.SelectText += "ORDER BY id_opport_part";
-            oAdapterliste.AddSelectParameter("@id_opport", "id_opport", eDataType.sqlInt, false);
+            oAdapterliste.AddSelectParameter("@id_opport", "id_opport", eDataType.Integer, false);
 
             oAdapterliste.AddTableMappings("OPPORT_PART");
         }
@@ -79,19 +79,19 @@ namespace ReflexClient.DataLayer
             oAdapterdetail.AddTableMappings("OPPORT_PART");
 
             // Setup Sélection
-            oAdapterdetail.AddSelectParameter("@id_opport_part", "id_opport_part", eDataType.sqlInt, false);
+            oAdapterdetail.AddSelectParameter("@id_opport_part", "id_opport_part", eDataType.Integer, false);
             oAdapterdetail.SelectText = "SELECT * FROM crmd_opport_part WHERE id_opport_part=@id_opport_part";
 
             // Setup Ecriture
-            oAdapterdetail.AddWriteParameter("@annule", "annule", eDataType.sqlBit, false);
-            oAdapterdetail.AddWriteParameter("@objet_part", "objet_part", eDataType.sqlVarChar, false);
-            oAdapterdetail.AddWriteParameter("@id_societe", "id_societe", eDataType.sqlInt, false);
-            oAdapterdetail.AddWriteParameter("@memo_part", "memo_part", eDataType.sqlText, false);
-            oAdapterdetail.AddWriteParameter("@id_contact", "id_contact", eDataType.sqlInt, false);
-            oAdapterdetail.AddInsertParameter("@id_opport_part", "id_opport_part", eDataType.sqlInt, false);
-            oAdapterdetail.AddInsertParameter("@id_opport", "id_opport", eDataType.sqlInt, false);
-            oAdapterdetail.AddInsertParameter("@id_env", "id_env", eDataType.sqlTinyInt, false);
-            oAdapterdetail.AddWhereParameter("@id_opport_part", "id_opport_part", eDataType.sqlInt, false);
+            oAdapterdetail.AddWriteParameter("@annule", "annule", eDataType.Boolean, false);
+            oAdapterdetail.AddWriteParameter("@objet_part", "objet_part", eDataType.String, false);
+            oAdapterdetail.AddWriteParameter("@id_societe", "id_societe", eDataType.Integer, false);
+            oAdapterdetail.AddWriteParameter("@memo_part", "memo_part", eDataType.Text, false);
+            oAdapterdetail.AddWriteParameter("@id_contact", "id_contact", eDataType.Integer, false);
+            oAdapterdetail.AddInsertParameter("@id_opport_part", "id_opport_part", eDataType.Integer, false);
+            oAdapterdetail.AddInsertParameter("@id_opport", "id_opport", eDataType.Integer, false);
+            oAdapterdetail.AddInsertParameter("@id_env", "id_env", eDataType.Tinyint, false);
+            oAdapterdetail.AddWhereParameter("@id_opport_part", "id_opport_part", eDataType.Integer, false);
 
             oAdapterdetail.BuildWriteCommands();
         }

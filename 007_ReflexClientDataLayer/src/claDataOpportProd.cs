@@ -21,17 +21,17 @@ namespace ReflexClient.DataLayer
         {
             this.oAG_UpdateData = this._oDataObjectProvider.NewDataAdapter();
             this.oAG_UpdateData.AddTableMappings("opport_prod");
-            this.oAG_UpdateData.AddSelectParameter("@id_opport_prod", "id_opport_prod", eDataType.Number, false);
+            this.oAG_UpdateData.AddSelectParameter("@id_opport_prod", "id_opport_prod", eDataType.Decimal, false);
             this.oAG_UpdateData.SelectText = "SELECT id_opport_prod, id_opport, id_product, commentaire, ordre FROM opport_prod WHERE id_opport_prod = ?";
-            this.oAG_UpdateData.AddWriteParameter("@id_product", "id_product", eDataType.Long, false);
+            this.oAG_UpdateData.AddWriteParameter("@id_product", "id_product", eDataType.Bigint, false);
             this.oAG_UpdateData.AddWriteParameter("@valeur1", "valeur1", eDataType.Integer, false);
             this.oAG_UpdateData.AddWriteParameter("@commentaire", "commentaire", eDataType.Text, false);
             this.oAG_UpdateData.AddWriteParameter("@valeur2", "valeur2", eDataType.Integer, false);
             this.oAG_UpdateData.AddWriteParameter("@valeur3", "valeur3", eDataType.Date, false);
-            this.oAG_UpdateData.AddInsertParameter("@id_opport_prod", "id_opport_prod", eDataType.Number, false);
-            this.oAG_UpdateData.AddInsertParameter("@id_opport", "id_opport", eDataType.Number, false);
+            this.oAG_UpdateData.AddInsertParameter("@id_opport_prod", "id_opport_prod", eDataType.Decimal, false);
+            this.oAG_UpdateData.AddInsertParameter("@id_opport", "id_opport", eDataType.Decimal, false);
             this.oAG_UpdateData.AddInsertParameter("@ordre", "ordre", eDataType.Integer, false);
-            this.oAG_UpdateData.AddWhereParameter("@id_opport_prod", "id_opport_prod", eDataType.Number, false);
+            this.oAG_UpdateData.AddWhereParameter("@id_opport_prod", "id_opport_prod", eDataType.Decimal, false);
             this.oAG_UpdateData.BuildWriteCommands();
         }
 

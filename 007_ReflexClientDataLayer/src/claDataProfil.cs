@@ -1,8 +1,6 @@
 using System;
 using ReflexClient.Common;
-using CalreVo.ClassLibrary.Errors;
 using CalreVo.Data;
-using CalreVo.Xml.Schema;
 
 namespace ReflexClient.DataLayer
 {

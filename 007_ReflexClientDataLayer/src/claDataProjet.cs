@@ -26,7 +26,7 @@ namespace ReflexClient.DataLayer {
 
            _oAdapterDetail.AddTableMappings("Table");
 
-           _oAdapterDetail.AddSelectParameter("@ID_PROJET","ID_PROJET",CalreVo.Data.eDataType.Int,false);
+           _oAdapterDetail.AddSelectParameter("@ID_PROJET","ID_PROJET",CalreVo.Data.eDataType.Integer,false);
           
           _oAdapterDetail.SelectText=
             "SELECT "+
@@ -41,15 +41,15 @@ namespace ReflexClient.DataLayer {
 
            _oAdapterDetail.AddWriteParameter("@LIB_PROJET","LIB_PROJET",CalreVo.Data.eDataType.String,false);
            
-           _oAdapterDetail.AddWriteParameter("@DATE_CLOTURE","DATE_CLOTURE",CalreVo.Data.eDataType.DateTime,false);
+           _oAdapterDetail.AddWriteParameter("@DATE_CLOTURE","DATE_CLOTURE",CalreVo.Data.eDataType.Date,false);
                                                           
-           _oAdapterDetail.AddInsertParameter("@DATE_CREATE","DATE_CREATE",CalreVo.Data.eDataType.SmallDateTime,false);
+           _oAdapterDetail.AddInsertParameter("@DATE_CREATE","DATE_CREATE",CalreVo.Data.eDataType.Date,false);
            
-           _oAdapterDetail.AddInsertParameter("@ID_PROJET","ID_PROJET",CalreVo.Data.eDataType.Int,false);
+           _oAdapterDetail.AddInsertParameter("@ID_PROJET","ID_PROJET",CalreVo.Data.eDataType.Integer,false);
            
-           _oAdapterDetail.AddInsertParameter("@LIB_PROJET","LIB_PROJET",CalreVo.Data.eDataType.VarChar,false);
+           _oAdapterDetail.AddInsertParameter("@LIB_PROJET","LIB_PROJET",CalreVo.Data.eDataType.String,false);
            
-           _oAdapterDetail.AddWhereParameter("@ID_PROJET","ID_PROJET",CalreVo.Data.eDataType.Int,false);
+           _oAdapterDetail.AddWhereParameter("@ID_PROJET","ID_PROJET",CalreVo.Data.eDataType.Integer,false);
 
            _oAdapterDetail.BuildWriteCommands();
            

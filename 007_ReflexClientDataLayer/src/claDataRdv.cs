@@ -140,7 +140,7 @@ namespace ReflexClient.DataLayer
             _oSel = _oDataObjectProvider.NewDataAdapter();
             _oSel.AddTableMappings(tblReq.TableName);
 
-            _oSel.AddSelectParameter("id_agenda_uid", "id_agenda_uid", eDataType.Int, false);
+            _oSel.AddSelectParameter("id_agenda_uid", "id_agenda_uid", eDataType.Integer, false);
             _oSel.SelectText = "";
 
             _oSel.AddWriteParameter(tblReq.annuleColumn, false);

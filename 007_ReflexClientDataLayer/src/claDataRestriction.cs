@@ -2,7 +2,6 @@ using System;
 using System.Linq;
 using System.Data.SqlClient;
 using CalreVo.Data;
-using GalmeVan.Common;
 using ReflexClient.Common;
 
 namespace ReflexClient.DataLayer

@@ -1,7 +1,6 @@
 using System;
 using System.Windows;
 
-using CalreVo.Common;
 
 namespace ReflexClient.DataLayer
 {

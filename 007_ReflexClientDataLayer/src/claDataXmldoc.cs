@@ -232,7 +232,7 @@ namespace ReflexClient.DataLayer
                     //L'appel  NewDataCommand n'a t effectu que lorsqu'au moins une ligne a besoin dtre mise jour.
                     oCommand = _oDataObjectProvider.NewDataCommand();
                     oCommand.CommandText = "UPDATE crmd_xmldoc SET date_visibilite=" + _oDataObjectProvider.SQLvalue_DateTime(DateTimeTools.NowInSeconds()) + " WHERE id_xmldoc=@id_doc";
-                    oCommand.AddParameter("@id_doc", "id_doc", eDataType.eInt, false);
+                    oCommand.AddParameter("@id_doc", "id_doc", eDataType.Integer, false);
                 }
 
                 oCommand.set_Parameters("@id_doc", oRow.id_doc);

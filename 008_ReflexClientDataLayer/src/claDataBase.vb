@@ -124,7 +124,7 @@ Public Class claDataBase
         '------------------------------------------------------------------------
         ' Initialiser les Infos connexion : chargement dataBaseInfo 
         '------------------------------------------------------------------------
-        _InfoBase = p_rowBase.ToDataBaseInfo
+        _InfoBase = claDataBaseInfoRow.ToDataBaseInfo(p_rowBase)
         _InfoBase.ConnectionTimeOut = p_TimeOut
         Return fb_Initialiser_Infos_Connexion()
     End Function
@@ -160,7 +160,7 @@ Public Class claDataBase
 
                 '-- SQLSERVERCLIENT
                 Try
-                    _connection = _oDataObjectProvider.NewDataConnection(eDataEngine.SqlClient)
+                    _connection = _oDataObjectProvider.NewDataConnection(eDataEngine.SQLServer)
                 Catch ex As Exception
                     _ErrorMsg = ex.Message
                     _connection = Nothing
@@ -183,7 +183,7 @@ Public Class claDataBase
 
                 '-- Vérifier le client Oracle au premier usage
                 ma_leGoodDriver = True
-                If _InfoBase.DriverName = CST_OraOLEDB Then
+                If _InfoBase.DriverName = claDataObjectProvider.ctOracleDriver_ODP Then
                     ma_leGoodDriver = New CalreVo.Kernel.claOracleInfo().Controler_ODAC
                 End If
                 If Not ma_leGoodDriver Then

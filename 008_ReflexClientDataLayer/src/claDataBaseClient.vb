@@ -677,6 +677,29 @@ Partial Public Class claDataBaseClient
 		Return True
 	End Function
 
+	''Charger une table de la base à partir d'un fichier XML (schéma et données)
+	Public Function InitDataTable_viaXML(ByVal p_nom_table As String, ByVal p_nom_fichier_xml As String) As Boolean
+		Dim ds As New DataSet
+		Dim da As claDataAdapter
+
+		Try
+			ds.ReadXml(p_nom_fichier_xml, XmlReadMode.ReadSchema)
+		Catch ex As Exception
+			f_Catch_Error(ex.Message, "", "InitDataTable_viaXML", p_nom_table)
+			Return False
+		End Try
+
+		da = _oDataObjectProvider.NewDataAdapter
+		MiseAJour_Dataset_viaXML(ds, p_nom_table, da)
+
+		If da.Update(ds) = False Then
+			f_Catch_Error(da.ErrorMsg, "", "InitDataTable_viaXML", p_nom_table)
+			Return False
+		End If
+
+		Return True
+	End Function
+
 	''Effectuer la migration de la base vers la version indiquée dans la commande.
 	Private Function Migrer_Base(ByVal p_commande As String) As Boolean
 		Dim elements As String() = p_commande.Split(New Char() {"="c})
@@ -700,7 +723,7 @@ Partial Public Class claDataBaseClient
 				Return True
 			End If
 
-			If migration.Migrer_Base_Serveur_v_4_0() = False Then
+			If migration.Migrer_Base_Client_et_Serveur_v_4_2(True) = False Then
 				_ErrorMsg = migration.ErrorMsg
 				Return False
 			End If
@@ -802,7 +825,7 @@ Partial Public Class claDataBaseClient
 
 			Moteur = _connection.DataEngine
 
-			If Moteur = eDataEngine.Access Then
+			If Moteur.ToString() = "Access" Then
 				dr_cmd.CommandText &= "" & NomChampValeur & "" & _connection.Id_Base.ToString()
 			Else
 				dr_cmd.CommandText &= "" & NomChampValeur & "" & _connection.Id_Base.ToString()

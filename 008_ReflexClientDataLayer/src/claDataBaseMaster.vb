@@ -14,7 +14,7 @@ Public Class claDataBaseMaster
         '------------------------------------------------------------------------
         ' Ouvrir une connexion sur une base
         '------------------------------------------------------------------------
-        ca()
+        DefinirDataSchema()
 
         ' initialiser les connexions infos
         If Not fb_Initialiser_Infos_Connexion(p_rowBase, 10) Then

@@ -269,7 +269,7 @@ Public Class claDataBaseReflex
       Return False
     End If
 
-    If Not _connection.FillColumnList(p_nom_table, al_temp, eDataLetterCase.Lower) Then
+    If Not _connection.FillColumnList(p_nom_table, al_temp, eDataLetterCase.ToLower) Then
       f_Catch_Error(_connection.ErrorMsg, "", "", "")
       Return False
     End If
@@ -627,6 +627,11 @@ Public Class claDataBaseReflex
   Friend Sub Raz_Result()
     f_Raz_Result()
     _Result_Count = 0
+  End Sub
+
+  ''' Définir le schéma de données de la base (tables, clés) avant de l'utiliser
+  Protected Sub DefinirDataSchema()
+    If _oSchema Is Nothing Then _oSchema = New ReflexClient.Common.claSchemaBase
   End Sub
 
   Private Sub Init_Variables_claDataBaseReflex()

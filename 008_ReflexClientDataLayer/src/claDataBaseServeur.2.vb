@@ -12,24 +12,24 @@ Partial Public Class claDataBaseServeur
 		_dataAdapter = _oDataObjectProvider.NewDataAdapter()
 		_dataAdapter.AddTableMappings("t_session")
 		With _dataAdapter
-			.AddSelectParameter("sess_id", "sess_id", CalreVo.Data.eDataType.dtValue, False)
+			.AddSelectParameter("sess_id", "sess_id", CalreVo.Data.eDataType.Decimal, False)
 			.SelectText = "SELECT * FROM t_session " & _
 												"WHERE sess_id = @sess_id"
-			.AddWriteParameter("sess_uid", "sess_uid", CalreVo.Data.eDataType.dtString, False)
-			.AddWriteParameter("sess_created", "sess_created", CalreVo.Data.eDataType.dtDate, False)
-			.AddWriteParameter("sess_state", "sess_state", CalreVo.Data.eDataType.dtValue, False)
-			.AddWriteParameter("sess_organizer_idx", "sess_organizer_idx", CalreVo.Data.eDataType.dtValue, False)
-			.AddWriteParameter("sess_proj_id", "sess_proj_id", CalreVo.Data.eDataType.dtValue, False)
-			.AddWriteParameter("sess_numero", "sess_numero", CalreVo.Data.eDataType.dtText, False)
-			.AddWriteParameter("sess_date", "sess_date", CalreVo.Data.eDataType.dtValue, False)
-			.AddWriteParameter("sess_compte_rendu", "sess_compte_rendu", CalreVo.Data.eDataType.dtText, False)
-			.AddInsertParameter("sess_id", "sess_id", CalreVo.Data.eDataType.dtValue, False)
-			.AddInsertParameter("sess_ese_id", "sess_ese_id", CalreVo.Data.eDataType.dtInteger, False)
-			.AddInsertParameter("sess_prs_id", "sess_prs_id", CalreVo.Data.eDataType.dtInteger, False)
-			.AddInsertParameter("sess_cs_id", "sess_cs_id", CalreVo.Data.eDataType.dtText, False)
-			.AddInsertParameter("sess_copyright", "sess_copyright", CalreVo.Data.eDataType.dtDate, False)
-			.AddInsertParameter("sess_objet_lrc", "sess_objet_lrc", CalreVo.Data.eDataType.dtText, False)
-			.AddWhereParameter("sess_id", "sess_id", CalreVo.Data.eDataType.dtValue, False)
+			.AddWriteParameter("sess_uid", "sess_uid", CalreVo.Data.eDataType.String, False)
+			.AddWriteParameter("sess_created", "sess_created", CalreVo.Data.eDataType.Date, False)
+			.AddWriteParameter("sess_state", "sess_state", CalreVo.Data.eDataType.Decimal, False)
+			.AddWriteParameter("sess_organizer_idx", "sess_organizer_idx", CalreVo.Data.eDataType.Decimal, False)
+			.AddWriteParameter("sess_proj_id", "sess_proj_id", CalreVo.Data.eDataType.Decimal, False)
+			.AddWriteParameter("sess_numero", "sess_numero", CalreVo.Data.eDataType.Text, False)
+			.AddWriteParameter("sess_date", "sess_date", CalreVo.Data.eDataType.Decimal, False)
+			.AddWriteParameter("sess_compte_rendu", "sess_compte_rendu", CalreVo.Data.eDataType.Text, False)
+			.AddInsertParameter("sess_id", "sess_id", CalreVo.Data.eDataType.Decimal, False)
+			.AddInsertParameter("sess_ese_id", "sess_ese_id", CalreVo.Data.eDataType.Integer, False)
+			.AddInsertParameter("sess_prs_id", "sess_prs_id", CalreVo.Data.eDataType.Integer, False)
+			.AddInsertParameter("sess_cs_id", "sess_cs_id", CalreVo.Data.eDataType.Text, False)
+			.AddInsertParameter("sess_copyright", "sess_copyright", CalreVo.Data.eDataType.Date, False)
+			.AddInsertParameter("sess_objet_lrc", "sess_objet_lrc", CalreVo.Data.eDataType.Text, False)
+			.AddWhereParameter("sess_id", "sess_id", CalreVo.Data.eDataType.Decimal, False)
 			.BuildWriteCommands()
 		End With
 	End Sub
@@ -37,12 +37,12 @@ Partial Public Class claDataBaseServeur
 	Private Sub InitializeCommands()
 		_mainCommand = _oDataObjectProvider.NewDataCommand()
 		_mainCommand.CommandText = "SELECT MAX(sess_id) FROM t_session"
-		_mainCommand.AddParameter("sess_previous_id", "sess_id", CalreVo.Data.eDataType.dtInteger, False)
+		_mainCommand.AddParameter("sess_previous_id", "sess_id", CalreVo.Data.eDataType.Integer, False)
 
 		_lastSessionCommand = _oDataObjectProvider.NewDataCommand()
 		_lastSessionCommand.CommandText = "SELECT MAX(sess_previous_id) FROM t_session " & _
 										"WHERE sess_previous_id <> @sess_previous_id"
-		_lastSessionCommand.AddParameter("sess_previous_id", "sess_id", CalreVo.Data.eDataType.dtInteger, False)
+		_lastSessionCommand.AddParameter("sess_previous_id", "sess_id", CalreVo.Data.eDataType.Integer, False)
 
 		_nextIdCommand = _oDataObjectProvider.NewDataCommand()
 		_nextIdCommand.CommandText = "SELECT MAX(sess_id) FROM t_session"
@@ -85,7 +85,7 @@ Partial Public Class claDataBaseServeur
 			End If
 
 		Catch Ex As Exception
-			Me.f_Throw_Error(101, , "Procedure Get_Sessions_Precedentes", Ex.ToString)
+			Me.f_Throw_Error(Ex.Message, "", "Procedure Get_Sessions_Precedentes", Ex.ToString)
 			Exit Function
 		End Try
 		Return True

@@ -57,37 +57,37 @@ Partial Public Class claDataBaseServeur
 
             .AddTableMappings("crmx_base")
 
-            .AddSelectParameter("@id_base", "d", eDataType.SqlDbType_Int, False)
+            .AddSelectParameter("@id_base", "d", eDataType.Integer, False)
             .SelectText = "SELECT id_base FROM crmx_base WHERE id_base = @id_base"
 
             ' Command : Write sur la TABLE crmx_base
-            .AddWriteParameter("nom_base", "nom_base", eDataType.SqlDbType_VarChar_100, False)
-            .AddWriteParameter("type_client", "type_client", eDataType.SqlDbType_VarChar_100, False)
-            .AddWriteParameter("date_dern_sync_cube", "date_dern_sync_cube", eDataType.SqlDbType_VarChar_100, False)
-            .AddWriteParameter("host_sync_cube", "host_sync_cube", eDataType.SqlDbType_DateTime, False)
-            .AddWriteParameter("last_synchronization", "last_synchronization", eDataType.SqlDbType_Int, False)
+            .AddWriteParameter("nom_base", "nom_base", eDataType.String, False)
+            .AddWriteParameter("type_client", "type_client", eDataType.String, False)
+            .AddWriteParameter("date_dern_sync_cube", "date_dern_sync_cube", eDataType.String, False)
+            .AddWriteParameter("host_sync_cube", "host_sync_cube", eDataType.Date, False)
+            .AddWriteParameter("last_synchronization", "last_synchronization", eDataType.Integer, False)
 
-            .AddWriteParameter("actif", "actif", eDataType.SqlDbType_SmallInt, False)
+            .AddWriteParameter("actif", "actif", eDataType.Smallint, False)
 
-            .AddWriteParameter("nom_machine", "nom_machine", eDataType.SqlDbType_DateTime, False)
-            .AddWriteParameter("nom_proprietaire", "nom_proprietaire", eDataType.SqlDbType_VarChar_100, False)
-            .AddWriteParameter("id_utilisateur", "id_utilisateur", eDataType.SqlDbType_VarChar_100, False)
-            .AddWriteParameter("date_derniere_synchro", "date_derniere_synchro", eDataType.SqlDbType_VarChar_100, False)
-            .AddWriteParameter("complements", "complements", eDataType.SqlDbType_VarChar_100, False)
-            .AddWriteParameter("sync_a_distance", "sync_a_distance", eDataType.SqlDbType_VarChar_100, False)
-            .AddWriteParameter("sync_est_client", "sync_est_client", eDataType.SqlDbType_VarChar_100, False)
-            .AddWriteParameter("sync_est_serveur", "sync_est_serveur", eDataType.SqlDbType_VarChar_100, False)
-            .AddWriteParameter("id_session_sync", "id_session_sync", eDataType.SqlDbType_SmallInt, False)
+            .AddWriteParameter("nom_machine", "nom_machine", eDataType.Date, False)
+            .AddWriteParameter("nom_proprietaire", "nom_proprietaire", eDataType.String, False)
+            .AddWriteParameter("id_utilisateur", "id_utilisateur", eDataType.String, False)
+            .AddWriteParameter("date_derniere_synchro", "date_derniere_synchro", eDataType.String, False)
+            .AddWriteParameter("complements", "complements", eDataType.String, False)
+            .AddWriteParameter("sync_a_distance", "sync_a_distance", eDataType.String, False)
+            .AddWriteParameter("sync_est_client", "sync_est_client", eDataType.String, False)
+            .AddWriteParameter("sync_est_serveur", "sync_est_serveur", eDataType.String, False)
+            .AddWriteParameter("id_session_sync", "id_session_sync", eDataType.Smallint, False)
 
-            .AddWriteParameter("type_moteur", "type_moteur", eDataType.SqlDbType_VarChar_100, False)
+            .AddWriteParameter("type_moteur", "type_moteur", eDataType.String, False)
 
-            .AddWriteParameter("num_version_rfx", "num_version_rfx", eDataType.SqlDbType_VarChar_100, False)
-            .AddWriteParameter("last_version", "last_version", eDataType.SqlDbType_BigInt, False)
+            .AddWriteParameter("num_version_rfx", "num_version_rfx", eDataType.String, False)
+            .AddWriteParameter("last_version", "last_version", eDataType.Bigint, False)
 
 
-            .AddInsertParameter("id_base", "id_base", eDataType.SqlDbType_Int, False)
+            .AddInsertParameter("id_base", "id_base", eDataType.Integer, False)
 
-            .AddWhereParameter("id_base", "id_base", eDataType.SqlDbType_Int, False)
+            .AddWhereParameter("id_base", "id_base", eDataType.Integer, False)
 
             .BuildWriteCommands()
 
@@ -106,7 +106,7 @@ Partial Public Class claDataBaseServeur
             .id_session_sync = 0
             .type_client = ""
             .type_moteur = ""
-            .date_dern_sync_cube = ctDATE_MIN
+            .date_dern_sync_cube = Constantes.ctDATE_MIN
             .host_sync_cube = ""
             .num_version_rfx = ""
         End With

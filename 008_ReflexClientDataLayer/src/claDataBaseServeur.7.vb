@@ -22,13 +22,13 @@ Partial Public Class claDataBaseServeur
             .SelectText = sSQL
 
             '--- paramètre du WHERE ---
-            .AddSelectParameter("id_session", "Id", eDataType.integer, False)
+            .AddSelectParameter("id_session", "Id", eDataType.Integer, False)
 
             '--- ordre INSERT, WRITE, DELETE ---
-            .AddInsertParameter("id_session", "Id", eDataType.integer, False)
-            .AddWriteParameter("date_creation", "date_creation", eDataType.date, False)
-            .AddWriteParameter("entite", "entite", eDataType.integer, False)
-            .AddWhereParameter("id_session", "Id", eDataType.integer, False)
+            .AddInsertParameter("id_session", "Id", eDataType.Integer, False)
+            .AddWriteParameter("date_creation", "date_creation", eDataType.Date, False)
+            .AddWriteParameter("entite", "entite", eDataType.Integer, False)
+            .AddWhereParameter("id_session", "Id", eDataType.Integer, False)
 
             '--- construction des commandes écriture par défaut ---
             .BuildWriteCommands()
@@ -117,9 +117,9 @@ Partial Public Class claDataBaseServeur
             .SelectText = sSQL
 
             '--- paramètres WHERE ---
-            .AddSelectParameter("code_traitement", "code_traitement", eDataType.string, False)
-            .AddSelectParameter("", "", eDataType.date, False)
-            .AddSelectParameter("", "", eDataType.date, False)
+            .AddSelectParameter("code_traitement", "code_traitement", eDataType.String, False)
+            .AddSelectParameter("", "", eDataType.Date, False)
+            .AddSelectParameter("", "", eDataType.Date, False)
 
         End With
 

@@ -8,6 +8,14 @@ Partial Public Class claDataBaseServeur
     Inherits claDataBaseReflex
 
     ' Declaration des variables globales de la classe
+    Private Const ModuleName As String = "claDataBaseServeur"
+    Private Const c_Public As String = "Public Function "
+    Private Const c_Update_Detail_Traitement As String = "Update_Detail_Traitement"
+    Private Const c_Epure_Traitement_Anterieur_a_Session As String = "Epure_Traitement_Anterieur_a_Session"
+    Private Const c_Get_Requete_Traitement_Supprime_Reference_Registre As String = "Get_Requete_Traitement_Supprime_Reference_Registre"
+    Private Const c_Get_Date_Actuelle_Base As String = "Get_Date_Actuelle_Base"
+    Private Const c_ExportDataTableServer_versXML As String = "ExportDataTableServer_versXML"
+    Private Const c_Get_Date_Serveur As String = "SELECT GETDATE()"
 #Region "Traitement"
     Public Function Update_Detail_Traitement(ByVal ds As dsTraitement0) As Boolean
 

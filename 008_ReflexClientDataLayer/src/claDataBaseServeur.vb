@@ -218,10 +218,20 @@ Partial Public Class claDataBaseServeur
 
     Private Sub ConfigureSession()
 
-        Call InheritedCreate()
+        Call Raz_Result()
 
         _Result_Count = 0
         _resultLimit = 0
+
+    End Sub
+
+    ' Adaptateurs des tables de références et du détail de l'historique des modifications
+    Private Sub InitializeTables()
+
+        _baseAdapter = _oDataObjectProvider.NewGenericDataAdapter(New dsReference0.crmx_referenceDataTable)
+
+        _detailAdapter = _oDataObjectProvider.NewGenericDataAdapter(New dsModifHisto0.crmx_modif_histoDataTable)
+        _detailAdapter.AddSelectParameter(csWHE_SELECT_MODIF_HISTO_ID, "id_modif_histo", eDataType.Integer, False)
 
     End Sub
 
@@ -237,8 +247,8 @@ Partial Public Class claDataBaseServeur
         ' @p2 Cle
         With _registryReadCommand
             .CommandText = "if exists (select 1 from sysobjects where name='sp_base_registre' and type='P') drop procedure sp_base_registre"
-            .AddParameter("@p1", "@p2", eDataType.Entier, False)
-            .AddParameter("@p2", "@p3", eDataType.Chaine, False)
+            .AddParameter("@p1", "@p2", eDataType.Integer, False)
+            .AddParameter("@p2", "@p3", eDataType.String, False)
         End With
 
         ' @p1 Id_base
@@ -246,9 +256,9 @@ Partial Public Class claDataBaseServeur
         ' @p3 Valeur
         With _registryWriteCommand
             .CommandText = "if exists (select 1 from sysobjects where name='sp_base_registrew' and type='P') drop procedure sp_base_registrew "
-            .AddParameter("@p1", "@p2", eDataType.Entier, False)
-            .AddParameter("@p2", "@p3", eDataType.Chaine, False)
-            .AddParameter("@p3", "@p4", eDataType.Chaine, False)
+            .AddParameter("@p1", "@p2", eDataType.Integer, False)
+            .AddParameter("@p2", "@p3", eDataType.String, False)
+            .AddParameter("@p3", "@p4", eDataType.String, False)
         End With
 
         ' @p1 Id_base
@@ -256,9 +266,9 @@ Partial Public Class claDataBaseServeur
         ' @p3 Valeur
         With _registryDeleteCommand
             .CommandText = "if exists (select 1 from sysobjects where name='sp_base_registredel' and type='P') drop procedure sp_base_registredel "
-            .AddParameter("@p1", "@p2", eDataType.Entier, False)
-            .AddParameter("@p2", "@p3", eDataType.Chaine, False)
-            .AddParameter("@p3", "@p4", eDataType.Chaine, False)
+            .AddParameter("@p1", "@p2", eDataType.Integer, False)
+            .AddParameter("@p2", "@p3", eDataType.String, False)
+            .AddParameter("@p3", "@p4", eDataType.String, False)
         End With
 
     End Sub
@@ -286,7 +296,7 @@ Partial Public Class claDataBaseServeur
             .DataBaseName = _databaseName
             .Login = _login
             .Password = _password
-            .Moteur = "SQL SERVER"
+            .Moteur = CST_Moteur_SQLSERVER
             .ConnectionTimeOut = _connectionTimeOut
         End With
 
@@ -315,11 +325,9 @@ Partial Public Class claDataBaseServeur
             InitializeAdapter()
             InitializeTables()
             InitializeCommand()
-            InitializeProcedures()
             InitDetailAdapter()
             CreateRegistryCommands()
             InitTreatmentAdapter()
-            InitializeViews()
 
             ' créer l'object _oRegistre
             _oRegistre = New claDataRegistre(_connection)

@@ -70,25 +70,25 @@ Public Class claDataCubeConso
         omUpdate_Detail_Conso = omObject.NewDataAdapter()
         omUpdate_Detail_Conso.AddTableMappings(L_Remanent.Table_Consolidation)
         With omUpdate_Detail_Conso
-            .AddSelectParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Long, False)
-            .AddSelectParameter(L_Remanent.Champ_Id_env_source, L_Remanent.Champ_Id_env_source_TYP, eDataType.Long, False)
-            .AddSelectParameter(L_Remanent.Champ_cod_parent_source, L_Remanent.Champ_cod_parent_source_TYP, eDataType.Char, False)
-            .AddSelectParameter(L_Remanent.Champ_cod_source, L_Remanent.Champ_cod_source_TYP, eDataType.Char, False)
+            .AddSelectParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Bigint, False)
+            .AddSelectParameter(L_Remanent.Champ_Id_env_source, L_Remanent.Champ_Id_env_source_TYP, eDataType.Bigint, False)
+            .AddSelectParameter(L_Remanent.Champ_cod_parent_source, L_Remanent.Champ_cod_parent_source_TYP, eDataType.String, False)
+            .AddSelectParameter(L_Remanent.Champ_cod_source, L_Remanent.Champ_cod_source_TYP, eDataType.String, False)
             .SelectText = L_Remanent.Requete_Detail_Conso
 
-            .AddWriteParameter(L_Remanent.Champ_Code, L_Remanent.Champ_Code_TYP, eDataType.Char, False)
-            .AddWriteParameter(L_Remanent.Champ_Libelle, L_Remanent.Champ_Libelle_TYP, eDataType.Char, False)
-            .AddWriteParameter(L_Remanent.Champ_id_env_consolidante, L_Remanent.Champ_id_env_consolidante_TYP, eDataType.Char, False)
+            .AddWriteParameter(L_Remanent.Champ_Code, L_Remanent.Champ_Code_TYP, eDataType.String, False)
+            .AddWriteParameter(L_Remanent.Champ_Libelle, L_Remanent.Champ_Libelle_TYP, eDataType.String, False)
+            .AddWriteParameter(L_Remanent.Champ_id_env_consolidante, L_Remanent.Champ_id_env_consolidante_TYP, eDataType.String, False)
 
-            .AddInsertParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Long, False)
-            .AddInsertParameter(L_Remanent.Champ_Id_env_source, L_Remanent.Champ_Id_env_source_TYP, eDataType.Long, False)
-            .AddInsertParameter(L_Remanent.Champ_cod_parent_source, L_Remanent.Champ_cod_parent_source_TYP, eDataType.Char, False)
-            .AddInsertParameter(L_Remanent.Champ_cod_source, L_Remanent.Champ_cod_source_TYP, eDataType.Char, False)
+            .AddInsertParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Bigint, False)
+            .AddInsertParameter(L_Remanent.Champ_Id_env_source, L_Remanent.Champ_Id_env_source_TYP, eDataType.Bigint, False)
+            .AddInsertParameter(L_Remanent.Champ_cod_parent_source, L_Remanent.Champ_cod_parent_source_TYP, eDataType.String, False)
+            .AddInsertParameter(L_Remanent.Champ_cod_source, L_Remanent.Champ_cod_source_TYP, eDataType.String, False)
 
-            .AddWhereParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Long, False)
-            .AddWhereParameter(L_Remanent.Champ_Id_env_source, L_Remanent.Champ_Id_env_source_TYP, eDataType.Long, False)
-            .AddWhereParameter(L_Remanent.Champ_cod_parent_source, L_Remanent.Champ_cod_parent_source_TYP, eDataType.Char, False)
-            .AddWhereParameter(L_Remanent.Champ_cod_source, L_Remanent.Champ_cod_source_TYP, eDataType.Char, False)
+            .AddWhereParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Bigint, False)
+            .AddWhereParameter(L_Remanent.Champ_Id_env_source, L_Remanent.Champ_Id_env_source_TYP, eDataType.Bigint, False)
+            .AddWhereParameter(L_Remanent.Champ_cod_parent_source, L_Remanent.Champ_cod_parent_source_TYP, eDataType.String, False)
+            .AddWhereParameter(L_Remanent.Champ_cod_source, L_Remanent.Champ_cod_source_TYP, eDataType.String, False)
 
             .BuildWriteCommands()
         End With
@@ -96,22 +96,22 @@ Public Class claDataCubeConso
         omFill_Detail_Conso = omObject.NewFillAdapter
         omFill_Detail_Conso.AddTableMappings(L_Remanent.Table_Consolidation)
         With omFill_Detail_Conso
-            .AddSelectParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Long, False)
-            .AddSelectParameter(L_Remanent.Champ_Libelle, L_Remanent.Champ_Libelle_TYP, eDataType.Char, False)
+            .AddSelectParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Bigint, False)
+            .AddSelectParameter(L_Remanent.Champ_Libelle, L_Remanent.Champ_Libelle_TYP, eDataType.String, False)
             .SelectText = L_Remanent.Requete_Detail_Conso_parLibelle
         End With
 
         omFill_Liste_Conso_parEnv = omObject.NewFillAdapter
         omFill_Liste_Conso_parEnv.AddTableMappings(L_Remanent.Table_Consolidation)
         With omFill_Liste_Conso_parEnv
-            .AddSelectParameter(L_Remanent.Champ_Id_env_source, L_Remanent.Champ_Id_env_source_TYP, eDataType.Long, False)
+            .AddSelectParameter(L_Remanent.Champ_Id_env_source, L_Remanent.Champ_Id_env_source_TYP, eDataType.Bigint, False)
             .SelectText = L_Remanent.Requete_Liste_Conso_parEnv
         End With
 
         omFill_Liste_Conso_parTable = omObject.NewFillAdapter
         omFill_Liste_Conso_parTable.AddTableMappings(L_Remanent.Table_Consolidation)
         With omFill_Liste_Conso_parTable
-            .AddSelectParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Long, False)
+            .AddSelectParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Bigint, False)
             .SelectText = L_Remanent.Requete_Liste_Conso_parTable
         End With
 

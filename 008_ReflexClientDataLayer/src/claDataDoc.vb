@@ -76,7 +76,7 @@ Partial Public Class claDataDoc
             .AddTableMappings(PRM_CAI_DOC)
 
             'Définition des paramètres de sélection
-            .AddSelectParameter(PRM_ID_DOC, DOM_ID, eDataType.ftInteger, False)
+            .AddSelectParameter(PRM_ID_DOC, DOM_ID, eDataType.Integer, False)
 
             '1 - Requete Select
             .SelectText = _
@@ -94,21 +94,21 @@ Partial Public Class claDataDoc
                       " ORDER BY " & PRM_ID_DOC & " ASC"
 
             'Définition des paramètres d'écritures
-            .AddWriteParameter(PRM_DATE_UPDATE, PRM_DATE_UPDATE, eDataType.ftDatetime, False)
-            .AddInsertParameter(PRM_PERI_YEAR, PRM_PERI_YEAR, eDataType.ftWord, False)
-            .AddInsertParameter(PRM_ID_DOC, DOM_ID, eDataType.ftInteger, False)
-            .AddInsertParameter(PRM_NUM_ENTITE, PRM_NUM_ENTITE, eDataType.ftInteger, False)
-            .AddInsertParameter(PRM_NUM_ENTITE_PART, PRM_NUM_ENTITE_PART, eDataType.ftInteger, False)
-            .AddInsertParameter(PRM_NUM_TIERS, PRM_NUM_TIERS, eDataType.ftInteger, False)
-            .AddInsertParameter(PRM_CALC_CUMUL_BODYID_DOC, PRM_CALC_CUMUL_BODYID_DOC, eDataType.ftCurrency, False)
-            .AddInsertParameter(PRM_CALC_SUM_MONTANT_GLOBAL_DOC, PRM_CALC_SUM_MONTANT_GLOBAL_DOC, eDataType.ftCurrency, False)
-            .AddInsertParameter(PRM_NUM_PAIE, PRM_NUM_PAIE, eDataType.ftInteger, False)
-            .AddInsertParameter(PRM_BODY_MANQUANT_CLIENT, PRM_BODY_MANQUANT_CLIENT, eDataType.ftBoolean, False)
-            .AddInsertParameter(PRM_NUM_BA, PRM_NUM_BA, eDataType.ftInteger, False)
-            .AddInsertParameter(PRM_FLAG_DOC_DEFINITIF, PRM_FLAG_DOC_DEFINITIF, eDataType.ftBoolean, False)
-            .AddInsertParameter(PRM_DATETRANS, PRM_DATETRANS, eDataType.ftDatetime, False)
+            .AddWriteParameter(PRM_DATE_UPDATE, PRM_DATE_UPDATE, eDataType.Date, False)
+            .AddInsertParameter(PRM_PERI_YEAR, PRM_PERI_YEAR, eDataType.Smallint, False)
+            .AddInsertParameter(PRM_ID_DOC, DOM_ID, eDataType.Integer, False)
+            .AddInsertParameter(PRM_NUM_ENTITE, PRM_NUM_ENTITE, eDataType.Integer, False)
+            .AddInsertParameter(PRM_NUM_ENTITE_PART, PRM_NUM_ENTITE_PART, eDataType.Integer, False)
+            .AddInsertParameter(PRM_NUM_TIERS, PRM_NUM_TIERS, eDataType.Integer, False)
+            .AddInsertParameter(PRM_CALC_CUMUL_BODYID_DOC, PRM_CALC_CUMUL_BODYID_DOC, eDataType.Decimal, False)
+            .AddInsertParameter(PRM_CALC_SUM_MONTANT_GLOBAL_DOC, PRM_CALC_SUM_MONTANT_GLOBAL_DOC, eDataType.Decimal, False)
+            .AddInsertParameter(PRM_NUM_PAIE, PRM_NUM_PAIE, eDataType.Integer, False)
+            .AddInsertParameter(PRM_BODY_MANQUANT_CLIENT, PRM_BODY_MANQUANT_CLIENT, eDataType.Boolean, False)
+            .AddInsertParameter(PRM_NUM_BA, PRM_NUM_BA, eDataType.Integer, False)
+            .AddInsertParameter(PRM_FLAG_DOC_DEFINITIF, PRM_FLAG_DOC_DEFINITIF, eDataType.Boolean, False)
+            .AddInsertParameter(PRM_DATETRANS, PRM_DATETRANS, eDataType.Date, False)
 
-            .AddWhereParameter(PRM_ID_DOC, DOM_ID, eDataType.ftInteger, False)
+            .AddWhereParameter(PRM_ID_DOC, DOM_ID, eDataType.Integer, False)
 
             .BuildWriteCommands()
 
@@ -124,7 +124,7 @@ Partial Public Class claDataDoc
             .AddTableMappings(PRM_CAI_BODY)
 
             'Définition des paramètres de sélection
-            .AddSelectParameter(PRM_ID_DOC, DOM_ID, eDataType.ftInteger, False)
+            .AddSelectParameter(PRM_ID_DOC, DOM_ID, eDataType.Integer, False)
 
             '1 - Requete Select
             .SelectText = _
@@ -142,12 +142,12 @@ Partial Public Class claDataDoc
                       PRM_ID_DOC & " = @" & PRM_ID_DOC & _
                       " ORDER BY " & PRM_ID_DOC & " ASC"
 
-            .AddInsertParameter(PRM_ID_DOC, DOM_ID, eDataType.ftInteger, False)
-            .AddInsertParameter(PRM_LIBELLE, PRM_LIBELLE, eDataType.ftString, False)
-            .AddInsertParameter(PRM_TVA_TAUX_NORMAL, PRM_TVA_TAUX_NORMAL, eDataType.ftCurrency, False)
-            .AddInsertParameter(PRM_TVA_TAUX_INTERMEDIAIRE, PRM_TVA_TAUX_INTERMEDIAIRE, eDataType.ftCurrency, False)
-            .AddInsertParameter(PRM_ID_BODY, PRM_ID_BODY, eDataType.ftInteger, False)
-            .AddInsertParameter(PRM_USAGE, PRM_USAGE, eDataType.ftInteger, False)
+            .AddInsertParameter(PRM_ID_DOC, DOM_ID, eDataType.Integer, False)
+            .AddInsertParameter(PRM_LIBELLE, PRM_LIBELLE, eDataType.String, False)
+            .AddInsertParameter(PRM_TVA_TAUX_NORMAL, PRM_TVA_TAUX_NORMAL, eDataType.Decimal, False)
+            .AddInsertParameter(PRM_TVA_TAUX_INTERMEDIAIRE, PRM_TVA_TAUX_INTERMEDIAIRE, eDataType.Decimal, False)
+            .AddInsertParameter(PRM_ID_BODY, PRM_ID_BODY, eDataType.Integer, False)
+            .AddInsertParameter(PRM_USAGE, PRM_USAGE, eDataType.Integer, False)
 
             .BuildWriteCommands()
 

@@ -130,7 +130,7 @@ Partial Public Class claDataERPAbstract
     End Property
 
     Public Function Initialize_CRM(ByVal p_BaseInfo As claDataBaseInfo) As Boolean
-        gf()
+        Init_Erreur()
         Me._initDone = False
 
         If Not Me.fb_Initialiser_Infos_Connexion(p_BaseInfo) Then
@@ -163,7 +163,7 @@ Partial Public Class claDataERPAbstract
     End Function
 
     Public Overridable Function Initialize_Cube(ByVal p_BaseInfo As claDataBaseInfo) As Boolean
-        gf()
+        Init_Erreur()
         Me._initDone = False
 
         If Not Me.fb_Initialiser_Infos_Connexion(p_BaseInfo) Then
@@ -180,7 +180,7 @@ Partial Public Class claDataERPAbstract
     End Function
 
     Public Overridable Function Initialize_Cube_From_Cnx(ByVal p_BaseInfo As claDataBaseInfo, ByVal p_base As claDataBase) As Boolean
-        gf()
+        Init_Erreur()
         Me._initDone = False
         _InfoBase = p_BaseInfo
         _connection = p_base.Connection
@@ -372,7 +372,7 @@ Partial Public Class claDataERPAbstract
         Dim l_db_adaptor As claDataAdapter
 
         l_db_adaptor = _oDataObjectProvider.NewDataAdapter
-        gf()
+        Init_Erreur()
 
         ' Ajout de l'alias de la table en cours
         If p_Demande_Requete = eDemandeRequeteSQL.RequeteSelect Then
@@ -411,7 +411,7 @@ Partial Public Class claDataERPAbstract
         Dim NomTable As String
         Dim l_db_Adaptor As claDataAdapter
 
-        gf()
+        Init_Erreur()
 
         l_db_Adaptor = _oDataObjectProvider.NewDataAdapter
         ' ajout de l'alias de la table en cours
@@ -471,7 +471,7 @@ Partial Public Class claDataERPAbstract
         Dim l_db_Adaptor As claDataAdapter
         Dim l_DataEngine As eDataEngine
 
-        gf()
+        Init_Erreur()
 
         l_db_Adaptor = _oDataObjectProvider.NewDataAdapter
         ' ajout de l'alias de la table en cours
@@ -490,10 +490,10 @@ Partial Public Class claDataERPAbstract
             ' Les moteurs reconnaissant la notation réservée # utilisent la syntaxe WHERE <FIELD> >= #date#
             If p_DateMin <> Date.MinValue Then
                 l_DataEngine = _connection.DataEngine
-                Select Case l_DataEngine
-                    Case eDataEngine.SQLSERVER
+                Select Case l_DataEngine.ToString()
+                    Case eDataEngine.SQLServer.ToString()
                         .SelectText = .SelectText & TextLookup.hd("", 60895) & _oDataObjectProvider.SQLvalue_Date(p_DateMin)
-                    Case eDataEngine.ACCESS
+                    Case "Access"
                         .SelectText = .SelectText & TextLookup.hd("", 61051) & p_DateMin.ToString(TextLookup.hd("", 62000)) & TextLookup.hd("", 58267)
                     Case Else
                         f_Catch_Error(TextLookup.hd("", 57887), .SelectText, TextLookup.hd("", 61318), p_num_bloc)
@@ -561,7 +561,7 @@ Partial Public Class claDataERPAbstract
     Public Function Fill_Table(ByVal ds As DataSet, ByVal p_NomTable As String, ByVal p_AvecSchema As Boolean) As Boolean
         Dim l_db_Adaptor As claDataAdapter
 
-        gf()
+        Init_Erreur()
 
         l_db_Adaptor = _oDataObjectProvider.NewDataAdapter
         ' ajout de l'alias de la table en cours
@@ -595,7 +595,7 @@ Partial Public Class claDataERPAbstract
         Dim l_db_Adaptor As claDataAdapter
         Dim l_DataEngine As eDataEngine
 
-        gf()
+        Init_Erreur()
 
         l_db_Adaptor = _oDataObjectProvider.NewDataAdapter
         ' ajout de l'alias de la table en cours
@@ -608,10 +608,10 @@ Partial Public Class claDataERPAbstract
 
             If p_DateMin <> Date.MinValue Then
                 l_DataEngine = _connection.DataEngine
-                Select Case l_DataEngine
-                    Case eDataEngine.SQLSERVER
+                Select Case l_DataEngine.ToString()
+                    Case eDataEngine.SQLServer.ToString()
                         .SelectText = .SelectText & TextLookup.hd("", 61394) & _oDataObjectProvider.SQLvalue_DateTime(p_DateMin)
-                    Case eDataEngine.ACCESS
+                    Case "Access"
                         .SelectText = .SelectText & TextLookup.hd("", 59697) & p_DateMin.ToString(TextLookup.hd("", 63020)) & TextLookup.hd("", 59779)
                     Case Else
                         f_Catch_Error(TextLookup.hd("", 57807), .SelectText, TextLookup.hd("", 60850), p_NomTable)
@@ -634,7 +634,7 @@ Partial Public Class claDataERPAbstract
         Dim NomTable As String
         Dim l_db_Cmd As claDataCommand
 
-        gf()
+        Init_Erreur()
 
         ' ajout de l'alias de la table en cours
         NomTable = _Prefixe_Tables_Temporaires & p_NomTable
@@ -665,7 +665,7 @@ Partial Public Class claDataERPAbstract
         Dim NomTable As String
         Dim l_db_Cmd As claDataCommand
 
-        gf()
+        Init_Erreur()
 
         ' ajout de l'alias de la table en cours
         NomTable = _Prefixe_Tables_Temporaires & p_NomTable
@@ -694,7 +694,7 @@ Partial Public Class claDataERPAbstract
         Dim NomTable As String
         Dim l_db_Cmd As claDataCommand
 
-        gf()
+        Init_Erreur()
 
         ' ajout de l'alias de la table en cours
         NomTable = _Prefixe_Tables_Temporaires & p_NomTable
@@ -735,6 +735,12 @@ Partial Public Class claDataERPAbstract
             Return TextLookup.hd("", 61148) & p_ComplementSelect
         End If
     End Function
+
+    ''' Effacer le message d'erreur et les résultats de la dernière lecture
+    Protected Sub Init_Erreur()
+        f_Raz_Result()
+        _resultCount = 0
+    End Sub
 
     Private Sub Init_Dictionnaires_Version()
         Dim l_PositionCube As Short

@@ -250,7 +250,7 @@ Partial Public Class claDataERPPrileza
 
         sRequeteSuivante = ""
 
-        gf()
+        Init_Erreur()
 
         oCommande = _oDataObjectProvider.NewDataCommand()
 
@@ -463,7 +463,7 @@ Partial Public Class claDataERPPrileza
 
         Dim CF_claDataBaseScripts_temp As New claDataBaseScripts()
 
-        gf()
+        Init_Erreur()
 
         oCommande = _oDataObjectProvider.NewDataCommand()
 
@@ -491,7 +491,7 @@ Partial Public Class claDataERPPrileza
 
         Dim oCommande As claDataCommand
 
-        gf()
+        Init_Erreur()
 
         _societeCode = p_Cod_Societe_ERP
         _companyName = ""
@@ -521,7 +521,7 @@ Partial Public Class claDataERPPrileza
         Dim oCommande As claDataCommand
         Dim sValeur As String
 
-        gf()
+        Init_Erreur()
 
         _idEnvDistant = -1
         _idEnvErp = -1
@@ -568,7 +568,7 @@ Partial Public Class claDataERPPrileza
 		Dim bResultat As Boolean
         Dim oAdapter As claDataAdapter = _oDataObjectProvider.NewDataAdapter()
 
-        gf()
+        Init_Erreur()
 
 		ds.Tables.Clear()
 		ds.Tables.Add("#SOCIETES")

@@ -16,7 +16,7 @@ Public Class claDataERPProsper
 
         Do
             ReOpenConnection()
-            _oDataConnection = _oFactory.NewDataConnection(CalreVo.Data.eDataEngine.NET_OLEDB)
+            _oDataConnection = _oFactory.NewDataConnection(CalreVo.Data.eDataEngine.SQLServer)
             If _oDataConnection Is Nothing Then
                 bRet = False
                 Exit Do
@@ -46,6 +46,13 @@ Public Class claDataERPProsper
 
         OpenConnection = bRet
     End Function
+
+    ' Rouvrir la connexion à l'ERP si elle a été fermée
+    Private Sub ReOpenConnection()
+        If _oDataConnection IsNot Nothing AndAlso Not _oDataConnection.IsReady() Then
+            _oDataConnection.Open()
+        End If
+    End Sub
 
     Private Sub CloseConnection()
         If _oDataConnection IsNot Nothing Then

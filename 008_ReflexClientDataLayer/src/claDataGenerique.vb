@@ -85,7 +85,7 @@ Public Class claDataGenerique
                         blnRQ_Where_Ajoutee = True
                     End If
                     .SelectText = .SelectText + " WHERE " + dc + ".ID_Env=" & _Id_env & ")"
-                    .AddInsertParameter(TextLookup.hd("", 58919), TextLookup.hd("", 58269), CalreVo.Data.eDataType.Int32, False)
+                    .AddInsertParameter(TextLookup.hd("", 58919), TextLookup.hd("", 58269), CalreVo.Data.eDataType.Integer, False)
 
                 ElseIf dv.ColumnName.ToLower = TextLookup.hd("", 61797) AndAlso Not dd Then
 
@@ -97,7 +97,7 @@ Public Class claDataGenerique
                     End If
                     .SelectText = .SelectText + TextLookup.hd("", 59502)
 
-                    .AddWriteParameter(TextLookup.hd("", 57350), TextLookup.hd("", 61797), CalreVo.Data.eDataType.Int16, False)
+                    .AddWriteParameter(TextLookup.hd("", 57350), TextLookup.hd("", 61797), CalreVo.Data.eDataType.Smallint, False)
 
                 Else
                     .AddWriteParameter(TextLookup.hd("", 58583) + dv.ColumnName, dv.ColumnName, CalreVo.Data.claDataObjectProvider.Get_eDataType_DataColumn(dv), False)

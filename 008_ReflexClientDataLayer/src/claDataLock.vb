@@ -113,8 +113,8 @@ Partial Public Class claDataLock
         ' Création du lock
         Me._ocmdBaseLocalAppliquerLock.CommandText = "faire_ratifier_creation_lock"
         Me._ocmdBaseLocalAppliquerLock.AddParameter("@type_param", "type_lock", CalreVo.Data.eDataType.String, False)
-        Me._ocmdBaseLocalAppliquerLock.AddParameter("@c_id_application", "id_application", CalreVo.Data.eDataType.Int32, False)
-        Me._ocmdBaseLocalAppliquerLock.AddParameter("@c_id_user", "id_user", CalreVo.Data.eDataType.Int16, False)
+        Me._ocmdBaseLocalAppliquerLock.AddParameter("@c_id_application", "id_application", CalreVo.Data.eDataType.Integer, False)
+        Me._ocmdBaseLocalAppliquerLock.AddParameter("@c_id_user", "id_user", CalreVo.Data.eDataType.Smallint, False)
         Me._ocmdBaseLocalAppliquerLock.AddParameter("@c_nom_user", "nom_user", CalreVo.Data.eDataType.String, False)
 
         ' Suppression du lock
@@ -136,7 +136,7 @@ Partial Public Class claDataLock
         Dim _odrv As CalreVo.Data.claDataReader
         Dim _Rapport_Sub_Erreur As Short
 
-        Reset()
+        Reset_Serveur()
 
         With Me._ocmdBaseLocalAppliquerLock
             .Parameters("@type_param") = p_type_lock.ToString
@@ -196,12 +196,12 @@ Partial Public Class claDataLock
         Dim _odrv As CalreVo.Data.claDataReader
         Dim _id_application As Int16 = 0
 
-        Reset()
+        Reset_Serveur()
 
         _odrv = Me._odrvVerifierLock
 
         ' Changer le paramètre
-        _odrv.Parameters("@type_lock") = p_type_lock.ToString
+        _odrv.Parameters("@type_param") = p_type_lock.ToString
 
         ' Executer reader 
         If Not _odrv.ExecuteReader Then
@@ -256,7 +256,7 @@ Partial Public Class claDataLock
             Return False
         End If
 
-        Reset()
+        Reset_Serveur()
 
         Return True
 
@@ -289,6 +289,30 @@ Partial Public Class claDataLock
 #Region "Procédures partagées Base SERVEUR"
 
 #Region " Initialisation des commandes "
+
+    Private Sub Initialisation_Base_Serveur()
+
+        Me._odrvVerifierLock = _oDataObjectProvider.NewDataReader
+        Me._ocmdBaseLocalAppliquerLock = _oDataObjectProvider.NewDataCommand
+        Me._ocmdBaseLocalDeleteLock = _oDataObjectProvider.NewDataCommand
+
+        ' Lecture du lock : date, machine, utilisateur, type de session
+        Me._odrvVerifierLock.CommandText = "select date_lock, nom_machine, nom_user, type_session from crmx_lock where type_lock = @c_type_lock"
+        Me._odrvVerifierLock.AddParameter("@c_type_lock", "type_lock", CalreVo.Data.eDataType.String, False)
+
+        ' Création du lock : refusée par la clé type_lock si le lock existe déjà
+        Me._ocmdBaseLocalAppliquerLock.CommandText = "insert into crmx_lock (type_lock, id_base, id_user, type_session, nom_machine, nom_user, date_lock) values (@c_type_lock, @c_id_base, @c_id_user, @c_Type_Session, host_name(), suser_sname(), getdate())"
+        Me._ocmdBaseLocalAppliquerLock.AddParameter("@c_type_lock", "type_lock", CalreVo.Data.eDataType.String, False)
+        Me._ocmdBaseLocalAppliquerLock.AddParameter("@c_id_base", "id_base", CalreVo.Data.eDataType.Smallint, False)
+        Me._ocmdBaseLocalAppliquerLock.AddParameter("@c_id_user", "id_user", CalreVo.Data.eDataType.Smallint, False)
+        Me._ocmdBaseLocalAppliquerLock.AddParameter("@c_Type_Session", "type_session", CalreVo.Data.eDataType.String, False)
+
+        ' Suppression du lock
+        Me._ocmdBaseLocalDeleteLock.CommandText = "delete from crmx_lock where type_lock = @type_param"
+        Me._ocmdBaseLocalDeleteLock.AddParameter("@type_param", "type_lock", CalreVo.Data.eDataType.String, False)
+
+    End Sub
+
     Private Sub Reset_Serveur()
 
         ' Reset des informations du lock
@@ -368,7 +392,7 @@ Partial Public Class claDataLock
 
         _odrv = Me._odrvVerifierLock
 
-        _odrv.Parameters("@type_lock") = p_type_lock.ToString
+        _odrv.Parameters("@c_type_lock") = p_type_lock.ToString
 
         If Not _odrv.ExecuteReader Then
             f_Catch_Error(_odrv.ErrorMsg, _odrv.CommandText, "Lecture Lock", p_type_lock.ToString)

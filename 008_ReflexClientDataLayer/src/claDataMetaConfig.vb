@@ -39,26 +39,26 @@ Partial Public Class claDataMetaConfig
                    "SELECT * " _
              & vbCrLf & "FROM $REFLEX_BASE$.$REFLEX_OWNER$.crmp_meta_champ " _
              & vbCrLf & "WHERE Id_meta_champ = :Id_meta_champ"
-               .AddSelectParameter("Id_meta_champ", "ID_META_CHAMP", CalreVo.Data.eDataType.Int32, False)
+               .AddSelectParameter("Id_meta_champ", "ID_META_CHAMP", CalreVo.Data.eDataType.Integer, False)
                .SelectText = C_SELECT_TEXT_LOCAL
 
-               .AddWriteParameter("Id_meta_champ", "ID_META_CHAMP_W", CalreVo.Data.eDataType.Numeric, False)
-               .AddWriteParameter("Id_meta_onglet", "ID_META_ONGLET", CalreVo.Data.eDataType.Numeric, False)
-               .AddWriteParameter("Num_colonne", "NUM_COLONNE", CalreVo.Data.eDataType.Int16, False)
-               .AddWriteParameter("Libelle_long", "LIBELLE_LONG", CalreVo.Data.eDataType.Int32, False)
-               .AddWriteParameter("Libelle_court", "LIBELLE_COURT", CalreVo.Data.eDataType.VarChar, False)
-               .AddWriteParameter("Joker_long", "JOKER_LONG", CalreVo.Data.eDataType.VarChar, False)
-               .AddWriteParameter("Largeur_champ", "LARGEUR_CHAMP", CalreVo.Data.eDataType.VarChar, False)
-               .AddWriteParameter("nb_car_visible", "NB_CAR_VISIBLE", CalreVo.Data.eDataType.DateTime, False)
-               .AddWriteParameter("Num_ligne", "NUM_LIGNE", CalreVo.Data.eDataType.VarChar, False)
-               .AddWriteParameter("offset_x", "OFFSET_X", CalreVo.Data.eDataType.VarChar, False)
-               .AddWriteParameter("offset_y", "OFFSET_Y", CalreVo.Data.eDataType.Int32, False)
+               .AddWriteParameter("Id_meta_champ", "ID_META_CHAMP_W", CalreVo.Data.eDataType.Decimal, False)
+               .AddWriteParameter("Id_meta_onglet", "ID_META_ONGLET", CalreVo.Data.eDataType.Decimal, False)
+               .AddWriteParameter("Num_colonne", "NUM_COLONNE", CalreVo.Data.eDataType.Smallint, False)
+               .AddWriteParameter("Libelle_long", "LIBELLE_LONG", CalreVo.Data.eDataType.Integer, False)
+               .AddWriteParameter("Libelle_court", "LIBELLE_COURT", CalreVo.Data.eDataType.String, False)
+               .AddWriteParameter("Joker_long", "JOKER_LONG", CalreVo.Data.eDataType.String, False)
+               .AddWriteParameter("Largeur_champ", "LARGEUR_CHAMP", CalreVo.Data.eDataType.String, False)
+               .AddWriteParameter("nb_car_visible", "NB_CAR_VISIBLE", CalreVo.Data.eDataType.Date, False)
+               .AddWriteParameter("Num_ligne", "NUM_LIGNE", CalreVo.Data.eDataType.String, False)
+               .AddWriteParameter("offset_x", "OFFSET_X", CalreVo.Data.eDataType.String, False)
+               .AddWriteParameter("offset_y", "OFFSET_Y", CalreVo.Data.eDataType.Integer, False)
 
-               .AddInsertParameter("Id_meta_champ", "ID_META_CHAMP", CalreVo.Data.eDataType.Int32, False)
-               .AddInsertParameter("Codoper", "CODOPER", CalreVo.Data.eDataType.VarChar, False)
-               .AddInsertParameter("Date_modif", "DATE_MODIF", CalreVo.Data.eDataType.DateTime, False)
+               .AddInsertParameter("Id_meta_champ", "ID_META_CHAMP", CalreVo.Data.eDataType.Integer, False)
+               .AddInsertParameter("Codoper", "CODOPER", CalreVo.Data.eDataType.String, False)
+               .AddInsertParameter("Date_modif", "DATE_MODIF", CalreVo.Data.eDataType.Date, False)
 
-               .AddWhereParameter("Id_meta_champ", "ID_META_CHAMP", CalreVo.Data.eDataType.Int32, False)
+               .AddWhereParameter("Id_meta_champ", "ID_META_CHAMP", CalreVo.Data.eDataType.Integer, False)
                .BuildWriteCommands()
            End With
        End Sub

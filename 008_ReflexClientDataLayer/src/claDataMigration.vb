@@ -13,6 +13,13 @@ Public Class claDataMigration
 #Region " Variables " ' ====================================================================================================
 
     ''' <summary>
+    ''' types de session inscrits par la migration dans crmx_session
+    ''' </summary>
+    Private Enum EcranType
+        Administration_Serveur
+    End Enum
+
+    ''' <summary>
     ''' source de données de la base de données principale
     ''' </summary>
     Private _Db_CRM As claDataSynchroCRMBase

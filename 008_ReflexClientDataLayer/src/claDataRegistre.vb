@@ -213,6 +213,42 @@ Partial Public Class claDataRegistre
 
 #Region "Fonctions prives"
 
+  Private Sub f_Load_Command()
+
+    _oGetRegistryKey = _oDataObjectProvider.NewDataCommand()
+    With _oGetRegistryKey
+      .CommandText = "select " & c_k_BDD_Value & " from " & gc_Table_SYS_REGISTRE & " where " & c_k_BDD_Registre & " = @" & c_k_BDD_Registre
+      .AddParameter(c_k_BDD_Registre, c_k_BDD_Registre, eDataType.String, False)
+    End With
+
+    _oUpdateRegistryKey = _oDataObjectProvider.NewDataCommand()
+    With _oUpdateRegistryKey
+      .CommandText = "update " & gc_Table_SYS_REGISTRE & " set " & c_k_BDD_Value & " = @" & c_k_BDD_Value & " where " & c_k_BDD_Registre & " = @" & c_k_BDD_Registre
+      .AddParameter(c_k_BDD_Registre, c_k_BDD_Registre, eDataType.String, False)
+      .AddParameter(c_k_BDD_Value, c_k_BDD_Value, eDataType.String, False)
+    End With
+
+    _oInsertReplaceRegistryKey = _oDataObjectProvider.NewDataCommand()
+    With _oInsertReplaceRegistryKey
+      .CommandText = "insert into " & gc_Table_SYS_REGISTRE & " (" & c_k_BDD_Registre & ", " & c_k_BDD_Value & ") values (@" & c_k_BDD_Registre & ", @" & c_k_BDD_Value & ")"
+      .AddParameter(c_k_BDD_Registre, c_k_BDD_Registre, eDataType.String, False)
+      .AddParameter(c_k_BDD_Value, c_k_BDD_Value, eDataType.String, False)
+    End With
+
+    _oDeleteRegistryKey = _oDataObjectProvider.NewDataCommand()
+    With _oDeleteRegistryKey
+      .CommandText = "delete from " & gc_Table_SYS_REGISTRE & " where " & c_k_BDD_Registre & " = @" & c_k_BDD_Registre
+      .AddParameter(c_k_BDD_Registre, c_k_BDD_Registre, eDataType.String, False)
+    End With
+
+    _oDeleteRegistryLike = _oDataObjectProvider.NewDataCommand()
+    With _oDeleteRegistryLike
+      .CommandText = "delete from " & gc_Table_SYS_REGISTRE & " where " & c_k_BDD_Registre & " like @" & k_VAL_like
+      .AddParameter(k_VAL_like, c_k_BDD_Registre, eDataType.String, False)
+    End With
+
+  End Sub
+
 
 #End Region
 

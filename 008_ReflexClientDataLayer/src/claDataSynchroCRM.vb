@@ -111,20 +111,20 @@ Partial Public Class claDataSynchroCRM
         Da.SelectText = "SELECT * FROM ta_modif_ref_erp WHERE (id_table = @id_table" _
                                                           & " AND id_cle_table = @id_cle_table" _
                                                           & " AND id_colonne = @id_colonne)"
-        Da.AddSelectParameter("@id_table", "id_table", eDataType.Int16, False)
-        Da.AddSelectParameter("@id_cle_table", "id_cle_table", eDataType.Int32, False)
-        Da.AddSelectParameter("@id_colonne", "id_colonne", eDataType.Int16, False)
+        Da.AddSelectParameter("@id_table", "id_table", eDataType.Smallint, False)
+        Da.AddSelectParameter("@id_cle_table", "id_cle_table", eDataType.Integer, False)
+        Da.AddSelectParameter("@id_colonne", "id_colonne", eDataType.Smallint, False)
 
-        Da.AddInsertParameter("@id_table", "id_table", eDataType.Int16, False)
-        Da.AddInsertParameter("@id_cle_table", "id_cle_table", eDataType.Int32, False)
-        Da.AddInsertParameter("@id_colonne", "id_colonne", eDataType.Int16, False)
+        Da.AddInsertParameter("@id_table", "id_table", eDataType.Smallint, False)
+        Da.AddInsertParameter("@id_cle_table", "id_cle_table", eDataType.Integer, False)
+        Da.AddInsertParameter("@id_colonne", "id_colonne", eDataType.Smallint, False)
 
-        Da.AddWriteParameter("@cle_ref_erp", "cle_ref_erp", eDataType.Int32, False)
+        Da.AddWriteParameter("@cle_ref_erp", "cle_ref_erp", eDataType.Integer, False)
         Da.AddWriteParameter("@lib_ref_erp", "lib_ref_erp", eDataType.String, False)
 
-        Da.AddWhereParameter("@id_table", "id_table", eDataType.Int16, False)
-        Da.AddWhereParameter("@id_cle_table", "id_cle_table", eDataType.Int32, False)
-        Da.AddWhereParameter("@id_colonne", "id_colonne", eDataType.Int16, False)
+        Da.AddWhereParameter("@id_table", "id_table", eDataType.Smallint, False)
+        Da.AddWhereParameter("@id_cle_table", "id_cle_table", eDataType.Integer, False)
+        Da.AddWhereParameter("@id_colonne", "id_colonne", eDataType.Smallint, False)
 
         Da.BuildWriteCommands()
 

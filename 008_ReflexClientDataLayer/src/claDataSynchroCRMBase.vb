@@ -96,7 +96,7 @@ Public Class claDataSynchroCRMBase
 
         lo_Engine = Me._oCnx.DataEngine
 
-        If lo_Engine = eDataEngine.MSSQL Then
+        If lo_Engine = eDataEngine.SQLServer Then
 
             lo_DataReader_Integrite.CommandText = "SELECT COUNT(" & lo_Table_Client.Col_Cle & "), " _
                                 & "SUM(" + "CHECKSUM(" & lo_Table_Client.Col_Cle & "))," _
@@ -542,7 +542,7 @@ Public Class claDataSynchroCRMBase
         lo_DataAdapater.AddTableMappings("T_SESSION_DETAIL_SED")
 
         '--> Commande de selection 
-        lo_DataAdapater.AddSelectParameter("KY_SESSION_DETAIL_SED", "CLE_SNC_MA_ORIGINE_SED", eDataType.Int32, False)
+        lo_DataAdapater.AddSelectParameter("KY_SESSION_DETAIL_SED", "CLE_SNC_MA_ORIGINE_SED", eDataType.Integer, False)
 
         lo_DataAdapater.SelectText = "SELECT * FROM T_SESSION_DETAIL_SED" _
                             & " WHERE KY_SESSION_DETAIL_SED = :KY_SESSION_DETAIL_SED"
@@ -551,26 +551,26 @@ Public Class claDataSynchroCRMBase
         lo_DataAdapater.AddWriteParameter("DATE_FIN_SED", "DT_FIN_SED", eDataType.Date, False)
 
         lo_DataAdapater.AddWriteParameter("PERCENT_IMPORT_SED", "TX_COMP_IMPORT_SED", eDataType.Double, False)
-        lo_DataAdapater.AddWriteParameter("NBR_ENR_TT_SED", "NB_SNC_TT_CLI_SED", eDataType.Int32, False)
-        lo_DataAdapater.AddWriteParameter("NBR_ENR_TR_SED", "NB_SNC_TR_CLI_SED", eDataType.Int32, False)
-        lo_DataAdapater.AddWriteParameter("NBR_ENR_OK_SED", "NB_SNC_OK_CLI_SED", eDataType.Int32, False)
+        lo_DataAdapater.AddWriteParameter("NBR_ENR_TT_SED", "NB_SNC_TT_CLI_SED", eDataType.Integer, False)
+        lo_DataAdapater.AddWriteParameter("NBR_ENR_TR_SED", "NB_SNC_TR_CLI_SED", eDataType.Integer, False)
+        lo_DataAdapater.AddWriteParameter("NBR_ENR_OK_SED", "NB_SNC_OK_CLI_SED", eDataType.Integer, False)
 
         lo_DataAdapater.AddWriteParameter("ERREUR_Tech_SED", "LI_ERR_TECH_SED", eDataType.Text, False)
 
-        lo_DataAdapater.AddWriteParameter("LAST_DATE_NORMALISATION_SED", "DT_DNR_TT_SED", eDataType.Int32, False)
+        lo_DataAdapater.AddWriteParameter("LAST_DATE_NORMALISATION_SED", "DT_DNR_TT_SED", eDataType.Integer, False)
         lo_DataAdapater.AddWriteParameter("OK_SANS_INTEGRITE_SED", "IN_SNC_SS_INT_SED", eDataType.Text, False)
 
 
         '--> Parametres pour InsertUpdate
-        lo_DataAdapater.AddInsertParameter("KY_SESSION_DETAIL_SED", "CLE_SNC_MA_ORIGINE_SED", eDataType.Int32, False)
+        lo_DataAdapater.AddInsertParameter("KY_SESSION_DETAIL_SED", "CLE_SNC_MA_ORIGINE_SED", eDataType.Integer, False)
 
-        lo_DataAdapater.AddInsertParameter("FK_TABLE_SED", "FK_TABLE_SED", eDataType.Int16, False)
-        lo_DataAdapater.AddInsertParameter("FK_ENV", "FK_ENV", eDataType.Int16, False)
+        lo_DataAdapater.AddInsertParameter("FK_TABLE_SED", "FK_TABLE_SED", eDataType.Smallint, False)
+        lo_DataAdapater.AddInsertParameter("FK_ENV", "FK_ENV", eDataType.Smallint, False)
         lo_DataAdapater.AddInsertParameter("DATE_DEBUT_SED", "DT_DEB_SED", eDataType.Text, False)
         lo_DataAdapater.AddInsertParameter("", "", eDataType.Double, False)
 
         '--> Parametres pour le where
-        lo_DataAdapater.AddWhereParameter("KY_SESSION_DETAIL_SED", "CLE_SNC_MA_ORIGINE_SED", eDataType.Int32, False)
+        lo_DataAdapater.AddWhereParameter("KY_SESSION_DETAIL_SED", "CLE_SNC_MA_ORIGINE_SED", eDataType.Integer, False)
 
         '--> Preparation des commandes de mise à jour
         lo_DataAdapater.BuildWriteCommands()
