@@ -83,14 +83,14 @@ Partial Public Class claAppSynchroAgenda
         _oJournal.AjouterInfo(t.t("", 3784))
 
         _dsEvt = New dsAgendaEvt2
-        Dim blRdv As New claDataRdv(_Id_env, _oBag.UserInfo, j.aan)
+        Dim blRdv As New claDataRdv(_Id_env, _oBag.UserInfo, oDataBase)
         blRdv.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max, False)
         blRdv.Fill_Liste_Synchro_Agenda(_dsEvt, _date_ref, _date_ref_max, True)
-        Dim blAbsence As New claDataAbsence(_Id_env, _oBag.UserInfo, j.aan)
+        Dim blAbsence As New claDataAbsence(_Id_env, _oBag.UserInfo, oDataBase)
         blAbsence.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max)
-        Dim blTache As New claDataTache(_Id_env, _oBag.UserInfo, j.aan)
+        Dim blTache As New claDataTache(_Id_env, _oBag.UserInfo, oDataBase)
         blTache.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max)
-        Dim blAnnonce As New claDataAnnonce(_Id_env, _oBag.UserInfo, j.aan)
+        Dim blAnnonce As New claDataAnnonce(_Id_env, _oBag.UserInfo, oDataBase)
         blAnnonce.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max)
 
     End Sub

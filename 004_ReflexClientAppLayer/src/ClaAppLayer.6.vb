@@ -5,15 +5,7 @@ Partial Public Class ClaAppLayer
 
 #Region "Propriétés Privées Base de Données"
 
-    ''' <summary>
-    ''' Objet Base de Données
-    ''' </summary>
-    Private aaq As ReflexClient.DataLayer.claDataBaseClient
 
-    ''' <summary>
-    ''' Nom de la base de données
-    ''' </summary>
-    Private aaw As String
 
     ''' <summary>
     ''' Ancienne base de données
@@ -35,15 +27,7 @@ Partial Public Class ClaAppLayer
     ''' </summary>
     Private abc As String
 
-    ''' <summary>
-    ''' identifiant BaseRefExterne Pour Export
-    ''' </summary>
-    Private abd As Integer
 
-    ''' <summary>
-    ''' identifiant Environnement
-    ''' </summary>
-    Private abe As Integer
 
     ''' <summary>
     ''' Devise de Sauvegarde Des Bases
@@ -58,20 +42,9 @@ Partial Public Class ClaAppLayer
     Private abh As Boolean
     Private abi As String
 
-    Private abj As Boolean
     Private abk As Boolean
 
-    ''' <summary>
-    ''' Nom de la table des ETAT Perso existante dans le dossier choisi
-    ''' </summary>
-    Private abl As String
 
-    ''' <summary>
-    ''' Nom de la table des Dossiers Perso existante dans le dossier choisi
-    ''' </summary>
-    Private abm As String
-    Private abn As Boolean
-    Private abo As Boolean
     Private abs As String
 
     ''' <summary>
@@ -101,13 +74,11 @@ Partial Public Class ClaAppLayer
 #Region "Propriétés Privées Utilisateur"
 
     '-- Utilisateur --
-    Private acb As Common.claUserBaseSettings
 
 #End Region
 
 #Region "Propriétés Privées TypeCube"
 
-    Private acd As List(Of eTypeCube)
 
 #End Region
 
@@ -123,39 +94,19 @@ Partial Public Class ClaAppLayer
     ''' </summary>
     Private aci As Boolean
 
-    ''' <summary>
-    ''' True si la base est initialisée
-    ''' </summary>
-    Private acj As Boolean
 
     ''' <summary>
     ''' True si la base est déverrouillée pour la modification des paramètres de consolidation
     ''' </summary>
     Private acl As Boolean
 
-    ''' <summary>
-    ''' Type de Base de Consolidation
-    ''' </summary>
-    Private acn As eTypeBaseConsolidation
 
-    ''' <summary>
-    ''' Libellé de la barre de progression
-    ''' </summary>
-    Private aco As String
 
-    ''' <summary>
-    ''' Dernière valeur de la PROGRESSION de la barre de progression
-    ''' </summary>
-    Private acp As String
 
 #End Region
 
 #Region "Propriétés Privées Synchronisation"
 
-    ''' <summary>
-    ''' True si les statistiques sont disponibles, false sinon
-    ''' </summary>
-    Private acs As Boolean
 
     ' 05-04-2011 - ajouter cet événement pour appeler le refresh de la form principale
 
@@ -164,7 +115,7 @@ Partial Public Class ClaAppLayer
     Public Sub SupprimerDossiersMesDocuments(p_Nom_base As String)
         Try
             Dim Dossier As String
-            Dossier = My.Computer.FileSystem.SpecialDirectories.MyDocuments & Utf8ToStr(57520) & ModTraduction.Textes.GetText(Asy.IdRes, Utf8ToStr(60951), Utf8ToStr(62235), New String() {})
+            Dossier = My.Computer.FileSystem.SpecialDirectories.MyDocuments & Utf8ToStr(57520) & Loc.GetText(Asy.IdRes, Utf8ToStr(60951), Utf8ToStr(62235), New String() {})
             Dim Chemin As String = Dossier
             Chemin = Chemin & Utf8ToStr(61676) & p_Nom_base
             If (My.Computer.FileSystem.DirectoryExists(Chemin)) Then
@@ -185,8 +136,8 @@ Partial Public Class ClaAppLayer
         If p_Progression > 100 Then
             p_Progression = 100
         End If
-        acp = CStr(p_Progression)
-        aco = p_Libelle
+        m_PourcentageProgression = CStr(p_Progression)
+        m_EtatProgression = p_Libelle
         RaiseEvent RafraichirFenetreProgression()
     End Sub
 #End Region
@@ -200,8 +151,8 @@ Partial Public Class ClaAppLayer
     ''' <param name="p_Nom_Base"></param>
     Private Sub Selectionner_Dossier(p_Nom_Base As String)
 
-        aaw = p_Nom_Base
-        acs = aaq.DetermineStatsDispo()
+        m_Nom_BaseClient = p_Nom_Base
+        m_Stats_Dispo = m_DataBase.DetermineStatsDispo()
 
         Select Case p_Nom_Base
             Case Utf8ToStr(61464)
@@ -210,68 +161,68 @@ Partial Public Class ClaAppLayer
                 aba = String.Empty
                 abb = String.Empty
                 abc = String.Empty
-                abn = False
-                abo = False
-                abe = CInt(Utf8ToStr(59604))
+                m_Srv_Option_CRM = False
+                m_Srv_Option_Consolidation = False
+                m_Id_Env_Unique = CInt(Utf8ToStr(59604))
                 abf = String.Empty
                 abg = String.Empty
                 abh = False
                 abi = Utf8ToStr(58417)
-                abj = False
+                m_Cli_Sync_ERP = False
                 abk = False
-                acd = New List(Of eTypeCube)
+                m_Liste_Cube_Serveur = New List(Of eTypeCube)
                 ach = False
                 aci = False
-                acj = False
-                acn = eTypeBaseConsolidation.Aucune
-                abl = Utf8ToStr(59604)
-                abm = Utf8ToStr(59604)
+                m_Base_Initialisee = False
+                m_Type_Base_Consolidation = eTypeBaseConsolidation.Aucune
+                m_Version_Base = Utf8ToStr(59604)
+                m_Version_Base_Cube = Utf8ToStr(59604)
                 abs = String.Empty
-                abd = CInt(Utf8ToStr(59604))
+                m_Id_base = CInt(Utf8ToStr(59604))
 
             Case Else
-                aaz = aaq.Registre.ReadKey(Utf8ToStr(58031), "")
+                aaz = m_DataBase.Registre.ReadKey(Utf8ToStr(58031), "")
 
-                aba = aaq.Registre.ReadKey(Utf8ToStr(62146), Utf8ToStr(62597))
+                aba = m_DataBase.Registre.ReadKey(Utf8ToStr(62146), Utf8ToStr(62597))
 
-                abb = aaq.Registre.ReadKey(Utf8ToStr(60922), "")
+                abb = m_DataBase.Registre.ReadKey(Utf8ToStr(60922), "")
 
-                abc = aaq.Registre.ReadKey(Utf8ToStr(59861), "")
+                abc = m_DataBase.Registre.ReadKey(Utf8ToStr(59861), "")
 
-                abn = CBool(aaq.Registre.ReadKey(Utf8ToStr(57789), Utf8ToStr(60384)))
-                abo = CBool(aaq.Registre.ReadKey(Utf8ToStr(59844), Utf8ToStr(58224)))
+                m_Srv_Option_CRM = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(57789), Utf8ToStr(60384)))
+                m_Srv_Option_Consolidation = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(59844), Utf8ToStr(58224)))
 
                 If Me.acl = False Then
                     Definir_Options_Cube_Serveur()
                 End If
 
-                abd = aaq.Id_Base
-                abe = aaq.Id_Env_Unique
-                abl = aaq.Registre.ReadKey(Utf8ToStr(57428), Utf8ToStr(59604))
-                abm = aaq.Registre.ReadKey(Utf8ToStr(58609), Utf8ToStr(59604))
-                abs = aaq.Registre.ReadKey(Utf8ToStr(59012), "")
-                abg = aaq.Registre.ReadKey(Utf8ToStr(58296), "")
-                abh = CBool(aaq.Registre.ReadKey(Utf8ToStr(61001), Utf8ToStr(58224)))
-                abi = aaq.Registre.ReadKey(Utf8ToStr(63217), Utf8ToStr(58417))
-                abf = aaq.Registre.ReadKey(Utf8ToStr(57479), "")
+                m_Id_base = m_DataBase.Id_Base
+                m_Id_Env_Unique = m_DataBase.Id_Env_Unique
+                m_Version_Base = m_DataBase.Registre.ReadKey(Utf8ToStr(57428), Utf8ToStr(59604))
+                m_Version_Base_Cube = m_DataBase.Registre.ReadKey(Utf8ToStr(58609), Utf8ToStr(59604))
+                abs = m_DataBase.Registre.ReadKey(Utf8ToStr(59012), "")
+                abg = m_DataBase.Registre.ReadKey(Utf8ToStr(58296), "")
+                abh = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(61001), Utf8ToStr(58224)))
+                abi = m_DataBase.Registre.ReadKey(Utf8ToStr(63217), Utf8ToStr(58417))
+                abf = m_DataBase.Registre.ReadKey(Utf8ToStr(57479), "")
                 If String.IsNullOrEmpty(abf) Then
                     abf = abb
                 End If
 
-                If abn Then
+                If m_Srv_Option_CRM Then
                     Dim ValeurRegistre As String
-                    ValeurRegistre = aaq.Registre.ReadKey(Utf8ToStr(60289), "")
+                    ValeurRegistre = m_DataBase.Registre.ReadKey(Utf8ToStr(60289), "")
                     If ValeurRegistre.Length > 0 Then
-                        abj = CBool(ValeurRegistre)
+                        m_Cli_Sync_ERP = CBool(ValeurRegistre)
                     Else
-                        abj = acb.Pref_Synchronisation_ERP
+                        m_Cli_Sync_ERP = m_UserBaseSettings.Pref_Synchronisation_ERP
                     End If
                 Else
-                    abj = False
+                    m_Cli_Sync_ERP = False
                 End If
 
-                If abo Then
-                    abk = CBool(aaq.Registre.ReadKey(Utf8ToStr(59395), Utf8ToStr(58224)))
+                If m_Srv_Option_Consolidation Then
+                    abk = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(59395), Utf8ToStr(58224)))
                 Else
                     abk = False
                 End If
@@ -282,13 +233,13 @@ Partial Public Class ClaAppLayer
                     Determiner_Prise_Droit_Consolidation()
                 End If
 
-                abt = CDate(aaq.Registre.ReadKey(Utf8ToStr(63400), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
-                abu = CDate(aaq.Registre.ReadKey(Utf8ToStr(62830), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
-                abv = CBool(aaq.Registre.ReadKey(Utf8ToStr(57803), Utf8ToStr(60384)))
-                abw = CDate(aaq.Registre.ReadKey(Utf8ToStr(62692), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
-                abx = CBool(aaq.Registre.ReadKey(Utf8ToStr(58463), Utf8ToStr(60384)))
+                abt = CDate(m_DataBase.Registre.ReadKey(Utf8ToStr(63400), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
+                abu = CDate(m_DataBase.Registre.ReadKey(Utf8ToStr(62830), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
+                abv = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(57803), Utf8ToStr(60384)))
+                abw = CDate(m_DataBase.Registre.ReadKey(Utf8ToStr(62692), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
+                abx = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(58463), Utf8ToStr(60384)))
 
-                acj = aaq.Base_Initialisee
+                m_Base_Initialisee = m_DataBase.Base_Initialisee
         End Select
 
 
@@ -299,27 +250,27 @@ Partial Public Class ClaAppLayer
     ''' </summary>
     ''' <param name="p_Nom_Base">Nom de la base de données</param>
     Private Sub Lire_Base_Parametre_Client(p_Nom_Base As String)
-        aaw = p_Nom_Base
-        aaz = aaq.Registre.ReadKey(Utf8ToStr(58388), "")
-        aba = aaq.Registre.ReadKey(Utf8ToStr(60883), Utf8ToStr(58694))
-        abc = aaq.Registre.ReadKey(Utf8ToStr(59561), "")
-        abd = aaq.Id_Base
-        abe = aaq.Id_Env_Unique
-        abg = aaq.Registre.ReadKey(Utf8ToStr(57932), "")
+        m_Nom_BaseClient = p_Nom_Base
+        aaz = m_DataBase.Registre.ReadKey(Utf8ToStr(58388), "")
+        aba = m_DataBase.Registre.ReadKey(Utf8ToStr(60883), Utf8ToStr(58694))
+        abc = m_DataBase.Registre.ReadKey(Utf8ToStr(59561), "")
+        m_Id_base = m_DataBase.Id_Base
+        m_Id_Env_Unique = m_DataBase.Id_Env_Unique
+        abg = m_DataBase.Registre.ReadKey(Utf8ToStr(57932), "")
 
-        abh = CBool(aaq.Registre.ReadKey(Utf8ToStr(57747), Utf8ToStr(60765)))
-        abl = aaq.Registre.ReadKey(Utf8ToStr(61130), Utf8ToStr(60906))
-        abm = aaq.Registre.ReadKey(Utf8ToStr(58594), Utf8ToStr(60906))
-        abs = aaq.Registre.ReadKey(Utf8ToStr(62540), "")
-        abi = aaq.Registre.ReadKey(Utf8ToStr(63317), Utf8ToStr(62946))
-        abf = aaq.Registre.ReadKey(Utf8ToStr(57802), "")
+        abh = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(57747), Utf8ToStr(60765)))
+        m_Version_Base = m_DataBase.Registre.ReadKey(Utf8ToStr(61130), Utf8ToStr(60906))
+        m_Version_Base_Cube = m_DataBase.Registre.ReadKey(Utf8ToStr(58594), Utf8ToStr(60906))
+        abs = m_DataBase.Registre.ReadKey(Utf8ToStr(62540), "")
+        abi = m_DataBase.Registre.ReadKey(Utf8ToStr(63317), Utf8ToStr(62946))
+        abf = m_DataBase.Registre.ReadKey(Utf8ToStr(57802), "")
 
         If String.IsNullOrEmpty(abf) Then
-            abb = aaq.Registre.ReadKey(Utf8ToStr(59425), "")
+            abb = m_DataBase.Registre.ReadKey(Utf8ToStr(59425), "")
             abf = abb
         End If
 
-        acj = aaq.Base_Initialisee
+        m_Base_Initialisee = m_DataBase.Base_Initialisee
     End Sub
 #End Region
 
@@ -329,17 +280,17 @@ Partial Public Class ClaAppLayer
     ''' Détermine le type de base de consolidation
     ''' </summary>
     Public Sub Detecter_Base_Consolidee()
-        If abo Then
+        If m_Srv_Option_Consolidation Then
             If abk Then
-                acn = eTypeBaseConsolidation.Avancee
+                m_Type_Base_Consolidation = eTypeBaseConsolidation.Avancee
             Else
-                acn = eTypeBaseConsolidation.Standard
+                m_Type_Base_Consolidation = eTypeBaseConsolidation.Standard
             End If
         Else
             If Registre_Lire_Cle_ENV(Utf8ToStr(59821), Utf8ToStr(59304)) = Utf8ToStr(63436) Then
-                acn = eTypeBaseConsolidation.Standard
+                m_Type_Base_Consolidation = eTypeBaseConsolidation.Standard
             Else
-                acn = eTypeBaseConsolidation.Aucune
+                m_Type_Base_Consolidation = eTypeBaseConsolidation.Aucune
             End If
         End If
     End Sub

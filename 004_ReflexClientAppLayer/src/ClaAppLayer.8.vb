@@ -13,28 +13,19 @@ Imports ReflexClient.BusinessLayer
 
 Partial Public Class ClaAppLayer
 
-#Region "Champs d'instance"
-
-    Private aap As claBag
-    Private acc As claJournal
-    Private ace As List(Of eTypeCube)
-
-#End Region
-
 
     Public Sub Definir_Options_Cube_Serveur()
 
-        Me.acd = New List(Of eTypeCube)
+        Me.m_Liste_Cube_Serveur = New List(Of eTypeCube)
 
-        For Each t As eTypeCube In Me.ace
+        For Each t As eTypeCube In Me.m_Liste_Cube_Licence
 
             Dim key As String = "Cube"
 
             key = key + t.ToString()
 
-            If CBool(Me.aaq.Registre.ReadKey(key, ".ApplicationIsClose")) Then
-            Else
-                Me.acd.Add(t)
+            If CBool(Me.m_DataBase.Registre.ReadKey(key, CStr(False))) Then
+                Me.m_Liste_Cube_Serveur.Add(t)
             End If
 
         Next
@@ -48,18 +39,18 @@ Partial Public Class ClaAppLayer
 
         key += p_TypeCube.ToString()
 
-        Me.aaq.Registre.WriteKey(key, CStr(p_Value))
+        Me.m_DataBase.Registre.WriteKey(key, CStr(p_Value))
 
         If p_Value = True Then
 
-            If Me.acd.Contains(p_TypeCube) = False Then
-                Me.acd.Add(p_TypeCube)
+            If Me.m_Liste_Cube_Serveur.Contains(p_TypeCube) = False Then
+                Me.m_Liste_Cube_Serveur.Add(p_TypeCube)
             End If
 
         Else
 
-            If Me.acd.Contains(p_TypeCube) Then
-                Me.acd.Remove(p_TypeCube)
+            If Me.m_Liste_Cube_Serveur.Contains(p_TypeCube) Then
+                Me.m_Liste_Cube_Serveur.Remove(p_TypeCube)
             End If
 
         End If
@@ -69,10 +60,10 @@ Partial Public Class ClaAppLayer
 
     Public Sub f_Add_Msg_Journal(ByVal p_msg As String)
 
-        If Not Me.aap.GlobalInfo.ModeBatch Then
-            Me.acc.AjouterInfo(p_msg)
+        If Not Me.m_oBag.GlobalInfo.ModeBatch Then
+            Ajouter_Info_Journal(p_msg)
         Else
-            Me.aap.Batch.Journal.AjouterInfo(p_msg)
+            Me.m_oBag.Batch.Journal.AjouterInfo(p_msg)
         End If
 
 

@@ -139,13 +139,13 @@ Partial Public Class ClaAppLayer
         m_dsBase0.crmx_base.Addcrmx_baseRow(m_RowBase)
 
         ' Création de la classe "claLocalisation" pour gérer les ressources.
-        oLoc = New CalreVo.Kernel.ClaLocalisation
-        oLoc.ReadLanguage()
+        Loc = New CalreVo.Kernel.ClaLocalisation
+        Loc.ReadLanguage()
 
         ' On ajoute les ressources des assemblies chargées.
         Dim l_Assemblies As Assembly() = AppDomain.CurrentDomain.GetAssemblies()
-        oLoc.AddRessource(ClaAppResx.TypeBase.Commun, ct.AssemblyInfo(Assembly.GetExecutingAssembly, ct.eTypeInfo.Title), ct.AssemblyInfo(Assembly.GetExecutingAssembly, ct.eTypeInfo.Description), l_Assemblies)
-        oLoc.AddRessource(ClaAppResx.TypeBase.Client, ct.AssemblyInfo(Assembly.GetExecutingAssembly, ct.eTypeInfo.Title), ct.AssemblyInfo(Assembly.GetExecutingAssembly, ct.eTypeInfo.Description), l_Assemblies)
+        Loc.AddRessource(ClaAppResx.TypeBase.Commun, ct.AssemblyInfo(Assembly.GetExecutingAssembly, ct.eTypeInfo.Title), ct.AssemblyInfo(Assembly.GetExecutingAssembly, ct.eTypeInfo.Description), l_Assemblies)
+        Loc.AddRessource(ClaAppResx.TypeBase.Client, ct.AssemblyInfo(Assembly.GetExecutingAssembly, ct.eTypeInfo.Title), ct.AssemblyInfo(Assembly.GetExecutingAssembly, ct.eTypeInfo.Description), l_Assemblies)
 
         ' Lecture de la clé de registre contenant l'instance SQL à utiliser.
         m_SQLServer_Instance = m_oBag.GlobalInfo.SQLServer_Instance
@@ -612,7 +612,7 @@ Partial Public Class ClaAppLayer
         Dim l_Fichier As String
         l_Fichier = dk.ObtenirCheminDossierExportVS2015("LOG") & "\" & m_RowBase.databasename.Substring(ct.ReflexBaseName.Length) & "_Appli.log"
 
-        ' Création du fichier d'exception (si "existe", efface le contenu du fichier, sinon le créé.
+        ' Ouverture du fichier journal (s'il existe, les lignes s'ajoutent à la suite, sinon il est créé).
         m_Journal = New CalreVo.Kernel.claJournal(l_Fichier, True)
 
         ' On purge le fichier....

@@ -8,10 +8,7 @@ Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
 
-    Private _ReflexClientBase As claDataBaseClient
-    Private _ReflexServeurBase As claDataBaseServeur ' Serveur contenant les données à synchroniser
     '-------------------------------
-    Private _DataSynchroCRM As claDataSynchroCRM
 
     Private _TableVersClient As Boolean
     '---------------------------
@@ -38,16 +35,16 @@ Partial Public Class claAppSynchroCRM
 
         '------------------------------ Purge serveur  -------------------------------
         Affiche_Avancement(7, vl_ServLib & "")
-        If Not _ReflexServeurBase.Delete_Total_Table("") Then
-            _ErrorMsg = _ReflexServeurBase.ErrorMsg
+        If Not m_oReflexDbServeur.Delete_Total_Table("") Then
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             vb_Temoin = False
             GoTo Sortie
 
         End If
 
         Affiche_Avancement(7, vl_ServLib & "")
-        If Not _ReflexClientBase.Delete_Total_Table("") Then
-            _ErrorMsg = _ReflexClientBase.ErrorMsg
+        If Not m_oReflexDbClientLocale.Delete_Total_Table("") Then
+            _ErrorMsg = m_oReflexDbClientLocale.ErrorMsg
             vb_Temoin = False
             GoTo Sortie
 
@@ -58,8 +55,8 @@ Partial Public Class claAppSynchroCRM
             If _TableVersClient Then
                 If _ListeTable(vl_i) = "" Then GoTo Boucle_Suivante
             End If
-            If Not _ReflexServeurBase.Delete_Total_Table(_ListeTable(vl_i)) Then
-                _ErrorMsg = _ReflexServeurBase.ErrorMsg
+            If Not m_oReflexDbServeur.Delete_Total_Table(_ListeTable(vl_i)) Then
+                _ErrorMsg = m_oReflexDbServeur.ErrorMsg
                 vb_Temoin = False
                 GoTo Sortie
 
@@ -90,8 +87,8 @@ Sortie:
         vl_ServLib = GetText(Asy.IdRes, "", "") & ""
 
         Affiche_Avancement(7, vl_ServLib & "")
-        If Not _ReflexClientBase.Delete_Total_Table("") Then
-            _ErrorMsg = _ReflexClientBase.ErrorMsg
+        If Not m_oReflexDbClientLocale.Delete_Total_Table("") Then
+            _ErrorMsg = m_oReflexDbClientLocale.ErrorMsg
             vb_Temoin = False
             GoTo Sortie
 
@@ -102,8 +99,8 @@ Sortie:
             If _TableVersClient Then
                 If _ListeTable(vl_i) = "" Then GoTo Boucle_Suivante
             End If
-            If Not _ReflexClientBase.Delete_Total_Table(_ListeTable(vl_i)) Then
-                _ErrorMsg = _ReflexClientBase.ErrorMsg
+            If Not m_oReflexDbClientLocale.Delete_Total_Table(_ListeTable(vl_i)) Then
+                _ErrorMsg = m_oReflexDbClientLocale.ErrorMsg
                 vb_Temoin = False
                 GoTo Sortie
 
@@ -193,20 +190,20 @@ Sortie:
         Dim vl_eTable As eSchemaTable
 
         _dtlRefcli = New DataSet
-        _ReflexClientBase.Init_Adapter_Generique_CRM(_dtlRefcli, pNomTableCrm)
+        m_oReflexDbClientLocale.Init_Adapter_Generique_CRM(_dtlRefcli, pNomTableCrm)
 
-        If Not _ReflexClientBase.Fill_Liste_Generique_CRM(_dtlRefcli, pNomTableCrm) Then
-            _ErrorMsg = _ReflexClientBase.ErrorMsg
+        If Not m_oReflexDbClientLocale.Fill_Liste_Generique_CRM(_dtlRefcli, pNomTableCrm) Then
+            _ErrorMsg = m_oReflexDbClientLocale.ErrorMsg
             vl_Temoin = False
             GoTo Sortie
 
         End If
 
         _dtgRefcli = _dtlRefcli.Clone()
-        _ReflexServeurBase.Init_Adapter_Generique_CRM(_dtgRefcli, pNomTableCrm)
+        m_oReflexDbServeur.Init_Adapter_Generique_CRM(_dtgRefcli, pNomTableCrm)
 
-        If Not _ReflexServeurBase.Fill_Liste_Generique_CRM(_dtgRefcli, pNomTableCrm) Then
-            _ErrorMsg = _ReflexServeurBase.ErrorMsg
+        If Not m_oReflexDbServeur.Fill_Liste_Generique_CRM(_dtgRefcli, pNomTableCrm) Then
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             vl_Temoin = False
             GoTo Sortie
 
@@ -216,13 +213,13 @@ Sortie:
             vl_Temoin = False
             GoTo Sortie
         End If
-        _ReflexServeurBase.Update_Liste_Generique_CRM(_dtgRefcli, pNomTableCrm)
+        m_oReflexDbServeur.Update_Liste_Generique_CRM(_dtgRefcli, pNomTableCrm)
 
         'Journalisation des lignes envoyées
-        vl_eTable = _ReflexClientBase.Schema.Get_eSchemaTable(pNomTableCrm)
-        If _ReflexClientBase.Schema.Get_eTypeCleTable(vl_eTable) = eTypeCle.Compteur Then
+        vl_eTable = m_oReflexDbClientLocale.Schema.Get_eSchemaTable(pNomTableCrm)
+        If m_oReflexDbClientLocale.Schema.Get_eTypeCleTable(vl_eTable) = eTypeCle.Compteur Then
             For Each vl_Row As DataRow In _dtgRefcli.Tables(0).Rows
-                If Not Journalise_Ligne(CShort(vl_eTable), CInt(vl_Row(0)), 251, _ReflexServeurBase.Id_Session, 0) Then
+                If Not Journalise_Ligne(CShort(vl_eTable), CInt(vl_Row(0)), 251, m_oReflexDbServeur.Id_Session, 0) Then
                     vl_Temoin = False
                     GoTo Sortie
                 End If
@@ -248,28 +245,28 @@ Sortie:
         Dim vl_eTable As eSchemaTable
         Dim vl_Table As claSchemaTable
 
-        vl_eTable = _ReflexClientBase.Schema.Get_eSchemaTable(pNomTableCrm)
-        vl_Table = _ReflexClientBase.Schema.Tables(vl_eTable)
+        vl_eTable = m_oReflexDbClientLocale.Schema.Get_eSchemaTable(pNomTableCrm)
+        vl_Table = m_oReflexDbClientLocale.Schema.Tables(vl_eTable)
 
         'Récupération des infos contenu dans la table CRM qui arrive en Reflex Client
         _dtgRefcli = New DataSet
-        _DataSynchroCRM.Serveur.Init_Adapter_Generique_Srv_vers_Client(_dtgRefcli, vl_Table, _ReflexClientBase.Id_Base, _ReflexClientBase.Id_Env_Unique)
+        m_oDataSynchroCRM.Serveur.Init_Adapter_Generique_Srv_vers_Client(_dtgRefcli, vl_Table, m_oReflexDbClientLocale.Id_Base, m_oReflexDbClientLocale.Id_Env_Unique)
 
-        If Not _DataSynchroCRM.Serveur.Fill_Liste_Generique(_dtgRefcli) Then
-            _ErrorMsg = _DataSynchroCRM.Serveur.ErrorMsg
+        If Not m_oDataSynchroCRM.Serveur.Fill_Liste_Generique(_dtgRefcli) Then
+            _ErrorMsg = m_oDataSynchroCRM.Serveur.ErrorMsg
             vl_Temoin = False
             GoTo Sortie
 
         End If
 
         _dtlRefcli = _dtgRefcli.Clone()
-        _ReflexClientBase.Init_Adapter_Generique_CRM(_dtlRefcli, pNomTableCrm)
+        m_oReflexDbClientLocale.Init_Adapter_Generique_CRM(_dtlRefcli, pNomTableCrm)
 
         If Not MAJ_TableCRM(_dtgRefcli, _dtlRefcli) Then
             vl_Temoin = False
             GoTo Sortie
         End If
-        _ReflexClientBase.Update_Liste_Generique_CRM(_dtlRefcli, pNomTableCrm)
+        m_oReflexDbClientLocale.Update_Liste_Generique_CRM(_dtlRefcli, pNomTableCrm)
 
         _dtlRefcli.Dispose()
         _dtgRefcli.Dispose()

@@ -36,10 +36,10 @@ Partial Public Class claAppAbsence
         MyBase.New(p_Bag)
         m_oBaseCliente = p_oBaseCliente
 
-        m_oDataAbsence = New claDataAbsence(_Id_env, _oBag.UserInfo, m_DB)
-        m_oDataAgenda = New claDataAgenda(_Id_env, _oBag.UserInfo, m_DB, eSchemaTable.crmd_absence)
-        m_oDataGenerique = New claDataGenerique(_Id_env, m_DB)
-        m_oDataSociete = New claDataSociete(_Id_env, _oBag.UserInfo, m_DB)
+        m_oDataAbsence = New claDataAbsence(_Id_env, _oBag.UserInfo, oDataBase)
+        m_oDataAgenda = New claDataAgenda(_Id_env, _oBag.UserInfo, oDataBase, eSchemaTable.crmd_absence)
+        m_oDataGenerique = New claDataGenerique(_Id_env, oDataBase)
+        m_oDataSociete = New claDataSociete(_Id_env, _oBag.UserInfo, oDataBase)
         m_oAppModif = New claAppModif
 
         m_oDataAbsence.Date_Recent = _oBag.UserGlobalSettings.Date_Recent
@@ -171,7 +171,7 @@ Partial Public Class claAppAbsence
         ' Aucun identifiant trouvé : il n'y en a pas, à priori.
         If m_oDataAbsence.Result_Id <= 0 Then Return True
 
-        _ErrorMsg = oResponse.GetText(claCacheTexte.IdRes, 62444, 61113) ' Cette absence existe déjà.
+        _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 62444, 61113) ' Cette absence existe déjà.
         Return False
 
     End Function
@@ -186,19 +186,19 @@ Partial Public Class claAppAbsence
 
         If Session_Date_Is_Ok(dr) = False Then Return False
 
-        m_DB.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If f_Update_DataSet_AVEC_tracabilite(ds, dr.id_absence) = False Then
             ' L'erreur est dejà dans le message.
-            m_DB.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
         If dr.sync_uid_non_trouve And String.IsNullOrWhiteSpace(dr.agenda_uid) Then
             m_oDataAgenda.Colonnes_Sync_Initialiser(dr.id_absence)
         End If
 
-        If m_DB.Commit = False Then
-            _ErrorMsg = m_DB.ErrorMsg
+        If oDataBase.Commit = False Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -235,16 +235,16 @@ Partial Public Class claAppAbsence
 
         If Session_Date_Is_Ok(dr) = False Then Return False
 
-        m_DB.BeginTransaction() ' transaction
+        oDataBase.BeginTransaction() ' transaction
 
         If f_Update_DataSet_AVEC_tracabilite(ds, p_id_absence) = False Then
             ' En cas d'erreur fatale (plantage, perte de connexion), le Rollback n'est pas effectué !
-            m_DB.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If m_DB.Commit = False Then
-            _ErrorMsg = m_DB.ErrorMsg
+        If oDataBase.Commit = False Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -270,7 +270,7 @@ Partial Public Class claAppAbsence
         End If
 
         If dr.annule Then
-            _ErrorMsg = oResponse.GetText(claCacheTexte.IdRes, 62776, 63154) ' Cette situation est déjà annulée.
+            _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 62776, 63154) ' Cette situation est déjà annulée.
             Return False
         End If
 
@@ -299,7 +299,7 @@ Partial Public Class claAppAbsence
         End If
 
         If dr.annule Then
-            _ErrorMsg = oResponse.GetText(claCacheTexte.IdRes, 57742, 58804) ' Cette situation est déjà annulée.
+            _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 57742, 58804) ' Cette situation est déjà annulée.
             Return False
         End If
 
@@ -312,16 +312,16 @@ Partial Public Class claAppAbsence
 
         f_Set_tracabilite_datarow_UPDATE(dr)
 
-        m_DB.BeginTransaction() ' transaction
+        oDataBase.BeginTransaction() ' transaction
 
         If f_Update_DataSet_AVEC_tracabilite(ds, p_id_absence) = False Then
             ' En cas d'erreur fatale (plantage, perte de connexion), le Rollback n'est pas effectué !
-            m_DB.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If m_DB.Commit = False Then
-            _ErrorMsg = m_DB.ErrorMsg
+        If oDataBase.Commit = False Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -365,17 +365,17 @@ Partial Public Class claAppAbsence
 
         Dim d As DateTime = x.date_debut
         If d.Year < 2000 Then
-            _ErrorMsg = oResponse.GetText(claCacheTexte.IdRes, 58598, 61535) ' Date de début incorrecte.
+            _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 58598, 61535) ' Date de début incorrecte.
             Return False
         End If
 
         If x.date_fin.Year > Today.Year + 9 Then
-            _ErrorMsg = oResponse.GetText(claCacheTexte.IdRes, 60634, 62032) ' Date de fin incorrecte.
+            _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 60634, 62032) ' Date de fin incorrecte.
             Return False
         End If
 
         If x.date_fin < x.date_debut Then
-            _ErrorMsg = oResponse.GetText(claCacheTexte.IdRes, 60992, 59166) ' Date de fin antérieure à la Date de début.
+            _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 60992, 59166) ' Date de fin antérieure à la Date de début.
             Return False
         End If
 
@@ -399,14 +399,14 @@ Partial Public Class claAppAbsence
                     If x.id_user_agenda = _oBag.UserInfo.Id_User Then
                         ' Il est créateur de l'événement, ou, ce qui se pratique souvent, bénéficiant du droit de placer l'événement.
                     Else
-                        _ErrorMsg = oResponse.GetText(claCacheTexte.IdRes, 57670, 62217, m_oBaseCliente.Cache.Get_Nom_User(x.id_user_agenda)) ' Vous ne pouvez pas créer ou modifier une absence pour cet utilisateur car son agenda ne vous est pas partagé.
+                        _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 57670, 62217, m_oBaseCliente.Cache.Get_Nom_User(x.id_user_agenda)) ' Vous ne pouvez pas créer ou modifier une absence pour cet utilisateur car son agenda ne vous est pas partagé.
                         Return False
                     End If
                 Else
                     ' OK.
                 End If
             Else
-                _ErrorMsg = oResponse.GetText(claCacheTexte.IdRes, 58985, 60502)
+                _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 58985, 60502)
                 Return False
             End If
         Else

@@ -99,10 +99,10 @@ Public Class claAppAnnonce : Inherits claAppRoot : Implements IAppListeParam
     MyBase.New(p_Bag)
 
     ' Instanciation du à claDataAnnonce
-    _dv = New claDataAnnonce(CByte(_Id_env), _oBag.UserInfo, cAppli.DataBase)
-    _dvAgenda = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, cAppli.DataBase, eSchemaTable.CRMD_Annonce)
-    _dvGen = New claDataGenerique(_Id_env, cAppli.DataBase)
-    _dvSoc = New claDataSociete(CByte(_Id_env), _oBag.UserInfo, cAppli.DataBase)
+    _dv = New claDataAnnonce(CByte(_Id_env), _oBag.UserInfo, oDataBase)
+    _dvAgenda = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, oDataBase, eSchemaTable.CRMD_Annonce)
+    _dvGen = New claDataGenerique(_Id_env, oDataBase)
+    _dvSoc = New claDataSociete(CByte(_Id_env), _oBag.UserInfo, oDataBase)
     _AppModif = New claAppModif
 
     _dv.Date_Recent = _oBag.UserGlobalSettings.Date_Recent
@@ -185,12 +185,12 @@ Public Class claAppAnnonce : Inherits claAppRoot : Implements IAppListeParam
     End If
 
     ' Transaction Begin
-    cAppli.DataBase.BeginTransaction()
+    oDataBase.BeginTransaction()
 
-    x.id_annonce = CInt(cAppli.DataBase.GetNextId(eSchemaTable.CRMD_Annonce))
+    x.id_annonce = CInt(oDataBase.GetNextId(eSchemaTable.CRMD_Annonce))
 
     If x.id_annonce = 0 Then
-      _ErrorMsg = "Invalid_id" & cAppli.DataBase.ErrorMsg
+      _ErrorMsg = "Invalid_id" & oDataBase.ErrorMsg
       GoTo Error_transaction
     End If
 
@@ -206,8 +206,8 @@ Public Class claAppAnnonce : Inherits claAppRoot : Implements IAppListeParam
     End If
 
     ' COMMIT
-    If Not cAppli.DataBase.Commit() Then
-      _ErrorMsg = cAppli.DataBase.ErrorMsg
+    If Not oDataBase.Commit() Then
+      _ErrorMsg = oDataBase.ErrorMsg
       Return (False)
     End If
 
@@ -215,7 +215,7 @@ Public Class claAppAnnonce : Inherits claAppRoot : Implements IAppListeParam
 
     ' Erreur => Rollback
 Error_transaction:
-    cAppli.DataBase.Rollback()
+    oDataBase.Rollback()
     Return (False)
 
   End Function
@@ -241,11 +241,11 @@ Error_transaction:
     End If
 
     ' Transaction Begin
-    cAppli.DataBase.BeginTransaction()
+    oDataBase.BeginTransaction()
 
     ' Maj des dates de synchro
     If Not MAJ_Date_Synchro(ds, x.id_annonce) Then
-      cAppli.DataBase.Rollback()
+      oDataBase.Rollback()
       Return (False)
     End If
 
@@ -255,8 +255,8 @@ Error_transaction:
     End If
 
     ' COMMIT
-    If Not cAppli.DataBase.Commit() Then
-      _ErrorMsg = cAppli.DataBase.ErrorMsg
+    If Not oDataBase.Commit() Then
+      _ErrorMsg = oDataBase.ErrorMsg
       GoTo Error_transaction
     End If
 
@@ -302,17 +302,17 @@ Error_transaction:
     End If
 
     ' Transaction Begin
-    cAppli.DataBase.BeginTransaction()
+    oDataBase.BeginTransaction()
 
     ' Maj des dates de synchro
     If Not MAJ_Date_Synchro(ds, p_id_annonce) Then
-      cAppli.DataBase.Rollback()
+      oDataBase.Rollback()
       Return (False)
     End If
 
     ' COMMIT
-    If Not cAppli.DataBase.Commit() Then
-      _ErrorMsg = cAppli.DataBase.ErrorMsg
+    If Not oDataBase.Commit() Then
+      _ErrorMsg = oDataBase.ErrorMsg
       GoTo Error_transaction
     End If
 
@@ -346,17 +346,17 @@ Error_transaction:
     End If
 
     ' Transaction Begin
-    cAppli.DataBase.BeginTransaction()
+    oDataBase.BeginTransaction()
 
     ' Maj des dates de synchro
     If Not MAJ_Date_Synchro(ds, p_id_annonce) Then
-      cAppli.DataBase.Rollback()
+      oDataBase.Rollback()
       Return (False)
     End If
 
     ' COMMIT
-    If Not cAppli.DataBase.Commit() Then
-      _ErrorMsg = cAppli.DataBase.ErrorMsg
+    If Not oDataBase.Commit() Then
+      _ErrorMsg = oDataBase.ErrorMsg
       GoTo Error_transaction
     End If
 
@@ -393,7 +393,7 @@ Error_transaction:
 
     ' Suppression interdite s'il n'est pas annulé 
     If Not x.annule Then
-      _ErrorMsg = cAppli.objAdaTranslator.GetText(ClientReflex.IdRes, "Error_Supress1", "Suppression_Reglement")
+      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Error_Supress1", "Suppression_Reglement")
       Return (False)
     End If
 
@@ -425,7 +425,7 @@ Error_transaction:
 
     ' Suppression interdite s'il n'est pas annulé 
     If Not dt.annule Then
-      _ErrorMsg = cAppli.objAdaTranslator.GetText(ClientReflex.IdRes, "Error_Supress1", "Suppression_Annonce")
+      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Error_Supress1", "Suppression_Annonce")
       Return (False)
     End If
 
@@ -448,17 +448,17 @@ Error_transaction:
     f_Set_tracabilite_datarow_UPDATE(dt)
 
     ' Transaction Begin
-    cAppli.DataBase.BeginTransaction()
+    oDataBase.BeginTransaction()
 
     ' Maj des dates de synchro
     If Not MAJ_Date_Synchro(ds, p_id_annonce) Then
-      cAppli.DataBase.Rollback()
+      oDataBase.Rollback()
       Return (False)
     End If
 
     ' COMMIT
-    If Not cAppli.DataBase.Commit() Then
-      _ErrorMsg = cAppli.DataBase.ErrorMsg
+    If Not oDataBase.Commit() Then
+      _ErrorMsg = oDataBase.ErrorMsg
       GoTo Error_transaction
     End If
 
@@ -533,18 +533,18 @@ Error_transaction:
 
     ' Date de début
     If x.date_debut.Year < 2000 Then
-      _ErrorMsg = cAppli.objAdaTranslator.GetText(ClientReflex.IdRes, "Date_debut_invalide", "Date_debut")
+      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Date_debut_invalide", "Date_debut")
       Return (False)
     End If
 
     ' Date de fin
     If x.date_fin.Year > Today.Year + 9 Then
-      _ErrorMsg = cAppli.objAdaTranslator.GetText(ClientReflex.IdRes, "Date_fin_invalide", "Date_fin")
+      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Date_fin_invalide", "Date_fin")
       Return (False)
     End If
 
     If x.date_fin < x.date_debut Then
-      _ErrorMsg = cAppli.objAdaTranslator.GetText(ClientReflex.IdRes, "Date_fin_anterieure", "Date_debut")
+      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Date_fin_anterieure", "Date_debut")
       Return (False)
     End If
 
@@ -564,7 +564,7 @@ Error_transaction:
 
     ' Titre
     If (x.titre.Trim().Length = 0) Then
-      _ErrorMsg = cAppli.objAdaTranslator.GetText(ClientReflex.IdRes, "Titre_Manquant", "Annonce")
+      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Titre_Manquant", "Annonce")
       Return (False)
     End If
 
@@ -579,12 +579,12 @@ Error_transaction:
     End If
 
     If Not _oBag.UserInfo.Modification_CRM_Autorisee Then
-      _ErrorMsg = cAppli.objAdaTranslator.GetText(ClientReflex.IdRes, "User_Modif", "Modif_Reglement")
+      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "User_Modif", "Modif_Reglement")
       Return (False)
     End If
 
     If (x.id_user_creation <> _oBag.UserInfo.Id_User) Then
-      _ErrorMsg = cAppli.objAdaTranslator.GetText(ClientReflex.IdRes, "Wrong_user", "Annonce_alt")
+      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Wrong_user", "Annonce_alt")
       Return (False)
     Else
 

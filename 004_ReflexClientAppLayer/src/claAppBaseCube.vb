@@ -277,7 +277,7 @@ Partial Public MustInherit Class claAppBaseCube
         ds = New DataSet
         If _DataERP.Fill_Liste_CodeLibelle_Societe(ds) Then
             If ds.Tables.Count = 0 OrElse ds.Tables(0).Rows.Count = 0 Then
-                _ErrorMsg = j.aao.GetText(Asy.IdRes, "jDictionnaire", "?", j.aao.GetText(Asy.IdRes, "Liste des Sociétés", "L'ERP ne contient aucune Société"))
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "jDictionnaire", "?", Loc.GetText(Asy.IdRes, "Liste des Sociétés", "L'ERP ne contient aucune Société"))
                 Result = False
             Else
                 Result = True
@@ -312,13 +312,13 @@ Partial Public MustInherit Class claAppBaseCube
             Result = False
         End If
         If Result AndAlso String.IsNullOrWhiteSpace(_BaseInfo.DataSourceName) Then
-            _ErrorMsg = j.aao.GetText(Asy.IdRes, "jDictionnaire", "La source de données est vide !")
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "jDictionnaire", "La source de données est vide !")
             Result = False
         End If
         If Result Then
             s_Libelle_Base = _BaseInfo.Libelle_Base
             If String.IsNullOrWhiteSpace(_BaseInfo.DataBaseName) Then
-                _ErrorMsg = j.aao.GetText(Asy.IdRes, "jDictionnaire", "Le nom de la base est vide !")
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "jDictionnaire", "Le nom de la base est vide !")
                 Result = False
             End If
         End If
@@ -337,7 +337,7 @@ Partial Public MustInherit Class claAppBaseCube
             _Type_Base_Consolidation = eTypeBaseConsolidation.Invalide_pour_Collaboration
         End If
         If Not Result Then
-            _ErrorMsg = j.aao.GetText(Asy.IdRes, "jDictionnaire", "Impossible de se connecter à la base [{0}] de l'ERP", s_Libelle_Base) + Cr_Tab + _ErrorMsg
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "jDictionnaire", "Impossible de se connecter à la base [{0}] de l'ERP", s_Libelle_Base) + Cr_Tab + _ErrorMsg
         End If
         Return Result
     End Function
@@ -399,7 +399,7 @@ Partial Public MustInherit Class claAppBaseCube
         f_Raz_indicateurs()
 
         If Not CalreVo.Kernel.SystemTools.IsNetworkAvailable() Then
-            _ErrorMsg = j.aao.GetText(Asy.IdRes, "jDictionnaire", "Test de connexion au {0}", p_TypeClient) + Cr_Tab + j.aao.GetText(Asy.IdRes, "jDictionnaire", "Vous n'êtes pas connecté à Internet. Vérifiez votre connexion réseau ou contactez votre administrateur réseau.")
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "jDictionnaire", "Test de connexion au {0}", p_TypeClient) + Cr_Tab + Loc.GetText(Asy.IdRes, "jDictionnaire", "Vous n'êtes pas connecté à Internet. Vérifiez votre connexion réseau ou contactez votre administrateur réseau.")
             Return False
         End If
 
@@ -511,7 +511,7 @@ Partial Public MustInherit Class claAppBaseCube
             'Récupération du libellé paramétre et de l'activation du contrôle
             _ParametreActif = _DataERP.ParametreActif
             If Not _ParametreActif AndAlso _DataERP.ParametreLibelle.Length = 0 Then
-                _ParametreLibelle = j.aao.GetText(Asy.IdRes, "jDictionnaire", "?Sans Objet")
+                _ParametreLibelle = Loc.GetText(Asy.IdRes, "jDictionnaire", "?Sans Objet")
             Else
                 _ParametreLibelle = _DataERP.ParametreLibelle
             End If
@@ -540,13 +540,13 @@ Partial Public MustInherit Class claAppBaseCube
     '----------------------------------------------------------------------------------------------------
     Private Sub f_Corriger_Libelle_Parametre()
         Select Case _ParametreLibelle
-            Case "Exo" : _ParametreLibelle = j.aao.GetText(Asy.IdRes, "jDictionnaire", "Exercice budgétaire")
-            Case "Perspective" : _ParametreLibelle = j.aao.GetText(Asy.IdRes, "jDictionnaire", "Perspective budgétaire")
-            Case "PerspectiveSalarie" : _ParametreLibelle = j.aao.GetText(Asy.IdRes, "jDictionnaire", "Perspective Salariés")
-            Case "PerspectiveUniteAdm" : _ParametreLibelle = j.aao.GetText(Asy.IdRes, "jDictionnaire", "Perspective Unité Adm.")
-            Case "Affectation" : _ParametreLibelle = j.aao.GetText(Asy.IdRes, "jDictionnaire", "Affectation")
-            Case "Collectif" : _ParametreLibelle = j.aao.GetText(Asy.IdRes, "jDictionnaire", "Collectif")
-            Case Else : _ParametreLibelle = j.aao.GetText(Asy.IdRes, "jDictionnaire", "?Sans Objet")
+            Case "Exo" : _ParametreLibelle = Loc.GetText(Asy.IdRes, "jDictionnaire", "Exercice budgétaire")
+            Case "Perspective" : _ParametreLibelle = Loc.GetText(Asy.IdRes, "jDictionnaire", "Perspective budgétaire")
+            Case "PerspectiveSalarie" : _ParametreLibelle = Loc.GetText(Asy.IdRes, "jDictionnaire", "Perspective Salariés")
+            Case "PerspectiveUniteAdm" : _ParametreLibelle = Loc.GetText(Asy.IdRes, "jDictionnaire", "Perspective Unité Adm.")
+            Case "Affectation" : _ParametreLibelle = Loc.GetText(Asy.IdRes, "jDictionnaire", "Affectation")
+            Case "Collectif" : _ParametreLibelle = Loc.GetText(Asy.IdRes, "jDictionnaire", "Collectif")
+            Case Else : _ParametreLibelle = Loc.GetText(Asy.IdRes, "jDictionnaire", "?Sans Objet")
         End Select
     End Sub
 

@@ -143,8 +143,8 @@ Initialize_Continue02:
         If Me.mo_DB.Initialize() = False Then
             'Msg
             If p_Muet = False Then
-                l_ErrorMsg = g_oLangue.GetText(Asy.IdRes, "msgTit_0023", "Connexion à la base de données Reflex impossible !") 'Connexion impossible.
-                MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0024", "La connexion à la base de données Reflex à échoué.") & vbCrLf & Me.mo_DB.ErrorMsg, MsgBoxStyle.Critical, l_ErrorMsg)
+                l_ErrorMsg = Loc.GetText(Asy.IdRes, "msgTit_0023", "Connexion à la base de données Reflex impossible !") 'Connexion impossible.
+                MsgBox(Loc.GetText(Asy.IdRes, "msg_0024", "La connexion à la base de données Reflex à échoué.") & vbCrLf & Me.mo_DB.ErrorMsg, MsgBoxStyle.Critical, l_ErrorMsg)
             End If
             GoTo Initialize_Continue01
         End If
@@ -169,9 +169,9 @@ Initialize_Continue02:
         mo_DB.Srv_Connection_TimeOut = Me.mo_Bag.GlobalInfo.SQLServer_TimeOut_Server
 
         If mo_DB.Initialize() = False Then
-            l_ErrorMsg = g_oLangue.GetText(Asy.IdRes, "msgTit_0022", "L'initialisation du conteneur de bases Reflex a échoué.")
+            l_ErrorMsg = Loc.GetText(Asy.IdRes, "msgTit_0022", "L'initialisation du conteneur de bases Reflex a échoué.")
             l_ErrorMsg = l_ErrorMsg & vbCrLf & mo_DB.ErrorMsg
-            l_ErrorMsgTitle = g_oLangue.GetText(Asy.IdRes, "msgTit_0055", "Connexion Reflex")
+            l_ErrorMsgTitle = Loc.GetText(Asy.IdRes, "msgTit_0055", "Connexion Reflex")
             MsgBox(l_ErrorMsg, MsgBoxStyle.Critical, l_ErrorMsgTitle)
             GoTo Initialize_ServeurLocal_Continue02
         End If
@@ -193,7 +193,7 @@ Initialize_ServeurLocal_Continue02:
     ''' <returns>Boolean : Retourne True si l'initialisation est reussie.</returns>
     ''' <remarks></remarks>
     Private Function Initialiser_Depuis_Registre() As Boolean
-        Me.mo_DB.Srv_Host = g_oDB_Main.Registre.ReadKey(g_ksDBL_ServeurReflex_Liste_Base_Host, "")
+        Me.mo_DB.Srv_Host = oDataBase.Registre.ReadKey(g_ksDBL_ServeurReflex_Liste_Base_Host, "")
 
         If Me.mo_DB.Srv_Host = "" Then
             MsgBox("Le registre ne contient pas de référence à un hostname. Merci de contacter votre administrateur système.", MsgBoxStyle.Critical, "Configuration Reflex")
@@ -201,7 +201,7 @@ Initialize_ServeurLocal_Continue02:
         End If
 
 Initialize_Continue01:
-        Me.mo_DB.Srv_DataBaseName = g_oDB_Main.Registre.ReadKey(g_ksDBL_ServeurReflex_NomBase, "")
+        Me.mo_DB.Srv_DataBaseName = oDataBase.Registre.ReadKey(g_ksDBL_ServeurReflex_NomBase, "")
 
         If Me.mo_DB.Srv_DataBaseName = "" Then
             MsgBox("Le registre ne contient pas de référence à un DataBaseName. Merci de contacter votre administrateur système.", MsgBoxStyle.Critical, "Configuration Reflex")
@@ -286,12 +286,12 @@ Add_Detail_base_ERP_Continu04:
         End If
 
 Add_Detail_base_ERP_Continu10:
-        l_msg = g_oLangue.GetText(Asy.IdRes, "msg_0059", "Voulez vous vraiment créer cette base ?")
+        l_msg = Loc.GetText(Asy.IdRes, "msg_0059", "Voulez vous vraiment créer cette base ?")
         MsgBox(l_msg, MsgBoxStyle.Information, "")
         GoTo Add_Detail_base_ERP_Continu99
 
 Add_Detail_base_ERP_Continu20:
-        l_msg = g_oLangue.GetText(Asy.IdRes, "msg_0054", "La création de la base de données a échoué !")
+        l_msg = Loc.GetText(Asy.IdRes, "msg_0054", "La création de la base de données a échoué !")
         MsgBox(l_msg, MsgBoxStyle.Critical, "")
 
 Add_Detail_base_ERP_Continu99:
@@ -464,12 +464,12 @@ Get_Session_la_plus_recente_avec_modifs_serveur_Continu01:
         l_oAppModif = New claAppModif(Me.mo_DB)
 
         ds.Clear()
-        Me.mo_DB.Text_Creation = g_oLangue.GetText(Asy.IdRes, "msgTit_0061", "Traitement")
+        Me.mo_DB.Text_Creation = Loc.GetText(Asy.IdRes, "msgTit_0061", "Traitement")
         Me.mo_DB.Fill_Liste_Modif_Histo(ds, p_id_session, p_id_base, p_id_table, p_id_colonne, p_id_cle_table)
 
         'Récupération du nom de la table
         For Each l_drCurrent_e In ds.crmx_modif_histo_e.Rows()
-            l_drCurrent_e.lib_table = g_oDB_Main.Schema.Get_NomTable(l_drCurrent_e.id_table)
+            l_drCurrent_e.lib_table = oDataBase.Schema.Get_NomTable(l_drCurrent_e.id_table)
             l_drCurrent_e.lib_Table_ID = l_oAppModif.Get_TableIdValue(l_drCurrent_e.id_cle_table, l_drCurrent_e.id_table)
         Next
 
@@ -538,13 +538,13 @@ Purge_Modif_Histo_Continue01:
 
         ReDim Me.marTraceERP(3)
 
-        Me.marTraceERP(0) = New Common.claElement(1, g_oDB_Main.Schema.Get_NomTable(CType(1, eSchemaTable)), False)
+        Me.marTraceERP(0) = New Common.claElement(1, oDataBase.Schema.Get_NomTable(CType(1, eSchemaTable)), False)
 
-        Me.marTraceERP(1) = New Common.claElement(3, g_oDB_Main.Schema.Get_NomTable(CType(3, eSchemaTable)), False)
+        Me.marTraceERP(1) = New Common.claElement(3, oDataBase.Schema.Get_NomTable(CType(3, eSchemaTable)), False)
 
-        Me.marTraceERP(2) = New Common.claElement(2, g_oDB_Main.Schema.Get_NomTable(CType(2, eSchemaTable)), False)
+        Me.marTraceERP(2) = New Common.claElement(2, oDataBase.Schema.Get_NomTable(CType(2, eSchemaTable)), False)
 
-        Me.marTraceERP(3) = New Common.claElement(4, g_oDB_Main.Schema.Get_NomTable(CType(4, eSchemaTable)), False)
+        Me.marTraceERP(3) = New Common.claElement(4, oDataBase.Schema.Get_NomTable(CType(4, eSchemaTable)), False)
 
     End Sub
 
@@ -711,7 +711,7 @@ Supprimer_BaseCliente_Exit:
             mo_DB.UseBaseCRM()
         End With
 
-        MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0070", "Dump in") & " " & g_oLangue.GetText(Asy.IdRes, "msg_0071", "dossier") & vbCrLf & l_sDossier, MsgBoxStyle.Information, "")
+        MsgBox(Loc.GetText(Asy.IdRes, "msg_0070", "Dump in") & " " & Loc.GetText(Asy.IdRes, "msg_0071", "dossier") & vbCrLf & l_sDossier, MsgBoxStyle.Information, "")
     End Sub
 
     ''' <summary>
@@ -738,17 +738,17 @@ Supprimer_BaseCliente_Exit:
         l_sNomFichier_Backup = p_NomBase & "_Backup_" & Now.ToString("yyyyMMdd_HHmmss") & ".bak"
 
         If mo_DB.BackupBase(p_NomBase, l_sNomFichier_Backup) = False Then
-            MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0009", "Une erreur est survenue lors de la sauvegarde de la base. Le service de sauvegarde SQL ne fonctionne pas correctement"), MsgBoxStyle.Critical, "Backup")
+            MsgBox(Loc.GetText(Asy.IdRes, "msg_0009", "Une erreur est survenue lors de la sauvegarde de la base. Le service de sauvegarde SQL ne fonctionne pas correctement"), MsgBoxStyle.Critical, "Backup")
             Exit Sub
         End If
 
         'Verification du Backup
         If mo_DB.VerifBackupBase(l_sNomFichier_Backup) = False Then
-            MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0008", "Un problème est survenu lors de la vérification du backup. Le service de sauvegarde SQL ne fonctionne pas correctement"), MsgBoxStyle.Exclamation, "Backup")
+            MsgBox(Loc.GetText(Asy.IdRes, "msg_0008", "Un problème est survenu lors de la vérification du backup. Le service de sauvegarde SQL ne fonctionne pas correctement"), MsgBoxStyle.Exclamation, "Backup")
             Exit Sub
         End If
 
-        MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0006", "Base de données sauvegardée dans le fichier : {0}", l_sNomFichier_Backup), MsgBoxStyle.Information)
+        MsgBox(Loc.GetText(Asy.IdRes, "msg_0006", "Base de données sauvegardée dans le fichier : {0}", l_sNomFichier_Backup), MsgBoxStyle.Information)
 
     End Sub
 
@@ -757,11 +757,11 @@ Supprimer_BaseCliente_Exit:
         l_ImportBool = mo_DB.VerifBackupBase(p_FichierBackup)
 
         If l_ImportBool = False Then
-            MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0013", "Une erreur est survenue. Merci d'envoyer un mail d'alerte au service technique."), MsgBoxStyle.Exclamation, "Verification du backup")
+            MsgBox(Loc.GetText(Asy.IdRes, "msg_0013", "Une erreur est survenue. Merci d'envoyer un mail d'alerte au service technique."), MsgBoxStyle.Exclamation, "Verification du backup")
             Exit Sub
         End If
 
-        MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0018", "Le fichier de sauvegarde ne présente aucune erreur de lecture."), MsgBoxStyle.Information)
+        MsgBox(Loc.GetText(Asy.IdRes, "msg_0018", "Le fichier de sauvegarde ne présente aucune erreur de lecture."), MsgBoxStyle.Information)
     End Sub
 
     Public Sub RestoreBase(ByVal p_NomBase As String, _
@@ -773,18 +773,18 @@ Supprimer_BaseCliente_Exit:
         l_BooleanFichierBackup = mo_DB.VerifBackupBase(p_DossierBackup, p_FichierBackup)
 
         If l_BooleanFichierBackup = False Then
-            MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0015", "Le fichier de sauvegarde ne peux pas être lu correctement. Veuillez changer de fichier de sauvegarde."), MsgBoxStyle.Exclamation, "Restore de la sauvegarde")
+            MsgBox(Loc.GetText(Asy.IdRes, "msg_0015", "Le fichier de sauvegarde ne peux pas être lu correctement. Veuillez changer de fichier de sauvegarde."), MsgBoxStyle.Exclamation, "Restore de la sauvegarde")
             Exit Sub
         End If
 
         l_BInt = mo_DB.RestoreBase(p_NomBase, p_DossierBackup, p_FichierBackup)
 
         If l_BInt = False Then
-            MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0020", "Erreur interne lors de la restauration de la base de données. Veuillez réessayer."), MsgBoxStyle.Critical, "Restore de la sauvegarde")
+            MsgBox(Loc.GetText(Asy.IdRes, "msg_0020", "Erreur interne lors de la restauration de la base de données. Veuillez réessayer."), MsgBoxStyle.Critical, "Restore de la sauvegarde")
             Exit Sub
         End If
 
-        MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0014", "Restauration à partir du fichier {0}", p_FichierBackup), MsgBoxStyle.Information)
+        MsgBox(Loc.GetText(Asy.IdRes, "msg_0014", "Restauration à partir du fichier {0}", p_FichierBackup), MsgBoxStyle.Information)
     End Sub
 
 #End Region
@@ -812,13 +812,13 @@ Supprimer_BaseCliente_Exit:
             Else
                 Select Case CInt(l_drCurrent.Item(g_ksJobs_Etat))
                     Case 0
-                        l_drCurrent.Item(l_sIDState) = "{" & g_oLangue.GetText(Asy.IdRes, "msgTit_0010", "Cours d'exécution") & "}"
+                        l_drCurrent.Item(l_sIDState) = "{" & Loc.GetText(Asy.IdRes, "msgTit_0010", "Cours d'exécution") & "}"
                     Case 1
-                        l_drCurrent.Item(l_sIDState) = g_oLangue.GetText(Asy.IdRes, "msgTit_0011", "Succès")
+                        l_drCurrent.Item(l_sIDState) = Loc.GetText(Asy.IdRes, "msgTit_0011", "Succès")
                     Case 3
-                        l_drCurrent.Item(l_sIDState) = "{" & g_oLangue.GetText(Asy.IdRes, "msg_0047", "à re-essayer ") & "}"
+                        l_drCurrent.Item(l_sIDState) = "{" & Loc.GetText(Asy.IdRes, "msg_0047", "à re-essayer ") & "}"
                     Case Else
-                        l_drCurrent.Item(l_sIDState) = "{" & g_oLangue.GetText(Asy.IdRes, "msgTit_0012", "Erreur ") & "}"
+                        l_drCurrent.Item(l_sIDState) = "{" & Loc.GetText(Asy.IdRes, "msgTit_0012", "Erreur ") & "}"
                 End Select
             End If
 
@@ -829,19 +829,19 @@ Supprimer_BaseCliente_Exit:
                 Dim l_datdebut As Date = CDate(l_drCurrent.Item(g_ksJobs_DateDernierTraitement))
                 Select Case l_datdebut.DayOfWeek
                     Case DayOfWeek.Monday
-                        l_drCurrent.Item(l_sIDTitre) = g_oLangue.GetText(Asy.IdRes, "msgTit_0009", "lundi")
+                        l_drCurrent.Item(l_sIDTitre) = Loc.GetText(Asy.IdRes, "msgTit_0009", "lundi")
                     Case DayOfWeek.Tuesday
-                        l_drCurrent.Item(l_sIDTitre) = g_oLangue.GetText(Asy.IdRes, "msgTit_0013", "mardi")
+                        l_drCurrent.Item(l_sIDTitre) = Loc.GetText(Asy.IdRes, "msgTit_0013", "mardi")
                     Case DayOfWeek.Wednesday
-                        l_drCurrent.Item(l_sIDTitre) = g_oLangue.GetText(Asy.IdRes, "msgTit_0014", "mercredi")
+                        l_drCurrent.Item(l_sIDTitre) = Loc.GetText(Asy.IdRes, "msgTit_0014", "mercredi")
                     Case DayOfWeek.Thursday
-                        l_drCurrent.Item(l_sIDTitre) = g_oLangue.GetText(Asy.IdRes, "msgTit_0015", "jeudi")
+                        l_drCurrent.Item(l_sIDTitre) = Loc.GetText(Asy.IdRes, "msgTit_0015", "jeudi")
                     Case DayOfWeek.Friday
-                        l_drCurrent.Item(l_sIDTitre) = g_oLangue.GetText(Asy.IdRes, "msgTit_0016", "vendredi")
+                        l_drCurrent.Item(l_sIDTitre) = Loc.GetText(Asy.IdRes, "msgTit_0016", "vendredi")
                     Case DayOfWeek.Saturday
-                        l_drCurrent.Item(l_sIDTitre) = g_oLangue.GetText(Asy.IdRes, "msgTit_0017", "samedi")
+                        l_drCurrent.Item(l_sIDTitre) = Loc.GetText(Asy.IdRes, "msgTit_0017", "samedi")
                     Case DayOfWeek.Sunday
-                        l_drCurrent.Item(l_sIDTitre) = g_oLangue.GetText(Asy.IdRes, "msgTit_0018", "dimanche")
+                        l_drCurrent.Item(l_sIDTitre) = Loc.GetText(Asy.IdRes, "msgTit_0018", "dimanche")
                 End Select
             End If
         Next
@@ -860,7 +860,7 @@ Supprimer_BaseCliente_Exit:
 
         For Each l_DrCurrent In l_Ds.Tables(0).Rows
             If Not Me.mo_DB.DeleteJob_BackupBase(p_NomBase, l_DrCurrent.Item(g_ksJobs_Nom)) Then
-                MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0001", "Erreur lors de la suppression de la sauvegarde planifiée."), MsgBoxStyle.Exclamation, "Renommer")
+                MsgBox(Loc.GetText(Asy.IdRes, "msg_0001", "Erreur lors de la suppression de la sauvegarde planifiée."), MsgBoxStyle.Exclamation, "Renommer")
                 Exit Sub
             End If
         Next
@@ -889,7 +889,7 @@ Supprimer_BaseCliente_Exit:
         'On supprime la sauvegarde planifiée s'il existe une sauvegarde pour le même jour.
         If Me.mo_DB.Exists_Job(p_NomBase, p_DayOfWeek) = True Then
             If Me.mo_DB.DeleteJob_BackupBase(p_NomBase, p_DayOfWeek) = False Then
-                MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0003", "Erreur lors de la suppression de l'ancienne sauvegarde planifiée."), MsgBoxStyle.Critical, "Backup")
+                MsgBox(Loc.GetText(Asy.IdRes, "msg_0003", "Erreur lors de la suppression de l'ancienne sauvegarde planifiée."), MsgBoxStyle.Critical, "Backup")
                 GoTo CreateJob_BackupBaseSQLServer_Continu08
             End If
         End If
@@ -900,11 +900,11 @@ Supprimer_BaseCliente_Exit:
         End If
 
 CreateJob_BackupBaseSQLServer_Continu05:
-        MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0004", "Erreur lors de la programmation automatique de la sauvegarde de la base "), MsgBoxStyle.Critical, "Backup")
+        MsgBox(Loc.GetText(Asy.IdRes, "msg_0004", "Erreur lors de la programmation automatique de la sauvegarde de la base "), MsgBoxStyle.Critical, "Backup")
         GoTo CreateJob_BackupBaseSQLServer_Continu08
 
 CreateJob_BackupBaseSQLServer_Continu06:
-        MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0005", "Base de données programmée pour être sauvegardée automatiquement."), MsgBoxStyle.Information)
+        MsgBox(Loc.GetText(Asy.IdRes, "msg_0005", "Base de données programmée pour être sauvegardée automatiquement."), MsgBoxStyle.Information)
         CreateJob_BackupBase = True
         Exit Function
 
@@ -930,11 +930,11 @@ CreateJob_BackupBaseSQLServer_Continu08:
 
         If l_bFunctionSupprimerOK = False Then
             'Si l'opération de suppression du JOB n'est pas reussie
-            MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0002", "Impossible de supprimer la sauvegarde planifié automatiquement."), MsgBoxStyle.Critical, "Suppression")
+            MsgBox(Loc.GetText(Asy.IdRes, "msg_0002", "Impossible de supprimer la sauvegarde planifié automatiquement."), MsgBoxStyle.Critical, "Suppression")
             GoTo DeleteJob_BackupBase_Continu06
         End If
 
-        MsgBox(g_oLangue.GetText(Asy.IdRes, "msg_0075", "Sauvegarde automatique supprimée"), MsgBoxStyle.Information)
+        MsgBox(Loc.GetText(Asy.IdRes, "msg_0075", "Sauvegarde automatique supprimée"), MsgBoxStyle.Information)
 
 DeleteJob_BackupBase_Continu07:
         Return True
@@ -972,7 +972,7 @@ ShrinkBase_and_Reorganize_Or_rebuild_All_Indexes_Continu01:
 
             'reorganisation de la base documentaire
             l_sNomBaseDoc = "Doc_" & p_NomBase
-            If g_oDB_Main.ExisteDataBase(l_sNomBaseDoc) Then
+            If oDataBase.ExisteDataBase(l_sNomBaseDoc) Then
                 If Me.mo_DB.ShrinkBase(l_sNomBaseDoc) = False Then
                     ms_ErrorMsg = l_sNomBaseDoc & "Compactage impossible : " & Me.mo_DB.ErrorMsg
                     Me.mo_DB.UseBase(p_NomBase)

@@ -14,11 +14,11 @@ Partial Public Class claAppContact
         _oAppModif = New claAppModif
         _oAppCache = New claAppCache(_Id_env, p_Bag.UserInfo, False)
         _oAppMeta = New claAppMeta(_oBag, eSchemaTable.crmd_contact)
-        _oDataContact = New claDataContact(_Id_env, _oBag.UserInfo, g_oDataBase)
+        _oDataContact = New claDataContact(_Id_env, _oBag.UserInfo, oDataBase)
         _oDataContact.Date_Recent = _oBag.UserGlobalSettings.Date_Recent
         _oDataContact.Date_Nouveau = _oBag.UserGlobalSettings.Date_Nouveau
         _oDataOpport = Nothing
-        _oDataGene_Fiche = New claDataGenerique(_Id_env, g_oDataBase)
+        _oDataGene_Fiche = New claDataGenerique(_Id_env, oDataBase)
         _oSoundexEX = New claSoundex
         _Acces_Non_Commercial = _oBag.UserInfo.Privilege.Get(ePrivilege.Acces_Non_Commercial)
         _Recherche_Demandee = False
@@ -229,36 +229,36 @@ Partial Public Class claAppContact
         _Raffraichir_Liste_Personnes = False
         RowContact_RaffraichirListe(ds)
         f_Set_tracabilite_datarow_UPDATE(RowContact)
-        g_oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
         If Not RowContact_Controle_Nom(RowContact) Then
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
         If Detail_Met_A_Jour_les_responsables(ds) Then
         Else
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
         If Detail_Met_A_Jour_les_principaux(ds) Then
         Else
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
         If Detail_Met_A_Jour_Tracabilite_UPDATE(ds, RowContact.id_contact) Then
         Else
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
         'Media
         If _oAppMeta.Update_Blocs_Meta_data(dsMeta, RowContact.id_contact) Then
         Else
             _ErrorMsg = _oAppMeta.ErrorMsg
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
-        If g_oDataBase.Commit() Then
+        If oDataBase.Commit() Then
         Else
-            _ErrorMsg = g_oDataBase.ErrorMsg
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
         Return True
@@ -285,7 +285,7 @@ Partial Public Class claAppContact
         End If
         rowContact = CType(ds.crmd_contact.Rows(0), dsContact0.crmd_contactRow)
         If rowContact.annule Then
-            _ErrorMsg = g_oTraducteur.GetText(Asy.IdRes, "textDejaRemove1", "textDejaRemove2")
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "textDejaRemove1", "textDejaRemove2")
             Return False
         End If
 
@@ -295,16 +295,16 @@ Partial Public Class claAppContact
         'Test ajouté car pour l'instant il est possible de mettre le principal d'un établissement à Vrai ALORS que le père (société) a un principal à Faux
         rowContact.principal_etablis = False
         f_Set_tracabilite_datarow_UPDATE(rowContact)
-        g_oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
         'Vérification si il n'y a pas d'opportunités
         If Not Detail_Met_A_Jours_cliente(p_id_Contact) Then
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Detail_Met_A_Jour_Tracabilite_UPDATE(ds, p_id_Contact) Then
         Else
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -312,14 +312,14 @@ Partial Public Class claAppContact
         If _oAppMeta.Remove_Meta_data_ByCle(p_id_Contact) Then
         Else
             _ErrorMsg = _oAppMeta.ErrorMsg
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         'FIN de transaction 
-        If g_oDataBase.Commit() Then
+        If oDataBase.Commit() Then
         Else
-            _ErrorMsg = g_oDataBase.ErrorMsg
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
         Return True
@@ -346,22 +346,22 @@ Partial Public Class claAppContact
         rowContact = CType(ds.crmd_contact.Rows(0), dsContact0.crmd_contactRow)
         If rowContact.annule Then
         Else
-            _ErrorMsg = g_oTraducteur.GetText(Asy.IdRes, "textDejaUnRemove1", "textDejaUnRemove2")
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "textDejaUnRemove1", "textDejaUnRemove2")
             Return False
         End If
         rowContact.annule = False
         f_Set_tracabilite_datarow_UPDATE(rowContact)
 
-        g_oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
         If Detail_UnRemove_A_Jours_cliente(p_id_Contact) Then
         Else
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Detail_Met_A_Jour_Tracabilite_UPDATE(ds, p_id_Contact) Then
         Else
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -369,14 +369,14 @@ Partial Public Class claAppContact
         If _oAppMeta.UnRemove_Meta_data_ByCle(p_id_Contact) Then
         Else
             _ErrorMsg = _oAppMeta.ErrorMsg
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         'FIN de transaction 
-        If g_oDataBase.Commit() Then
+        If oDataBase.Commit() Then
         Else
-            _ErrorMsg = g_oDataBase.ErrorMsg
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -524,7 +524,7 @@ Partial Public Class claAppContact
         If RowContact.nom.Trim().Length = 0 Then
             Do While l_Id_Trouve > 0
                 l_Compteur += 1
-                RowContact.nom = g_oTraducteur.GetText(Asy.IdRes, "", "") & "" & l_Compteur.ToString()
+                RowContact.nom = Loc.GetText(Asy.IdRes, "", "") & "" & l_Compteur.ToString()
                 If Not _oDataContact.GetId_ByNom(RowContact.nom) Then
                     _ErrorMsg = _oDataContact.ErrorMsg
                     Return False
@@ -672,7 +672,7 @@ Partial Public Class claAppContact
 
 
             If _oDataOpport Is Nothing Then
-                _oDataOpport = New claDataOpport(_Id_env, _oBag.UserInfo, g_oDataBase)
+                _oDataOpport = New claDataOpport(_Id_env, _oBag.UserInfo, oDataBase)
             End If
 
             If Not _oDataOpport.Count_ByIdContact(x) Then
@@ -683,17 +683,17 @@ Partial Public Class claAppContact
             Select Case nb
                 Case 0 'RAS
                 Case 1
-                    _ErrorMsg = g_oTraducteur.GetText(Asy.IdRes, "textOpportSingulier1", "textOpportSingulier2")
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, "textOpportSingulier1", "textOpportSingulier2")
                     Return False
                 Case Is > 1
-                    _ErrorMsg = g_oTraducteur.GetText(Asy.IdRes, "textOpportPluriel1", "textOpportPluriel2", nb.ToString)
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, "textOpportPluriel1", "textOpportPluriel2", nb.ToString)
                     Return False
             End Select
 
         End With
 
         If _oDataOpportConc Is Nothing Then
-            _oDataOpportConc = New claDataOpportConc(_Id_env, g_oDataBase)
+            _oDataOpportConc = New claDataOpportConc(_Id_env, oDataBase)
         End If
         If Not _oDataOpportConc.Count_ByContact(x) Then
             _ErrorMsg = _oDataOpportConc.ErrorMsg
@@ -703,15 +703,15 @@ Partial Public Class claAppContact
         Select Case nb2
             Case 0 'RAS
             Case 1
-                _ErrorMsg = g_oTraducteur.GetText(Asy.IdRes, "textOpportConcSingulier1", "textOpportConcSingulier2")
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "textOpportConcSingulier1", "textOpportConcSingulier2")
                 Return False
             Case Is > 1
-                _ErrorMsg = g_oTraducteur.GetText(Asy.IdRes, "textOpportConcPluriel1", "textOpportConcPluriel2", nb2.ToString)
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "textOpportConcPluriel1", "textOpportConcPluriel2", nb2.ToString)
                 Return False
         End Select
 
         If _oDataOpportPart Is Nothing Then
-            _oDataOpportPart = New claDataOpportPart(_Id_env, g_oDataBase)
+            _oDataOpportPart = New claDataOpportPart(_Id_env, oDataBase)
         End If
         If Not _oDataOpportPart.Count_ByContact(x) Then
             _ErrorMsg = _oDataOpportPart.ErrorMsg
@@ -721,10 +721,10 @@ Partial Public Class claAppContact
         Select Case nb3
             Case 0 'RAS
             Case 1
-                _ErrorMsg = g_oTraducteur.GetText(Asy.IdRes, "textOpportPartSingulier1", "textOpportPartSingulier2")
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "textOpportPartSingulier1", "textOpportPartSingulier2")
                 Return False
             Case Is > 1
-                _ErrorMsg = g_oTraducteur.GetText(Asy.IdRes, "textOpportPartPluriel1", "textOpportPartPluriel2", nb3.ToString)
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "textOpportPartPluriel1", "textOpportPartPluriel2", nb3.ToString)
                 Return False
         End Select
 

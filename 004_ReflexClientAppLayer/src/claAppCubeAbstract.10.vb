@@ -197,14 +197,14 @@ Partial Public MustInherit Class claAppCubeAbstract
         strFieldName = ""
         rowCubeChamp = _dsCubeSchema.dtCubeChamp.AddNewRow(strFieldName, Id_op)
         rowCubeChamp.GroupName = ""
-        rowCubeChamp.ShortName = claTraduction.GetText(Asy.IdRes, "", "")
+        rowCubeChamp.ShortName = Loc.GetText(Asy.IdRes, "", "")
         rowCubeChamp.DisplayTableId = 0
         rowCubeChamp.DisplayAlias = ""
         rowCubeChamp.DisplayColumn = ""
         rowCubeChamp.Cube_DisplayFieldName = ""
         rowCubeChamp.DisplayParent = ""
         rowCubeChamp.Cube_Axis = 1
-        rowCubeChamp.Cube_LongName = claTraduction.GetText(Asy.IdRes, "", "")
+        rowCubeChamp.Cube_LongName = Loc.GetText(Asy.IdRes, "", "")
         rowCubeChamp.List_Field = True
         rowCubeChamp.List_GridEnabled = True
         rowCubeChamp.List_FilterEnabled = True

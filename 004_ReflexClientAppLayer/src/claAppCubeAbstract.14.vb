@@ -108,15 +108,15 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
 
     Public Function Fill_Liste_CodeLibelle(ByRef ds As DataSet, ByVal p_FieldName As String, ByVal p_Nom_Table As String, ByVal p_Filtre As String) As Boolean
 
-        Dim l_oDataGenerique As New claDataGenerique(_Id_env, g_oDataBase)
+        Dim l_oDataGenerique As New claDataGenerique(_Id_env, oDataBase)
         ds = New DataSet
         Select Case p_Nom_Table
             Case cst_fld_Dept_Code
-                Call New claDataGeo(CByte(_Id_env), g_oDataBase).Fill_Liste_CodeLibelle_Departements(ds)
+                Call New claDataGeo(CByte(_Id_env), oDataBase).Fill_Liste_CodeLibelle_Departements(ds)
             Case cst_fld_Reg_Code
-                Call New claDataGeo(CByte(_Id_env), g_oDataBase).Fill_Liste_CodeLibelle_Regions(ds)
+                Call New claDataGeo(CByte(_Id_env), oDataBase).Fill_Liste_CodeLibelle_Regions(ds)
             Case cst_fld_Pays_Code
-                Call New claDataGeo(CByte(_Id_env), g_oDataBase).Fill_Liste_CodeLibelle_Pays(ds)
+                Call New claDataGeo(CByte(_Id_env), oDataBase).Fill_Liste_CodeLibelle_Pays(ds)
             Case cst_fld_Naf_Code
                 lv.Fill_Liste_CodeLibelle_Naf(ds)
             Case "commande_divisionnaf_code"
@@ -126,7 +126,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
             Case cst_fld_Societe_FormeJuridique_Code
                 lv.Fill_Liste_CodeLibelle_FormeJuridi(ds)
             Case cst_fld_User_Nom
-                Call New claDataUser(g_oDataBase).Fill_Liste_CodeLibelle(ds, CByte(_Id_env))
+                Call New claDataUser(oDataBase).Fill_Liste_CodeLibelle(ds, CByte(_Id_env))
             Case cst_fld_Contact_TypeRelation_Code
                 lv.Fill_Liste_CodeLibelle_TypeRelation(ds)
             Case cst_fld_Opport_Potentiel_Code
@@ -141,7 +141,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
                 If p_Nom_Table.StartsWith("") Then
                     Return FillBindingSource(ds, p_FieldName, p_Nom_Table, p_Filtre)
                 End If
-                Call New claDataGenerique(_Id_env, g_oDataBase).Fill_Liste_CodeLibelle(ds, p_Nom_Table, p_Filtre)
+                Call New claDataGenerique(_Id_env, oDataBase).Fill_Liste_CodeLibelle(ds, p_Nom_Table, p_Filtre)
         End Select
         Return True
     End Function

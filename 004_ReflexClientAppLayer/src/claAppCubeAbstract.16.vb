@@ -262,10 +262,10 @@ next_column:
         _oDataExtractor.Filtre_Specifique = Filtre_Specifique
         _oDataExtractor.DateFactory.Criteres = mf
 
-        _oDataExtractor.Text_Aucun = "[" & oAppLang.GetText(Asy.IdRes, "[Aucun]", "", New String() {}) & "]"
-        _oDataExtractor.Text_Inconnu = "[" & oAppLang.GetText(Asy.IdRes, "[Inconnu]", "", New String() {}) & "]"
-        _oDataExtractor.Text_NonRenseigne = "[" & oAppLang.GetText(Asy.IdRes, "[NR]", "[NR]", New String() {}) & "]"
-        _oDataExtractor.Text_NonCloture = oAppLang.GetText(Asy.IdRes, "[Non Clôturé]", "", New String() {})
+        _oDataExtractor.Text_Aucun = "[" & Loc.GetText(Asy.IdRes, "[Aucun]", "", New String() {}) & "]"
+        _oDataExtractor.Text_Inconnu = "[" & Loc.GetText(Asy.IdRes, "[Inconnu]", "", New String() {}) & "]"
+        _oDataExtractor.Text_NonRenseigne = "[" & Loc.GetText(Asy.IdRes, "[NR]", "[NR]", New String() {}) & "]"
+        _oDataExtractor.Text_NonCloture = Loc.GetText(Asy.IdRes, "[Non Clôturé]", "", New String() {})
 
     End Sub
 End Class

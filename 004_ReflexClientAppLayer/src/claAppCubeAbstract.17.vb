@@ -166,9 +166,9 @@ Partial Public MustInherit Class claAppCubeAbstract
 		Catch ex As Exception
 			ExportXML_Donnees_Table = False
 			If _oDataCube.ErrorMsg.Contains("pas de donnees pour la table") Then
-				_ErrorMsg = modGlobal.Traduction.GetText(Asy.IdRes, "", "Probleme pour sauvegarde de la table ", New String() {p_nom_table}) & " : " & modGlobal.Traduction.GetText(Asy.IdRes, "", "ErrorMsg.txt", New String() {})
+				_ErrorMsg = Loc.GetText(Asy.IdRes, "", "Probleme pour sauvegarde de la table ", New String() {p_nom_table}) & " : " & Loc.GetText(Asy.IdRes, "", "ErrorMsg.txt", New String() {})
 			Else
-				_ErrorMsg = modGlobal.Traduction.GetText(Asy.IdRes, "", "Probleme pour sauvegarde de la table ", New String() {p_nom_table}) & " : " & modGlobal.Traduction.GetText(Asy.IdRes, "", "ErrorMsg.txt", New String() {}) & " : " & _oDataCube.ErrorMsg
+				_ErrorMsg = Loc.GetText(Asy.IdRes, "", "Probleme pour sauvegarde de la table ", New String() {p_nom_table}) & " : " & Loc.GetText(Asy.IdRes, "", "ErrorMsg.txt", New String() {}) & " : " & _oDataCube.ErrorMsg
 			End If
 		End Try
 	End Function

@@ -108,8 +108,8 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         If Not _oDataCube.InitDataTableCube_viaXML(p_NomCube, ChaineXML) Then
 
-            Me._ErrorMsg = oTraduction.GetText(Asy.IdRes, "InitDataTableCube_viaXMLen_Env_avecPrefixeError1", "{0}", New String() {p_NomCube}) _
-                            & ControlChars.CrLf & oTraduction.GetText(Asy.IdRes, "InitDataTableCube_viaXMLen_Env_avecPrefixeError2", "Vérifiez le fichier XML du cube.", New String() {}) _
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "InitDataTableCube_viaXMLen_Env_avecPrefixeError1", "{0}", New String() {p_NomCube}) _
+                            & ControlChars.CrLf & Loc.GetText(Asy.IdRes, "InitDataTableCube_viaXMLen_Env_avecPrefixeError2", "Vérifiez le fichier XML du cube.", New String() {}) _
                             & ControlChars.CrLf & _oDataCube.ErrorMsg
 
             Return False
@@ -162,7 +162,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
     Private Function DecrypteForRegistre(ByVal p_Value As String) As String
 
-        Dim oCrypt As New CalreVo.Kernel.ClaCryptographie("Tion_Envir_Vis", "cyphre4321")
+        Dim oCrypt As New CalreVo.Kernel.ClaCryptographie("Vis_Envir_Tion", "cyphre1234")
 
         If oCrypt.DecrypteChaine(p_Value) Then
 

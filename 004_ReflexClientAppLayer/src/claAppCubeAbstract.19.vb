@@ -158,9 +158,9 @@ Partial Public MustInherit Class claAppCubeAbstract
             Dim s = f_Dump_Dataset(oDs, p_TableName + " -------Database----------")
         End If
         Dim ss = f_Dump_Dataset(p_Dataset, p_TableName + " -------DATASHEET----------")
-        sMsg = _oResources.GetText(Asy.IdRes, "", "", New String() {p_TableName})
+        sMsg = Loc.GetText(Asy.IdRes, "", "", New String() {p_TableName})
         sMsg = sMsg & "" & p_LibelleElement
-        sMsg = sMsg & "" & _oResources.GetText(Asy.IdRes, "", "", New String() {ss})
+        sMsg = sMsg & "" & Loc.GetText(Asy.IdRes, "", "", New String() {ss})
         f_Set_ErrorMsg(sMsg)
     End Sub
 

@@ -91,7 +91,7 @@ Partial Public MustInherit Class claAppCubeAbstract
                 Try
                     _oDataCube.Update_Colonne_Configurable_TableCube(p_nom_Colonne, ls_Valeur, ls_predicat, eDemandeRequeteSQL.Executer)
                 Catch ex As Exception
-                    _ErrorMsg = G.GetText(Asy.IdRes, e_mc_syn, "Erreur de syntaxe dans {0} [{1}", New String() {_NomTableCube, p_nom_Colonne}) & "] : " & ex.Message
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, e_mc_syn, "Erreur de syntaxe dans {0} [{1}", New String() {_NomTableCube, p_nom_Colonne}) & "] : " & ex.Message
                     Return False
                 End Try
             Else
@@ -113,7 +113,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         Try
             _oDataCube.Update_Colonne_Configurable_TableCube(p_nom_Colonne, p_Valeur, p_Condition, p_Demande)
         Catch ex As Exception
-            _ErrorMsg = G.GetText(Asy.IdRes, e_mc_synSQL_srce, "Erreur de syntaxe SQL dans {0} [{1}", New String() {_NomTableCube, p_nom_Colonne}) & "] : " & ex.Message
+            _ErrorMsg = Loc.GetText(Asy.IdRes, e_mc_synSQL_srce, "Erreur de syntaxe SQL dans {0} [{1}", New String() {_NomTableCube, p_nom_Colonne}) & "] : " & ex.Message
             Return False
         End Try
 

@@ -65,7 +65,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
 
         If _oDataCube.Delete_Table(p_nom_table, p_Delete_Aussi_Table_Jumelle) = False Then
             '10/07/2015
-            f_Set_ErrorMsg(g_oTraduction.GetText(Asy.IdRes, "", "Une erreur est survenue au niveau de la suppression des données de la table {0} dans le cube du groupe de base de données.", New String() {p_nom_table}) & _
+            f_Set_ErrorMsg(Loc.GetText(Asy.IdRes, "", "Une erreur est survenue au niveau de la suppression des données de la table {0} dans le cube du groupe de base de données.", New String() {p_nom_table}) & _
                             " " & _
                             _oDataCube.ErrorMsg)
             _Result_Count = -1
@@ -127,7 +127,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
                 'on bascule sur le fonctionnement classique jusqu'à la fin de la session
                 _flag_Methode_Ecriture_Classique = True
 
-                _StatusMsg = g_oTraduction.GetText(Asy.IdRes, "", "Echec au niveau de la méthode bulkcopy. Utilisation de la méthode classique.", New String() {})
+                _StatusMsg = Loc.GetText(Asy.IdRes, "", "Echec au niveau de la méthode bulkcopy. Utilisation de la méthode classique.", New String() {})
                 f_Add_MessageJournal_Session(String.Format("Echec au niveau de l'enregistrement des données de la table {0} dans le cube selon la méthode bulkload. La méthode classique va être utilisée jusqu'à la fin du traitement.", p_nom_table) & p_Infos_dataset)
                 f_Add_MessageJournal_Session(_ErrorMsg)
 
@@ -149,9 +149,9 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
         End If
 
         Select Case True
-            Case Not g_oDataBase.BeginTransaction()
+            Case Not oDataBase.BeginTransaction()
                 f_Set_ErrorMsg("Echec au niveau du démarrage d'une transaction sql. " _
-                               & g_oDataBase.ErrorMsg)
+                               & oDataBase.ErrorMsg)
                 Return False
             Case Else
 
@@ -160,14 +160,14 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
                 dtb_source.Tables(0).TableName = p_nom_table
                 _oDataCube.Init_Adapter_Insert_Bloc(dtb_source, p_nom_table)
                 If dupliquer_structure_dtb_sans_colonnes_containings(ds_source, dtb_source) = False Then
-                    g_oDataBase.Rollback()
+                    oDataBase.Rollback()
                     Return False
                 End If
 
                 If _oDataCube.Update_Liste_Generique(dtb_source) = False Then
 
                     Journaliser_Erreur_Dataset(dtb_source, p_nom_table, _oDataCube.ErrorMsg)
-                    g_oDataBase.Rollback()
+                    oDataBase.Rollback()
                     Return False
                 End If
 
@@ -208,7 +208,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
                     If dupliquer_structure_dtb_table_jumelle(ds_source, dtb_source_TableJumelle) Then
 
                     Else
-                        g_oDataBase.Rollback()
+                        oDataBase.Rollback()
                         Return False
                     End If
 
@@ -216,14 +216,14 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
 
                     Else
                         Journaliser_Erreur_Dataset(dtb_source_TableJumelle, dtb_source_TableJumelle.Tables(0).TableName, _oDataCube.ErrorMsg)
-                        g_oDataBase.Rollback()
+                        oDataBase.Rollback()
                         Return False
                     End If
                 End If
 
-                If g_oDataBase.Commit() = False Then
+                If oDataBase.Commit() = False Then
 
-                    Journaliser_Erreur_Dataset(ds_source, p_nom_table, g_oDataBase.ErrorMsg)
+                    Journaliser_Erreur_Dataset(ds_source, p_nom_table, oDataBase.ErrorMsg)
                     retour = False
                 End If
         End Select

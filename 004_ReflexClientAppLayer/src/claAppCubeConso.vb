@@ -218,7 +218,7 @@ Partial Public Class claAppCubeConso
         lb_Res = ow.Fill_Liste_Conso_parCodeConso(lds_Res, p_Id_Table, p_Cod_Consolidation)
         For Each lrow_Select In lds_Res.crmks_consolidation.Rows
             If lrow_Select.lib_consolidation.ToLower <> p_Lib_Consolidation.ToLower AndAlso Not p_ds_Liste.crmks_consolidation.ExistsCode(lrow_Select.id_env_source, lrow_Select.cod_parent_source, lrow_Select.cod_source) Then
-                ox = Lang.GetText(Asy.IdRes, "", "")
+                ox = Loc.GetText(Asy.IdRes, "", "")
                 Return False
             End If
         Next

@@ -142,7 +142,7 @@ Partial Public Class claAppCubeExternal
         If _DatamartXML.Header.Version <= _ctVersionFichier Then
             Return True
         End If
-        Me._ErrorMsg = j.aao.GetText(Asy.IdRes, t.bdy("", 61021), t.bdy("", 60891))
+        Me._ErrorMsg = Loc.GetText(Asy.IdRes, t.bdy("", 61021), t.bdy("", 60891))
         Return False
     End Function
 
@@ -307,14 +307,14 @@ Partial Public Class claAppCubeExternal
 
         f_Raz_indicateurs()
         Me.CompteRenduCourant = ""
-        Me.Ecrire_Info_Journal(j.aao.GetText(Asy.IdRes, t.bdy("", 61560), t.bdy("", 62702)) & t.bdy("", 61258) & p_filepath)
+        Me.Ecrire_Info_Journal(Loc.GetText(Asy.IdRes, t.bdy("", 61560), t.bdy("", 62702)) & t.bdy("", 61258) & p_filepath)
 
         '1) Déserialiser suivant le type de fichier
         Select Case p_filetype
             Case "xlsx"                         'Excel
                 ioAppMagasinCube = New claAppMagasinCubeXLSX(Me._oBag, Me)
             Case Else
-                Me.Ecrire_Erreur_Journal(j.aao.GetText(Asy.IdRes, t.bdy("", 61052), t.bdy("", 61966), p_filetype))
+                Me.Ecrire_Erreur_Journal(Loc.GetText(Asy.IdRes, t.bdy("", 61052), t.bdy("", 61966), p_filetype))
                 Return False
         End Select
 
@@ -325,17 +325,17 @@ Partial Public Class claAppCubeExternal
             If _bModeImport Then
                 '3) Afficher le compte-rendu de l'importation du fichier dans le journal
                 Me.Ecrire_Info_Journal_Import(ioAppMagasinCube.Rapport_Import, 1)
-                Me.CompteRenduCourant = j.aao.GetText(Asy.IdRes, t.bdy("", 63352), t.bdy("", 60829))
+                Me.CompteRenduCourant = Loc.GetText(Asy.IdRes, t.bdy("", 63352), t.bdy("", 60829))
                 Me.Ecrire_Info_Journal(Me.CompteRenduCourant)
                 f_Ecrire_Schema_Journal()
             Else
-                Me.CompteRenduCourant = j.aao.GetText(Asy.IdRes, t.bdy("", 60507), t.bdy("", 59471))
+                Me.CompteRenduCourant = Loc.GetText(Asy.IdRes, t.bdy("", 60507), t.bdy("", 59471))
                 Me.Ecrire_Info_Journal(Me.CompteRenduCourant)
             End If
         Else
-            Me.CompteRenduCourant = j.aao.GetText(Asy.IdRes, t.bdy("", 62905), t.bdy("", 58449))
+            Me.CompteRenduCourant = Loc.GetText(Asy.IdRes, t.bdy("", 62905), t.bdy("", 58449))
             Me.Ecrire_Info_Journal(Me.CompteRenduCourant)
-            Me.CompteRenduCourant = Me.CompteRenduCourant & t.bdy("", 58675) & j.aao.GetText(Asy.IdRes, t.bdy("", 59282), t.bdy("", 59916))
+            Me.CompteRenduCourant = Me.CompteRenduCourant & t.bdy("", 58675) & Loc.GetText(Asy.IdRes, t.bdy("", 59282), t.bdy("", 59916))
             Me.CompteRenduCourant = Me.CompteRenduCourant & t.bdy("", 58675) & ioAppMagasinCube.ErrorMsg
         End If
         Return bLectureSource
@@ -350,7 +350,7 @@ Partial Public Class claAppCubeExternal
             End If
             sListe &= oCat.FieldName
         Next
-        Me.Ecrire_Info_Journal_Import(j.aao.GetText(Asy.IdRes, t.bdy("", 62981), t.bdy("", 58304)) & t.bdy("", 60320) & sListe, 1)
+        Me.Ecrire_Info_Journal_Import(Loc.GetText(Asy.IdRes, t.bdy("", 62981), t.bdy("", 58304)) & t.bdy("", 60320) & sListe, 1)
         sListe = ""
         For Each oDate As claXMLCubeExternaldataSchemaDate In _DatamartXML.Schema.Dates
             If Not String.IsNullOrEmpty(sListe) Then
@@ -358,7 +358,7 @@ Partial Public Class claAppCubeExternal
             End If
             sListe &= oDate.FieldName
         Next
-        Me.Ecrire_Info_Journal_Import(j.aao.GetText(Asy.IdRes, t.bdy("", 59653), t.bdy("", 62686)) & t.bdy("", 60966) & sListe, 1)
+        Me.Ecrire_Info_Journal_Import(Loc.GetText(Asy.IdRes, t.bdy("", 59653), t.bdy("", 62686)) & t.bdy("", 60966) & sListe, 1)
         sListe = ""
         For Each oMesure As claXMLCubeExternaldataSchemaMeasure In _DatamartXML.Schema.Mesures
             If Not String.IsNullOrEmpty(sListe) Then
@@ -366,8 +366,8 @@ Partial Public Class claAppCubeExternal
             End If
             sListe &= oMesure.FieldName
         Next
-        Me.Ecrire_Info_Journal_Import(j.aao.GetText(Asy.IdRes, t.bdy("", 62549), t.bdy("", 58277)) & t.bdy("", 62404) & sListe, 1)
-        Me.Ecrire_Info_Journal_Import(j.aao.GetText(Asy.IdRes, t.bdy("", 57468), t.bdy("", 60471)) & t.bdy("", 60320) & CStr(_DatamartXML.Lignes.Count), 1)
+        Me.Ecrire_Info_Journal_Import(Loc.GetText(Asy.IdRes, t.bdy("", 62549), t.bdy("", 58277)) & t.bdy("", 62404) & sListe, 1)
+        Me.Ecrire_Info_Journal_Import(Loc.GetText(Asy.IdRes, t.bdy("", 57468), t.bdy("", 60471)) & t.bdy("", 60320) & CStr(_DatamartXML.Lignes.Count), 1)
     End Sub
 
 #End Region

@@ -53,13 +53,13 @@ Public Class claAppEnv : Inherits claAppRoot
 
 	Public Sub Init_Consolidation()
 		Dim oDs As New Common.dsEnv0
-		_oDalEnv.Update_Lib_Env_1(_oResources.GetText(Asy.IdRes, "", "", New String() {}))       '1 Seul environnement existe à ce stade
+		_oDalEnv.Update_Lib_Env_1(Loc.GetText(Asy.IdRes, "", "", New String() {}))       '1 Seul environnement existe à ce stade
 		For idx As Byte = 1 To 2
 			Dim oRow = oDs.crmp_env.Newcrmp_envRow
 			With oRow
 				.id_env = CByte(idx + 1)
 				.num_ordre = idx
-				.lib_env = _oResources.GetText(Asy.IdRes, "", "", New String() {CStr(idx)})
+				.lib_env = Loc.GetText(Asy.IdRes, "", "", New String() {CStr(idx)})
 				.cod_env_consolidation = idx.ToString("")
 				.Setcod_erpNull()
 				.annule = False

@@ -32,10 +32,10 @@ Partial Public Class claAppEtablis
 
     Public Sub New(p_obag As claBag)
         MyBase.New(p_obag)
-        _oDataEtablis = New claDataEtablis(_Id_env, _oBag.UserInfo, _oDataBase)
-        _oDataSociete = New claDataSociete(_Id_env, _oBag.UserInfo, _oDataBase)
-        _oDataContact = New claDataContact(_Id_env, _oBag.UserInfo, _oDataBase)
-        _oDataGenerique = New claDataGenerique(_Id_env, _oDataBase)
+        _oDataEtablis = New claDataEtablis(_Id_env, _oBag.UserInfo, oDataBase)
+        _oDataSociete = New claDataSociete(_Id_env, _oBag.UserInfo, oDataBase)
+        _oDataContact = New claDataContact(_Id_env, _oBag.UserInfo, oDataBase)
+        _oDataGenerique = New claDataGenerique(_Id_env, oDataBase)
         _oDataOpport = Nothing
         _oAppModif = New claAppModif()
         _oAppCache = New claAppCache(_Id_env, p_obag.UserInfo, False)
@@ -176,19 +176,19 @@ Partial Public Class claAppEtablis
         f_Raz_indicateurs()
 
         f_Set_tracabilite_datarow_UPDATE(dr_etablis) ' mets modifdate, modif_id_utilisateur, maj etc
-        _oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If CheckLibelle(dr_etablis) = False Then GoTo Rollback_Return
 
         If Update_Etablis_int(ds, dr_etablis.id_etablissement) = False Then GoTo Rollback_Return
 
-        If _oDataBase.Commit = False Then
-            MyBase._ErrorMsg = _oDataBase.ErrorMsg
+        If oDataBase.Commit = False Then
+            MyBase._ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
         Return True
 Rollback_Return:   'Update_Detail_Etablis
-        _oDataBase.Rollback()
+        oDataBase.Rollback()
         Return False
     End Function
 
@@ -221,22 +221,22 @@ Rollback_Return:   'Update_Detail_Etablis
 
         f_Set_tracabilite_datarow_UPDATE(drCRM) ' mets modifdate, modif_id_utilisateur, maj etc
 
-        _oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If CheckDoublon(p_id_Etablissement) = False Then GoTo Rollback_Return
 
         If Update_Etablis_int(dsCRM, p_id_Etablissement) = False Then GoTo Rollback_Return
 
-        If _oDataBase.Commit = False Then
-            MyBase._ErrorMsg = _oDataBase.ErrorMsg
+        If oDataBase.Commit = False Then
+            MyBase._ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
         Return True
 Rollback_Return:
-        _oDataBase.Rollback()
+        oDataBase.Rollback()
         Return False
 IsAlreadyAnnule:
-        MyBase._ErrorMsg = AppSynchro.GetText(Asy.IdRes, Res.Code(60569), Res.Code(62240))
+        MyBase._ErrorMsg = Loc.GetText(Asy.IdRes, Res.Code(60569), Res.Code(62240))
         Return False
 
     End Function
@@ -264,23 +264,23 @@ IsAlreadyAnnule:
 
         f_Set_tracabilite_datarow_UPDATE(drCRM) ' mets modifdate, modif_id_utilisateur, maj etc
 
-        _oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If CheckRestauration(p_id_Etablissement) = False Then GoTo Rollback_Return
 
         If Update_Etablis_int(dsCRM, p_id_Etablissement) = False Then GoTo Rollback_Return
 
-        If _oDataBase.Commit = False Then
-            MyBase._ErrorMsg = _oDataBase.ErrorMsg
+        If oDataBase.Commit = False Then
+            MyBase._ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
         Return True
 Rollback_Return:    'Unremove_etablis
-        _oDataBase.Rollback()
+        oDataBase.Rollback()
         Return False
 
 IsNotAnnule:    'Unremove_etablis   
-        MyBase._ErrorMsg = AppSynchro.GetText(Asy.IdRes, Res.Code(60602), Res.Code(63467))
+        MyBase._ErrorMsg = Loc.GetText(Asy.IdRes, Res.Code(60602), Res.Code(63467))
         Return False
     End Function
 
@@ -351,7 +351,7 @@ IsNotAnnule:    'Unremove_etablis
 
 label_again:    'CheckLibelle
             i += 1
-            x.lib_etablis = AppSynchro.GetText(Asy.IdRes, Res.Code(58586), Res.Code(60777)) + Res.Code(60748) + i.ToString
+            x.lib_etablis = Loc.GetText(Asy.IdRes, Res.Code(58586), Res.Code(60777)) + Res.Code(60748) + i.ToString
             If _oDataEtablis.GetId_ByLibelle(x.id_societe, x.lib_etablis) = False Then
                 MyBase._ErrorMsg = _oDataEtablis.ErrorMsg
                 GoTo IsFailed    ' normallement jamais ici?
@@ -378,14 +378,14 @@ IsFailed:   'CheckLibelle
 
         Select Case _oDataContact.Result_Count
             Case 1
-                _ErrorMsg = AppSynchro.GetText(Asy.IdRes, Res.Code(60693), Res.Code(59439))
+                _ErrorMsg = Loc.GetText(Asy.IdRes, Res.Code(60693), Res.Code(59439))
                 GoTo IsFailed
             Case Is > 0
-                _ErrorMsg = AppSynchro.GetText(Asy.IdRes, Res.Code(60891), Res.Code(62006), _oDataContact.Result_Count.ToString)
+                _ErrorMsg = Loc.GetText(Asy.IdRes, Res.Code(60891), Res.Code(62006), _oDataContact.Result_Count.ToString)
                 GoTo IsFailed
         End Select
 
-        If _oDataOpport Is Nothing Then _oDataOpport = New claDataOpport(_Id_env, _oBag.UserInfo, _oDataBase)
+        If _oDataOpport Is Nothing Then _oDataOpport = New claDataOpport(_Id_env, _oBag.UserInfo, oDataBase)
 
         If Not _oDataOpport.Count_ByIdEtablis(x) Then
             _ErrorMsg = _oDataOpport.ErrorMsg
@@ -394,10 +394,10 @@ IsFailed:   'CheckLibelle
 
         Select Case _oDataOpport.Result_Count
             Case 1
-                _ErrorMsg = AppSynchro.GetText(Asy.IdRes, Res.Code(60533), Res.Code(62889))
+                _ErrorMsg = Loc.GetText(Asy.IdRes, Res.Code(60533), Res.Code(62889))
                 GoTo IsFailed
             Case Is > 1
-                _ErrorMsg = AppSynchro.GetText(Asy.IdRes, Res.Code(63155), Res.Code(58548), _oDataOpport.Result_Count.ToString)
+                _ErrorMsg = Loc.GetText(Asy.IdRes, Res.Code(63155), Res.Code(58548), _oDataOpport.Result_Count.ToString)
                 GoTo IsFailed
         End Select
 

@@ -18,7 +18,7 @@ Public Class claAppFiliale
         mv_info_comp = ""
         mv_id_env = p_Bag.UserInfo.Id_Env
         mv_id_user = p_Bag.UserInfo.Id_User
-        mv_dlData = New DataLayer.claDataFiliale(CType(mv_id_env, Byte), p_Bag.UserInfo, gs_bag_BaseReflex)
+        mv_dlData = New DataLayer.claDataFiliale(CType(mv_id_env, Byte), p_Bag.UserInfo, oDataBase)
         mv_appModif = New claAppModif
     End Sub
 
@@ -64,21 +64,21 @@ Public Class claAppFiliale
 
         InitializeData()
 
-        gs_bag_BaseReflex.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not IsValiderAdd(drFiliale) Then
-            gs_bag_BaseReflex.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If ValiderPourcentage(drFiliale.id_societe_filiale, drFiliale.pourcentage) = False Then
-            gs_bag_BaseReflex.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
         'Add Filiale
-        drFiliale.id_filiale = CInt(gs_bag_BaseReflex.GetNextId(eSchemaTable.tfilial))
+        drFiliale.id_filiale = CInt(oDataBase.GetNextId(eSchemaTable.tfilial))
         If drFiliale.id_filiale = 0 Then
-            mv_libelle = "" & gs_bag_BaseReflex.ErrorMsg
+            mv_libelle = "" & oDataBase.ErrorMsg
             GoTo Rollback
         End If
 
@@ -88,18 +88,18 @@ Public Class claAppFiliale
         End If
         'Add Filiale element
         If Not mv_dlData.Update_Detail_Filiale(ds) Then
-            gs_bag_BaseReflex.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If gs_bag_BaseReflex.Commit = False Then
-            mv_libelle = gs_bag_BaseReflex.ErrorMsg
+        If oDataBase.Commit = False Then
+            mv_libelle = oDataBase.ErrorMsg
             Return False
         End If
         Return True
 
 Rollback:
-        gs_bag_BaseReflex.Rollback()
+        oDataBase.Rollback()
         Return False
     End Function
 
@@ -108,12 +108,12 @@ Rollback:
     Private Function IsValiderAdd(ByVal drFiliale As dsFiliale0.crmd_filialeRow) As Boolean
 
         If drFiliale.id_societe_mere = 0 Or drFiliale.id_societe_filiale = 0 Then
-            mv_libelle = gs_bag_Resource.GetText(Asy.IdRes, "Application", "Aucune Société mère et/ou filiale n'est séléctionnée.")
+            mv_libelle = Loc.GetText(Asy.IdRes, "Application", "Aucune Société mère et/ou filiale n'est séléctionnée.")
             GoTo Rollback
         End If
         'FICH 57859 la societe mere et filiale  doivent etre differentes
         If drFiliale.id_societe_mere = drFiliale.id_societe_filiale Then
-            mv_libelle = gs_bag_Resource.GetText(Asy.IdRes, "", "")
+            mv_libelle = Loc.GetText(Asy.IdRes, "", "")
             GoTo Rollback
         End If
 
@@ -123,7 +123,7 @@ Rollback:
         End If
         If mv_dlData.Result_Id > 0 Then
             'L'enregistrement existe déjà.
-            mv_libelle = gs_bag_Resource.GetText(Asy.IdRes, "", "")
+            mv_libelle = Loc.GetText(Asy.IdRes, "", "")
             GoTo Rollback
         End If
 
@@ -140,7 +140,7 @@ Rollback:
         pourcentageactuel = mv_dlData.Result_Capitalisation
         Dim total As Int32 = (pourcentageactuel + pourcentage)
         If total > 100 Then
-            mv_libelle = gs_bag_Resource.GetText(Asy.IdRes, "", "", total.ToString)
+            mv_libelle = Loc.GetText(Asy.IdRes, "", "", total.ToString)
             Return False
         End If
 
@@ -156,10 +156,10 @@ Rollback:
 
         InitializeData()
 
-        gs_bag_BaseReflex.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not IsValiderDelete(p_id_Filiale) Then
-            gs_bag_BaseReflex.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -169,18 +169,18 @@ Rollback:
         End If
 
         If Not mv_dlData.Remove_Filiale(p_id_Filiale) Then
-            gs_bag_BaseReflex.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If gs_bag_BaseReflex.Commit = False Then
-            mv_libelle = gs_bag_BaseReflex.ErrorMsg
+        If oDataBase.Commit = False Then
+            mv_libelle = oDataBase.ErrorMsg
             Return False
         End If
         Return True
 
 Rollback:
-        gs_bag_BaseReflex.Rollback()
+        oDataBase.Rollback()
         Return False
     End Function
 

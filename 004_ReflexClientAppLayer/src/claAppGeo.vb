@@ -196,9 +196,9 @@ Partial Public Class claAppGeo
 
         mId_Env = p_Id_env
 
-        cDl = New DataLayer.claDataGeo(p_Id_env, gCnxReflex)
+        cDl = New DataLayer.claDataGeo(p_Id_env, oDataBase)
 
-        cDg = New DataLayer.claDataGenerique(p_Id_env, gCnxReflex)
+        cDg = New DataLayer.claDataGenerique(p_Id_env, oDataBase)
 
     End Sub
 
@@ -424,7 +424,7 @@ Partial Public Class claAppGeo
     Public Sub Increment_Version_Communes(ByVal p_Majeure As Boolean)
          
 
-        Dim Version_Bdd_Client As String = gCnxReflex.Registre.ReadKey(SERVEUR_REGISTRE, SERVEUR_REGISTRE_VERSION_BDD_CLIENT)
+        Dim Version_Bdd_Client As String = oDataBase.Registre.ReadKey(SERVEUR_REGISTRE, SERVEUR_REGISTRE_VERSION_BDD_CLIENT)
 
         Dim New_Version_Bdd_Client As String, Position_To_Increment As Integer
 
@@ -456,7 +456,7 @@ Partial Public Class claAppGeo
 
         End If
 
-        gCnxReflex.Registre.WriteKey(SERVEUR_REGISTRE, New_Version_Bdd_Client)
+        oDataBase.Registre.WriteKey(SERVEUR_REGISTRE, New_Version_Bdd_Client)
          
 
     End Sub

@@ -199,7 +199,7 @@ Partial Public Class claAppGroupe
 
         Dim row As dsGroupe0.crmd_groupeRow = CType(dsGroupe.crmd_groupe.Rows(0), dsGroupe0.crmd_groupeRow)
         If row.annule Then
-            _ErrorMsg = _Traduction.GetText(Asy.IdRes, msgtitre_Supprimer, msgcd_Compte_Deja_Supprime) 'CD_COMPTE_DEJA_SUPPRIME
+            _ErrorMsg = Loc.GetText(Asy.IdRes, msgtitre_Supprimer, msgcd_Compte_Deja_Supprime) 'CD_COMPTE_DEJA_SUPPRIME
             Return False
         End If
 
@@ -241,7 +241,7 @@ Partial Public Class claAppGroupe
 
         Dim row As dsGroupe0.crmd_groupeRow = CType(dsGroupe.crmd_groupe.Rows(0), dsGroupe0.crmd_groupeRow)
         If Not row.annule Then
-            _ErrorMsg = _Traduction.GetText(Asy.IdRes, msgtitre_Supprimer, msgcd_Compte_Deja_UnSupprime) 'CD_COMPTE_DEJA_UNSUPPRIME
+            _ErrorMsg = Loc.GetText(Asy.IdRes, msgtitre_Supprimer, msgcd_Compte_Deja_UnSupprime) 'CD_COMPTE_DEJA_UNSUPPRIME
             Return False
         End If
 
@@ -323,7 +323,7 @@ Partial Public Class claAppGroupe
             While Id_Groupe > 0
                 cpt += 1
 
-                curRow.lib_groupe = _Traduction.GetText(Asy.IdRes, msgLibellé, "") & costAntislash & cpt.ToString
+                curRow.lib_groupe = Loc.GetText(Asy.IdRes, msgLibellé, "") & costAntislash & cpt.ToString
 
                 If Not _Data.GetId_ByLibelle(curRow.lib_groupe) Then
                     _ErrorMsg = _Data.ErrorMsg : Return False
@@ -342,7 +342,7 @@ Partial Public Class claAppGroupe
 
             'vérifier qu'on a bien trouvé un id
             If Id_Groupe > 0 And Not Id_Groupe = curRow.id_groupe Then
-                _ErrorMsg = _Traduction.GetText(Asy.IdRes, msgErreur, msgdéjà_utilisé, curRow.lib_groupe)
+                _ErrorMsg = Loc.GetText(Asy.IdRes, msgErreur, msgdéjà_utilisé, curRow.lib_groupe)
                 Return False
             End If
         End If
@@ -368,10 +368,10 @@ Partial Public Class claAppGroupe
 
         Select Case nb_Users
             Case 1
-                _ErrorMsg = _Traduction.GetText(Asy.IdRes, msgAttention, msgsoci_élément_lié)
+                _ErrorMsg = Loc.GetText(Asy.IdRes, msgAttention, msgsoci_élément_lié)
                 Return False
             Case Is > 1
-                _ErrorMsg = _Traduction.GetText(Asy.IdRes, msgAttention, msgsoci_élément_li_et, nb_Users.ToString)
+                _ErrorMsg = Loc.GetText(Asy.IdRes, msgAttention, msgsoci_élément_li_et, nb_Users.ToString)
                 Return False
         End Select
 

@@ -8,11 +8,6 @@ Partial Public Class ClaAppLayer
 
 #Region "Membres"
 
-    Private m_DataBaseClient As ClaDataBaseClient
-    Private m_CheminsEtFichiersMostBase As dsBase0.crmx_baseRow
-    Private m_NomBase As String
-    Private m_AppPrefServeur As claAppPrefServeur
-    Private m_DataSourceName As String
 
 	Private m_ConnexionDtmPopulate As Boolean
 	Private m_ConnexionEstOk As Boolean
@@ -28,46 +23,46 @@ Partial Public Class ClaAppLayer
 
 		Dim bRes As Boolean
 
-		If m_DataBaseClient IsNot Nothing Then
-			m_DataBaseClient.Terminate()
+		If m_DataBase IsNot Nothing Then
+			m_DataBase.Terminate()
 		End If
-		StartApp()
+		Init_Info_Synchro_Agenda_Contact()
 
 		m_ConnexionEstOk = False
 		m_ConnexionImpossible = False
 		m_NomParamImpossible = ""
 		m_ConnexionDtmPopulate = True
-		m_DataBaseClient = New ClaDataBaseClient()
-		g_DataBaseClient = m_DataBaseClient
+		m_DataBase = New ClaDataBaseClient()
+		oDataBase = m_DataBase
 
-		If m_DataBaseClient.InitializeAdmin(m_CheminsEtFichiersMostBase) Then GoTo Verif
+		If m_DataBase.InitializeAdmin(m_RowBase) Then GoTo Verif
 
 		If Not SQLServerInfo.ServiceIsRunning() Then GoTo EchecServeur
 
-		If m_CheminsEtFichiersMostBase.password = "<SQL_PASSWORD>" Then
-			m_CheminsEtFichiersMostBase.login = ""
-			m_CheminsEtFichiersMostBase.password = ""
-			If Not (m_DataBaseClient.InitializeAdmin(m_CheminsEtFichiersMostBase)) Then
-				m_CheminsEtFichiersMostBase.password = "<SQL_PASSWORD>"
-				If Not (m_DataBaseClient.InitializeAdmin(m_CheminsEtFichiersMostBase)) Then
-					m_ErrorMsg = g_Traducteur.GetText(Asy.IdRes, "22149", "", m_CheminsEtFichiersMostBase.databasename)
+		If m_RowBase.password = "<SQL_PASSWORD>" Then
+			m_RowBase.login = ""
+			m_RowBase.password = ""
+			If Not (m_DataBase.InitializeAdmin(m_RowBase)) Then
+				m_RowBase.password = "<SQL_PASSWORD>"
+				If Not (m_DataBase.InitializeAdmin(m_RowBase)) Then
+					m_ErrorMsg = Loc.GetText(Asy.IdRes, "22149", "", m_RowBase.databasename)
 					bRes = False
 					If bRes = False Then GoTo Sortie
 				End If
-				m_DataBaseClient.CreateUserReflexClient()
+				m_DataBase.CreateUserReflexClient()
 			Else
-				m_DataBaseClient.CreateUserReflexClient()
+				m_DataBase.CreateUserReflexClient()
 			End If
 			GoTo Verif
 		End If
 
-		m_ErrorMsg = g_Traducteur.GetText(Asy.IdRes, "22149", "", m_CheminsEtFichiersMostBase.databasename)
+		m_ErrorMsg = Loc.GetText(Asy.IdRes, "22149", "", m_RowBase.databasename)
 		bRes = False
 		If bRes = False Then GoTo Sortie
 
 EchecServeur:
 		m_ConnexionDtmPopulate = False
-		m_ErrorMsg = g_Traducteur.GetText(Asy.IdRes, "", "")
+		m_ErrorMsg = Loc.GetText(Asy.IdRes, "", "")
 		bRes = False
 		If bRes = False Then GoTo Sortie
 
@@ -75,9 +70,9 @@ Verif:
 		m_ConnexionEstOk = True
 
 		m_UserBaseSettings = New ClaUserBaseSettings()
-		m_UserBaseSettings.Load_File_Of_Base(m_CheminsEtFichiersMostBase.databasename)
+		m_UserBaseSettings.Load_File_Of_Base(m_RowBase.databasename)
 
-		Charger_Preferences_Base(m_CheminsEtFichiersMostBase.databasename)
+		Selectionner_Dossier(m_RowBase.databasename)
 
 		bRes = True
 
@@ -91,7 +86,7 @@ Sortie:
 
 		Dim bRes As Boolean
 
-		StartApp()
+		Init_Info_Synchro_Agenda_Contact()
 
 		If p_Nom_Base Is Nothing Then
 			m_ErrorMsg = ""
@@ -103,32 +98,32 @@ Sortie:
 			bRes = False
 			If bRes = False Then GoTo Sortie
 		End If
-		With m_CheminsEtFichiersMostBase
+		With m_RowBase
 			.type_moteur = ""
-			.datasourcename = m_DataSourceName
+			.datasourcename = m_SQLServer_Instance
 			.databasename = p_Nom_Base
 			.login = ""
 			.password = "<SQL_PASSWORD>"
 		End With
-		If m_DataBaseClient IsNot Nothing Then
-			m_DataBaseClient.Terminate()
+		If m_DataBase IsNot Nothing Then
+			m_DataBase.Terminate()
 		End If
-		StartApp()
+		Init_Info_Synchro_Agenda_Contact()
 
 		m_ConnexionEstOk = False
 		m_ConnexionImpossible = False
 		m_NomParamImpossible = ""
-		m_DataBaseClient = New ClaDataBaseClient()
-		g_DataBaseClient = m_DataBaseClient
+		m_DataBase = New ClaDataBaseClient()
+		oDataBase = m_DataBase
 
-		If Not (m_DataBaseClient.InitializeAdmin(m_CheminsEtFichiersMostBase) = True) Then
+		If Not (m_DataBase.InitializeAdmin(m_RowBase) = True) Then
 			GoTo EchecPreConnexion
 		End If
 
 		GoTo Verif
 
 EchecPreConnexion:
-		m_ErrorMsg = g_Traducteur.GetText(Asy.IdRes, "22147", "", m_CheminsEtFichiersMostBase.databasename)
+		m_ErrorMsg = Loc.GetText(Asy.IdRes, "22147", "", m_RowBase.databasename)
 		bRes = False
 		If bRes = False Then GoTo Sortie
 
@@ -136,7 +131,7 @@ Verif:
 
 		m_ConnexionEstOk = True
 
-		Charger_Preferences_Base(m_CheminsEtFichiersMostBase.databasename)
+		Selectionner_Dossier(m_RowBase.databasename)
 
 		bRes = True
 
@@ -149,7 +144,7 @@ Sortie:
 	Public Function Create_UserReflexClient() As Boolean
 		Dim bRes As Boolean
 
-		If Not (m_DataBaseClient.CreateUserReflexClient()) Then GoTo Sortie
+		If Not (m_DataBase.CreateUserReflexClient()) Then GoTo Sortie
 
 		bRes = True
 
@@ -159,7 +154,7 @@ Sortie:
 
 	Public Sub Recharger_Apres_Synchro()
 
-		m_AppPrefServeur.Charger_AutoSync_Preferences()
+		m_Pref_Serveur.Charger_AutoSync_Preferences()
 
 		Definir_Options_Cube_Serveur()
 
@@ -168,24 +163,24 @@ Sortie:
 	Public Function CreateDataBase(ByVal p_connexion As eConnexion) As Boolean
 		Dim bRes As Boolean
 
-		StartApp()
+		Init_Info_Synchro_Agenda_Contact()
 
-		If Not (m_DataBaseClient.DetermineNomBase(p_connexion)) Then
+		If Not (m_DataBase.DetermineNomBase(p_connexion)) Then
 			bRes = False
 			If bRes = False Then GoTo Sortie
 		End If
 
-		If Not (m_DataBaseClient.CreateDataBase()) Then
-			m_ErrorMsg = m_DataBaseClient.ErrorMsg
+		If Not (m_DataBase.CreateDataBase()) Then
+			m_ErrorMsg = m_DataBase.ErrorMsg
 			bRes = False
 			If bRes = False Then GoTo Sortie
 		End If
 
-		m_NomBase = m_DataBaseClient.NomBaseCree
+		m_Nom_BaseCree = m_DataBase.NomBaseCree
 
-		If Not (m_DataBaseClient.CreateDataBase_Doc(m_DataBaseClient.NomBaseCree)) Then
-			m_ErrorMsg = m_DataBaseClient.ErrorMsg
-			m_DataBaseClient.DropDataBase(m_DataBaseClient.NomBaseCree)
+		If Not (m_DataBase.CreateDataBase_Doc(m_DataBase.NomBaseCree)) Then
+			m_ErrorMsg = m_DataBase.ErrorMsg
+			m_DataBase.DropDataBase(m_DataBase.NomBaseCree)
 			bRes = False
 			If bRes = False Then GoTo Sortie
 		End If
@@ -200,19 +195,19 @@ Sortie:
 		Dim bRes As Boolean
 		Dim sNomBaseDoc As String
 
-		StartApp()
+		Init_Info_Synchro_Agenda_Contact()
 
-		If Not (m_DataBaseClient.DropDataBase(p_NomBase)) Then
-			m_ErrorMsg = m_DataBaseClient.ErrorMsg
+		If Not (m_DataBase.DropDataBase(p_NomBase)) Then
+			m_ErrorMsg = m_DataBase.ErrorMsg
 			bRes = False
 			If bRes = False Then GoTo Sortie
 		End If
 
 		sNomBaseDoc = "" & p_NomBase
 
-		If m_DataBaseClient.ExisteDataBase(sNomBaseDoc) Then
-			If Not (m_DataBaseClient.DropDataBase(sNomBaseDoc)) Then
-				m_ErrorMsg = m_DataBaseClient.ErrorMsg
+		If m_DataBase.ExisteDataBase(sNomBaseDoc) Then
+			If Not (m_DataBase.DropDataBase(sNomBaseDoc)) Then
+				m_ErrorMsg = m_DataBase.ErrorMsg
 				bRes = False
 				If bRes = False Then GoTo Sortie
 			End If

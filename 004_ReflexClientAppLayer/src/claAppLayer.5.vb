@@ -18,7 +18,6 @@ Partial Public Class ClaAppLayer
     Private abp As String                ' Répertoire du modèle de base
     Private abq As String                ' Modèle parent
     Private abr As String                ' Répertoire du modèle parent universel
-    Private acq As String 'Contient le message d'erreur
 
 #End Region
 
@@ -31,53 +30,53 @@ Partial Public Class ClaAppLayer
 
 1:      STR_ChaineRes()
 
-2:      If acj = False Then
-3:          acq = aao.GetText(Asy.IdRes, STR_ET_SI_TELLE_VIRGULE, STR_Version_non_Concordante_Avec_Setup)
+2:      If m_Base_Initialisee = False Then
+3:          m_ErrorMsg = Loc.GetText(Asy.IdRes, STR_ET_SI_TELLE_VIRGULE, STR_Version_non_Concordante_Avec_Setup)
 4:          Return False
 5:      End If
 
-10:     l_Comparaison_Version = StringTools.Comparer_Versions(abl, claDataBaseScripts.VersionBaseMinimaleMAJ, 0)
-11:     l_Comparaison_Version_Cube = StringTools.Comparer_Versions(abm, claDataBaseScripts.VersionBaseCubeMinimaleMAJ, 0)
+10:     l_Comparaison_Version = StringTools.Comparer_Versions(m_Version_Base, claDataBaseScripts.VersionBaseMinimaleMAJ, 0)
+11:     l_Comparaison_Version_Cube = StringTools.Comparer_Versions(m_Version_Base_Cube, claDataBaseScripts.VersionBaseCubeMinimaleMAJ, 0)
 
 12:     If l_Comparaison_Version = 1 OrElse l_Comparaison_Version_Cube = 1 Then
-13:         acq = aao.GetText(Asy.IdRes, "", "")
+13:         m_ErrorMsg = Loc.GetText(Asy.IdRes, "", "")
 14:         Return False
 15:     End If
 
 20:     If l_Comparaison_Version = 0 AndAlso l_Comparaison_Version_Cube = 0 Then
-21:         acq = aao.GetText(Asy.IdRes, "", "", aaw)
+21:         m_ErrorMsg = Loc.GetText(Asy.IdRes, "", "", m_Nom_BaseClient)
 22:         Return True
 23:     End If
 
-30:     aaq.Text_NonRenseigne = "" & aao.GetText(Asy.IdRes, "", "") & ""
+30:     m_DataBase.Text_NonRenseigne = "" & Loc.GetText(Asy.IdRes, "", "") & ""
 
-31:     If Not aaq.Charger_Script_MiseAJourDataBase(Nom_BaseClient, abl, abm) Then
+31:     If Not m_DataBase.Charger_Script_MiseAJourDataBase(Nom_BaseClient, m_Version_Base, m_Version_Base_Cube) Then
 32:         Return False
 33:     End If
 
 40:     l_NomBaseDoc = "" & Nom_BaseClient
-41:     If Not aaq.ExisteDataBase(l_NomBaseDoc) Then
-42:         If Not aaq.CreateDataBase_Doc(Nom_BaseClient) Then
-43:             acq = aaq.ErrorMsg
+41:     If Not m_DataBase.ExisteDataBase(l_NomBaseDoc) Then
+42:         If Not m_DataBase.CreateDataBase_Doc(Nom_BaseClient) Then
+43:             m_ErrorMsg = m_DataBase.ErrorMsg
 44:             Return False
 45:         End If
 46:     End If
 
-50:     aaq.BeginTransaction()
-51:     If Not aaq.MiseAJourDataBase(Nom_BaseClient) Then
-52:         acq = aaq.ErrorMsg
-53:         aaq.Rollback()
+50:     m_DataBase.BeginTransaction()
+51:     If Not m_DataBase.MiseAJourDataBase(Nom_BaseClient) Then
+52:         m_ErrorMsg = m_DataBase.ErrorMsg
+53:         m_DataBase.Rollback()
 54:         Return False
 55:     End If
 
 60:     System.Threading.Thread.Sleep(2000)
 61:     Sauvegarder_Version_Base()
 
-62:     If Not aaq.Commit() Then
+62:     If Not m_DataBase.Commit() Then
 63:         Return False
 64:     End If
 
-70:     If aaq.MiseAJourDataBase_HorsTransaction(Nom_BaseClient) Then
+70:     If m_DataBase.MiseAJourDataBase_HorsTransaction(Nom_BaseClient) Then
 71:         Return True
 72:     End If
 
@@ -107,7 +106,7 @@ Partial Public Class ClaAppLayer
 
         Dim Str_repertoire_Modele_de_base As String = ""
 
-        Dim Str_Message_Init_DataTable As String = aao.GetText(Asy.IdRes, "", "") & ""
+        Dim Str_Message_Init_DataTable As String = Loc.GetText(Asy.IdRes, "", "") & ""
 
 1:
         Do
@@ -136,13 +135,13 @@ Partial Public Class ClaAppLayer
 40:         End If
 
 41:         If My.Computer.FileSystem.DirectoryExists(abp) = False Then
-42:             acq = STR_Chemin_directory_invalide & abp
+42:             m_ErrorMsg = STR_Chemin_directory_invalide & abp
 43:             Return False
 44:         End If
 
 45:         If String.IsNullOrWhiteSpace(abr) = False Then
 46:             If My.Computer.FileSystem.DirectoryExists(abr) = False Then
-47:                 acq = STR_Chemin_directory_invalide & abr
+47:                 m_ErrorMsg = STR_Chemin_directory_invalide & abr
 48:                 Return False
 49:             End If
 50:         End If
@@ -154,13 +153,13 @@ Partial Public Class ClaAppLayer
 60:         End If
 
 68:         If My.Computer.FileSystem.DirectoryExists(Str_repertoire_Modele_de_base) = False Then
-69:             acq = STR_Chemin_directory_invalide & Str_repertoire_Modele_de_base
+69:             m_ErrorMsg = STR_Chemin_directory_invalide & Str_repertoire_Modele_de_base
 70:             Return False
 72:         End If
 
             '4 On récupère les données spécifiques à la base client
 74:         For l_Num_Table = 1 To l_vTables.NbTables
-80:             EnregistreMessageInit(CInt(Int(l_Num_Table / l_vTables.NbTables * 90)), Str_Message_Init_DataTable & l_vTables.Tables(l_Num_Table))
+80:             Rafraichir_Progression(CInt(Int(l_Num_Table / l_vTables.NbTables * 90)), Str_Message_Init_DataTable & l_vTables.Tables(l_Num_Table))
 84:             If l_vTables.Tables(l_Num_Table) = STR_SEG_DU_BUDGET Then
 92:                 If (p_flag_Init_avec_CRM = False) OrElse InitDataTable_viaModeleBase(l_vTables.Tables(l_Num_Table), Str_repertoire_Modele_de_base, String.Empty, String.Empty) Then
 99:                 Else
@@ -174,7 +173,7 @@ Partial Public Class ClaAppLayer
 147:            End If
         Next l_Num_Table
 
-153:        EnregistreMessageInit((95), aao.GetText(Asy.IdRes, "", STR_Fin_du_rangement_des_tables_systemes))
+153:        Rafraichir_Progression((95), Loc.GetText(Asy.IdRes, "", STR_Fin_du_rangement_des_tables_systemes))
 
 154:        l_vTables.InitTablesSysteme()
 
@@ -185,7 +184,7 @@ Partial Public Class ClaAppLayer
 165:            End If
 170:        Next
 
-172:        aaq.UseBaseDoc()
+172:        m_DataBase.UseBaseDoc()
 
             ' Création des tables de la base Doc 
 174:        l_vTables.InitTablesDoc()
@@ -194,13 +193,13 @@ Partial Public Class ClaAppLayer
 176:        For Each Str_Table In l_vTables.TablesDoc
 177:            If InitDataTable_viaModeleBase(Str_Table, abp, abq, abr) Then
 183:            Else
-184:                aaq.UseBaseCRM()
+184:                m_DataBase.UseBaseCRM()
 185:                Return False
 186:            End If
 192:        Next
 
         ' Remise en CRM
-194:        aaq.UseBaseCRM()
+194:        m_DataBase.UseBaseCRM()
 
             Return True
         Loop
@@ -212,10 +211,10 @@ Partial Public Class ClaAppLayer
     ''' </summary>
     ''' ---------------------------------------------------------------------------------------------------
     Public Function InitDataTablesServer_User1() As Boolean
-        Dim l_IDText As String = aao.GetText(Asy.IdRes, STR_Client_User_1, STR_User_1)
+        Dim l_IDText As String = Loc.GetText(Asy.IdRes, STR_Client_User_1, STR_User_1)
         Dim Str_Message_Init_DataTable As String = l_IDText & STR_Slash
 
-3:      EnregistreMessageInit((99), Str_Message_Init_DataTable & STR_AD_User)
+3:      Rafraichir_Progression((99), Str_Message_Init_DataTable & STR_AD_User)
 4:      If Not InitDataTable_viaModeleBase(STR_AD_User, abp, abq, abr) Then
 5:          Return False
 6:      End If
@@ -263,12 +262,12 @@ Partial Public Class ClaAppLayer
 105:        End If
 
 110:        If Not l_Fichier_Trouve Then
-111:            acq = STR_FICHIER_INTROUVABLE & l_Chemin_Fichier_XML
+111:            m_ErrorMsg = STR_FICHIER_INTROUVABLE & l_Chemin_Fichier_XML
 112:            Return False
 114:        End If
 
-117:        If aaq.InitDataTable_viaXML(p_NomTable, l_Chemin_Fichier_XML) = False Then
-118:            acq = aaq.ErrorMsg
+117:        If m_DataBase.InitDataTable_viaXML(p_NomTable, l_Chemin_Fichier_XML) = False Then
+118:            m_ErrorMsg = m_DataBase.ErrorMsg
 119:            Return False
 120:        End If
 
@@ -281,7 +280,7 @@ Partial Public Class ClaAppLayer
 #Region "Modifications sur les bases de données (Shrink, Reorganize_Or_rebuild)"
 
     Public Function ExisteDataBase(p_NomBase As String) As Boolean
-        Return aaq.ExisteDataBase(p_NomBase)
+        Return m_DataBase.ExisteDataBase(p_NomBase)
     End Function
 
     ''' ---------------------------------------------------------------------------------------
@@ -298,14 +297,14 @@ Partial Public Class ClaAppLayer
 
         Try
 
-2:          l_Ok = aaq.ShrinkBase(p_NomBase)
+2:          l_Ok = m_DataBase.ShrinkBase(p_NomBase)
 3:          If l_Ok = False Then
-10:             acq = p_NomBase & STR_ShrinkError & aaq.ErrorMsg
+10:             m_ErrorMsg = p_NomBase & STR_ShrinkError & m_DataBase.ErrorMsg
 11:             Return False
 20:         End If
 
-31:         If aaq.Reorganize_Or_rebuild_All_Indexes(p_NomBase) = False Then
-41:             acq = p_NomBase & STR_ShrinkError & aaq.ErrorMsg
+31:         If m_DataBase.Reorganize_Or_rebuild_All_Indexes(p_NomBase) = False Then
+41:             m_ErrorMsg = p_NomBase & STR_ShrinkError & m_DataBase.ErrorMsg
 42:             Return False
 50:         End If
 
@@ -313,23 +312,23 @@ Partial Public Class ClaAppLayer
 51:         l_RepertoireBaseClient = STR_Client_ & p_NomBase
 53:         If ExisteDataBase(l_RepertoireBaseClient) = True Then
             '   Si la base Doc n'existe pas sur le serveur alors rien à faire.
-55:             If aaq.ShrinkBase(l_RepertoireBaseClient) = False Then
-60:                 acq = l_RepertoireBaseClient & STR_ShrinkError & aaq.ErrorMsg
-61:                 aaq.UseBase(p_NomBase)
+55:             If m_DataBase.ShrinkBase(l_RepertoireBaseClient) = False Then
+60:                 m_ErrorMsg = l_RepertoireBaseClient & STR_ShrinkError & m_DataBase.ErrorMsg
+61:                 m_DataBase.UseBase(p_NomBase)
 62:                 Return False
 63:             End If
-64:             If aaq.Reorganize_Or_rebuild_All_Indexes(l_RepertoireBaseClient) = False Then
-70:                 acq = l_RepertoireBaseClient & STR_ShrinkError & aaq.ErrorMsg
-71:                 aaq.UseBase(p_NomBase)
+64:             If m_DataBase.Reorganize_Or_rebuild_All_Indexes(l_RepertoireBaseClient) = False Then
+70:                 m_ErrorMsg = l_RepertoireBaseClient & STR_ShrinkError & m_DataBase.ErrorMsg
+71:                 m_DataBase.UseBase(p_NomBase)
 72:                 Return False
 73:             End If
-74:             aaq.UseBase(p_NomBase)
+74:             m_DataBase.UseBase(p_NomBase)
 75:         End If
 
-110:        aaq.Registre.WriteKey(STR_KEY_DERNIERE_REORGANISATION_BASE, DateTimeTools.DateTimeToISO(Now))
+110:        m_DataBase.Registre.WriteKey(STR_KEY_DERNIERE_REORGANISATION_BASE, DateTimeTools.DateTimeToISO(Now))
 
 80:     Catch ex As Exception
-81:         acq = p_NomBase & STR_ShrinkError & ex.Message
+81:         m_ErrorMsg = p_NomBase & STR_ShrinkError & ex.Message
 82:         Return False
 100:    End Try
 

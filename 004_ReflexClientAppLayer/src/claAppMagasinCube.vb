@@ -71,19 +71,19 @@ Public Class claAppMagasinCube
         If myCubeChamp Is Nothing Then
 
             If Not String.IsNullOrEmpty(p_DisplayFieldName) Then
-                f_Generer_Exception(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_AxisNotFound, "", p_FieldName))
+                f_Generer_Exception(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_AxisNotFound, "", p_FieldName))
             End If
 
             myCubeChamp = _AppExternal.AppCube.dsCubeSchema.dtCubeChamp.FindAxis_ByDisplayFieldName(p_FieldName)
 
             If myCubeChamp Is Nothing Then
-                f_Generer_Exception(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_AxisNotFound, "", p_FieldName))
+                f_Generer_Exception(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_AxisNotFound, "", p_FieldName))
             End If
 
             'Auto generate code
             _oDatamart_XML.Schema.AddCategorie(p_FieldName)
 
-            _AppExternal.Ecrire_Info_Journal_Parse(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_AutoAjout_Categorie, "", myCubeChamp.FieldName, myCubeChamp.Cube_DisplayFieldName), 3)
+            _AppExternal.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_AutoAjout_Categorie, "", myCubeChamp.FieldName, myCubeChamp.Cube_DisplayFieldName), 3)
 
             Exit Sub
 
@@ -91,12 +91,12 @@ Public Class claAppMagasinCube
 
             _oDatamart_XML.Schema.AddCategorie(p_FieldName)
 
-            _AppExternal.Ecrire_Info_Journal_Parse(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_Ajout_Categorie, "", p_FieldName), 3)
+            _AppExternal.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_Ajout_Categorie, "", p_FieldName), 3)
 
             If String.IsNullOrWhiteSpace(p_DisplayFieldName) Then
                 Exit Sub
             ElseIf p_DisplayFieldName <> myCubeChamp.Cube_DisplayFieldName Then
-                f_Generer_Exception(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_FieldNameAlreadyRegisteredWithAnotherValue, "", p_FieldName, p_DisplayFieldName, myCubeChamp.Cube_DisplayFieldName))
+                f_Generer_Exception(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_FieldNameAlreadyRegisteredWithAnotherValue, "", p_FieldName, p_DisplayFieldName, myCubeChamp.Cube_DisplayFieldName))
             End If
 
         End If
@@ -107,7 +107,7 @@ Public Class claAppMagasinCube
             _oDatamart_XML.Schema.AddCategorie(p_DisplayFieldName)
         End If
 
-        _AppExternal.Ecrire_Info_Journal_Parse(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_AutoAjout_Categorie, "", p_FieldName, p_DisplayFieldName), 3)
+        _AppExternal.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_AutoAjout_Categorie, "", p_FieldName, p_DisplayFieldName), 3)
 
     End Sub
 
@@ -123,16 +123,16 @@ Public Class claAppMagasinCube
         Dim myCubeChamp = _AppExternal.AppCube.dsCubeSchema.dtCubeChamp.FindByFieldName(p_FieldName)
 
         If myCubeChamp Is Nothing OrElse myCubeChamp.Cube_Axis <> eCubeChampAxis.Mesures Then
-            f_Generer_Exception(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_MeasureNotFound, "", p_FieldName))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_MeasureNotFound, "", p_FieldName))
         End If
 
         If Not String.IsNullOrWhiteSpace(myCubeChamp.Cube_SQLSelect) Then
-            f_Generer_Exception(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_MeasureIsNotSQLComputed, "", p_FieldName))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_MeasureIsNotSQLComputed, "", p_FieldName))
         End If
 
         _oDatamart_XML.Schema.AddMeasure(p_FieldName)
 
-        _AppExternal.Ecrire_Info_Journal_Parse(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_Ajout_Mesure, "", p_FieldName), 3)
+        _AppExternal.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_Ajout_Mesure, "", p_FieldName), 3)
 
     End Sub
 
@@ -151,13 +151,13 @@ Public Class claAppMagasinCube
             Dim myCubeChamp = _AppExternal.AppCube.dsCubeSchema.dtCubeChamp.FindByFieldName(p_FieldName)
 
             If myCubeChamp Is Nothing OrElse myCubeChamp.Cube_Axis <> eCubeChampAxis.Temps Then
-                f_Generer_Exception(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_DateNotFound, "", p_FieldName))
+                f_Generer_Exception(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_DateNotFound, "", p_FieldName))
             End If
         End If
 
         _oDatamart_XML.Schema.AddDate(p_FieldName)
 
-        _AppExternal.Ecrire_Info_Journal_Parse(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_Ajout_Dates, "", p_FieldName), 3)
+        _AppExternal.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_Ajout_Dates, "", p_FieldName), 3)
 
     End Sub
 
@@ -165,17 +165,17 @@ Public Class claAppMagasinCube
         'vérifier ligne
 
         If p_Row_XML.Categories.Count = 0 Then
-            f_Generer_Exception(aoText.GetText(Asy.IdRes, eResourcesMsgText.ErrorInternal_ImportCube_InputFile_RowNotContainsCat, ""))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, eResourcesMsgText.ErrorInternal_ImportCube_InputFile_RowNotContainsCat, ""))
         End If
 
         If p_Row_XML.Colonnes.Count = 0 Then
-            f_Generer_Exception(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_RowDoesNotContainColumn, ""))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_InputFile_RowDoesNotContainColumn, ""))
         End If
 
         For Each myColumn In p_Row_XML.Colonnes
 
             If myColumn.Dates.Count = 0 Then
-                f_Generer_Exception(aoText.GetText(Asy.IdRes, eResourcesMsgText.ErrorInternal_ImportCube_InputFile_ColumnNotContainsDates, ""))
+                f_Generer_Exception(Loc.GetText(Asy.IdRes, eResourcesMsgText.ErrorInternal_ImportCube_InputFile_ColumnNotContainsDates, ""))
             End If
 
             If String.IsNullOrEmpty(myColumn.Mesure.FieldName) Then
@@ -185,7 +185,7 @@ Public Class claAppMagasinCube
 
         _oDatamart_XML.Lignes.Add(p_Row_XML)
 
-        _AppExternal.Ecrire_Info_Journal_Parse(aoText.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_Ajout_Ligne, ""), 3)
+        _AppExternal.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, eResourcesMsgText.ImportCube_JournalType_OK_Ajout_Ligne, ""), 3)
     End Sub
 
     Protected Sub f_Magasin_ROW_Ajouter_Categorie(ByVal p_Row_XML As claXMLCubeExternaldataRow, ByVal p_FieldName As String, ByVal p_Value As String)

@@ -46,13 +46,13 @@ Partial Public Class claAppMemo
 
         _ListeParam_Select = String.Empty
 
-        _Data = New DataLayer.claDataMemo(CByte(_Id_env), _oBag.UserInfo, gdbBaseReflex, p_Id_Table)
+        _Data = New DataLayer.claDataMemo(CByte(_Id_env), _oBag.UserInfo, oDataBase, p_Id_Table)
         _Data.Date_Recent = _oBag.UserGlobalSettings.Date_Recent
 
-        _DataSoc = New DataLayer.claDataSociete(CByte(_Id_env), _oBag.UserInfo, gdbBaseReflex)
+        _DataSoc = New DataLayer.claDataSociete(CByte(_Id_env), _oBag.UserInfo, oDataBase)
         _Data.Lib_SansSociete = gGetText(TradReflex.TextsIdRes.Contact_Memo, 0) ' 'cependant, aucune modification n'a été effectuée'"   '@20902**
 
-        _DataGen = New DataLayer.claDataGenerique(_Id_env, gdbBaseReflex)
+        _DataGen = New DataLayer.claDataGenerique(_Id_env, oDataBase)
 
         _AppModif = New claAppModif
 
@@ -232,13 +232,13 @@ Partial Public Class claAppMemo
 
         bOk = False
         Do While bOk = False
-            gdbBaseReflex.BeginTransaction()
+            oDataBase.BeginTransaction()
 
-            dr.id_memo = CInt(gdbBaseReflex.GetNextId(eSchemaTable.crmd_memo))
+            dr.id_memo = CInt(oDataBase.GetNextId(eSchemaTable.crmd_memo))
             If dr.id_memo = 0 Then
                 _ErrorMsg = gGetText(TradReflex.TextsIdRes.The_creation_of_the_note_failed_0) &
-                       gdbBaseReflex.ErrorMsg
-                gdbBaseReflex.Rollback()
+                       oDataBase.ErrorMsg
+                oDataBase.Rollback()
                 bOk = False
                 Exit Do
             End If
@@ -246,7 +246,7 @@ Partial Public Class claAppMemo
             'Inscription de la tache dans MARKUP
             If _AppModif.Trace_Add(eSchemaTable.crmd_memo, dr.id_memo) = False Then
                 _ErrorMsg = _AppModif.ErrorMsg
-                gdbBaseReflex.Rollback()
+                oDataBase.Rollback()
                 bOk = False
                 Exit Do
             End If
@@ -257,14 +257,14 @@ Partial Public Class claAppMemo
             'Mise à jour des champs du memo
             If _Data.Update_Detail_Memo(ds) = False Then
                 _ErrorMsg = _Data.ErrorMsg
-                gdbBaseReflex.Rollback()
+                oDataBase.Rollback()
                 bOk = False
                 Exit Do
             End If
 
             'Validation de la création du memo
-            If gdbBaseReflex.Commit() = False Then
-                _ErrorMsg = gdbBaseReflex.ErrorMsg
+            If oDataBase.Commit() = False Then
+                _ErrorMsg = oDataBase.ErrorMsg
                 bOk = False
                 Exit Do
             End If
@@ -358,23 +358,23 @@ Partial Public Class claAppMemo
         Do While bOk = False
             'Inscription de la suppression dans MARKUP
             Call f_Set_tracabilite_datarow_UPDATE(drMemo)
-            gdbBaseReflex.BeginTransaction()
+            oDataBase.BeginTransaction()
             'Inscription de la suppression dans DOCUMENT
             If f_Enregistrer_Modification_Memo(dsMemo, p_id_Memo) = False Then
-                gdbBaseReflex.Rollback()
+                oDataBase.Rollback()
                 bOk = False
                 Exit Do
             End If
             'Suppression de toutes les PJ du memo
             If _AppPJ.Remove_Toutes_PJ_Memo(p_id_Memo) = False Then
-                gdbBaseReflex.Rollback()
-                gdbBaseReflex.UseBaseCRM()
+                oDataBase.Rollback()
+                oDataBase.UseBaseCRM()
                 bOk = False
                 Exit Do
             End If
             'Validation la suppression du memo
-            If gdbBaseReflex.Commit() = False Then
-                _ErrorMsg = gdbBaseReflex.ErrorMsg
+            If oDataBase.Commit() = False Then
+                _ErrorMsg = oDataBase.ErrorMsg
                 bOk = False
                 Exit Do
             End If

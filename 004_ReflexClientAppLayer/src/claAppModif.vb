@@ -14,7 +14,7 @@ Partial Public Class claAppModif
 #Region "New"
 
     Public Sub New()
-        m_DataModif = New DataLayer.claDataModif(DirectCast(j.Kernel_Database, DataLayer.claDataBase))
+        m_DataModif = New DataLayer.claDataModif(DirectCast(oDataBase, DataLayer.claDataBase))
     End Sub
 
     Public Sub New(ByVal p_Base As ClaAppLayer)
@@ -233,16 +233,16 @@ Partial Public Class claAppModif
         Select Case p_Id_Column
 
             Case 250
-                Return j.Kernel_Resources.GetText(Asy.IdRes, "rCommun", "message_modification", New String() {}) & " (ajout)"
+                Return Loc.GetText(Asy.IdRes, "rCommun", "message_modification", New String() {}) & " (ajout)"
 
             Case 251
-                Return j.Kernel_Resources.GetText(Asy.IdRes, "rCommun", "message_modification", New String() {}) & " (modification multiple)"
+                Return Loc.GetText(Asy.IdRes, "rCommun", "message_modification", New String() {}) & " (modification multiple)"
 
             Case 252
-                Return j.Kernel_Resources.GetText(Asy.IdRes, "rCommun", "message_modification", New String() {}) & " (suppression)"
+                Return Loc.GetText(Asy.IdRes, "rCommun", "message_modification", New String() {}) & " (suppression)"
 
             Case 253
-                Return j.Kernel_Resources.GetText(Asy.IdRes, "rCommun", "message_modification", New String() {}) & " (restauration)"
+                Return Loc.GetText(Asy.IdRes, "rCommun", "message_modification", New String() {}) & " (restauration)"
 
             Case 0, 201 To 249, 254, 255
                 Return "id colonne {" & p_Id_Column & "}"
@@ -275,7 +275,7 @@ Partial Public Class claAppModif
                             Return retval
                         End If
 
-                        Dim l_TableDicoName As String = DirectCast(j.Kernel_Database, DataLayer.claDataBaseReflex).Schema.Get_NomTable(p_Id_Table)
+                        Dim l_TableDicoName As String = DirectCast(oDataBase, DataLayer.claDataBaseReflex).Schema.Get_NomTable(p_Id_Table)
 
                         If m_Dataset.Tables.Contains(l_TableDicoName) = False Then
 
@@ -488,7 +488,7 @@ Partial Public Class claAppModif
 
             dr = .NewRow()
             dr(DmColonne.I_FLD_ID_TABLE) = 0
-            dr(DmColonne.S_FLD_LIB_TABLE) = j.Kernel_Resources.GetText(Asy.IdRes, "rCommun", "message_toutes_tables", New String() {})
+            dr(DmColonne.S_FLD_LIB_TABLE) = Loc.GetText(Asy.IdRes, "rCommun", "message_toutes_tables", New String() {})
             .Rows.Add(dr)
 
             dr = .NewRow()
@@ -562,7 +562,7 @@ Partial Public Class claAppModif
 
         For Each dr In dt.Rows
             If dr(DmColonne.I_FLD_ID_TABLE) > 0 Then
-                dr(DmColonne.S_FLD_LIB_TABLE) = DirectCast(j.Kernel_Database, DataLayer.claDataBaseReflex).Schema.Get_NomTable(dr(DmColonne.I_FLD_ID_TABLE))
+                dr(DmColonne.S_FLD_LIB_TABLE) = DirectCast(oDataBase, DataLayer.claDataBaseReflex).Schema.Get_NomTable(dr(DmColonne.I_FLD_ID_TABLE))
             End If
         Next
 
@@ -590,7 +590,7 @@ Partial Public Class claAppModif
 
         dr = dt_liste.NewRow()
         dr(DmColonne.I_FLD_ID_COLONNE) = 0
-        dr(DmColonne.S_FLD_LIB_COLONNE) = j.Kernel_Resources.GetText(Asy.IdRes, "rCommun", "message_toutes_colonnes", New String() {})
+        dr(DmColonne.S_FLD_LIB_COLONNE) = Loc.GetText(Asy.IdRes, "rCommun", "message_toutes_colonnes", New String() {})
         dt_liste.Rows.Add(dr)
 
         Select Case p_id_table
@@ -600,7 +600,7 @@ Partial Public Class claAppModif
 
                 dr = dt_liste.NewRow()
                 dr(DmColonne.I_FLD_ID_COLONNE) = 250
-                dr(DmColonne.S_FLD_LIB_COLONNE) = "(" & j.Kernel_Resources.GetText(Asy.IdRes, "rCommun", "message_ajout", New String() {}) & ")"
+                dr(DmColonne.S_FLD_LIB_COLONNE) = "(" & Loc.GetText(Asy.IdRes, "rCommun", "message_ajout", New String() {}) & ")"
                 dt_liste.Rows.Add(dr)
 
                 ds = Get_Dataset_ByIdTable(p_id_table)
@@ -640,7 +640,7 @@ Partial Public Class claAppModif
         ds.Clear()
         m_DataModif.Fill_Liste_Modif(ds, p_id_table, p_id_colonne, p_id_cle_table)
         For Each drE As Common.dsModif2.crms_modif_eRow In ds.crms_modif_e.Rows
-            drE.lib_table = DirectCast(j.Kernel_Database, DataLayer.claDataBaseReflex).Schema.Get_NomTable(drE.id_table)
+            drE.lib_table = DirectCast(oDataBase, DataLayer.claDataBaseReflex).Schema.Get_NomTable(drE.id_table)
         Next
 
         For Each drD As Common.dsModif2.crms_modif_dRow In ds.crms_modif_d.Rows
@@ -670,7 +670,7 @@ Partial Public Class claAppModif
         m_DataModif.Fill_Liste_ReferenceERP(ds)
 
         For Each drE As Common.dsReferenceERP1.crms_reference_erpRow In ds.crms_reference_erp.Rows
-            drE.lib_table = DirectCast(j.Kernel_Database, DataLayer.claDataBaseReflex).Schema.Get_NomTable(drE.id_table)
+            drE.lib_table = DirectCast(oDataBase, DataLayer.claDataBaseReflex).Schema.Get_NomTable(drE.id_table)
             drE.lib_colonne = IdColumn_2_ColumnName(drE.id_table, drE.id_colonne)
         Next
 

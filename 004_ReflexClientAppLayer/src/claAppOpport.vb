@@ -25,12 +25,12 @@ Partial Public Class claAppOpport
 
     Public Sub New(ByVal p_oBag As claBag)
         MyBase.New(p_oBag)
-        _oDataOpport = New claDataOpport(CType(Me._Id_env, Byte), p_oBag.UserInfo, CType(goAppservices, claDataBaseReflex))
+        _oDataOpport = New claDataOpport(CType(Me._Id_env, Byte), p_oBag.UserInfo, CType(oDataBase, claDataBaseReflex))
         '... initialise date récente pour les listes récentes
         CType(Me._oDataOpport, claDataOpport).Date_Recent = Me._oBag.UserGlobalSettings.Date_Recent
         '... initialise date nouveau pour les listes nouvelles
         CType(Me._oDataOpport, claDataOpport).Date_Nouveau = Me._oBag.UserGlobalSettings.Date_Nouveau
-        _oDataMeta = New claDataGenerique(Me._Id_env, goAppservices)
+        _oDataMeta = New claDataGenerique(Me._Id_env, oDataBase)
         _oAppModif = New claAppModif
         _oAppCache = New claAppCache(Me._Id_env, p_oBag.UserInfo, False)
         _oAppMeta = New claAppMeta(_oBag, eSchemaTable.crmd_opport)
@@ -192,25 +192,25 @@ Partial Public Class claAppOpport
         ' preparation des champs systeme de creation
         Call f_Set_tracabilite_datarow_ADD(l_oDrOpport)
 
-        goAppservices.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not (Me.Check_DM(l_oDrOpport)) Then
-            goAppservices.Rollback()
+            oDataBase.Rollback()
             l_Result = False
             Return l_Result
         End If
 
         If Not (Me.Check_UC(l_oDrOpport)) Then
-            goAppservices.Rollback()
+            oDataBase.Rollback()
             l_Result = False
             Return l_Result
         End If
 
         ' recuperation du compteur id_Opport
-        l_oDrOpport.id_opport = CInt(goAppservices.GetNextId(eSchemaTable.crmd_opport))
+        l_oDrOpport.id_opport = CInt(oDataBase.GetNextId(eSchemaTable.crmd_opport))
         If l_oDrOpport.id_opport = 0 Then
-            Me._ErrorMsg = "erreur recherche nouveau id_Opport:" & goAppservices.ErrorMsg
-            goAppservices.Rollback()
+            Me._ErrorMsg = "erreur recherche nouveau id_Opport:" & oDataBase.ErrorMsg
+            oDataBase.Rollback()
             l_Result = False
             Return l_Result
         End If
@@ -219,15 +219,15 @@ Partial Public Class claAppOpport
         If Not _oAppModif.Trace_Add(eSchemaTable.crmd_opport, l_oDrOpport.id_opport) Then
             Me._ErrorMsg = _oAppModif.ErrorMsg
             ' annulation de la transaction
-            goAppservices.Rollback()
+            oDataBase.Rollback()
             l_Result = False
             Return l_Result
         End If
 
         'le scénario de vente est obligatoire pour créer la premiere etape de l'opportunité
         If l_oDrOpport.id_scenario_vente = 0 Then
-            Me._ErrorMsg = goMessages.GetText(eFixedMessage.IdRes, "Scénario de vente", "obligatoire")
-            goAppservices.Rollback()
+            Me._ErrorMsg = Loc.GetText(eFixedMessage.IdRes, "Scénario de vente", "obligatoire")
+            oDataBase.Rollback()
             l_Result = False
             Return l_Result
         End If
@@ -238,8 +238,8 @@ Partial Public Class claAppOpport
         l_DrOpportEtape = CType(l_Ds_Op_etape.crmd_opport_etape.Rows(0), dsOpportEtape0.crmd_opport_etapeRow)
 
         If l_DrOpportEtape.id_etape_vente = 0 Then
-            Me._ErrorMsg = goMessages.GetText(eFixedMessage.IdRes, "Etape", "obligatoire")
-            goAppservices.Rollback()
+            Me._ErrorMsg = Loc.GetText(eFixedMessage.IdRes, "Etape", "obligatoire")
+            oDataBase.Rollback()
             l_Result = False
             Return l_Result
         End If
@@ -249,7 +249,7 @@ Partial Public Class claAppOpport
 
         If Not Me._oDataOpport.Update_Detail_opport(ds) Then
             Me._ErrorMsg = Me._oDataOpport.ErrorMsg
-            goAppservices.Rollback()
+            oDataBase.Rollback()
             l_Result = False
             Return l_Result
         End If
@@ -264,13 +264,13 @@ Partial Public Class claAppOpport
         If Not _oAppMeta.Update_Blocs_Meta_data(dsMeta, l_oDrOpport.id_opport) Then
             Me._ErrorMsg = _oAppMeta.ErrorMsg
             ' annulation de la transaction
-            goAppservices.Rollback()
+            oDataBase.Rollback()
             l_Result = False
             Return l_Result
         End If
 
-        If Not goAppservices.Commit() Then
-            Me._ErrorMsg = goAppservices.ErrorMsg
+        If Not oDataBase.Commit() Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             l_Result = False
             Return l_Result
         End If
@@ -295,8 +295,8 @@ Partial Public Class claAppOpport
 
         If l_DrOpport_New.id_etat_opport <> 0 Then
             If l_DrOpport_New.id_motif_cloture = 0 Then
-                Me._ErrorMsg = goMessages.GetText(eFixedMessage.IdRes, "Motif de clôture", "obligatoire")
-                goAppservices.Rollback()
+                Me._ErrorMsg = Loc.GetText(eFixedMessage.IdRes, "Motif de clôture", "obligatoire")
+                oDataBase.Rollback()
                 l_Result = False
                 Return l_Result
             End If
@@ -324,16 +324,16 @@ Partial Public Class claAppOpport
         'preparation des champs systeme de modif 
         Call f_Set_tracabilite_datarow_UPDATE(l_DrOpport_Old)
 
-        goAppservices.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Me.f_Enregistrer_Modif(l_Ds_modif, l_DrOpport_Old.id_opport) Then
-            goAppservices.Rollback()
+            oDataBase.Rollback()
             l_Result = False
             Return l_Result
         End If
 
-        If Not goAppservices.Commit() Then
-            Me._ErrorMsg = goAppservices.ErrorMsg
+        If Not oDataBase.Commit() Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             l_Result = False
             Return l_Result
         End If
@@ -371,17 +371,17 @@ Partial Public Class claAppOpport
         'preparation des champs systeme de modif 
         Call f_Set_tracabilite_datarow_UPDATE(l_DrOpport)
 
-        goAppservices.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         'Ajout de la trace des modifications dans la table audit_datamodif et mise à jour
         If Not Me.f_Enregistrer_Modif(l_Ds_modif, p_Id_Opport) Then
-            goAppservices.Rollback()
+            oDataBase.Rollback()
             l_Result = False
             Return l_Result
         End If
 
-        If Not goAppservices.Commit() Then
-            Me._ErrorMsg = goAppservices.ErrorMsg
+        If Not oDataBase.Commit() Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             l_Result = False
             Return l_Result
         End If
@@ -668,7 +668,7 @@ Partial Public Class claAppOpport
         If p_DrOpport.id_societe > 0 Then
             l_Result = True
         Else
-            Me._ErrorMsg = goMessages.GetText(eFixedMessage.IdRes, "", "")
+            Me._ErrorMsg = Loc.GetText(eFixedMessage.IdRes, "", "")
             l_Result = False
         End If
 
@@ -686,7 +686,7 @@ Partial Public Class claAppOpport
         If p_DrOpport.objet.Trim().Length = 0 Then
             Do While l_Id_trouve > 0
                 l_Compteur += 1
-                p_DrOpport.objet = goMessages.GetText(eFixedMessage.IdRes, "", "") & "" & l_Compteur.ToString()
+                p_DrOpport.objet = Loc.GetText(eFixedMessage.IdRes, "", "") & "" & l_Compteur.ToString()
                 If Not Me._oDataOpport.GetId_ByObjet(p_DrOpport.objet) Then
                     Me._ErrorMsg = Me._oDataOpport.ErrorMsg
                     l_Result = False

@@ -16,7 +16,7 @@ Public Class claAppOpportConc
         MyBase.New(p_oBag)
 
         'Instanciation de la classe d'accès aux données 
-        moDataOpportConc = New claDataOpportConc(_Id_env, gc_oDataBase)
+        moDataOpportConc = New claDataOpportConc(_Id_env, oDataBase)
         moAppModif = New claAppModif()
         moAppOpport = New claAppOpport(_oBag)
 
@@ -69,13 +69,13 @@ Public Class claAppOpportConc
         ' Effacement de la pile des messages d'erreur
         Me.f_Raz_indicateurs()
 
-        gc_oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         '------------------------------------
         ' Vérification de l'intégrité des données
         '------------------------------------
         If Not Verify_Detail_Opport_Conc(ldrNewOppConc) Then
-            gc_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -83,18 +83,18 @@ Public Class claAppOpportConc
         ' Libellé par défaut du concurrent
         '------------------------------------
         If Not Verify_Unique_Id_Opport_conc(ldrNewOppConc) Then
-            gc_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         '------------------------------------
         ' Lecture de l'Id 
         '------------------------------------
-        ldrNewOppConc.id_opport_conc = gc_oDataBase.GetNextId(eSchemaTable.crmd_opport_conc)
+        ldrNewOppConc.id_opport_conc = oDataBase.GetNextId(eSchemaTable.crmd_opport_conc)
 
         If ldrNewOppConc.id_opport_conc = 0 Then
-            _ErrorMsg = "" & gc_oDataBase.ErrorMsg
-            gc_oDataBase.Rollback()
+            _ErrorMsg = "" & oDataBase.ErrorMsg
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -104,7 +104,7 @@ Public Class claAppOpportConc
         If moAppModif.Trace_Add(eSchemaTable.crmd_opport_conc, ldrNewOppConc.id_opport_conc) Then
         Else
             _ErrorMsg = moAppModif.ErrorMsg
-            gc_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -114,7 +114,7 @@ Public Class claAppOpportConc
         If moDataOpportConc.Update_Detail_Opport_Conc(ds) Then
         Else
             _ErrorMsg = moDataOpportConc.ErrorMsg
-            gc_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -125,7 +125,7 @@ Public Class claAppOpportConc
 
         Else
             _ErrorMsg = moAppOpport.ErrorMsg
-            gc_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -133,10 +133,10 @@ Public Class claAppOpportConc
         ' Enregistrement
         '------------------------------------
 
-        If gc_oDataBase.Commit() Then
+        If oDataBase.Commit() Then
 
         Else
-            _ErrorMsg = gc_oDataBase.ErrorMsg
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -156,7 +156,7 @@ Public Class claAppOpportConc
         ' Effacement de la pile des messages d'erreur
         Me.f_Raz_indicateurs()
 
-        gc_oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         '------------------------------------
         ' Trace de la suppression logique
@@ -164,7 +164,7 @@ Public Class claAppOpportConc
         If moAppModif.Trace_Logical_Remove(eSchemaTable.crmd_opport_conc, p_id_opport_conc) Then
         Else
             _ErrorMsg = moAppModif.ErrorMsg
-            gc_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -173,7 +173,7 @@ Public Class claAppOpportConc
         '------------------------------------
         If moDataOpportConc.Remove_Opport_Conc(p_id_opport_conc) Then
         Else
-            gc_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -185,16 +185,16 @@ Public Class claAppOpportConc
 
         Else
             _ErrorMsg = moAppOpport.ErrorMsg
-            gc_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         '------------------------------------
         ' Enregistrement
         '------------------------------------
-        If gc_oDataBase.Commit Then
+        If oDataBase.Commit Then
         Else
-            _ErrorMsg = gc_oDataBase.ErrorMsg
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -219,7 +219,7 @@ Public Class claAppOpportConc
         ' Test la présence de la société concurrente
         '------------------------------------
         If x.id_societe <= 0 Then
-            _ErrorMsg = gc_oAppLangue.GetText(Asy.IdRes, "", "", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
             Return False
         End If
 
@@ -229,7 +229,7 @@ Public Class claAppOpportConc
         If Not Me.moDataOpportConc.GetIdSociete_ByOpport(x.id_opport) Then Return False
 
         If Me.moDataOpportConc.Result_Id = x.id_societe Then
-            _ErrorMsg = gc_oAppLangue.GetText(Asy.IdRes, "", "", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
             Return False
         End If
 
@@ -239,19 +239,19 @@ Public Class claAppOpportConc
         If Not Me.moDataOpportConc.Count_ByOpport_Societe(x.id_opport, x.id_societe, x.id_opport_conc) Then Return False
 
         If Me.moDataOpportConc.Result_Count > 0 Then
-            _ErrorMsg = gc_oAppLangue.GetText(Asy.IdRes, "", "", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
             Return False
         End If
 
         '------------------------------------
         ' Test si la société n'est pas un partenaire sur cette opportunité
         '------------------------------------
-        loDataOpportPart = New claDataOpportPart(Me._Id_env, gc_oDataBase)
+        loDataOpportPart = New claDataOpportPart(Me._Id_env, oDataBase)
 
         If Not loDataOpportPart.Count_ByOpport_Societe(x.id_opport, x.id_societe, 0) Then Return False
 
         If loDataOpportPart.Result_Count > 0 Then
-            _ErrorMsg = gc_oAppLangue.GetText(Asy.IdRes, "", "", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
             Return False
         End If
 
@@ -273,7 +273,7 @@ Public Class claAppOpportConc
         If x.objet_conc.Trim.Length = 0 Then
             Do While liId > 0
                 liNum += 1
-                x.objet_conc = gc_oAppLangue.GetText(Asy.IdRes, "", "", New String() {}) & " " & liNum.ToString()
+                x.objet_conc = Loc.GetText(Asy.IdRes, "", "", New String() {}) & " " & liNum.ToString()
                 If Not moDataOpportConc.GetId_ByObjet(x.objet_conc) Then Return False
                 liId = moDataOpportConc.Result_Id
             Loop

@@ -213,7 +213,7 @@ Rollback_:
 		Dim l_OK As Boolean = False
 
 		If r.Isdate_deb_etapeNull Then
-			_ErrorMsg = appl.GetText(eTextSource.IdRes, dicAppl.APPL_RES_9600, dicItem.ITEM_10001, New String() {})
+			_ErrorMsg = Loc.GetText(eTextSource.IdRes, dicAppl.APPL_RES_9600, dicItem.ITEM_10001, New String() {})
 			l_OK = False
 			Return l_OK
 		Else

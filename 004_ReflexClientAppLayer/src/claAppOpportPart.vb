@@ -13,7 +13,7 @@ Public Class claAppOpportPart
     Public Sub New(ByVal p_oBag As claBag)
         MyBase.New(p_oBag)
 
-        _dataOp = New claDataOpportPart(_Id_env, _oDataBaseReflex)
+        _dataOp = New claDataOpportPart(_Id_env, oDataBase)
         _appModif = New claAppModif()
         _appOpp = New claAppOpport(_oBag)
 
@@ -56,50 +56,50 @@ Public Class claAppOpportPart
 
         Me.f_Raz_indicateurs()
 
-        _oDataBaseReflex.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Me.Test_Doublon(vl_rec) Then
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Add_Detail_Opport_Part = False
             If Not Add_Detail_Opport_Part Then Exit Function
         End If
         If Not Me.Test_NomPartMotCle(vl_rec) Then
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Add_Detail_Opport_Part = False
             If Not Add_Detail_Opport_Part Then Exit Function
         End If
 
-        vl_rec.id_opport_part = _oDataBaseReflex.GetNextId(eSchemaTable.crmd_opport_part)
+        vl_rec.id_opport_part = oDataBase.GetNextId(eSchemaTable.crmd_opport_part)
         If vl_rec.id_opport_part = 0 Then
-            _ErrorMsg = vb2005.GetMsgErr(60327) + _oDataBaseReflex.ErrorMsg
-            _oDataBaseReflex.Rollback()
+            _ErrorMsg = vb2005.GetMsgErr(60327) + oDataBase.ErrorMsg
+            oDataBase.Rollback()
             Add_Detail_Opport_Part = False
             Exit Function
         End If
 
         If Not Me._appModif.Trace_Add(eSchemaTable.crmd_opport_part, vl_rec.id_opport_part) Then
             Me._ErrorMsg = Me._appModif.ErrorMsg
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Add_Detail_Opport_Part = False
             Exit Function
         End If
 
         If Not _dataOp.Update_Detail_Opport_Part(ds) Then
             Me._ErrorMsg = _dataOp.ErrorMsg
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Add_Detail_Opport_Part = False
             Exit Function
         End If
 
         If Not Me._appOpp.Tracer_Modification_Opport(vl_rec.id_opport) Then
             Me._ErrorMsg = Me._appOpp.ErrorMsg
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Add_Detail_Opport_Part = False
             Exit Function
         End If
 
-        If Not _oDataBaseReflex.Commit() Then
-            Me._ErrorMsg = _oDataBaseReflex.ErrorMsg
+        If Not oDataBase.Commit() Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             Add_Detail_Opport_Part = False
             If Not Add_Detail_Opport_Part Then Exit Function
         End If
@@ -116,42 +116,42 @@ Public Class claAppOpportPart
 
         Me.f_Raz_indicateurs()
 
-        _oDataBaseReflex.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Me.Test_Doublon(vl_rec) Then
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Update_Detail_Opport_Part = False
             If Not Update_Detail_Opport_Part Then Exit Function
         End If
         If Not Me.Test_NomPartMotCle(vl_rec) Then
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Update_Detail_Opport_Part = False
             If Not Update_Detail_Opport_Part Then Exit Function
         End If
 
         If Not Me._appModif.Extract_Changes(ds, eSchemaTable.crmd_opport_part, vl_rec.id_opport_part, "", "") Then
             Me._ErrorMsg = Me._appModif.ErrorMsg
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Update_Detail_Opport_Part = False
             If Not Update_Detail_Opport_Part Then Exit Function
         End If
 
         If Not _dataOp.Update_Detail_Opport_Part(ds) Then
             Me._ErrorMsg = _dataOp.ErrorMsg
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Update_Detail_Opport_Part = False
             If Not Update_Detail_Opport_Part Then Exit Function
         End If
 
         If Not Me._appOpp.Tracer_Modification_Opport(vl_rec.id_opport) Then
             Me._ErrorMsg = Me._appOpp.ErrorMsg
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Update_Detail_Opport_Part = False
             If Not Update_Detail_Opport_Part Then Exit Function
         End If
 
-        If Not _oDataBaseReflex.Commit() Then
-            Me._ErrorMsg = _oDataBaseReflex.ErrorMsg
+        If Not oDataBase.Commit() Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             Update_Detail_Opport_Part = False
             If Not Update_Detail_Opport_Part Then Exit Function
         End If
@@ -165,29 +165,29 @@ Public Class claAppOpportPart
 
         f_Raz_indicateurs()
 
-        _oDataBaseReflex.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not _appModif.Trace_Logical_Remove(eSchemaTable.crmd_opport_part, p_id_Opport_Part) Then
             Me._ErrorMsg = _appModif.ErrorMsg
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Remove_Opport_Part = False
             If Not Remove_Opport_Part Then Exit Function
         End If
 
         If Not Me._dataOp.Remove_Opport_Part(p_id_Opport_Part) Then
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Remove_Opport_Part = False
             If Not Remove_Opport_Part Then Exit Function
         End If
 
         If Not Me._appOpp.Tracer_Modification_Opport(p_id_opport) Then
             Me._ErrorMsg = Me._appOpp.ErrorMsg
-            _oDataBaseReflex.Rollback()
+            oDataBase.Rollback()
             Remove_Opport_Part = False
             If Not Remove_Opport_Part Then Exit Function
         End If
 
-        If Not _oDataBaseReflex.Commit() Then
+        If Not oDataBase.Commit() Then
             Me._ErrorMsg = Me._oDataBaseReflex.ErrorMsg
             Remove_Opport_Part = False
             If Not Remove_Opport_Part Then Exit Function
@@ -207,7 +207,7 @@ Public Class claAppOpportPart
         If x.objet_part.Trim.Length = 0 Then
             While vl_Id > 0
                 vl_Ind += 1
-                x.objet_part = vb2005.GetText(Asy.IdRes, 58437, 60372) + "-" + vl_Ind.ToString
+                x.objet_part = Loc.GetText(Asy.IdRes, 58437, 60372) + "-" + vl_Ind.ToString
                 If Not _dataOp.GetId_ByObjet(x.objet_part) Then
                     If Not Test_NomPartMotCle Then Exit Function
                 End If
@@ -225,7 +225,7 @@ Public Class claAppOpportPart
         Test_Doublon = False
 
         If x.id_societe <= 0 Then
-            Me._ErrorMsg = vb2005.GetText(Asy.IdRes, 61893, 63331)
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 61893, 63331)
 
             If Not Test_Doublon Then Exit Function
         End If
@@ -236,7 +236,7 @@ Public Class claAppOpportPart
         End If
 
         If _dataOp.Result_Id = x.id_societe Then
-            Me._ErrorMsg = vb2005.GetText(Asy.IdRes, 61016, 61312)
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 61016, 61312)
 
             If Not Test_Doublon Then Exit Function
         End If
@@ -246,20 +246,20 @@ Public Class claAppOpportPart
         End If
 
         If _dataOp.Result_Count > 0 Then
-            Me._ErrorMsg = vb2005.GetText(Asy.IdRes, 60009, 62463)
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 60009, 62463)
 
             If Not Test_Doublon Then Exit Function
         End If
 
         ' Test qu'il n'y a pas un composant au nom identique
-        Dim _dataConc As New claDataOpportConc(_Id_env, _oDataBaseReflex)
+        Dim _dataConc As New claDataOpportConc(_Id_env, oDataBase)
 
         If Not _dataConc.Count_ByOpport_Societe(x.id_opport, x.id_societe, 0) Then
             If Not Test_Doublon Then Exit Function
         End If
 
         If _dataConc.Result_Count > 0 Then
-            Me._ErrorMsg = vb2005.GetText(Asy.IdRes, 60516, 57873)
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 60516, 57873)
 
             If Not Test_Doublon Then Exit Function
         End If

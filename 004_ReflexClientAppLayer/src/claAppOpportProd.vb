@@ -13,7 +13,7 @@ Public Class claAppOpportProd
 
     Public Sub New(p_oBag As claBag)
         MyBase.New(p_oBag)
-        _dataOpportProd = New claDataOpportProd(CByte(_Id_env), _oDataBase)
+        _dataOpportProd = New claDataOpportProd(CByte(_Id_env), oDataBase)
         _appModif = New claAppModif()
         _appOpport = New claAppOpport(_oBag)
         Init_Col_Index_Ordre()
@@ -100,39 +100,39 @@ Public Class claAppOpportProd
         f_Raz_indicateurs()
 
         'début de la transaction
-        _oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
-        _newRow.id_opport_prod = CInt(_oDataBase.GetNextId(eSchemaTable.crmd_opport_prod))
+        _newRow.id_opport_prod = CInt(oDataBase.GetNextId(eSchemaTable.crmd_opport_prod))
 
         If _newRow.id_opport_prod = 0 Then
-            _ErrorMsg = "" & _oDataBase.ErrorMsg
-            _oDataBase.Rollback()
+            _ErrorMsg = "" & oDataBase.ErrorMsg
+            oDataBase.Rollback()
             Return False
         End If
 
         'Tracer dans tbl_modif
         If Not _appModif.Trace_Add(eSchemaTable.crmd_opport_prod, _newRow.id_opport_prod) Then
             _ErrorMsg = _appModif.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not _dataOpportProd.Update_Detail_opport_prod(ds) Then
             _ErrorMsg = _dataOpportProd.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         'Tracer aussi la modif dans l'opportunité
         If Not _appOpport.Tracer_Modification_Opport(_newRow.id_opport) Then
             _ErrorMsg = _appOpport.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         'Tout OK, on commit !
-        If Not _oDataBase.Commit Then
-            _ErrorMsg = _oDataBase.ErrorMsg
+        If Not oDataBase.Commit Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -153,29 +153,29 @@ Public Class claAppOpportProd
         f_Raz_indicateurs()
 
         'début de la transaction
-        _oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not _appModif.Extract_Changes(ds, eSchemaTable.crmd_opport_prod, _newRow.id_opport_prod, "", "") Then
             _ErrorMsg = _appModif.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not _dataOpportProd.Update_Detail_opport_prod(ds) Then
             _ErrorMsg = _dataOpportProd.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not _appOpport.Tracer_Modification_Opport(_newRow.id_opport) Then
             _ErrorMsg = _appOpport.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         'Tout OK, on commit !
-        If Not _oDataBase.Commit Then
-            _ErrorMsg = _oDataBase.ErrorMsg
+        If Not oDataBase.Commit Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -192,18 +192,18 @@ Public Class claAppOpportProd
 
         f_Raz_indicateurs()
 
-        _oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not _appModif.Trace_Logical_Remove(eSchemaTable.crmd_opport_prod, p_id_opport_prod) Then
             _ErrorMsg = _appModif.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         'Suppression dans crmd_opport_prod
         If Not _dataOpportProd.Remove_opport_prod(p_id_opport_prod) Then
             _ErrorMsg = _dataOpportProd.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -211,7 +211,7 @@ Public Class claAppOpportProd
         For Each oRow In ds.crmd_opport_prod.Rows
             If oRow.ordre_interet > p_Num_Ordre_Annule Then
                 If Not Update_Ordre(oRow) Then
-                    _oDataBase.Rollback()
+                    oDataBase.Rollback()
                     Return False
                 End If
             End If
@@ -220,12 +220,12 @@ Public Class claAppOpportProd
         'tracer la modif dans les modif sur opportunité
         If Not _appOpport.Tracer_Modification_Opport(p_id_opport) Then
             _ErrorMsg = _appOpport.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not _oDataBase.Commit Then
-            _ErrorMsg = _oDataBase.ErrorMsg
+        If Not oDataBase.Commit Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -260,41 +260,41 @@ Public Class claAppOpportProd
 
         f_Raz_indicateurs()
 
-        _oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not _appModif.Trace_Update(eSchemaTable.crmd_opport_prod, _Col_Index_Ordre, p_Row1.id_opport_prod, CInt(p_Row1.ordre_interet)) Then
             _ErrorMsg = _appModif.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not _appModif.Trace_Update(eSchemaTable.crmd_opport_prod, _Col_Index_Ordre, p_Row2.id_opport_prod, CInt(p_Row2.ordre_interet)) Then
             _ErrorMsg = _appModif.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not _dataOpportProd.Update_Ordre(p_Row1.id_opport_prod, CInt(p_Row2.ordre_interet)) Then
             _ErrorMsg = _dataOpportProd.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not _dataOpportProd.Update_Ordre(p_Row2.id_opport_prod, CInt(p_Row1.ordre_interet)) Then
             _ErrorMsg = _dataOpportProd.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not _appOpport.Tracer_Modification_Opport(p_id_opport) Then
             _ErrorMsg = _appOpport.ErrorMsg
-            _oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         'Tout OK, on commit !
-        If Not _oDataBase.Commit Then
-            _ErrorMsg = _oDataBase.ErrorMsg
+        If Not oDataBase.Commit Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 

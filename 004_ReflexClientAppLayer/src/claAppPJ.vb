@@ -18,7 +18,7 @@ Partial Public Class claAppPJ
     Public Sub New(ByVal p_Bag As claBag, ByVal p_Id_Table As eSchemaTable)
         MyBase.New(p_Bag)
         _Id_Table = p_Id_Table
-        _oData = New claDataDoc(_Id_env, p_Id_Table, gDataBase)
+        _oData = New claDataDoc(_Id_env, p_Id_Table, oDataBase)
         _oTrace = New claAppModif()
     End Sub
 #End Region
@@ -85,10 +85,10 @@ Partial Public Class claAppPJ
         If File.Exists(p_Chemin) Then
             ' ok on a trouvé le fichier
         ElseIf Directory.Exists(p_Chemin) Then
-            _ErrorMsg = gCent.GetText(Asy.IdRes, "Messages", "doc_introuvable_fichier")
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_introuvable_fichier")
             Return False
         Else
-            _ErrorMsg = gCent.GetText(Asy.IdRes, "Messages", "doc_introuvable_dir")
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_introuvable_dir")
             Return False
         End If
 
@@ -103,13 +103,13 @@ Partial Public Class claAppPJ
         End Try
 
         If oFileInfo.Length = 0 Then
-            _ErrorMsg = gCent.GetText(Asy.IdRes, "Messages", "doc_taille_vide")
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_taille_vide")
             Return False
         End If
 
         ' on test s'il est pas trop gros 
-        If oFileInfo.Length > (gDataBase.TailleMaxDoc_Mo * (Math.Pow(1024, 2))) Then
-            _ErrorMsg = gCent.GetText(Asy.IdRes, "Messages", "doc_taille_infosup", CStr(gDataBase.TailleMaxDoc_Mo))
+        If oFileInfo.Length > (oDataBase.TailleMaxDoc_Mo * (Math.Pow(1024, 2))) Then
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_taille_infosup", CStr(oDataBase.TailleMaxDoc_Mo))
             Return False
         End If
 
@@ -143,12 +143,12 @@ Partial Public Class claAppPJ
         f_Raz_indicateurs()
 
         If p_Donnees_Ori.Length = 0 Then
-            _ErrorMsg = gCent.GetText(Asy.IdRes, "Messages", "doc_taille_vide")
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_taille_vide")
             Return False
         End If
 
-        If p_Donnees_Ori.Length > gDataBase.TailleMaxDoc_Mo * Math.Pow(1024, 2) Then
-            _ErrorMsg = gCent.GetText(Asy.IdRes, "Messages", "doc_taille_infosup", CStr(gDataBase.TailleMaxDoc_Mo))
+        If p_Donnees_Ori.Length > oDataBase.TailleMaxDoc_Mo * Math.Pow(1024, 2) Then
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_taille_infosup", CStr(oDataBase.TailleMaxDoc_Mo))
             Return False
         End If
 
@@ -175,7 +175,7 @@ Partial Public Class claAppPJ
         Dim oDoc As claDocument
 
         ' initialiser l'objet claDoc
-        oDoc = New claDocument(My.Computer.FileSystem.GetName(p_Chemin), gDataBase.TailleMaxDoc_Mo)
+        oDoc = New claDocument(My.Computer.FileSystem.GetName(p_Chemin), oDataBase.TailleMaxDoc_Mo)
 
         Dim oDoc_MD5_Ori As String
         Dim l_Taille_Ori As Integer
@@ -197,7 +197,7 @@ Partial Public Class claAppPJ
             l_Taille_Ori = oDoc.Donnees.Length
 
             If Not oDoc.CompresserZIP Then
-                _ErrorMsg = gCent.GetText(Asy.IdRes, "Messages", "doc_compress_pb") + eLibConst.MSG_SEPARATEUR_SAUT_LIGNE + oDoc.Message_Erreur
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_compress_pb") + eLibConst.MSG_SEPARATEUR_SAUT_LIGNE + oDoc.Message_Erreur
                 Return False
             End If
 
@@ -208,7 +208,7 @@ Partial Public Class claAppPJ
 
             ' 2 - Décompresser le buffer
             If Not oDoc.DecompresserZIP Then
-                _ErrorMsg = gCent.GetText(Asy.IdRes, "Messages", "doc_decompress_pb") + eLibConst.MSG_SEPARATEUR_SAUT_LIGNE + oDoc.Message_Erreur
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_decompress_pb") + eLibConst.MSG_SEPARATEUR_SAUT_LIGNE + oDoc.Message_Erreur
                 Return False
             End If
 
@@ -216,15 +216,15 @@ Partial Public Class claAppPJ
             If oDoc.GetChaineMD5 = oDoc_MD5_Ori Then
                 ' OK - les données décompressée sont identique
             Else
-                _ErrorMsg = gCent.GetText(Asy.IdRes, "Messages", "doc_decompress_pb") + eLibConst.MSG_SEPARATEUR_SAUT_LIGNE + gCent.GetText(Asy.IdRes, "Messages", "doc_decompress_erreurMD5")
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_decompress_pb") + eLibConst.MSG_SEPARATEUR_SAUT_LIGNE + Loc.GetText(Asy.IdRes, "Messages", "doc_decompress_erreurMD5")
                 Return False
             End If
         Catch ex As Exception
-            _ErrorMsg = gCent.GetText(Asy.IdRes, "Messages", "doc_compress_pb") + " : " + ex.Message
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_compress_pb") + " : " + ex.Message
             Return False
         End Try
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         ' -- Préparer le header
         Dim odrw_Header As dsDocHeader0.crmd_doc_headerRow
@@ -253,10 +253,10 @@ Partial Public Class claAppPJ
         End With
 
         ' On enregistre le header
-        odrw_Header.id_doc = gDataBase.GetNextId(eSchemaTable.crmd_doc)
+        odrw_Header.id_doc = oDataBase.GetNextId(eSchemaTable.crmd_doc)
         If odrw_Header.id_doc = 0 Then
-            _ErrorMsg = "Impossible de générer l'identifiant du document : " + gDataBase.ErrorMsg
-            gDataBase.Rollback()
+            _ErrorMsg = "Impossible de générer l'identifiant du document : " + oDataBase.ErrorMsg
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -280,26 +280,26 @@ Partial Public Class claAppPJ
         ' On enregistre le document sur la base REFLEX
         If Not _oData.Update_Detail_Doc_Header(oDs) Then
             _ErrorMsg = _oData.ErrorMsg
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        gDataBase.UseBaseDoc()
+        oDataBase.UseBaseDoc()
         If Not _oData.Update_Detail_Doc_Body(oDsBody) Then
             _ErrorMsg = _oData.ErrorMsg
-            gDataBase.Rollback()
-            gDataBase.UseBaseCRM()
+            oDataBase.Rollback()
+            oDataBase.UseBaseCRM()
             Return False
         End If
 
-        gDataBase.UseBaseCRM()
+        oDataBase.UseBaseCRM()
         If Not _oTrace.Trace_Add(eSchemaTable.crmd_doc, odrw_Header.id_doc) Then
             _ErrorMsg = _oTrace.ErrorMsg
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
-        If Not gDataBase.Commit Then
-            _ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -324,31 +324,31 @@ Partial Public Class claAppPJ
             Return False
         End If
 
-        gDataBase.UseBaseDoc()
+        oDataBase.UseBaseDoc()
         If Not _oData.Delete_Doc_Body(p_id_Doc) Then
             _ErrorMsg = _oData.ErrorMsg
             Return False
         End If
 
-        gDataBase.UseBaseCRM()
+        oDataBase.UseBaseCRM()
         Return True
     End Function
 
     Public Function Remove_PJ(ByVal p_id_Doc As Integer) As Boolean
         f_Raz_indicateurs()
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Remove_PJ_sous_transaction(p_id_Doc) Then
-            gDataBase.Rollback()
-            gDataBase.UseBaseCRM()
+            oDataBase.Rollback()
+            oDataBase.UseBaseCRM()
             Return False
         End If
 
-        If gDataBase.Commit Then
+        If oDataBase.Commit Then
             Return True
         Else
-            _ErrorMsg = gDataBase.ErrorMsg
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -498,10 +498,10 @@ Partial Public Class claAppPJ
         _ErrorMsg = ""
 
         Dim nTailleTotale As Double = p_Taille_Base_Ko
-        Dim nCapaciteMaxi_Ko As Double = gDataBase.CapaciteMax_Mo * 1024
+        Dim nCapaciteMaxi_Ko As Double = oDataBase.CapaciteMax_Mo * 1024
 
         '--- Calculer au plus juste le nombre de document à purger
-        gDataBase.UseBaseCRM()
+        oDataBase.UseBaseCRM()
         If Not _oData.Fill_Liste_Id_Body_Taille(ds_Count) Then
             _ErrorMsg = _oData.ErrorMsg
             Return False
@@ -510,9 +510,9 @@ Partial Public Class claAppPJ
         For Each drw_Doc As DataRow In ds_Count.Tables(0).Rows
 
             ' D'abord on supprime dans BODY 
-            gDataBase.UseBaseDoc()
+            oDataBase.UseBaseDoc()
             _oData.Delete_Doc_Body(CInt(drw_Doc(dsDocHeader1.crmd_doc_headerRow.l_CHAMP_ID_DOC)))
-            gDataBase.UseBaseCRM()
+            oDataBase.UseBaseCRM()
 
             ' Puis on nettoie HEADER
             If Not _oData.Epurer_Doc_Header(CInt(drw_Doc(dsDocHeader1.crmd_doc_headerRow.l_CHAMP_ID_DOC))) Then

@@ -250,13 +250,13 @@ Public Class claAppProfil
 
             If nbTotalUser = 1 Then
                 _Row = _ds.crmp_user(0)
-                _ErrorMsg = aao.GetText(Asy.IdRes, "25", "7", New String() {_Row.nom_prenom_user})
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "25", "7", New String() {_Row.nom_prenom_user})
                 Exit Do
             End If
 
             If nbTotalUser > 1 Then
 
-                _ErrorMsg = aao.GetText(Asy.IdRes, "25", "8")
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "25", "8")
                 iMaxBoucle = System.Math.Min(_ds.crmp_user.Count - 1, 4) ' Affiche 5 utilisateurs
 
                 For iBoucle = 0 To iMaxBoucle Step 1
@@ -267,7 +267,7 @@ Public Class claAppProfil
                 Next
 
                 If nbTotalUser > 5 Then
-                    _ErrorMsg = _ErrorMsg & Environment.NewLine & aao.GetText(Asy.IdRes, "25", "6", New String() {(nbTotalUser - 5).ToString})
+                    _ErrorMsg = _ErrorMsg & Environment.NewLine & Loc.GetText(Asy.IdRes, "25", "6", New String() {(nbTotalUser - 5).ToString})
                 End If
 
                 bln = False
@@ -315,37 +315,37 @@ Public Class claAppProfil
         ' Null
         _drRow = p_ds.data_Type_Relation.Newdata_Type_RelationRow()
         _drRow.id_type_relation = 0
-        _drRow.lib_type_relation = aao.GetText(Asy.IdRes, "17", "7")    'Tous
+        _drRow.lib_type_relation = Loc.GetText(Asy.IdRes, "17", "7")    'Tous
         p_ds.data_Type_Relation.Adddata_Type_RelationRow(_drRow)
         ' Relation
         _drRow = p_ds.data_Type_Relation.Newdata_Type_RelationRow()
         _drRow.id_type_relation = 1
-        _drRow.lib_type_relation = aao.GetText(Asy.IdRes, "17", "2")    'Relation
+        _drRow.lib_type_relation = Loc.GetText(Asy.IdRes, "17", "2")    'Relation
         p_ds.data_Type_Relation.Adddata_Type_RelationRow(_drRow)
         ' Contacts Individu (Profil ajouté pour privilége efficience)
         _drRow = p_ds.data_Type_Relation.Newdata_Type_RelationRow()
         _drRow.id_type_relation = 2
-        _drRow.lib_type_relation = aao.GetText(Asy.IdRes, "17", "6")       'Contact Individu Fusion Obligatoire
+        _drRow.lib_type_relation = Loc.GetText(Asy.IdRes, "17", "6")       'Contact Individu Fusion Obligatoire
         p_ds.data_Type_Relation.Adddata_Type_RelationRow(_drRow)
         ' Vérifier 
         _drRow = p_ds.data_Type_Relation.Newdata_Type_RelationRow()
         _drRow.id_type_relation = 3
-        _drRow.lib_type_relation = aao.GetText(Asy.IdRes, "17", "3")       'Vérifier
+        _drRow.lib_type_relation = Loc.GetText(Asy.IdRes, "17", "3")       'Vérifier
         p_ds.data_Type_Relation.Adddata_Type_RelationRow(_drRow)
         ' Controles
         _drRow = p_ds.data_Type_Relation.Newdata_Type_RelationRow()
         _drRow.id_type_relation = 4
-        _drRow.lib_type_relation = aao.GetText(Asy.IdRes, "17", "1")      'Contrôles
+        _drRow.lib_type_relation = Loc.GetText(Asy.IdRes, "17", "1")      'Contrôles
         p_ds.data_Type_Relation.Adddata_Type_RelationRow(_drRow)
         ' Export
         _drRow = p_ds.data_Type_Relation.Newdata_Type_RelationRow()
         _drRow.id_type_relation = 6
-        _drRow.lib_type_relation = aao.GetText(Asy.IdRes, "17", "5")     'Export 
+        _drRow.lib_type_relation = Loc.GetText(Asy.IdRes, "17", "5")     'Export 
         p_ds.data_Type_Relation.Adddata_Type_RelationRow(_drRow)
         ' Conseil
         _drRow = p_ds.data_Type_Relation.Newdata_Type_RelationRow()
         _drRow.id_type_relation = 5
-        _drRow.lib_type_relation = aao.GetText(Asy.IdRes, "17", "4")      'Conseil
+        _drRow.lib_type_relation = Loc.GetText(Asy.IdRes, "17", "4")      'Conseil
         p_ds.data_Type_Relation.Adddata_Type_RelationRow(_drRow)
 
         Return True
@@ -363,7 +363,7 @@ Public Class claAppProfil
         For Each _RowProfil In p_ds.crmp_profil.Rows
             ' Contrôle du profil
             If Not Controle_Valeur_Enregistrements_Profil(_RowProfil) Then
-                Me._ErrorMsg = aao.GetText(Asy.IdRes, "", "", New String() {_RowProfil.lib_profil}) & "" & _ErrorMsg
+                Me._ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {_RowProfil.lib_profil}) & "" & _ErrorMsg
                 Return False
             End If
 
@@ -371,7 +371,7 @@ Public Class claAppProfil
             _RowC = _RowProfil.Getcrmp_profil_champRows
             For Each _Row In _RowC
                 If Not Controle_Valeur_Enregistrements_Profil_Champ(_Row) Then
-                    Me._ErrorMsg = aao.GetText(Asy.IdRes, "", "", New String() {_RowProfil.lib_profil, _ErrorMsg})
+                    Me._ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {_RowProfil.lib_profil, _ErrorMsg})
                     Return False
                 End If
             Next
@@ -380,7 +380,7 @@ Public Class claAppProfil
             _RowLc = _RowProfil.Getcrmp_profil_regisRows
             For Each _RowLie In _RowLc
                 If Not Controle_Valeur_Enregistrements_Profil_Regis(_RowLie) Then
-                    Me._ErrorMsg = aao.GetText(Asy.IdRes, "", "", New String() {_RowProfil.lib_profil, _ErrorMsg})
+                    Me._ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {_RowProfil.lib_profil, _ErrorMsg})
                     Return False
                 End If
             Next
@@ -404,13 +404,13 @@ Public Class claAppProfil
             ' nom
             ' Obligatoire
             If p_Row.lib_profil.Trim.Length = 0 Then
-                _ErrorMsg = aao.GetText(Asy.IdRes, "", "")
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "", "")
                 Exit Do
             End If
             ' Doublon 
             If p_Row.RowState = DataRowState.Added Then
                 If _data.GetId_ByProfil(p_Row.lib_profil) Then
-                    _ErrorMsg = aao.GetText(Asy.IdRes, "29", "4", New String() {p_Row.lib_profil})
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, "29", "4", New String() {p_Row.lib_profil})
                     Exit Do
                 End If
             End If
@@ -432,21 +432,21 @@ Public Class claAppProfil
             ' id_table
             ' Obligatoire
             If p_Row.id_table = 0 Then
-                _ErrorMsg = aao.GetText(Asy.IdRes, "23", "18", New String() {p_Row.id_profil.ToString})
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "23", "18", New String() {p_Row.id_profil.ToString})
                 Exit Do
             End If
 
             ' id_profil_champ
             ' Obligatoire
             If p_Row.id_profil_champ = 0 Then
-                _ErrorMsg = aao.GetText(Asy.IdRes, "23", "19", New String() {p_Row.id_profil.ToString, p_Row.id_table.ToString})
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "23", "19", New String() {p_Row.id_profil.ToString, p_Row.id_table.ToString})
                 Exit Do
             End If
 
             ' ID HABILITATION
             If p_Row.habilitation < 0 Or p_Row.habilitation > 2 Then
                 ' HABILITATION INCONNU
-                _ErrorMsg = aao.GetText(Asy.IdRes, "", "", New String() {p_Row.id_profil.ToString, p_Row.id_table.ToString})
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {p_Row.id_profil.ToString, p_Row.id_table.ToString})
                 Exit Do
             End If
 
@@ -469,27 +469,27 @@ Public Class claAppProfil
             ' Obligatoire
             If p_Row.cle.Trim.Length > 0 Then
             Else
-                _ErrorMsg = aao.GetText(Asy.IdRes, "23", "2")
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "23", "2")
                 Exit Do
             End If
             ' valeur
             ' obligatoire
             If p_Row.valeur.Trim.Length > 0 Then
             Else
-                _ErrorMsg = aao.GetText(Asy.IdRes, "23", "22")
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "23", "22")
                 Exit Do
             End If
 
             If p_Row.valeur.Trim = "0" Or p_Row.valeur.Trim = "1" Then
             Else
-                _ErrorMsg = aao.GetText(Asy.IdRes, "23", "22", New String() {p_Row.cle})
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "23", "22", New String() {p_Row.cle})
                 Exit Do
             End If
 
             ' doublon 
             If p_Row.RowState = DataRowState.Added Then
                 If _data.GetId_ByRegistre(p_Row.cle, p_Row.id_profil) Then
-                    _ErrorMsg = aao.GetText(Asy.IdRes, "23", "21", New String() {p_Row.cle})
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, "23", "21", New String() {p_Row.cle})
                     Exit Do
                 End If
             End If

@@ -25,7 +25,7 @@ Public Class claAppProjet
         m_IdEnv = p_obag.UserInfo.Id_Env
         m_IdUser = p_obag.UserInfo.Id_User
 
-        m_oDataProjet = New claDataProjet(m_IdEnv, gDataBase)
+        m_oDataProjet = New claDataProjet(m_IdEnv, oDataBase)
         m_oAppModif = New claAppModif()
 
         m_oAppCache = New claAppCache(m_IdEnv, p_obag.UserInfo, False)
@@ -70,35 +70,35 @@ Public Class claAppProjet
 
         ClearErrorMsg()
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not CheckLibelle(row) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        row.id_projet = gDataBase.GetNextId(eSchemaTable.crmd_projet)
+        row.id_projet = oDataBase.GetNextId(eSchemaTable.crmd_projet)
 
         If row.id_projet = 0 Then
-            m_ErrorMsg = "Echec génération nouvel Id" & gDataBase.ErrorMsg
-            gDataBase.Rollback()
+            m_ErrorMsg = "Echec génération nouvel Id" & oDataBase.ErrorMsg
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not m_oAppModif.Trace_Add(eSchemaTable.crmd_projet, row.id_projet) Then
             m_ErrorMsg = m_oAppModif.ErrorMsg
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not m_oDataProjet.Update_Detail_projet(ds) Then 'SQL Server ou Oracle KO 
             m_ErrorMsg = m_oDataProjet.ErrorMsg
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not gDataBase.Commit() Then
-            m_ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            m_ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -111,26 +111,26 @@ Public Class claAppProjet
 
         ClearErrorMsg()
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not CheckLibelle(row) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not m_oAppModif.Extract_Changes(ds, eSchemaTable.crmd_projet, row.id_projet, "", "") Then
             m_ErrorMsg = m_oAppModif.ErrorMsg
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not m_oDataProjet.Update_Detail_projet(ds) Then 'SQL Server ou Oracle KO 
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not gDataBase.Commit() Then
-            m_ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            m_ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -141,26 +141,26 @@ Public Class claAppProjet
     Public Function Remove_Projet(p_id_projet As Integer) As Boolean
         ClearErrorMsg()
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not CheckRemoveProjet(p_id_projet) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not m_oAppModif.Trace_Logical_Remove(eSchemaTable.crmd_projet, p_id_projet) Then
             m_ErrorMsg = m_oAppModif.ErrorMsg
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not m_oDataProjet.Remove_Projet(p_id_projet) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not gDataBase.Commit() Then
-            m_ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            m_ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -171,26 +171,26 @@ Public Class claAppProjet
     Public Function UnRemove_Projet(p_id_projet As Integer) As Boolean
         ClearErrorMsg()
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not CheckUnRemoveProjet(p_id_projet) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not m_oAppModif.Trace_Logical_UnRemove(eSchemaTable.crmd_projet, p_id_projet) Then
             m_ErrorMsg = m_oAppModif.ErrorMsg
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not m_oDataProjet.UnRemove_Projet(p_id_projet) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not gDataBase.Commit() Then
-            m_ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            m_ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -218,7 +218,7 @@ Public Class claAppProjet
         Dim nb As Integer
 
         If m_oDataOpport Is Nothing Then
-            m_oDataOpport = New claDataOpport(m_IdEnv, m_oBag.UserInfo, gDataBase)
+            m_oDataOpport = New claDataOpport(m_IdEnv, m_oBag.UserInfo, oDataBase)
         End If
 
         If Not m_oDataOpport.Count_ByIdProjet(p_id_projet) Then
@@ -228,12 +228,12 @@ Public Class claAppProjet
         nb = m_oDataOpport.Result_Count
 
         If nb = 1 Then
-            m_ErrorMsg = gResource.GetText(Asy.IdRes, "Impossible de supprimer un(e) Projet", "opportunité liée(s) à ce(tte) Projet", New String() {})
+            m_ErrorMsg = Loc.GetText(Asy.IdRes, "Impossible de supprimer un(e) Projet", "opportunité liée(s) à ce(tte) Projet", New String() {})
             Return False
         End If
 
         If nb > 1 Then
-            m_ErrorMsg = gResource.GetText(Asy.IdRes, "Impossible de supprimer un(e) Projet", "opportunités liée(s) à ce(tte) Projet", New String() {nb.ToString()})
+            m_ErrorMsg = Loc.GetText(Asy.IdRes, "Impossible de supprimer un(e) Projet", "opportunités liée(s) à ce(tte) Projet", New String() {nb.ToString()})
             Return False
         End If
 
@@ -246,7 +246,7 @@ Public Class claAppProjet
         If p_row.lib_projet.Trim().Length = 0 Then
             Do
                 param_i += 1
-                p_row.lib_projet = gResource.GetText(Asy.IdRes, "Projet créé", "", New String() {}) & " le " & param_i.ToString()
+                p_row.lib_projet = Loc.GetText(Asy.IdRes, "Projet créé", "", New String() {}) & " le " & param_i.ToString()
 
                 If Not m_oDataProjet.GetId_ByLibProjet(p_row.lib_projet) Then
                     Return False

@@ -29,11 +29,11 @@ Partial Public Class claAppRdv
         MyBase.New(p_Bag)
 
         fo_oBaseCliente = p_oBaseCliente
-        fo_DataAccess_Rdv = New ReflexClient.DataLayer.claDataRdv(CByte(_Id_env), _oBag.UserInfo, oApplicationDB)
-        fo_DataAccess_Agenda = New ReflexClient.DataLayer.claDataAgenda(CByte(_Id_env), _oBag.UserInfo, oApplicationDB, eSchemaTable.crmd_rdv)
-        fo_DataAccess_Generique = New ReflexClient.DataLayer.claDataGenerique(_Id_env, oApplicationDB)
-        fo_DataAccess_Societe = New ReflexClient.DataLayer.claDataSociete(CByte(_Id_env), _oBag.UserInfo, oApplicationDB)
-        fo_DataAccess_Opport = New ReflexClient.DataLayer.claDataOpport(CByte(_Id_env), _oBag.UserInfo, oApplicationDB)
+        fo_DataAccess_Rdv = New ReflexClient.DataLayer.claDataRdv(CByte(_Id_env), _oBag.UserInfo, oDataBase)
+        fo_DataAccess_Agenda = New ReflexClient.DataLayer.claDataAgenda(CByte(_Id_env), _oBag.UserInfo, oDataBase, eSchemaTable.crmd_rdv)
+        fo_DataAccess_Generique = New ReflexClient.DataLayer.claDataGenerique(_Id_env, oDataBase)
+        fo_DataAccess_Societe = New ReflexClient.DataLayer.claDataSociete(CByte(_Id_env), _oBag.UserInfo, oDataBase)
+        fo_DataAccess_Opport = New ReflexClient.DataLayer.claDataOpport(CByte(_Id_env), _oBag.UserInfo, oDataBase)
         fo_AppModif = New claAppModif()
         fo_AppPJ = New claAppPJ(_oBag, eSchemaTable.crmd_rdv)
 
@@ -219,7 +219,7 @@ Exit_Function:
 
             If fo_DataAccess_Rdv.Result_Id > 0 Then
 
-                Me._ErrorMsg = oTextes.GetText(Asy.IdRes, "", "")
+                Me._ErrorMsg = Loc.GetText(Asy.IdRes, "", "")
 
                 lb_Success = False
 
@@ -270,11 +270,11 @@ Exit_Function:
             GoTo Exit_Function
         End If
 
-        oApplicationDB.BeginTransaction()
-        lo_DatarowRdv.id_rdv = CInt(oApplicationDB.GetNextId(eSchemaTable.crmd_rdv))
+        oDataBase.BeginTransaction()
+        lo_DatarowRdv.id_rdv = CInt(oDataBase.GetNextId(eSchemaTable.crmd_rdv))
 
         If lo_DatarowRdv.id_rdv = 0 Then
-            Me._ErrorMsg = ("Récupération Id Table Contact : " & oApplicationDB.ErrorMsg)
+            Me._ErrorMsg = ("Récupération Id Table Contact : " & oDataBase.ErrorMsg)
             lb_Success = False
             GoTo RollBack
         End If
@@ -286,13 +286,13 @@ Exit_Function:
         End If
 
         If Not Me.f_MaJ_Id_Participants(lo_DatarowRdv, ds) Then
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
             lb_Success = False
             GoTo Exit_Function
         End If
 
         If Not Me.f_Tracer_Creation_Participants(lo_DatarowRdv, ds) Then
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
             lb_Success = False
             GoTo Exit_Function
         End If
@@ -301,14 +301,14 @@ Exit_Function:
 
             Me._ErrorMsg = Me.fo_DataAccess_Rdv.ErrorMsg
 
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
             lb_Success = False
             GoTo Exit_Function
 
         End If
 
-        If Not oApplicationDB.Commit Then
-            Me._ErrorMsg = oApplicationDB.ErrorMsg
+        If Not oDataBase.Commit Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             lb_Success = False
         Else
             lb_Success = True
@@ -318,7 +318,7 @@ Exit_Function:
 
 RollBack:
 
-        oApplicationDB.Rollback()
+        oDataBase.Rollback()
 
 Exit_Function:
 
@@ -356,22 +356,22 @@ Exit_Function:
             GoTo Exit_Function
         End If
 
-        oApplicationDB.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Me.f_MaJ_Id_Participants(lo_DatarowRdv, ds) Then
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
             lb_Success = False
             GoTo Exit_Function
         End If
 
         If Not Me.f_Tracer_Creation_Participants(lo_DatarowRdv, ds) Then
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
             lb_Success = False
             GoTo Exit_Function
         End If
 
         If Not Me.f_MaJ_Rdv_et_Participants(lo_DatarowRdv, ds) Then
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
             lb_Success = False
             GoTo Exit_Function
         End If
@@ -380,8 +380,8 @@ Exit_Function:
             fo_DataAccess_Agenda.Colonnes_Sync_Initialiser(lo_DatarowRdv.id_rdv)
         End If
 
-        If Not oApplicationDB.Commit Then
-            Me._ErrorMsg = oApplicationDB.ErrorMsg
+        If Not oDataBase.Commit Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             lb_Success = False
         Else
             lb_Success = True
@@ -431,18 +431,18 @@ Exit_Function:
             GoTo Exit_Function
         End If
 
-        oApplicationDB.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Me.f_MaJ_Rdv_et_Participants(lo_rdv_row, lo_ds_Rdv) Then
 
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
 
             lb_Success = False
             GoTo Exit_Function
         End If
 
-        If Not oApplicationDB.Commit Then
-            Me._ErrorMsg = oApplicationDB.ErrorMsg
+        If Not oDataBase.Commit Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             lb_Success = False
         Else
             lb_Success = True
@@ -485,18 +485,18 @@ Exit_Function:
             GoTo Exit_Function
         End If
 
-        oApplicationDB.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Me.f_MaJ_Rdv_et_Participants(lo_datarow_rdv, lo_ds_crmd_rdv) Then
 
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
 
             lb_Success = False
             GoTo Exit_Function
         End If
 
-        If Not oApplicationDB.Commit Then
-            Me._ErrorMsg = oApplicationDB.ErrorMsg
+        If Not oDataBase.Commit Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             lb_Success = False
         Else
             lb_Success = True
@@ -533,16 +533,16 @@ Exit_Function:
 
         Me.f_Set_tracabilite_datarow_UPDATE(lo_datarow_rdv)
 
-        oApplicationDB.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Me.f_MaJ_Rdv_et_Participants(lo_datarow_rdv, lo_ds_Rdv) Then
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
             lb_Success = False
             GoTo Exit_Function
         End If
 
-        If Not oApplicationDB.Commit Then
-            Me._ErrorMsg = oApplicationDB.ErrorMsg
+        If Not oDataBase.Commit Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             lb_Success = False
         Else
             lb_Success = True
@@ -580,13 +580,13 @@ Exit_Function:
 
         lo_datarow_rdv_particip.reponse = CByte(p_Reponse)
 
-        oApplicationDB.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         lb_Result_OK = Me.fo_AppModif.Extract_Changes(lo_ds_rdv, eSchemaTable.crmd_rdv_particip, p_id_rdv_particip, lo_ds_rdv.crmd_rdv_particip.TableName, "")
 
         If Not lb_Result_OK Then
             Me._ErrorMsg = Me.fo_AppModif.ErrorMsg
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
             lb_Success = False
             GoTo Exit_Function
 
@@ -594,7 +594,7 @@ Exit_Function:
 
         If Not Me.fo_DataAccess_Rdv.Update_Detail_rdv_particip(lo_ds_rdv) Then
             Me._ErrorMsg = Me.fo_DataAccess_Rdv.ErrorMsg
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
             lb_Success = False
             GoTo Exit_Function
 
@@ -602,10 +602,10 @@ Exit_Function:
 
         Me.Update_Date_consultation(lo_datarow_rdv_particip.id_rdv)
 
-        If Not oApplicationDB.Commit Then
+        If Not oDataBase.Commit Then
 
-            Me._ErrorMsg = oApplicationDB.ErrorMsg
-            oApplicationDB.Rollback()
+            Me._ErrorMsg = oDataBase.ErrorMsg
+            oDataBase.Rollback()
 
             lb_Success = False
             GoTo Exit_Function
@@ -643,7 +643,7 @@ Exit_Function:
         End If
 
         If lo_Row_Rdv.annule Then
-            Me._ErrorMsg = oTextes.GetText(Asy.IdRes, "L'élément semble déja supprimé", "")
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "L'élément semble déja supprimé", "")
             lb_Success = False
             GoTo Exit_Function
         End If
@@ -688,7 +688,7 @@ Exit_Function:
         End If
 
         If lo_Row_Rdv.annule Then
-            Me._ErrorMsg = oTextes.GetText(Asy.IdRes, "L'élément semble déja supprimé", "")
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "L'élément semble déja supprimé", "")
             lb_Success = False
             GoTo Exit_Function
         End If
@@ -714,18 +714,18 @@ Exit_Function:
 
         Me.f_Set_tracabilite_datarow_UPDATE(lo_Row_Rdv)
 
-        oApplicationDB.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Me.f_MaJ_Rdv_et_Participants(lo_Row_Rdv, lo_ds_Rdv) Then
 
-            oApplicationDB.Rollback()
+            oDataBase.Rollback()
 
             lb_Success = False
             GoTo Exit_Function
         End If
 
-        If Not oApplicationDB.Commit Then
-            Me._ErrorMsg = oApplicationDB.ErrorMsg
+        If Not oDataBase.Commit Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             lb_Success = False
         Else
             lb_Success = True
@@ -759,15 +759,15 @@ Exit_Function:
                 If lo_Row_participant.RowState = DataRowState.Added Then
 
                     If li_Id_participant = 0 Then
-                        li_Id_participant = CInt(oApplicationDB.GetNextId(eSchemaTable.crmd_rdv_particip))
+                        li_Id_participant = CInt(oDataBase.GetNextId(eSchemaTable.crmd_rdv_particip))
                     Else
-                        li_Id_participant = CInt(oApplicationDB.GetNextIdFollowing(eSchemaTable.crmd_rdv_particip, CLng(li_Id_participant)))
+                        li_Id_participant = CInt(oDataBase.GetNextIdFollowing(eSchemaTable.crmd_rdv_particip, CLng(li_Id_participant)))
                     End If
 
                     lo_Row_participant.id_rdv_particip = li_Id_participant
 
                     If lo_Row_participant.id_rdv_particip = 0 Then
-                        Me._ErrorMsg = ("Récupération Id Table Contact : " & oApplicationDB.ErrorMsg)
+                        Me._ErrorMsg = ("Récupération Id Table Contact : " & oDataBase.ErrorMsg)
                         lb_Result_Success = False
                         GoTo Exit_Function
                     End If
@@ -905,19 +905,19 @@ Exit_Function:
 
             If .date_debut.Year < 2000 Then
 
-                Me._ErrorMsg = oTextes.GetText(Asy.IdRes, "Date de début du Rendez-vous Invalide", "")
+                Me._ErrorMsg = Loc.GetText(Asy.IdRes, "Date de début du Rendez-vous Invalide", "")
 
                 lb_Result_Success = False
 
             ElseIf .date_fin.Year > Today.Year + 9 Then
 
-                Me._ErrorMsg = oTextes.GetText(Asy.IdRes, "L'année de la date de début du Rendez-vous est trop spacée", "")
+                Me._ErrorMsg = Loc.GetText(Asy.IdRes, "L'année de la date de début du Rendez-vous est trop spacée", "")
 
                 lb_Result_Success = False
 
             ElseIf System.DateTime.Compare(.date_fin, .date_debut) < 0 Then
 
-                Me._ErrorMsg = oTextes.GetText(Asy.IdRes, "La date de fin du Rendez-vous semble être antérieure à la date de début", "")
+                Me._ErrorMsg = Loc.GetText(Asy.IdRes, "La date de fin du Rendez-vous semble être antérieure à la date de début", "")
 
                 lb_Result_Success = False
 
@@ -951,7 +951,7 @@ Exit_Function:
 
         If p_row_rdv.titre.Trim.Length = 0 Then
 
-            Me._ErrorMsg = oTextes.GetText(Asy.IdRes, "Saisir le titre", "")
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "Saisir le titre", "")
 
             lb_Success = False
 
@@ -1072,13 +1072,13 @@ Exit_Function:
 
         Else
             If p_Datarow_Rdv.invitation Then
-                Me._ErrorMsg = oTextes.GetText(Asy.IdRes, "L'élément provient de l'Agenda externe.\rPour le supprimer veuillez locallement le supprimer et synchroniser", "")
+                Me._ErrorMsg = Loc.GetText(Asy.IdRes, "L'élément provient de l'Agenda externe.\rPour le supprimer veuillez locallement le supprimer et synchroniser", "")
                 lb_Result_Success = False
                 GoTo Exit_Function
             End If
 
             If p_Datarow_Rdv.occurrence Then
-                Me._ErrorMsg = oTextes.GetText(Asy.IdRes, "", "")
+                Me._ErrorMsg = Loc.GetText(Asy.IdRes, "", "")
                 lb_Result_Success = False
                 GoTo Exit_Function
             End If
@@ -1091,14 +1091,14 @@ Exit_Function:
         End If
 
         If Not _oBag.UserInfo.Modification_CRM_Autorisee Then
-            Me._ErrorMsg = oTextes.GetText(Asy.IdRes, "", "")
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "", "")
             lb_Result_Success = False
             GoTo Exit_Function
         End If
 
         If p_Datarow_Rdv.id_user_agenda <> _oBag.UserInfo.Id_User Then
 
-            Me._ErrorMsg = oTextes.GetText(Asy.IdRes, "Saisie RDV invalide pour d'autres users", "", fo_oBaseCliente.Cache.Get_Nom_User(p_Datarow_Rdv.id_user_agenda))
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "Saisie RDV invalide pour d'autres users", "", fo_oBaseCliente.Cache.Get_Nom_User(p_Datarow_Rdv.id_user_agenda))
 
             lb_Result_Success = False
             GoTo Exit_Function

@@ -43,13 +43,13 @@ Public Class claAppSociete
         _AppMeta = New claAppMeta(_oBag, eSchemaTable.crmd_societe)
         _AppMetaConfig = New claAppMetaConfig(_oBag, _Id_env, eSchemaTable.crmd_societe)
 
-        _DataSociete = New claDataSociete(CByte(_Id_env), _oBag.UserInfo, g_oDataBase)
+        _DataSociete = New claDataSociete(CByte(_Id_env), _oBag.UserInfo, oDataBase)
         _DataSociete.Date_Recent = _oBag.UserGlobalSettings.Date_Recent
         _DataSociete.Date_Nouveau = _oBag.UserGlobalSettings.Date_Nouveau
 
-        _DataContact = New claDataContact(CByte(_Id_env), _oBag.UserInfo, g_oDataBase)
+        _DataContact = New claDataContact(CByte(_Id_env), _oBag.UserInfo, oDataBase)
 
-        _Data_Generique = New claDataGenerique(_Id_env, g_oDataBase)
+        _Data_Generique = New claDataGenerique(_Id_env, oDataBase)
         _DataEtablis = Nothing
         _DataFiliale = Nothing
         _DataOpport = Nothing
@@ -396,32 +396,32 @@ Public Class claAppSociete
 
         Call f_Set_tracabilite_datarow_ADD(DataRow)
 
-        g_oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
         'gestion du Soundex pour la société
 
         If Set_Soundex_Societe(DataRow) = False Then
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Is_Libelle_Societe_Disponible(DataRow) = False Then
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         ' Attribution de l'identifiant de la nouvelle société
-        DataRow.id_societe = CInt(g_oDataBase.GetNextId(eSchemaTable.crmd_societe))
+        DataRow.id_societe = CInt(oDataBase.GetNextId(eSchemaTable.crmd_societe))
 
         If DataRow.id_societe = Nothing Then
-            _ErrorMsg = CrmSvrResString.MSG_DATA_ADD_RAISON & g_oDataBase.ErrorMsg
-            g_oDataBase.Rollback()
+            _ErrorMsg = CrmSvrResString.MSG_DATA_ADD_RAISON & oDataBase.ErrorMsg
+            oDataBase.Rollback()
             Return False
         End If
 
 
         If _AppModif.Trace_Add(eSchemaTable.crmd_societe, DataRow.id_societe) = False Then
             _ErrorMsg = _AppModif.ErrorMsg
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -430,19 +430,19 @@ Public Class claAppSociete
         ' Ajout du dataRowelement d'ordre 1
         If _DataSociete.Update_Detail_Societe(ds) = False Then
             _ErrorMsg = _DataSociete.ErrorMsg
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         ' Ajout des blocs meta
         If _AppMeta.Update_Blocs_Meta_data(dsMeta, DataRow.id_societe) = False Then
             _ErrorMsg = _AppMeta.ErrorMsg
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If g_oDataBase.Commit() = False Then
-            _ErrorMsg = g_oDataBase.ErrorMsg
+        If oDataBase.Commit() = False Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
 
         Else
@@ -465,31 +465,31 @@ Public Class claAppSociete
 
         Call f_Set_tracabilite_datarow_UPDATE(DataRow)
 
-        g_oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Set_Soundex_Societe(DataRow) = False Then
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         ' Mise à jour du dataRowelement d'ordre 1
         If Update_Detail_Societe_Trace(ds, DataRow.id_societe) = False Then
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         ' Mise à jour des blocs meta
         If _AppMeta.Update_Blocs_Meta_data(dsMeta, DataRow.id_societe) = False Then
             _ErrorMsg = _AppMeta.ErrorMsg
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If g_oDataBase.Commit Then
+        If oDataBase.Commit Then
             Return True
 
         Else
-            _ErrorMsg = g_oDataBase.ErrorMsg
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -513,7 +513,7 @@ Public Class claAppSociete
         DataRow = ds.crmd_societe.Rows(0)
 
         If DataRow.annule Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, CrmSvrResString.MSG_DATA_ALREADY_CANCELLED, "Cette société est déjà annulée.", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, CrmSvrResString.MSG_DATA_ALREADY_CANCELLED, "Cette société est déjà annulée.", New String() {})
             Return False
         End If
 
@@ -523,35 +523,35 @@ Public Class claAppSociete
 
         Call f_Set_tracabilite_datarow_UPDATE(DataRow)
 
-        g_oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If _Verifier_Dependances(p_id_Societe) = False Then
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Update_Detail_Societe_Trace(ds, p_id_Societe) = False Then
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If _AppMeta.Remove_Meta_data_ByCle(p_id_Societe) = False Then
             _ErrorMsg = _AppMeta.ErrorMsg
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         ' On annule aussi toutes les filiales rattachées à cette société
         If _Delete_Filiales(p_id_Societe) = False Then
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If g_oDataBase.Commit Then
+        If oDataBase.Commit Then
             Return True
 
         Else
-            _ErrorMsg = g_oDataBase.ErrorMsg
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -575,7 +575,7 @@ Public Class claAppSociete
         DataRow = ds.crmd_societe.Rows(0)
 
         If DataRow.annule = False Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, CrmSvrResString.MSG_DATA_NOT_ALREADY_CANCELLED, "Cette société n'est pas annulée.", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, CrmSvrResString.MSG_DATA_NOT_ALREADY_CANCELLED, "Cette société n'est pas annulée.", New String() {})
             Return False
         End If
 
@@ -584,25 +584,25 @@ Public Class claAppSociete
 
         Call f_Set_tracabilite_datarow_UPDATE(DataRow)
 
-        g_oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         ' Mise à jour du dataRowelement d'ordre 1
         If Update_Detail_Societe_Trace(ds, p_id_Societe) = False Then
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If _AppMeta.UnRemove_Meta_data_ByCle(p_id_Societe) = False Then
             _ErrorMsg = _AppMeta.ErrorMsg
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If g_oDataBase.Commit Then
+        If oDataBase.Commit Then
             Return True
 
         Else
-            _ErrorMsg = g_oDataBase.ErrorMsg
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -721,18 +721,18 @@ Public Class claAppSociete
         ' Tracabilité
         Call f_Set_tracabilite_datarow_UPDATE(DataRowLu)
 
-        g_oDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Update_Detail_Societe_Trace(ds, p_Id_Societe) = False Then
             _ErrorMsg = _DataSociete.ErrorMsg
-            g_oDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
 
-        ElseIf g_oDataBase.Commit Then
+        ElseIf oDataBase.Commit Then
             Return True
 
         Else
-            _ErrorMsg = g_oDataBase.ErrorMsg
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -779,7 +779,7 @@ Public Class claAppSociete
         If DataRow.lib_societe.Trim().Length = 0 Then
             Do While l_Existing_Id_Societe > 0
                 i += 1
-                DataRow.lib_societe = g_oTraduction.GetText(Asy.IdRes, CrmSvrResString.MSG_DATA_OPPORT_ADD_LIB_COPIE, "Société", New String() {}) & Suffixe & i.ToString
+                DataRow.lib_societe = Loc.GetText(Asy.IdRes, CrmSvrResString.MSG_DATA_OPPORT_ADD_LIB_COPIE, "Société", New String() {}) & Suffixe & i.ToString
 
                 If _DataSociete.GetId_ByLibelle(DataRow.lib_societe) = False Then
                     _ErrorMsg = _DataSociete.ErrorMsg
@@ -811,7 +811,7 @@ Public Class claAppSociete
             Return True
         End If
 
-        _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_LIBELLE_EXISTE", "La société {0} existe déjà.", New String() {DataRow.lib_societe})
+        _ErrorMsg = Loc.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_LIBELLE_EXISTE", "La société {0} existe déjà.", New String() {DataRow.lib_societe})
         Return False
 
     End Function
@@ -841,7 +841,7 @@ Public Class claAppSociete
         Dim l_DataFiliale = _DataFiliale
 
         If l_DataFiliale Is Nothing Then
-            _DataFiliale = New claDataFiliale(CByte(_Id_env), _oBag.UserInfo, g_oDataBase)
+            _DataFiliale = New claDataFiliale(CByte(_Id_env), _oBag.UserInfo, oDataBase)
 
         End If
 
@@ -851,13 +851,13 @@ Public Class claAppSociete
 
             If _AppModif.Trace_Logical_Remove(eSchemaTable.crmd_filiale, dataRowLu.id_filiale) = False Then
                 _ErrorMsg = _AppModif.ErrorMsg
-                g_oDataBase.Rollback()
+                oDataBase.Rollback()
                 Return False
             End If
 
             If _DataFiliale.Remove_Filiale(dataRowLu.id_filiale) = False Then
                 _ErrorMsg = _DataFiliale.ErrorMsg
-                g_oDataBase.Rollback()
+                oDataBase.Rollback()
                 Return False
             End If
 
@@ -880,18 +880,18 @@ Public Class claAppSociete
         l_Count = _DataContact.Result_Count
 
         If l_Count = 1 Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_CONTACT", "Un contact est rattaché à cette société.", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_CONTACT", "Un contact est rattaché à cette société.", New String() {})
             Return False
         End If
 
         If l_Count > 0 Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_CONTACTS", "{0} contacts sont rattachés à cette société.", New String() {l_Count.ToString})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_CONTACTS", "{0} contacts sont rattachés à cette société.", New String() {l_Count.ToString})
             Return False
         End If
 
         ' Etablissements
         If _DataEtablis Is Nothing Then
-            _DataEtablis = New claDataEtablis(CByte(_Id_env), _oBag.UserInfo, g_oDataBase)
+            _DataEtablis = New claDataEtablis(CByte(_Id_env), _oBag.UserInfo, oDataBase)
         End If
 
         If _DataEtablis.Count_ByIdSociete(p_id_Societe) = False Then
@@ -902,18 +902,18 @@ Public Class claAppSociete
         l_Count = _DataEtablis.Result_Count
 
         If l_Count = 1 Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_ETABLIS", "Un établissement est rattaché à cette société.", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_ETABLIS", "Un établissement est rattaché à cette société.", New String() {})
             Return False
         End If
 
         If l_Count > 1 Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_ETABLISS", "{0} établissements sont rattachés à cette société.", New String() {l_Count.ToString})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_ETABLISS", "{0} établissements sont rattachés à cette société.", New String() {l_Count.ToString})
             Return False
         End If
 
         ' Opportunités
         If _DataOpport Is Nothing Then
-            _DataOpport = New claDataOpport(CByte(_Id_env), _oBag.UserInfo, g_oDataBase)
+            _DataOpport = New claDataOpport(CByte(_Id_env), _oBag.UserInfo, oDataBase)
         End If
 
         If _DataOpport.Count_ByIdSociete(p_id_Societe) = False Then
@@ -924,18 +924,18 @@ Public Class claAppSociete
         l_Count = _DataOpport.Result_Count
 
         If l_Count = 1 Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORT", "Une opportunité est rattachée à cette société.", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORT", "Une opportunité est rattachée à cette société.", New String() {})
             Return False
         End If
 
         If l_Count > 1 Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORTS", "{0} opportunités sont rattachées à cette société.", New String() {l_Count.ToString})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORTS", "{0} opportunités sont rattachées à cette société.", New String() {l_Count.ToString})
             Return False
         End If
 
         ' Opportunités où la société est concurrente
         If _DataOpportConc Is Nothing Then
-            _DataOpportConc = New claDataOpportConc(CByte(_Id_env), g_oDataBase)
+            _DataOpportConc = New claDataOpportConc(CByte(_Id_env), oDataBase)
         End If
 
         If _DataOpportConc.Count_BySociete(p_id_Societe) = False Then
@@ -946,18 +946,18 @@ Public Class claAppSociete
         l_Count = _DataOpportConc.Result_Count
 
         If l_Count = 1 Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORT_CONC", "Cette société est concurrente sur une opportunité.", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORT_CONC", "Cette société est concurrente sur une opportunité.", New String() {})
             Return False
         End If
 
         If l_Count > 1 Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORTS_CONC", "Cette société est concurrente sur {0} opportunités.", New String() {l_Count.ToString})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORTS_CONC", "Cette société est concurrente sur {0} opportunités.", New String() {l_Count.ToString})
             Return False
         End If
 
         ' Opportunités où la société est partenaire
         If _DataOpportPart Is Nothing Then
-            _DataOpportPart = New claDataOpportPart(CByte(_Id_env), g_oDataBase)
+            _DataOpportPart = New claDataOpportPart(CByte(_Id_env), oDataBase)
         End If
 
         If Not _DataOpportPart.Count_BySociete(p_id_Societe) Then
@@ -968,12 +968,12 @@ Public Class claAppSociete
         l_Count = _DataOpportPart.Result_Count
 
         If l_Count = 1 Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORT_PART", "Cette société est partenaire sur une opportunité.", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORT_PART", "Cette société est partenaire sur une opportunité.", New String() {})
             Return False
         End If
 
         If l_Count > 1 Then
-            _ErrorMsg = g_oTraduction.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORTS_PART", "Cette société est partenaire sur {0} opportunités.", New String() {l_Count.ToString})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "MSG_DATA_SOCIETE_REMOVE_OPPORTS_PART", "Cette société est partenaire sur {0} opportunités.", New String() {l_Count.ToString})
             Return False
         End If
 

@@ -178,30 +178,30 @@ Public Class claAppSourceCube
     Protected Sub fa_Ajouter_Colonne(p_ColumnNumber As Integer, p_ColumnName As String)
         If String.IsNullOrWhiteSpace(p_ColumnName) Then
 
-            Dim l_err As String = PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_146", "Le nom de colonne au numéro {0} est vide.", p_ColumnNumber.ToString())
+            Dim l_err As String = Loc.GetText(Asy.IdRes, "Err_146", "Le nom de colonne au numéro {0} est vide.", p_ColumnNumber.ToString())
             f_Generer_Exception(l_err)
 
         End If
 
         If Not _dt_Source.Columns.Contains(p_ColumnName) Then
-            f_Generer_Exception(PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_143", "La colonne '{0}' n'existe pas dans la table.", p_ColumnName))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "Err_143", "La colonne '{0}' n'existe pas dans la table.", p_ColumnName))
         End If
 
         If p_ColumnName = gc_Col_Id_Bag OrElse p_ColumnName = gc_Col_ID_Utilisateur OrElse p_ColumnName = "" Then
-            f_Generer_Exception(PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_144", "La colonne '{0}' constitue une clé reservée, elle ne peut etre utilisée par l'utilisateur.", p_ColumnName))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "Err_144", "La colonne '{0}' constitue une clé reservée, elle ne peut etre utilisée par l'utilisateur.", p_ColumnName))
         End If
 
         If p_ColumnName.StartsWith(gc_Begin_Column_Standard_Cube) OrElse p_ColumnName.StartsWith(gc_Begin_Column_MultiClient_Cube) Then
-            f_Generer_Exception(PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_144", "La colonne '{0}' constitue une clé reservée, elle ne peut etre utilisée par l'utilisateur.", p_ColumnName))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "Err_144", "La colonne '{0}' constitue une clé reservée, elle ne peut etre utilisée par l'utilisateur.", p_ColumnName))
         End If
 
         If _dic_columns.ContainsValue(p_ColumnName) Then
-            f_Generer_Exception(PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_145", "Le lancement de l'import de la table a échoué: 2 ou plusieurs colonnes du fichier source porte le meme nom que la clé {0}.", p_ColumnName))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "Err_145", "Le lancement de l'import de la table a échoué: 2 ou plusieurs colonnes du fichier source porte le meme nom que la clé {0}.", p_ColumnName))
         End If
 
         _dic_columns.Add(p_ColumnNumber, p_ColumnName)
 
-        _AppBaseFichier.Ecrire_Info_Journal_Parse(PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Info_147", "Le nom de la colonne '{0}' a été validé.", p_ColumnName), 2)
+        _AppBaseFichier.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, "Info_147", "Le nom de la colonne '{0}' a été validé.", p_ColumnName), 2)
 
     End Sub
 
@@ -217,7 +217,7 @@ Public Class claAppSourceCube
                     'ok
                 Else
                     'ko
-                    Dim l_err As String = PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_139", "N'arrive pas à trouver la colonne '{0}' dans le fichier source.", col.ColumnName)
+                    Dim l_err As String = Loc.GetText(Asy.IdRes, "Err_139", "N'arrive pas à trouver la colonne '{0}' dans le fichier source.", col.ColumnName)
                     f_Generer_Exception(l_err)
                 End If
             End If
@@ -227,7 +227,7 @@ Public Class claAppSourceCube
             'ok
         Else
             'ko
-            Dim l_err As String = PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_139", "N'arrive pas à trouver la colonne '{0}' dans le fichier source.", gc_Col_Id_Bag)
+            Dim l_err As String = Loc.GetText(Asy.IdRes, "Err_139", "N'arrive pas à trouver la colonne '{0}' dans le fichier source.", gc_Col_Id_Bag)
             f_Generer_Exception(l_err)
         End If
 
@@ -241,14 +241,14 @@ Public Class claAppSourceCube
                     'ok   
 
                 ElseIf _dt_Source.Columns.Contains(rowInfo.Def_Measure_FieldName) Then
-                    Dim l_err As String = PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_139", "N'arrive pas à trouver la colonne '{0}' dans le fichier source.", rowInfo.Def_Measure_FieldName)
+                    Dim l_err As String = Loc.GetText(Asy.IdRes, "Err_139", "N'arrive pas à trouver la colonne '{0}' dans le fichier source.", rowInfo.Def_Measure_FieldName)
                     f_Generer_Exception(l_err)
                 End If
 
                 If _dic_columns.ContainsValue(rowInfo.Def_Time_FieldName) Then
                     'ok   
                 Else
-                    Dim l_err As String = PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_139", "N'arrive pas à trouver la colonne '{0}' dans le fichier source.", rowInfo.Def_Time_FieldName)
+                    Dim l_err As String = Loc.GetText(Asy.IdRes, "Err_139", "N'arrive pas à trouver la colonne '{0}' dans le fichier source.", rowInfo.Def_Time_FieldName)
                     f_Generer_Exception(l_err)
                 End If
 
@@ -288,7 +288,7 @@ Public Class claAppSourceCube
             iList.Add(p_row(colKey))
 
             If String.IsNullOrEmpty(p_row(colKey)) Then
-                Dim l_err As String = PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_141", "La clé {0} est vide.", colKey.ColumnName)
+                Dim l_err As String = Loc.GetText(Asy.IdRes, "Err_141", "La clé {0} est vide.", colKey.ColumnName)
                 f_Generer_Exception(l_err)
             End If
         Next
@@ -297,7 +297,7 @@ Public Class claAppSourceCube
 
         Else
             If p_exception_si_doublon Then
-                f_Generer_Exception(PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_142", "L'enregistrement positionné sur la ligne {0} du fichier source est en doublon."))
+                f_Generer_Exception(Loc.GetText(Asy.IdRes, "Err_142", "L'enregistrement positionné sur la ligne {0} du fichier source est en doublon."))
             Else
                 Exit Sub
             End If
@@ -313,7 +313,7 @@ Public Class claAppSourceCube
 
 
     Protected Sub f_Generer_Exception(p_Msg As String)
-        Dim l_msgErr As String = PointeurGlobal.VirFrm.GetText(Asy.IdRes, "Err_151", "Erreur") & " : "
+        Dim l_msgErr As String = Loc.GetText(Asy.IdRes, "Err_151", "Erreur") & " : "
         l_msgErr = l_msgErr & "Fichier: " & _NomFichier & ". "
         l_msgErr = l_msgErr & "ETAPE: " & _Job_Phase
         If Not String.IsNullOrWhiteSpace(_Job_Adresse) Then

@@ -51,11 +51,11 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         fa_Charger_Schema_Table(nomTable)
 
         If _oSchemaTable Is Nothing Then
-            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "La table cible n'a pas été trouvée", "Vérifier la technologie utilisée, le plus souvent 1 fichier pour 1 table, vérifier également le type de filière et le nom du fichier"))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "La table cible n'a pas été trouvée", "Vérifier la technologie utilisée, le plus souvent 1 fichier pour 1 table, vérifier également le type de filière et le nom du fichier"))
         End If
 
         'Charger le fichier de données
-        Ecrire_Phase(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Chargement du fichier pour la table", "") & " : " & _oSchemaTable.Nom_Table, 1)
+        Ecrire_Phase(Loc.GetText(Asy.IdRes, "Chargement du fichier pour la table", "") & " : " & _oSchemaTable.Nom_Table, 1)
         If _ds_Source.Tables.Contains(_oSchemaTable.Nom_Table) = False Then
             Add_Datatable_FromSchema(_ds_Source, _oSchemaTable.Nom_Table)
         End If
@@ -63,18 +63,18 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         _dt_Source = _ds_Source.Tables(_oSchemaTable.Nom_Table)
 
         'Charger la ligne d'entête
-        Ecrire_Phase(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Chargement des colonnes d'entête", ""), 1)
+        Ecrire_Phase(Loc.GetText(Asy.IdRes, "Chargement des colonnes d'entête", ""), 1)
         ligneLue = sz.ReadLine()
 
         If ligneLue = False Then
-            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "", ""))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "", ""))
         End If
 
         Charger_Entete()
 
         If _flag_Importer = True Then
 
-            Ecrire_Phase(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Chargement des données du fichier", ""), 1)
+            Ecrire_Phase(Loc.GetText(Asy.IdRes, "Chargement des données du fichier", ""), 1)
             ligneLue = sz.ReadLine()
 
             While ligneLue
@@ -85,7 +85,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
 
             End While
 
-            _AppBaseFichier.Ecrire_Info_Journal_Parse(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Lignes de données chargées", "") & " : " & ta, 1)
+            _AppBaseFichier.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, "Lignes de données chargées", "") & " : " & ta, 1)
 
         End If
 
@@ -136,7 +136,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         End Try
 
         If valeur.Length > p_Longueur AndAlso p_Longueur > 0 Then
-            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "", "", valeur, CStr(p_Longueur)))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "", "", valeur, CStr(p_Longueur)))
         End If
 
         Return valeur
@@ -166,7 +166,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         Try
             valeur = sz.GetDecimalValue(p_Colonne - 1)
         Catch ex As Exception
-            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "", "") & " : " & ex.Message)
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "", "") & " : " & ex.Message)
         End Try
 
         Return valeur

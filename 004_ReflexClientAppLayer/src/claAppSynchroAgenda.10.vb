@@ -91,7 +91,7 @@ Partial Public Class claAppSynchroAgenda
 
       Return _
       t.bdy("26/04/2010 10:26:04 (vb-agenda)", 58922) &
-      j.aao.GetText(Asy.IdRes, t.bdy("06/09/2010 14:18:59 (Martin)", 61739), t.bdy("01/09/2010 14:48:30 (Martin)", 60610), New String() {}) &
+      Loc.GetText(Asy.IdRes, t.bdy("06/09/2010 14:18:59 (Martin)", 61739), t.bdy("01/09/2010 14:48:30 (Martin)", 60610), New String() {}) &
       t.bdy("26/04/2010 10:28:50 (vb-agenda)", 62464)
 
     End If

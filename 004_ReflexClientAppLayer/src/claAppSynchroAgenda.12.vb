@@ -75,7 +75,7 @@ Partial Public Class claAppSynchroAgenda
     Private Function Rattacher_ElementMail_from_TableAgenda(ByVal x As String, ByVal eTableAgenda As eSchemaTable) As Boolean
         Dim bOk As Boolean
         Dim iId As Integer
-        Dim oData As New claDataAgenda(_Id_env, _oBag.UserInfo, j.aan, eTableAgenda)
+        Dim oData As New claDataAgenda(_Id_env, _oBag.UserInfo, oDataBase, eTableAgenda)
         bOk = oData.Get_Evt_By_AgendaUid(x)
         If bOk Then
             If oData.Result_Id > 0 Then
@@ -96,7 +96,7 @@ Partial Public Class claAppSynchroAgenda
         Dim bOk As Boolean
         Dim iId As Integer
         Dim eTable As eSchemaTable
-        Dim oData As New claDataAgenda(_Id_env, _oBag.UserInfo, j.aan, eSchemaTable.tGEN_Agenda)
+        Dim oData As New claDataAgenda(_Id_env, _oBag.UserInfo, oDataBase, eSchemaTable.tGEN_Agenda)
         bOk = oData.Get_Evt_By_AgendaUidOrga_And_UserAgenda(x, _Id_user)
         If bOk Then
             If oData.Result_Id > 0 Then

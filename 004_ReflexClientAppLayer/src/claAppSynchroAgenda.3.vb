@@ -164,7 +164,7 @@ Partial Public Class claAppSynchroAgenda
         If drEvenement.id_table = eSchemaTable.tRepertoireReunion Then
 
             oPart = _oGetParticipant(oEvt1, _oSource.AdrEmailCalend)
-            If oPart Is Nothing OrElse oPart.Reponse = eAgendaReponse.Refuse Then Exit Sub
+            If oPart Is Nothing OrElse oPart.Reponse = eAgendaReponse.NON Then Exit Sub
 
         End If
 

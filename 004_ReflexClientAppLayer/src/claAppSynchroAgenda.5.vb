@@ -218,7 +218,7 @@ Partial Public Class claAppSynchroAgenda
                 Return trouve
             End If
 
-            If participant.Reponse = eAgendaReponse.REFUSE Then
+            If participant.Reponse = eAgendaReponse.NON Then
                 journal.AjouterInfo(Traducteur.Chaine("", 62118) + eRecup(x) + String.Format(Traducteur.Chaine("", 61477), nomAgenda))
                 supprObjDansADM(x)
                 trouve = True

@@ -250,15 +250,15 @@ Partial Public Class claAppSynchroAgenda
 
                         strPrefixCategMail = "Reflex - "
 
-                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & claTraduction.Instance.GetText(Asy.IdRes, "synch_catg_bleu", "Bleu", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorBlue, eTypeEvt.Event_perso))
+                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_bleu", "Bleu", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorBlue, eTypeEvt.Event_perso))
 
-                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & claTraduction.Instance.GetText(Asy.IdRes, "synch_catg_violet", "Violet", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorPurple, eTypeEvt.Event_Particip_perso))
+                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_violet", "Violet", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorPurple, eTypeEvt.Event_Particip_perso))
 
-                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & claTraduction.Instance.GetText(Asy.IdRes, "synch_catg_vert", "Vert", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorGreen, eTypeEvt.Event_struct_physik))
+                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_vert", "Vert", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorGreen, eTypeEvt.Event_struct_physik))
 
-                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & claTraduction.Instance.GetText(Asy.IdRes, "synch_catg_orange", "Orange", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorRed, eTypeEvt.Event_struct_jur))
+                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_orange", "Orange", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorRed, eTypeEvt.Event_struct_jur))
 
-                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & claTraduction.Instance.GetText(Asy.IdRes, "synch_catg_jaune", "Jaune", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorYellow, eTypeEvt.Event_groupement))
+                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_jaune", "Jaune", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorYellow, eTypeEvt.Event_groupement))
 
                         sourceOutlookLocal.ListeCateg = listCategMail
 

@@ -6,8 +6,6 @@ Partial Public Class claAppSynchroCRM
 
 #Region "Variables"
     Private ocrm As claDataBaseClient
-    Private orfx As claDataBaseServeur
-    Private odsync As claDataSynchroCRM
 
     Private arrId As ArrayList
     Private vbModifs As Boolean
@@ -43,14 +41,14 @@ Partial Public Class claAppSynchroCRM
         Try
 
             dsPurgeFromCRM = New DataSet
-            orfx.Init_Adapter_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient)
+            m_oReflexDbServeur.Init_Adapter_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient)
 
-            If orfx.Fill_Liste_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient) = False Then
-                _ErrorMsg = orfx.ErrorMsg
+            If m_oReflexDbServeur.Fill_Liste_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient) = False Then
+                _ErrorMsg = m_oReflexDbServeur.ErrorMsg
                 Return False
             End If
 
-            orfx.Init_Adapter_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient)
+            m_oReflexDbServeur.Init_Adapter_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient)
 
             dsPurgeFromSchema = dsPurgeFromCRM.Clone()
             ocrm.Init_Adapter_Generique_CRM(dsPurgeFromSchema, lstTablePimsClient)
@@ -96,10 +94,10 @@ Partial Public Class claAppSynchroCRM
                 ocrm.Init_Adapter_Generique_CRM(dsPurgeFromSchema, lstTablePimsClient)
 
                 dsPurgeFromCRM = dsPurgeFromSchema.Clone()
-                orfx.Init_Adapter_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient)
+                m_oReflexDbServeur.Init_Adapter_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient)
 
-                If Me.orfx.Fill_Liste_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient) = False Then
-                    _ErrorMsg = orfx.ErrorMsg
+                If Me.m_oReflexDbServeur.Fill_Liste_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient) = False Then
+                    _ErrorMsg = m_oReflexDbServeur.ErrorMsg
                     Return False
                 End If
 
@@ -108,8 +106,8 @@ Partial Public Class claAppSynchroCRM
                     Return False
                 End If
 
-                If orfx.Update_Liste_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient) = False Then
-                    _ErrorMsg = orfx.ErrorMsg
+                If m_oReflexDbServeur.Update_Liste_Generique_CRM(dsPurgeFromCRM, lstTablePimsClient) = False Then
+                    _ErrorMsg = m_oReflexDbServeur.ErrorMsg
                     Return False
                 End If
 
@@ -161,8 +159,8 @@ Partial Public Class claAppSynchroCRM
         End If
 
         Try
-            If Me.odsync.Fill_Liste_Modif(odsModif, pim) = False Then
-                _ErrorMsg = orfx.ErrorMsg
+            If Me.m_oDataSynchroCRM.Fill_Liste_Modif(odsModif, pim) = False Then
+                _ErrorMsg = m_oReflexDbServeur.ErrorMsg
                 Return False
             End If
 
@@ -275,8 +273,8 @@ Partial Public Class claAppSynchroCRM
 
         End If
 
-        If odsync.Update_Liste_Modif(odsModif) = False Then
-            _ErrorMsg = orfx.ErrorMsg
+        If m_oDataSynchroCRM.Update_Liste_Modif(odsModif) = False Then
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             iNbModifNotOk += 1
             Quitter = True
         End If
@@ -303,7 +301,7 @@ Partial Public Class claAppSynchroCRM
         Dim MaxDateModifNotOK As Date
 
         MaxDateModifOK = ocrm.Get_Max_Date_modif(My.Resources.resINSERT_modif)
-        MaxDateModifNotOK = orfx.Get_Max_Date_modif(My.Resources.resINSERT_modif)
+        MaxDateModifNotOK = m_oReflexDbServeur.Get_Max_Date_modif(My.Resources.resINSERT_modif)
 
         If MaxDateModifOK < MaxDateModifNotOK Then
 
@@ -345,7 +343,7 @@ Partial Public Class claAppSynchroCRM
         datesynchroMere = ocrm.Get_Max_Date_dern_sync
 
         dsPurgeFromCRM = New DataSet
-        If orfx.Fill_Liste_Date_dern_sync(dsPurgeFromCRM, datesynchroMere) = True Then
+        If m_oReflexDbServeur.Fill_Liste_Date_dern_sync(dsPurgeFromCRM, datesynchroMere) = True Then
             If dsPurgeFromCRM.Tables.Count <> 0 Then
                 If dsPurgeFromCRM.Tables(0).Rows.Count = 0 Then
                     Return True
@@ -354,7 +352,7 @@ Partial Public Class claAppSynchroCRM
                 Return True
             End If
         Else
-            _ErrorMsg = orfx.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Return False
         End If
 

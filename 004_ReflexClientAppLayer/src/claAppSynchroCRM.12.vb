@@ -167,7 +167,7 @@ Partial Public Class claAppSynchroCRM
         End If
 
         If asa Then
-            If Not baq(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, ari.Id_Session, CInt(p_oRow.id_modif)) Then
+            If Not baq(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, m_oReflexDbServeur.Id_Session, CInt(p_oRow.id_modif)) Then
                 Return False
             End If
 

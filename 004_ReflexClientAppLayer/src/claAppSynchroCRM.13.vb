@@ -50,7 +50,7 @@ Partial Public Class claAppSynchroCRM
                 If Not azk(modif.id_table, modif.id_cle_table, CInt(modif.id_modif)) Then Return False
             Else
                 If Not azn(modif.id_table) Then Return False
-                If Not baq(modif.id_table, modif.id_cle_table, modif.id_colonne, ari.Id_Session, CInt(modif.id_modif)) Then Return False
+                If Not baq(modif.id_table, modif.id_cle_table, modif.id_colonne, m_oReflexDbServeur.Id_Session, CInt(modif.id_modif)) Then Return False
                 If Not bbc(modif.id_table, modif.id_cle_table, CInt(modif.id_modif)) Then Return False
                 asc = True
             End If
@@ -69,7 +69,7 @@ Partial Public Class claAppSynchroCRM
         If Not azt(modif.id_table, modif.id_cle_table, modif.id_colonne, True) Then Return False
 
         If asf Then
-            If Not baq(modif.id_table, modif.id_cle_table, modif.id_colonne, ari.Id_Session, CInt(modif.id_modif)) Then Return False
+            If Not baq(modif.id_table, modif.id_cle_table, modif.id_colonne, m_oReflexDbServeur.Id_Session, CInt(modif.id_modif)) Then Return False
             bba(modif)
             ars.Add(modif.id_modif)
         Else

@@ -12,8 +12,6 @@ Partial Public Class claAppSynchroCRM
 #Region "property in"
 
 #Region "connection Id_Env"
-    Private in_claDB_Client As claDataBaseClient
-    Private in_claDB_Server As claDataBaseServeur
 #End Region
 
 #Region "table in data"
@@ -113,7 +111,7 @@ Partial Public Class claAppSynchroCRM
             Exit Function
         End If
 
-        has_id_Env = (id_env = in_claDB_Client.Id_Env_Unique)
+        has_id_Env = (id_env = m_oReflexDbClientLocale.Id_Env_Unique)
 
     End Function
 #End Region
@@ -137,7 +135,7 @@ Partial Public Class claAppSynchroCRM
                 in_dsEtape_Destination = New dsOpportEtape0
 
                 If in_claOpportEtape Is Nothing Then
-                    in_claOpportEtape = New claDataOpportEtape(0, in_claDB_Server)
+                    in_claOpportEtape = New claDataOpportEtape(0, m_oReflexDbServeur)
                 End If
 
                 If in_claOpportEtape.Fill_Detail_opport_etape_By_id_etape_vente(in_dsEtape_Destination, id_etape_vente, id_etape) = False Then
@@ -154,7 +152,7 @@ Partial Public Class claAppSynchroCRM
                 in_dsValeurMeta = New dsMetaData0
 
                 If in_claDataMeta Is Nothing Then
-                    in_claDataMeta = New claDataMeta(0, 0, in_claDB_Server)
+                    in_claDataMeta = New claDataMeta(0, 0, m_oReflexDbServeur)
                 End If
 
                 If in_claDataMeta.Fill_Detail_Meta_Data_ByCleParent(in_dsValeurMeta, CByte(Id_Origine_Meta), Id_Section_Meta, Lg_Content) = False Then

@@ -6,7 +6,6 @@ Imports ClosedXML.Excel
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
-    Private db_serveur As claDataBaseServeur
 
     Private bDocHeaderDst As Boolean
     Private bDocHeaderSrc As Boolean
@@ -159,7 +158,7 @@ Partial Public Class claAppSynchroCRM
                                 bEffectue = True
 
 
-                                If AppliquerUnModif(table, id_table_locale, modif.id_colonne, db_serveur.Id_Session, id_modif) Then
+                                If AppliquerUnModif(table, id_table_locale, modif.id_colonne, m_oReflexDbServeur.Id_Session, id_modif) Then
 
                                 Else
                                     Return False

@@ -16,7 +16,6 @@ Imports ReflexClient.Common.dsSynchroCRM
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
-    Private ari As claDataBaseServeur
     Private atl As String
 
 
@@ -57,23 +56,23 @@ Partial Public Class claAppSynchroCRM
 
             'Test connexion au Serveur => OK
             If agTester_Connexion_Serveur() = False Then
-                atl = GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & GetText(Asy.IdRes, "", "La tentative de connexion au serveur {0} a échouée. Impossible de synchroniser avec ce serveur.", New String() {ari.Srv_Machine})
+                atl = GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & GetText(Asy.IdRes, "", "La tentative de connexion au serveur {0} a échouée. Impossible de synchroniser avec ce serveur.", New String() {m_oReflexDbServeur.Srv_Machine})
                 _oBag.AddTraceOut(HstrClsMembrName)
                 Tester_Connexion_Serveur = False
                 If Tester_Connexion_Serveur = False Then Exit Function
             End If
 
             'Connexion à la base distante
-            If ari.DetermineBaseServeurInitialisee() = False Then
+            If m_oReflexDbServeur.DetermineBaseServeurInitialisee() = False Then
                 atl = GetText(Asy.IdRes, "", "La tentative de connexion à la base SQL a échouée. Impossible de synchroniser avec cette base.", New String() {})
                 agDeconnecter_Serveur()
-                _oBag.AddTrace(String.Format("Erreur : {0}", "Echec connexion" & ari.ErrorMsg), eTraceMode.TraceError)
+                _oBag.AddTrace(String.Format("Erreur : {0}", "Echec connexion" & m_oReflexDbServeur.ErrorMsg), eTraceMode.TraceError)
                 _oBag.AddTraceOut(HstrClsMembrName)
                 Tester_Connexion_Serveur = False
                 If Tester_Connexion_Serveur = False Then Exit Function
             End If
 
-            If p_Tester_Disponibilite AndAlso ari.Srv_Enabled = False Then
+            If p_Tester_Disponibilite AndAlso m_oReflexDbServeur.Srv_Enabled = False Then
                 atl = GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & GetText(Asy.IdRes, "", "Cette base SQL en cours de synchronisation a été rendue non disponible par son administrateur, veuillez contacter votre administrateur informatique.", New String() {})
                 agDeconnecter_Serveur()
                 _oBag.AddTrace(String.Format("Erreur : {0}", "Datase non disponible"), eTraceMode.TraceError)
@@ -120,10 +119,10 @@ Partial Public Class claAppSynchroCRM
             End If
 
             If agMettre_A_Jour_Version_SQL() = False Then
-                If ari.Srv_Machine.ToLower <> Environment.MachineName.ToLower Then
-                    _ErrorMsg = GetText(Asy.IdRes, "", "Cette base {0} est sur un serveur {1} dont la version est plus récente que la votre, et que vous avez déclarée accessible.", New String() {ari.Srv_DataBaseName, ari.Srv_Machine})
+                If m_oReflexDbServeur.Srv_Machine.ToLower <> Environment.MachineName.ToLower Then
+                    _ErrorMsg = GetText(Asy.IdRes, "", "Cette base {0} est sur un serveur {1} dont la version est plus récente que la votre, et que vous avez déclarée accessible.", New String() {m_oReflexDbServeur.Srv_DataBaseName, m_oReflexDbServeur.Srv_Machine})
                 Else
-                    _ErrorMsg = GetText(Asy.IdRes, "", "La base de données SQL {0} est sur ce poste local, et la version détectée est plus récente que la votre, et que vous avez déclarée accessible", New String() {ari.Srv_DataBaseName})
+                    _ErrorMsg = GetText(Asy.IdRes, "", "La base de données SQL {0} est sur ce poste local, et la version détectée est plus récente que la votre, et que vous avez déclarée accessible", New String() {m_oReflexDbServeur.Srv_DataBaseName})
                 End If
                 _ErrorMsg &= Environment.NewLine & GetText(Asy.IdRes, "", "Pour mettre à jour il faut changer la déclaration d'accessibilité de vos bases SQL sur les postes des autres utilisateurs.", New String() {})
                 agDeconnecter_Serveur()
@@ -148,7 +147,7 @@ Partial Public Class claAppSynchroCRM
         Existe_Base_ERP = False
 
         Dim ldst_base0 As New dsBase0
-        Call ari.Fill_Liste_Base(ldst_base0)
+        Call m_oReflexDbServeur.Fill_Liste_Base(ldst_base0)
 
         For Each l_row_base As dsBase0.crmx_baseRow In ldst_base0.crmx_base.Rows
             If l_row_base.type_client <> cst_base_client And l_row_base.actif Then

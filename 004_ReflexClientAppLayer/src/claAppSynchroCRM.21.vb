@@ -3,7 +3,6 @@ Imports System.Windows.Forms
 Imports ReflexClient.DataLayer
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
-    Private _DataBase As DataLayer.claDataBaseClient
     Private _AvecArchive As Boolean
     Private Traiter_Que_Phase1 As Boolean
     Private _AvecMiseAJour As Boolean
@@ -101,10 +100,10 @@ Partial Public Class claAppSynchroCRM
 
             'Avertir l'utilisateur
             If _AvecMiseAJour Then
-                Me.Retour_Message(Traducteur.GetText(Asy.IdRes, "La réparation de la base a eu lieu",
+                Me.Retour_Message(Loc.GetText(Asy.IdRes, "La réparation de la base a eu lieu",
                                             "The database repair occurs"))
             Else
-                Me.Retour_Message(Traducteur.GetText(Asy.IdRes, "Aucune erreur détectée => Pas de réparation",
+                Me.Retour_Message(Loc.GetText(Asy.IdRes, "Aucune erreur détectée => Pas de réparation",
                                         "No error detected => No repair"))
 
             End If
@@ -133,7 +132,7 @@ Partial Public Class claAppSynchroCRM
                 If Valider_Reparation = False Then Exit Do
             End If
 
-            Dim oDb As New claDataGenerique(0, _DataBase)
+            Dim oDb As New claDataGenerique(0, m_oReflexDbClientLocale)
             If oDb.Count_NbEnr_Table("contact") = False Then
                 _ErrorCount += 1
                 _MessageArchive = "Open Base error: " & oDb.ErrorMsg
@@ -142,7 +141,7 @@ Partial Public Class claAppSynchroCRM
             End If
 
             If oDb.Result_Count > 0 Then
-                _MessageArchive &= Traducteur.GetText(Asy.IdRes, "La base de données MySQL est corrompue",
+                _MessageArchive &= Loc.GetText(Asy.IdRes, "La base de données MySQL est corrompue",
                                                  "The MySQL database is corrupted")
 
                 If _AvecMiseAJour Then
@@ -157,11 +156,11 @@ Partial Public Class claAppSynchroCRM
             'Backup la DB SQL en Xml
             If _AvecMiseAJour Then
                 Me.Retour_Message(Synchronize_ProgressBar.TYPEWORK.PUT_REFERENTIEL,
-                                  Traducteur.GetText(Asy.IdRes, "Back up de la base client",
+                                  Loc.GetText(Asy.IdRes, "Back up de la base client",
                                   "Back up the client base"))
                 If Backup_BaseCliente_To_XML() = False Then
                     _ErrorCount += 1
-                    _MessageArchive &= Traducteur.GetText(Asy.IdRes, "Erreur lors du back up de la base client",
+                    _MessageArchive &= Loc.GetText(Asy.IdRes, "Erreur lors du back up de la base client",
                                                      "Error while backing up the client base")
                     _MessageArchive &= Environment.NewLine & _ErrorMsg
 
@@ -174,7 +173,7 @@ Partial Public Class claAppSynchroCRM
 
             If Traiter_Reparation() = False Then
                 _ErrorCount += 1
-                _MessageArchive &= Traducteur.GetText(Asy.IdRes, "Erreur lors de la réparation de la base client",
+                _MessageArchive &= Loc.GetText(Asy.IdRes, "Erreur lors de la réparation de la base client",
                                                  "Error while repairing the client base")
                 _MessageArchive &= Environment.NewLine & _ErrorMsg
                 _Motif = "Réparation base cliente: échec"

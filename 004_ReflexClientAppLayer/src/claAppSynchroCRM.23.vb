@@ -39,7 +39,7 @@ Partial Public Class claAppSynchroCRM
                              {})
             Else
                 'On vérifie qu'il existe bien côté serveur une base d'entreprise.
-                l_has_error = Not ari.Srv_Enabled
+                l_has_error = Not m_oReflexDbServeur.Srv_Enabled
                 If l_has_error Then
                     atl = GetText(Asy.IdRes,
                                 "Erreur",
@@ -61,7 +61,7 @@ Partial Public Class claAppSynchroCRM
                         GetText(Asy.IdRes,
                                 "",
                                 "Une synchronisation Web {0} est en cours. Aucune autre synchronisation n'est autorisée.",
-                                {ari.Srv_DataBaseName, ari.Srv_Machine})
+                                {m_oReflexDbServeur.Srv_DataBaseName, m_oReflexDbServeur.Srv_Machine})
                         Call axs()
                     Else
                         'on priorise les droits et la dimension avant la synchro
@@ -130,8 +130,8 @@ Partial Public Class claAppSynchroCRM
                           {})
             atl = atl + Environment.NewLine + _ErrorMsg
         Else
-            Call ari.WriteBaseRegistry(arv, "Synchro ERP", True)
-            Call ari.WriteBaseRegistry(arv, "", True)
+            Call m_oReflexDbServeur.WriteBaseRegistry(arv, "Synchro ERP", True)
+            Call m_oReflexDbServeur.WriteBaseRegistry(arv, "", True)
             atl = GetText(Asy.IdRes, "", "", {})
             l_top_all_ok = True
         End If

@@ -31,7 +31,7 @@ Partial Public Class claAppSynchroCRM
 
 			If ayt(x(i)) <> True Then
 
-				atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 62995), t.bdy("ObjectNotFound", 60888))
+				atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 62995), t.bdy("ObjectNotFound", 60888))
 
 				atl &= Environment.NewLine & _ErrorMsg
 
@@ -58,7 +58,7 @@ Partial Public Class claAppSynchroCRM
 
 			If ayk() <> True Then
 
-				atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 58182), t.bdy("NoConnectionDatabase", 62669))
+				atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 58182), t.bdy("NoConnectionDatabase", 62669))
 
 				atl &= Environment.NewLine & _ErrorMsg
 
@@ -79,7 +79,7 @@ Partial Public Class claAppSynchroCRM
 
 		Else
 
-			atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 60117), t.bdy("ObjectNotFound", 58773))
+			atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 60117), t.bdy("ObjectNotFound", 58773))
 
 			atl &= Environment.NewLine & _ErrorMsg
 
@@ -110,7 +110,7 @@ Partial Public Class claAppSynchroCRM
 
 			If ayt(x(i)) <> True Then
 
-				atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 62796), t.bdy("ObjectNotFound", 62806))
+				atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 62796), t.bdy("ObjectNotFound", 62806))
 
 				atl &= Environment.NewLine & _ErrorMsg
 
@@ -139,7 +139,7 @@ Partial Public Class claAppSynchroCRM
 
 		Else
 
-			atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 61144), t.bdy("ObjectNotFound", 59404))
+			atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 61144), t.bdy("ObjectNotFound", 59404))
 
 			atl &= Environment.NewLine & _ErrorMsg
 
@@ -164,7 +164,7 @@ Partial Public Class claAppSynchroCRM
 
 		Else
 
-			atl = j.aao.GetText(Asy.IdRes, t.bdy("WelcomeName", 61671), t.bdy("ObjectNotFound", 60738))
+			atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 61671), t.bdy("ObjectNotFound", 60738))
 
 			atl &= Environment.NewLine & _ErrorMsg
 

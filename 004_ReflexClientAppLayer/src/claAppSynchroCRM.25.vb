@@ -1,7 +1,6 @@
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 #Region "Attributes"
-    Private arl As claAppPJ
     Private asz As Long
     Private avx As DataLayer.claDataDoc
     Private avy As DataLayer.claDataDoc
@@ -25,9 +24,9 @@ Partial Public Class claAppSynchroCRM
 
         If Effectue_Connection() = False Then atf += 1 : atl = _ErrorMsg : solRetour = False : Return solRetour
 
-        avx = New DataLayer.claDataDoc(0, 0, arh)
+        avx = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
 
-        avy = New DataLayer.claDataDoc(0, 0, ari)
+        avy = New DataLayer.claDataDoc(0, 0, m_oReflexDbServeur)
 
         solIncrementationProgress = 60 \ p_Tab_Id_Doc.Count
 
@@ -51,9 +50,9 @@ Partial Public Class claAppSynchroCRM
 
         atl = _ErrorMsg
 
-        arh.UseBaseCRM()
+        m_oReflexDbClientLocale.UseBaseCRM()
 
-        ari.UseBaseCRM()
+        m_oReflexDbServeur.UseBaseCRM()
 
         solRetour = solOk
 
@@ -69,29 +68,29 @@ Partial Public Class claAppSynchroCRM
 
         If Effectue_Connection() = False Then atf += 1 : atl = _ErrorMsg : solRetour = False : Return solRetour
 
-        Call _OnProgress(5, Global.j.aao.GetText(Asy.IdRes, Global.t.bdy("", 61764), Global.t.bdy("", 61081), New String() {}))
+        Call _OnProgress(5, Loc.GetText(Asy.IdRes, Global.t.bdy("", 61764), Global.t.bdy("", 61081), New String() {}))
 
         ath = Global.t.bdy("", 57385)
 
         If Effectue_Collecte_PJ() = False Then
             atf += 1
-            atl = Global.j.aao.GetText(Asy.IdRes, Global.t.bdy("", 57989), Global.t.bdy("", 57478), New String() {})
+            atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 57989), Global.t.bdy("", 57478), New String() {})
             atl &= Environment.NewLine & _ErrorMsg
             solRetour = False : Return solRetour
         End If
 
-        avx = New DataLayer.claDataDoc(0, 0, arh)
+        avx = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
 
-        avy = New DataLayer.claDataDoc(0, 0, ari)
+        avy = New DataLayer.claDataDoc(0, 0, m_oReflexDbServeur)
 
         If asv OrElse asw Then
             If Effectue_Maj_Serveur() = False Then
-                atl = Global.j.aao.GetText(Asy.IdRes, Global.t.bdy("", 62710), Global.t.bdy("", 63621), New String() {})
+                atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 62710), Global.t.bdy("", 63621), New String() {})
                 atl &= Environment.NewLine & _ErrorMsg
                 ath = Global.t.bdy("", 57379)
                 atf += 1
-                arh.UseBaseCRM()
-                ari.UseBaseCRM()
+                m_oReflexDbClientLocale.UseBaseCRM()
+                m_oReflexDbServeur.UseBaseCRM()
                 Call Termine_Session()
                 solRetour = False : Return solRetour
             End If
@@ -99,12 +98,12 @@ Partial Public Class claAppSynchroCRM
 
         If asu Then
             If Effectue_Maj_Client() = False Then
-                atl = Global.j.aao.GetText(Asy.IdRes, Global.t.bdy("", 63163), Global.t.bdy("", 57432), New String() {})
+                atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 63163), Global.t.bdy("", 57432), New String() {})
                 atl &= Environment.NewLine & _ErrorMsg
                 If ath.Length = 0 Then ath = Global.t.bdy("", 60771)
                 atf += 1
-                arh.UseBaseCRM()
-                ari.UseBaseCRM()
+                m_oReflexDbClientLocale.UseBaseCRM()
+                m_oReflexDbServeur.UseBaseCRM()
                 Call Termine_Session()
                 solRetour = False : Return solRetour
             End If
@@ -115,12 +114,12 @@ Partial Public Class claAppSynchroCRM
             Call Effectue_Maj_Synchro_CRM()
 
             If Effectue_Maj_CRM(p_Niveau) = False Then
-                atl = Global.j.aao.GetText(Asy.IdRes, Global.t.bdy("", 63290), Global.t.bdy("", 61731), New String() {})
+                atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 63290), Global.t.bdy("", 61731), New String() {})
                 atl &= Environment.NewLine & _ErrorMsg
                 ath = Global.t.bdy("", 57886)
                 atf += 1
-                arh.UseBaseCRM()
-                ari.UseBaseCRM()
+                m_oReflexDbClientLocale.UseBaseCRM()
+                m_oReflexDbServeur.UseBaseCRM()
                 Call Termine_Session()
                 solRetour = False : Return solRetour
             End If
@@ -129,8 +128,8 @@ Partial Public Class claAppSynchroCRM
 
         End If
 
-        arh.UseBaseCRM()
-        ari.UseBaseCRM()
+        m_oReflexDbClientLocale.UseBaseCRM()
+        m_oReflexDbServeur.UseBaseCRM()
 
         ath = Global.t.bdy("", 62530)
 
@@ -146,29 +145,29 @@ Partial Public Class claAppSynchroCRM
 
         Call Init_Session()
 
-        avx = New DataLayer.claDataDoc(0, 0, arh)
+        avx = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
 
-        arh.UseBaseDoc()
+        m_oReflexDbClientLocale.UseBaseDoc()
 
-        Call _OnProgress(30, Global.j.aao.GetText(Asy.IdRes, Global.t.bdy("", 58971), Global.t.bdy("", 59167), New String() {}))
+        Call _OnProgress(30, Loc.GetText(Asy.IdRes, Global.t.bdy("", 58971), Global.t.bdy("", 59167), New String() {}))
 
         If avx.Delete_Doc_Bodys_Annules() = False Then
-            atl = Global.j.aao.GetText(Asy.IdRes, Global.t.bdy("", 62964), Global.t.bdy("", 59623), New String() {})
+            atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 62964), Global.t.bdy("", 59623), New String() {})
             atl &= Environment.NewLine & _ErrorMsg
-            arh.UseBaseCRM()
+            m_oReflexDbClientLocale.UseBaseCRM()
             solRetour = False : Return solRetour
         End If
 
         If Verifie_Epuration_PJ() Then
 
-            Call _OnProgress(60, Global.j.aao.GetText(Asy.IdRes, Global.t.bdy("", 57466), Global.t.bdy("", 58042), New String() {}))
+            Call _OnProgress(60, Loc.GetText(Asy.IdRes, Global.t.bdy("", 57466), Global.t.bdy("", 58042), New String() {}))
 
-            arl = New claAppPJ(Me._oBag, 0)
+            m_oAppPJ = New claAppPJ(Me._oBag, 0)
 
-            If arl.AutoEpuration_PJ(asz) = False Then
-                atl = Global.j.aao.GetText(Asy.IdRes, Global.t.bdy("", 61231), Global.t.bdy("", 61523), New String() {})
+            If m_oAppPJ.AutoEpuration_PJ(asz) = False Then
+                atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 61231), Global.t.bdy("", 61523), New String() {})
                 atl &= Environment.NewLine & _ErrorMsg
-                arh.UseBaseCRM()
+                m_oReflexDbClientLocale.UseBaseCRM()
                 solRetour = False : Return solRetour
             End If
 

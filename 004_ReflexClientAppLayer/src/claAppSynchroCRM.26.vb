@@ -3,9 +3,6 @@ Imports ReflexClient.Common
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
-    Private _odalServeur As ReflexClient.DataLayer.claDataBaseClient
-    Private _odalClient As ReflexClient.DataLayer.claDataBaseServeur
-    Private _oappPJ As ReflexClient.AppLayer.claAppPJ
 
     Private _lngTailleBase_Synch_avant_co As Long
     Private _tbRowsToDelete As Integer
@@ -34,10 +31,10 @@ Partial Public Class claAppSynchroCRM
         ' 1- Connexion à la BD CRM pour récupérer la liste des id_body manquant
         ' ------------------------------------------------------------------
         If _oBag.GlobalInfo.ModeBatch Then
-            _oBag.Batch.Journal.AjouterInfo(clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_VERIF_INTEGRITE", "Vérification de l'intégrité des exports des documents..."))
+            _oBag.Batch.Journal.AjouterInfo(Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_VERIF_INTEGRITE", "Vérification de l'intégrité des exports des documents..."))
         End If
-        BatchAfficherCompteurMessageSimple(20, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_VERIF_INTEGRITE", "Vérification de l'intégrité des exports des documents..."))
-        _odalClient.UseBaseCRM()
+        BatchAfficherCompteurMessageSimple(20, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_VERIF_INTEGRITE", "Vérification de l'intégrité des exports des documents..."))
+        m_oReflexDbServeur.UseBaseCRM()
         If Not _oDad2.Fill_Liste_Id_Body_Manquant_Serveur(odsIdBodyManquants) Then
             _ErrorMsg = _oDad2.ErrorMsg
             Return False
@@ -48,14 +45,14 @@ Partial Public Class claAppSynchroCRM
 
 
             ' 2- Paramétrage de la limite maxi de la base client, INDIPENSABLE pour la suite !
-            lngMaxSpaceBaseClientCRM = CLng(_odalClient.CapaciteMax_Mo * 1024 * 0.9)
-            lngMaxSpaceBaseClientDOC = CLng((_odalClient.CapaciteMax_Mo - 100) * 1024) ' Pour base CRM Express pour garder de la marge car pas de partitionnement auto
-            bytMaxTailleDoc_Mo = _odalClient.TailleMaxDoc_Mo * 1024
+            lngMaxSpaceBaseClientCRM = CLng(m_oReflexDbServeur.CapaciteMax_Mo * 1024 * 0.9)
+            lngMaxSpaceBaseClientDOC = CLng((m_oReflexDbServeur.CapaciteMax_Mo - 100) * 1024) ' Pour base CRM Express pour garder de la marge car pas de partitionnement auto
+            bytMaxTailleDoc_Mo = m_oReflexDbServeur.TailleMaxDoc_Mo * 1024
 
             ' 3- On rapatrie les documents manquants
             ' --------------------------------------------------------------------------------
-            _odalServeur.UseBaseDoc()
-            _odalClient.UseBaseDoc()
+            m_oReflexDbClientLocale.UseBaseDoc()
+            m_oReflexDbServeur.UseBaseDoc()
 
 
             ' 3B - Boucle sur les documents manquants
@@ -78,21 +75,21 @@ Partial Public Class claAppSynchroCRM
                         iRowCount += 1
                         BatchAfficherCompteur(iRowCount, nbIdBodyManquant)
 
-                        If _odalClient.SQLServer_IsExpress Then
+                        If m_oReflexDbServeur.SQLServer_IsExpress Then
                             If iRowCount = 1 OrElse iRowCount Mod intNbMaxLignesBodySynchroAvantCommit = 0 Then
-                                _odalClient.GetDataBaseSizeKo(_lngTailleBase_Synch_avant_co)
+                                m_oReflexDbServeur.GetDataBaseSizeKo(_lngTailleBase_Synch_avant_co)
                                 If _lngTailleBase_Synch_avant_co > lngMaxSpaceBaseClientDOC Then
                                     _ChaineErreur = "Espace insuffisant dans la base client"
                                     If iRowCount = 1 Then
-                                        _ErrorMsg = clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PLEINE", "La base client est pleine, aucun document ne peut être synchronisé")
+                                        _ErrorMsg = Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PLEINE", "La base client est pleine, aucun document ne peut être synchronisé")
                                     Else
-                                        _ErrorMsg = clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PLEINE_INTERROMPUE", "La base client est pleine, la synchronisation des documents a été interrompue")
+                                        _ErrorMsg = Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PLEINE_INTERROMPUE", "La base client est pleine, la synchronisation des documents a été interrompue")
                                     End If
                                     Return False
                                 End If
                                 If _lngTailleBase_Synch_avant_co > lngMaxSpaceBaseClientCRM Then
                                     If Not bolAlreadyWarning Then
-                                        BatchAfficherWarning(clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PRESQUE_PLEINE", "La base client atteint %1 Mo sur %2 Mo autorisés", CStr(_lngTailleBase_Synch_avant_co \ 1024), CStr(_odalClient.CapaciteMax_Mo)))
+                                        BatchAfficherWarning(Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PRESQUE_PLEINE", "La base client atteint %1 Mo sur %2 Mo autorisés", CStr(_lngTailleBase_Synch_avant_co \ 1024), CStr(m_oReflexDbServeur.CapaciteMax_Mo)))
                                         bolAlreadyWarning = True
                                     End If
                                     intNbMaxLignesBodySynchroAvantCommit = CInt(Math.Max((lngMaxSpaceBaseClientDOC - _lngTailleBase_Synch_avant_co) \ bytMaxTailleDoc_Mo, 5L))
@@ -111,10 +108,10 @@ Partial Public Class claAppSynchroCRM
                             _ErrorMsg = _oDad2.ErrorMsg
                             Return False
                         Else
-                            _odalClient.UseBaseCRM()
+                            m_oReflexDbServeur.UseBaseCRM()
                             ' Mise à jour systématique pour créer l'enregistement (bug NewRow/GetChanges IDataAdapter)
                             IDataAdapter_Update(drBody)
-                            _odalClient.UseBaseDoc()
+                            m_oReflexDbServeur.UseBaseDoc()
                             _tbRowsToInsert += 1
                         End If
                     End If
@@ -127,47 +124,47 @@ Partial Public Class claAppSynchroCRM
 
     Private Function Synchro_Doc_Body_Client(ByVal iFiltre As Short) As Boolean
 
-        _odalServeur.UseBaseCRM()
-        _odalClient.UseBaseDoc()
+        m_oReflexDbClientLocale.UseBaseCRM()
+        m_oReflexDbServeur.UseBaseDoc()
 
         ' Synchronisation des documents table par table
         ' ---------------------------------------------
-        BatchAfficherCompteurMessageSimple(25, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Contacts"))
+        BatchAfficherCompteurMessageSimple(25, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Contacts"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.contact, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(30, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Entreprises"))
+        BatchAfficherCompteurMessageSimple(30, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Entreprises"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.entreprise, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(40, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Actions"))
+        BatchAfficherCompteurMessageSimple(40, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Actions"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.action, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(50, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Adresses"))
+        BatchAfficherCompteurMessageSimple(50, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Adresses"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.adresse, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(60, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Appartenances"))
+        BatchAfficherCompteurMessageSimple(60, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Appartenances"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.appartenance, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(70, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Affaires"))
+        BatchAfficherCompteurMessageSimple(70, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Affaires"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.affaire, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(75, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Projets"))
+        BatchAfficherCompteurMessageSimple(75, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Projets"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.projet, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(75, clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Tickets"))
+        BatchAfficherCompteurMessageSimple(75, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Tickets"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.ticket, iFiltre) Then
             Return False
         End If
@@ -187,8 +184,8 @@ Partial Public Class claAppSynchroCRM
 
         ' 1- Liste des documents dont le body manque côté client
         ' ------------------------------------------------------
-        _odalServeur.UseBaseCRM()
-        _oappPJ = New claAppPJ(_oBag, x)
+        m_oReflexDbClientLocale.UseBaseCRM()
+        m_oAppPJ = New claAppPJ(_oBag, x)
         If Not _oDad1.Fill_Liste_Id_Body_Manquant_Client(x, dsHeader) Then
             _ErrorMsg = _oDad1.ErrorMsg
             Return False
@@ -201,7 +198,7 @@ Partial Public Class claAppSynchroCRM
             For Each drHeader As dsDocHeader2.crmd_doc_headerRow In dsHeader.Tables(0).Rows
                 If drHeader.id_doc = iDernierIdDoc Then
                     drHeader.Delete()
-                ElseIf _oappPJ.Filtrer_Synchro_par_Table(CInt(x), drHeader, iFiltre) Then
+                ElseIf m_oAppPJ.Filtrer_Synchro_par_Table(CInt(x), drHeader, iFiltre) Then
                     iDernierIdDoc = drHeader.id_doc
                 Else
                     drHeader.Delete()
@@ -209,7 +206,7 @@ Partial Public Class claAppSynchroCRM
             Next
         ElseIf x <> eSchemaTable.contact Then
             For Each drHeader As dsDocHeader2.crmd_doc_headerRow In dsHeader.Tables(0).Rows
-                If Not _oappPJ.Filtrer_Synchro_par_Table(CInt(x), drHeader, iFiltre) Then
+                If Not m_oAppPJ.Filtrer_Synchro_par_Table(CInt(x), drHeader, iFiltre) Then
                     drHeader.Delete()
                 End If
             Next
@@ -218,7 +215,7 @@ Partial Public Class claAppSynchroCRM
 
         ' 3- On rapatrie les bodies manquants
         ' -----------------------------------
-        _odalServeur.UseBaseDoc()
+        m_oReflexDbClientLocale.UseBaseDoc()
         iNbLignes = dsHeader.crmd_doc_header.Rows.Count
         iRowCount = 0
         For Each drHeader As dsDocHeader2.crmd_doc_headerRow In dsHeader.Tables(0).Rows
@@ -227,7 +224,7 @@ Partial Public Class claAppSynchroCRM
             BatchAfficherCompteur(iRowCount, iNbLignes)
             If _tbRowsInserted Mod _tbRowsToDelete = 0 Then
                 Valider_Synchro_Partielle()
-                _odalServeur.UseBaseDoc()
+                m_oReflexDbClientLocale.UseBaseDoc()
             End If
             If Not _oDad2.Fill_Detail_Doc_Body(dsBody, drHeader.id_doc) Then
                 _ErrorMsg = _oDad2.ErrorMsg
@@ -241,7 +238,7 @@ Partial Public Class claAppSynchroCRM
                 End If
                 _tbRowsInserted += 1
             ElseIf Not bolAlreadyWarning Then
-                BatchAfficherWarning(clsTraduction.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BODY_INTROUVABLE", "Le document %1 est introuvable sur le serveur", CStr(drHeader.id_doc)))
+                BatchAfficherWarning(Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BODY_INTROUVABLE", "Le document %1 est introuvable sur le serveur", CStr(drHeader.id_doc)))
                 bolAlreadyWarning = True
             End If
         Next

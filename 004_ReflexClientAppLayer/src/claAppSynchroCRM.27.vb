@@ -3,10 +3,7 @@ Imports ReflexClient.Common
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
-    Private _oDBClientCRM As DataLayer.claDataBaseClient
-    Private _oDBServeur As DataLayer.claDataBaseServeur
 
-    Private _oAppCRMPJ As claAppPJ
 
     Private _sRapportSynchroUserview As String
 
@@ -27,8 +24,8 @@ Partial Public Class claAppSynchroCRM
 
         Dim iId_action As Integer
 
-        _oDBClientCRM.UseBaseDoc()
-        _oDBServeur.UseBaseDoc()
+        m_oReflexDbClientLocale.UseBaseDoc()
+        m_oReflexDbServeur.UseBaseDoc()
 
         oDS_Doc = New dsDocBody0
 
@@ -74,8 +71,8 @@ Partial Public Class claAppSynchroCRM
 
     Private Function Epurer_Doc_Bodys_Annules() As Boolean
 
-        _oDBClientCRM.UseBaseDoc()
-        _oDBServeur.UseBaseDoc()
+        m_oReflexDbClientLocale.UseBaseDoc()
+        m_oReflexDbServeur.UseBaseDoc()
 
         If _bErase_GCV Then
             Afficher_Progression(10, GetText(Asy.IdRes, "", "", New String() {}))
@@ -104,12 +101,12 @@ Partial Public Class claAppSynchroCRM
 
         _ErrorMsg = ""
 
-        iTaille_Max_Ko = CLng(_oDBClientCRM.CapaciteMax_Mo * 1024 * 0.9)
-        iTaille_Max_Doc_Ko = _oDBServeur.TailleMaxDoc_Mo * 1024
+        iTaille_Max_Ko = CLng(m_oReflexDbClientLocale.CapaciteMax_Mo * 1024 * 0.9)
+        iTaille_Max_Doc_Ko = m_oReflexDbServeur.TailleMaxDoc_Mo * 1024
 
-        _oDBClientCRM.UseBaseDoc()
-        _oDBClientCRM.GetDataBaseSizeKo(_iSynchro_Base_Taille)
-        _oDBClientCRM.UseBaseCRM()
+        m_oReflexDbClientLocale.UseBaseDoc()
+        m_oReflexDbClientLocale.GetDataBaseSizeKo(_iSynchro_Base_Taille)
+        m_oReflexDbClientLocale.UseBaseCRM()
 
         _iSynchro_Base_New_Doc_Size = CInt(Math.Max((iTaille_Max_Ko - _iSynchro_Base_Taille) \ iTaille_Max_Doc_Ko, 100L))
 
@@ -129,9 +126,9 @@ Partial Public Class claAppSynchroCRM
         End If
         Afficher_Progression(80, GetText(Asy.IdRes, "", "", New String() {}))
 
-        _oAppCRMPJ = New claAppPJ(_oBag, eSchemaTable.Defaut)
+        m_oAppPJ = New claAppPJ(_oBag, eSchemaTable.Defaut)
 
-        If Not _oAppCRMPJ.AutoEpuration_PJ(_iSynchro_Base_Taille) Then
+        If Not m_oAppPJ.AutoEpuration_PJ(_iSynchro_Base_Taille) Then
             If _oBag.GlobalInfo.ModeBatch Then
                 _oBag.Batch.Journal.AjouterInfo(GetText(Asy.IdRes, "", "", New String() {}) & " : " & _ErrorMsg)
             End If
@@ -150,7 +147,7 @@ Partial Public Class claAppSynchroCRM
 
         Afficher_Message("" & GetText(Asy.IdRes, "", "", New String() {}) & "..." & vbCrLf)
 
-        If Not _oAppCRMPJ.AutoEpuration_PJ(_iSynchro_Base_Taille) Then
+        If Not m_oAppPJ.AutoEpuration_PJ(_iSynchro_Base_Taille) Then
             If _oBag.GlobalInfo.ModeBatch Then
                 _oBag.Batch.Journal.AjouterInfo(GetText(Asy.IdRes, "", "", New String() {}) & " : " & _ErrorMsg)
             End If
@@ -170,8 +167,8 @@ Partial Public Class claAppSynchroCRM
             Return False
         End If
 
-        If Not _oDBServeur.Fill_Detail_Reference(objDS_RefDest, p_iId_Doc, p_iId_Ligne, p_iId_Col) Then
-            _ErrorMsg = _oDBServeur.ErrorMsg
+        If Not m_oReflexDbServeur.Fill_Detail_Reference(objDS_RefDest, p_iId_Doc, p_iId_Ligne, p_iId_Col) Then
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Return False
         End If
 
@@ -189,8 +186,8 @@ Partial Public Class claAppSynchroCRM
             oRow.id_modif = p_iIdModifOrigine
         End If
 
-        If Not _oDBServeur.Update_Detail_Reference(objDS_RefDest) Then
-            _ErrorMsg = _oDBServeur.ErrorMsg
+        If Not m_oReflexDbServeur.Update_Detail_Reference(objDS_RefDest) Then
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Return False
         End If
 
@@ -200,18 +197,18 @@ Partial Public Class claAppSynchroCRM
 
     Private Function Epurer_Anterieur_Session() As Boolean
 
-        If Not _oDBServeur.Get_Session_la_plus_vielle_parmis_les_Bases() Then
-            _ErrorMsg = _oDBServeur.ErrorMsg
+        If Not m_oReflexDbServeur.Get_Session_la_plus_vielle_parmis_les_Bases() Then
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Return False
         End If
 
-        If Not _oDBServeur.Epure_Reference_Anterieure_a_Session(_oDBServeur.Id_Session_Sync_Bases) Then
-            _ErrorMsg = _oDBServeur.ErrorMsg
+        If Not m_oReflexDbServeur.Epure_Reference_Anterieure_a_Session(m_oReflexDbServeur.Id_Session_Sync_Bases) Then
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Return False
         End If
 
-        If Not _oDBServeur.Epure_Traitement_Anterieur_a_Session(_oDBServeur.Id_Session_Sync_Bases) Then
-            _ErrorMsg = _oDBServeur.ErrorMsg
+        If Not m_oReflexDbServeur.Epure_Traitement_Anterieur_a_Session(m_oReflexDbServeur.Id_Session_Sync_Bases) Then
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Return False
         End If
 
@@ -225,7 +222,7 @@ Partial Public Class claAppSynchroCRM
         p_Chaine_SQL &= ""
 
         Try
-            _oDBServeur.Executer_Commande(p_Chaine_SQL)
+            m_oReflexDbServeur.Executer_Commande(p_Chaine_SQL)
         Catch ex As Exception
             _ErrorMsg = ex.Message
             Return False
@@ -236,6 +233,6 @@ Partial Public Class claAppSynchroCRM
     End Function
 
     Public Function Fill_Liste_Traitement(ByRef ds As dsTraitement0) As Boolean
-        Return _oDBServeur.Fill_Liste_Traitement_Complete(ds)
+        Return m_oReflexDbServeur.Fill_Liste_Traitement_Complete(ds)
     End Function
 End Class

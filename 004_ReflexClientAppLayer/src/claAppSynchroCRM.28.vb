@@ -128,7 +128,7 @@ Partial Public Class claAppSynchroCRM
         Dim l_code_traitement As String = f_Traitement_Get_Code_Traitement(pRequete)
 
         'Intégration du traitement de suppression d'une référence
-        Dim l_requete_update As String = ari.Get_Requete_Traitement_Supprime_Reference_Parametre(pRequete, p_code_table, p_id_annule, p_id_remplacement)
+        Dim l_requete_update As String = m_oReflexDbServeur.Get_Requete_Traitement_Supprime_Reference_Parametre(pRequete, p_code_table, p_id_annule, p_id_remplacement)
         If Not f_Execute_Requete(l_code_traitement, l_requete_update) Then Return False
 
         Return True
@@ -139,7 +139,7 @@ Partial Public Class claAppSynchroCRM
 
         Dim l_code_traitement As String
 
-        Dim l_DataMetaConfig As New claDataMetaConfig(_Id_env, arh)
+        Dim l_DataMetaConfig As New claDataMetaConfig(_Id_env, m_oReflexDbClientLocale)
 
         Dim l_requete As String
         Dim l_requetes_RAZ_meta_elt As List(Of String)

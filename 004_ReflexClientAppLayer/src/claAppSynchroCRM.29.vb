@@ -4,12 +4,11 @@ Imports ReflexClient.DataLayer
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
-    Private dblocale As claDataBaseClient
     Private _dbg_synchro_procedente As Boolean
     Private _compteur_traitement_nomme As Integer
 
     Public Function Traitement_Ajouter_RAZ_Meta_Champ(p_id_table As Integer, p_num_bloc_centaine As Integer, p_colonne_valeur As String) As Boolean
-        Dim metaconfig As New claDataMetaConfig(_Id_env, dblocale)
+        Dim metaconfig As New claDataMetaConfig(_Id_env, m_oReflexDbClientLocale)
         Dim l_nom_traitement As String = "RAZ_META_" & CStr(p_id_table) & "_" & CStr(p_num_bloc_centaine) & "_" & p_colonne_valeur
         Dim l_requete_sql As String = metaconfig.Get_Requete_RAZ_Meta_Champ(p_id_table, p_num_bloc_centaine, p_colonne_valeur)
         Return Traitement_Ajouter(l_nom_traitement, l_requete_sql)
@@ -118,9 +117,9 @@ Partial Public Class claAppSynchroCRM
                     Return False
                 End Try
                 Try
-                    dblocale.Executer_Commande(Row.requete_sql)
+                    m_oReflexDbClientLocale.Executer_Commande(Row.requete_sql)
                 Catch ex As Exception
-                    _ErrorMsg = dblocale.ErrorMsg
+                    _ErrorMsg = m_oReflexDbClientLocale.ErrorMsg
                     Return False
                 End Try
             End If
@@ -128,7 +127,7 @@ Partial Public Class claAppSynchroCRM
         Return True
     End Function
     Private Function ExecuteTraitementBC_RJ_DEBUG() As Boolean
-        DebugMsg_Add(49, claTraduction.GetText(Asy.IdRes, "Rejeu_en_cours", "Re-jeu en cours", New String() {}))
+        DebugMsg_Add(49, Loc.GetText(Asy.IdRes, "Rejeu_en_cours", "Re-jeu en cours", New String() {}))
 
         Dim l_dsTraitement As New dsTraitement0
         If ocrm.Fill_Liste_Traitement_entre_2_Sessions(l_dsTraitement, ocrm.Id_Session_Precedente, ocrm.Id_Session) Then
@@ -146,12 +145,12 @@ Partial Public Class claAppSynchroCRM
                 End If
             Else
                 Try
-                    dblocale.Executer_Commande(Row.requete_sql)
+                    m_oReflexDbClientLocale.Executer_Commande(Row.requete_sql)
                 Catch ex As Exception
                     If _dbg_synchro_procedente Then
-                        DebugMsg_Erreur(dblocale.ErrorMsg)
+                        DebugMsg_Erreur(m_oReflexDbClientLocale.ErrorMsg)
                     Else
-                        _ErrorMsg = dblocale.ErrorMsg
+                        _ErrorMsg = m_oReflexDbClientLocale.ErrorMsg
                         Return False
                     End If
                 End Try
@@ -191,17 +190,17 @@ Partial Public Class claAppSynchroCRM
         Dim requete_sql As String = ocrm.Get_Requete_Traitement_Supprime_Reference_Registre(x_code_reference)
 
         Try
-            dblocale.Executer_Commande(requete_sql)
+            m_oReflexDbClientLocale.Executer_Commande(requete_sql)
         Catch
-            _ErrorMsg = dblocale.ErrorMsg
+            _ErrorMsg = m_oReflexDbClientLocale.ErrorMsg
             Return False
 
         End Try
 
         Try
-            Dim x_param_rep_client_local As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\CALTANIA\" & claTraduction.GetText(Asy.IdRes, "Synchro_client", "Synchro_client", New String() {})
+            Dim x_param_rep_client_local As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\CALTANIA\" & Loc.GetText(Asy.IdRes, "Synchro_client", "Synchro_client", New String() {})
 
-            x_param_rep_client_local = x_param_rep_client_local & "_" & dblocale.NomBaseClient
+            x_param_rep_client_local = x_param_rep_client_local & "_" & m_oReflexDbClientLocale.NomBaseClient
             If x_id_session > 1 Then
                 x_param_rep_client_local = x_param_rep_client_local & "_" & CStr(x_id_session)
             End If

@@ -5,9 +5,6 @@ Imports ReflexClient.Common
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
-    Private Db_client As claDataBaseClient
-    Private dba_serveur As claDataBaseServeur
-    Private dta_synchro As claDataSynchroCRM
 
     Private Str_Exception As String
 
@@ -42,7 +39,7 @@ Partial Public Class claAppSynchroCRM
         If Not Me.Connecter_Serveur() Then
             Nb_Erreurs += 1
             Afficher_Progression(-1, "")
-            Str_Message = GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & GetText(Asy.IdRes, "Msg_Connexion_Serveur_Impossible", "Connexion au serveur {0} impossible", dba_serveur.Srv_Machine)
+            Str_Message = GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & GetText(Asy.IdRes, "Msg_Connexion_Serveur_Impossible", "Connexion au serveur {0} impossible", m_oReflexDbServeur.Srv_Machine)
             If Not _oBag.GlobalInfo.ModeBatch Then
                 Str_Message &= Str_Complement_Message
             End If
@@ -50,13 +47,13 @@ Partial Public Class claAppSynchroCRM
         End If
 
         'Lecture de la version de SQL Server
-        dba_serveur.Lire_Version_SQLServer()
+        m_oReflexDbServeur.Lire_Version_SQLServer()
 
         If bVerifier_Version Then
             Me.Verifier_Version_SQLServer()
         End If
 
-        Me.dta_synchro = New claDataSynchroCRM(Db_client, Me.dba_serveur)
+        Me.m_oDataSynchroCRM = New claDataSynchroCRM(m_oReflexDbClientLocale, Me.m_oReflexDbServeur)
 
         Return True
     End Function
@@ -75,31 +72,31 @@ Partial Public Class claAppSynchroCRM
     Private Function Connecter_Serveur() As Boolean
 
         Dim StrTimeOutCnx As String
-        If Me.dba_serveur.Srv_Connection_TimeOut = 0 Then
+        If Me.m_oReflexDbServeur.Srv_Connection_TimeOut = 0 Then
             StrTimeOutCnx = "Connexion au serveur sans TimeOut"
         Else
-            StrTimeOutCnx = Me.dba_serveur.Srv_Connection_TimeOut.ToString()
+            StrTimeOutCnx = Me.m_oReflexDbServeur.Srv_Connection_TimeOut.ToString()
         End If
 
-        _oBag.AddTrace(String.Format("Serveur : {0} Base : {1} User : {2} Time Out : {3}", Me.dba_serveur.Srv_Host, Me.dba_serveur.Srv_DataBaseName, Me.dba_serveur.Srv_Login, StrTimeOutCnx), 1)
+        _oBag.AddTrace(String.Format("Serveur : {0} Base : {1} User : {2} Time Out : {3}", Me.m_oReflexDbServeur.Srv_Host, Me.m_oReflexDbServeur.Srv_DataBaseName, Me.m_oReflexDbServeur.Srv_Login, StrTimeOutCnx), 1)
 
-        If Not Me.dba_serveur.Initialize() Then
-            _ErrorMsg = Me.dba_serveur.ErrorMsg
-            _oBag.AddTrace(String.Format("ERREUR SQL : {0}", Me.dba_serveur.ErrorMsg), 1)
-            Me.dba_serveur.Srv_Login = "SA"
-            Me.dba_serveur.Srv_Password = "REFLEX"
-            _oBag.AddTrace(String.Format("Connexion au serveur SQL {0} base {1} avec l'utilisateur {2} : Echec {3}", Me.dba_serveur.Srv_Host, Me.dba_serveur.Srv_DataBaseName, Me.dba_serveur.Srv_Login, StrTimeOutCnx), 1)
+        If Not Me.m_oReflexDbServeur.Initialize() Then
+            _ErrorMsg = Me.m_oReflexDbServeur.ErrorMsg
+            _oBag.AddTrace(String.Format("ERREUR SQL : {0}", Me.m_oReflexDbServeur.ErrorMsg), 1)
+            Me.m_oReflexDbServeur.Srv_Login = "SA"
+            Me.m_oReflexDbServeur.Srv_Password = "REFLEX"
+            _oBag.AddTrace(String.Format("Connexion au serveur SQL {0} base {1} avec l'utilisateur {2} : Echec {3}", Me.m_oReflexDbServeur.Srv_Host, Me.m_oReflexDbServeur.Srv_DataBaseName, Me.m_oReflexDbServeur.Srv_Login, StrTimeOutCnx), 1)
 
-            If Not Me.dba_serveur.Initialize() Then
-                _ErrorMsg &= "ERREUR SQL : " & Me.dba_serveur.ErrorMsg
-                _oBag.AddTrace(String.Format("ERREUR SQL : {0}", Me.dba_serveur.ErrorMsg), 1)
-                Me.dba_serveur.Srv_Login = "SA"
-                Me.dba_serveur.Srv_Password = "REFLEX_2013"
-                _oBag.AddTrace(String.Format("Connexion au serveur SQL {0} base {1} avec l'utilisateur {2} : Echec {3}", Me.dba_serveur.Srv_Host, Me.dba_serveur.Srv_DataBaseName, Me.dba_serveur.Srv_Login, StrTimeOutCnx), 1)
+            If Not Me.m_oReflexDbServeur.Initialize() Then
+                _ErrorMsg &= "ERREUR SQL : " & Me.m_oReflexDbServeur.ErrorMsg
+                _oBag.AddTrace(String.Format("ERREUR SQL : {0}", Me.m_oReflexDbServeur.ErrorMsg), 1)
+                Me.m_oReflexDbServeur.Srv_Login = "SA"
+                Me.m_oReflexDbServeur.Srv_Password = "REFLEX_2013"
+                _oBag.AddTrace(String.Format("Connexion au serveur SQL {0} base {1} avec l'utilisateur {2} : Echec {3}", Me.m_oReflexDbServeur.Srv_Host, Me.m_oReflexDbServeur.Srv_DataBaseName, Me.m_oReflexDbServeur.Srv_Login, StrTimeOutCnx), 1)
 
-                If Not Me.dba_serveur.Initialize() Then
-                    _ErrorMsg &= "ERREUR SQL : " & Me.dba_serveur.ErrorMsg
-                    _oBag.AddTrace(String.Format("ERREUR SQL : {0}", Me.dba_serveur.ErrorMsg), 1)
+                If Not Me.m_oReflexDbServeur.Initialize() Then
+                    _ErrorMsg &= "ERREUR SQL : " & Me.m_oReflexDbServeur.ErrorMsg
+                    _oBag.AddTrace(String.Format("ERREUR SQL : {0}", Me.m_oReflexDbServeur.ErrorMsg), 1)
                     Return False
                 End If
             End If
@@ -111,13 +108,13 @@ Partial Public Class claAppSynchroCRM
     End Function
 
     Private Sub Terminate_SynchroCRM()
-        Me.dba_serveur.Terminate()
+        Me.m_oReflexDbServeur.Terminate()
         _oBag.AddTrace("Fermeture de la connexion à la base SERVEUR ", 1)
     End Sub
 
     Private Function Is_Connexion_SynchroCRM_Enabled() As Boolean
 
-        If Not Me.dba_serveur.Srv_Enabled Then
+        If Not Me.m_oReflexDbServeur.Srv_Enabled Then
             Nb_Erreurs += 1
             Return False
         End If
@@ -127,9 +124,9 @@ Partial Public Class claAppSynchroCRM
 
     Private Function Verifier_Connexion_Serveur() As Boolean
 
-        If Not Me.dba_serveur.Base_est_connectee Then
+        If Not Me.m_oReflexDbServeur.Base_est_connectee Then
             If Not Me.Connecter_Serveur() Then
-                _ErrorMsg = GetText(Asy.IdRes, "Msg_6781", "Connexion_au_serveur") & " " & GetText(Asy.IdRes, "Msg_2609", "impossible") & " " & GetText(Asy.IdRes, "msg_1812", "Serveur : {0}", Me.dba_serveur.Srv_Machine)
+                _ErrorMsg = GetText(Asy.IdRes, "Msg_6781", "Connexion_au_serveur") & " " & GetText(Asy.IdRes, "Msg_2609", "impossible") & " " & GetText(Asy.IdRes, "msg_1812", "Serveur : {0}", Me.m_oReflexDbServeur.Srv_Machine)
                 Return False
             End If
         End If

@@ -9,7 +9,6 @@ Partial Public Class claAppSynchroCRM
     Private asq As Object
     Private asr As Object
     Private ass As Integer
-    Private atx As ReflexClient.Common.dsBase0
 
     Private Function Test_Create_Liste_Field_For_Attributes(ByVal ligne_modif As dsModif0.crms_modifRow) As String
         Dim resultat As String
@@ -20,7 +19,7 @@ Partial Public Class claAppSynchroCRM
         Dim rw As dsModifHisto2.crmx_modif_histo_eRow
         Dim rw2 As dsModifHisto2.crmx_modif_histo_dRow
 
-        If Not ari.Fill_Liste_Modif_Histo(ds_histo, 0, 0, ligne_modif.id_table, 250, ligne_modif.id_cle_table) Then
+        If Not m_oReflexDbServeur.Fill_Liste_Modif_Histo(ds_histo, 0, 0, ligne_modif.id_table, 250, ligne_modif.id_cle_table) Then
             Return ""
         End If
 
@@ -40,7 +39,7 @@ Partial Public Class claAppSynchroCRM
         Dim ds_histo As dsModifHisto0
         Dim rw As dsModifHisto0.crmx_modif_histoRow
 
-        If Not ari.Get_Modif_Histo Then Exit Function
+        If Not m_oReflexDbServeur.Get_Modif_Histo Then Exit Function
 
         ass += 1
 
@@ -52,8 +51,8 @@ Partial Public Class claAppSynchroCRM
             .id_table = ligne_modif.id_table
             .id_modif = ligne_modif.id_modif
             .id_cle_table = ligne_modif.id_cle_table
-            .id_modif_histo = ari.Id_Modif_Histo
-            .id_session = ari.Id_Session
+            .id_modif_histo = m_oReflexDbServeur.Id_Modif_Histo
+            .id_session = m_oReflexDbServeur.Id_Session
             .date_modif = ligne_modif.date_modif
 
             .num_modif_session = ass
@@ -102,7 +101,7 @@ Partial Public Class claAppSynchroCRM
         ds_histo.crmx_modif_histo.Addcrmx_modif_histoRow(rw)
 
         ' Update ds_crm_modif_histo
-        If Not ari.Update_Detail_Modif_Histo(ds_histo) Then
+        If Not m_oReflexDbServeur.Update_Detail_Modif_Histo(ds_histo) Then
             Write_Change_For_Attributes = False
             Exit Function
         End If
@@ -116,9 +115,9 @@ Partial Public Class claAppSynchroCRM
         Dim ds_histo As dsModifHisto0
         Dim rw As dsModifHisto0.crmx_modif_histoRow
 
-        If Not ari.Get_Modif_Histo Then
+        If Not m_oReflexDbServeur.Get_Modif_Histo Then
             Write_Change_Client = False
-            _ErrorMsg = ari.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Exit Function
         End If
 
@@ -129,8 +128,8 @@ Partial Public Class claAppSynchroCRM
 
         With rw
             .id_table = id_table
-            .id_modif_histo = ari.Id_Modif_Histo
-            .id_session = ari.Id_Session
+            .id_modif_histo = m_oReflexDbServeur.Id_Modif_Histo
+            .id_session = m_oReflexDbServeur.Id_Session
             .id_modif = 0
             .date_modif = CalreVo.Kernel.DateTimeTools.NowInSeconds()
             .id_cle_table = id_cle_table
@@ -149,9 +148,9 @@ Partial Public Class claAppSynchroCRM
         ds_histo.crmx_modif_histo.Addcrmx_modif_histoRow(rw)
 
         ' Update ds_crm_modif_histo
-        If Not ari.Update_Detail_Modif_Histo(ds_histo) Then
+        If Not m_oReflexDbServeur.Update_Detail_Modif_Histo(ds_histo) Then
             Write_Change_Client = False
-            _ErrorMsg = ari.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Exit Function
         End If
 
@@ -163,9 +162,9 @@ Partial Public Class claAppSynchroCRM
         Dim ds_histo As dsModifHisto0
         Dim rw As dsModifHisto0.crmx_modif_histoRow
 
-        If Not ari.Get_Modif_Histo Then
+        If Not m_oReflexDbServeur.Get_Modif_Histo Then
             Write_Change_Modif = False
-            _ErrorMsg = ari.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Exit Function
         End If
 
@@ -175,8 +174,8 @@ Partial Public Class claAppSynchroCRM
         ass += 1
 
         With rw
-            .id_modif_histo = ari.Id_Modif_Histo
-            .id_session = ari.Id_Session
+            .id_modif_histo = m_oReflexDbServeur.Id_Modif_Histo
+            .id_session = m_oReflexDbServeur.Id_Session
             .num_modif_session = ass
             .id_modif = id_modif
             .id_table = id_table
@@ -195,9 +194,9 @@ Partial Public Class claAppSynchroCRM
         ds_histo.crmx_modif_histo.Addcrmx_modif_histoRow(rw)
 
         ' Update ds_crm_modif_histo
-        If Not ari.Update_Detail_Modif_Histo(ds_histo) Then
+        If Not m_oReflexDbServeur.Update_Detail_Modif_Histo(ds_histo) Then
             Write_Change_Modif = False
-            _ErrorMsg = ari.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Exit Function
         End If
 
@@ -226,7 +225,7 @@ Partial Public Class claAppSynchroCRM
         Dim W_Doc_Body As dsModifHisto0
         Dim rw_mh As dsModifHisto0.crmx_modif_histoRow
 
-        If Not ari.Get_Modif_Histo Then Exit Function
+        If Not m_oReflexDbServeur.Get_Modif_Histo Then Exit Function
 
         ass += 1
 
@@ -235,8 +234,8 @@ Partial Public Class claAppSynchroCRM
         rw_mh = W_Doc_Body.crmx_modif_histo.Newcrmx_modif_histoRow
 
         With rw_mh
-            .id_modif_histo = ari.Id_Modif_Histo
-            .id_session = ari.Id_Session
+            .id_modif_histo = m_oReflexDbServeur.Id_Modif_Histo
+            .id_session = m_oReflexDbServeur.Id_Session
             .num_modif_session = ass
             .id_modif = 0
             .id_table = 107
@@ -254,7 +253,7 @@ Partial Public Class claAppSynchroCRM
 
         W_Doc_Body.crmx_modif_histo.Addcrmx_modif_histoRow(rw_mh)
 
-        If Not ari.Update_Detail_Modif_Histo(W_Doc_Body) Then Return False
+        If Not m_oReflexDbServeur.Update_Detail_Modif_Histo(W_Doc_Body) Then Return False
 
         Return True
     End Function
@@ -263,26 +262,26 @@ Partial Public Class claAppSynchroCRM
     Private Function Set_New_Id_Base(ByVal nom_base As String, ByVal nom_machine As String, ByVal nom_proprietaire As String) As Boolean
         Dim ligne_base As dsBase0.crmx_baseRow
 
-        If Not ari.Set_New_Id_Base Then
-            _ErrorMsg = ari.ErrorMsg
+        If Not m_oReflexDbServeur.Set_New_Id_Base Then
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Exit Function
         End If
 
-        atx = New dsBase0
-        ligne_base = atx.crmx_base.Newcrmx_baseRow
-        ari.Init_Row_Base(ligne_base)
-        ligne_base.id_base = ari.ID_Base_Attribue
+        m_ds_Base = New dsBase0
+        ligne_base = m_ds_Base.crmx_base.Newcrmx_baseRow
+        m_oReflexDbServeur.Init_Row_Base(ligne_base)
+        ligne_base.id_base = m_oReflexDbServeur.ID_Base_Attribue
         ligne_base.nom_base = nom_base
         ligne_base.nom_machine = nom_machine
         ligne_base.nom_proprietaire = nom_proprietaire
         ligne_base.type_client = T.bdy("fr", 61798) ' renseigné a l'init du client
         ligne_base.type_moteur = T.bdy("Access 2000", 60601) ' renseigné a l'init du client
-        atx.crmx_base.Addcrmx_baseRow(ligne_base)
-        If Not ari.Update_Detail_Base(atx) Then
-            _ErrorMsg = ari.ErrorMsg
+        m_ds_Base.crmx_base.Addcrmx_baseRow(ligne_base)
+        If Not m_oReflexDbServeur.Update_Detail_Base(m_ds_Base) Then
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Exit Function
         End If
-        arv = ari.ID_Base_Attribue
+        arv = m_oReflexDbServeur.ID_Base_Attribue
         Set_New_Id_Base = True
 
     End Function

@@ -9,17 +9,13 @@ Partial Public Class claAppSynchroCRM
 
 #Region "Variables Données"
 
-	Private _oData_Base_Client As DataLayer.claDataBaseClient
-	Private _oData_Base_Serveur As DataLayer.claDataBaseServeur
 
-	Private _oData_Synchro_CRM As DataLayer.claDataSynchroCRM
 
 	Private _Id_Base_Attribue_Remote As Int32
 	Private _Nb_Tentative_Avant_Echec As Int32
 	Private _Phase_En_Cours As String
 	Private _Message_Erreur As String
 	Private _ListeTable_Sync As List(Of eSchemaTable)
-	Private _dsBase As dsBase0
 
 #End Region
 
@@ -29,25 +25,25 @@ Partial Public Class claAppSynchroCRM
 	Private Function Pas_Effectue_Config(ByVal sNom_Base As String, ByVal sNom_Machine As String, ByVal sNom_Source As String, ByVal sType_Client As String) As Boolean
 
 
-		Dim bOk As Boolean = _oData_Base_Serveur.Set_New_Id_Base()
+		Dim bOk As Boolean = m_oReflexDbServeur.Set_New_Id_Base()
 
 		If bOk = False Then
 
-			_ErrorMsg = _oData_Base_Serveur.ErrorMsg
+			_ErrorMsg = m_oReflexDbServeur.ErrorMsg
 
 			Return False
 
 		End If
 
-		_dsBase = New dsBase0
+		m_ds_Base = New dsBase0
 
 		Dim oRow As dsBase0.crmx_baseRow
 
-		oRow = _dsBase.crmx_base.Newcrmx_baseRow
+		oRow = m_ds_Base.crmx_base.Newcrmx_baseRow
 
-		_oData_Base_Serveur.Init_Row_Base(oRow)
+		m_oReflexDbServeur.Init_Row_Base(oRow)
 
-		oRow.id_base = CShort(_oData_Base_Serveur.ID_Base_Attribue)
+		oRow.id_base = CShort(m_oReflexDbServeur.ID_Base_Attribue)
 
 		oRow.nom_base = sNom_Base
 
@@ -67,17 +63,17 @@ Partial Public Class claAppSynchroCRM
 
 		oRow.password = ""
 
-		_dsBase.crmx_base.Addcrmx_baseRow(oRow)
+		m_ds_Base.crmx_base.Addcrmx_baseRow(oRow)
 
-		If _oData_Base_Serveur.Update_Detail_Base(_dsBase) = False Then
+		If m_oReflexDbServeur.Update_Detail_Base(m_ds_Base) = False Then
 
-			_ErrorMsg = _oData_Base_Serveur.ErrorMsg
+			_ErrorMsg = m_oReflexDbServeur.ErrorMsg
 
 			Return False
 
 		End If
 
-		_Id_Base_Attribue_Remote = _oData_Base_Serveur.ID_Base_Attribue
+		_Id_Base_Attribue_Remote = m_oReflexDbServeur.ID_Base_Attribue
 
 
 		Return True
@@ -100,11 +96,11 @@ Partial Public Class claAppSynchroCRM
 
 		Dim dsReference_Erp As New dsReferenceErp0
 
-		bRempli = _oData_Synchro_CRM.Fill_Detail_Reference_ERP(dsReference_Erp, iID_Table, iID_Cle_Table, iID_Colonne)
+		bRempli = m_oDataSynchroCRM.Fill_Detail_Reference_ERP(dsReference_Erp, iID_Table, iID_Cle_Table, iID_Colonne)
 
 		If bRempli = False Then
 
-			_ErrorMsg = _oData_Synchro_CRM.ErrorMsg
+			_ErrorMsg = m_oDataSynchroCRM.ErrorMsg
 			Return False
 
 		End If
@@ -138,9 +134,9 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		If _oData_Synchro_CRM.Update_Detail_Reference_ERP(dsReference_Erp) = False Then
+		If m_oDataSynchroCRM.Update_Detail_Reference_ERP(dsReference_Erp) = False Then
 
-			_ErrorMsg = _oData_Synchro_CRM.ErrorMsg
+			_ErrorMsg = m_oDataSynchroCRM.ErrorMsg
 
 			Return False
 
@@ -212,7 +208,7 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		bcc(5, j.aao.GetText(Asy.IdRes, "", "", New String() {}))
+		bcc(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
 
 		_Phase_En_Cours = ""
 
@@ -220,7 +216,7 @@ Partial Public Class claAppSynchroCRM
 
 			_Nb_Tentative_Avant_Echec += 1
 
-			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
 			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
 
@@ -238,7 +234,7 @@ Partial Public Class claAppSynchroCRM
 
 			_Nb_Tentative_Avant_Echec += 1
 
-			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
 			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
 
@@ -260,7 +256,7 @@ Partial Public Class claAppSynchroCRM
 
 			_Nb_Tentative_Avant_Echec += 1
 
-			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
 			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
 
@@ -322,7 +318,7 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		bcc(5, j.aao.GetText(Asy.IdRes, "", "", New String() {}))
+		bcc(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
 
 		_Phase_En_Cours = ""
 
@@ -330,7 +326,7 @@ Partial Public Class claAppSynchroCRM
 
 			_Nb_Tentative_Avant_Echec += 1
 
-			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
 			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
 
@@ -348,7 +344,7 @@ Partial Public Class claAppSynchroCRM
 
 			_Nb_Tentative_Avant_Echec += 1
 
-			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
 			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
 
@@ -370,7 +366,7 @@ Partial Public Class claAppSynchroCRM
 
 			_Nb_Tentative_Avant_Echec += 1
 
-			_Message_Erreur = j.aao.GetText(Asy.IdRes, "", "", New String() {})
+			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
 			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
 
@@ -414,7 +410,7 @@ Partial Public Class claAppSynchroCRM
 
 	Private Sub Enregistrer_Version_Produit()
 
-		_oData_Base_Client.Registre.WriteKey("", claGlobalInfo.Version_Produit)
+		m_oReflexDbClientLocale.Registre.WriteKey("", claGlobalInfo.Version_Produit)
 
 	End Sub
 

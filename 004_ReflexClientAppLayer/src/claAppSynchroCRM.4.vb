@@ -6,10 +6,6 @@ Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
 
-    Private _oDataBaseClient As claDataBaseClient
-    Private _oDataBaseServeur As claDataBaseServeur
-    Private _oDataSynchroCRM As claDataSynchroCRM
-    Private _oAppLockServeur As claAppLockServeur
 
     Private _Verifier_Lock_Synchronisation As Boolean
     Private _Exclusivite_Zone_RefX_To_CRM As Boolean
@@ -25,19 +21,18 @@ Partial Public Class claAppSynchroCRM
     Private _ListeTypeCubeAExporter As List(Of eTypeCube)
     Private _ListeTypeCubeImport As List(Of eTypeCube)
 
-    Private _dsSession_Client As dsSession0
     Private _dsEnv0 As dsEnv0
 
     Private Function Init_ConnexionBase_Serveur() As Boolean
 
         Init_ConnexionBase_Serveur = False
 
-        _oDataBaseServeur = New claDataBaseServeur
+        m_oReflexDbServeur = New claDataBaseServeur
 
 
-        With _oDataBaseServeur
+        With m_oReflexDbServeur
 
-            .Srv_Host = _oDataBaseClient.Registre.ReadKey(c_key_CRM_Server_Host, "")
+            .Srv_Host = m_oReflexDbClientLocale.Registre.ReadKey(c_key_CRM_Server_Host, "")
 
             If .Srv_Host = "" Then
 
@@ -48,7 +43,7 @@ Partial Public Class claAppSynchroCRM
             End If
 
 
-            .Srv_DataBaseName = _oDataBaseClient.Registre.ReadKey(c_key_CRM_Server_DataBaseName, "")
+            .Srv_DataBaseName = m_oReflexDbClientLocale.Registre.ReadKey(c_key_CRM_Server_DataBaseName, "")
 
             If .Srv_DataBaseName = "" Then
 
@@ -77,12 +72,12 @@ Partial Public Class claAppSynchroCRM
 
         ' KEY_VERIFIER_LOCK_SYNCHRONISATION = Verifier_Lock_Synchronisation
         ' Autoriser synchronisation ?
-        Me._Verifier_Lock_Synchronisation = CBool(_oDataBaseServeur.Registre.ReadKey(c_key_CRM_Verifier_Lock_Synchronisation, c_SVR_CRM_Verifier_Lock_Synchronisation))
+        Me._Verifier_Lock_Synchronisation = CBool(m_oReflexDbServeur.Registre.ReadKey(c_key_CRM_Verifier_Lock_Synchronisation, c_SVR_CRM_Verifier_Lock_Synchronisation))
 
 
         'KEY_EXCLUSIVITE_ZONE_A_SYNC = Exclusivite_Zone_A_Sync
         ' Seules les lignes du relevé SYNC_LIGNE sont synchronisées 
-        Me._Exclusivite_Zone_RefX_To_CRM = CBool(_oDataBaseServeur.Registre.ReadKey(c_key_CRM_Exclusivite_Zone_A_Sync, c_SVR_CRM_Exclusivite_Zone_A_Sync))
+        Me._Exclusivite_Zone_RefX_To_CRM = CBool(m_oReflexDbServeur.Registre.ReadKey(c_key_CRM_Exclusivite_Zone_A_Sync, c_SVR_CRM_Exclusivite_Zone_A_Sync))
 
     End Sub
 
@@ -95,7 +90,7 @@ Partial Public Class claAppSynchroCRM
 
             Dim keyName As String = eTypeCubeExt.CRM_To_REFX_Key_TypeCube(eTypeCube_CRM_To_REFX)
 
-            If _oDataBaseServeur.Registre.ReadKey(keyName, c_SVR_CRM_TypeCube_A_Exporter) Then
+            If m_oReflexDbServeur.Registre.ReadKey(keyName, c_SVR_CRM_TypeCube_A_Exporter) Then
 
                 _ListeTypeCubeAExporter.Add(eTypeCube_CRM_To_REFX)
 
@@ -110,7 +105,7 @@ Partial Public Class claAppSynchroCRM
 
         'CREATION_POSSIBLE_ENTREPRISE_IMPORTEE
         '  Création possible d'entreprises qui sont importées 
-        Dim CREATION_POSSIBLE_ENTREPRISE_IMPORTEE As Boolean = _oDataBaseServeur.ReadBaseRegistry(_oDataBaseClient.Id_Base, c_key_creation_possible_ent_imp, c_SVR_CRM_Creation_Possible_Entreprise)
+        Dim CREATION_POSSIBLE_ENTREPRISE_IMPORTEE As Boolean = m_oReflexDbServeur.ReadBaseRegistry(m_oReflexDbClientLocale.Id_Base, c_key_creation_possible_ent_imp, c_SVR_CRM_Creation_Possible_Entreprise)
 
         If CREATION_POSSIBLE_ENTREPRISE_IMPORTEE Then
 
@@ -121,7 +116,7 @@ Partial Public Class claAppSynchroCRM
 
         'CREATION_POSSIBLE_ENTREPRISE_REFX
         '  Création possible d'entreprises qui ne proviennent pas de l'import Reflex --> Le CRM
-        Dim _CREATION_POSSIBLE_ENTREPRISE_REFX As Boolean = _oDataBaseServeur.ReadBaseRegistry(_oDataBaseClient.Id_Base, c_key_creation_possible_ent_refx, c_SVR_CRM_Creation_Possible_Entreprise)
+        Dim _CREATION_POSSIBLE_ENTREPRISE_REFX As Boolean = m_oReflexDbServeur.ReadBaseRegistry(m_oReflexDbClientLocale.Id_Base, c_key_creation_possible_ent_refx, c_SVR_CRM_Creation_Possible_Entreprise)
 
         If _CREATION_POSSIBLE_ENTREPRISE_REFX Then
 
@@ -132,7 +127,7 @@ Partial Public Class claAppSynchroCRM
 
         'CREATION_POSSIBLE_CONTACT
         '  Creation possible de contacts
-        Dim _CREATION_POSSIBLE_CONTACT As Boolean = _oDataBaseServeur.ReadBaseRegistry(_oDataBaseClient.Id_Base, c_key_creation_possible_contact, c_SVR_CRM_Creation_Possible_Entreprise)
+        Dim _CREATION_POSSIBLE_CONTACT As Boolean = m_oReflexDbServeur.ReadBaseRegistry(m_oReflexDbClientLocale.Id_Base, c_key_creation_possible_contact, c_SVR_CRM_Creation_Possible_Entreprise)
 
         If _CREATION_POSSIBLE_CONTACT Then
 
@@ -143,7 +138,7 @@ Partial Public Class claAppSynchroCRM
 
         'CREATION_POSSIBLE_CONTACT_IMPORTE
         '  Creation possible de contacts importés
-        Dim _CREATION_POSSIBLE_CONTACT_IMPORTE As Boolean = _oDataBaseServeur.ReadBaseRegistry(_oDataBaseClient.Id_Base, c_key_creation_possible_contact_imp, c_SVR_CRM_Creation_Possible_Entreprise)
+        Dim _CREATION_POSSIBLE_CONTACT_IMPORTE As Boolean = m_oReflexDbServeur.ReadBaseRegistry(m_oReflexDbClientLocale.Id_Base, c_key_creation_possible_contact_imp, c_SVR_CRM_Creation_Possible_Entreprise)
 
         If _CREATION_POSSIBLE_CONTACT_IMPORTE Then
 
@@ -158,7 +153,7 @@ Partial Public Class claAppSynchroCRM
 
         _dsEnv0 = New dsEnv0
 
-        Dim oDataEnv As New claDataEnv(_oDataBaseServeur)
+        Dim oDataEnv As New claDataEnv(m_oReflexDbServeur)
 
         oDataEnv.Fill_Liste_Env(_dsEnv0, True, True)
 
@@ -172,9 +167,9 @@ Partial Public Class claAppSynchroCRM
         Verifier_Cohérence_Base_En_Cours = False
 
 
-        NOM_DE_BASE_CLIENT = _oDataBaseClient.Registre.ReadKey(c_key_CRM_Type_Base_Connectee, c_SVR_CRM_Type_Base_Connectee)
+        NOM_DE_BASE_CLIENT = m_oReflexDbClientLocale.Registre.ReadKey(c_key_CRM_Type_Base_Connectee, c_SVR_CRM_Type_Base_Connectee)
 
-        NOM_DE_BASE_SERVEUR = _oDataBaseServeur.Registre.ReadKey(c_key_CRM_Type_Base_Connectee, c_SVR_CRM_Type_Base_Connectee)
+        NOM_DE_BASE_SERVEUR = m_oReflexDbServeur.Registre.ReadKey(c_key_CRM_Type_Base_Connectee, c_SVR_CRM_Type_Base_Connectee)
 
 
         If NOM_DE_BASE_CLIENT <> NOM_DE_BASE_SERVEUR Then
@@ -200,7 +195,7 @@ Partial Public Class claAppSynchroCRM
     Private Function Verifier_Cohérence_Version() As Boolean
         Dim _VersionBase_Serveur As String
 
-        _VersionBase_Serveur = _oDataBaseServeur.Registre.ReadKey(c_key_Version_Base, c_SVR_Version_Base)
+        _VersionBase_Serveur = m_oReflexDbServeur.Registre.ReadKey(c_key_Version_Base, c_SVR_Version_Base)
 
         ' VersionBaseActuelle de claDataBaseScripts 
         Return (StringTools.Comparer_Versions(_VersionBase_Serveur, claDataBaseScripts.VersionBaseActuelle, 0) = 0)
@@ -213,9 +208,9 @@ Partial Public Class claAppSynchroCRM
         Get_Sessions_Précédentes = False
 
 
-        If Not _oDataBaseServeur.Get_Sessions_Precedentes(CShort(_oDataBaseClient.Id_Base)) Then
+        If Not m_oReflexDbServeur.Get_Sessions_Precedentes(CShort(m_oReflexDbClientLocale.Id_Base)) Then
 
-            _ErrorMsg = "Recherche de sessions précédentes sur le serveur " + _oDataBaseServeur.ErrorMsg
+            _ErrorMsg = "Recherche de sessions précédentes sur le serveur " + m_oReflexDbServeur.ErrorMsg
 
             Exit Function
 
@@ -234,7 +229,7 @@ Partial Public Class claAppSynchroCRM
 
 
         'Recherche de modifications non récupérées
-        Resultat_Modif_REFX = _oDataSynchroCRM.Existe_Modifs_Attente_Client()
+        Resultat_Modif_REFX = m_oDataSynchroCRM.Existe_Modifs_Attente_Client()
 
         If Resultat_Modif_REFX Then
 
@@ -244,24 +239,24 @@ Partial Public Class claAppSynchroCRM
 
 
         'Aucune session précédente ou aucune mise à jour serveur
-        If _oDataBaseServeur.Id_Session_Precedente = 0 OrElse _oDataBaseServeur.Id_Session_Derniere_Maj_Serveur = 0 Then
+        If m_oReflexDbServeur.Id_Session_Precedente = 0 OrElse m_oReflexDbServeur.Id_Session_Derniere_Maj_Serveur = 0 Then
 
             Return True
 
         End If
 
 
-        Return (_oDataBaseServeur.Id_Session_Derniere_Maj_Serveur > _oDataBaseServeur.Id_Session_Precedente)
+        Return (m_oReflexDbServeur.Id_Session_Derniere_Maj_Serveur > m_oReflexDbServeur.Id_Session_Precedente)
 
     End Function
 
 
     Public Function Poser_Lock_Synchronisation() As Boolean
 
-        _oAppLockServeur = New claAppLockServeur(_oBag, _oDataBaseServeur)
+        m_oLockServeur = New claAppLockServeur(_oBag, m_oReflexDbServeur)
 
 
-        Poser_Lock_Synchronisation = _oAppLockServeur.Poser_Lock_Synchronisation_Serveur(_Type_Session, _oDataBaseClient.Id_Base)
+        Poser_Lock_Synchronisation = m_oLockServeur.Poser_Lock_Synchronisation_Serveur(_Type_Session, m_oReflexDbClientLocale.Id_Base)
 
         If Not Poser_Lock_Synchronisation Then
 
@@ -269,7 +264,7 @@ Partial Public Class claAppSynchroCRM
 
             Me._Nombre_De_Lock_Synchronisation += 1
 
-            _Erreur_Synchronisation = _oAppLockServeur.ErrorMsg + vbCrLf + "Fermé par"
+            _Erreur_Synchronisation = m_oLockServeur.ErrorMsg + vbCrLf + "Fermé par"
 
             If Not _oBag.GlobalInfo.ModeBatch Then
 
@@ -289,7 +284,7 @@ Partial Public Class claAppSynchroCRM
     Public Sub Supprimer_Lock_Synchronisation()
 
         '.. Supprimer Lock_Synchronisation sur le serveur 
-        _oAppLockServeur.Supprimer_Lock_Synchronisation_Serveur()
+        m_oLockServeur.Supprimer_Lock_Synchronisation_Serveur()
 
 
     End Sub
@@ -312,9 +307,9 @@ Partial Public Class claAppSynchroCRM
 
 
         'Sélectionner le prochain identifiant de session disponible
-        If Not _oDataBaseServeur.Get_Next_Id_Session() Then
+        If Not m_oReflexDbServeur.Get_Next_Id_Session() Then
 
-            _ErrorMsg = _oDataBaseServeur.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             'Init_Sessions: Erreur récupération du prochain id. d'export.
 
             _Erreur_Synchronisation = _ErrorMsg
@@ -325,15 +320,15 @@ Partial Public Class claAppSynchroCRM
 
 
         'Créer une nouvelle session d'export
-        _dsSession_Client = New dsSession0
+        m_ds_Session = New dsSession0
 
-        oRowSession = _dsSession_Client.crmx_session.Newcrmx_sessionRow
+        oRowSession = m_ds_Session.crmx_session.Newcrmx_sessionRow
 
 
         With oRowSession
 
             '.. Identifiant de session 
-            .id_session = _oDataBaseServeur.Id_Session
+            .id_session = m_oReflexDbServeur.Id_Session
 
             'Identifiant de la base
             .id_base = CShort(-1)
@@ -350,7 +345,7 @@ Partial Public Class claAppSynchroCRM
 
             .session_terminee = True
 
-            .date_debut = _oDataBaseServeur.Get_Date_Actuelle_Base()
+            .date_debut = m_oReflexDbServeur.Get_Date_Actuelle_Base()
 
             .date_fin = .date_debut
 
@@ -372,13 +367,13 @@ Partial Public Class claAppSynchroCRM
         End With
 
 
-        _dsSession_Client.crmx_session.Addcrmx_sessionRow(oRowSession)
+        m_ds_Session.crmx_session.Addcrmx_sessionRow(oRowSession)
 
 
         'Créer une nouvelle session sur le serveur
-        If Not _oDataBaseServeur.Update_Detail_Session(_dsSession_Client) Then
+        If Not m_oReflexDbServeur.Update_Detail_Session(m_ds_Session) Then
 
-            _ErrorMsg = _oDataBaseServeur.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
 
             _Erreur_Synchronisation = _ErrorMsg
 

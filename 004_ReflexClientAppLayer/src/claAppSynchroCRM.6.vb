@@ -8,8 +8,6 @@ Partial Public Class claAppSynchroCRM
 
 #Region "Attributes"
 
-    Private _dbconnectionServeur As d.claDataBaseServeur
-    Private _loSRV As claAppLockServeur
     Private _strLibelleSynchro As String
     Private _bolServeurSiege As Boolean
     Private _bolFinSynchroPrematuree As Boolean
@@ -39,7 +37,7 @@ Partial Public Class claAppSynchroCRM
 
         If Not Srv_Host.ToLower().StartsWith(My.Computer.Name.ToLower()) AndAlso Not SystemTools.IsNetworkAvailable() Then
 
-            Me._strMessage = App.GetText(Asy.IdRes, "981f234a-48a4-4fac-a4c0-aee05dff11a6", "La connexion Internet ne semble pas disponible, vérifiez vos paramètres réseau et internet", New String() {})
+            Me._strMessage = Loc.GetText(Asy.IdRes, "981f234a-48a4-4fac-a4c0-aee05dff11a6", "La connexion Internet ne semble pas disponible, vérifiez vos paramètres réseau et internet", New String() {})
             bag.AddTrace(String.Format("", ""), 1)
             bag.AddTraceOut("f901ba2b-9c86-46e1-946a-d02d0725732a") '"Effectue_Session_Synchro_Flash")
             Effectue_Session_Synchro_Flash = False
@@ -70,15 +68,15 @@ Partial Public Class claAppSynchroCRM
             Exit Function
         End If
 
-        Me._loSRV = New claAppLockServeur(_oBag, Me._dbconnectionServeur)
+        Me.m_oLockServeur = New claAppLockServeur(_oBag, Me.m_oReflexDbServeur)
 
-        If Me._loSRV.Read_Lock_Synchronisation_Serveur() Then
+        If Me.m_oLockServeur.Read_Lock_Synchronisation_Serveur() Then
 
-            If Me._loSRV.Lock_Serveur_Type_Session = "" OrElse
-               Me._loSRV.Lock_Serveur_Type_Session = "" OrElse
-               Me._loSRV.Lock_Serveur_Type_Session = "" Then
+            If Me.m_oLockServeur.Lock_Serveur_Type_Session = "" OrElse
+               Me.m_oLockServeur.Lock_Serveur_Type_Session = "" OrElse
+               Me.m_oLockServeur.Lock_Serveur_Type_Session = "" Then
 
-                Me._strMessage = App.GetText(Asy.IdRes, "", "", New String() {})
+                Me._strMessage = Loc.GetText(Asy.IdRes, "", "", New String() {})
                 bag.AddTraceOut("f901ba2b-9c86-46e1-946a-d02d0725732a") '"Effectue_Session_Synchro_Flash")
                 Fermer_Connexion_Serveur()
                 Effectue_Session_Synchro_Flash = True
@@ -90,7 +88,7 @@ Partial Public Class claAppSynchroCRM
         'Synchronise une table ou toutes les tables
         bolok = Effectue_Synchronisation_Client_Serveur()
         Fermer_Connexion_Serveur()
-        Me._loSRV = Nothing
+        Me.m_oLockServeur = Nothing
         bag.AddTraceOut("f901ba2b-9c86-46e1-946a-d02d0725732a") '"Effectue_Session_Synchro_Flash")
         Effectue_Session_Synchro_Flash = bolok
 
@@ -113,7 +111,7 @@ Partial Public Class claAppSynchroCRM
 
         Else
 
-            Me._strLibelleSynchro = App.GetText(Asy.IdRes, "05fc4a0b-80ee-406a-8513-5d1b81a01a05", "Synchronisation", New String() {})
+            Me._strLibelleSynchro = Loc.GetText(Asy.IdRes, "05fc4a0b-80ee-406a-8513-5d1b81a01a05", "Synchronisation", New String() {})
 
         End If
 
@@ -157,7 +155,7 @@ Partial Public Class claAppSynchroCRM
             If VerifierMaj_DrapeauMaj() = False Then
 
                 Me._bolFinSynchroPrematuree = True
-                Me._strMessage = App.GetText(Asy.IdRes, "6b6462c1-c803-4629-a291-630e2faa35ed", "Vous avez déjà une synchronisation en cours. Si vous pensez qu'il n'y a pas de synchronisation en cours, vous pouvez sélectionner dans le menu Gestion >> Synchronisation >> Annuler Synchronisation en cours", New String() {})
+                Me._strMessage = Loc.GetText(Asy.IdRes, "6b6462c1-c803-4629-a291-630e2faa35ed", "Vous avez déjà une synchronisation en cours. Si vous pensez qu'il n'y a pas de synchronisation en cours, vous pouvez sélectionner dans le menu Gestion >> Synchronisation >> Annuler Synchronisation en cours", New String() {})
                 bag.AddTraceOut("ec5c20bb-c20e-40f8-80d9-67e3b3ac278c") '"Debute_Synchro_Client_Serveur")
                 Debute_Synchro_Client_Serveur = False
                 Exit Function

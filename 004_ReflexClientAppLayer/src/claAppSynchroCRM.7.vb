@@ -26,32 +26,32 @@ Partial Public Class claAppSynchroCRM
             Return False
         End If
 
-        bcc(5, j.aao.GetText(Asy.IdRes, "Synchro session started", "Session Synchro démarrée", New String() {}))
+        bcc(5, Loc.GetText(Asy.IdRes, "Synchro session started", "Session Synchro démarrée", New String() {}))
         bby("1ere Passe - Serveur --> Client")
 
         If Not ayg() Then
             atf += 1
-            atl = j.aao.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
+            atl = Loc.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
             _oBag.AddTraceOut("Effectue_Session_Synchro_Client_Serveur")
             Return False
         End If
 
         If Not ayj(1) Then
             atf += 1
-            atl = j.aao.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
+            atl = Loc.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
             bby("Effectue_Session_Synchro_Client_Serveur - KO BREAK 0")
             _oBag.AddTraceOut("Effectue_Session_Synchro_Client_Serveur")
             ayh()
             Return False
         End If
 
-        bcc(48, j.aao.GetText(Asy.IdRes, "Processing skipped as no new data since last synchro", "Traitement ignoré car pas de nouvelles données depuis dernière synchro", New String() {}))
+        bcc(48, Loc.GetText(Asy.IdRes, "Processing skipped as no new data since last synchro", "Traitement ignoré car pas de nouvelles données depuis dernière synchro", New String() {}))
         ayp()
         ayq()
 
         If Not baw() Then
             atf += 1
-            atl = j.aao.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
+            atl = Loc.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
             bby("Effectue_Session_Synchro_Client_Serveur - KO BREAK A")
             _oBag.AddTraceOut("Effectue_Session_Synchro_Client_Serveur")
             ayh()
@@ -60,7 +60,7 @@ Partial Public Class claAppSynchroCRM
 
         If Not ayn() Then
             atf += 1
-            atl = j.aao.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
+            atl = Loc.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
             bby("Effectue_Session_Synchro_Client_Serveur - KO BREAK B")
             _oBag.AddTraceOut("Effectue_Session_Synchro_Client_Serveur")
             ayh()
@@ -69,7 +69,7 @@ Partial Public Class claAppSynchroCRM
 
         If Not aym() Then
             atf += 1
-            atl = j.aao.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
+            atl = Loc.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
             bby("Effectue_Session_Synchro_Client_Serveur - KO BREAK C")
             _oBag.AddTraceOut("Effectue_Session_Synchro_Client_Serveur")
             ayh()
@@ -86,7 +86,7 @@ Partial Public Class claAppSynchroCRM
         Supprimer_Lock_Synchronisation()
 
         If p_avec_message Then
-            axq(j.aao.GetText(Asy.IdRes, "End of Synchro session Client/Server", "Fin Synchro session Client/Serveur", New String() {}))
+            axq(Loc.GetText(Asy.IdRes, "End of Synchro session Client/Server", "Fin Synchro session Client/Serveur", New String() {}))
         Else
             axq("")
         End If
@@ -96,7 +96,7 @@ Partial Public Class claAppSynchroCRM
         _oBag.AddTraceIn("Debute_Synchro_Documents_Ponctuelle")
 
         axn("Démarrage Session Synchro des Documents Ponctuels")
-        arm = j.aao.GetText(Asy.IdRes, "Error receiving data from server.", "Erreur à la réception des données du serveur.", New String() {})
+        arm = Loc.GetText(Asy.IdRes, "Error receiving data from server.", "Erreur à la réception des données du serveur.", New String() {})
 
         If Not axp("") Then
             _oBag.AddTraceOut("Debute_Synchro_Documents_Ponctuelle")
@@ -114,7 +114,7 @@ Partial Public Class claAppSynchroCRM
     End Function
 
     Public Sub Termine_Synchro_Documents_Ponctuelle()
-        axq(j.aao.GetText(Asy.IdRes, "End of Synchro of Punctual Documents", "Fin Synchro des Documents Ponctuels", New String() {}))
+        axq(Loc.GetText(Asy.IdRes, "End of Synchro of Punctual Documents", "Fin Synchro des Documents Ponctuels", New String() {}))
         axq("")
     End Sub
 
@@ -135,7 +135,7 @@ Partial Public Class claAppSynchroCRM
             Supprimer_Lock_Synchronisation()
         End If
 
-        axq(j.aao.GetText(Asy.IdRes, "End of Complete Rebuild of Server", "Fin de Reconstruction Complete du Serveur", New String() {}))
+        axq(Loc.GetText(Asy.IdRes, "End of Complete Rebuild of Server", "Fin de Reconstruction Complete du Serveur", New String() {}))
         Return (atf = 0)
     End Function
 

@@ -4,9 +4,6 @@ Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
 #Region "Propriétés privées"
-    Private _DataBaseClient As claDataBaseClient
-    Private _DataBaseServer As claDataBaseServeur
-    Private _DataSynchro As claDataSynchroCRM
     Private _DataBaseName_Client As String
     Private _DataBaseName_Server As String
     Private _Flag_Service_Active As Boolean
@@ -27,14 +24,14 @@ Partial Public Class claAppSynchroCRM
             Executer_Reconstruction_Complete()
             Supprimer_Lock_Synchronisation()
         End If
-        Terminer_Traitement(claTraduction.GetText(Asy.IdRes, "", "", New String() {}))
+        Terminer_Traitement(Loc.GetText(Asy.IdRes, "", "", New String() {}))
         Return _Nombre_Erreur_Recuperation = 0
     End Function
 #End Region
 
 #Region "Fin des administrations"
     Public Function Termine_Administration_Users() As Boolean
-        Afficher_Etape(3, claTraduction.GetText(Asy.IdRes, "", "", New String() {}))
+        Afficher_Etape(3, Loc.GetText(Asy.IdRes, "", "", New String() {}))
         If Verifier_Connexion_Serveur() = False Then
             _UltimateErrorMsg = _ErrorMsg
             _Nombre_Erreur_Recuperation += 1
@@ -42,12 +39,12 @@ Partial Public Class claAppSynchroCRM
         End If
         Synchroniser_Users()
         Supprimer_Lock_Synchronisation()
-        Terminer_Traitement(claTraduction.GetText(Asy.IdRes, "", "", New String() {}))
+        Terminer_Traitement(Loc.GetText(Asy.IdRes, "", "", New String() {}))
         Return _Nombre_Erreur_Recuperation = 0
     End Function
 
     Public Function Termine_Administration_Parametres(p_Flag_Modif As Boolean) As Boolean
-        Afficher_Etape(3, claTraduction.GetText(Asy.IdRes, "", "", New String() {}))
+        Afficher_Etape(3, Loc.GetText(Asy.IdRes, "", "", New String() {}))
         If Verifier_Connexion_Serveur() = False Then
             _UltimateErrorMsg = _ErrorMsg
             _Nombre_Erreur_Recuperation += 1
@@ -55,12 +52,12 @@ Partial Public Class claAppSynchroCRM
         End If
         Synchroniser_Parametres(p_Flag_Modif)
         Supprimer_Lock_Synchronisation()
-        Terminer_Traitement(claTraduction.GetText(Asy.IdRes, "", "", New String() {}))
+        Terminer_Traitement(Loc.GetText(Asy.IdRes, "", "", New String() {}))
         Return _Nombre_Erreur_Recuperation = 0
     End Function
 
     Public Function Termine_Administration_Profils() As Boolean
-        Afficher_Etape(3, claTraduction.GetText(Asy.IdRes, "", "", New String() {}))
+        Afficher_Etape(3, Loc.GetText(Asy.IdRes, "", "", New String() {}))
         If Verifier_Connexion_Serveur() = False Then
             _UltimateErrorMsg = _ErrorMsg
             _Nombre_Erreur_Recuperation += 1
@@ -68,12 +65,12 @@ Partial Public Class claAppSynchroCRM
         End If
         Synchroniser_Profils()
         Supprimer_Lock_Synchronisation()
-        Terminer_Traitement(claTraduction.GetText(Asy.IdRes, "", "", New String() {}))
+        Terminer_Traitement(Loc.GetText(Asy.IdRes, "", "", New String() {}))
         Return _Nombre_Erreur_Recuperation = 0
     End Function
 
     Public Function Termine_Administration_Restrictions() As Boolean
-        Afficher_Etape(3, claTraduction.GetText(Asy.IdRes, "", "", New String() {}))
+        Afficher_Etape(3, Loc.GetText(Asy.IdRes, "", "", New String() {}))
         If Verifier_Connexion_Serveur() = False Then
             _UltimateErrorMsg = _ErrorMsg
             _Nombre_Erreur_Recuperation += 1
@@ -81,7 +78,7 @@ Partial Public Class claAppSynchroCRM
         End If
         Synchroniser_Restrictions()
         Supprimer_Lock_Synchronisation()
-        Terminer_Traitement(claTraduction.GetText(Asy.IdRes, "", "", New String() {}))
+        Terminer_Traitement(Loc.GetText(Asy.IdRes, "", "", New String() {}))
         Return _Nombre_Erreur_Recuperation = 0
     End Function
 #End Region
@@ -93,15 +90,15 @@ Partial Public Class claAppSynchroCRM
         Dim wVersion_Client As String
         Dim wVersion_Serveur As String
 
-        _DataBaseName_Server = _DataBaseServer.Srv_DataBaseName & ".dbo." & _DataBaseName_Client
+        _DataBaseName_Server = m_oReflexDbServeur.Srv_DataBaseName & ".dbo." & _DataBaseName_Client
         For i = 1 To _Level_Recuperation
-            Afficher_Etape(9 + i * x_TypeEcran, IIf(_Flag_Service_Active = True, claTraduction.GetText(Asy.IdRes, "ID_DM_APPLI_SYNCHRONISATION_SRV_EN_FONCTION", "", New String() {}) & "" & _ListeTableRecuperation(i), ""))
+            Afficher_Etape(9 + i * x_TypeEcran, IIf(_Flag_Service_Active = True, Loc.GetText(Asy.IdRes, "ID_DM_APPLI_SYNCHRONISATION_SRV_EN_FONCTION", "", New String() {}) & "" & _ListeTableRecuperation(i), ""))
             If _ListeTableRecuperation(i) = "TTxt" Then
-                wVersion_Client = _DataBaseClient.Registre.ReadKey("", "")
-                wVersion_Serveur = _DataBaseServer.Registre.ReadKey("", "")
+                wVersion_Client = m_oReflexDbClientLocale.Registre.ReadKey("", "")
+                wVersion_Serveur = m_oReflexDbServeur.Registre.ReadKey("", "")
                 If wVersion_Client <> wVersion_Serveur Then
                     If Recuperer_Table_Serveur(_ListeTableRecuperation(i)) = False Then Return False
-                    _DataBaseClient.Registre.WriteKey("", wVersion_Serveur)
+                    m_oReflexDbClientLocale.Registre.WriteKey("", wVersion_Serveur)
                 End If
             Else
                 If Recuperer_Table_Serveur(_ListeTableRecuperation(i)) = False Then Return False
@@ -114,15 +111,15 @@ Partial Public Class claAppSynchroCRM
 
 #Region "Existe_Modifs_Attente_Client"
     Public Function Existe_Modifs_Attente_Client() As Boolean
-        _DataSynchro = New claDataSynchroCRM(_DataBaseClient, _DataBaseServer)
-        Return _DataSynchro.Existe_Modifs_Attente_Client()
+        m_oDataSynchroCRM = New claDataSynchroCRM(m_oReflexDbClientLocale, m_oReflexDbServeur)
+        Return m_oDataSynchroCRM.Existe_Modifs_Attente_Client()
     End Function
 #End Region
 
 #Region "Liste de sélection des bases 'connues' (possibles à synchroniser)"
     Public Sub Fill_Liste_Base_ERP_sync_a_distance(p_ds_ListeBaseERP As Common.dsBase0)
         p_ds_ListeBaseERP.Clear()
-        _DataBaseServer.Fill_Liste_Base_ERP_sync_a_distance(p_ds_ListeBaseERP)
+        m_oReflexDbServeur.Fill_Liste_Base_ERP_sync_a_distance(p_ds_ListeBaseERP)
     End Sub
 
 
@@ -134,9 +131,9 @@ Partial Public Class claAppSynchroCRM
 
         Dim i As Short
 
-        _DataBaseName_Server = _DataBaseName_Client & "" & _DataBaseServer.Srv_DataBaseName
+        _DataBaseName_Server = _DataBaseName_Client & "" & m_oReflexDbServeur.Srv_DataBaseName
         For i = 1 To _Level_Recuperation
-            Afficher_Etape(9 + 2 * i, claTraduction.GetText(Asy.IdRes, "", "", New String() {}) & "" & _ListeTableRecuperation(i))
+            Afficher_Etape(9 + 2 * i, Loc.GetText(Asy.IdRes, "", "", New String() {}) & "" & _ListeTableRecuperation(i))
             If _ListeTableRecuperation(i) = "" Then
                 If Envoyer_Tables_Specifiques() = False Then Return False
             Else

@@ -61,7 +61,7 @@ Partial Public Class claAppSynchroContact
         MyBase.New(p_oBag)
         m_oBaseCliente = p_oBaseCliente
         m_oConfig = m_oBaseCliente.Config_Synchro_Contacts
-        m_oDataContact = New claDataContact(_Id_env, _oBag.UserInfo, j.aan)
+        m_oDataContact = New claDataContact(_Id_env, _oBag.UserInfo, oDataBase)
         m_dureeSession = ""
         m_compteRendu = ""
         m_nomSource = m_oConfig.Source.ToString
@@ -277,7 +277,7 @@ Partial Public Class claAppSynchroContact
                         Return False
                     End If
 
-                    Dim sourceGoogle = New Google.claSourceGoogle(p_configContact.Email, Google.claSourceGoogle.eGoogleService.CONTACTS)
+                    Dim sourceGoogle = New Google.claSourceGoogle(p_configContact.Email, Google.claSourceGoogle.eGoogleService.Contact)
                     sourceGoogle.NomAppCli = "Reflex Desktop"
                     sourceGoogle.IdAppCli = "<GOOGLE_CLIENT_ID>"
                     sourceGoogle.SecretAppCli = "<GOOGLE_CLIENT_SECRET>"
@@ -452,13 +452,13 @@ Partial Public Class claAppSynchroContact
             If Not result Then
                 grpContact_cree = Nothing
                 _ErrorMsg = m_oSourceSync.MsgLog
-                m_compteRendu = j.aao.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ECHEC_CREATION_GROUPE", "La création du groupe de contacts a échoué pour l'utilisateur.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
+                m_compteRendu = Loc.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ECHEC_CREATION_GROUPE", "La création du groupe de contacts a échoué pour l'utilisateur.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
                 m_oJournal.AjouterInfo(m_compteRendu)
             End If
         Catch ex As Exception
             grpContact_cree = Nothing
             _ErrorMsg = ex.Message
-            m_compteRendu = j.aao.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ERREUR_CREATION_GROUPE", "Une erreur inattendue s'est produite lors de la création du groupe de contacts pour l'utilisateur.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
+            m_compteRendu = Loc.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ERREUR_CREATION_GROUPE", "Une erreur inattendue s'est produite lors de la création du groupe de contacts pour l'utilisateur.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
             m_oJournal.AjouterInfo(m_compteRendu)
         End Try
         Return result
@@ -477,14 +477,14 @@ Partial Public Class claAppSynchroContact
             If Not result Then
                 List_grpCont.Clear()
                 _ErrorMsg = m_oSourceSync.MsgLog
-                m_compteRendu = j.aao.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ECHEC_LISTE_GROUPES", "La récupération de la liste des groupes de contacts a échoué pour l'utilisateur.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
+                m_compteRendu = Loc.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ECHEC_LISTE_GROUPES", "La récupération de la liste des groupes de contacts a échoué pour l'utilisateur.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
                 m_oJournal.AjouterInfo(m_compteRendu)
             End If
 
         Catch ex As Exception
             List_grpCont.Clear()
             _ErrorMsg = ex.Message
-            m_compteRendu = j.aao.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ERREUR_LISTE_GROUPES", "Une erreur inattendue s'est produite lors de la récupération de la liste des groupes de contacts pour l'utilisateur.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
+            m_compteRendu = Loc.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ERREUR_LISTE_GROUPES", "Une erreur inattendue s'est produite lors de la récupération de la liste des groupes de contacts pour l'utilisateur.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
             m_oJournal.AjouterInfo(m_compteRendu)
         End Try
 
@@ -505,14 +505,14 @@ Partial Public Class claAppSynchroContact
             If Not result Then
                 x_Items.Clear()
                 _ErrorMsg = m_oSourceSync.MsgLog
-                m_compteRendu = j.aao.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ECHEC_LISTE_CONTACTS", "La récupération de la liste des contacts chez le client a échoué.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
+                m_compteRendu = Loc.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ECHEC_LISTE_CONTACTS", "La récupération de la liste des contacts chez le client a échoué.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
                 m_oJournal.AjouterInfo(m_compteRendu)
             End If
 
         Catch ex As Exception
             x_Items.Clear()
             _ErrorMsg = ex.Message
-            m_compteRendu = j.aao.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ERREUR_LISTE_CONTACTS", "Une erreur inattendue s'est produite lors de la récupération de la liste des contacts chez le client.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
+            m_compteRendu = Loc.GetText(Asy.IdRes, "SYNCHRO_CONTACT_ERREUR_LISTE_CONTACTS", "Une erreur inattendue s'est produite lors de la récupération de la liste des contacts chez le client.", New String() {}) & "--> Message: " & _ErrorMsg & ". Veuillez contacter le support technique pour plus d'informations."
             m_oJournal.AjouterInfo(m_compteRendu)
         End Try
 

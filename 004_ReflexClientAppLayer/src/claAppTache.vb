@@ -27,11 +27,11 @@ Partial Public Class claAppTache
         MyBase.New(p_Bag)
 
         _oBaseCliente = p_oBaseCliente
-        _dalTache = New claDataTache(CByte(_Id_env), _oBag.UserInfo, gDataBase)
-        _dalAgenda = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, gDataBase, eSchemaTable.crmd_tache)
-        _dalGenerique = New claDataGenerique(_Id_env, gDataBase)
-        _dalSociete = New claDataSociete(CByte(_Id_env), _oBag.UserInfo, gDataBase)
-        _dalOpport = New claDataOpport(CByte(_Id_env), _oBag.UserInfo, gDataBase)
+        _dalTache = New claDataTache(CByte(_Id_env), _oBag.UserInfo, oDataBase)
+        _dalAgenda = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, oDataBase, eSchemaTable.crmd_tache)
+        _dalGenerique = New claDataGenerique(_Id_env, oDataBase)
+        _dalSociete = New claDataSociete(CByte(_Id_env), _oBag.UserInfo, oDataBase)
+        _dalOpport = New claDataOpport(CByte(_Id_env), _oBag.UserInfo, oDataBase)
         _appModif = New claAppModif()
         _appPJ = New claAppPJ(_oBag, eSchemaTable.crmd_tache)
 
@@ -186,7 +186,7 @@ Partial Public Class claAppTache
         End If
 
         If _dalTache.Result_Id > 0 Then
-            _ErrorMsg = gLocalisation.GetText(Asy.IdRes, "", "", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
             Return False
         End If
 
@@ -215,29 +215,29 @@ Partial Public Class claAppTache
             Return False
         End If
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
-        row.id_tache = CInt(gDataBase.GetNextId(eSchemaTable.crmd_tache))
+        row.id_tache = CInt(oDataBase.GetNextId(eSchemaTable.crmd_tache))
         If row.id_tache = 0 Then
-            _ErrorMsg = "" & gDataBase.ErrorMsg
-            gDataBase.Rollback()
+            _ErrorMsg = "" & oDataBase.ErrorMsg
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not _appModif.Trace_Add(eSchemaTable.crmd_tache, row.id_tache) Then
             _ErrorMsg = _appModif.ErrorMsg
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not _dalTache.Update_Detail_tache(ds) Then
             _ErrorMsg = _dalTache.ErrorMsg
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not gDataBase.Commit() Then
-            _ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -261,10 +261,10 @@ Partial Public Class claAppTache
             Return False
         End If
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Enregistrer_Detail_Tache(ds, row.id_tache) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -272,8 +272,8 @@ Partial Public Class claAppTache
             _dalAgenda.Colonnes_Sync_Initialiser(row.id_tache)
         End If
 
-        If Not gDataBase.Commit() Then
-            _ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -326,15 +326,15 @@ Partial Public Class claAppTache
             Return False
         End If
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Enregistrer_Detail_Tache(ds, p_id_tache) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not gDataBase.Commit() Then
-            _ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -366,15 +366,15 @@ Partial Public Class claAppTache
             Return False
         End If
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Enregistrer_Detail_Tache(ds, p_id_tache) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not gDataBase.Commit() Then
-            _ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -402,15 +402,15 @@ Partial Public Class claAppTache
         row.id_statut_tache = CByte(p_nouveau_statut)
         f_Set_tracabilite_datarow_UPDATE(row)
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Enregistrer_Detail_Tache(ds, p_id_tache) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not gDataBase.Commit() Then
-            _ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -442,15 +442,15 @@ Partial Public Class claAppTache
             Return False
         End If
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Enregistrer_Detail_Tache(ds, p_id_tache) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not gDataBase.Commit() Then
-            _ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -475,7 +475,7 @@ Partial Public Class claAppTache
         End If
 
         If row.annule Then
-            _ErrorMsg = gLocalisation.GetText(Asy.IdRes, "", "", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
             Return False
         End If
 
@@ -507,7 +507,7 @@ Partial Public Class claAppTache
         End If
 
         If row.annule Then
-            _ErrorMsg = gLocalisation.GetText(Asy.IdRes, "", "", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
             Return False
         End If
 
@@ -523,15 +523,15 @@ Partial Public Class claAppTache
         End If
         f_Set_tracabilite_datarow_UPDATE(row)
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Enregistrer_Detail_Tache(ds, p_id_tache) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not gDataBase.Commit() Then
-            _ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -559,7 +559,7 @@ Partial Public Class claAppTache
         End If
 
         If Not row.annule Then
-            _ErrorMsg = gLocalisation.GetText(Asy.IdRes, "", "", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
             Return False
         End If
 
@@ -567,10 +567,10 @@ Partial Public Class claAppTache
         row.agenda_annule = False
         f_Set_tracabilite_datarow_UPDATE(row)
 
-        gDataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Enregistrer_Detail_Tache(ds, p_id_tache) Then
-            gDataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
@@ -582,8 +582,8 @@ Partial Public Class claAppTache
             End If
         End If
 
-        If Not gDataBase.Commit() Then
-            _ErrorMsg = gDataBase.ErrorMsg
+        If Not oDataBase.Commit() Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -633,17 +633,17 @@ Partial Public Class claAppTache
             If row.date_planif > Constantes.ctDATE_MIN Then
 
                 If row.date_planif.Year < 2000 Then
-                    _ErrorMsg = gLocalisation.GetText(Asy.IdRes, "", "", New String() {})
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
                     Return False
                 End If
 
                 If row.date_fin_planif.Year > Today.Year + 9 Then
-                    _ErrorMsg = gLocalisation.GetText(Asy.IdRes, "", "", New String() {})
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
                     Return False
                 End If
 
                 If row.date_fin_planif < row.date_planif Then
-                    _ErrorMsg = gLocalisation.GetText(Asy.IdRes, "", "", New String() {})
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
                     Return False
                 End If
 
@@ -677,7 +677,7 @@ Partial Public Class claAppTache
     Private Function Controler_Titre(ByVal row As dsTache0.crmd_tacheRow) As Boolean
 
         If row.titre.Trim().Length = 0 Then
-            _ErrorMsg = gLocalisation.GetText(Asy.IdRes, "", "", New String() {})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
             Return False
         End If
 
@@ -690,12 +690,12 @@ Partial Public Class claAppTache
         If Not _oBag.UserInfo.SuperUser Then
 
             If Not _oBag.UserInfo.Modification_CRM_Autorisee Then
-                _ErrorMsg = gLocalisation.GetText(Asy.IdRes, "", "", New String() {})
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {})
                 Return False
             End If
 
             If row.id_user_agenda <> _oBag.UserInfo.Id_User Then
-                _ErrorMsg = gLocalisation.GetText(Asy.IdRes, "", "", New String() {_oBaseCliente.Cache.Get_Nom_User(row.id_user_agenda)})
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {_oBaseCliente.Cache.Get_Nom_User(row.id_user_agenda)})
                 Return False
             End If
 

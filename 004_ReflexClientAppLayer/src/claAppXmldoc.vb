@@ -4,7 +4,7 @@ Imports ReflexClient.DataLayer
 Public Class claAppXmldoc
     Inherits claAppRoot
 
-    Private _Id_base As Integer = oAppli.Id_Base
+    Private _Id_base As Integer = oDataBase.Id_Base
     Private _id_domaine_principal As Byte
     Private _id_sous_domaine_principal As Byte
     Private oAppModif As claAppModif
@@ -16,10 +16,10 @@ Public Class claAppXmldoc
 
         _id_domaine_principal = CByte(p_id_domaine)
         _id_sous_domaine_principal = p_id_sous_domaine 'stockage du domaine principal en cas de changement de domaine par l'appli
-        oDataXmldoc = New claDataXmldoc(CByte(Me._Id_env), _oBag.UserInfo, oAppli, p_id_domaine, p_id_sous_domaine)
+        oDataXmldoc = New claDataXmldoc(CByte(Me._Id_env), _oBag.UserInfo, oDataBase, p_id_domaine, p_id_sous_domaine)
         oDataXmldoc.Date_Recent = _oBag.UserGlobalSettings.Date_Recent
         oDataXmldoc.Date_Nouveau = _oBag.UserGlobalSettings.Date_Nouveau
-        oDataGenerique = New claDataGenerique(Me._Id_env, oAppli)
+        oDataGenerique = New claDataGenerique(Me._Id_env, oDataBase)
 
         oAppModif = New claAppModif
 
@@ -239,18 +239,18 @@ Public Class claAppXmldoc
         rowEnCours.date_visibilite = rowEnCours.date_creation
 
         'debut de trasaction
-        oAppli.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         'Etape 1 : controles avant acceptation
         If Not Me.cf_Controles(rowEnCours) Then
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        rowEnCours.id_xmldoc = CInt(oAppli.GetNextId(eSchemaTable.crmd_xmldoc))
+        rowEnCours.id_xmldoc = CInt(oDataBase.GetNextId(eSchemaTable.crmd_xmldoc))
         If rowEnCours.id_xmldoc = 0 Then
             Me._ErrorMsg = "Pas de chargement du plugin 'Document'"
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
 
         End If
@@ -259,30 +259,30 @@ Public Class claAppXmldoc
         'AJOUT trace cliente
         If Not Me.oAppModif.Trace_Add(eSchemaTable.crmd_xmldoc, rowEnCours.id_xmldoc) Then
             Me._ErrorMsg = Me.oAppModif.ErrorMsg
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
 
         'AJOUT des participations
         If Not Me.cf_Acceptation_subdoc_part(ds, rowEnCours.id_xmldoc) Then
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not Me.cf_Insert_or_Update_Clddoc_doc_part(ds) Then
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not Me.oDataXmldoc.Update_Detail_xmldoc_et_Liste_part(ds) Then
             Me._ErrorMsg = Me.oDataXmldoc.ErrorMsg
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not oAppli.Commit() Then
-            Me._ErrorMsg = oAppli.ErrorMsg
+        If Not oDataBase.Commit() Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -307,32 +307,32 @@ Public Class claAppXmldoc
         f_Set_tracabilite_datarow_UPDATE(rowEnCours)
 
         If Not Me.cf_Acceptation_subdoc_part(ds, rowEnCours.id_xmldoc) Then
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         'debut de trasaction
-        oAppli.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         'controles avant acceptation 
         If Not Me.cf_Controles(rowEnCours) Then
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         'MAJ des participations
         If Not Me.cf_Insert_or_Update_Clddoc_doc_part(ds) Then
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not Me.cf_Insert_or_Update_Clddoc_Doc(ds, rowEnCours.id_xmldoc, False) Then
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not oAppli.Commit() Then
-            Me._ErrorMsg = oAppli.ErrorMsg
+        If Not oDataBase.Commit() Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -373,22 +373,22 @@ Public Class claAppXmldoc
         Next
 
 
-        oAppli.BeginTransaction()
+        oDataBase.BeginTransaction()
 
 
         'MAJ des participations
         If Not Me.cf_Insert_or_Update_Clddoc_doc_part(ds) Then
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not Me.cf_Insert_or_Update_Clddoc_Doc(ds, -1, True) Then
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not oAppli.Commit() Then
-            Me._ErrorMsg = oAppli.ErrorMsg
+        If Not oDataBase.Commit() Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -428,15 +428,15 @@ Public Class claAppXmldoc
 
                 'calcul d'un nouvel id primaire si nextid_lign n'est pas valorisé
                 If nextid_lign = 0 Then
-                    nextid_lign = CInt(oAppli.GetNextId(eSchemaTable.crmd_xmldoc_part))
+                    nextid_lign = CInt(oDataBase.GetNextId(eSchemaTable.crmd_xmldoc_part))
                 Else
-                    nextid_lign = CInt(oAppli.GetNextIdFollowing(eSchemaTable.crmd_xmldoc_part, nextid_lign))
+                    nextid_lign = CInt(oDataBase.GetNextIdFollowing(eSchemaTable.crmd_xmldoc_part, nextid_lign))
                 End If
                 row.id_xmldoc_part = nextid_lign
 
 
                 If row.id_xmldoc_part = 0 Then
-                    Me._ErrorMsg = "Erreur d'attribution de l'identifiant de participation : " & oAppli.ErrorMsg
+                    Me._ErrorMsg = "Erreur d'attribution de l'identifiant de participation : " & oDataBase.ErrorMsg
                     Return False
                 End If
 
@@ -467,16 +467,16 @@ Public Class claAppXmldoc
             If row.RowState = DataRowState.Added AndAlso row.id_xmldoc = p_id_Xmldoc Then
 
                 If p_nextid_lign = 0 Then
-                    p_nextid_lign = CInt(oAppli.GetNextId(eSchemaTable.crmd_xmldoc_part))
+                    p_nextid_lign = CInt(oDataBase.GetNextId(eSchemaTable.crmd_xmldoc_part))
                 Else
-                    p_nextid_lign = CInt(oAppli.GetNextIdFollowing(eSchemaTable.crmd_xmldoc_part, p_nextid_lign))
+                    p_nextid_lign = CInt(oDataBase.GetNextIdFollowing(eSchemaTable.crmd_xmldoc_part, p_nextid_lign))
                 End If
                 row.id_xmldoc_part = p_nextid_lign
 
 
                 'controle générique ID valide
                 If row.id_xmldoc_part = 0 Then
-                    Me._ErrorMsg = "Erreur d'attribution de l'identifiant de participation : " & oAppli.ErrorMsg
+                    Me._ErrorMsg = "Erreur d'attribution de l'identifiant de participation : " & oDataBase.ErrorMsg
                     Return False
                 End If
 
@@ -573,7 +573,7 @@ Public Class claAppXmldoc
 
         ' 1 - Un nom vide n'est pas autorisé
         If lecrow.lib_xmldoc.Trim.Length = 0 Then
-            Me._ErrorMsg = oLocal.GetText(Asy.IdRes, "MsgBox", "Err_DocLibVide")
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "MsgBox", "Err_DocLibVide")
             Return False
         End If
 
@@ -594,7 +594,7 @@ Public Class claAppXmldoc
 
         recherche_Id = Me.oDataXmldoc.Result_Id
         If recherche_Id > 0 And Not (recherche_Id = lecrow.id_xmldoc) Then
-            Me._ErrorMsg = oLocal.GetText(Asy.IdRes, "MsgBox", "Err_DocNom", lecrow.lib_xmldoc)
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "MsgBox", "Err_DocNom", lecrow.lib_xmldoc)
             Return False
         End If
 
@@ -812,20 +812,20 @@ Public Class claAppXmldoc
 
         ds.crmd_xmldoc_part.Annuler_Tout()
 
-        oAppli.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not Me.cf_Insert_or_Update_Clddoc_doc_part(ds) Then
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not Me.cf_Insert_or_Update_Clddoc_Doc(ds, p_id_xmldoc, False) Then
-            oAppli.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not oAppli.Commit() Then
-            Me._ErrorMsg = oAppli.ErrorMsg
+        If Not oDataBase.Commit() Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -887,7 +887,7 @@ Public Class claAppXmldoc
 
         'mettre a jour la table des dates des contraintes causes et effets
         For i = 0 To 5
-            oAppli.Executer_Commande(String.Format(My.Resources.sql_MEL_document, p_ancienne_annee_Ref - i, p_nouvelle_annee_Ref - i))
+            oDataBase.Executer_Commande(String.Format(My.Resources.sql_MEL_document, p_ancienne_annee_Ref - i, p_nouvelle_annee_Ref - i))
         Next
 
         Return True

@@ -132,170 +132,170 @@ Public Class dicCubeCategorieDate
 
         Dim sCode As String = "TIERS"
         Dim oValue As New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "id_17", "Tiers")
-        oValue.Libelle_Civil_Court = claLangue.Instance.GetText(Asy.IdRes, "", "Tiers Radiés")
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Tiers")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "id_18", "Tiers")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_17", "Tiers")
+        oValue.Libelle_Civil_Court = Loc.GetText(Asy.IdRes, "", "Tiers Radiés")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "Tiers")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_18", "Tiers")
 
-        oValue.Libelle_Exercice_Court = claLangue.Instance.GetText(Asy.IdRes, "", "Tiers Radiés")
-        oValue.Libelle_Exercice_Singulier = claLangue.Instance.GetText(Asy.IdRes, "id_19", "Tiers")
+        oValue.Libelle_Exercice_Court = Loc.GetText(Asy.IdRes, "", "Tiers Radiés")
+        oValue.Libelle_Exercice_Singulier = Loc.GetText(Asy.IdRes, "id_19", "Tiers")
 
         Add(sCode, oValue)
 
 
         sCode = "ADHERENT"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "id_110", "Adhérents")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_110", "Adhérents")
 
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Tiers")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "id_111", "Adhérents")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "Tiers")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_111", "Adhérents")
 
-        oValue.Libelle_Exercice_Singulier = claLangue.Instance.GetText(Asy.IdRes, "id_19", "Tiers")
+        oValue.Libelle_Exercice_Singulier = Loc.GetText(Asy.IdRes, "id_19", "Tiers")
         Add(sCode, oValue)
 
         sCode = "CUSTOMER"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "id_100", "Clients")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_100", "Clients")
 
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Tiers")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "id_101", "Clients")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "Tiers")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_101", "Clients")
 
-        oValue.Libelle_Exercice_Singulier = claLangue.Instance.GetText(Asy.IdRes, "id_19", "Tiers")
+        oValue.Libelle_Exercice_Singulier = Loc.GetText(Asy.IdRes, "id_19", "Tiers")
         Add(sCode, oValue)
 
 
         sCode = "PROSPECT"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "id_108", "Prospects")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_108", "Prospects")
 
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Tiers")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "id_109", "Prospects")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "Tiers")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_109", "Prospects")
 
-        oValue.Libelle_Exercice_Singulier = claLangue.Instance.GetText(Asy.IdRes, "id_19", "Tiers")
+        oValue.Libelle_Exercice_Singulier = Loc.GetText(Asy.IdRes, "id_19", "Tiers")
         Add(sCode, oValue)
 
         sCode = "CATEGORIE_05"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "", "")
 
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Tiers")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "Tiers")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "", "")
 
-        oValue.Libelle_Exercice_Singulier = claLangue.Instance.GetText(Asy.IdRes, "id_19", "Tiers")
+        oValue.Libelle_Exercice_Singulier = Loc.GetText(Asy.IdRes, "id_19", "Tiers")
         Add(sCode, oValue)
 
         sCode = "CATEGORIE_06"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "", "")
 
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Tiers")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "Tiers")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "", "")
 
-        oValue.Libelle_Exercice_Singulier = claLangue.Instance.GetText(Asy.IdRes, "id_19", "Tiers")
+        oValue.Libelle_Exercice_Singulier = Loc.GetText(Asy.IdRes, "id_19", "Tiers")
         Add(sCode, oValue)
 
         sCode = "SUPPLIER"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "id_114", "Fournisseurs")
-        oValue.Libelle_Civil_Court = claLangue.Instance.GetText(Asy.IdRes, "", "Founr.")
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Fournisseur")
-        oValue.Libelle_Exercice_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Fourni.")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_114", "Fournisseurs")
+        oValue.Libelle_Civil_Court = Loc.GetText(Asy.IdRes, "", "Founr.")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "Fournisseur")
+        oValue.Libelle_Exercice_Singulier = Loc.GetText(Asy.IdRes, "", "Fourni.")
         Add(sCode, oValue)
 
 
         sCode = "INTERNAL"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "id_106", "Internes")
-        oValue.Libelle_Civil_Court = claLangue.Instance.GetText(Asy.IdRes, "", "Internes")
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Fournisseur")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "id_107", "Internes")
-        oValue.Libelle_Exercice_Court = claLangue.Instance.GetText(Asy.IdRes, "", "Intern.")
-        oValue.Libelle_Exercice_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Fourni.")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_106", "Internes")
+        oValue.Libelle_Civil_Court = Loc.GetText(Asy.IdRes, "", "Internes")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "Fournisseur")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_107", "Internes")
+        oValue.Libelle_Exercice_Court = Loc.GetText(Asy.IdRes, "", "Intern.")
+        oValue.Libelle_Exercice_Singulier = Loc.GetText(Asy.IdRes, "", "Fourni.")
         Add(sCode, oValue)
 
         sCode = "CATEGORIE_09"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Court = claLangue.Instance.GetText(Asy.IdRes, "", "Informateur")
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Informateur")
-        oValue.Libelle_Exercice_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Inform.")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Court = Loc.GetText(Asy.IdRes, "", "Informateur")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "Informateur")
+        oValue.Libelle_Exercice_Singulier = Loc.GetText(Asy.IdRes, "", "Inform.")
         Add(sCode, oValue)
 
 
         sCode = "REFERRER"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "id_102", "Informateurs")
-        oValue.Libelle_Civil_Court = claLangue.Instance.GetText(Asy.IdRes, "", "Inform.")
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Informateur")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "id_103", "Informateurs")
-        oValue.Libelle_Exercice_Court = claLangue.Instance.GetText(Asy.IdRes, "", "Inform.")
-        oValue.Libelle_Exercice_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "Inform.")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_102", "Informateurs")
+        oValue.Libelle_Civil_Court = Loc.GetText(Asy.IdRes, "", "Inform.")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "Informateur")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_103", "Informateurs")
+        oValue.Libelle_Exercice_Court = Loc.GetText(Asy.IdRes, "", "Inform.")
+        oValue.Libelle_Exercice_Singulier = Loc.GetText(Asy.IdRes, "", "Inform.")
         Add(sCode, oValue)
 
         sCode = "CATEGORIE_11"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Court = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Court = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "")
         Add(sCode, oValue)
 
         sCode = "CATEGORIE_12"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Court = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Court = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "")
         Add(sCode, oValue)
 
         sCode = "CATEGORIE_13"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Court = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Court = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "")
         Add(sCode, oValue)
 
         sCode = "CATEGORIE_14"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Court = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Court = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "")
         Add(sCode, oValue)
 
         sCode = "CATEGORIE_15"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Court = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Court = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "")
         Add(sCode, oValue)
 
         sCode = "CATEGORIE_16"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Court = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Civil_Singulier = claLangue.Instance.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Court = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil_Singulier = Loc.GetText(Asy.IdRes, "", "")
         Add(sCode, oValue)
 
         sCode = "PROVIDEDWORK"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "id_112", "Travail fourni")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "id_113", "Travail fourni")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_112", "Travail fourni")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_113", "Travail fourni")
         Add(sCode, oValue)
 
         sCode = "Id_116"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "id_117", "Contacts Connexes")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "id_117", "Contacts Connexes")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_117", "Contacts Connexes")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_117", "Contacts Connexes")
         Add(sCode, oValue)
 
         sCode = "Id_118"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "id_119", "Habilitations")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "id_119", "Habilitations")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_119", "Habilitations")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_119", "Habilitations")
         Add(sCode, oValue)
 
         sCode = "CATEGORIE_20"
         oValue = New claCubeCategorieDate
-        oValue.Libelle_Civil = claLangue.Instance.GetText(Asy.IdRes, "", "")
-        oValue.Libelle_Exercice = claLangue.Instance.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "", "")
+        oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "", "")
         Add(sCode, oValue)
 
 

@@ -105,13 +105,13 @@ Public Class dicTypeExportFichier
     Private Sub _InitDico(x As ReflexClient.Common.claBag)
         If (Profil.HasFlag(eProfilExportFichier.TableurCOM)) Then
             Add(eTypeExportFichier.Tableur, New claTypeExportFichier() With {
-                        .Description = Asy.IdRes.GetText(claTranslationKey.FileSourceExport_TypeExportFichier_Tableur_xlsx, "", "")
+                        .Description = Loc.GetText(Asy.IdRes, claTranslationKey.FileSourceExport_TypeExportFichier_Tableur_xlsx, "", "")
                      })
         End If
 
         If (Profil.HasFlag(eProfilExportFichier.FichierXLSX)) Then
             Add(eTypeExportFichier.XLSX, New claTypeExportFichier() With {
-                        .Description = Asy.IdRes.GetText("", ""),
+                        .Description = Loc.GetText(Asy.IdRes, "", ""),
                         .Image = My.Resources.resAppImages.ExportFichier_Xlsx,
                         .Extension = ""
                     })
@@ -119,21 +119,21 @@ Public Class dicTypeExportFichier
 
         If (Profil.HasFlag(eProfilExportFichier.FichierPlat)) Then
             Add(eTypeExportFichier.CSV_pointvirgule, New claTypeExportFichier() With {
-                        .Description = Asy.IdRes.GetText(claTranslationKey.Reflex_Import_Format_CSV_Pointvirgule1, claTranslationKey.Reflex_Import_Format_CSV_Pointvirgule2),
+                        .Description = Loc.GetText(Asy.IdRes, claTranslationKey.Reflex_Import_Format_CSV_Pointvirgule1, claTranslationKey.Reflex_Import_Format_CSV_Pointvirgule2),
                         .Image = My.Resources.resAppImages.ExportFichier_CsvPointVirgule,
                         .Extension = "csv",
                         .Separator = ";"
                     })
 
             Add(eTypeExportFichier.CSV_virgule, New claTypeExportFichier() With {
-                        .Description = Asy.IdRes.GetText(claTranslationKey.Reflex_Import_Format_CSV_Virgule1, claTranslationKey.Reflex_Import_Format_CSV_Virgule2),
+                        .Description = Loc.GetText(Asy.IdRes, claTranslationKey.Reflex_Import_Format_CSV_Virgule1, claTranslationKey.Reflex_Import_Format_CSV_Virgule2),
                         .Image = My.Resources.resAppImages.ExportFichier_CsvVirgule,
                         .Extension = "csv",
                         .Separator = ","
                     })
 
             Add(eTypeExportFichier.TXT_tab, New claTypeExportFichier() With {
-                        .Description = Asy.IdRes.GetText(claTranslationKey.Reflex_Import_Format_TXT_Tabulation1, claTranslationKey.Reflex_Import_Format_TXT_Tabulation2),
+                        .Description = Loc.GetText(Asy.IdRes, claTranslationKey.Reflex_Import_Format_TXT_Tabulation1, claTranslationKey.Reflex_Import_Format_TXT_Tabulation2),
                         .Image = My.Resources.resAppImages.ExportFichier_Txt,
                         .Extension = "txt",
                         .Separator = vbTab
