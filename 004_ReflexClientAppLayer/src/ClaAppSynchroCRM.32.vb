@@ -31,7 +31,7 @@ Partial Public Class claAppSynchroCRM
         Dim vl_ServLib As String
 
 
-        vl_ServLib = GetText(Asy.IdRes, "", "") & ""
+        vl_ServLib = Loc.GetText(Asy.IdRes, "", "") & ""
 
         '------------------------------ Purge serveur  -------------------------------
         Affiche_Avancement(7, vl_ServLib & "")
@@ -84,7 +84,7 @@ Sortie:
 
         Dim vl_ServLib As String
 
-        vl_ServLib = GetText(Asy.IdRes, "", "") & ""
+        vl_ServLib = Loc.GetText(Asy.IdRes, "", "") & ""
 
         Affiche_Avancement(7, vl_ServLib & "")
         If Not m_oReflexDbClientLocale.Delete_Total_Table("") Then
@@ -128,7 +128,7 @@ Sortie:
 
         Dim vl_Lib As String
 
-        vl_Lib = GetText(Asy.IdRes, "", "") & ""
+        vl_Lib = Loc.GetText(Asy.IdRes, "", "") & ""
 
         For vl_i = 1 To _NbTable
             Affiche_Avancement(50 + vl_i, vl_Lib & _ListeTable(vl_i))
@@ -160,7 +160,7 @@ Sortie:
 
         Dim vl_Lib As String
 
-        vl_Lib = GetText(Asy.IdRes, "", "") & ""
+        vl_Lib = Loc.GetText(Asy.IdRes, "", "") & ""
 
         For vl_i = 1 To _NbTable
             Affiche_Avancement(CInt(IIf(vl_i < 40, 50 + vl_i, 90)), vl_Lib & _ListeTable(vl_i))

@@ -66,20 +66,20 @@ Public Class claAppBaseCRMERP
         Terminate()
 
         If Not Initialize_DataERP_Admin(p_BaseInfo.Source, p_BaseInfo.Nom_Base) Then
-            MsgBox(GetText(Asy.IdRes, "msgConnexionBase", "msgBaseIncorrecte", New String() {}), MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "msgTitle_Reflex")
+            MsgBox(Loc.GetText(Asy.IdRes, "msgConnexionBase", "msgBaseIncorrecte", New String() {}), MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "msgTitle_Reflex")
             Return False
         End If
 
         If Not _DataERP.Initialize_CRM(p_BaseInfo) Then
             _ErrorMsg = _DataERP.ErrorMsg
-            MsgBox(GetText(Asy.IdRes, "msgConnexionBase", "msgBaseIncorrecte", New String() {}) & vbCrLf & vbCrLf & _
+            MsgBox(Loc.GetText(Asy.IdRes, "msgConnexionBase", "msgBaseIncorrecte", New String() {}) & vbCrLf & vbCrLf & _
              "Détail de l'erreur : " & _ErrorMsg, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "msgTitle_Reflex")
             Return False
         End If
 
         If Not _DataERP.Init_Societe_ERP(_Cod_ERP_Env) Then
             _ErrorMsg = _DataERP.ErrorMsg
-            MsgBox(GetText(Asy.IdRes, "msgConnexionBase", "msgBaseIncorrecte", New String() {}) & vbCrLf & vbCrLf & _
+            MsgBox(Loc.GetText(Asy.IdRes, "msgConnexionBase", "msgBaseIncorrecte", New String() {}) & vbCrLf & vbCrLf & _
              "Détail de l'erreur : " & _ErrorMsg, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "msgTitle_Reflex")
             Return False
         End If
@@ -88,7 +88,7 @@ Public Class claAppBaseCRMERP
         _Type_Client = p_BaseInfo.Source
 
         If _DataERP.Id_Base = -1 Then
-            MsgBox(GetText(Asy.IdRes, "", "", New String() {}), MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "msgTitle_Reflex")
+            MsgBox(Loc.GetText(Asy.IdRes, "", "", New String() {}), MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "msgTitle_Reflex")
             Return False
         End If
 
@@ -96,13 +96,13 @@ Public Class claAppBaseCRMERP
 
         If StringTools.Comparer_Versions(_Version_Base, claDataBaseScripts.VersionBaseActuelle, 0) <> 0 Then
             If StringTools.Comparer_Versions(_Version_Base, claDataBaseScripts.VersionBaseActuelle, 0) = 1 Then
-                MsgBox(GetText(Asy.IdRes, "", "", New String() {claDataBaseScripts.VersionBaseActuelle, _Version_Base}) & "" & _
-                 GetText(Asy.IdRes, "", "", New String() {}) & "" & _
-                 GetText(Asy.IdRes, "", "", New String() {}), MsgBoxStyle.Critical, l_Step)
+                MsgBox(Loc.GetText(Asy.IdRes, "", "", New String() {claDataBaseScripts.VersionBaseActuelle, _Version_Base}) & "" & _
+                 Loc.GetText(Asy.IdRes, "", "", New String() {}) & "" & _
+                 Loc.GetText(Asy.IdRes, "", "", New String() {}), MsgBoxStyle.Critical, l_Step)
             Else
-                MsgBox(GetText(Asy.IdRes, "", "", New String() {claDataBaseScripts.VersionBaseActuelle, _Version_Base}) & "" & _
-                 GetText(Asy.IdRes, "", "", New String() {}) & "" & _
-                 GetText(Asy.IdRes, "", "", New String() {}), MsgBoxStyle.Critical, l_Step)
+                MsgBox(Loc.GetText(Asy.IdRes, "", "", New String() {claDataBaseScripts.VersionBaseActuelle, _Version_Base}) & "" & _
+                 Loc.GetText(Asy.IdRes, "", "", New String() {}) & "" & _
+                 Loc.GetText(Asy.IdRes, "", "", New String() {}), MsgBoxStyle.Critical, l_Step)
             End If
             Return False
         End If

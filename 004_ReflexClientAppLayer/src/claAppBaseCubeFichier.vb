@@ -42,7 +42,7 @@ Public Class claAppBaseCubeFichier
         End If
 
         If Not My.Computer.FileSystem.DirectoryExists(_BaseInfo.Folder) Then
-            Me._ErrorMsg = Loc.GetText(claMain.IdRes, "MsgErrRerpertoireTravailInvalide", "Erreur : le repertoire de travail est invalide")
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "MsgErrRerpertoireTravailInvalide", "Erreur : le repertoire de travail est invalide")
             Me._CompteRendu = _ErrorMsg
             Return False
         End If
@@ -108,10 +108,10 @@ Public Class claAppBaseCubeFichier
         fichier_Journal_Filepath = My.Computer.FileSystem.CombinePath(p_BaseInfo.Folder, ctNomFichierJournal)
         _Journal = New claJournal(fichier_Journal_Filepath, False)
 
-        Ecrire_Info_Journal(Loc.GetText(claMain.IdRes, "MsgBeginImportOfDirectory", "Debut de l'import du repertoire : {0}", _BaseInfo.Folder))
+        Ecrire_Info_Journal(Loc.GetText(Asy.IdRes, "MsgBeginImportOfDirectory", "Debut de l'import du repertoire : {0}", _BaseInfo.Folder))
 
         If _oBag.GlobalInfo.ModeBatch Then
-            _oBag.Batch.Journal.AjouterInfo(Loc.GetText(claMain.IdRes, "MsgBeginImportOfData", "Debut de l'import des données"))
+            _oBag.Batch.Journal.AjouterInfo(Loc.GetText(Asy.IdRes, "MsgBeginImportOfData", "Debut de l'import des données"))
         End If
 
         Select Case _BaseInfo.FileType
@@ -158,7 +158,7 @@ Public Class claAppBaseCubeFichier
 
             Dim Nom_Fichier As String = dic_Fichiers_a_Traiter.Keys(index)
 
-            fa_Progression_Raffraichir_Action(index + 1, Loc.GetText(claMain.IdRes, "MsgLoadTableCurrentFile", "Chargement de l'enregistrement : {0}", System.IO.Path.GetFileName(Nom_Fichier)) & "...")
+            fa_Progression_Raffraichir_Action(index + 1, Loc.GetText(Asy.IdRes, "MsgLoadTableCurrentFile", "Chargement de l'enregistrement : {0}", System.IO.Path.GetFileName(Nom_Fichier)) & "...")
 
             b_Importer_Preparer = dsSource.Importer_Fichier_Source(Nom_Fichier)
 
@@ -183,7 +183,7 @@ Public Class claAppBaseCubeFichier
 
         If b_Importer_Preparer Then
             If dic_Fichiers_a_Traiter.Count = 0 Then
-                _ErrorMsg = Loc.GetText(claMain.IdRes, "MsgNoFileToProcess", "Aucun fichier {0} dans le repertoire a traiter", _BaseInfo.FileType)
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "MsgNoFileToProcess", "Aucun fichier {0} dans le repertoire a traiter", _BaseInfo.FileType)
                 Ecrire_Erreur_Journal(_ErrorMsg)
                 b_Importer_Preparer = False
             End If
@@ -197,17 +197,17 @@ Public Class claAppBaseCubeFichier
 
             'journal des infos
             If p_Importer Then
-                _CompteRendu = Loc.GetText(claMain.IdRes, "MsgCompleteImportFile", "Import de données du repertoire réalisé avec succès")
+                _CompteRendu = Loc.GetText(Asy.IdRes, "MsgCompleteImportFile", "Import de données du repertoire réalisé avec succès")
             Else
-                _CompteRendu = Loc.GetText(claMain.IdRes, "MsgCompletePreloadFile", "Préchargement des données du repertoire réalisé avec succès")
+                _CompteRendu = Loc.GetText(Asy.IdRes, "MsgCompletePreloadFile", "Préchargement des données du repertoire réalisé avec succès")
             End If
             Ecrire_Info_Journal(_CompteRendu)
         Else
 
             If p_Importer Then
-                _CompteRendu = Loc.GetText(claMain.IdRes, "MsgCancelImportFile", "Import de données du repertoire annulé")
+                _CompteRendu = Loc.GetText(Asy.IdRes, "MsgCancelImportFile", "Import de données du repertoire annulé")
             Else
-                _CompteRendu = Loc.GetText(claMain.IdRes, "MsgCancelPreloadFile", "Préchargement des données du repertoire annulé")
+                _CompteRendu = Loc.GetText(Asy.IdRes, "MsgCancelPreloadFile", "Préchargement des données du repertoire annulé")
             End If
             Ecrire_Info_Journal(_CompteRendu)
             _CompteRendu = _CompteRendu & ", " & ControlChars.NewLine & _ErrorMsg
@@ -226,7 +226,7 @@ Public Class claAppBaseCubeFichier
         For Each row_Cube As ReflexClient.Common.dsCubeSchema.dtCubeInfoRow In _dt_CubeInfoConfigures.Rows
 
             If Not _dic_Have_Been_Loaded(row_Cube.NomTableCube) Then
-                _ErrorMsg = Loc.GetText(claMain.IdRes, "MsgErrTableNotLoaded", "Erreur : la table {0} n'a pas été chargée", row_Cube.NomTableCube)
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "MsgErrTableNotLoaded", "Erreur : la table {0} n'a pas été chargée", row_Cube.NomTableCube)
                 Ecrire_Erreur_Journal(_ErrorMsg)
                 Return False
             End If
@@ -236,7 +236,7 @@ Public Class claAppBaseCubeFichier
                 Dim Nom_Table_Jumelle As String = row_Cube.NomTableCube & "_Jumelle"
 
                 If Not _dic_Have_Been_Loaded(Nom_Table_Jumelle) Then
-                    _ErrorMsg = Loc.GetText(claMain.IdRes, "MsgErrTableNotLoaded", "Erreur : la table {0} n'a pas été chargée", Nom_Table_Jumelle)
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, "MsgErrTableNotLoaded", "Erreur : la table {0} n'a pas été chargée", Nom_Table_Jumelle)
                     Ecrire_Erreur_Journal(_ErrorMsg)
                     Return False
                 End If
@@ -265,7 +265,7 @@ Public Class claAppBaseCubeFichier
 
     Private Function Importer_Donnees_To_Base(ex_Base As System.Data.DataSet) As Boolean
 
-        Ecrire_Info_Journal_Parse(Loc.GetText(claMain.IdRes, "MsgPrepareTempTables", "Préparation des tables temporaires"))
+        Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, "MsgPrepareTempTables", "Préparation des tables temporaires"))
 
         For Each tbl As DataTable In ex_Base.Tables
 
@@ -281,10 +281,10 @@ Public Class claAppBaseCubeFichier
 
             If _dic_Have_Been_Loaded(tbl.TableName) Then
 
-                Ecrire_Info_Journal_Parse(Loc.GetText(claMain.IdRes, "MsgCheckTempTable", "Vérification de la table temporaire existante", tbl.TableName, tbl.Rows.Count), 1)
+                Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, "MsgCheckTempTable", "Vérification de la table temporaire existante", tbl.TableName, tbl.Rows.Count), 1)
 
                 If Not DirectCast(_DataERP, DataLayer.claDataERPFichier).Completer_Table_Temporaire(tbl) Then
-                    Me._ErrorMsg = Loc.GetText(claMain.IdRes, "MsgErrSetTempTable", "Erreur à la preparation de la table temporaire") _
+                    Me._ErrorMsg = Loc.GetText(Asy.IdRes, "MsgErrSetTempTable", "Erreur à la preparation de la table temporaire") _
                                    & " " & _DataERP.ErrorMsg
                     Ecrire_Erreur_Journal("Erreur : " & _ErrorMsg)
                     Return False
@@ -293,10 +293,10 @@ Public Class claAppBaseCubeFichier
                 Continue For
             End If
 
-            Ecrire_Info_Journal_Parse(Loc.GetText(claMain.IdRes, "MsgCreateTempTableDef", "Création de la table temporaire: {0} ({1} enregistrements)", tbl.TableName, tbl.Rows.Count), 1)
+            Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, "MsgCreateTempTableDef", "Création de la table temporaire: {0} ({1} enregistrements)", tbl.TableName, tbl.Rows.Count), 1)
 
             If Not DirectCast(_DataERP, DataLayer.claDataERPFichier).Creer_Table_Temporaire(tbl) Then
-                Me._ErrorMsg = Loc.GetText(claMain.IdRes, "MsgErrSetTempTable", "Erreur à la preparation de la table temporaire") _
+                Me._ErrorMsg = Loc.GetText(Asy.IdRes, "MsgErrSetTempTable", "Erreur à la preparation de la table temporaire") _
                                & " " & _DataERP.ErrorMsg
                 Ecrire_Erreur_Journal("Erreur : " & _ErrorMsg)
                 Return False

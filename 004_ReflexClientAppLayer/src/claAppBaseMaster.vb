@@ -199,7 +199,7 @@ Sortie:
         ' La connexion est réussie ?
         If bReussite = False Then
 
-            _sErrorMsg = GetText(Asy.IdRes, "", "Toutes les tentatives de connexion à la base de données sont infructueuses" & vbCrLf & "Veuillez vérifier que SQL Server est bien lancé et que ses services sont démarrés.")
+            _sErrorMsg = Loc.GetText(Asy.IdRes, "", "Toutes les tentatives de connexion à la base de données sont infructueuses" & vbCrLf & "Veuillez vérifier que SQL Server est bien lancé et que ses services sont démarrés.")
 
             ' Le service est-il lancé ?
             If CalreVo.Kernel.SQLServerInfo.ServiceIsRunning() Then
@@ -210,7 +210,7 @@ Sortie:
 
                 _bBaseEstLocale = False
 
-                _sErrorMsg &= vbCrLf & GetText(Asy.IdRes, "", "Connexion à SQL Server effectuée avec l'utilisateur")
+                _sErrorMsg &= vbCrLf & Loc.GetText(Asy.IdRes, "", "Connexion à SQL Server effectuée avec l'utilisateur")
 
             End If
 

@@ -65,7 +65,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         oRow = oTableGroupe.NewRow
         With oRow
             .GroupName = "DATE_VALID"
-            .LongName = GetText(Asy.IdRes, "decision_validation_sql", "", New String() {})
+            .LongName = Loc.GetText(Asy.IdRes, "decision_validation_sql", "", New String() {})
             .ParentName = ""
             .Position = -200
             .Standard = True
@@ -75,7 +75,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         oRow = oTableGroupe.NewRow
         With oRow
             .GroupName = "NB_DAY"
-            .LongName = GetText(Asy.IdRes, "nb_jour_production", "", New String() {})
+            .LongName = Loc.GetText(Asy.IdRes, "nb_jour_production", "", New String() {})
             .ParentName = ""
             .Position = -100
             .Standard = True
@@ -85,7 +85,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         oRow = oTableGroupe.NewRow
         With oRow
             .GroupName = "NB_MIN"
-            .LongName = GetText(Asy.IdRes, "temps_passe_total", "", New String() {})
+            .LongName = Loc.GetText(Asy.IdRes, "temps_passe_total", "", New String() {})
             .ParentName = ""
             xPosition += 100
             .Position = xPosition

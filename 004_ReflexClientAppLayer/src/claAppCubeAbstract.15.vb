@@ -34,7 +34,7 @@ TestDebut:
 
         'Appli externe : écriture dans le journal
         _oAppExternal.Ecrire_Info_Journal_Import( _
-            GetText(IdRes, "Remplit le magasin commun", " : création de la table ", Array.Empty(Of String)()), 0)
+            Loc.GetText(Asy.IdRes, "Remplit le magasin commun", " : création de la table ", Array.Empty(Of String)()), 0)
 
         Dim ListeFields As New List(Of String)
         For Each Row As dsCubeSchema.dtExternalPushRow In _dsCubeSchema.dtExternalPush.Rows
@@ -49,13 +49,13 @@ TestDebut:
                 _ErrorMsg = ex.Message
             End If
             _oAppExternal.Ecrire_Erreur_Journal( _
-                "Erreur dans la création de la table" & GetText(IdRes, " commune", " des données du cube", Array.Empty(Of String)()) & " : " & _ErrorMsg)
+                "Erreur dans la création de la table" & Loc.GetText(Asy.IdRes, " commune", " des données du cube", Array.Empty(Of String)()) & " : " & _ErrorMsg)
             Exit Function
         End Try
 
         'Appli externe : écriture dans le journal
         _oAppExternal.Ecrire_Info_Journal( _
-            GetText(IdRes, "Remplissage des données communes terminé", " : création de la table commune", Array.Empty(Of String)()))
+            Loc.GetText(Asy.IdRes, "Remplissage des données communes terminé", " : création de la table commune", Array.Empty(Of String)()))
 
 TestFin:
         Push_Measures_in_Datamart = True
@@ -106,11 +106,11 @@ TestDebut:
             .DateFactory.Exercice_Mois = _Exercice_Mois
             .NomMesureDefaut = _NomMesureDefaut
             .ExpressionTestMesure = _ExpressionTestMesure
-            .Text_Aucun = GetText(IdRes, "Aucun", " indicateur sélectionné", Array.Empty(Of String)()) & "."
-            .Text_Inconnu = "Le jour est inconnu." & GetText(IdRes, "Pour information, ce n'est généralement pas un problème.", "", Array.Empty(Of String)()) & " A ce stade, seules les données ""mois"" sont calculées correctement."
-            .Text_NonRenseigne = "Un ou plusieurs jours ne sont pas renseignés." & GetText(IdRes, "Pour information, ce n'est généralement pas un problème.", "", Array.Empty(Of String)()) & " A ce stade, seules les données ""mois"" sont calculées correctement."
-            .Text_NonCloture = GetText(IdRes, "Exercice non clôturé", " : pas de données", Array.Empty(Of String)())
-            .Text_Groupe = GetText(IdRes, "Groupe", " sélectionné", Array.Empty(Of String)())
+            .Text_Aucun = Loc.GetText(Asy.IdRes, "Aucun", " indicateur sélectionné", Array.Empty(Of String)()) & "."
+            .Text_Inconnu = "Le jour est inconnu." & Loc.GetText(Asy.IdRes, "Pour information, ce n'est généralement pas un problème.", "", Array.Empty(Of String)()) & " A ce stade, seules les données ""mois"" sont calculées correctement."
+            .Text_NonRenseigne = "Un ou plusieurs jours ne sont pas renseignés." & Loc.GetText(Asy.IdRes, "Pour information, ce n'est généralement pas un problème.", "", Array.Empty(Of String)()) & " A ce stade, seules les données ""mois"" sont calculées correctement."
+            .Text_NonCloture = Loc.GetText(Asy.IdRes, "Exercice non clôturé", " : pas de données", Array.Empty(Of String)())
+            .Text_Groupe = Loc.GetText(Asy.IdRes, "Groupe", " sélectionné", Array.Empty(Of String)())
 
             .ListeCat = _ListeCat
             .ListeCatFilter = New List(Of String)
@@ -182,7 +182,7 @@ Suite:
         Dim where_critere_date As String = Registre_ReadKey_Env(_CodeCube & ".critere_date", "", False)
         If _oDataExtractor.Restreindre_Table_Temporaire_Donnees_Externes(where_critere_date) Then Exit Sub
 
-        Throw New Exception(GetText(IdRes, "Une erreur est survenue dans la création du magasin de données", " du cube", Array.Empty(Of String)()) & ", sur la table temporaire de restriction : " & _oDataExtractor.ErrorMsg)
+        Throw New Exception(Loc.GetText(Asy.IdRes, "Une erreur est survenue dans la création du magasin de données", " du cube", Array.Empty(Of String)()) & ", sur la table temporaire de restriction : " & _oDataExtractor.ErrorMsg)
     End Sub
 
     '***********************************************************************************************

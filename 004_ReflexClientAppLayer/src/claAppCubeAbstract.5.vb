@@ -49,7 +49,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         End If
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE"
-        cRow.LongName = GetText(Asy.IdRes, Idres.AnaCache, "Anályse de cache")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.AnaCache, "Anályse de cache")
         cRow.IsFilterable = True
         cRow.IsZoomable = True
         cRow.GroupName = "Caractérisations"
@@ -59,7 +59,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE_LITE"
-        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictCacheMax, "Restriction d'accès par caches (au moins)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictCacheMax, "Restriction d'accès par caches (au moins)")
         cRow.RowAxis = False
         cRow.GroupName = "Caractérisations"
         cPosition += 1
@@ -68,7 +68,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE_FULL"
-        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictCacheMin, "Restriction d'accès par caches (diffusable)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictCacheMin, "Restriction d'accès par caches (diffusable)")
         cRow.RowAxis = False
         cRow.GroupName = "Caractérisations"
         cPosition += 1
@@ -77,7 +77,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE_GESTION"
-        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictCacheGestionMin, "Restriction d'accès par caches  (Gestion)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictCacheGestionMin, "Restriction d'accès par caches  (Gestion)")
         cRow.RowAxis = False
         cRow.GroupName = "Caractérisations"
         cPosition += 1
@@ -86,7 +86,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE_ENQUETE"
-        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictCacheEnqueteMin, "Restriction d'accès par caches  (Enquête)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictCacheEnqueteMin, "Restriction d'accès par caches  (Enquête)")
         cRow.RowAxis = False
         cRow.GroupName = "Caractérisations"
         cPosition += 1
@@ -95,7 +95,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE_SUPER_ADMIN"
-        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictCacheSuperAdminMin, "Restriction d'accès par caches  (Admin)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictCacheSuperAdminMin, "Restriction d'accès par caches  (Admin)")
         cRow.RowAxis = False
         cRow.GroupName = "Caractérisations"
         cPosition += 1
@@ -104,7 +104,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = t.bdy("", 62547)
-        cRow.LongName = GetText(Asy.IdRes, t.bdy("", 60943), t.bdy("", 63596))
+        cRow.LongName = Loc.GetText(Asy.IdRes, t.bdy("", 60943), t.bdy("", 63596))
         cRow.RowAxis = False
         cRow.GroupName = "Caractérisations"
         cPosition += 1
@@ -113,7 +113,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV"
-        cRow.LongName = GetText(Asy.IdRes, Idres.AnaRevision, "Anályse de clefs de révision")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.AnaRevision, "Anályse de clefs de révision")
         cRow.GroupName = "Caractérisations"
         cRow.IsFilterable = True
         cRow.IsZoomable = True
@@ -123,7 +123,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_LITE"
-        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevMax, "Restriction d'accès par clefs de révision (au moins)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevMax, "Restriction d'accès par clefs de révision (au moins)")
         cRow.GroupName = "Caractérisations"
         cRow.IsFilterable = True
         cRow.IsZoomable = True
@@ -133,7 +133,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_FULL"
-        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevMin, "Restriction d'accès par clefs de révision (diffusable)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevMin, "Restriction d'accès par clefs de révision (diffusable)")
         cRow.GroupName = "Caractérisations"
         cPosition += 1
         cRow.IsFilterable = True
@@ -143,7 +143,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_GESTION"
-        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevGestionMin, "Restriction d'accès par clefs de révision  (Gestion)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevGestionMin, "Restriction d'accès par clefs de révision  (Gestion)")
         cRow.GroupName = "Caractérisations"
         cPosition += 1
         cRow.IsFilterable = True
@@ -153,7 +153,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_INIT"
-        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevInit, "Restriction d'accès par clefs de révision  (Init)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevInit, "Restriction d'accès par clefs de révision  (Init)")
         cRow.GroupName = "Caractérisations"
         cPosition += 1
         cRow.IsFilterable = True
@@ -163,7 +163,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_ENQUETE"
-        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevEnquete, "Restriction d'accès par clefs de révision  (Enquete)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevEnquete, "Restriction d'accès par clefs de révision  (Enquete)")
         cRow.GroupName = "Caractérisations"
         cPosition += 1
         cRow.IsFilterable = True
@@ -173,7 +173,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_SUPER_ADMIN"
-        cRow.LongName = GetText(Asy.IdRes, Idres.RestrictKeyRevSuperAdmin, "Restriction d'accès par clefs de révision  (Admin)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevSuperAdmin, "Restriction d'accès par clefs de révision  (Admin)")
         cRow.GroupName = "Caractérisations"
         cPosition += 1
         cRow.IsFilterable = True
@@ -191,7 +191,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         End If
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "_DOCUMENT_"
-        cRow.LongName = GetText(Asy.IdRes, Idres.Object_Document, "Document")
+        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.Object_Document, "Document")
         cRow.GroupName = "Caractérisations"
         cRow.IsZoomable = True
         cPosition += 1

@@ -67,125 +67,125 @@ Partial Public MustInherit Class claAppCubeAbstract
       Dim key As String = p_code.ToUpper
       Select Case key
          Case "TRANSLATE.DIVISION"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Division")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Division")
          Case "TRANSLATE.DEPARTEMENT"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Département")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Département")
          Case "TRANSLATE.SERVICE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Service")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Service")
          Case "TRANSLATE.GROUPE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Groupe")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Groupe")
 
          Case "CUBE.CRITERES.CATCLI"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Critères Catégorie Client **")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Critères Catégorie Client **")
 
          Case "TRANSLATE.AGENCEEXP"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Base Expéditrice")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Base Expéditrice")
          Case "TRANSLATE.AGENCEDEST"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Base Destinatrice")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Base Destinatrice")
          Case "TRANSLATE.MODE_LOGISTIQUE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Mode Logistique")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Mode Logistique")
 
          Case "TRANSLATE.AFFRETEMENT_SSPT"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Sous-traitance")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Sous-traitance")
          Case "TRANSLATE.AFFRETEMENT_INT"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Stockage interne")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Stockage interne")
          Case "TRANSLATE.AFFRETEMENT_EXT"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Stockage externe")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Stockage externe")
 
          Case "DETAIL.GRILLEEX.NUM"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Numéro Grille")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Numéro Grille")
          Case "CODE_STATISTIQUE_AFFRETEMENT.PREF"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Code statistique Affretement")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Code statistique Affretement")
          Case "CODE_STATISTIQUE_PRESTATION_FRAIS.PREF"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Code statistique Prestation de frais")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Code statistique Prestation de frais")
          Case "TRANSLATE.AFFRET.UNAUTRE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Affretement")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Affretement")
 
          Case "TRANSLATE.ENTREPTE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Entrepot")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Entrepot")
          Case "TYPE_FICHIER"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Type Fichier")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Type Fichier")
          Case "CUBE.CRITERES.COMPLCLI"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Complément Client")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Complément Client")
 
          Case "TRANSLATE.CODEREGIOND"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Code Région D")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Code Région D")
          Case "CUBE.FACTURENUM"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Numéro de Facture")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Numéro de Facture")
          Case "TRANSLATE.COMMANDENUM"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Numéro de Commande")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Numéro de Commande")
 
          Case "CATEGORIETVA"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Catégorie TVA")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Catégorie TVA")
          Case "TRANSLATE.CODEREGIONE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Code Région E")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Code Région E")
          Case "VALEUR_PRIV1"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Valeur Temperature Privée 1")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Valeur Temperature Privée 1")
 
          Case "REFERENCERFACT"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Reference Rfact")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Reference Rfact")
          Case "TRANSLATE.CATEGORIEGRILLE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Catégorie Grille")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Catégorie Grille")
 
          Case "TRANSLATE.DEST"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Destinataire")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Destinataire")
          Case "TRANSLATE.DEVISE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Devise")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Devise")
 
          Case "MODE.EXP.SELECT"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Mode d'expédition")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Mode d'expédition")
          Case "TRANSLATE.MOTIFGRILLE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Motif grille")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Motif grille")
 
          Case "TRANSLATE.CODEREGIONA"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Code Région A")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Code Région A")
          Case "TRANSLATE.UNITETUVEE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Unité Tuvée")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Unité Tuvée")
 
          Case "COMPARATIF.PREF"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Comparatif Tarifaire")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Comparatif Tarifaire")
          Case "CODE_MOTIF_AJOUT"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Code Motif")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Code Motif")
          Case "BOOL_RAPPELNTRT"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Ntrt fixée")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Ntrt fixée")
 
          Case "NATUREDEVISE_LIB3"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Libellé Nature Devise")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Libellé Nature Devise")
          Case "CODE_CLIENT_FACTURE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Code client facturé")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Code client facturé")
          Case "MAIL_CONTACT_PRESTA"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Mail de contact prestataire")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Mail de contact prestataire")
 
          Case "CODEACCRE_TXT4"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Libellé Code accre")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Libellé Code accre")
          Case "AFFRETEMENT_LIB4"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Libellé Affrètement")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Libellé Affrètement")
 
          Case "TYPENATUREDEVISE_TXT1"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Libellé Type + Nature Devise")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Libellé Type + Nature Devise")
          Case "CODEGRILLE_LIB4"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Libellé code grille")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Libellé code grille")
 
          Case "CODEACCRE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Code accre")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Code accre")
 
          Case c_Cube_Mode_Select_CORP_FACT_Libelle_Prestation_Frais
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Prestation facturée")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Prestation facturée")
 
          Case "FICHIERPOINT"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Fichier point")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Fichier point")
 
          Case "CODEGRILLE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Code Grille")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Code Grille")
 
          Case "CODE_CAUSE_PENALITE"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Code Cause Pénalité")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Code Cause Pénalité")
          Case CST_Cube_CORPENCOURS_Champs_NatureDevise_Pays
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Nature Pays")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Nature Pays")
          Case CST_Cube_CORPENCOURS_Champs_NatureDevise_Monnaie
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Nature Monnaie")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Nature Monnaie")
          Case "DATEENVOIFACT"
-            Return GetText(Asy.IdRes, cst_Amc_Chrg, "Date envoi facture")
+            Return Loc.GetText(Asy.IdRes, cst_Amc_Chrg, "Date envoi facture")
 
       End Select
       r = _dsCubeSchema.dtCubeChamp.FindByFieldName(p_code)

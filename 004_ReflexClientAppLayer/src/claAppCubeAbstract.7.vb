@@ -184,7 +184,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         vlnewdtCubeGroupeRow = _dsCubeSchema.dtCubeGroupe.NewdtCubeGroupeRow
         With vlnewdtCubeGroupeRow
             .GroupName = "Group"
-            .LongName = GetText(Asy.IdRes, "", "", New String() {})
+            .LongName = Loc.GetText(Asy.IdRes, "", "", New String() {})
             .ParentName = ""
             vlPos += 100
             .Position = vlPos
@@ -197,7 +197,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         vlnewdtCubeGroupeRow = _dsCubeSchema.dtCubeGroupe.NewdtCubeGroupeRow
         With vlnewdtCubeGroupeRow
             .GroupName = "Type analyse"
-            .LongName = GetText(Asy.IdRes, "GroupCubeFrequence", "", New String() {})
+            .LongName = Loc.GetText(Asy.IdRes, "GroupCubeFrequence", "", New String() {})
             .ParentName = "Group"
             vlPos += 100
             .Position = vlPos
@@ -210,7 +210,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         vlnewdtCubeGroupeRow = _dsCubeSchema.dtCubeGroupe.NewdtCubeGroupeRow
         With vlnewdtCubeGroupeRow
             .GroupName = cTable
-            .LongName = GetText(Asy.IdRes, "", "", New String() {})
+            .LongName = Loc.GetText(Asy.IdRes, "", "", New String() {})
             .ParentName = ""
             vlPos += 100
             .Position = vlPos
@@ -223,7 +223,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         vlnewdtCubeGroupeRow = _dsCubeSchema.dtCubeGroupe.NewdtCubeGroupeRow
         With vlnewdtCubeGroupeRow
             .GroupName = cField_Frequence
-            .LongName = GetText(Asy.IdRes, "GroupCubeFrequence", "", New String() {})
+            .LongName = Loc.GetText(Asy.IdRes, "GroupCubeFrequence", "", New String() {})
             .ParentName = cTable
             vlPos += 100
             .Position = vlPos

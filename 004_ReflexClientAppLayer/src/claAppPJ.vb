@@ -483,6 +483,55 @@ Partial Public Class claAppPJ
         Return True
     End Function
 
+    ''' <summary>
+    ''' Écrire le document dans un fichier : lecture du corps dans la base Doc, décompression et
+    ''' contrôle du MD5 des données d'origine.
+    ''' </summary>
+    ''' <param name="p_Actualiser_Consultation">Actualiser la date de dernière consultation du document.</param>
+    Private Function Extract_PJ(ByVal p_id_doc As Integer,
+                                ByVal p_Fichier As String,
+                                ByVal p_Actualiser_Consultation As Boolean) As Boolean
+        Dim oDsBody As New dsDocBody0
+
+        oDataBase.UseBaseDoc()
+        If Not _oData.Fill_Detail_Doc_Body(oDsBody, p_id_doc) Then
+            _ErrorMsg = _oData.ErrorMsg
+            oDataBase.UseBaseCRM()
+            Return False
+        End If
+        oDataBase.UseBaseCRM()
+
+        If oDsBody.crmd_doc_body.Rows.Count = 0 Then
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_introuvable_fichier")
+            Return False
+        End If
+
+        Dim odrw_Body As dsDocBody0.crmd_doc_bodyRow = oDsBody.crmd_doc_body(0)
+        Dim oDoc As New claDocument(My.Computer.FileSystem.GetName(p_Fichier), oDataBase.TailleMaxDoc_Mo)
+
+        Try
+            oDoc.ChargerDonnees(odrw_Body.data_bin, True)
+            If Not oDoc.DecompresserZIP Then
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_decompress_pb") + eLibConst.MSG_SEPARATEUR_SAUT_LIGNE + oDoc.Message_Erreur
+                Return False
+            End If
+            If oDoc.GetChaineMD5 <> odrw_Body.crc_ori Then
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_decompress_pb") + eLibConst.MSG_SEPARATEUR_SAUT_LIGNE + Loc.GetText(Asy.IdRes, "Messages", "doc_decompress_erreurMD5")
+                Return False
+            End If
+            File.WriteAllBytes(p_Fichier, oDoc.Donnees)
+        Catch ex As Exception
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "Messages", "doc_decompress_pb") + " : " + ex.Message
+            Return False
+        End Try
+
+        If p_Actualiser_Consultation Then
+            Call _oData.Actualiser_Date_Consultation_Doc(p_id_doc, DateTimeTools.NowInMinutes)
+        End If
+
+        Return True
+    End Function
+
 #End Region
 
 #Region "Auto_Epurer PJ"

@@ -28,6 +28,26 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
     Sub New(ByVal p_oBag As ReflexClient.Common.claBag, ByVal p_AppBaseFichier As claAppBaseCubeFichier, ByVal p_Importer As Boolean)
         MyBase.new(p_oBag, p_AppBaseFichier, p_Importer)
     End Sub
+
+    ''' <summary>
+    ''' Charger le fichier csv dans ds_Source (une table du cube par fichier)
+    ''' </summary>
+    Public Overrides Function Importer_Fichier_Source(p_filepath As String) As Boolean
+        f_Raz_indicateurs()
+        _NomFichier = System.IO.Path.GetFileName(p_filepath)
+        _ds_Source = New DataSet
+        Try
+            sz = New CalreVo.Kernel.claCsvStreamReader(p_filepath, If(String.IsNullOrEmpty(_FileSeparator), ";"c, _FileSeparator(0)))
+            Charger_oModule(p_filepath)
+        Catch ex As Exception
+            _ErrorMsg = ex.Message
+            Return False
+        Finally
+            If sz IsNot Nothing Then sz.Dispose()
+            sz = Nothing
+        End Try
+        Return True
+    End Function
     ''' <summary>
     ''' Charger les données d'un module cube
     ''' </summary>
@@ -112,6 +132,49 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
 
         Definir_Position(0, 0)
         fa_Controler_Colonnes()
+    End Sub
+
+    ''' <summary>
+    ''' Charger la ligne courante du fichier dans une nouvelle ligne de la table
+    ''' </summary>
+    Private Sub Charger_Ligne_De_Donnees()
+        Dim dr As DataRow
+        Dim dc As DataColumn
+
+        ta += 1
+        Definir_Position(ta, 0)
+        dr = fa_Initialiser_New_Datarow()
+
+        For Each colonne As KeyValuePair(Of Integer, String) In _dic_columns
+            Definir_Position(ta, colonne.Key)
+            dc = _dt_Source.Columns(colonne.Value)
+            Select Case dc.DataType.ToString()
+                Case "System.String"
+                    dr.Item(dc) = Lire_Valeur_Chaine(ta, colonne.Key, dc.MaxLength)
+                Case "System.Boolean"
+                    dr.Item(dc) = Lire_Valeur_Booleen(ta, colonne.Key)
+                Case "System.DateTime"
+                    dr.Item(dc) = CDate(Lire_Valeur_Chaine(ta, colonne.Key, 0))
+                Case Else
+                    dr.Item(dc) = Lire_Valeur_Decimal(ta, colonne.Key)
+            End Select
+        Next
+
+        Definir_Position(ta, 0)
+        fa_Ajouter_Enregistrement(dr, True)
+    End Sub
+
+    ''' <summary>
+    ''' Renseigner l'adresse (ligne, colonne) lue dans le fichier, pour les messages d'erreur
+    ''' </summary>
+    Private Sub Definir_Position(ByVal p_Ligne As Integer, ByVal p_Colonne As Integer)
+        If p_Ligne = 0 AndAlso p_Colonne = 0 Then
+            _Job_Adresse = ""
+        ElseIf p_Colonne = 0 Then
+            _Job_Adresse = Loc.GetText(Asy.IdRes, "AdresseLigne", "ligne {0}", CStr(p_Ligne))
+        Else
+            _Job_Adresse = Loc.GetText(Asy.IdRes, "AdresseCellule", "ligne {0}, colonne {1}", CStr(p_Ligne), CStr(p_Colonne))
+        End If
     End Sub
 
     ''' <summary>

@@ -8,6 +8,18 @@ Partial Public Class claAppSourceCubeXLSX
 #Region "Constantes"
 
 	Private Const SheetTypeName As String = "Excel"
+	Private Const cst_XL_SchemaName As String = "Schema"
+	Private Const cst_ReflexClientText As String = "Traitement des enregistrements"
+	Private Const cst_PhaseTraitementEnrgts As String = "PhaseTraitementEnrgts"
+	Private Const cst_TableSourceIgnorée As String = "Feuille {0} ignorée"
+	Private Const cst_AucunFichierTrouvé As String = "Aucune feuille de données trouvée"
+	Private Const cst_PhaseInitialisationLecture_Source As String = "Lecture de la feuille"
+	Private Const cst_ChargeSchéma_Import_table As String = "Chargement du schéma de la table"
+	Private Const cst_DéfinitionTypeDataColumn As String = "Définition des colonnes"
+	Private Const cst_ValeurPlusLongueQueTailleChamp As String = "La valeur {0} dépasse la taille du champ ({1})"
+	Private Const cst_RessouceSynchro_PasDeDateTime As String = "La valeur n'est pas une date"
+	Private Const cst_RessouceSynchro_PasDeValeurConvertible As String = "La valeur n'est pas convertible"
+	Private Const cst_TraveItemNonResolu As String = "Feuille {0}"
 #End Region
 
 #Region "Variables privees"
@@ -27,6 +39,28 @@ Partial Public Class claAppSourceCubeXLSX
 		MyBase.New(p_oBag, p_AppBaseFichier, p_Importer)
 
 	End Sub
+
+	''' <summary>
+	''' Charger les feuilles du classeur dans ds_Source (une table du cube par feuille)
+	''' </summary>
+	Public Overrides Function Importer_Fichier_Source(p_filepath As String) As Boolean
+		f_Raz_indicateurs()
+		_NomFichier = System.IO.Path.GetFileName(p_filepath)
+		_ds_Source = New DataSet
+		_Tables_Source = ""
+		Try
+			wb = New XLWorkbook(p_filepath)
+			UpdateSources()
+		Catch ex As Exception
+			_ErrorMsg = ex.Message
+			Return False
+		Finally
+			If wb IsNot Nothing Then wb.Dispose()
+			wb = Nothing
+			_wks = Nothing
+		End Try
+		Return True
+	End Function
 #End Region
 
 #Region "Methodes privees"
@@ -35,7 +69,7 @@ Partial Public Class claAppSourceCubeXLSX
 		Dim ws As IXLWorksheet
 		Dim NbFeuilles As Integer = 0
 
-		Update_Job(GetText(Asy.IdRes, cst_PhaseTraitementEnrgts, cst_ReflexClientText), 0)
+		Update_Job(Loc.GetText(Asy.IdRes, cst_PhaseTraitementEnrgts, cst_ReflexClientText), 0)
 
 		For Each ws In wb.Worksheets
 			If Not ws.Name.TrimStart().StartsWith(cst_XL_SchemaName) Then
@@ -43,11 +77,11 @@ Partial Public Class claAppSourceCubeXLSX
 				Update_DataSource_SchemaInitialisation(ws)
 				NbFeuilles += 1
 			Else
-				Call _AppBaseFichier.Ecrire_Info_Journal_Parse(GetText(Asy.IdRes, cst_TableSourceIgnorée, cst_TableSourceIgnorée, ws.Name), 0)
+				Call _AppBaseFichier.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, cst_TableSourceIgnorée, cst_TableSourceIgnorée, ws.Name), 0)
 			End If
 		Next
 
-		If NbFeuilles = 0 Then Call f_Generer_Exception(GetText(Asy.IdRes, cst_AucunFichierTrouvé, cst_AucunFichierTrouvé))
+		If NbFeuilles = 0 Then Call f_Generer_Exception(Loc.GetText(Asy.IdRes, cst_AucunFichierTrouvé, cst_AucunFichierTrouvé))
 
 	End Sub
 
@@ -62,16 +96,16 @@ Partial Public Class claAppSourceCubeXLSX
 
 		Update_Job_Adresse(0, 0)
 
-		Update_Job(GetText(Asy.IdRes, cst_PhaseInitialisationLecture_Source, cst_PhaseInitialisationLecture_Source) & " " & ws.Name, 0)
+		Update_Job(Loc.GetText(Asy.IdRes, cst_PhaseInitialisationLecture_Source, cst_PhaseInitialisationLecture_Source) & " " & ws.Name, 0)
 
 		'On va lire le schéma de la table ciblée:
 		fa_Charger_Schema_Table(ws.Name)
 
 		If _oSchemaTable Is Nothing Then
-			Call f_Generer_Exception(GetText(Asy.IdRes, "AucuneDefinitionTableSource", "Aucune définition de table source n'a été trouvée"))
+			Call f_Generer_Exception(Loc.GetText(Asy.IdRes, "AucuneDefinitionTableSource", "Aucune définition de table source n'a été trouvée"))
 		End If
 
-		Update_Job(GetText(Asy.IdRes, cst_ChargeSchéma_Import_table, cst_ChargeSchéma_Import_table) & " : " & _oSchemaTable.Nom_Table, 1)
+		Update_Job(Loc.GetText(Asy.IdRes, cst_ChargeSchéma_Import_table, cst_ChargeSchéma_Import_table) & " : " & _oSchemaTable.Nom_Table, 1)
 
 		If Not String.IsNullOrEmpty(_Tables_Source) Then
 			_Tables_Source &= ", "
@@ -84,30 +118,43 @@ Partial Public Class claAppSourceCubeXLSX
 		_Nb_Lines = rg.RangeAddress.LastAddress.RowNumber
 
 		If _Nb_Cols = 1 OrElse _Nb_Lines = 1 Then
-			Call f_Generer_Exception(GetText(Asy.IdRes, "SourceSansDonnees", "La source {0} ne contient pas de données", SheetTypeName))
+			Call f_Generer_Exception(Loc.GetText(Asy.IdRes, "SourceSansDonnees", "La source {0} ne contient pas de données", SheetTypeName))
 		End If
 
 		If Not _ds_Source.Tables.Contains(_oSchemaTable.Nom_Table) Then
-			Call Datatable_Reflex_Synchro.Add_Datatable_FromSchema(_ds_Source, _oSchemaTable.Nom_Table)
+			Call fa_Add_Datatable_FromSchema(_ds_Source, _oSchemaTable.Nom_Table)
 		End If
 
 		_dt_Source = _ds_Source.Tables(_oSchemaTable.Nom_Table)
 
-		Update_Job(GetText(Asy.IdRes, cst_DéfinitionTypeDataColumn, cst_DéfinitionTypeDataColumn), 1)
+		Update_Job(Loc.GetText(Asy.IdRes, cst_DéfinitionTypeDataColumn, cst_DéfinitionTypeDataColumn), 1)
 
 		Initialiser_DataTable_Source()
 
 		If _flag_Importer Then
-			Update_Job(GetText(Asy.IdRes, cst_PhaseTraitementEnrgts, cst_ReflexClientText), 1)
+			Update_Job(Loc.GetText(Asy.IdRes, cst_PhaseTraitementEnrgts, cst_ReflexClientText), 1)
 
 			'La première ligne contient les en-têtes de colonnes
 			For i = 2 To _Nb_Lines
 				Update_DataSource(i)
 			Next
 
-			Call _AppBaseFichier.Ecrire_Info_Journal_Parse(GetText(Asy.IdRes, "NbLignesImportees", "Nombre de lignes importées") & " : " & CStr(_Nb_Lines - 1), 1)
+			Call _AppBaseFichier.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, "NbLignesImportees", "Nombre de lignes importées") & " : " & CStr(_Nb_Lines - 1), 1)
 		End If
 
+	End Sub
+
+	'La première ligne de la feuille contient les noms des colonnes de la table
+	Private Sub Initialiser_DataTable_Source()
+		Dim j As Integer
+
+		For j = 1 To _Nb_Cols
+			Update_Job_Adresse(1, j)
+			fa_Ajouter_Colonne(j, GetString_FromWB(1, j, 0).ToLower())
+		Next
+
+		Update_Job_Adresse(0, 0)
+		fa_Controler_Colonnes()
 	End Sub
 
 	'Lecture d'une ligne de la feuille en cours et ajout de l'enregistrement correspondant
@@ -173,16 +220,16 @@ Partial Public Class claAppSourceCubeXLSX
 
 		If Not range Is Nothing Then
 
-			_Job_Adresse = GetText(Asy.IdRes, cst_TraveItemNonResolu, cst_TraveItemNonResolu, _wks.Name)
+			_Job_Adresse = Loc.GetText(Asy.IdRes, cst_TraveItemNonResolu, cst_TraveItemNonResolu, _wks.Name)
 
 			If Row > 0 OrElse Col > 0 Then
 				Try
 					If Row < 1 Then
-						_Job_Adresse &= " - " & GetText(Asy.IdRes, "AdresseColonne", "colonne {0}", _wks.Column(Col).ColumnLetter())
+						_Job_Adresse &= " - " & Loc.GetText(Asy.IdRes, "AdresseColonne", "colonne {0}", _wks.Column(Col).ColumnLetter())
 					ElseIf Col < 1 Then
-						_Job_Adresse &= " - " & GetText(Asy.IdRes, "AdresseLigne", "ligne {0}", CStr(Row))
+						_Job_Adresse &= " - " & Loc.GetText(Asy.IdRes, "AdresseLigne", "ligne {0}", CStr(Row))
 					Else
-						_Job_Adresse &= " - " & GetText(Asy.IdRes, "AdresseCellule", "cellule {0}", _wks.Cell(Row, Col).Address.ToStringRelative())
+						_Job_Adresse &= " - " & Loc.GetText(Asy.IdRes, "AdresseCellule", "cellule {0}", _wks.Cell(Row, Col).Address.ToStringRelative())
 					End If
 				Catch ex As Exception
 				End Try
@@ -205,7 +252,7 @@ Partial Public Class claAppSourceCubeXLSX
 			s = "null"
 		End If
 
-		If s.Length > maxlength AndAlso maxlength > 0 Then Call f_Generer_Exception(GetText(Asy.IdRes, cst_ValeurPlusLongueQueTailleChamp, cst_ValeurPlusLongueQueTailleChamp, s, CStr(maxlength)))
+		If s.Length > maxlength AndAlso maxlength > 0 Then Call f_Generer_Exception(Loc.GetText(Asy.IdRes, cst_ValeurPlusLongueQueTailleChamp, cst_ValeurPlusLongueQueTailleChamp, s, CStr(maxlength)))
 
 		Return s
 
@@ -229,7 +276,7 @@ Partial Public Class claAppSourceCubeXLSX
 		Try
 			value = _wks.Cell(_Row, _Col).GetDateTime()
 		Catch ex As Exception
-			Call f_Generer_Exception(GetText(Asy.IdRes, cst_RessouceSynchro_PasDeDateTime, cst_RessouceSynchro_PasDeDateTime) & " : " & ex.Message)
+			Call f_Generer_Exception(Loc.GetText(Asy.IdRes, cst_RessouceSynchro_PasDeDateTime, cst_RessouceSynchro_PasDeDateTime) & " : " & ex.Message)
 		End Try
 
 		Return value
@@ -249,14 +296,14 @@ Partial Public Class claAppSourceCubeXLSX
 			Try
 				s = _wks.Cell(_Row, _Col).GetString()
 			Catch ex2 As Exception
-				Call f_Generer_Exception(GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & ex.Message)
+				Call f_Generer_Exception(Loc.GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & ex.Message)
 				Return 0
 			End Try
 
 			If String.IsNullOrWhiteSpace(s) Then
 				d = 0
 			Else
-				Call f_Generer_Exception(GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & s & " : " & ex.Message)
+				Call f_Generer_Exception(Loc.GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & s & " : " & ex.Message)
 				Return 0
 			End If
 		End Try
@@ -275,7 +322,7 @@ Partial Public Class claAppSourceCubeXLSX
 			End Select
 
 		Catch ex As Exception
-			Call f_Generer_Exception(GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & ex.Message)
+			Call f_Generer_Exception(Loc.GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & ex.Message)
 			Return 0
 		End Try
 
@@ -296,14 +343,14 @@ Partial Public Class claAppSourceCubeXLSX
 			Try
 				s = _wks.Cell(_Row, _Col).GetString()
 			Catch ex2 As Exception
-				Call f_Generer_Exception(GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & ex.Message)
+				Call f_Generer_Exception(Loc.GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & ex.Message)
 				Return 0
 			End Try
 
 			If String.IsNullOrWhiteSpace(s) Then
 				d = 0
 			Else
-				Call f_Generer_Exception(GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & s & " : " & ex.Message)
+				Call f_Generer_Exception(Loc.GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & s & " : " & ex.Message)
 				Return 0
 			End If
 		End Try
@@ -314,7 +361,7 @@ Partial Public Class claAppSourceCubeXLSX
 		Try
 			result = CDec(d)
 		Catch ex As Exception
-			Call f_Generer_Exception(GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & ex.Message)
+			Call f_Generer_Exception(Loc.GetText(Asy.IdRes, cst_RessouceSynchro_PasDeValeurConvertible, cst_RessouceSynchro_PasDeValeurConvertible) & " : " & ex.Message)
 			Return 0
 		End Try
 

@@ -48,8 +48,8 @@ Partial Public Class claAppSynchroCRM
             Return True
         End If
 
-        errorMsg = GetText(Asy.IdRes, "760", "Base traitée:") & " " & _numGroupe & " la société est en cours d'intégration dans la base de données: " & _srvDataBase.Srv_DataBaseName & "<br>"
-        errorMsg &= GetText(Asy.IdRes, "564", "le code CRM {0} rattaché à la société {1} est aussi attribué a la société {2}", ocrm.cod_societe_erp, CStr(ocrm.id_societe), CStr(codeRfxSocExport))
+        errorMsg = Loc.GetText(Asy.IdRes, "760", "Base traitée:") & " " & _numGroupe & " la société est en cours d'intégration dans la base de données: " & _srvDataBase.Srv_DataBaseName & "<br>"
+        errorMsg &= Loc.GetText(Asy.IdRes, "564", "le code CRM {0} rattaché à la société {1} est aussi attribué a la société {2}", ocrm.cod_societe_erp, CStr(ocrm.id_societe), CStr(codeRfxSocExport))
 
         Dim msgLog As String = String.Format("740 le code CRM {0} est aussi le code ERP du compte:{1} code interne Reflex:{2}", ocrm.cod_societe_erp, ocrm.id_societe, codeRfxSocExport)
         If ocrm.annule Then
@@ -84,8 +84,8 @@ Partial Public Class claAppSynchroCRM
                 If Not ControleEtGenereCodeSociete Then Exit Function
             End If
 
-            errorMsg &= "<br>" & GetText(Asy.IdRes, "850", "Ext****: le code ERP a été supprimé dans la société source: {0}", CStr(codeRfxSocExport))
-            errorMsg &= vbLf & GetText(Asy.IdRes, "850", "Dupliquée: cette société: {0} a été modifiée car le code ERP était déjà utilisé pour une société de la base source", CStr(codeRfxSocExport))
+            errorMsg &= "<br>" & Loc.GetText(Asy.IdRes, "850", "Ext****: le code ERP a été supprimé dans la société source: {0}", CStr(codeRfxSocExport))
+            errorMsg &= vbLf & Loc.GetText(Asy.IdRes, "850", "Dupliquée: cette société: {0} a été modifiée car le code ERP était déjà utilisé pour une société de la base source", CStr(codeRfxSocExport))
             msgLog &= String.Format("732 le code ERP de la société:{0} a été supprimé car il est identique au code ERP rattaché a la société:{1}", codeRfxSocExport, codeRfxSocExport)
             ErreurControleDonnee(msgLog)
             Return True
@@ -110,8 +110,8 @@ Partial Public Class claAppSynchroCRM
                 If Not ControleEtGenereCodeSociete Then Exit Function
             End If
 
-            errorMsg &= "<br>" & GetText(Asy.IdRes, "CodeERPConserve", "le code ERP de la société {0} a été conservé", CStr(ocrm.id_societe))
-            errorMsg &= vbLf & GetText(Asy.IdRes, "850", "Dupliquée: cette société: {0} a été modifiée car le code ERP était déjà utilisé pour une société de la base source", CStr(codeRfxSocExport))
+            errorMsg &= "<br>" & Loc.GetText(Asy.IdRes, "CodeERPConserve", "le code ERP de la société {0} a été conservé", CStr(ocrm.id_societe))
+            errorMsg &= vbLf & Loc.GetText(Asy.IdRes, "850", "Dupliquée: cette société: {0} a été modifiée car le code ERP était déjà utilisé pour une société de la base source", CStr(codeRfxSocExport))
             msgLog &= String.Format("le code ERP de la société:{0} est conservé, il a été supprimé dans la société:{1}", ocrm.id_societe, codeRfxSocExport)
             ErreurControleDonnee(msgLog)
             Return True
@@ -135,10 +135,10 @@ Partial Public Class claAppSynchroCRM
         End If
 
         If codeCrmSoc.Length = 0 Then
-            errorMsg &= "<br>" & GetText(Asy.IdRes, "850", "Dupliquée: cette société: {0} a été modifiée car le code ERP était déjà utilisé pour une société de la base source", CStr(ocrm.id_societe))
+            errorMsg &= "<br>" & Loc.GetText(Asy.IdRes, "850", "Dupliquée: cette société: {0} a été modifiée car le code ERP était déjà utilisé pour une société de la base source", CStr(ocrm.id_societe))
             msgLog &= String.Format("le code ERP de la société:{0} a été supprimé", ocrm.id_societe)
         Else
-            errorMsg &= "<br>" & GetText(Asy.IdRes, "CodeERPRemplace", "le code ERP de la société {0} a été remplacé par {1}", CStr(ocrm.id_societe), codeCrmSoc)
+            errorMsg &= "<br>" & Loc.GetText(Asy.IdRes, "CodeERPRemplace", "le code ERP de la société {0} a été remplacé par {1}", CStr(ocrm.id_societe), codeCrmSoc)
             msgLog &= String.Format("le code ERP de la société:{0} a été remplacé par:{1}", ocrm.id_societe, codeCrmSoc)
         End If
 

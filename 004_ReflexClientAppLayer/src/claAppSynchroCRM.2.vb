@@ -28,11 +28,11 @@ Partial Public Class claAppSynchroCRM
             'Connexion au serveur
             _oBag.AddTraceIn(HstrClsMembrName)
 
-            Dim vMessage As String = GetText(Asy.IdRes, "", "La tentative de connexion au serveur SQL contenant la base de données CRM a échouée. Impossible de synchroniser avec ce serveur.", New String() {})
+            Dim vMessage As String = Loc.GetText(Asy.IdRes, "", "La tentative de connexion au serveur SQL contenant la base de données CRM a échouée. Impossible de synchroniser avec ce serveur.", New String() {})
 
             'Test connexion au serveur
             If agTester_Connexion_Serveur_SQL() = False Then
-                atl = GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & _ErrorMsg & vbLf
+                atl = Loc.GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & _ErrorMsg & vbLf
                 _oBag.AddTrace(String.Format("Erreur : {0}", _ErrorMsg), eTraceMode.TraceError)
                 _oBag.AddTraceOut(HstrClsMembrName)
                 Tester_Connexion_Serveur = False
@@ -44,7 +44,7 @@ Partial Public Class claAppSynchroCRM
                 'Test connexion au serveur
                 If CalreVo.Kernel.SystemTools.IsNetworkAvailable() = False Then
 
-                    atl = GetText(Asy.IdRes, "", "Le réseau n'est pas accessible depuis votre poste, votre connexion au serveur SQL contenant la base de données CRM a échouée. Impossible de synchroniser avec ce serveur.", New String() {})
+                    atl = Loc.GetText(Asy.IdRes, "", "Le réseau n'est pas accessible depuis votre poste, votre connexion au serveur SQL contenant la base de données CRM a échouée. Impossible de synchroniser avec ce serveur.", New String() {})
                     _oBag.AddTrace(String.Format("Erreur : {0}", "Pas de réseau"), eTraceMode.TraceError)
                     _oBag.AddTraceOut(HstrClsMembrName)
                     Tester_Connexion_Serveur = False
@@ -56,7 +56,7 @@ Partial Public Class claAppSynchroCRM
 
             'Test connexion au Serveur => OK
             If agTester_Connexion_Serveur() = False Then
-                atl = GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & GetText(Asy.IdRes, "", "La tentative de connexion au serveur {0} a échouée. Impossible de synchroniser avec ce serveur.", New String() {m_oReflexDbServeur.Srv_Machine})
+                atl = Loc.GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & Loc.GetText(Asy.IdRes, "", "La tentative de connexion au serveur {0} a échouée. Impossible de synchroniser avec ce serveur.", New String() {m_oReflexDbServeur.Srv_Machine})
                 _oBag.AddTraceOut(HstrClsMembrName)
                 Tester_Connexion_Serveur = False
                 If Tester_Connexion_Serveur = False Then Exit Function
@@ -64,7 +64,7 @@ Partial Public Class claAppSynchroCRM
 
             'Connexion à la base distante
             If m_oReflexDbServeur.DetermineBaseServeurInitialisee() = False Then
-                atl = GetText(Asy.IdRes, "", "La tentative de connexion à la base SQL a échouée. Impossible de synchroniser avec cette base.", New String() {})
+                atl = Loc.GetText(Asy.IdRes, "", "La tentative de connexion à la base SQL a échouée. Impossible de synchroniser avec cette base.", New String() {})
                 agDeconnecter_Serveur()
                 _oBag.AddTrace(String.Format("Erreur : {0}", "Echec connexion" & m_oReflexDbServeur.ErrorMsg), eTraceMode.TraceError)
                 _oBag.AddTraceOut(HstrClsMembrName)
@@ -73,7 +73,7 @@ Partial Public Class claAppSynchroCRM
             End If
 
             If p_Tester_Disponibilite AndAlso m_oReflexDbServeur.Srv_Enabled = False Then
-                atl = GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & GetText(Asy.IdRes, "", "Cette base SQL en cours de synchronisation a été rendue non disponible par son administrateur, veuillez contacter votre administrateur informatique.", New String() {})
+                atl = Loc.GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & Loc.GetText(Asy.IdRes, "", "Cette base SQL en cours de synchronisation a été rendue non disponible par son administrateur, veuillez contacter votre administrateur informatique.", New String() {})
                 agDeconnecter_Serveur()
                 _oBag.AddTrace(String.Format("Erreur : {0}", "Datase non disponible"), eTraceMode.TraceError)
                 _oBag.AddTraceOut(HstrClsMembrName)
@@ -107,24 +107,24 @@ Partial Public Class claAppSynchroCRM
         While True
 
             If agControler_Version_Serveur() = False Then
-                _ErrorMsg = GetText(Asy.IdRes, "", "La base SQL sur le serveur", New String() {}) & vbLf & _ErrorMsg
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "", "La base SQL sur le serveur", New String() {}) & vbLf & _ErrorMsg
                 Controler_Version_Serveur = False
                 If Controler_Version_Serveur = False Then Exit Function
             End If
 
             If agControler_Version_Client() = False Then
-                _ErrorMsg = GetText(Asy.IdRes, "", "ReflexMSC PocketPC ou une librairie système externe", New String() {}) & vbLf & _ErrorMsg
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "", "ReflexMSC PocketPC ou une librairie système externe", New String() {}) & vbLf & _ErrorMsg
                 Controler_Version_Serveur = False
                 If Controler_Version_Serveur = False Then Exit Function
             End If
 
             If agMettre_A_Jour_Version_SQL() = False Then
                 If m_oReflexDbServeur.Srv_Machine.ToLower <> Environment.MachineName.ToLower Then
-                    _ErrorMsg = GetText(Asy.IdRes, "", "Cette base {0} est sur un serveur {1} dont la version est plus récente que la votre, et que vous avez déclarée accessible.", New String() {m_oReflexDbServeur.Srv_DataBaseName, m_oReflexDbServeur.Srv_Machine})
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, "", "Cette base {0} est sur un serveur {1} dont la version est plus récente que la votre, et que vous avez déclarée accessible.", New String() {m_oReflexDbServeur.Srv_DataBaseName, m_oReflexDbServeur.Srv_Machine})
                 Else
-                    _ErrorMsg = GetText(Asy.IdRes, "", "La base de données SQL {0} est sur ce poste local, et la version détectée est plus récente que la votre, et que vous avez déclarée accessible", New String() {m_oReflexDbServeur.Srv_DataBaseName})
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, "", "La base de données SQL {0} est sur ce poste local, et la version détectée est plus récente que la votre, et que vous avez déclarée accessible", New String() {m_oReflexDbServeur.Srv_DataBaseName})
                 End If
-                _ErrorMsg &= Environment.NewLine & GetText(Asy.IdRes, "", "Pour mettre à jour il faut changer la déclaration d'accessibilité de vos bases SQL sur les postes des autres utilisateurs.", New String() {})
+                _ErrorMsg &= Environment.NewLine & Loc.GetText(Asy.IdRes, "", "Pour mettre à jour il faut changer la déclaration d'accessibilité de vos bases SQL sur les postes des autres utilisateurs.", New String() {})
                 agDeconnecter_Serveur()
                 Controler_Version_Serveur = False
                 If Controler_Version_Serveur = False Then Exit Function

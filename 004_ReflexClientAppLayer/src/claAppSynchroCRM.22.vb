@@ -25,15 +25,15 @@ Partial Public Class claAppSynchroCRM
         Dim strDBSrv_nom As String
 
         If m_bConflitEstDetecte Then
-            strMsgErr = GetText(IdRes, "", "") & ar_strCRLF
+            strMsgErr = Loc.GetText(Asy.IdRes, "", "") & ar_strCRLF
         Else
-            strMsgErr = GetText(IdRes, "", "") & ar_strCRLF
+            strMsgErr = Loc.GetText(Asy.IdRes, "", "") & ar_strCRLF
         End If
 
         strDBSrv_nom = m_objDBSrvSynchro.Srv_DataBaseName & "" & m_strDBSrvSynchroNom
         m_strDBConnexionCRM = strDBSrv_nom
 
-        AjoutTexte(10, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(10, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
         If Not isTableExiste(eSchemaTable.scb_info) Then
             Return False
@@ -42,108 +42,108 @@ Partial Public Class claAppSynchroCRM
         '----------------------------
         'Informations generales
         '----------------------------
-        AjoutTexte(12, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(12, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
         '----------------------------
         'Contact
         '----------------------------
         If Not isTableExiste(eSchemaTable.app_contact) Then Return False
-        AjoutTexte(15, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(15, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
         '----------------------------
         'Actions
         '-----------------------------
         If Not isTableExiste(eSchemaTable.act_activite) Then Return False
-        AjoutTexte(20, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(20, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
         '----------------------------
         'Produits
         '-----------------------------
         If Not isTableExiste(eSchemaTable.app_produit) Then Return False
-        AjoutTexte(22, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(22, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
         '----------------------------
         'Catalogues
         '-----------------------------
         If Not isTableExiste(eSchemaTable.app_catalogue) Then Return False
-        AjoutTexte(25, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(25, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
 
         '----------------------------
         'Utilisateurs
         '-----------------------------
         If Not isTableExiste(eSchemaTable.opr_utilisateur) Then Return False
-        AjoutTexte(27, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(27, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
         If Not isTableExiste(eSchemaTable.opr_service) Then Return False
-        AjoutTexte(30, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(30, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
         '---------------------------
         'Geo
         '-------------------------
 
         If Not isTableExiste(eSchemaTable.adr_pays) Then Return False
-        AjoutTexte(32, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(32, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
         If Not isTableExiste(eSchemaTable.adr_region) Then Return False
-        AjoutTexte(34, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(34, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
         If Not isTableExiste(eSchemaTable.adr_codepostal) Then Return False
-        AjoutTexte(36, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(36, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
         If Not isTableExiste(eSchemaTable.adr_ville) Then Return False
-        AjoutTexte(38, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & GetText(IdRes, "", ""), "")))
+        AjoutTexte(38, CStr(IIf(m_bClientMAJEnvisage, strMsgErr & Loc.GetText(Asy.IdRes, "", ""), "")))
 
         If Not isTableExiste(eSchemaTable.adr_adresse) Then Return False
-        AjoutTexte(40, strMsgErr & GetText(IdRes, "", "").ToLower())
+        AjoutTexte(40, strMsgErr & Loc.GetText(Asy.IdRes, "", "").ToLower())
 
         '---------------------------
         ' ClassificationSynchro
         '-------------------------
         If Not isTableExiste(eSchemaTable.app_synchroclassification) Then Return False
-        AjoutTexte(42, strMsgErr & GetText(IdRes, "", ""))
+        AjoutTexte(42, strMsgErr & Loc.GetText(Asy.IdRes, "", ""))
 
         '--------------------------------
         ' ClassificationElementSynchro
         '--------------------------------
         If Not isTableExiste(eSchemaTable.app_synchroelmclass) Then Return False
-        AjoutTexte(45, strMsgErr & GetText(IdRes, "", ""))
+        AjoutTexte(45, strMsgErr & Loc.GetText(Asy.IdRes, "", ""))
 
         '--------------------------------
         ' ListeValeursSynchro
         '--------------------------------
         If Not isTableExiste(eSchemaTable.app_synchrovaleur) Then Return False
-        AjoutTexte(47, strMsgErr & GetText(IdRes, "", ""))
+        AjoutTexte(47, strMsgErr & Loc.GetText(Asy.IdRes, "", ""))
 
         '-----------------------
         ' Affaires
         '-----------------------
         If Not isTableExiste(eSchemaTable.app_affaire) Then Return False
-        AjoutTexte(50, strMsgErr & GetText(IdRes, "", ""))
+        AjoutTexte(50, strMsgErr & Loc.GetText(Asy.IdRes, "", ""))
 
         '--------------------------
         ' Offre
         '-------------------------
         If Not isTableExiste(eSchemaTable.app_offre) Then Return False
-        AjoutTexte(52, strMsgErr & GetText(IdRes, "", ""))
+        AjoutTexte(52, strMsgErr & Loc.GetText(Asy.IdRes, "", ""))
 
         ''-------------------
         ''--Prospects
         ''------------------
         If Not isTableExiste(eSchemaTable.app_prospect) Then Return False
-        AjoutTexte(55, strMsgErr & GetText(IdRes, "", ""))
+        AjoutTexte(55, strMsgErr & Loc.GetText(Asy.IdRes, "", ""))
 
         ''-------------
         '-- Clients
         ''-----------
         If Not isTableExiste(eSchemaTable.app_client) Then Return False
-        AjoutTexte(60, strMsgErr & GetText(IdRes, "", ""))
+        AjoutTexte(60, strMsgErr & Loc.GetText(Asy.IdRes, "", ""))
 
         '---------------------------
         '--Fournisseurs / Partenaires
         '---------------------------
         If Not isTableExiste(eSchemaTable.app_fournisseur) Then Return False
-        AjoutTexte(90, strMsgErr & GetText(IdRes, "", ""))
+        AjoutTexte(90, strMsgErr & Loc.GetText(Asy.IdRes, "", ""))
 
         If Not isTableExiste(eSchemaTable.app_synchrozdoc) Then Return False
 

@@ -21,7 +21,7 @@ Partial Public Class claAppSynchroCRM
         Call axo()
         l_has_error = Not axv()
         If l_has_error Then
-            atl = GetText(Asy.IdRes,
+            atl = Loc.GetText(Asy.IdRes,
                           "Erreur",
                           "Erreur d'accès à Reflex.",
                           {}) + "   " + _ErrorMsg + "   "
@@ -29,11 +29,11 @@ Partial Public Class claAppSynchroCRM
             'On teste la connexion au serveur requis par la synchro CRM.
             l_has_error = Not axr()
             If l_has_error Then
-                atl = GetText(Asy.IdRes,
+                atl = Loc.GetText(Asy.IdRes,
                              "Erreur",
                              "Erreur d'accès à Reflex.",
                              {}) + "   " +
-                     GetText(Asy.IdRes,
+                     Loc.GetText(Asy.IdRes,
                              "Problème de connexion",
                              "Le logiciel CRM est disponible mais n'est pas à jour au regard de la dernière livraison effectuée par REFLEX.",
                              {})
@@ -41,11 +41,11 @@ Partial Public Class claAppSynchroCRM
                 'On vérifie qu'il existe bien côté serveur une base d'entreprise.
                 l_has_error = Not m_oReflexDbServeur.Srv_Enabled
                 If l_has_error Then
-                    atl = GetText(Asy.IdRes,
+                    atl = Loc.GetText(Asy.IdRes,
                                 "Erreur",
                                 "Erreur d'accès à Reflex.",
                                 {}) + "   " +
-                        GetText(Asy.IdRes,
+                        Loc.GetText(Asy.IdRes,
                                 "",
                                 "Aucune base entreprise avec le code utilisateur Windows choisi n'est définie côté Serveur.",
                                 {})
@@ -54,11 +54,11 @@ Partial Public Class claAppSynchroCRM
                     'On vérifie qu'il n'y a pas de synchro Web en cours.
                     l_has_error = Not ayc()
                     If l_has_error Then
-                        atl = GetText(Asy.IdRes,
+                        atl = Loc.GetText(Asy.IdRes,
                                 "Erreur",
                                 "Erreur d'accès à Reflex.",
                                 {}) + "   " +
-                        GetText(Asy.IdRes,
+                        Loc.GetText(Asy.IdRes,
                                 "",
                                 "Une synchronisation Web {0} est en cours. Aucune autre synchronisation n'est autorisée.",
                                 {m_oReflexDbServeur.Srv_DataBaseName, m_oReflexDbServeur.Srv_Machine})
@@ -71,7 +71,7 @@ Partial Public Class claAppSynchroCRM
                         'On pose le lock de synchronisation.
                         l_has_error = Not Poser_Lock_Synchronisation()
                         If l_has_error Then
-                            atl = GetText(Asy.IdRes,
+                            atl = Loc.GetText(Asy.IdRes,
                                 "Erreur",
                                 "Erreur d'accès à Reflex.",
                                 {}) + "   " + atl
@@ -99,14 +99,14 @@ Partial Public Class claAppSynchroCRM
         'Exécution de la phase de déclaration de la base cliente
         l_has_error = Not bbf(p_nom_base, p_nom_machine, p_nom_proprietaire)
         If l_has_error Then
-            atl = GetText(Asy.IdRes,
+            atl = Loc.GetText(Asy.IdRes,
                           "Déclaration",
                           "Problème avec la déclaration de la base cliente.",
                           {})
             atl = atl + Environment.NewLine + _ErrorMsg
         End If
         If Not l_has_error Then
-            atl = GetText(Asy.IdRes, "", "", {})
+            atl = Loc.GetText(Asy.IdRes, "", "", {})
             l_top_all_ok = True
         End If
         'On retourne le top du résultat
@@ -124,7 +124,7 @@ Partial Public Class claAppSynchroCRM
         'Exécution de la phase de déclaration de la base cliente
         l_has_error = Not bbg(p_nom_base, p_nom_machine, p_datasourcename, p_nom_erp)
         If l_has_error Then
-            atl = GetText(Asy.IdRes,
+            atl = Loc.GetText(Asy.IdRes,
                           "Déclaration",
                           "Problème avec la déclaration de la base cliente.",
                           {})
@@ -132,7 +132,7 @@ Partial Public Class claAppSynchroCRM
         Else
             Call m_oReflexDbServeur.WriteBaseRegistry(arv, "Synchro ERP", True)
             Call m_oReflexDbServeur.WriteBaseRegistry(arv, "", True)
-            atl = GetText(Asy.IdRes, "", "", {})
+            atl = Loc.GetText(Asy.IdRes, "", "", {})
             l_top_all_ok = True
         End If
         'On retourne le top du résultat
@@ -163,19 +163,19 @@ Partial Public Class claAppSynchroCRM
                 atl = _ErrorMsg
                 l_top_all_ok = False
             Else
-                Call bcc(5, GetText(Asy.IdRes, "Déclaration de la base", "", {}))
+                Call bcc(5, Loc.GetText(Asy.IdRes, "Déclaration de la base", "", {}))
                 ath = ""
                 l_has_error = Not ayg()
                 If l_has_error Then
                     atf += 1
-                    atl = GetText(Asy.IdRes, "", "", {})
+                    atl = Loc.GetText(Asy.IdRes, "", "", {})
                     atl = atl + Environment.NewLine + _ErrorMsg
                     l_top_all_ok = False
                 Else
                     l_has_error = Not ayj(2)
                     If l_has_error Then
                         atf += 1
-                        atl = GetText(Asy.IdRes, "", "", {})
+                        atl = Loc.GetText(Asy.IdRes, "", "", {})
                         atl = atl + Environment.NewLine + _ErrorMsg
                         ath = ""
                         Call ayh()

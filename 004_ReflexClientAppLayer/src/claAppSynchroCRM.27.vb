@@ -48,7 +48,7 @@ Partial Public Class claAppSynchroCRM
         End If
 
         If oDS_Doc.crmd_doc_body.Rows.Count = 0 Then
-            _ErrorMsg = GetText(Asy.IdRes, "", "", New String() {CStr(p_iId_Ligne)})
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "", "", New String() {CStr(p_iId_Ligne)})
             Return False
         End If
 
@@ -75,7 +75,7 @@ Partial Public Class claAppSynchroCRM
         m_oReflexDbServeur.UseBaseDoc()
 
         If _bErase_GCV Then
-            Afficher_Progression(10, GetText(Asy.IdRes, "", "", New String() {}))
+            Afficher_Progression(10, Loc.GetText(Asy.IdRes, "", "", New String() {}))
             If Not _obj_DBAppli_Doc_Source.Delete_Doc_Bodys_Annules() Then
                 _ErrorMsg = _obj_DBAppli_Doc_Source.ErrorMsg
                 Return False
@@ -83,7 +83,7 @@ Partial Public Class claAppSynchroCRM
         End If
 
         If _bEpurerPJ Then
-            Afficher_Progression(15, GetText(Asy.IdRes, "", "", New String() {}))
+            Afficher_Progression(15, Loc.GetText(Asy.IdRes, "", "", New String() {}))
             If Not _obj_DBAppli_Doc_Destination.Delete_Doc_Bodys_Annules() Then
                 _ErrorMsg = _obj_DBAppli_Doc_Destination.ErrorMsg
                 Return False
@@ -122,15 +122,15 @@ Partial Public Class claAppSynchroCRM
         If Not bOK Then Exit Sub
 
         If _oBag.GlobalInfo.ModeBatch Then
-            _oBag.Batch.Journal.AjouterInfo(GetText(Asy.IdRes, "", "", New String() {}))
+            _oBag.Batch.Journal.AjouterInfo(Loc.GetText(Asy.IdRes, "", "", New String() {}))
         End If
-        Afficher_Progression(80, GetText(Asy.IdRes, "", "", New String() {}))
+        Afficher_Progression(80, Loc.GetText(Asy.IdRes, "", "", New String() {}))
 
         m_oAppPJ = New claAppPJ(_oBag, eSchemaTable.Defaut)
 
         If Not m_oAppPJ.AutoEpuration_PJ(_iSynchro_Base_Taille) Then
             If _oBag.GlobalInfo.ModeBatch Then
-                _oBag.Batch.Journal.AjouterInfo(GetText(Asy.IdRes, "", "", New String() {}) & " : " & _ErrorMsg)
+                _oBag.Batch.Journal.AjouterInfo(Loc.GetText(Asy.IdRes, "", "", New String() {}) & " : " & _ErrorMsg)
             End If
         End If
 
@@ -142,14 +142,14 @@ Partial Public Class claAppSynchroCRM
         If Not bOK Then Return
 
         If _oBag.GlobalInfo.ModeBatch Then
-            _oBag.Batch.Journal.AjouterInfo(GetText(Asy.IdRes, "", "", New String() {}))
+            _oBag.Batch.Journal.AjouterInfo(Loc.GetText(Asy.IdRes, "", "", New String() {}))
         End If
 
-        Afficher_Message("" & GetText(Asy.IdRes, "", "", New String() {}) & "..." & vbCrLf)
+        Afficher_Message("" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & "..." & vbCrLf)
 
         If Not m_oAppPJ.AutoEpuration_PJ(_iSynchro_Base_Taille) Then
             If _oBag.GlobalInfo.ModeBatch Then
-                _oBag.Batch.Journal.AjouterInfo(GetText(Asy.IdRes, "", "", New String() {}) & " : " & _ErrorMsg)
+                _oBag.Batch.Journal.AjouterInfo(Loc.GetText(Asy.IdRes, "", "", New String() {}) & " : " & _ErrorMsg)
             End If
         End If
 

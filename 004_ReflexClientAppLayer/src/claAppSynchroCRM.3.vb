@@ -19,7 +19,7 @@ Partial Public Class claAppSynchroCRM
         Str_Exception = String.Empty
 
         If strMessage.Length = 0 Then
-            strMessage = GetText(Asy.IdRes, "Msg_6358", "Connexion_en_cours")
+            strMessage = Loc.GetText(Asy.IdRes, "Msg_6358", "Connexion_en_cours")
         End If
 
         Afficher_Progression(3, strMessage)
@@ -28,7 +28,7 @@ Partial Public Class claAppSynchroCRM
         If Not Me.Init_Connexion_Client() Then
             Nb_Erreurs += 1
             Afficher_Progression(-1, "")
-            Str_Message = GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & _ErrorMsg & "."
+            Str_Message = Loc.GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & _ErrorMsg & "."
             If Not _oBag.GlobalInfo.ModeBatch Then
                 Str_Message &= Str_Complement_Message
             End If
@@ -39,7 +39,7 @@ Partial Public Class claAppSynchroCRM
         If Not Me.Connecter_Serveur() Then
             Nb_Erreurs += 1
             Afficher_Progression(-1, "")
-            Str_Message = GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & GetText(Asy.IdRes, "Msg_Connexion_Serveur_Impossible", "Connexion au serveur {0} impossible", m_oReflexDbServeur.Srv_Machine)
+            Str_Message = Loc.GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & Loc.GetText(Asy.IdRes, "Msg_Connexion_Serveur_Impossible", "Connexion au serveur {0} impossible", m_oReflexDbServeur.Srv_Machine)
             If Not _oBag.GlobalInfo.ModeBatch Then
                 Str_Message &= Str_Complement_Message
             End If
@@ -126,7 +126,7 @@ Partial Public Class claAppSynchroCRM
 
         If Not Me.m_oReflexDbServeur.Base_est_connectee Then
             If Not Me.Connecter_Serveur() Then
-                _ErrorMsg = GetText(Asy.IdRes, "Msg_6781", "Connexion_au_serveur") & " " & GetText(Asy.IdRes, "Msg_2609", "impossible") & " " & GetText(Asy.IdRes, "msg_1812", "Serveur : {0}", Me.m_oReflexDbServeur.Srv_Machine)
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "Msg_6781", "Connexion_au_serveur") & " " & Loc.GetText(Asy.IdRes, "Msg_2609", "impossible") & " " & Loc.GetText(Asy.IdRes, "msg_1812", "Serveur : {0}", Me.m_oReflexDbServeur.Srv_Machine)
                 Return False
             End If
         End If

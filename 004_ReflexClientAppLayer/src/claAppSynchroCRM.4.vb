@@ -176,10 +176,10 @@ Partial Public Class claAppSynchroCRM
 
             _Bases_Differentes = True
 
-            _ErrorMsg += Environment.NewLine + GetText(Asy.IdRes, c_idres_ConnexionBd, c_idres_ReflexClient, NOM_DE_BASE_CLIENT, NOM_DE_BASE_SERVEUR)
+            _ErrorMsg += Environment.NewLine + Loc.GetText(Asy.IdRes, c_idres_ConnexionBd, c_idres_ReflexClient, NOM_DE_BASE_CLIENT, NOM_DE_BASE_SERVEUR)
             'La base de données connectée [{0}] diffère de la base de données cible [{1}]
 
-            _ErrorMsg = GetText(Asy.IdRes, c_idres_synchro_crm, c_idres_Synchronisation_Impossible)
+            _ErrorMsg = Loc.GetText(Asy.IdRes, c_idres_synchro_crm, c_idres_Synchronisation_Impossible)
 
             Return False
 
