@@ -163,8 +163,6 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnICalUid;
             
-            private global::System.Data.DataColumn columnLength;
-            
             private global::System.Data.DataColumn columnLieu;
             
             private global::System.Data.DataColumn columnListeParticipant;
@@ -400,12 +398,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn LengthColumn {
-                get {
-                    return this.columnLength;
-                }
-            }
-            
             public global::System.Data.DataColumn LieuColumn {
                 get {
                     return this.columnLieu;
@@ -520,8 +512,6 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnEstRecurrence);
                 this.columnICalUid = new global::System.Data.DataColumn("ICalUid", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnICalUid);
-                this.columnLength = new global::System.Data.DataColumn("Length", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLength);
                 this.columnLieu = new global::System.Data.DataColumn("Lieu", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnLieu);
                 this.columnListeParticipant = new global::System.Data.DataColumn("ListeParticipant", typeof(string), null, global::System.Data.MappingType.Element);
@@ -1072,20 +1062,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string Length {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtEvenement.LengthColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Length\' in table \'dtEvenement\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtEvenement.LengthColumn] = value;
-                }
-            }
-            
             public string Lieu {
                 get {
                     try {
@@ -1180,8 +1156,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class dtEvenement_participDataTable : global::System.Data.TypedTableBase<dtEvenement_participRow> {
             
-            private global::System.Data.DataColumn columnLength;
-            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columndtEvenementRowParent;
@@ -1195,12 +1169,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn LengthColumn {
-                get {
-                    return this.columnLength;
-                }
             }
             
             public global::System.Data.DataColumn annuleColumn {
@@ -1259,7 +1227,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnLength = base.Columns["Length"];
                 this.columnannule = base.Columns["annule"];
                 this.columndtEvenementRowParent = base.Columns["dtEvenementRowParent"];
                 this.columnemail = base.Columns["email"];
@@ -1267,8 +1234,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnLength = new global::System.Data.DataColumn("Length", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLength);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columndtEvenementRowParent = new global::System.Data.DataColumn("dtEvenementRowParent", typeof(string), null, global::System.Data.MappingType.Element);
@@ -1299,20 +1264,6 @@ namespace ReflexClient.Common {
             internal dtEvenement_participRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tabledtEvenement_particip = ((dtEvenement_participDataTable)(this.Table));
-            }
-            
-            public string Length {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtEvenement_particip.LengthColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Length\' in table \'dtEvenement_particip\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtEvenement_particip.LengthColumn] = value;
-                }
             }
             
             public bool annule {
@@ -1405,8 +1356,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class dtEvtSynchroniseDataTable : global::System.Data.TypedTableBase<dtEvtSynchroniseRow> {
             
-            private global::System.Data.DataColumn columnLength;
-            
             private global::System.Data.DataColumn columnid_table;
             
             private global::System.Data.DataColumn columnid_user_agenda;
@@ -1418,12 +1367,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn LengthColumn {
-                get {
-                    return this.columnLength;
-                }
             }
             
             public global::System.Data.DataColumn id_tableColumn {
@@ -1476,15 +1419,12 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnLength = base.Columns["Length"];
                 this.columnid_table = base.Columns["id_table"];
                 this.columnid_user_agenda = base.Columns["id_user_agenda"];
                 this.columnplanifie = base.Columns["planifie"];
             }
             
             private void InitClass() {
-                this.columnLength = new global::System.Data.DataColumn("Length", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLength);
                 this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_table);
                 this.columnid_user_agenda = new global::System.Data.DataColumn("id_user_agenda", typeof(short), null, global::System.Data.MappingType.Element);
@@ -1513,20 +1453,6 @@ namespace ReflexClient.Common {
             internal dtEvtSynchroniseRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tabledtEvtSynchronise = ((dtEvtSynchroniseDataTable)(this.Table));
-            }
-            
-            public string Length {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtEvtSynchronise.LengthColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Length\' in table \'dtEvtSynchronise\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtEvtSynchronise.LengthColumn] = value;
-                }
             }
             
             public short id_table {

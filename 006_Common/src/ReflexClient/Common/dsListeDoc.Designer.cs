@@ -259,6 +259,9 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_doc);
                 this.columnlibelle_doc = new global::System.Data.DataColumn("libelle_doc", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlibelle_doc);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnid_doc}, true));
+                this.columnid_doc.AllowDBNull = false;
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
