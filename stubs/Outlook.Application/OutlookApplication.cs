@@ -22,11 +22,44 @@ namespace OutlookStandIn
 
         // The MAPI namespace is the only one there is.
         public NameSpace GetNamespace(string Type) => Profile.Current;
+
+        public Explorer ActiveExplorer() => Profile.Current.Explorer;
+    }
+
+    /// <summary>The explorer: the mails selected in it (put there by whoever plays the user).</summary>
+    public class OutlookExplorer : Explorer, Selection
+    {
+        public readonly List<object> Selected = new List<object>();
+        public Selection Selection => this;
+        public int Count => Selected.Count;
+        public object this[object Index] => Selected[Convert.ToInt32(Index) - 1];
+        public IEnumerator GetEnumerator() => Selected.ToList().GetEnumerator();
+    }
+
+    /// <summary>A mail: saved as a text file of its subject and body; its attachments keep their bytes.</summary>
+    public class OutlookMail : MailItem
+    {
+        public string Subject { get; set; }
+        public string Body { get; set; }
+        public readonly AttachmentList AttachmentFiles = new AttachmentList();
+        public Attachments Attachments => AttachmentFiles;
+        public void SaveAs(string Path, object Type) =>
+            System.IO.File.WriteAllText(Path, "Subject: " + Subject + Environment.NewLine + Environment.NewLine + Body);
+    }
+
+    public class AttachmentList : List<OutlookAttachment>, Attachments { }
+
+    public class OutlookAttachment : Attachment
+    {
+        public string FileName { get; set; }
+        public byte[] Content { get; set; }
+        public void SaveAsFile(string Path) => System.IO.File.WriteAllBytes(Path, Content);
     }
 
     public class Profile : NameSpace
     {
         public static readonly Profile Current = new Profile();
+        public readonly OutlookExplorer Explorer = new OutlookExplorer();
         private readonly List<OutlookAccount> m_accounts = new List<OutlookAccount>();
         private readonly FolderList m_roots = new FolderList(null);
 

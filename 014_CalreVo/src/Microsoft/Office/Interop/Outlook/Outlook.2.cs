@@ -10,6 +10,32 @@ namespace Microsoft.Office.Interop.Outlook
 	{
 		NameSpace Session { get; }
 		NameSpace GetNamespace(string Type);
+		Explorer ActiveExplorer();
+	}
+	// The explorer's selected mails (ReflexClient: a mail dragged from Outlook).
+	public interface Explorer
+	{
+		Selection Selection { get; }
+	}
+	public interface Selection : IEnumerable
+	{
+		int Count { get; }
+		object this[object Index] { get; }
+	}
+	public interface MailItem
+	{
+		string Subject { get; }
+		Attachments Attachments { get; }
+		void SaveAs(string Path, object Type);
+	}
+	public interface Attachments : IEnumerable
+	{
+		int Count { get; }
+	}
+	public interface Attachment
+	{
+		string FileName { get; }
+		void SaveAsFile(string Path);
 	}
 	public interface NameSpace : _NameSpace
 	{
