@@ -98,6 +98,14 @@ namespace ReflexClient.Controles
             ((WindowBase)this.ParentWindow).DialogService.Start_Process_File($@"{Load.ExecPath}\Ressources\ReflexInfo.html", true);
         }
 
+        private void mnu_Style_Click(object sender, RoutedEventArgs e)
+        {
+            // Thème ou couleur d'accent choisi : l'appliquer
+            object oChoix = ((FrameworkElement)sender).DataContext;
+            (oChoix as CalreVo.Wpf.Metro.MetroThemeMenuData)?.ChangeAction?.Invoke();
+            (oChoix as CalreVo.Wpf.Metro.MetroColorMenuData)?.ChangeAction?.Invoke();
+        }
+
         private void mnu_SiteWeb_Click(object sender, RoutedEventArgs e)
         {
             ((WindowBase)this.ParentWindow).DialogService.Start_Process(@"http://www.software-vendor.example");

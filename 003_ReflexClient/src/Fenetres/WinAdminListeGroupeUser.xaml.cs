@@ -141,6 +141,12 @@ namespace ReflexClient.Fenetres
             Grille_Filtrer_Liste();
         }
 
+        private string Grille_Filtre_Recherche()
+        {
+            _flag_Afficher_rang = _oSoundex.InitSearchRank(txt_Rechercher.Text);
+            return zg.Construire_Filtre_soundex(_oSoundex, txt_Rechercher.Text);
+        }
+
         protected override void Grille_Filtrer_Liste()
         {
             //-----------------------

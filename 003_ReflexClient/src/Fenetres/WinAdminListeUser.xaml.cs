@@ -110,7 +110,7 @@ namespace ReflexClient.Fenetres
         public void Charger()
         {
             this.vm.Charger_vue();
-            Maj_Affichage();
+            Construire_texte_description();
             _Grid.ItemsSource = this.vm.dv_Liste;
             Grille_Filtrer_Liste();
         }

@@ -266,7 +266,7 @@ namespace ReflexClient.Views
 		/// <summary>
 		/// Executer la description du template de son choix, après l'avoir choisi dans la DataGrid
 		/// </summary>
-		private void Messenger_Render(object sender, RoutedEventArgs e)
+		private void Messenger_Render_Click(object sender, RoutedEventArgs e)
 		{
 			claMessengerSelection zSelectionMessenger = new claMessengerSelection(eSchemaTable.ModuleDefinition, -1);
 			zSelectionMessenger.Id_Table = eSchemaTable.CrmDocument;
@@ -289,7 +289,7 @@ namespace ReflexClient.Views
 		/// <summary>
 		/// Deplacer le cube d'un document dans l'arbre dossiers doc
 		/// </summary>
-		private void DeplacerCube(object sender, RoutedEventArgs e)
+		private void DeplacerCube_Click(object sender, RoutedEventArgs e)
 		{
 			SelectionCube(false);
 		}
@@ -297,7 +297,7 @@ namespace ReflexClient.Views
 		/// <summary>
 		/// Dupliquer le cube d'un document dans l'arbre dossiers doc
 		/// </summary>
-		private void CopierCube(object sender, RoutedEventArgs e)
+		private void CopierCube_Click(object sender, RoutedEventArgs e)
 		{
 			SelectionCube(true);
 		}
@@ -322,7 +322,7 @@ namespace ReflexClient.Views
 			zfrmDialogCopieCube.Dispose();
 		}
 
-		private void ExportCVS(object sender, RoutedEventArgs e)
+		private void ExportCVS_Click(object sender, RoutedEventArgs e)
         {
 			//Recuperation des id sélectionnées.
 			List<int> l_id = new List<int>();
