@@ -83,7 +83,8 @@ namespace MahApps.Metro
             return new AppTheme(name, new ResourceDictionary
             {
                 ["WhiteBrush"] = new SolidColorBrush(background),
-                ["BlackBrush"] = new SolidColorBrush(text)
+                ["BlackBrush"] = new SolidColorBrush(text),
+                ["GrayBrush3"] = new SolidColorBrush(Color.FromRgb(0xB9, 0xB9, 0xB9))
             });
         }
 
