@@ -90,7 +90,7 @@ Public Class CtlChartCube
         End Set
     End Property
 
-    ReadOnly Property HitTestResult() As HitTestResult Implements IChartCube.HitTestResult
+    ReadOnly Property HitTestResult() As HitTestResult
         Get
             Return _HitTestResult
         End Get
@@ -124,7 +124,7 @@ Public Class CtlChartCube
         End Set
     End Property
 
-    Property Dessiner_Etiquettes() As Boolean Implements IChartCube.Dessiner_Etiquettes
+    Property Dessiner_Etiquettes() As Boolean
         Get
             Return _Flag_Dessiner_Etiquettes
         End Get
@@ -142,13 +142,13 @@ Public Class CtlChartCube
         End Set
     End Property
 
-    ReadOnly Property Contient_Marqueurs() As Boolean Implements IChartCube.Contient_Marqueurs
+    ReadOnly Property Contient_Marqueurs() As Boolean
         Get
             Return _Flag_Contient_Marqueurs
         End Get
     End Property
 
-    Property Flag_Interpolation() As Boolean Implements IChartCube.Flag_Interpolation
+    Property Flag_Interpolation() As Boolean
         Get
             Return _Flag_Interpolation
         End Get
@@ -179,7 +179,7 @@ Public Class CtlChartCube
                             Color.FromArgb(127, 80, 99, 129), Color.FromArgb(127, 241, 185, 168), Color.FromArgb(127, 224, 131, 10),
                             Color.FromArgb(127, 120, 147, 190)}
 
-    ReadOnly Property ColorPalette() As Color() Implements IChartCube.ColorPalette
+    ReadOnly Property ColorPalette() As Color()
         Get
             Return _ColorPalette
         End Get
@@ -255,19 +255,19 @@ Public Class CtlChartCube
         titre.Text = f_Condenser_Texte(p_Texte)
     End Sub
 
-    Public Sub Ajouter_Legende() Implements IChartCube.Ajouter_Legende
+    Public Sub Ajouter_Legende()
         Dim legende As New Legend
         Legends.Add(legende)
     End Sub
 
-    Public Sub Configurer_Detail_en_Profondeur() Implements IChartCube.Configurer_Detail_en_Profondeur
+    Public Sub Configurer_Detail_en_Profondeur()
         ' Unclustering applies only to 3D areas; 2D is left as is.
         If ChartAreas(0).Area3DStyle.Enable3D Then
             ChartAreas(0).Area3DStyle.IsClustered = False
         End If
     End Sub
 
-    Public Sub Configurer_Axe_Radar() Implements IChartCube.Configurer_Axe_Radar
+    Public Sub Configurer_Axe_Radar()
         With ChartAreas(0).AxisY
             .LabelStyle.Format = GRADUATION_INTEGER
             .MajorGrid.Enabled = True
@@ -278,7 +278,7 @@ Public Class CtlChartCube
         End With
     End Sub
 
-    Public Sub Configurer_Axe_Horizontal(ByVal p_Titre As String) Implements IChartCube.Configurer_Axe_Horizontal
+    Public Sub Configurer_Axe_Horizontal(ByVal p_Titre As String)
         With ChartAreas(0).AxisX
             .Title = p_Titre
             .TitleFont = New Font("Arial", 12)
@@ -292,7 +292,7 @@ Public Class CtlChartCube
         End With
     End Sub
 
-    Public Sub Configurer_Axe_Vertical(ByVal p_Titre As String, ByVal p_Axe_Secondaire As Boolean) Implements IChartCube.Configurer_Axe_Vertical
+    Public Sub Configurer_Axe_Vertical(ByVal p_Titre As String, ByVal p_Axe_Secondaire As Boolean)
         Dim axe As Axis
 
         If p_Axe_Secondaire Then
@@ -309,7 +309,7 @@ Public Class CtlChartCube
         axe.MinorTickMark.TickMarkStyle = TickMarkStyle.InsideArea
     End Sub
 
-    Public Sub Configurer_Graduation_Verticale(ByVal p_Valeurs() As Double, ByVal p_flag_Unite_2 As Boolean) Implements IChartCube.Configurer_Graduation_Verticale
+    Public Sub Configurer_Graduation_Verticale(ByVal p_Valeurs() As Double, ByVal p_flag_Unite_2 As Boolean)
         Dim axe As Axis
         Dim unite As claWinCubeChartUnit
 
@@ -340,14 +340,14 @@ Public Class CtlChartCube
         End If
     End Sub
 
-    Public Sub Incliner_3D(ByVal p_Degres As Integer) Implements IChartCube.Incliner_3D
+    Public Sub Incliner_3D(ByVal p_Degres As Integer)
         ' Rotation and perspective are fixed at 20; only the inclination comes from the caller.
         ChartAreas(0).Area3DStyle.Rotation = 20
         ChartAreas(0).Area3DStyle.Perspective = 20
         ChartAreas(0).Area3DStyle.Inclination = p_Degres
     End Sub
 
-    Public Function Ajouter_Serie() As Series Implements IChartCube.Ajouter_Serie
+    Public Function Ajouter_Serie() As Series
         'Remarque : les types de series non abordés appartiennent à la catégorie PolarChart : Polar, EQYield, Contour, DateTime, etc.
         Dim serie As Series
 
@@ -445,7 +445,7 @@ Public Class CtlChartCube
         Return serie
     End Function
 
-    Public Function Ajouter_Serie_Courbe_Total(ByVal p_Axe_Y_Secondaire As Boolean) As Series Implements IChartCube.Ajouter_Serie_Courbe_Total
+    Public Function Ajouter_Serie_Courbe_Total(ByVal p_Axe_Y_Secondaire As Boolean) As Series
         Dim serie As Series
         serie = New Series
         Series.Add(serie)
@@ -463,7 +463,7 @@ Public Class CtlChartCube
         Return serie
     End Function
 
-    Public Function Ajouter_Points(ByVal p_Series As Series, ByVal p_Labels() As String, ByVal p_Valeurs() As Double) As Boolean Implements IChartCube.Ajouter_Points
+    Public Function Ajouter_Points(ByVal p_Series As Series, ByVal p_Labels() As String, ByVal p_Valeurs() As Double) As Boolean
         Dim index_point, j As Integer
         Dim nb_min_label As Integer
 
@@ -501,7 +501,7 @@ Public Class CtlChartCube
         Return True
     End Function
 
-    Public Function Ajouter_Points_2Mesures(ByVal p_Series As Series, ByVal p_Labels() As String, ByVal p_Valeurs1() As Double, ByVal p_Valeurs2() As Double) As Boolean Implements IChartCube.Ajouter_Points_2Mesures
+    Public Function Ajouter_Points_2Mesures(ByVal p_Series As Series, ByVal p_Labels() As String, ByVal p_Valeurs1() As Double, ByVal p_Valeurs2() As Double) As Boolean
         Dim index_point, j As Integer
         Dim nb_min_label As Integer
 
@@ -523,7 +523,7 @@ Public Class CtlChartCube
         Return True
     End Function
 
-    Public Function Ajouter_Points_Courbe_Total(ByVal p_Series As Series, ByVal p_Valeurs() As Double) As Boolean Implements IChartCube.Ajouter_Points_Courbe_Total
+    Public Function Ajouter_Points_Courbe_Total(ByVal p_Series As Series, ByVal p_Valeurs() As Double) As Boolean
         Dim index_point, j As Integer
         Dim nb_min_label As Integer
 
@@ -545,7 +545,7 @@ Public Class CtlChartCube
         Return True
     End Function
 
-    Public Function Ajouter_Annotation_Column(ByVal p_Serie As Series, ByVal p_Valeurs() As Double) As Boolean Implements IChartCube.Ajouter_Annotation_Column
+    Public Function Ajouter_Annotation_Column(ByVal p_Serie As Series, ByVal p_Valeurs() As Double) As Boolean
         Dim rect_annot As RectangleAnnotation
         Dim i, j As Integer
         Dim nul As Boolean
@@ -581,7 +581,7 @@ Public Class CtlChartCube
         Return True
     End Function
 
-    Public Sub Ajouter_couleur_courbe_total() Implements IChartCube.Ajouter_couleur_courbe_total
+    Public Sub Ajouter_couleur_courbe_total()
         Dim i As Integer
         ' Shifts every colour one slot right and puts the total-curve colour first; the last
         ' colour is dropped. With 16 colours, entries 0..14 move to 1..15. Each call inserts the
@@ -592,7 +592,7 @@ Public Class CtlChartCube
         PaletteCustomColors(0) = _Couleur_Courbe_Total
     End Sub
 
-    Public Function Get_Label_VALY_Avec_Unite() As String Implements IChartCube.Get_Label_VALY_Avec_Unite
+    Public Function Get_Label_VALY_Avec_Unite() As String
         Dim unite As claWinCubeChartUnit = _Unite1
 
         With ChartAreas(0).AxisY
@@ -609,7 +609,7 @@ Public Class CtlChartCube
         End With
     End Function
 
-    Public Function Get_Label_VALY2_Avec_Unite() As String Implements IChartCube.Get_Label_VALY2_Avec_Unite
+    Public Function Get_Label_VALY2_Avec_Unite() As String
         Dim unite As claWinCubeChartUnit = _Unite2
 
         With ChartAreas(0).AxisY2

@@ -105,7 +105,7 @@ Public Class CtlTreemapCube
     End Property
 
 
-    Public Property Afficher_Valeurs As Boolean Implements IChartCube.Afficher_Valeurs
+    Public Property Afficher_Valeurs As Boolean
         Get
             Return Me._Flag_Afficher_Valeurs
         End Get
@@ -115,7 +115,7 @@ Public Class CtlTreemapCube
     End Property
 
 
-    Public Property Afficher_Pourcentages As Boolean Implements IChartCube.Afficher_Pourcentages
+    Public Property Afficher_Pourcentages As Boolean
         Get
             Return Me._Flag_Afficher_Pourcentages
         End Get
@@ -146,7 +146,7 @@ Public Class CtlTreemapCube
 
     End Sub
 
-    Public Sub Ajouter_Level_Unique() Implements IChartCube.Ajouter_Level_Unique
+    Public Sub Ajouter_Level_Unique()
         ' This flag decides the tree shape in Ajouter_Points and must agree with the number of
         ' levels added.
         Me._Flag_Groupement = False
@@ -163,7 +163,7 @@ Public Class CtlTreemapCube
     End Sub
 
 
-    Public Sub Ajouter_Levels_Groupement() Implements IChartCube.Ajouter_Levels_Groupement
+    Public Sub Ajouter_Levels_Groupement()
         Me._Flag_Groupement = True
 
         Dim oLevel As New CalreVo.Controls.VSTreemapLevel
@@ -185,7 +185,7 @@ Public Class CtlTreemapCube
         Me.Levels.Add(oLevel)
     End Sub
 
-    Public Sub Configurer_Format(ByRef p_Valeurs() As Double) Implements IChartCube.Configurer_Format
+    Public Sub Configurer_Format(ByRef p_Valeurs() As Double)
         'Calculer les valeurs max et min
         Me._Unite1.Calculer_MinMax(p_Valeurs)
 
@@ -202,7 +202,7 @@ Public Class CtlTreemapCube
         End If
     End Sub
 
-    Public Function Ajouter_Points(p_ItemList As VSCubeItemList, p_Valeurs() As Double) As Boolean Implements IChartCube.Ajouter_Points
+    Public Function Ajouter_Points(p_ItemList As VSCubeItemList, p_Valeurs() As Double) As Boolean
         ' The root is never drawn; only its SubItems reach BuildNodes.
         Dim oItemRoot As New CalreVo.Controls.VSTreemapItem(-1)
 
