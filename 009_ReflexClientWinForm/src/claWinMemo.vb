@@ -134,7 +134,7 @@ Public Class claWinMemo
    Private Sub f_Charger_Images()
 
       Dim rm As Resources.ResourceManager
-      rm = New Resources.ResourceManager("ReflexClient.resImages", Me.GetType().Assembly)
+      rm = New Resources.ResourceManager("ReflexClient.WinForm.resImages", Me.GetType().Assembly)
       _ImageList1.ImageSize = New Size(16, 16)
       With _ImageList1.Images
          .Clear()

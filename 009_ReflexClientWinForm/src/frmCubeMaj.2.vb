@@ -31,12 +31,6 @@ Partial Public Class frmCubeMaj
 
     End Sub
 
-    Public Enum eJetonGelFormulaire
-        GelParSynchro
-        GelParParam
-        GelParTestConnexion
-    End Enum
-
 #Region "Intialisation"
 
     Private WithEvents flp_Parametres As CtlFlowPanelCubeParameter

@@ -51,7 +51,7 @@ Partial Public Class frmCube
     Private _Contexte_CodeSociete As String = ""
 
     'Indique l'ID du xmldoc qui sera enregistré lors de l'enregistrement en contexte fiche société
-    Private _Contexte_Id_xmldoc As Integer = -1
+    Public _Contexte_Id_xmldoc As Integer = -1
 
     Public ReadOnly Property FormulaireGele() As Boolean
         Get

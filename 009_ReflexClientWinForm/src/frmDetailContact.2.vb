@@ -15,7 +15,7 @@ Partial Class frmDetailContact
     'Mode en cours
 
     'LocalID Forcé
-    Private _Id_Societe_Forcee As Int32 = 0
+    Public _Id_Societe_Forcee As Int32 = 0
     Private _Id_Etablis_Force As Int32 = 0
     Private _Cod_Pays_Defaut As String = ""
 

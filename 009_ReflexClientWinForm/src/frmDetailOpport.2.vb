@@ -48,9 +48,9 @@ Partial Public Class frmDetailOpport
     End Property
 
 
-    Private _Id_Societe_Forcee As Integer = 0
-    Private _Id_Etablis_Force As Integer = 0
-    Private _Id_Contact_Force As Integer = 0
+    Public _Id_Societe_Forcee As Integer = 0
+    Public _Id_Etablis_Force As Integer = 0
+    Public _Id_Contact_Force As Integer = 0
 
     Private _EcranCourant As Integer = -1
 

@@ -91,7 +91,7 @@ Partial Public Class frmDetailSociete
     Private _FormulaireCharge As Boolean = False            'Ventre indiquant le formulaire à été chargé
     Private _Formulaire_Fermeture_Forcee As Boolean = False 'Ventre indiquant que l'utilisateur peut forcer la fermeture de l'écran sans contrôle
     Private _Formulaire_Groupe_Force As Boolean = False     'Vaut True : onglet des groupes sélectionné dès l'affichage du form
-    Private _Id_Groupe_Force As Integer = 0                 'Id du groupe par défaut à l'affichage du form
+    Public _Id_Groupe_Force As Integer = 0                 'Id du groupe par défaut à l'affichage du form
     Private _Formulaire_Titre_Court As String = ""
     Private _Flag_groupe_modifie As Boolean = False          'indique qu'il y a eu un changement d'ids de groupe des sociétés
     Private _ListeCommune_Departement As String = "00"

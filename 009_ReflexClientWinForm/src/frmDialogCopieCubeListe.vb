@@ -72,6 +72,68 @@ Public Class frmDialogCopieCubeListe
     End Sub
 
     ''' <summary>
+    ''' Prépare le formulaire avant ShowDialog : import (p_Import) des fichiers de modèles dans la
+    ''' base, ou export des modèles de l'utilisateur vers un dossier d'échange. Les modèles sont des
+    ''' cubes (p_Cube) ou des listes du type de cube donné, des listes CRM de la page quand le type
+    ''' est 0.
+    ''' </summary>
+    Public Function Formulaire_Configurer(ByVal p_oBag As claBag, ByVal p_Page As ePage, ByVal p_TypeCube As eTypeCube,
+                                          ByVal p_Cube As Boolean, ByVal p_Import As Boolean) As Boolean
+        Dim l_Domaine As eDomaineDoc
+        Dim l_Sous_Domaine As Byte
+
+        _oBag = p_oBag
+        _oLocal = g_Local
+        _Contexte_Page = CType(CInt(p_Page), eSchemaTable)
+        _Contexte_TypeCube = p_TypeCube
+        _Contexte_Cube = p_Cube
+        _Contexte_Import = p_Import
+
+        If _Contexte_Cube Then
+            l_Domaine = eDomaineDoc.Cubes : l_Sous_Domaine = CByte(_Contexte_TypeCube)
+            _Version_Fichier_Minimale = 3
+            f_Set_Extension_Fichier_CUBE()
+            f_Lire_Path_Local_Cube()
+        ElseIf _Contexte_TypeCube = 0 Then
+            l_Domaine = eDomaineDoc.Listes_CRM : l_Sous_Domaine = CByte(p_Page)
+            _Version_Fichier_Minimale = 1
+            f_Set_Extension_Fichier_CRM()
+            f_Lire_Path_Local_Liste()
+        Else
+            l_Domaine = eDomaineDoc.Listes_Cubes : l_Sous_Domaine = CByte(_Contexte_TypeCube)
+            _Version_Fichier_Minimale = 1
+            f_Set_Extension_Fichier_CUBE()
+            f_Lire_Path_Local_Liste()
+        End If
+        _Path_Fichier_Standard = Path.Combine(Application.StartupPath, "Modeles", If(_Contexte_Cube, "Cubes", "Listes"), _Extension_Fichier.TrimStart("."c))
+        If Not Directory.Exists(_Path_Fichier_Standard) Then _Path_Fichier_Standard = ""
+        _Path_Fichier_Echange = g_AppLayer.UserBaseSettings.Pref_Echange_Dossier
+        If String.IsNullOrEmpty(_Path_Fichier_Echange) Then _Path_Fichier_Echange = My.Computer.FileSystem.SpecialDirectories.MyDocuments
+
+        _oAppXmldoc = New claAppXmldoc(_oBag, l_Domaine, l_Sous_Domaine)
+        _ds_DetailDoc = New dsXmldoc0
+        dt_ListeImport = Formulaire_creer_table_modeles()
+
+        Me.Text = _Titre_Fenetre
+        pan_Importer.Visible = _Contexte_Import
+        pan_Exporter.Visible = Not _Contexte_Import
+        Pan_MessageAttente.Visible = False
+        Formulaire_Charger_Images()
+
+        If _Contexte_Import Then
+            rad_Standard.Enabled = _Path_Fichier_Standard <> ""
+            rad_Local.Enabled = _Path_Fichier_Local <> ""
+            rad_Echange.Checked = True
+            Formulaire_Remplir_Liste_Choix_Import()
+        Else
+            Formulaire_Remplir_Liste_Choix_Export()
+        End If
+
+        _Formulaire_charge = True
+        Return True
+    End Function
+
+    ''' <summary>
     ''' KeyPreview is set on the form, so Escape closes the dialog even when a child control has
     ''' focus.
     ''' </summary>
