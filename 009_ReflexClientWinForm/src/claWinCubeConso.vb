@@ -235,7 +235,7 @@ Public Class claWinCubeConso
         'boucle de consolidation de chaque cube en boucle sur la liste des cubes
         For Each curTypeCube As eTypeCube In _Liste_Cubes_Synchro
             If Not Consolider_Table_Cube(curTypeCube) Then
-                f_AffMsg(g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1475", "Consolidation terminée en erreur lors de la consolidation d'une table du cube %1.", _Lib_Cube_En_Cours), MsgBoxStyle.Critical)
+                f_AffMsg(g_Local.GetText(Asy.IdRes, "_#1475", "Consolidation terminée en erreur lors de la consolidation d'une table du cube %1.", _Lib_Cube_En_Cours), MsgBoxStyle.Critical)
                 Return False
             End If
         Next
@@ -247,12 +247,12 @@ Public Class claWinCubeConso
 
         '------------------------------------- Consolidation des tables annexes de l'ERP local  -------------------------
         If _oBag.GlobalInfo.ModeBatch Then
-            f_AffMsg(g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1476", "Consolidation des tables annexes."), MsgBoxStyle.Information)
+            f_AffMsg(g_Local.GetText(Asy.IdRes, "_#1476", "Consolidation des tables annexes."), MsgBoxStyle.Information)
         End If
 
         For Each curTableAnnexe As KeyValuePair(Of Short, String) In _App_Schema.Tables
             If Not Consolider_Table_Annexe(curTableAnnexe.Key, curTableAnnexe.Value) Then
-                f_AffMsg(g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1477", "Consolidation terminée en erreur lors de la consolidation d'une table annexe."), MsgBoxStyle.Critical)
+                f_AffMsg(g_Local.GetText(Asy.IdRes, "_#1477", "Consolidation terminée en erreur lors de la consolidation d'une table annexe."), MsgBoxStyle.Critical)
                 Return False
             End If
         Next
@@ -269,7 +269,7 @@ Public Class claWinCubeConso
             End If
         End If
 
-        f_Progression_Raffraichir_Action(g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1478", "Consolidation terminée."))
+        f_Progression_Raffraichir_Action(g_Local.GetText(Asy.IdRes, "_#1478", "Consolidation terminée."))
         ' The bar is forced to the total, because the index share is never added step by step.
         f_Progression_Raffraichir_Valeurs(_NbUniteProgressionTotal)
 
@@ -292,18 +292,18 @@ Public Class claWinCubeConso
             ' The cube name is stored so the caller's error message names the cube that
             ' failed.
             _Lib_Cube_En_Cours = [Enum].GetName(GetType(eTypeCube), p_TypeCube)
-            f_AffMsg(g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1067", "Impossible d'accéder à la classe Cube %1", _Lib_Cube_En_Cours), MsgBoxStyle.Critical)
+            f_AffMsg(g_Local.GetText(Asy.IdRes, "_#1067", "Impossible d'accéder à la classe Cube %1", _Lib_Cube_En_Cours), MsgBoxStyle.Critical)
             Return False
         End If
 
         If Not f_Creer_AppCube_Env1(p_TypeCube) Then
             _Lib_Cube_En_Cours = [Enum].GetName(GetType(eTypeCube), p_TypeCube)
-            f_AffMsg(g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1067", "Impossible d'accéder à la classe Cube %1", _Lib_Cube_En_Cours), MsgBoxStyle.Critical)
+            f_AffMsg(g_Local.GetText(Asy.IdRes, "_#1067", "Impossible d'accéder à la classe Cube %1", _Lib_Cube_En_Cours), MsgBoxStyle.Critical)
             Return False
         End If
 
         _Lib_Cube_En_Cours = _App_Cube.Info.TitreCube
-        _MsgAction = g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1479", "Consolidation du cube %1", _App_Cube.Info.TitreCube)
+        _MsgAction = g_Local.GetText(Asy.IdRes, "_#1479", "Consolidation du cube %1", _App_Cube.Info.TitreCube)
         g_AppLayer.Ajouter_Info_Journal(_MsgAction)
 
         If _oBag.GlobalInfo.ModeBatch Then
@@ -396,7 +396,7 @@ Public Class claWinCubeConso
         ' is this cube.
         If _Dernier_env_a_consolider Then
             '----------------------------------- Mémorisation des colonnes non renseignées ----------------------------
-            f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1021", "Mémorisation des colonnes non renseignées"))
+            f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#1021", "Mémorisation des colonnes non renseignées"))
             _App_Cube_Env1.Memoriser_Colonnes_Non_Renseignees()
             For Each lRowType As ReflexClient.Common.dsCubeSchema.dtCubeInfoRow In ReflexCube.claAppCubeProvider.dt_CubeInfoLicence 'PROV25 dt_cubeInfo
                 If lRowType.TypeCubeParent = p_TypeCube Then
@@ -405,7 +405,7 @@ Public Class claWinCubeConso
                     lCube = ReflexCube.claAppCubeProvider.NewCube(_oBag, lRowType.TypeCube, True, False)
 
                     If lCube Is Nothing Then
-                        f_AffMsg(g_Local.GetText(Common.Asy.IdRes, "_#1067", "Impossible d'accéder à la classe Cube %1", lRowType.NomCube), MsgBoxStyle.Critical)
+                        f_AffMsg(g_Local.GetText(Asy.IdRes, "_#1067", "Impossible d'accéder à la classe Cube %1", lRowType.NomCube), MsgBoxStyle.Critical)
                         Return False
                     End If
 
@@ -413,10 +413,10 @@ Public Class claWinCubeConso
                 End If
             Next
             '--------------------------------- Calcul des colonnes configurables ------------------------------------------------
-            f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#0889", "Calcul des colonnes configurables ..."))
+            f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#0889", "Calcul des colonnes configurables ..."))
 
             If Not _App_Cube_Env1.Update_Colonnes_Configurables(Nothing) Then
-                Dim lMsg As String = g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#0739", "Cube") & " " & _App_Cube.Info.TitreCube
+                Dim lMsg As String = g_Local.GetText(Asy.IdRes, "_#0739", "Cube") & " " & _App_Cube.Info.TitreCube
                 f_AffMsg(_App_Cube_Env1.ErrorMsg, MsgBoxStyle.Critical, lMsg)
                 Return False
             End If
@@ -447,8 +447,8 @@ Public Class claWinCubeConso
         ' The source row count is used only for the write message below.
         _NbEnrBlocDistant = _App_Cube.Count_NbEnr_Table(p_NomTable)
 
-        _MsgAction = g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1480", "Consolidation de la table '%1' : ", p_NomTable)
-        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1481", "Consolidation en cours ..."))
+        _MsgAction = g_Local.GetText(Asy.IdRes, "_#1480", "Consolidation de la table '%1' : ", p_NomTable)
+        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#1481", "Consolidation en cours ..."))
         f_Progression_Raffraichir_Valeurs(_NbUniteProgressionCourante)
 
         f_Progression_Montrer()
@@ -483,7 +483,7 @@ Public Class claWinCubeConso
             Consolider_Rows_Annexe_Sans_Parent(lSchemaTable)
         End If
 
-        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1482", "Ecriture de la table '%1' contenant %2 enregistrements dans l'environnement consolidé ...", p_NomTable, CType(_NbEnrBlocDistant, String)))
+        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#1482", "Ecriture de la table '%1' contenant %2 enregistrements dans l'environnement consolidé ...", p_NomTable, CType(_NbEnrBlocDistant, String)))
 
         If Not _App_Cube_Env1.Enregistrer_Dataset(_ds_TableSortie, p_NomTable, False, "") Then
             f_AffMsg(_App_Cube_Env1.ErrorMsg, MsgBoxStyle.Critical)
@@ -515,7 +515,7 @@ Public Class claWinCubeConso
 
         If _Flag_Reorganiser_Index Then
 
-            _MsgAction = g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1016", "Réorganisation des index ...")
+            _MsgAction = g_Local.GetText(Asy.IdRes, "_#1016", "Réorganisation des index ...")
             f_Progression_Raffraichir_Action(_MsgAction)
             g_AppLayer.Ajouter_Info_Journal(_MsgAction)
 
@@ -526,7 +526,7 @@ Public Class claWinCubeConso
             ' Indexes are rebuilt only for the last environment, through the current
             ' _App_Cube.
             If Not _App_Cube.Reorganize_Or_rebuild_All_Indexes Then
-                f_AffMsg(g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1017", "Mise à jour terminée en erreur lors de la réorganisation des index."), MsgBoxStyle.Critical)
+                f_AffMsg(g_Local.GetText(Asy.IdRes, "_#1017", "Mise à jour terminée en erreur lors de la réorganisation des index."), MsgBoxStyle.Critical)
                 Return False
             End If
         End If
@@ -540,7 +540,7 @@ Public Class claWinCubeConso
 
         Dim lNb_Rows_Consolides As Integer = _ds_BlocERP.Tables(0).Rows.Count
 
-        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1483", "Consolidation de %2 enregistrements dans le bloc '%1' ...", _CodeBloc, CType(lNb_Rows_Consolides, String)))
+        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#1483", "Consolidation de %2 enregistrements dans le bloc '%1' ...", _CodeBloc, CType(lNb_Rows_Consolides, String)))
 
         'boucle de consolidation de chaque ligne de la table de faits extraite de l'env distant  en cours de billettage
         For Each curRow As DataRow In _ds_BlocERP.Tables(0).Rows
@@ -563,7 +563,7 @@ Public Class claWinCubeConso
             End If
         Next
 
-        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1484", "Ecriture de %2 enregistrements dans le bloc '%1' du cube consolidé ...", _CodeBloc, CType(lNb_Rows_Consolides, String)))
+        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#1484", "Ecriture de %2 enregistrements dans le bloc '%1' du cube consolidé ...", _CodeBloc, CType(lNb_Rows_Consolides, String)))
 
         If Not _App_Cube.Ecriture_Bloc(_ds_BlocERP, p_Flag_TableJumelleAGerer, "") Then
             f_AffMsg(_App_Cube.ErrorMsg, MsgBoxStyle.Critical)
@@ -795,7 +795,7 @@ Public Class claWinCubeConso
     ''' </summary>
     Private Function Charger_ListeBloc_Local() As Boolean
 
-        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#0812", "Chargement de la liste des blocs locaux ..."))
+        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#0812", "Chargement de la liste des blocs locaux ..."))
 
         Init_ds_ListeBloc()
         If Not _App_Cube.Fill_ListeBloc(_ds_ListeBloc) Then
@@ -810,11 +810,11 @@ Public Class claWinCubeConso
     ''' </summary>
     Private Function Charger_Bloc_Env_Source(p_CodeBloc As String, p_DateMin As Date, ByVal p_ListeColonnesSelect As String, ByVal p_TableJumelleAGerer As Boolean) As Boolean
 
-        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1485", "Lecture du bloc '%1' depuis l'environnement %2 ...", p_CodeBloc, _Cod_Env_Consolidation))
+        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#1485", "Lecture du bloc '%1' depuis l'environnement %2 ...", p_CodeBloc, _Cod_Env_Consolidation))
 
         Init_ds_BlocERP()
         If Not _App_Cube.Fill_Bloc(_ds_BlocERP, p_CodeBloc, p_DateMin, p_ListeColonnesSelect, p_TableJumelleAGerer) Then
-            f_AffMsg(g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1486", "Une anomalie a été rencontrée lors de la lecture du bloc '%1'", p_CodeBloc), MsgBoxStyle.Critical)
+            f_AffMsg(g_Local.GetText(Asy.IdRes, "_#1486", "Une anomalie a été rencontrée lors de la lecture du bloc '%1'", p_CodeBloc), MsgBoxStyle.Critical)
             Return False
         End If
 
@@ -825,12 +825,12 @@ Public Class claWinCubeConso
     ''' </summary>
     Private Function Charger_Table_Env_Source(p_NomTable As String, p_Col_Code As String, p_Avec_NonRenseigne As Boolean) As Boolean
 
-        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1487", "Lecture de la table %1 depuis l'environnement '%2' ...", p_NomTable, _Cod_Env_Consolidation))
+        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#1487", "Lecture de la table %1 depuis l'environnement '%2' ...", p_NomTable, _Cod_Env_Consolidation))
 
         Init_ds_TableERP(p_NomTable)
 
         If Not _App_Cube.Fill_Table(_ds_TableERP, p_NomTable, p_Col_Code, p_Avec_NonRenseigne) Then
-            f_AffMsg(g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1488", "Une anomalie a été rencontrée lors de la lecture de la table '%1' depuis l'environnement '%2'", p_NomTable, _Cod_Env_Consolidation), MsgBoxStyle.Critical)
+            f_AffMsg(g_Local.GetText(Asy.IdRes, "_#1488", "Une anomalie a été rencontrée lors de la lecture de la table '%1' depuis l'environnement '%2'", p_NomTable, _Cod_Env_Consolidation), MsgBoxStyle.Critical)
             Return False
         End If
 
@@ -842,7 +842,7 @@ Public Class claWinCubeConso
     Private Function Delete_Table_Env_Consolide(ByVal p_NomTable As String) As Boolean
 
 
-        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(ReflexClient.Common.Asy.IdRes, "_#1489", "Suppression du contenu de la table '%1' dans l'environnement consolidé ...", p_NomTable))
+        f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#1489", "Suppression du contenu de la table '%1' dans l'environnement consolidé ...", p_NomTable))
 
         If Not _App_Cube_Env1.Delete_Table(p_NomTable, False) Then
             f_AffMsg(_App_Cube_Env1.ErrorMsg, MsgBoxStyle.Critical)
