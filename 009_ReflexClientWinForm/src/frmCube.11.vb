@@ -6,10 +6,6 @@ Imports CalreVo.Kernel
 Partial Public Class frmCube
     Inherits System.Windows.Forms.Form
 
-#Region "Propriétés"
-    Private Property _AxeCol As CtlPanelAxeCube
-    Private Property _AxeRow As CtlPanelAxeCube
-#End Region
 #Region "Gestion des filtres Dimensions"
     ''' <summary>
     ''' Writes the current filter of p_FieldName into p_Old_Filter, then applies p_New_Filter to the

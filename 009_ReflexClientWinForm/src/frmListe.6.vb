@@ -172,12 +172,12 @@ Partial Public Class frmListe
     End Sub
 
     Private Sub gri_Liste_ProcessingStep(ByVal sender As System.Object,
-                                         ByRef e As VSProcessingStepEventArgs) _
+                                         ByVal e As VSProcessingStepEventArgs) _
                                 Handles gri_Liste.ProcessingStep
 
         If Me._frmAttente Is Nothing Then Exit Sub
 
-        ' e is ByRef, so setting Cancel tells the grid to stop. Progress goes through Invoke so
+        ' e is the grid's own object, so setting Cancel tells the grid to stop. Progress goes through Invoke so
         ' the wait form is updated on the thread that owns it.
         If Me._frmAttente.ArretDemande Then
             e.Cancel = True
