@@ -9,7 +9,6 @@ namespace ReflexClient
     using CalreVo.Wpf;
     using JetBrains.Annotations;
     using static System.Environment;
-    using ReflexCube.Ihm;
 
     /// <summary>
     /// Logique d'interaction pour App.xaml

@@ -12,7 +12,6 @@ using ReflexClient.Fenetres;
 using ReflexClient.WinForm;
 using MahApps.Metro.IconPacks;
 using System.Windows.Markup.Primitives;
-using ReflexClient.AppLayer.Commandes;
 using ReflexClient.AppLayer;
 using System.Data;
 

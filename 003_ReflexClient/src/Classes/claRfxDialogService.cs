@@ -6,16 +6,13 @@ using System.Windows;
 using System.Windows.Controls;
 using ToastNotifications;
 using ToastNotifications.Lifetime;
-using ToastNotifications.Messages;
 using ToastNotifications.Position;
 using CalreVo.Kernel;
 
 using ReflexClient.Classes;
 using ReflexClient.Fenetres;
 
-using RC_DATA;
 using ReflexCube;
-using RC_Common.RC_Zone;
 using ReflexClient.Common;
 
 namespace ReflexClient.Classes

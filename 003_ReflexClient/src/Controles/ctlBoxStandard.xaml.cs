@@ -1,4 +1,3 @@
-using Fenetres.Controles;
 using ReflexClient.Fenetres;
 using System.Windows;
 using System.Windows.Controls;

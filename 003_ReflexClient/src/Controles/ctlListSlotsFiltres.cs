@@ -10,7 +10,6 @@ using CalreVo.Wpf;
 using CalreVo.Controls;
 using System.Collections.ObjectModel;
 using ReflexClient.Common;
-using ReflexClient.Exceptions;
 using ReflexClient.AppLayer;
 using ReflexClient.Fenetres;
 using System.Data;

@@ -1,4 +1,3 @@
-using Lite;
 using ReflexClient.ViewModels;
 using System.Windows;
 using System.Windows.Controls;

@@ -3,8 +3,6 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
 using System.ComponentModel;
-using ReflexClient.Helpers.Helpers_VM;
-using ReflexClient.UserControls;
 using ReflexClient.ViewModels;
 
 namespace ReflexClient.Controles

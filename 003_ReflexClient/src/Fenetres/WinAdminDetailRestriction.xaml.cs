@@ -6,7 +6,6 @@ using CalreVo.Wpf;
 using CalreVo.Kernel;
 using ReflexClient.Common;
 using ReflexClient.AppLayer;
-using ReflexClient.IO;
 using ReflexClient.ViewModels;
 
 namespace ReflexClient.Fenetres

@@ -3,10 +3,8 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
 using System.Data;
-using ReflexClient.AdminUI;
 using ReflexClient.AppLayer;
 using ReflexClient.Common;
-using ReflexClient.UI;
 using Asy = CalreVo.Kernel.Asylum;
 using SqlTools = CalreVo.Kernel.SqlTools;
 

@@ -6,7 +6,7 @@ using ReflexClient.Common;
 using CalreVo.Sync;
 using CalreVo.Sync.Outlook_Local;
 using ReflexClient.AppLayer;
-using CalreVo.Sync.Google_REST;
+using CalreVo.Sync.Google;
 using System.Data;
 using ReflexClient.WinForm;
 

@@ -2,7 +2,6 @@
 
 namespace ReflexClient.Fenetres
 {
-    using AppCommon;
     using AppLayer;
     using Common;
     using System;

@@ -5,8 +5,6 @@ using System.Windows.Input;
 using MahApps.Metro.Controls;
 using CalreVo.Kernel;
 using CalreVo.Wpf;
-using CalreVo.Wpf.Controles;
-using CalreVo.Wpf.Primitives;
 using ReflexClient.ViewModels;
 using ReflexClient.AppLayer;
 using ReflexClient.Common;

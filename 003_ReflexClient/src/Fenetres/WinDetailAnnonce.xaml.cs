@@ -4,7 +4,6 @@ using System;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
-using ReflexClient.Library;
 using ReflexClient.Controles;
 using ReflexClient.ViewModels;
 using MahApps.Metro.Controls;

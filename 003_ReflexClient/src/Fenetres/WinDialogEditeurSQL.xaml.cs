@@ -1,4 +1,3 @@
-using ICSharpCode.AvalonEdit.Completion;
 using ICSharpCode.AvalonEdit.Document;
 using ICSharpCode.AvalonEdit.Highlighting;
 using ICSharpCode.AvalonEdit.Highlighting.Xshd;

@@ -7,21 +7,12 @@ using System.Collections.Generic;
 using ReflexClient.Common;
 using ReflexClient.ViewModels;
 using ReflexClient.Controles;
-using ReflexClient.Controles.Helpers;
 using CalreVo.Kernel; // specifique SqlTools
 using CalreVo.Wpf;
-using Fenetres;
 using System;
 using System.Linq.Expressions;
 using ReflexClient;
-using ReflexClient.Helpers;
-using ReflexClient_ccl.Services.BibliothequeServices;
-using ReflexClient.AppLayer.BibliothequeModels;
 using ReflexClient.AppLayer;
-using ReflexClient.UIContracts.V86;
-using ReflexClient.FLphone;
-using ReflexClient.FullControls.Datagrids;
-using ReflexClient.FullControls.Datagrids.Models.V86;
 
 namespace ReflexClient.Fenetres
 {

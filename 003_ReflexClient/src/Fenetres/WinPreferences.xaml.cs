@@ -10,7 +10,6 @@ using CalreVo.Wpf;
 using ReflexClient.AppLayer;
 using ReflexClient.ViewModels;
 using ReflexClient.WinForm;
-using ReflexClient.WpfUtility;
 using ReflexClient.Common;
 using ReflexClient.Controles;
 

@@ -1,4 +1,3 @@
-using ReflexLibGlobal;
 using System.Collections.Generic;
 using System;
 using System.ComponentModel;

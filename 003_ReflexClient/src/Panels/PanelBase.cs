@@ -8,16 +8,8 @@ using CalreVo.Kernel;
 using ReflexClient.Fenetres;
 using ReflexClient.Controles;
 using CalreVo.Kernel.Traduction;
-using VariableSharedDLL.Dictionnaire;
-using ReflexClient.Profils;
-using Reflex.Cubes.DAL;
-using ControlzEx.Windows.Shell;
-using Reflex.Cubes.DAL.ADAL;
-using VariableSharedDLL;
 using Control = System.Windows.Controls.UserControl;
 using Cursors = System.Windows.Input.Cursors;
-using ReflexClient.Classes.Messages;
-using static ccl.Exceptions.ExceptionUtils;
 using ReflexClient.ViewModels;
 
 namespace ReflexClient.Panels

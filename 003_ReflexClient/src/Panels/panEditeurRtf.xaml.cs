@@ -10,11 +10,8 @@ using System.Windows.Documents;
 using System.Windows.Media;
 using ReflexClient.AppLayer;
 using ReflexClient.Common;
-using ReflexClient.Common.Globale;
 using ReflexClient.Views;
-using ReflexClient.Views.InterfaceLib;
 using ReflexClient.Fenetres;
-using Reflex2.Business;
 using CalreVo.Wpf;
 
 namespace ReflexClient.Panels

@@ -1,7 +1,6 @@
 using ReflexClient.Classes;
 using ReflexClient.Common;
 using ReflexClient.Views;
-using static ccl.Exceptions.ExceptionUtils;
 using System.Windows;
 using System.Windows.Controls;
 using Control = System.Windows.Controls.UserControl;

@@ -3,9 +3,7 @@ using CalreVo.Kernel;
 using CalreVo.Wpf;
 using ReflexClient.Models;
 using System.Windows;
-using ReflexClient.AppLayer.NiveauIntermediaire;
 using ReflexClient.AppLayer;
-using ReflexClient.CommandesCsln;
 
 namespace ReflexClient.ViewModels
 {

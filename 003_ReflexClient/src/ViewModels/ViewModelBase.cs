@@ -1,12 +1,10 @@
 using ReflexClient.AppLayer;
 using ReflexClient.Common;
-using ReflexClient.DataContracts.ClassesAl;
 using CalreVo.Kernel;
 using System;
 using System.Runtime.ExceptionServices;
 using System.Windows;
 using CalreVo.Wpf;
-using ReflexClient.DataContracts;
 
 namespace ReflexClient.ViewModels
 {

@@ -9,8 +9,6 @@ using System.Windows.Input;
 using System.Windows.Controls;
 using System.Windows.Threading;
 using CalreVo.Wpf;
-using CalreVo.Wpf.Classes;
-using CalreVo.Wpf.Styles;
 
 using ReflexClient.Common;
 using ReflexClient.ViewModels;

@@ -4,7 +4,6 @@ using System.Windows.Controls;
 using ReflexCube;
 using ReflexClient.Fenetres;
 using ReflexClient.Panels;
-using ReflexClient.Pages;
 
 using WebResModuleParameters = Asy.WebResParametersDico;
 

@@ -3,7 +3,6 @@ using System.Windows.Controls;
 
 using ReflexClient.Fenetres;
 using ReflexClient.Panels;
-using ReflexClient.Pages;
 
 namespace ReflexClient.Views
 {

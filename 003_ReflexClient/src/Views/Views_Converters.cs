@@ -3,7 +3,6 @@ using System.Windows.Data;
 using MahApps.Metro.IconPacks;
 using System.Windows.Media;
 using System.Globalization;
-using eRdvDataLayer;
 using System.Windows;
 using System.Windows.Controls;
 using CalreVo.Wpf;

@@ -5,14 +5,12 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using MahApps.Metro.Controls;
 using CalreVo.Wpf;
-using ReflexDocument;
 using ReflexCube;
 using ReflexClient;
 using ReflexClient.Controles;
 using ReflexClient.Fenetres;
 using ReflexClient.Panels;
 using ReflexClient.ViewModels;
-using ReflexGraph;
 
 namespace ReflexClient.Views
 {

@@ -1,5 +1,4 @@
 using ReflexClient.Common;
-using ReflexClient.Controls;
 using ReflexClient.Panels;
 using ReflexClient.ViewModels;
 using System.Windows;

@@ -11,7 +11,6 @@ using System.Windows.Xps.Packaging;
 using ReflexClient.Controles.Cube;
 using ReflexClient.Common;
 using ReflexClient.AppLayer;
-using ReflexClient.Libs;
 using System.Printing;
 using Microsoft.Win32;
 using System.CodeDom;
