@@ -28,6 +28,26 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
     Sub New(ByVal p_oBag As ReflexClient.Common.claBag, ByVal p_AppBaseFichier As claAppBaseCubeFichier, ByVal p_Importer As Boolean)
         MyBase.new(p_oBag, p_AppBaseFichier, p_Importer)
     End Sub
+
+    ''' <summary>
+    ''' Charger le fichier csv dans ds_Source (une table du cube par fichier)
+    ''' </summary>
+    Public Overrides Function Importer_Fichier_Source(p_filepath As String) As Boolean
+        f_Raz_indicateurs()
+        _NomFichier = System.IO.Path.GetFileName(p_filepath)
+        _ds_Source = New DataSet
+        Try
+            sz = New CalreVo.Kernel.claCsvStreamReader(p_filepath, If(String.IsNullOrEmpty(_FileSeparator), ";"c, _FileSeparator(0)))
+            Charger_oModule(p_filepath)
+        Catch ex As Exception
+            _ErrorMsg = ex.Message
+            Return False
+        Finally
+            If sz IsNot Nothing Then sz.Dispose()
+            sz = Nothing
+        End Try
+        Return True
+    End Function
     ''' <summary>
     ''' Charger les données d'un module cube
     ''' </summary>
@@ -51,11 +71,11 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         fa_Charger_Schema_Table(nomTable)
 
         If _oSchemaTable Is Nothing Then
-            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "La table cible n'a pas été trouvée", "Vérifier la technologie utilisée, le plus souvent 1 fichier pour 1 table, vérifier également le type de filière et le nom du fichier"))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "La table cible n'a pas été trouvée", "Vérifier la technologie utilisée, le plus souvent 1 fichier pour 1 table, vérifier également le type de filière et le nom du fichier"))
         End If
 
         'Charger le fichier de données
-        Ecrire_Phase(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Chargement du fichier pour la table", "") & " : " & _oSchemaTable.Nom_Table, 1)
+        Ecrire_Phase(Loc.GetText(Asy.IdRes, "Chargement du fichier pour la table", "") & " : " & _oSchemaTable.Nom_Table, 1)
         If _ds_Source.Tables.Contains(_oSchemaTable.Nom_Table) = False Then
             Add_Datatable_FromSchema(_ds_Source, _oSchemaTable.Nom_Table)
         End If
@@ -63,18 +83,18 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         _dt_Source = _ds_Source.Tables(_oSchemaTable.Nom_Table)
 
         'Charger la ligne d'entête
-        Ecrire_Phase(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Chargement des colonnes d'entête", ""), 1)
+        Ecrire_Phase(Loc.GetText(Asy.IdRes, "Chargement des colonnes d'entête", ""), 1)
         ligneLue = sz.ReadLine()
 
         If ligneLue = False Then
-            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "", ""))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "", ""))
         End If
 
         Charger_Entete()
 
         If _flag_Importer = True Then
 
-            Ecrire_Phase(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Chargement des données du fichier", ""), 1)
+            Ecrire_Phase(Loc.GetText(Asy.IdRes, "Chargement des données du fichier", ""), 1)
             ligneLue = sz.ReadLine()
 
             While ligneLue
@@ -85,7 +105,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
 
             End While
 
-            _AppBaseFichier.Ecrire_Info_Journal_Parse(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "Lignes de données chargées", "") & " : " & ta, 1)
+            _AppBaseFichier.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, "Lignes de données chargées", "") & " : " & ta, 1)
 
         End If
 
@@ -115,6 +135,49 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
     End Sub
 
     ''' <summary>
+    ''' Charger la ligne courante du fichier dans une nouvelle ligne de la table
+    ''' </summary>
+    Private Sub Charger_Ligne_De_Donnees()
+        Dim dr As DataRow
+        Dim dc As DataColumn
+
+        ta += 1
+        Definir_Position(ta, 0)
+        dr = fa_Initialiser_New_Datarow()
+
+        For Each colonne As KeyValuePair(Of Integer, String) In _dic_columns
+            Definir_Position(ta, colonne.Key)
+            dc = _dt_Source.Columns(colonne.Value)
+            Select Case dc.DataType.ToString()
+                Case "System.String"
+                    dr.Item(dc) = Lire_Valeur_Chaine(ta, colonne.Key, dc.MaxLength)
+                Case "System.Boolean"
+                    dr.Item(dc) = Lire_Valeur_Booleen(ta, colonne.Key)
+                Case "System.DateTime"
+                    dr.Item(dc) = CDate(Lire_Valeur_Chaine(ta, colonne.Key, 0))
+                Case Else
+                    dr.Item(dc) = Lire_Valeur_Decimal(ta, colonne.Key)
+            End Select
+        Next
+
+        Definir_Position(ta, 0)
+        fa_Ajouter_Enregistrement(dr, True)
+    End Sub
+
+    ''' <summary>
+    ''' Renseigner l'adresse (ligne, colonne) lue dans le fichier, pour les messages d'erreur
+    ''' </summary>
+    Private Sub Definir_Position(ByVal p_Ligne As Integer, ByVal p_Colonne As Integer)
+        If p_Ligne = 0 AndAlso p_Colonne = 0 Then
+            _Job_Adresse = ""
+        ElseIf p_Colonne = 0 Then
+            _Job_Adresse = Loc.GetText(Asy.IdRes, "AdresseLigne", "ligne {0}", CStr(p_Ligne))
+        Else
+            _Job_Adresse = Loc.GetText(Asy.IdRes, "AdresseCellule", "ligne {0}, colonne {1}", CStr(p_Ligne), CStr(p_Colonne))
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Renseigner la phase en cours et l'écrire dans le journal
     ''' </summary>
     ''' <remarks></remarks>
@@ -136,7 +199,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         End Try
 
         If valeur.Length > p_Longueur AndAlso p_Longueur > 0 Then
-            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "", "", valeur, CStr(p_Longueur)))
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "", "", valeur, CStr(p_Longueur)))
         End If
 
         Return valeur
@@ -166,7 +229,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         Try
             valeur = sz.GetDecimalValue(p_Colonne - 1)
         Catch ex As Exception
-            f_Generer_Exception(ReflexClient.Message.GetText(ReflexClient.Asy.IdRes, "", "") & " : " & ex.Message)
+            f_Generer_Exception(Loc.GetText(Asy.IdRes, "", "") & " : " & ex.Message)
         End Try
 
         Return valeur
