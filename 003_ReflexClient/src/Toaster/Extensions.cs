@@ -36,6 +36,19 @@ namespace ReflexClient.Toaster
                 }));
         }
 
+        public static void Send_Toast_Warning(this Notifier p_notifier, string p_title, string p_message)
+        {
+            p_notifier.Notify<ToastNotification_Standard>(() => new ToastNotification_Standard(
+                p_message,
+                new MessageOptions
+                {
+                    Tag = eMessengerNotification.Warning,
+                    FreezeOnMouseEnter = true,
+                    UnfreezeOnMouseLeave = true,
+                    ShowCloseButton = true
+                }));
+        }
+
         public static void Send_Toast_Error(this Notifier p_notifier, string p_title, string p_message)
         {
             // Show the notification with your custom notification template:
