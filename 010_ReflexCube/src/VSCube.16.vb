@@ -132,6 +132,43 @@ Partial Public Class VSCube
     End Function
 
     ''' <summary>
+    ''' Renvoie les valeurs consolidées de la colonne de total du rapport, pour les lignes du niveau demandé
+    ''' </summary>
+    Public Function GetValues_ColumnAxis_ReportSum(ByVal p_RowLevelIndex As Integer, ByVal p_MeasureList As List(Of String), ByVal p_IgnorerAutres As Boolean) As Double()
+        For ColIndex As Integer = Me._columnAxis.Count - 1 To 0 Step -1
+            If _columnAxis(ColIndex).IsCalc _
+                AndAlso _columnAxis(ColIndex).Calc.IsTotal _
+                AndAlso _columnAxis(ColIndex).Calc.UpFieldName.ToUpper = Me._columnAxis.ReportFieldName() Then
+                Return Me.GetValues_ColumnAxis(p_RowLevelIndex, p_MeasureList, _columnAxis(ColIndex), p_IgnorerAutres)
+            End If
+        Next
+        MsgBox("Total du rapport introuvable sur l'axe des colonnes.", , Nothing)
+        Return New Double() {}
+    End Function
+
+    ''' <summary>
+    ''' Renvoie les valeurs consolidées de la colonne de total du rapport pour une mesure (la colonne de la
+    ''' mesure quand les mesures forment le seul niveau de l'axe-colonnes)
+    ''' </summary>
+    Public Function GetValues_ColumnAxis_ReportSum(ByVal p_RowLevelIndex As Integer, ByVal p_MeasureCubeName As String, ByVal p_IgnorerAutres As Boolean) As Double()
+        Dim p_MeasureList As List(Of String) = New List(Of String)({p_MeasureCubeName})
+
+        For ColIndex As Integer = Me._columnAxis.Count - 1 To 0 Step -1
+            If Me._columnAxis.NbLevels = 1 AndAlso Me._dimension = ReflexClient.Common.eCubeDimension.Column Then
+                If _columnAxis(ColIndex).MeasureCubeName <> p_MeasureCubeName Then Continue For
+            Else
+                If Not (_columnAxis(ColIndex).IsCalc _
+                    AndAlso _columnAxis(ColIndex).Calc.IsTotal _
+                    AndAlso _columnAxis(ColIndex).Calc.UpFieldName.ToUpper = Me._columnAxis.ReportFieldName()) Then Continue For
+                If Me._dimension = ReflexClient.Common.eCubeDimension.Column AndAlso _columnAxis(ColIndex).MeasureCubeName <> p_MeasureCubeName Then Continue For
+            End If
+            Return Me.GetValues_ColumnAxis(p_RowLevelIndex, p_MeasureList, _columnAxis(ColIndex), p_IgnorerAutres)
+        Next
+        MsgBox("Total du rapport introuvable sur l'axe des colonnes.", , Nothing)
+        Return New Double() {}
+    End Function
+
+    ''' <summary>
     ''' Renvoie les valeurs en espace-donnée consolidées pour particulière ligne de la table, en utilisant les headers de la colonne associée
     ''' </summary>
     ''' <param name="p_Header"></param>

@@ -10,8 +10,6 @@ Partial Public Class VSCube
     Private Const AxisRef_HeaderFormulaClms As String = " AND "
     ''' <summary>Séparateur des codes d'une clé de colonne (VSCubeHeader.GetDataColumnKey).</summary>
     Private Const cArraySeparator As String = "_"
-    ''' <summary>Nombre de colonnes fixes de la table du rapport, avant les colonnes de l'axe-colonnes.</summary>
-    Private Const ReportFixedColumns As Integer = 12
 
     ''' <summary>Codes de date des calculs des mesures et des calculs, relatifs à la date de base.</summary>
     Private Sub PrepareMeasures()

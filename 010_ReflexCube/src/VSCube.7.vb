@@ -42,7 +42,7 @@ Partial Public Class VSCube
                         End Select
 
                         If header.Calc.MeasureCubeName = "" OrElse header.Calc.MeasureCubeName = _columnAxis.Headers(index).MeasureCubeName Then
-                            operands = SqlTools.addOperateur("+", operands, _columnAxis.Headers(index).GetDataColumnKey_ForExpression)
+                            operands = SqlTools.addOperateur("+", operands, "[" & _columnAxis.Headers(index).GetDataColumnKey_ForExpression & "]")
                         End If
 
 suivant:
@@ -59,7 +59,7 @@ suivant:
 
                     If (_columnAxis.Headers(index).Group(0).Key.Code = header.Group(0).Key.Code) Then
                         If header.Calc.MeasureCubeName = "" OrElse header.Calc.MeasureCubeName = _columnAxis.Headers(index).MeasureCubeName Then
-                            operands = SqlTools.addOperateur("+", operands, _columnAxis.Headers(index).GetDataColumnKey_ForExpression)
+                            operands = SqlTools.addOperateur("+", operands, "[" & _columnAxis.Headers(index).GetDataColumnKey_ForExpression & "]")
                         End If
                     End If
 nextLevel1:
@@ -76,7 +76,7 @@ nextLevel1:
                         And (_columnAxis.Headers(index).Group(1).Key.Code = header.Group(1).Key.Code) Then
 
                         If header.Calc.MeasureCubeName = "" OrElse header.Calc.MeasureCubeName = _columnAxis.Headers(index).MeasureCubeName Then
-                            operands = SqlTools.addOperateur("+", operands, _columnAxis.Headers(index).GetDataColumnKey_ForExpression)
+                            operands = SqlTools.addOperateur("+", operands, "[" & _columnAxis.Headers(index).GetDataColumnKey_ForExpression & "]")
                         End If
                     End If
 nextLevel2:

@@ -143,8 +143,8 @@ Partial Public Class VSCube
         If _dimension = ReflexClient.Common.eCubeDimension.vscdSecondMain Then
             For measureIndex = 0 To _measures.Count - 1    'create expression on primary cubes
                 If _measures(measureIndex).IsCalc = False Then
-                    expression = "sum(" & DatasetTools.PrepareColumnName(sourceName) & ")"
-                    filter = "cube=" & Me.WrapText(_measures(measureIndex).CubeName)
+                    expression = "sum([" & DatasetTools.PrepareColumnName(sourceName) & "])"
+                    filter = "[CubeName]=" & Me.WrapText(_measures(measureIndex).CubeName)
                     cubeTotals.Add(_measures(measureIndex).CubeName, CDbl(_dataTable2.Compute(expression, filter)))
                 End If
             Next measureIndex
@@ -173,7 +173,7 @@ Partial Public Class VSCube
                 End If
             Next headerIndex
         Else
-            expression = "sum(" & DatasetTools.PrepareColumnName(sourceName) & ")"
+            expression = "sum([" & DatasetTools.PrepareColumnName(sourceName) & "])"
             filter = ""
             divisor = CDbl(_dataTable2.Compute(expression, filter))
             For Each row In _dataTable2.Select()

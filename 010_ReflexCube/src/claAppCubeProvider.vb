@@ -173,6 +173,15 @@ Partial Public Class claAppCubeProvider
 		End If
 	End Sub
 
+	''' <summary>Vide les listes de cubes (tous, sous licence, actifs, synchronisables) avant de les recharger.</summary>
+	Public Shared Sub f_RAZ_Listes_Cube()
+		_Liste_Cube_Tous.Clear()
+		_Liste_Cube_Licence.Clear()
+		_Liste_Cube_Actives.Clear()
+		_Liste_Cube_Licence_Synchronisable.Clear()
+		_dt_CubeInfo_Licence.Clear()
+	End Sub
+
 	Public Shared Sub f_Charger_Cube_Dispo()
 		Dim NameCubes() As String
 		_Liste_Cube_Tous.Clear()
@@ -183,11 +192,13 @@ Partial Public Class claAppCubeProvider
 
 			l_TypeCubeShort = System.Enum.Format(GetType(eTypeCube), _
 													System.Enum.Parse(GetType(eTypeCube), NameCubes(Index_Cube)), _
-													"123")
+													"D")
 
 			If l_TypeCubeShort >= 100 Then Continue For
 			If l_TypeCubeShort <= 0 Then Continue For
 			l_TypeCube = CType(l_TypeCubeShort, eTypeCube)
+			' Several names of eTypeCube share one value: each cube is listed once.
+			If _Liste_Cube_Tous.Contains(l_TypeCube) Then Continue For
 			_Liste_Cube_Tous.Add(l_TypeCube)
 		Next
 	End Sub
