@@ -266,7 +266,7 @@ Initialize_Continue0E:
 
         Dim l_msg As String
 
-        l_oAppSynchroCRM = New AppLayer.claAppSynchroCRM(Me.mo_Bag, p_oBaseCliente_ERP.DB, mo_DB, True)
+        l_oAppSynchroCRM = New AppLayer.claAppSynchroCRM(Me.mo_Bag, p_oBaseCliente_ERP.DataBaseClient, mo_DB, True)
 
         l_bLockOK = l_oAppSynchroCRM.Poser_Lock_Synchronisation()
 Add_Detail_base_ERP_Continu01:

@@ -216,7 +216,7 @@ Partial Public Class claAppSynchroCRM
 
     ' Constructeur
     Public Sub New(ByVal p_oBag As claBag, ByVal p_oBaseCliente As ClaAppLayer, ByVal p_SynchroAvecCRM As Boolean)
-        Me.New(p_oBag, p_oBaseCliente.DatabaseCliente, New DataLayer.claDataBaseServeur, p_SynchroAvecCRM)
+        Me.New(p_oBag, p_oBaseCliente.DataBaseClient, New DataLayer.claDataBaseServeur, p_SynchroAvecCRM)
     End Sub
 
     Friend Sub New(ByVal p_oBag As claBag, ByVal oDb_Serveur As DataLayer.claDataBaseServeur)
