@@ -132,19 +132,19 @@ Partial Public Class VSCube
         Dim filter As String = ""
         Dim cubeTotals As New Dictionary(Of String, Double)
 
-        If Not _columnAxis.ContainsHeaderForKeys(header.Calc.OperandA.aas) Then
-            MsgBox("Divisor MAIN is not defined or EXCLUDED, when calculating % for " & header.Calc.OperandA.aaw)
+        If Not _columnAxis.ContainsHeaderForKeys(header.Calc.OperandA.OperandCodeArray) Then
+            MsgBox("Divisor MAIN is not defined or EXCLUDED, when calculating % for " & header.Calc.OperandA.ExtraCode)
             result = False
             If Not result Then Return result
         End If
 
-        sourceName = header.Calc.OperandA.aaw
+        sourceName = header.Calc.OperandA.ExtraCode
         targetColumn = _dataTable2.Columns(header.GetDataColumnKey())
         If _dimension = ReflexClient.Common.eCubeDimension.vscdSecondMain Then
             For measureIndex = 0 To _measures.Count - 1    'create expression on primary cubes
                 If _measures(measureIndex).IsCalc = False Then
-                    expression = "sum(" & DatasetTools.PrepareColumnName(sourceName) & ")"
-                    filter = "cube=" & Me.WrapText(_measures(measureIndex).CubeName)
+                    expression = "sum([" & DatasetTools.PrepareColumnName(sourceName) & "])"
+                    filter = "[CubeName]=" & Me.WrapText(_measures(measureIndex).CubeName)
                     cubeTotals.Add(_measures(measureIndex).CubeName, CDbl(_dataTable2.Compute(expression, filter)))
                 End If
             Next measureIndex
@@ -173,7 +173,7 @@ Partial Public Class VSCube
                 End If
             Next headerIndex
         Else
-            expression = "sum(" & DatasetTools.PrepareColumnName(sourceName) & ")"
+            expression = "sum([" & DatasetTools.PrepareColumnName(sourceName) & "])"
             filter = ""
             divisor = CDbl(_dataTable2.Compute(expression, filter))
             For Each row In _dataTable2.Select()

@@ -55,8 +55,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_annonceDataTable : global::System.Data.TypedTableBase<crmd_annonceRow> {
             
-            private global::System.Data.DataColumn columnChange_status_to_Added;
-            
             private global::System.Data.DataColumn columnagenda_annule;
             
             private global::System.Data.DataColumn columnagenda_uid;
@@ -84,12 +82,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn Change_status_to_AddedColumn {
-                get {
-                    return this.columnChange_status_to_Added;
-                }
             }
             
             public global::System.Data.DataColumn agenda_annuleColumn {
@@ -195,7 +187,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnChange_status_to_Added = base.Columns["Change_status_to_Added"];
                 this.columnagenda_annule = base.Columns["agenda_annule"];
                 this.columnagenda_uid = base.Columns["agenda_uid"];
                 this.columnannule = base.Columns["annule"];
@@ -210,8 +201,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnChange_status_to_Added = new global::System.Data.DataColumn("Change_status_to_Added", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnChange_status_to_Added);
                 this.columnagenda_annule = new global::System.Data.DataColumn("agenda_annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnagenda_annule);
                 this.columnagenda_uid = new global::System.Data.DataColumn("agenda_uid", typeof(string), null, global::System.Data.MappingType.Element);
@@ -259,20 +248,6 @@ namespace ReflexClient.Common {
             internal crmd_annonceRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmd_annonce = ((crmd_annonceDataTable)(this.Table));
-            }
-            
-            public string Change_status_to_Added {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmd_annonce.Change_status_to_AddedColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Change_status_to_Added\' in table \'crmd_annonce\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmd_annonce.Change_status_to_AddedColumn] = value;
-                }
             }
             
             public bool agenda_annule {
