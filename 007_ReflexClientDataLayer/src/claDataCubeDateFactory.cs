@@ -45,7 +45,7 @@ namespace ReflexClient.DataLayer
             m_NomSQL_AxeTemporel = "";
             m_TextNull_AxeTemporel = "";
             m_Exercice_Mois = 0;
-            m_rx = new Regex(@"%\[([_a-zA-Z0-9]+)(;([-+0-9]+))?(;([-+0-9]+))?(;([a-z]+))?\]%");
+            m_rx = new Regex(@"%\[([_a-zA-Z0-9]+)(;([-+0-9]+))?(;([-+0-9]+))?(;([A-Z]+))?\]%");
             m_Date_Reference = DateTime.Today;
         } // Fin constructeur
 
@@ -107,6 +107,17 @@ namespace ReflexClient.DataLayer
             set
             {
                 m_NomSQL_AxeTemporel = value;
+            }
+        }
+
+        /// <summary>
+        /// Colonne des données du cube portant la date de l'axe temporel
+        /// </summary>
+        public string DelegateDate
+        {
+            get
+            {
+                return m_Criteres.NomChamp_AxeTemporel;
             }
         }
 
@@ -607,12 +618,12 @@ namespace ReflexClient.DataLayer
             if (m.Success && m.Groups.Count >= 6)
             {
                 p_PartieCentrale = m.Groups[1].ToString();
-                if (!int.TryParse(m.Groups[2].ToString(), out p_Decalage)) { p_Decalage = 0; }
-                if (!int.TryParse(m.Groups[4].ToString(), out p_Decalage2))
+                if (!int.TryParse(m.Groups[3].ToString(), out p_Decalage)) { p_Decalage = 0; }
+                if (!int.TryParse(m.Groups[5].ToString(), out p_Decalage2))
                 {
                     p_Decalage2 = 0;
                 }
-                r_SourceDate = Convertir_String_EnDate(m.Groups[5].ToString());
+                r_SourceDate = Convertir_String_EnDate(m.Groups[7].ToString());
             }
         }
 

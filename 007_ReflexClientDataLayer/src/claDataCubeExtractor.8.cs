@@ -18,47 +18,47 @@ namespace ReflexClient.DataLayer
             switch (p_Demande_Requete)
             {
                 case eDemandeRequeteSQL.ListeChampsALires_Table:
-                    iy = global::c.ng("", 62812) + it;
-                    iy = iy + global::c.ng("", 59845) + ht + global::c.ng("", 59271);
-                    iy += iu;
-                    iy = iy + global::c.ng("", 62150) + iv;
+                    SQLE_Requete = global::c.ng("", 62812) + SQLE_Select_Mesures;
+                    SQLE_Requete = SQLE_Requete + global::c.ng("", 59845) + t_NomTableBase + global::c.ng("", 59271);
+                    SQLE_Requete += SQLE_From;
+                    SQLE_Requete = SQLE_Requete + global::c.ng("", 62150) + SQLE_Where;
                     return;
 
                 case eDemandeRequeteSQL.NumLignesTotales_Query:
-                    iy = global::c.ng("", 61839);
-                    iy = iy + global::c.ng("", 63458) + ht + global::c.ng("", 59271);
-                    iy += iu;
-                    iy = iy + global::c.ng("", 62150) + iv;
-                    iy = iy + global::c.ng("", 60092) + iw;
+                    SQLE_Requete = global::c.ng("", 61839);
+                    SQLE_Requete = SQLE_Requete + global::c.ng("", 63458) + t_NomTableBase + global::c.ng("", 59271);
+                    SQLE_Requete += SQLE_From;
+                    SQLE_Requete = SQLE_Requete + global::c.ng("", 62150) + SQLE_Where;
+                    SQLE_Requete = SQLE_Requete + global::c.ng("", 60092) + SQLE_GroupBy;
                     break;
 
                 default:
-                    iy = global::c.ng("", 62812) + it;
-                    iy = iy + global::c.ng("", 59845) + ht + global::c.ng("", 59271);
-                    iy += iu;
-                    iy = iy + global::c.ng("", 62150) + iv;
-                    iy = iy + global::c.ng("", 60092) + iw;
+                    SQLE_Requete = global::c.ng("", 62812) + SQLE_Select_Mesures;
+                    SQLE_Requete = SQLE_Requete + global::c.ng("", 59845) + t_NomTableBase + global::c.ng("", 59271);
+                    SQLE_Requete += SQLE_From;
+                    SQLE_Requete = SQLE_Requete + global::c.ng("", 62150) + SQLE_Where;
+                    SQLE_Requete = SQLE_Requete + global::c.ng("", 60092) + SQLE_GroupBy;
                     break;
             }
 
-            if (ix.Length > 0)
+            if (SQLE_OrderBy.Length > 0)
             {
-                iy = iy + global::c.ng("", 60445) + ix;
+                SQLE_Requete = SQLE_Requete + global::c.ng("", 60445) + SQLE_OrderBy;
             }
         }
 
         private void ListParam_Prepare_Rows_And_Columns()
         {
-            iy += global::c.ng("", 57930);
-            iy = iy + global::c.ng("", 61442) + it;
-            iy = iy + global::c.ng("", 60491) + hu + global::c.ng("", 63604);
-            iy += iu;
-            iy = iy + global::c.ng("", 63287) + iv;
-            iy = iy + global::c.ng("", 59512) + iw;
+            SQLE_Requete += global::c.ng("", 57930);
+            SQLE_Requete = SQLE_Requete + global::c.ng("", 61442) + SQLE_Select_Mesures;
+            SQLE_Requete = SQLE_Requete + global::c.ng("", 60491) + t_TempTableName + global::c.ng("", 63604);
+            SQLE_Requete += SQLE_From;
+            SQLE_Requete = SQLE_Requete + global::c.ng("", 63287) + SQLE_Where;
+            SQLE_Requete = SQLE_Requete + global::c.ng("", 59512) + SQLE_GroupBy;
 
-            if (ix.Length > 0)
+            if (SQLE_OrderBy.Length > 0)
             {
-                iy = iy + global::c.ng("", 58799) + ix;
+                SQLE_Requete = SQLE_Requete + global::c.ng("", 58799) + SQLE_OrderBy;
             }
         }
 
@@ -68,36 +68,36 @@ namespace ReflexClient.DataLayer
 
         public void ListParam_Fill_Cube(DataSet ds, dsListeConfig.dtListeChampDataTable dt_Champs, eDemandeRequeteSQL p_Demande_Requete)
         {
-            it = "";
-            iu = "";
-            iv = "";
-            iw = "";
-            ix = "";
+            SQLE_Select_Mesures = "";
+            SQLE_From = "";
+            SQLE_Where = "";
+            SQLE_GroupBy = "";
+            SQLE_OrderBy = "";
 
-            if (hs.TypeCube != Convert.ToInt16(eTypeCube.Extracteur))
+            if (drCubeInfoRow.TypeCube != Convert.ToInt16(eTypeCube.Extracteur))
             {
-                jn();
+                f_Construire_SQL_Mesures();
             }
             else
             {
-                jo();
+                f_Construire_SQL_Mesures_Specifiques();
             }
-            jt();
+            f_Construire_SQL_Jointures();
 
-            jp(p_Demande_Requete);
-            it = jz(it);
-            iu = iz + global::c.ng("", 60233) + jz(iu);
-            iv = global::c.ng("", 58657) + _Id_env.ToString();
-            iv += ir.Construire_SQL_Where_Axe_Temporel();
-            iv += jv(ia);
+            f_Construire_SQL_Select(p_Demande_Requete);
+            SQLE_Select_Mesures = f_Nettoyer_SQL(SQLE_Select_Mesures);
+            SQLE_From = SQLE_From_Base + global::c.ng("", 60233) + f_Nettoyer_SQL(SQLE_From);
+            SQLE_Where = global::c.ng("", 58657) + _Id_env.ToString();
+            SQLE_Where += oDateFactory.Construire_SQL_Where_Axe_Temporel();
+            SQLE_Where += f_Condition_SQL(t_Filtre_Specifique);
 
-            if (!string.IsNullOrEmpty(ib.Trim()))
+            if (!string.IsNullOrEmpty(t_Filtre_Selection.Trim()))
             {
-                ib = jw(ib, ir.Criteres.NomChamp_AxeTemporel, hs.Def_Measure_FieldName);
-                iv += jv(ib);
+                t_Filtre_Selection = f_Remplacer_Variables_Filtre(t_Filtre_Selection, oDateFactory.Criteres.NomChamp_AxeTemporel, drCubeInfoRow.Def_Measure_FieldName);
+                SQLE_Where += f_Condition_SQL(t_Filtre_Selection);
             }
 
-            jq(ds, p_Demande_Requete);
+            f_ListParam_Remplir_DataSet(ds, p_Demande_Requete);
         }
 
         #endregion Publiques

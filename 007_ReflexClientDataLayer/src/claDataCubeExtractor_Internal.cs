@@ -12,11 +12,11 @@ namespace ReflexClient.DataLayer
         {
             dsCubeSchema.dtCubeChampRow tempRowChamp = null;
 
-            ir.NomSQL_AxeTemporel = "";
-            ir.TextNull_AxeTemporel = "";
+            oDateFactory.NomSQL_AxeTemporel = "";
+            oDateFactory.TextNull_AxeTemporel = "";
 
             #region Traitement des cas ou il n y pas d'axe temporel
-            if (String.IsNullOrWhiteSpace(ir.Criteres.NomChamp_AxeTemporel))
+            if (String.IsNullOrWhiteSpace(oDateFactory.Criteres.NomChamp_AxeTemporel))
             {
                 f_Catch_Error("Erreur - Une structure temporelle a ete choisi comme axe d'analyse !",
                               "",
@@ -26,20 +26,20 @@ namespace ReflexClient.DataLayer
             }
             #endregion
 
-            tempRowChamp = hr.dtCubeChamp.FindByFieldName(ir.Criteres.NomChamp_AxeTemporel);
+            tempRowChamp = _dsCubeSchema.dtCubeChamp.FindByFieldName(oDateFactory.Criteres.NomChamp_AxeTemporel);
             if (tempRowChamp == null)
             {	// Erreur :Le champ de l'axe temporel n'appartient pas au cube !
-                f_Catch_Error("Erreur - Le champ '" + ir.Criteres.NomChamp_AxeTemporel + "' de l'axe temporel n'appartient pas au cube !",
+                f_Catch_Error("Erreur - Le champ '" + oDateFactory.Criteres.NomChamp_AxeTemporel + "' de l'axe temporel n'appartient pas au cube !",
                               "",
                               "Cube__Zone_Temps_Chp",
                               "");
                 return;
             }
             if (string.IsNullOrEmpty(tempRowChamp.JoinAlias.Trim()))
-                ir.NomSQL_AxeTemporel = "Cube" + "." + ir.Criteres.NomChamp_AxeTemporel;
+                oDateFactory.NomSQL_AxeTemporel = "Cube" + "." + oDateFactory.Criteres.NomChamp_AxeTemporel;
             else
-                ir.NomSQL_AxeTemporel = tempRowChamp.JoinAlias + "." + ir.Criteres.NomChamp_AxeTemporel;
-            ir.TextNull_AxeTemporel = tempRowChamp.TextNull;
+                oDateFactory.NomSQL_AxeTemporel = tempRowChamp.JoinAlias + "." + oDateFactory.Criteres.NomChamp_AxeTemporel;
+            oDateFactory.TextNull_AxeTemporel = tempRowChamp.TextNull;
         }
 
         #endregion
@@ -57,8 +57,8 @@ namespace ReflexClient.DataLayer
             string SQLText = "";
 
             #region select PK_Map
-            if (hs.PrimaryKeyTableCube.Length == 0) return "";
-            tabCles = hs.PrimaryKeyTableCube.Split(';');
+            if (drCubeInfoRow.PrimaryKeyTableCube.Length == 0) return "";
+            tabCles = drCubeInfoRow.PrimaryKeyTableCube.Split(';');
             k = 0;
             while (k < tabCles.Length)
             {
@@ -155,7 +155,7 @@ namespace ReflexClient.DataLayer
                     break;
 
                 nomChamp = p_ChaineSQL.Substring(idebut + 1, ifin - idebut - 1);
-                tempRowChamp = hr.dtCubeChamp.FindByFieldName(nomChamp);
+                tempRowChamp = _dsCubeSchema.dtCubeChamp.FindByFieldName(nomChamp);
                 if (tempRowChamp == null)
                 {
                     SQLText = SQLText.Replace("[" + nomChamp + "]", nomChamp);
@@ -196,16 +196,16 @@ namespace ReflexClient.DataLayer
             int iend = 0;
             string motcle = null;
 
-            k = p_ChaineSQL.IndexOf("%#");
-            while (k > 0)
+            k = p_ChaineSQL.IndexOf("%[");
+            while (k >= 0)
             {
-                iend = p_ChaineSQL.IndexOf("%", k);
+                iend = p_ChaineSQL.IndexOf("]%", k);
                 if ((iend > 0))
                 {
-                    motcle = p_ChaineSQL.Substring(k, iend - k + 1);
-                    ir.Detecter_et_Remplacer_MotCle(ref p_ChaineSQL, motcle);
+                    motcle = p_ChaineSQL.Substring(k, iend - k + 2);
+                    oDateFactory.Detecter_et_Remplacer_MotCle(ref p_ChaineSQL, motcle);
                 }
-                k = p_ChaineSQL.IndexOf("%#", k + 1);
+                k = p_ChaineSQL.IndexOf("%[", k + 1);
             }
             return p_ChaineSQL;
         }
@@ -247,7 +247,7 @@ namespace ReflexClient.DataLayer
 
             #region Initialisation :
             f_Raz_Result();
-            ir.Date_Reference = p_date;
+            oDateFactory.Date_Reference = p_date;
             p_ChaineSQL = Remplacer_MotsClesDates_SQL(p_ChaineSQL);
             _LastRequest = p_ChaineSQL;
             tempCMD = _oDataObjectProvider.NewDataCommand();
