@@ -134,6 +134,19 @@ namespace ReflexClient.DataLayer
         }
 
         /// <summary>
+        /// Construit la colonne SQL indiquant si la société appartient ou non à l'utilisateur connecté,
+        /// dans la requête et dans sa requête interne
+        /// </summary>
+        protected void fa_Construire_SQL_Colonne_Mes_Societes(ref string p_sql_select, ref string p_sql_select_interne, string p_nom_colonne)
+        {
+            string sColonne = "";
+
+            fa_Construire_SQL_Colonne_Mes_Societes(ref sColonne, p_nom_colonne);
+            p_sql_select += sColonne;
+            p_sql_select_interne += sColonne;
+        }
+
+        /// <summary>
         ///  Construit la colonne SQL indiquant si la société appartient ou non à l'utilisateur connecté 
         /// </summary>
         /// <param name="p_requete">Requête active</param>

@@ -828,7 +828,7 @@ namespace ReflexClient.DataLayer
 
                 if (oCommand.ExecuteScalar() == false)
                 {
-                    System.Windows.Clipboard.SetDataObject(_LastRequest, true);
+                    System.Windows.Forms.Clipboard.SetDataObject(_LastRequest, true);
 
                     f_Throw_Error(oCommand.ErrorMsg, oCommand.CommandText, "", "");
                 }
@@ -850,7 +850,7 @@ namespace ReflexClient.DataLayer
             {
                 if (oDataAdapter.Fill(ds) == false)
                 {
-                    System.Windows.Clipboard.SetDataObject(_LastRequest, true);
+                    System.Windows.Forms.Clipboard.SetDataObject(_LastRequest, true);
 
                     f_Throw_Error(oDataAdapter.ErrorMsg, oDataAdapter.SelectText, "crmd_contact", "");
                 }

@@ -130,6 +130,18 @@ namespace ReflexClient.DataLayer
         }
 
         /// <summary>
+        /// Ajoute les colonnes "récent" et "nouveau" à la requête et à sa requête interne
+        /// </summary>
+        protected void fa_Construire_SQL_Recent_Nouveau(ref string p_sql_select, ref string p_sql_select_interne, string p_alias)
+        {
+            claRequeteSQL oRequete = new claRequeteSQL();
+
+            fa_Construire_SQL_Recent_Nouveau(ref oRequete, p_alias);
+            p_sql_select += oRequete.Select;
+            p_sql_select_interne += oRequete.Select;
+        }
+
+        /// <summary>
         /// Ajout de la liste des expression SQL de SELECT et de WHERE selon les valeur des paramètres:
         /// p_dt_Champs
         /// </summary>
@@ -145,7 +157,7 @@ namespace ReflexClient.DataLayer
 
             if (_dt_Champs.FieldChecked("_Cle"))
             {
-                p_requete.AddSelectAlias(_oSchemaTable.Alias_Colonne, "_Cle", true);
+                p_requete.AddSelectAlias(_oSchemaTable.Alias_Table + "." + _oSchemaTable.Col_Libelle, "_Cle", true);
                 p_requete.AddJoin("INNER JOIN " + _oSchemaTable.Alias_Table + " ON " + _oSchemaTable.Alias_Table + "." + _oSchemaTable.Col_Cle + " = " +
                 _oSchemaTable.Alias_Table + "._Id");
             }
@@ -178,7 +190,7 @@ namespace ReflexClient.DataLayer
                 _LastRequest = oCommand.CommandText;
                 if (!oCommand.ExecuteScalar())
                 {
-                    Clipboard.SetDataObject(_LastRequest, true);
+                    System.Windows.Forms.Clipboard.SetDataObject(_LastRequest, true);
                     this.f_Throw_Error(oCommand.ErrorMsg, oCommand.CommandText, "", "");
                     return;
                 }
@@ -195,13 +207,13 @@ namespace ReflexClient.DataLayer
                 oAdapter.SelectText = p_requete.Command;
                 _LastRequest = oAdapter.SelectText;
 
-                oAdapter.AddTableMappings(_oSchemaTable.NomPhysique);
+                oAdapter.AddTableMappings(_oSchemaTable.Nom_Table);
 
                 if (p_Demande_Requete != eDemandeRequeteSQL.Prepare) //Si Prepare, la requete est inutile, car elle ne tournera pas
                 {
                     if (!oAdapter.Fill(ds))
                     {
-                        Clipboard.SetDataObject(_LastRequest, true);
+                        System.Windows.Forms.Clipboard.SetDataObject(_LastRequest, true);
                         this.f_Throw_Error(oAdapter.ErrorMsg, oAdapter.SelectText, "Chargement de la liste (requête copiée dans le presse-papier)", "");
                         return;
                     }

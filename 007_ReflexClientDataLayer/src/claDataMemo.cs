@@ -245,7 +245,7 @@ namespace ReflexClient.DataLayer
 
                 if (!odc.ExecuteScalar())
                 {
-                    Clipboard.SetDataObject(_LastRequest, true);
+                    System.Windows.Forms.Clipboard.SetDataObject(_LastRequest, true);
                     f_Throw_Error(odc.ErrorMsg, odc.CommandText, "", "");
                 }
                 _Result_Count = (int)odc.Result;
@@ -263,7 +263,7 @@ namespace ReflexClient.DataLayer
 
             if (!oDA.Fill(ds))
             {
-                Clipboard.SetDataObject(_LastRequest, true);
+                System.Windows.Forms.Clipboard.SetDataObject(_LastRequest, true);
                 base.f_Throw_Error(oDA.ErrorMsg, oDA.SelectText, "mine_param_list", "");
             }
         }

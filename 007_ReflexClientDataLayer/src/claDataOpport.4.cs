@@ -301,7 +301,7 @@ namespace ReflexClient.DataLayer
                 _LastRequest = oCommand.CommandText;
                 if (!(oCommand.ExecuteScalar()))
                 {
-                    System.Windows.Clipboard.SetDataObject(_LastRequest, true);
+                    System.Windows.Forms.Clipboard.SetDataObject(_LastRequest, true);
                     f_Throw_Error(oCommand.ErrorMsg, oCommand.CommandText, "", "");
                 }
                 _Result_Count = ((int)oCommand.Result);
@@ -316,7 +316,7 @@ namespace ReflexClient.DataLayer
                 _LastRequest = oAdapter.SelectText;
                 if ((p_Demande_Requete == eDemandeRequeteSQL.ecDemandeRequeteSQL_Select) && (!(oAdapter.Fill(ds))))
                 {
-                    System.Windows.Clipboard.SetDataObject(_LastRequest, true);
+                    System.Windows.Forms.Clipboard.SetDataObject(_LastRequest, true);
                     f_Throw_Error(oAdapter.ErrorMsg, oAdapter.SelectText, "Impossible de recuperer les Opportunités.", "");
                 }
             }

@@ -58,6 +58,30 @@ Public Class claDataMeta_VB
 
     End Sub
 
+    ''' <summary>
+    ''' Ajoute à la requête d'une liste ses champs paramétrables de la table p_id_table (champs cochés dont la valeur
+    ''' est lue dans une table de métadonnées : alias TableAlias, colonne JoinColumn, table parente JoinParent),
+    ''' puis les jointures de toutes les tables de métadonnées de p_tab_alias.
+    ''' </summary>
+    Public Shared Sub Construire_SQL_Liste_Parametrable(ByRef p_dt_Champs As dsListeConfig.dtListeChampDataTable, ByRef p_sql_select As String, ByRef p_sql_groupby As String, ByRef p_sql_join As String, p_id_table As Integer, p_nom_colonne_parent As String, p_tab_alias As Generic.List(Of String))
+        Dim nom_table As String = New claSchemaBase().Get_NomTable(p_id_table)
+        Dim colonne As String
+
+        For Each champ As dsListeConfig.dtListeChampRow In p_dt_Champs.Rows
+            If Not p_dt_Champs.FieldChecked(champ.FieldName) Then Continue For
+            If champ.IsNull("TableAlias") OrElse champ.IsNull("JoinColumn") OrElse champ.IsNull("JoinParent") Then Continue For
+            If champ.TableAlias = "" OrElse champ.JoinColumn = "" Then Continue For
+            If champ.JoinParent <> nom_table AndAlso champ.JoinParent <> p_id_table.ToString Then Continue For
+
+            colonne = champ.TableAlias & "." & champ.JoinColumn
+            p_sql_select &= colonne & " AS " & champ.FieldName & ", "
+            p_sql_groupby &= colonne & ", "
+            If Not p_tab_alias.Contains(champ.TableAlias) Then p_tab_alias.Add(champ.TableAlias)
+        Next
+
+        Construire_SQL_Liste_Jointures(p_id_table, p_nom_colonne_parent, p_tab_alias, p_sql_join)
+    End Sub
+
     Public Shared Sub Construire_SQL_Extraction_Cube(ByVal p_dt_Champs As dsCubeSchema.dtCubeChampDataTable, ByRef p_sql_join As String, p_id_table As Integer, p_nom_colonne_parent As String, p_ListeCat As Generic.List(Of String))
         Dim sqljoin, sqlcod, sqlfiltre As String
         Dim DisplayTable As String
