@@ -6,6 +6,18 @@ using System.Windows;
 
 namespace ReflexClient.DataLayer
 {
+	/// <summary>
+	/// Étapes nommées dans les messages d'erreur des accès aux métadonnées.
+	/// </summary>
+	internal static class claMessage
+	{
+		public const string CST_DATA_ERROR_FILL_BY = "Lecture des métadonnées";
+		public const string CST_DATA_ERROR_DATA_UPDATE = "Mise à jour des métadonnées";
+		public const string CST_DATA_DELETE_BY = "Suppression des métadonnées";
+		public const string CST_DATA_ERROR_SELCT_COUNT = "Comptage des blocs de métadonnées";
+		public const string CST_DATA_ERROR_SEL_IDENV_OF_TABLE = "Lecture de l'environnement de l'enregistrement";
+	}
+
 	public class claDataMeta: claDataAccess4
 	{
 		private claDataAdapter _Adapter_Detail;
@@ -79,7 +91,7 @@ namespace ReflexClient.DataLayer
 		{
 			f_Raz_Result();
 
-			_Adapter_Detail.SelectParameters["RID"] = p_id_meta_data;
+			_Adapter_Detail.set_SelectParameters("RID", p_id_meta_data);
 
 			if(!_Adapter_Detail.Fill(ds))
 			{
@@ -93,7 +105,7 @@ namespace ReflexClient.DataLayer
 		{
 			f_Raz_Result();
 
-			_Adapter_All_Of_Cle.SelectParameters["id_cle_table"] = p_id_cle_table;
+			_Adapter_All_Of_Cle.set_SelectParameters("id_cle_table", p_id_cle_table);
 
 			if(!_Adapter_All_Of_Cle.Fill(ds))
 			{

@@ -16,6 +16,13 @@ namespace ReflexClient.DataLayer
     {
         CalreVo.Data.claDataAdapter _oDataAdapter;
 
+        /// <summary>
+        /// Sélection des absences comme événements d'agenda ; {0} : table des absences, {1} : module de l'agenda
+        /// </summary>
+        private const string Liste_Select_Agenda =
+            "SELECT a.id_absence AS id_enreg, {0} AS id_table, {1} AS id_module, a.id_absence AS id_event, a.id_user_agenda,"
+            + " a.date_debut, a.date_fin, a.journee_entiere, a.complement_public AS titre, a.id_motif_absence FROM crmd_absence a";
+
         public void Fill_Liste_Page_agenda(dsAgendaEvt1 ds, short p_id_user_agenda, DateTime p_date_debut, DateTime p_date_fin)
         {
             // Pour les tables 

@@ -299,6 +299,18 @@ namespace ReflexClient.DataLayer
         }
 
         /// <summary>
+        /// Construit la colonne SQL indiquant si l'opportunité est adressée à l'utilisateur connecté,
+        /// dans la requête et dans sa requête interne
+        /// </summary>
+        protected void fa_Construire_SQL_Colonne_Mes_Opportunites(ref string p_sql_select, ref string p_sql_select_interne, string p_nom_colonne)
+        {
+            string sColonne = string.Format("(CASE WHEN opp.Id_Addressee_User = {0} OR opp.Id_Addressee_User_Init = {0} THEN 1 ELSE 0 END) as {1} ", _oUserInfo.Id_User, p_nom_colonne);
+
+            p_sql_select += sColonne;
+            p_sql_select_interne += sColonne;
+        }
+
+        /// <summary>
         /// Ajoute la restriction pou accéder aux opportunites de l'utilisateur connecté : soit rien, soit dans les addressee ou dans la restriciton par groupe de société
         /// </summary>
         /// <param name="p_sql_where">la requete en cours de construction</param>

@@ -66,6 +66,21 @@ public partial class claDataEtablis : claDataEntity
       //--------------------------//
    }
 
+   // Geocodage : lecture et écriture du géocode d'un établissement
+   //
+   //******************************************//
+   private void Construire_Requete_Geocodage()
+   {
+      _oDA_Geocodage = _oDataObjectProvider.NewDataAdapter();
+      _oDA_Geocodage.AddTableMappings("crmd_etablissement");
+      _oDA_Geocodage.SelectText = "select id_etablissement, latitude, longitude from crmd_etablissement where id_etablissement = @" + StringTable.Get("", 59430);
+      _oDA_Geocodage.AddSelectParameter(StringTable.Get("", 59430), "id_etablissement", eDataType.Integer, false);
+      _oDA_Geocodage.AddWriteParameter("latitude", "latitude", eDataType.Decimal, false);
+      _oDA_Geocodage.AddWriteParameter("longitude", "longitude", eDataType.Decimal, false);
+      _oDA_Geocodage.AddWhereParameter("id_etablissement", "id_etablissement", eDataType.Integer, false);
+      _oDA_Geocodage.BuildWriteCommands();
+   }
+
    // Detail : Build Selectors for Detail and Write Requests 
    // for Entity : Etablissement
    //
@@ -178,7 +193,7 @@ public partial class claDataEtablis : claDataEntity
    {
       f_Raz_Result();
 
-      _oDA_Detail.SelectParameters[StringTable.Get("", 60235)] = p_id_etablissement;
+      _oDA_Detail.set_SelectParameters(StringTable.Get("", 60235), p_id_etablissement);
 
       if (_oDA_Detail.Fill(ds) == false)
       {
@@ -212,7 +227,7 @@ public partial class claDataEtablis : claDataEntity
    {
       f_Raz_Result();
 
-      _oDA_Liste.SelectParameters[StringTable.Get("", 60594)] = p_Id_Societe;
+      _oDA_Liste.set_SelectParameters(StringTable.Get("", 60594), p_Id_Societe);
 
       if (_oDA_Liste.Fill(ds) == false)
       {
@@ -262,7 +277,7 @@ public partial class claDataEtablis : claDataEntity
    {
       f_Raz_Result();
 
-      _oDA_Geocodage.SelectParameters[StringTable.Get("", 59430)] = p_id_etablissement;
+      _oDA_Geocodage.set_SelectParameters(StringTable.Get("", 59430), p_id_etablissement);
 
       if (_oDA_Geocodage.Fill(ds) == false)
       {

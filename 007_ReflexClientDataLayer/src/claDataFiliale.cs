@@ -23,6 +23,23 @@ namespace ReflexClient.DataLayer
             get { return _Result_Capitalisation; }
         }
 
+        private void Initialize_DA_Detail_Filiale()
+        {
+            var t_Filiale = new dsFiliale0.crmd_filialeDataTable();
+
+            _DA_Detail_Filiale = _oDataObjectProvider.NewDataAdapter();
+            _DA_Detail_Filiale.AddTableMappings(t_Filiale.TableName);
+            _DA_Detail_Filiale.SelectText = "select id_filiale, id_relation, id_societe_filiale, id_societe_mere, pourcentage from crmd_filiale where id_filiale = @Id_Filiale";
+            _DA_Detail_Filiale.AddSelectParameter("@Id_Filiale", "id_filiale", eDataType.Integer, false);
+            _DA_Detail_Filiale.AddInsertParameter(t_Filiale.id_filialeColumn, false);
+            _DA_Detail_Filiale.AddWriteParameter(t_Filiale.id_relationColumn, false);
+            _DA_Detail_Filiale.AddWriteParameter(t_Filiale.id_societe_filialeColumn, false);
+            _DA_Detail_Filiale.AddWriteParameter(t_Filiale.id_societe_mereColumn, false);
+            _DA_Detail_Filiale.AddWriteParameter(t_Filiale.pourcentageColumn, false);
+            _DA_Detail_Filiale.AddWhereParameter(t_Filiale.id_filialeColumn, false);
+            _DA_Detail_Filiale.BuildWriteCommands();
+        }
+
         private void Initialize_DA_Filiale_List()
         {
             _DA_Filiale_List = _oDataObjectProvider.NewDataAdapter();
@@ -50,7 +67,7 @@ namespace ReflexClient.DataLayer
 
         public bool Fill_Detail_Filiale(dsFiliale0 ds, int p_id_Filiale)
         {
-            _DA_Detail_Filiale.SelectParameters["@Id_Filiale"].Value = p_id_Filiale;
+            _DA_Detail_Filiale.set_SelectParameters("@Id_Filiale", p_id_Filiale);
 
             if (_DA_Detail_Filiale.Fill(ds) == false)
             {
@@ -74,7 +91,7 @@ namespace ReflexClient.DataLayer
 
         public void Fill_Liste_Filiale(dsFiliale1 ds, int p_Id_Societe)
         {
-            _DA_Filiale_List.SelectParameters["@Id_Soc"].Value = p_Id_Societe;
+            _DA_Filiale_List.set_SelectParameters("@Id_Soc", p_Id_Societe);
 
             if (_DA_Filiale_List.Fill(ds) == false)
             {

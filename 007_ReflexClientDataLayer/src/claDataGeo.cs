@@ -73,8 +73,47 @@ from commune_fr with (readpast)
 where commune_fr.cod_departement_fr = @Cod_Departement_Fr
 order by nom_commune
 ";
-			_oReaderDepartement.AddParameter("@Cod_Departement_Fr", (string)null, eDataType.Undefined, false );
-			_oReaderDepartement.AddParameter("@Cod_Departement_Fr2", (string)null, eDataType.Undefined, false );
+			_oReaderDepartement.AddParameter("@Cod_Departement_Fr", (string)null, eDataType.String, false );
+			_oReaderDepartement.AddParameter("@Cod_Departement_Fr2", (string)null, eDataType.String, false );
+		}
+		//************************************************************
+		private void Init_DataReaderDepartementsVoisins()
+		{
+			_oReaderDepartementsVoisins = _oDataObjectProvider.NewDataReader();
+			_oReaderDepartementsVoisins.CommandText = @"
+select cod_departement_voisin from departements_voisins where cod_departement_fr = @Cod_Departement_Fr
+union
+select cod_departement_fr from departements_voisins where cod_departement_voisin = @Cod_Departement_Fr2
+";
+			_oReaderDepartementsVoisins.AddParameter("@Cod_Departement_Fr", "cod_departement_fr", eDataType.String, false);
+			_oReaderDepartementsVoisins.AddParameter("@Cod_Departement_Fr2", "cod_departement_voisin", eDataType.String, false);
+		}
+		//************************************************************
+		private void Init_DataAdapter()
+		{
+			const string select = @"
+select code_postal, nom_commune, commune_fr.cod_departement_fr, libelle_departement_fr, Cod_Region_Fr, libelle_Region_Fr
+from commune_fr with (readpast)
+";
+			const string ville = "(nom_commune like @Ville + '%' or nom_commune like '% ' + @Ville2 + '%')";
+
+			_oDtaCommunesByCodePostal = _oDataObjectProvider.NewFillAdapter();
+			_oDtaCommunesByCodePostal.SelectText = select + "where code_postal like @Code_Postal + '%' order by code_postal, nom_commune";
+			_oDtaCommunesByCodePostal.AddSelectParameter("@Code_Postal", "code_postal", eDataType.String, false);
+			_oDtaCommunesByCodePostal.AddTableMappings("commune_fr");
+
+			_oDtaCommunesByNomCommune = _oDataObjectProvider.NewFillAdapter();
+			_oDtaCommunesByNomCommune.SelectText = select + "where " + ville + " order by nom_commune, code_postal";
+			_oDtaCommunesByNomCommune.AddSelectParameter("@Ville", "nom_commune", eDataType.String, false);
+			_oDtaCommunesByNomCommune.AddSelectParameter("@Ville2", "nom_commune", eDataType.String, false);
+			_oDtaCommunesByNomCommune.AddTableMappings("commune_fr");
+
+			_oDtaCommunesByCodePostalAndNomCommune = _oDataObjectProvider.NewFillAdapter();
+			_oDtaCommunesByCodePostalAndNomCommune.SelectText = select + "where code_postal like @Code_Postal + '%' and " + ville + " order by code_postal, nom_commune";
+			_oDtaCommunesByCodePostalAndNomCommune.AddSelectParameter("@Code_Postal", "code_postal", eDataType.String, false);
+			_oDtaCommunesByCodePostalAndNomCommune.AddSelectParameter("@Ville", "nom_commune", eDataType.String, false);
+			_oDtaCommunesByCodePostalAndNomCommune.AddSelectParameter("@Ville2", "nom_commune", eDataType.String, false);
+			_oDtaCommunesByCodePostalAndNomCommune.AddTableMappings("commune_fr");
 		}
 		//************************************************************
 		public bool Get_DepartementsVoisins(string p_Code_Postal)

@@ -7,6 +7,26 @@ using ReflexClient.Common;
 
 namespace ReflexClient.DataLayer
 {
+    /// <summary>
+    /// Mots des requêtes SQL sur les groupes
+    /// </summary>
+    internal static class VSDbConvert
+    {
+        public const string DBCommand_Select = "SELECT ";
+        public const string DBCommand_From = " FROM ";
+        public const string DBCommand_Where = " WHERE ";
+        public const string DBCommand_GroupBy = " GROUP BY ";
+        public const string DBCommand_NewRow = "SELECT * FROM crmd_groupe WHERE id_groupe = @id_groupe";
+    }
+
+    /// <summary>
+    /// Tables de correspondance des listes de groupes
+    /// </summary>
+    internal static class VSDbForeignKey
+    {
+        public const string TableMappingssGroup = "crmd_groupe";
+    }
+
     public class claDataGroupe : claDataEntity 
     {
         #region constructeur et destructeur
@@ -97,7 +117,7 @@ namespace ReflexClient.DataLayer
         {
             _Adapter_CRUD_Groupe = _oDataObjectProvider.NewFillAdapter();
 
-            _Adapter_CRUD_Groupe.SelectText  = VSDbConvert.DBCommand_Select;
+            _Adapter_CRUD_Groupe.SelectText  = VSDbConvert.DBCommand_Select + "rgr.*";
             _Adapter_CRUD_Groupe.SelectText += VSDbConvert.DBCommand_From + "crmd_groupe" + " rgr ";
             _Adapter_CRUD_Groupe.SelectText += VSDbConvert.DBCommand_Where + " rgr.id_env = " + _Id_env.ToString();
 

@@ -53,6 +53,14 @@ namespace ReflexClient.DataLayer
         }
         #endregion
 
+        private void f_Build_Delete_Adapter()
+        {
+            _daDelete = _oDataObjectProvider.NewDataAdapter();
+            _daDelete.AddTableMappings("crmd_memo");
+            _daDelete.DeleteText = "DELETE FROM crmd_memo WHERE id_memo = @id_memo";
+            _daDelete.AddDeleteParameter("@id_memo", "id_memo", eDataType.Integer, false);
+        }
+
         #region Propriétés
         public string ListeParam_SQL_Colonne_Mes_Societes
         {

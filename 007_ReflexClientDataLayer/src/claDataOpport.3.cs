@@ -11,6 +11,61 @@ namespace ReflexClient.DataLayer
     /// </summary>
     public partial class claDataOpport : claDataEntity
     {
+        private claDataAdapter di;
+        private claDataAdapter dj;
+        private claDataAdapter dk;
+        private claDataAdapter dl;
+        private claDataAdapter dm;
+        private claDataCommand dn;
+        private int _Id_Opport_Filtre = -1;
+
+        public claDataOpport(byte p_Id_env, claUserInfo p_UserInfo, claDataBaseReflex p_Base)
+            : base(p_Id_env, p_UserInfo, p_Base, eSchemaTable.crmd_opport_info)
+        {
+            var t_Opport = new dsOpport0.crmd_opport_infoDataTable();
+
+            // Détail d'une opportunité
+            di = _oDataObjectProvider.NewDataAdapter();
+            di.AddTableMappings(t_Opport.TableName);
+            di.SelectText = "SELECT * FROM crmd_opport_info WHERE id_opport = @id_opport";
+            di.AddSelectParameter("@id_opport", "id_opport", eDataType.Integer, false);
+            di.AddInsertParameter(t_Opport.id_opportColumn, false);
+            foreach (DataColumn colonne in t_Opport.Columns)
+                if (colonne != t_Opport.id_opportColumn)
+                    di.AddWriteParameter(colonne, false);
+            di.AddWhereParameter(t_Opport.id_opportColumn, false);
+            di.BuildWriteCommands();
+
+            // Opportunités des sociétés d'un groupe, d'une société, d'un contact ; info-bulle ; objet
+            dj = f_Adapter_Lecture("SELECT opp.* FROM crmd_opport_info opp INNER JOIN crmd_societe soc ON soc.id_societe = opp.id_societe WHERE soc.id_groupe = @id_groupe", "@id_groupe");
+            dk = f_Adapter_Lecture("SELECT * FROM crmd_opport_info WHERE id_societe = @id_societe", "@id_societe");
+            dl = f_Adapter_Lecture("SELECT opp.* FROM crmd_opport_info opp INNER JOIN crmd_opport_part part ON part.id_opport = opp.id_opport WHERE part.id_contact = @id_contact", "@id_contact");
+            dm = f_Adapter_Lecture("SELECT * FROM crmd_opport_info WHERE id_env = @id_env AND id_opport = @id_opport", "@id_env", "@id_opport");
+
+            dn = _oDataObjectProvider.NewDataCommand();
+            dn.CommandText = "SELECT objet FROM crmd_opport_info WHERE id_opport = @id_opport";
+            dn.AddParameter("@id_opport", "id_opport", eDataType.Integer, false);
+        }
+
+        private claDataAdapter f_Adapter_Lecture(string p_Select, params string[] p_Parametres)
+        {
+            claDataAdapter da = _oDataObjectProvider.NewFillAdapter();
+            da.AddTableMappings("crmd_opport_info");
+            da.SelectText = p_Select;
+            foreach (string parametre in p_Parametres)
+                da.AddSelectParameter(parametre, parametre.Substring(1), eDataType.Integer, false);
+            return da;
+        }
+
+        /// <summary>
+        /// Restreint la liste paramétrable à une opportunité (rafraîchissement d'une ligne)
+        /// </summary>
+        public int ListeParam_Id_Opport
+        {
+            get { return _Id_Opport_Filtre; }
+            set { _Id_Opport_Filtre = value; }
+        }
+
         /// <summary>
         /// Remplit un jeu de données (dsOpport0) avec des informations.
         /// </summary>

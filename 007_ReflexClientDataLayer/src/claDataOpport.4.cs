@@ -11,6 +11,19 @@ namespace ReflexClient.DataLayer
     public partial class claDataOpport : claDataEntity
     {
 
+        /// <summary>
+        /// Colonnes et jointure du centre d'analyse (CDA) numéro p_Numero, quand la liste l'affiche
+        /// </summary>
+        private void f_Construire_SQL_Cda(ref string p_SQLHeader, ref string p_SQLFrom, short p_Numero)
+        {
+            string t_Alias = "cda" + p_Numero.ToString();
+
+            if (!_dt_Champs.FieldChecked(t_Alias))
+                return;
+            p_SQLHeader += t_Alias + ".ccl_cdpk_cda_libelle as " + t_Alias + ",";
+            p_SQLFrom += " LEFT JOIN ccl_cdpk_cda " + t_Alias + " ON " + t_Alias + ".ccl_cdpk_cda_id = ccl_opport.parent_id_" + t_Alias + " ";
+        }
+
         public void Fill_Liste_Parametrable_Opportunites(DataSet ds, eDemandeRequeteSQL p_Demande_Requete)
         {
             claDataAdapter oAdapter = null; claDataCommand oCommand = null; string SQLHeader = string.Empty; string SQLFrom = string.Empty; string SQLWhere = string.Empty;
@@ -35,7 +48,7 @@ namespace ReflexClient.DataLayer
 
             SQLFrom += " FROM ccl_opport ";
 
-            DataTable dtOp = dt_oppt; f_AppendFields_Use_ChampMeta(ref dtOp, ref ListJoin, ref SQLHeader, "ccl_opport");
+            DataTable dtOp = dt_oppt; Ajouter_Champs_Selectionnes(ref dtOp, ref ListJoin, ref SQLHeader, "ccl_opport");
 
             if (_dt_Champs.FieldChecked("crmd_opport_id"))
             {
@@ -75,7 +88,7 @@ namespace ReflexClient.DataLayer
             }
 
             SQLFrom += " LEFT JOIN ccl_societe societe_groupe ON ccl_societe.ccl_societe_ht_ids LIKE '%,'+CAST(societe_groupe.ccl_societe_id AS VARCHAR(32))+',%' ";
-            DataTable dtS = dt_soc; f_AppendFields_Use_ChampMeta(ref dtS, ref ListJoin, ref SQLHeader, "societe_groupe");
+            DataTable dtS = dt_soc; Ajouter_Champs_Selectionnes(ref dtS, ref ListJoin, ref SQLHeader, "societe_groupe");
 
             if (_dt_Champs.FieldChecked("crmd_etab_assujettitva"))
             {

@@ -35,6 +35,22 @@ namespace ReflexClient.DataLayer
             this.oAG_UpdateData.BuildWriteCommands();
         }
 
+        private void InitializeSelectData()
+        {
+            this.oAG_SelectData = this._oDataObjectProvider.NewFillAdapter();
+            this.oAG_SelectData.AddTableMappings("opport_prod");
+            this.oAG_SelectData.SelectText = "SELECT id_opport_prod, id_opport, id_product, commentaire, ordre FROM opport_prod WHERE id_opport = @id_opport ORDER BY ordre";
+            this.oAG_SelectData.AddSelectParameter("@id_opport", "id_opport", eDataType.Decimal, false);
+        }
+
+        private void InitializeWriteCommand()
+        {
+            this.oCM_Write = this._oDataObjectProvider.NewDataCommand();
+            this.oCM_Write.CommandText = "UPDATE opport_prod SET ordre = @ordre WHERE id_opport_prod = @id_opport_prod";
+            this.oCM_Write.AddParameter("@id_opport_prod", "id_opport_prod", eDataType.Decimal, false);
+            this.oCM_Write.AddParameter("@ordre", "ordre", eDataType.Integer, false);
+        }
+
         public bool Fill_Detail_opport_prod(dsOpportProd0 ds, int p_id_opport_prod)
         {
             this.oAG_UpdateData.set_SelectParameters("@id_opport_prod", p_id_opport_prod);

@@ -16,7 +16,7 @@ namespace ReflexClient.DataLayer
       : base(p_Id_env, p_Base)
     {
       Init_Adapter_Profil();
-      mf();
+      Init_Adapter_Profil_Champ();
       Init_Adapter_Profil_Regis();
     }
 
@@ -30,6 +30,20 @@ namespace ReflexClient.DataLayer
       _oSQLAdapter_Profil.AddWriteParameter(dataTable.actifColumn, false);
       _oSQLAdapter_Profil.AddWhereParameter(dataTable.id_profilColumn, false);
       _oSQLAdapter_Profil.BuildWriteCommands();
+    }
+
+    private void Init_Adapter_Profil_Champ()
+    {
+      dsProfil1.crmp_profil_champDataTable dataTable = new dsProfil1.crmp_profil_champDataTable();
+      _oSQLAdapter_Profil_Champ = _oDataObjectProvider.NewDataAdapter();
+      _oSQLAdapter_Profil_Champ.AddTableMappings(dataTable.TableName);
+      _oSQLAdapter_Profil_Champ.AddInsertParameter(dataTable.id_profil_champColumn, false);
+      _oSQLAdapter_Profil_Champ.AddWriteParameter(dataTable.id_profilColumn, false);
+      _oSQLAdapter_Profil_Champ.AddWriteParameter(dataTable.id_tableColumn, false);
+      _oSQLAdapter_Profil_Champ.AddWriteParameter(dataTable.num_champColumn, false);
+      _oSQLAdapter_Profil_Champ.AddWriteParameter(dataTable.habilitationColumn, false);
+      _oSQLAdapter_Profil_Champ.AddWhereParameter(dataTable.id_profil_champColumn, false);
+      _oSQLAdapter_Profil_Champ.BuildWriteCommands();
     }
 
     private void Init_Adapter_Profil_Regis()

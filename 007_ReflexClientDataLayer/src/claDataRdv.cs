@@ -18,6 +18,7 @@ namespace ReflexClient.DataLayer
         CalreVo.Data.claDataAdapter _oSel;
         CalreVo.Data.claDataAdapter _oReq_SynchroContact;
         private string _strListeParam_Filtre_Liste_Email = "";
+        private int _nResult;
 
 
 
@@ -103,6 +104,20 @@ namespace ReflexClient.DataLayer
         /// <summary>
         /// dsAgendaEvt_Particip the data adapter for data writing instructions (insert, update, delete).
         /// </summary>
+        /// <summary>
+        /// Les rendez-vous d'une même réunion : le rendez-vous et ceux qui portent l'identifiant de l'organisateur
+        /// </summary>
+        private void Create_DataAdapters_For_SynchroContact()
+        {
+            dsRdv0.crmd_rdvDataTable tblReq = new dsRdv0.crmd_rdvDataTable();
+
+            _oReq_SynchroContact = _oDataObjectProvider.NewFillAdapter();
+            _oReq_SynchroContact.AddTableMappings(tblReq.TableName);
+            _oReq_SynchroContact.SelectText = "SELECT * FROM crmd_rdv WHERE id_rdv = @p0 OR agenda_uid_orga = @p1";
+            _oReq_SynchroContact.AddSelectParameter("p0", "id_rdv", eDataType.Integer, false);
+            _oReq_SynchroContact.AddSelectParameter("p1", "agenda_uid_orga", eDataType.String, false);
+        }
+
         private void Create_DataAdapters_For_Particip()
         {
             dsRdv0.crmd_rdv_participDataTable tblReq = new dsRdv0.crmd_rdv_participDataTable();

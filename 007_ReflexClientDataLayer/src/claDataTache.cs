@@ -8,6 +8,17 @@ using CalreVo.Data;
 
 namespace ReflexClient.DataLayer
 {
+    /// <summary>
+    /// Colonnes de la tâche nommées dans les requêtes
+    /// </summary>
+    public enum eTache
+    {
+        id_tache,
+        sujet,
+        start_date,
+        nbr_ressource
+    }
+
     public partial class claDataTache : claDataEntity
     {
         #region dm variables
@@ -21,6 +32,29 @@ namespace ReflexClient.DataLayer
         public claDataTache (byte p_Id_env, claUserInfo p_UserInfo, claDataBaseReflex p_Base): base(p_Id_env, p_UserInfo,p_Base, eSchemaTable.crmd_tache)
         {
             Init();
+        }
+
+        private void Init()
+        {
+            var t_Tache = new dsTache0.crmd_tacheDataTable();
+
+            _oDataAdapter = _oDataObjectProvider.NewDataAdapter();
+            _oDataAdapter.AddTableMappings(t_Tache.TableName);
+            _oDataAdapter.SelectText = "SELECT * FROM crmd_tache WHERE id_tache = @id_tache";
+            _oDataAdapter.AddSelectParameter("@id_tache", "id_tache", eDataType.Integer, false);
+            foreach (DataColumn colonne in t_Tache.Columns)
+            {
+                if (colonne == t_Tache.id_tacheColumn)
+                {
+                    _oDataAdapter.AddInsertParameter(colonne, false);
+                    _oDataAdapter.AddWhereParameter(colonne, false);
+                }
+                else
+                {
+                    _oDataAdapter.AddWriteParameter(colonne, false);
+                }
+            }
+            _oDataAdapter.BuildWriteCommands();
         }
 
         #endregion
@@ -80,7 +114,8 @@ namespace ReflexClient.DataLayer
         public bool Fill_Detail_Tache(dsTache0 ds, int p_id_tache)
         {
             f_Raz_Result();
-            if (_oDataAdapter.Fill(ds, ((int)eTache.id_tache).ToString(), p_id_tache) == false)
+            _oDataAdapter.set_SelectParameters("@id_tache", p_id_tache);
+            if (_oDataAdapter.Fill(ds) == false)
             {
                 f_Catch_Error(_oDataAdapter.ErrorMsg, _oDataAdapter.SelectText, MethodBase.GetCurrentMethod().Name, p_id_tache.ToString());
                 return false;

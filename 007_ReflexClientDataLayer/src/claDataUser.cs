@@ -113,6 +113,29 @@ namespace ReflexClient.DataLayer
 
             #endregion _da_crmp_groupe_user_det
         }
+
+        /// <summary>
+        /// Initialise le DataAdapter du détail d'un utilisateur (table crmp_user)
+        /// </summary>
+        private void f_da_User_Init()
+        {
+            _daUser = _oDataObjectProvider.NewDataAdapter();
+            _daUser.AddTableMappings("crmp_user");
+            _daUser.SelectText = "SELECT * FROM crmp_user WHERE id_user = @" + c.ng("", 61775);
+            _daUser.AddSelectParameter(c.ng("", 61775), "id_user", eDataType.Smallint, false);
+
+            _daUser.AddInsertParameter("id_user", eDataType.Smallint, false);
+            _daUser.AddInsertParameter("id_env", eDataType.Tinyint, false);
+            foreach (string colonne in new[] { "login", "nom", "prenom", "email", "telephone", "password", "roles", "roles_confidentiel", "roles_cube" })
+                _daUser.AddWriteParameter(colonne, eDataType.String, false);
+            foreach (string colonne in new[] { "id_commercial", "id_profil", "id_rest_etablis", "id_rest_societe" })
+                _daUser.AddWriteParameter(colonne, eDataType.Integer, false);
+            _daUser.AddWriteParameter("actif", eDataType.Boolean, false);
+            _daUser.AddWriteParameter("date_maj_password", eDataType.Date, false);
+            _daUser.AddWriteParameter("date_modif", eDataType.Date, false);
+            _daUser.AddWhereParameter("id_user", eDataType.Smallint, false);
+            _daUser.BuildWriteCommands();
+        }
         #endregion Méthodes privées Fill Update
         #region Methodes Publiques : Public Functions
 

@@ -46,6 +46,7 @@ namespace ReflexClient.DataLayer
 
             f_Init_Adapter_Xmldoc();
             f_Init_Adapter_Serial_Data();
+            f_Init_Adapter_Xmldoc_Part();
             f_Init_Adapter_Niveau_Part();
         }
         private void f_Init_Adapter_Xmldoc()
@@ -114,6 +115,30 @@ namespace ReflexClient.DataLayer
 
             m_oAdapterXmldocPart.AddWhereParameter(ocrmd_xmldoc_partDataTable.id_xmldoc_partColumn, false);
             m_oAdapterXmldocPart.BuildWriteCommands();
+        }
+
+        /// <summary>
+        /// Parts (partages) d'un document : lues par document, avec leur niveau de partage
+        /// </summary>
+        private void f_Init_Adapter_Niveau_Part()
+        {
+            dsXmldoc0.crmd_xmldoc_partDataTable ocrmd_xmldoc_partDataTable = new dsXmldoc0.crmd_xmldoc_partDataTable();
+
+            m_oAdapterNiveauPart = _oDataObjectProvider.NewDataAdapter();
+            m_oAdapterNiveauPart.AddTableMappings(ocrmd_xmldoc_partDataTable.TableName);
+            m_oAdapterNiveauPart.SelectText = "SELECT * FROM crmd_xmldoc_part WHERE (id_xmldoc = @nid_xmldoc)";
+            m_oAdapterNiveauPart.AddSelectParameter("@nid_xmldoc", "id_xmldoc", eDataType.Integer, false);
+
+            m_oAdapterNiveauPart.AddInsertParameter(ocrmd_xmldoc_partDataTable.id_xmldoc_partColumn, false);
+            m_oAdapterNiveauPart.AddInsertParameter(ocrmd_xmldoc_partDataTable.id_xmldocColumn, false);
+            m_oAdapterNiveauPart.AddInsertParameter(ocrmd_xmldoc_partDataTable.id_tableColumn, false);
+            m_oAdapterNiveauPart.AddInsertParameter(ocrmd_xmldoc_partDataTable.id_enregColumn, false);
+            m_oAdapterNiveauPart.AddInsertParameter(ocrmd_xmldoc_partDataTable.id_envColumn, false);
+            m_oAdapterNiveauPart.AddWriteParameter(ocrmd_xmldoc_partDataTable.annuleColumn, false);
+            m_oAdapterNiveauPart.AddWriteParameter(ocrmd_xmldoc_partDataTable.niveau_partColumn, false);
+
+            m_oAdapterNiveauPart.AddWhereParameter(ocrmd_xmldoc_partDataTable.id_xmldoc_partColumn, false);
+            m_oAdapterNiveauPart.BuildWriteCommands();
         }
 
         private void f_Init_Adapter_Serial_Data()
@@ -218,7 +243,7 @@ namespace ReflexClient.DataLayer
 
         public void Update_Date_Visibilite_Liste_Xmldoc(dsListeDoc ds)
         {
-            DataRow[] dtDocRows = ds.dtDoc.Select("date_visibilite=" + SqlTools.PrepareDateTime(Constantes.ctDATE_MIN));
+            DataRow[] dtDocRows = ds.dtDoc.Select("date_visibilite='" + SqlTools.PrepareDateTime(Constantes.ctDATE_MIN) + "'");
 
             ReflexClient.Common.dsListeDoc.dtDocRow oRow;
             claDataCommand oCommand = null;
