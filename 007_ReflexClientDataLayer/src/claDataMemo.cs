@@ -53,6 +53,14 @@ namespace ReflexClient.DataLayer
         }
         #endregion
 
+        private void f_Build_Delete_Adapter()
+        {
+            _daDelete = _oDataObjectProvider.NewDataAdapter();
+            _daDelete.AddTableMappings("crmd_memo");
+            _daDelete.DeleteText = "DELETE FROM crmd_memo WHERE id_memo = @id_memo";
+            _daDelete.AddDeleteParameter("@id_memo", "id_memo", eDataType.Integer, false);
+        }
+
         #region Propriétés
         public string ListeParam_SQL_Colonne_Mes_Societes
         {
@@ -245,7 +253,7 @@ namespace ReflexClient.DataLayer
 
                 if (!odc.ExecuteScalar())
                 {
-                    Clipboard.SetDataObject(_LastRequest, true);
+                    System.Windows.Forms.Clipboard.SetDataObject(_LastRequest, true);
                     f_Throw_Error(odc.ErrorMsg, odc.CommandText, "", "");
                 }
                 _Result_Count = (int)odc.Result;
@@ -263,7 +271,7 @@ namespace ReflexClient.DataLayer
 
             if (!oDA.Fill(ds))
             {
-                Clipboard.SetDataObject(_LastRequest, true);
+                System.Windows.Forms.Clipboard.SetDataObject(_LastRequest, true);
                 base.f_Throw_Error(oDA.ErrorMsg, oDA.SelectText, "mine_param_list", "");
             }
         }
