@@ -3,10 +3,8 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
 using System.Data;
-using ReflexClient.AdminUI;
 using ReflexClient.AppLayer;
 using ReflexClient.Common;
-using ReflexClient.UI;
 using Asy = CalreVo.Kernel.Asylum;
 using SqlTools = CalreVo.Kernel.SqlTools;
 
@@ -110,7 +108,7 @@ namespace ReflexClient.Fenetres
         public void Charger()
         {
             this.vm.Charger_vue();
-            Maj_Affichage();
+            Construire_texte_description();
             _Grid.ItemsSource = this.vm.dv_Liste;
             Grille_Filtrer_Liste();
         }
