@@ -135,7 +135,7 @@ Partial Public Class claAppSynchroAgenda
         Return r
     End Function
 #Region "Evénement"
-    Private Function Evt_SansImportSansExport(ByVal x As Int16, ByVal reflexEvt As claEvt) As Boolean
+    Private Function Evt_SansImportSansExport(ByVal x As Int16, ByVal reflexEvt As CalendarEvent) As Boolean
         Dim xxx() As dsAgendaEvt2.dtEvenementRow
         Dim i As Integer
         Dim evt As dsAgendaEvt2.dtEvenementRow

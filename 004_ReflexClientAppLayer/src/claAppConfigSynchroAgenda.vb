@@ -1,4 +1,5 @@
 Imports ReflexClient.DataLayer
+Imports CalreVo.Sync
 
 Public Class claAppConfigSynchroAgenda
 
@@ -228,7 +229,7 @@ Public Class claAppConfigSynchroAgenda
 
 		If Boolean.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 57510), t.bdy("", 62424)), Me.est_Principal) = False Then Me.est_Principal = False
            'Lecture du type d'évènement, valeur par défaut si la valeur lue n'est pas un eTypeEvt
-           If System.Enum.TryParse(Of eTypeEvt)(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 59314), t.bdy("", 62144)), Me.TypeEvt) = False Then Me.TypeEvt = eTypeEvt.Reunion
+           If System.Enum.TryParse(Of eTypeEvt)(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 59314), t.bdy("", 62144)), Me.TypeEvt) = False Then Me.TypeEvt = eTypeEvt.Rdv
            If Boolean.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 58817), t.bdy("", 63462)), Me.Synchroniser_Rdv_Rec) = False Then Me.Synchroniser_Rdv_Rec = False
            If Short.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 59331), t.bdy("", 61062)), Me.Nb_Jours_Passe) = False Then Me.Nb_Jours_Passe = 0
            If Short.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 59115), t.bdy("", 61062)), Me.Nb_Jours_Futur) = False Then Me.Nb_Jours_Futur = 0

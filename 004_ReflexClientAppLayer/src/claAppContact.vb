@@ -415,6 +415,18 @@ Partial Public Class claAppContact
     ''' Retourne le nombre total de résultats de requetes lancées par Fill_Liste_Parametrable_XX
     ''' </summary>
     ''' <returns>Le nombre total de résultats</returns>
+    Public Sub Fill_Liste(ByVal ds_Liste As DataSet, ByVal dt_Champs As dsListeConfig.dtListeChampDataTable, ByVal p_Demande_Requete As eDemandeRequeteSQL) Implements IAppListeParam.Fill_Liste
+
+        Setup_ListeParam(dt_Champs)
+
+        _oDataContact.Fill_Liste_Parametrable_Contacts(ds_Liste, p_Demande_Requete)
+
+        If p_Demande_Requete <> eDemandeRequeteSQL.Normal Then Exit Sub
+
+        f_Ajouter_colonne_icone_ligne(ds_Liste)
+
+    End Sub
+
     Public Function Get_RowCount(ByVal dt_Champs As dsListeConfig.dtListeChampDataTable) As Integer Implements IAppListeParam.Get_RowCount
         Setup_ListeParam(dt_Champs)
         _oDataContact.Fill_Liste_Parametrable_Contacts(Nothing, eDemandeRequeteSQL.RowCount)

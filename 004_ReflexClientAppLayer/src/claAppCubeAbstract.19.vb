@@ -8,8 +8,6 @@ Imports ReflexClient.DataLayer
 
 Partial Public MustInherit Class claAppCubeAbstract
     Inherits claAppRoot
-    Protected _oDataCube As claDataCube
-    Protected _oDataExtractor As claDataCubeExtractor
 
     Public Function Debug_SQL_Test_Variables() As String
         Dim sRet = ""

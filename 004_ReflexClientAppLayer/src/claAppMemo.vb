@@ -440,6 +440,18 @@ Partial Public Class claAppMemo
         Return bOk
 
     End Function
+    Public Sub Fill_Liste(ByVal ds_Liste As DataSet, ByVal dt_Champs As dsListeConfig.dtListeChampDataTable, ByVal p_Demande_Requete As eDemandeRequeteSQL) Implements IAppListeParam.Fill_Liste
+
+        f_Preparer_Filtres_Liste(dt_Champs)
+
+        _Data.Fill_Liste_Parametrable_Notes(ds_Liste, p_Demande_Requete)
+
+        If p_Demande_Requete <> eDemandeRequeteSQL.Normal Then Exit Sub
+
+        f_Ajouter_colonne_icone_ligne(ds_Liste)
+
+    End Sub
+
     Public Function Get_RowCount(dt_Champs As dsListeConfig.dtListeChampDataTable) As Integer _
            Implements IAppListeParam.Get_RowCount
 

@@ -1150,6 +1150,18 @@ Exit_Function:
 
     End Sub
 
+    Public Sub Fill_Liste(ByVal ds_Liste As DataSet, ByVal dt_Champs As dsListeConfig.dtListeChampDataTable, ByVal p_Demande_Requete As eDemandeRequeteSQL) Implements IAppListeParam.Fill_Liste
+
+        f_Init_Parametres_Liste(dt_Champs)
+
+        fo_DataAccess_Rdv.Fill_Liste_Parametrable_Rdv(ds_Liste, p_Demande_Requete)
+
+        If p_Demande_Requete <> eDemandeRequeteSQL.Normal Then Exit Sub
+
+        f_Ajouter_colonne_icone_ligne(ds_Liste)
+
+    End Sub
+
     Public Function Get_RowCount(dt_Champs As dsListeConfig.dtListeChampDataTable) As Integer Implements IAppListeParam.Get_RowCount
 
         f_Init_Parametres_Liste(dt_Champs)

@@ -23,7 +23,7 @@ Partial Public Class claAppSynchroAgenda
     Dim detailLog As String = ""
 
     'DetailLog est passé par référence et contient les messages à ajouter au cas par cas par SourceSyncAgenda
-    Dim _evt = New CalreVo.Sync.claEvt()
+    Dim _evt = New CalreVo.Sync.CalendarEvent()
 
     If Not _evt.Initialiser(x.agenda_uid, x.titre, Nothing, x.date_debut, x.date_fin, x.lieu, x.journee_entiere, GetTexteRecurrence(x.id_table, x.occurrence),
                             True, detailLog, Nothing, Nothing, Nothing, False) _
@@ -46,7 +46,7 @@ Partial Public Class claAppSynchroAgenda
 
   Private Function _ModifierEvenementDansOutlook(
                                                   x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow,
-                                                  _evt As claEvt,
+                                                  _evt As CalendarEvent,
                                                   Optional detailLog As String = ""
                                                 ) As Boolean
 
@@ -85,7 +85,7 @@ Partial Public Class claAppSynchroAgenda
 
   End Function
 
-  Private Function NettoyerTitreEvt(x As CalreVo.Sync.claEvt) As String
+  Private Function NettoyerTitreEvt(x As CalreVo.Sync.CalendarEvent) As String
 
     If String.IsNullOrEmpty(x.Titre) Then
 
@@ -102,7 +102,7 @@ Partial Public Class claAppSynchroAgenda
 
   End Function
 
-  Private Function NettoyerLieuEvt(x As CalreVo.Sync.claEvt) As String
+  Private Function NettoyerLieuEvt(x As CalreVo.Sync.CalendarEvent) As String
 
     If x.Lieu Is Nothing Then Return ""
 
@@ -112,7 +112,7 @@ Partial Public Class claAppSynchroAgenda
 
   End Function
 
-  Private Function NettoyerDescriptionEvt(x As CalreVo.Sync.claEvt) As String
+  Private Function NettoyerDescriptionEvt(x As CalreVo.Sync.CalendarEvent) As String
 
     If x.Description Is Nothing Then Return ""
 
@@ -120,7 +120,7 @@ Partial Public Class claAppSynchroAgenda
 
   End Function
 
-  Private Function ModifierTitreEvt(x As CalreVo.Sync.claEvt, titre As String) As Boolean
+  Private Function ModifierTitreEvt(x As CalreVo.Sync.CalendarEvent, titre As String) As Boolean
 
     Try
       If Not _sourceSyncAgenda.ModifierTitreEvt(x.ICalUid, x.DateDebUtc, titre, False) Then
@@ -194,7 +194,7 @@ Partial Public Class claAppSynchroAgenda
 
   End Function
 
-  Private Function ModifierLieuEvt(x As CalreVo.Sync.claEvt, lieu As String) As Boolean
+  Private Function ModifierLieuEvt(x As CalreVo.Sync.CalendarEvent, lieu As String) As Boolean
 
     Try
       If Not _sourceSyncAgenda.ModifierLieuEvt(x.ICalUid, x.DateDebUtc, lieu, False) Then

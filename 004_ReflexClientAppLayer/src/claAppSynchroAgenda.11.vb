@@ -33,7 +33,7 @@ Partial Public Class claAppSynchroAgenda
     Return True
   End Function
 
-  Private Function _ModifierTypeEvt(evtsrc As claEvt, typeevtdest As eTypeEvt) As Boolean
+  Private Function _ModifierTypeEvt(evtsrc As CalendarEvent, typeevtdest As eTypeEvt) As Boolean
     Try
       If Not _sourceAgenda.ModifierTypeEvt(evtsrc.ICalUid, evtsrc.DateDebUtc, typeevtdest) Then
         _journal.AjouterInfo("Attention : ModifierTypeEvt : " & _

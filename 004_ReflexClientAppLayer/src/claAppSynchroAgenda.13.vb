@@ -16,7 +16,7 @@ Partial Public Class claAppSynchroAgenda
     Private lEvtSup As List(Of String)
     Private dicMess As Dictionary(Of eSchemaTable, claMessengerSelection)
 
-    Private Sub CreationRdvTranche(ByVal x As claEvt, ByVal Origine As eOrigineCreationEvt, ByVal idtypeRdv As Integer, ByVal invitation As Boolean, ByVal EmailInvitation As String, ByVal user As dsPersonne.dtPersonneRow, ByVal rep As eReponseRdv)
+    Private Sub CreationRdvTranche(ByVal x As CalendarEvent, ByVal Origine As eOrigineCreationEvt, ByVal idtypeRdv As Integer, ByVal invitation As Boolean, ByVal EmailInvitation As String, ByVal user As dsPersonne.dtPersonneRow, ByVal rep As eReponseRdv)
         Dim ds As New dsRdv0
         Dim NbCarAvant As Integer
         Dim NbCarMax As Integer
@@ -148,7 +148,7 @@ Partial Public Class claAppSynchroAgenda
         Return True
     End Function
 
-    Private Sub CreationTache(ByVal x As claEvt, ByVal Origine As eOrigineCreationEvt, ByVal LibTypeTache As Integer)
+    Private Sub CreationTache(ByVal x As CalendarEvent, ByVal Origine As eOrigineCreationEvt, ByVal LibTypeTache As Integer)
         Dim ds As New dsTache0
         Dim Titre As String
         Dim NbCarAvant As Integer

@@ -17,7 +17,7 @@ Partial Public Class claAppSynchroAgenda
     'Gestion du journal
     '==================================================================================
 
-    Private Sub Creer_Abs_De_Evt(x As claEvt, ByVal as_origine As eOrigineCreationEvt, ByVal id_motif_abs As Integer)
+    Private Sub Creer_Abs_De_Evt(x As CalendarEvent, ByVal as_origine As eOrigineCreationEvt, ByVal id_motif_abs As Integer)
 
         Dim ds_cree As New Common.dsAbsence0
 

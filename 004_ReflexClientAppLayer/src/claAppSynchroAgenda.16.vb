@@ -137,7 +137,7 @@ Partial Public Class claAppSynchroAgenda
     End Function
 
 
-    Private Function ObjetEtatennuiAffichageCourt(ByVal x As CalreVo.Sync.claEvt) As String
+    Private Function ObjetEtatennuiAffichageCourt(ByVal x As CalreVo.Sync.CalendarEvent) As String
 
         Dim sTypeEnreg As String = ""
 
@@ -194,7 +194,7 @@ Partial Public Class claAppSynchroAgenda
     End Function
 
 
-    Private Sub MAJIdEnregSurEvt(ByVal x As dsAgendaEvt2.dtEvenementRow, ByVal evt As CalreVo.Sync.claEvt)
+    Private Sub MAJIdEnregSurEvt(ByVal x As dsAgendaEvt2.dtEvenementRow, ByVal evt As CalreVo.Sync.CalendarEvent)
 
         x.agenda_uid = evt.ICalUid
 

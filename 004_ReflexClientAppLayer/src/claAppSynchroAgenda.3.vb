@@ -29,7 +29,7 @@ Partial Public Class claAppSynchroAgenda
     ''' <summary>
     ''' Liste d'événements issus du client de calendrier
     ''' </summary>
-    Private _oLstEvtsClient As List(Of claEvt)
+    Private _oLstEvtsClient As List(Of CalendarEvent)
 
     ''' <summary>
     ''' Liste d'Uid de courriel CRM à annuler
@@ -128,7 +128,7 @@ Partial Public Class claAppSynchroAgenda
 
         _oJournal.AjouterInfo("CRM : Vérification des événements supprimés, modifiés en récurrence et courriels à annuler ou à traiter")
 
-        For Each oEvt As claEvt In _oLstEvtsClient
+        For Each oEvt As CalendarEvent In _oLstEvtsClient
 
             If oEvt.EvtEstAnnule Then Continue For
             If _oLstQuestionsMailCRMAAnnuler.Contains(oEvt.ICalUid) = True Then Continue For
@@ -155,7 +155,7 @@ Partial Public Class claAppSynchroAgenda
     ''' <param name="drEvenement">Événement de l'agenda Réflexion</param>
     ''' <remarks>
     ''' </remarks>
-    Private Sub _DoMAJEvtSynchro(oEvt1 As claEvt, drEvenement As dsAgendaEvt2.dtEvenementRow)
+    Private Sub _DoMAJEvtSynchro(oEvt1 As CalendarEvent, drEvenement As dsAgendaEvt2.dtEvenementRow)
 
         Dim oPart As claParticipant = Nothing
 
@@ -184,7 +184,7 @@ Partial Public Class claAppSynchroAgenda
     ''' <param name="oEvt1">Nouvel événement à synchroniser</param>
     ''' <remarks>
     ''' </remarks>
-    Private Sub _SynchroniserNouvelEvt(oEvt1 As claEvt)
+    Private Sub _SynchroniserNouvelEvt(oEvt1 As CalendarEvent)
 
         Dim bDelRefIndex As Boolean = False
         Dim dr As dsAgendaEvt2.dtEvtSynchroniseRow = _drEventIndex(oEvt1.ICalUid)

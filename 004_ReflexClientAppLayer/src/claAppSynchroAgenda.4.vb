@@ -8,7 +8,7 @@ Partial Public Class claAppSynchroAgenda
 
     Private _AppConfigSynchroAgenda As claAppConfigSynchroAgenda
 
-    Private _CubeEvtODM As List(Of claEvt)
+    Private _CubeEvtODM As List(Of CalendarEvent)
 
     Private _GroupObligatoireOK As List(Of String)
     Private _IdGroupes As List(Of String)
@@ -24,7 +24,7 @@ Partial Public Class claAppSynchroAgenda
     Private Sub Synchroniser()
 
         Dim drGrp As dsPersonne.dtPersonneRow
-        Dim evt As claEvt
+        Dim evt As CalendarEvent
         Dim strTitreGrp As String = ""
 
         _Journal.AjouterInfo(String.Format(Dico_Chaines.Chaine(61923), _LibellePersonneLocale))
@@ -193,7 +193,7 @@ SuivRDV:
 
     Private Function RechercherEvtCalendrier(x As dsAgendaEvt2.dtEvenementRow, strLibelle As String, ByRef bTrouve As Boolean) As Boolean
 
-        Dim evtCal As claEvt = Nothing
+        Dim evtCal As CalendarEvent = Nothing
         Dim strUidOrga As String
 
         bTrouve = False

@@ -59,7 +59,7 @@ Partial Public Class claAppSynchroAgenda
         Dim result = False
         ' Le voit-on dans l'agenda ?
 
-        Dim evt As claEvt = rechercheEvtDansADM(x)
+        Dim evt As CalendarEvent = rechercheEvtDansADM(x)
 
         Select Case evt Is Nothing
             Case True  ' Non trouvé
@@ -89,7 +89,7 @@ Partial Public Class claAppSynchroAgenda
         Return result
     End Function
 
-    Private Function UpdaterEvenement(x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow, evt As claEvt) As Boolean
+    Private Function UpdaterEvenement(x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow, evt As CalendarEvent) As Boolean
 
         Select Case datesPrisesDansADM(x)
             Case True
@@ -155,7 +155,7 @@ Partial Public Class claAppSynchroAgenda
     Private Function modifierTache(x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow) As Boolean
         Dim trouve As Boolean = False
         Dim ancienUidOrga As String = Nothing
-        Dim evt As claEvt = rechercheEvtDansADM(x)
+        Dim evt As CalendarEvent = rechercheEvtDansADM(x)
 
         Select Case evt Is Nothing
             Case True
@@ -247,7 +247,7 @@ Partial Public Class claAppSynchroAgenda
         Return trouve
     End Function
 
-    Private Function UpdaterEvenementInvitation(x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow, evt As claEvt) As Boolean
+    Private Function UpdaterEvenementInvitation(x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow, evt As CalendarEvent) As Boolean
 
         If Not datesEvtIdentiquesADM(x, evt) Then
             x.date_debut = evt.DateDebUtc

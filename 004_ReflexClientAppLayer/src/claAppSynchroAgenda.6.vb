@@ -12,7 +12,7 @@ Partial Public Class claAppSynchroAgenda
 
     Private Function appliquer(x As dsAgendaEvt2.dtEvenementRow) As Boolean
         Dim statut = CType(x.statut, eStatutTache)
-        Dim evt As claEvt = amh(x)
+        Dim evt As CalendarEvent = amh(x)
         If evt Is Nothing Then
             If statut <> eStatutTache.chOK Then
                 aod(x, eStatutTache.chOK)
@@ -35,7 +35,7 @@ Partial Public Class claAppSynchroAgenda
         Return appliquerModifs(x, evt)
     End Function
 
-    Private Function appliquerModifs(x As dsAgendaEvt2.dtEvenementRow, e As claEvt) As Boolean
+    Private Function appliquerModifs(x As dsAgendaEvt2.dtEvenementRow, e As CalendarEvent) As Boolean
         If alw(x) Then
             If Not alx(x, e) Then
                 x.date_debut = e.DateDebUtc
@@ -60,7 +60,7 @@ Partial Public Class claAppSynchroAgenda
     End Function
 
     Private Function appliquerTitre(x As dsAgendaEvt2.dtEvenementRow, titre As String) As Boolean
-        Dim evt As claEvt = amh(x)
+        Dim evt As CalendarEvent = amh(x)
         If evt Is Nothing Then
             If x.date_fin <= DateTime.UtcNow.Date Then
                 aok(x, True)
@@ -76,7 +76,7 @@ Partial Public Class claAppSynchroAgenda
         Return appliquerModifsTitre(x, titre, evt)
     End Function
 
-    Private Function appliquerModifsTitre(x As dsAgendaEvt2.dtEvenementRow, titre As String, e As claEvt) As Boolean
+    Private Function appliquerModifsTitre(x As dsAgendaEvt2.dtEvenementRow, titre As String, e As CalendarEvent) As Boolean
         If alw(x) Then
             If Not alx(x, e) Then
                 x.date_debut = e.DateDebUtc
@@ -94,7 +94,7 @@ Partial Public Class claAppSynchroAgenda
     End Function
 
     Private Function appliquerCreation(x As dsAgendaEvt2.dtEvenementRow) As Boolean
-        Dim evt As claEvt = amh(x)
+        Dim evt As CalendarEvent = amh(x)
         If evt Is Nothing Then
             If x.id_user_creation <> _Id_user Then
                 If Not alw(x) Then
@@ -119,7 +119,7 @@ Partial Public Class claAppSynchroAgenda
         Return appliquerModifsCreation(x, evt)
     End Function
 
-    Private Function appliquerModifsCreation(x As dsAgendaEvt2.dtEvenementRow, e As claEvt) As Boolean
+    Private Function appliquerModifsCreation(x As dsAgendaEvt2.dtEvenementRow, e As CalendarEvent) As Boolean
         If alw(x) Then
             If Not alx(x, e) Then
                 akc.AjouterInfo(Global.t.bdy("", 60547) & aoo(x) & String.Format(Global.t.bdy("", 61415), aka))

@@ -11,7 +11,7 @@ Partial Public Class claAppSynchroAgenda
 	Private jnl As claJournal
 
 #Region "Private"
-	Private Function ComparerTitre(ByVal x As dtEvenementRow, ByVal evt As claEvt) As Boolean
+	Private Function ComparerTitre(ByVal x As dtEvenementRow, ByVal evt As CalendarEvent) As Boolean
 
 		Dim sujetOutlook As String
 		Dim typeTable As eSchemaTable = CType(x.id_table, eSchemaTable)
@@ -63,7 +63,7 @@ Partial Public Class claAppSynchroAgenda
 
 	End Function
 
-	Private Function ComparerLieu(ByVal x As dtEvenementRow, ByVal evt As claEvt) As Boolean
+	Private Function ComparerLieu(ByVal x As dtEvenementRow, ByVal evt As CalendarEvent) As Boolean
 
 		Dim lieuOutlook As String
 
@@ -90,7 +90,7 @@ Partial Public Class claAppSynchroAgenda
 
 	End Function
 
-	Private Function ComparerDescription(ByVal x As dtEvenementRow, ByVal evt As claEvt) As Boolean
+	Private Function ComparerDescription(ByVal x As dtEvenementRow, ByVal evt As CalendarEvent) As Boolean
 
 		Dim typeTable As eSchemaTable = CType(x.id_table, eSchemaTable)
 
@@ -128,7 +128,7 @@ Partial Public Class claAppSynchroAgenda
 #End Region
 
 #Region ""
-	Private Function ComparerPlageRdv(ByVal x As dtEvenementRow, ByVal evt As claEvt) As Boolean
+	Private Function ComparerPlageRdv(ByVal x As dtEvenementRow, ByVal evt As CalendarEvent) As Boolean
 
 		Dim meme As Boolean
 
@@ -174,7 +174,7 @@ Partial Public Class claAppSynchroAgenda
 
 	End Sub
 
-	Private Function ComparerTypePartic(ByVal x As dtEvenementRow, ByVal evt As claEvt) As Boolean
+	Private Function ComparerTypePartic(ByVal x As dtEvenementRow, ByVal evt As CalendarEvent) As Boolean
 
 		Dim participsLaisLocalAnveau As New List(Of String)
 		Dim part As dtEvenement_participRow

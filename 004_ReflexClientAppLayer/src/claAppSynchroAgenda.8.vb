@@ -18,7 +18,7 @@ Partial Public Class claAppSynchroAgenda
 
     Private oclaAppRdv As claAppRdv
 
-    Private oLst_Evt_source As List(Of claEvt)
+    Private oLst_Evt_source As List(Of CalendarEvent)
 
     Private dic_Lier_Entite As Dictionary(Of eSchemaTable, claMessengerSelection)
 
@@ -38,7 +38,7 @@ Partial Public Class claAppSynchroAgenda
 
 #Region "Private Methods"
 
-    Private Function Creation_crmd_rdv(xdrEvt As dtEvenementRow, pEvtSource1 As claEvt) As Boolean
+    Private Function Creation_crmd_rdv(xdrEvt As dtEvenementRow, pEvtSource1 As CalendarEvent) As Boolean
 
         If pEvtSource1.ListeParticipant.Count = 0 Then
             Return True
@@ -114,7 +114,7 @@ Partial Public Class claAppSynchroAgenda
 
     End Function
 
-    Private Function Syncronisation_Evenement_par_categorie(pEvtSource1 As claEvt) As Boolean
+    Private Function Syncronisation_Evenement_par_categorie(pEvtSource1 As CalendarEvent) As Boolean
 
         Dim OK As Boolean
 
@@ -161,7 +161,7 @@ Partial Public Class claAppSynchroAgenda
 
     End Function
 
-    Private Function Synchronisation_Participant(pEvttSource1 As claEvt, pMotifSynchro As eTypeEvt, lstparticipantEx As List(Of Tuple(Of Int32, String, Byte))) As Integer
+    Private Function Synchronisation_Participant(pEvttSource1 As CalendarEvent, pMotifSynchro As eTypeEvt, lstparticipantEx As List(Of Tuple(Of Int32, String, Byte))) As Integer
 
         Dim Retour As Integer
 
@@ -308,9 +308,9 @@ Partial Public Class claAppSynchroAgenda
 
     End Function
 
-    Private Function Rechercher_Evt_Source(xdrEvt As dtEvenementRow) As claEvt
+    Private Function Rechercher_Evt_Source(xdrEvt As dtEvenementRow) As CalendarEvent
 
-        Dim oEvtSource As claEvt = oLst_Evt_source.Find(Function(evt) evt.agenda_uid = xdrEvt.agenda_uid)
+        Dim oEvtSource As CalendarEvent = oLst_Evt_source.Find(Function(evt) evt.agenda_uid = xdrEvt.agenda_uid)
 
         If oEvtSource Is Nothing Then
 

@@ -10,8 +10,8 @@ Partial Public Class claAppSynchroAgenda
 #Region "Declaration des variables"
 
     Private _oAgenda As CalreVo.Sync.ISourceSyncAgenda
-    Private _lstEvtPurge As List(Of CalreVo.Sync.claEvt)
-    Private _lstEvtMAJ As List(Of CalreVo.Sync.claEvt)
+    Private _lstEvtPurge As List(Of CalreVo.Sync.CalendarEvent)
+    Private _lstEvtMAJ As List(Of CalreVo.Sync.CalendarEvent)
     Private _strEvtETL As String
 #End Region
 
@@ -22,11 +22,11 @@ Partial Public Class claAppSynchroAgenda
     ''' <summary>
     ''' Récupération d'un événement Reflex dans la liste des événements purgés par Outlook
     ''' </summary>
-    Private Function ReccupererEvtPurge(ByVal x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow) As CalreVo.Sync.claEvt
+    Private Function ReccupererEvtPurge(ByVal x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow) As CalreVo.Sync.CalendarEvent
 
-        Dim giObjet As CalreVo.Sync.claEvt
+        Dim giObjet As CalreVo.Sync.CalendarEvent
 
-        giObjet = _lstEvtPurge.Find(Function(oObjet As CalreVo.Sync.claEvt) oObjet.UID_Gestionnaire.ToUpper = x.agenda_uid_orga.ToUpper)
+        giObjet = _lstEvtPurge.Find(Function(oObjet As CalreVo.Sync.CalendarEvent) oObjet.UID_Gestionnaire.ToUpper = x.agenda_uid_orga.ToUpper)
 
         If giObjet Is Nothing Then
             If _oBag.GlobalInfo.ModeTrace_Agenda Then
@@ -49,7 +49,7 @@ Partial Public Class claAppSynchroAgenda
     ''' <summary>
     ''' Récupération d'un participant dans la liste des participants de la réunion
     ''' </summary>
-    Private Function ReccupererParticipant(ByVal x As CalreVo.Sync.claEvt, ByVal strAdrMailParticipant As String) As CalreVo.Sync.claParticipant
+    Private Function ReccupererParticipant(ByVal x As CalreVo.Sync.CalendarEvent, ByVal strAdrMailParticipant As String) As CalreVo.Sync.claParticipant
 
         Dim giObjet As CalreVo.Sync.claParticipant
         giObjet = x.ListeParticipant.Find(Function(oObjet As CalreVo.Sync.claParticipant) oObjet.AdresseEmail.ToUpper = strAdrMailParticipant.ToUpper)
@@ -65,7 +65,7 @@ Partial Public Class claAppSynchroAgenda
     ''' <summary>
     ''' Récupération du périmètre correspondant au titre d'un événement
     ''' </summary>
-    Private Function ReccupererPerimetreEvt(ByVal x As CalreVo.Sync.claEvt, ByVal eTypeEvtSync As eTypeEvt, ByVal oListPerim As List(Of Tuple(Of Integer, String, Byte))) As Integer
+    Private Function ReccupererPerimetreEvt(ByVal x As CalreVo.Sync.CalendarEvent, ByVal eTypeEvtSync As eTypeEvt, ByVal oListPerim As List(Of Tuple(Of Integer, String, Byte))) As Integer
 
         Dim giIndex As Integer = -1
         Dim gbFlagPerimOK As Boolean
@@ -150,26 +150,26 @@ Partial Public Class claAppSynchroAgenda
     ''' <summary>
     ''' Récupération d'un événement Outlook
     ''' </summary>
-    Private Function ReccupererEvtAgenda(ByVal x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow, ByVal strAdrMailResponsable As String, ByRef oEvt As CalreVo.Sync.claEvt) As Boolean
+    Private Function ReccupererEvtAgenda(ByVal x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow, ByVal strAdrMailResponsable As String, ByRef oEvt As CalreVo.Sync.CalendarEvent) As Boolean
 
         Dim gbRet As Boolean = False
-        Dim grcListeEvts As List(Of CalreVo.Sync.claEvt)
+        Dim grcListeEvts As List(Of CalreVo.Sync.CalendarEvent)
 
         oEvt = Nothing
         strAdrMailResponsable = strAdrMailResponsable.ToLower
 
-        grcListeEvts = _lstEvtPurge.FindAll(Function(oObjet As CalreVo.Sync.claEvt) oObjet.DateDebut >= x.date_debut AndAlso oObjet.DateFin <= x.date_fin)
+        grcListeEvts = _lstEvtPurge.FindAll(Function(oObjet As CalreVo.Sync.CalendarEvent) oObjet.DateDebut >= x.date_debut AndAlso oObjet.DateFin <= x.date_fin)
 
         If grcListeEvts.Count > 0 Then
             gbRet = True
-            For Each goEvt As CalreVo.Sync.claEvt In grcListeEvts
+            For Each goEvt As CalreVo.Sync.CalendarEvent In grcListeEvts
                 If RecupererEvtReflexParICalUid(goEvt.ICalUid) Is Nothing Then
                     oEvt = goEvt
                     Exit For
                 End If
             Next
         Else
-            grcListeEvts = _lstEvtMAJ.FindAll(Function(oObjet As CalreVo.Sync.claEvt) oObjet.ICalUid = x.agenda_uid_orga)
+            grcListeEvts = _lstEvtMAJ.FindAll(Function(oObjet As CalreVo.Sync.CalendarEvent) oObjet.ICalUid = x.agenda_uid_orga)
             If grcListeEvts.Count > 0 Then gbRet = True
         End If
 
@@ -187,7 +187,7 @@ Partial Public Class claAppSynchroAgenda
     Private Function AjouterRdvOutlook(ByVal x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow, ByVal strAdrMailRespoDeRDV As String) As Boolean
 
         Dim gsMsgErr As String = ""
-        Dim goEvt As New CalreVo.Sync.claEvt
+        Dim goEvt As New CalreVo.Sync.CalendarEvent
         Dim giTypeEnvoi = eTypeEvt.STD
         If Not x.occurrence Then giTypeEnvoi = eTypeEvt.MASTER
 

@@ -25,8 +25,8 @@ Partial Public Class claAppSynchroAgenda
 
     Private m_dataAgenda As claDataAgenda
 
-    Private m_synchroEvtSourceList As List(Of CalreVo.Sync.claEvt)
-    Private m_synchroEvtDestList As List(Of CalreVo.Sync.claEvt)
+    Private m_synchroEvtSourceList As List(Of CalreVo.Sync.CalendarEvent)
+    Private m_synchroEvtDestList As List(Of CalreVo.Sync.CalendarEvent)
     Private m_listAllReflex As List(Of String)
     Private m_listAgendaToCreate As List(Of String)
 

@@ -15,12 +15,6 @@ Partial Public Class claAppSynchroCRM
 
 #End Region
 
-#Region "Properties"
-
-    Public ReadOnly Property Srv_Host As String
-
-#End Region
-
 #Region "Methodes"
 
 #Region "Public"

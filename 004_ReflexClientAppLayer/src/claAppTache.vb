@@ -745,6 +745,18 @@ Partial Public Class claAppTache
 
     End Sub
 
+    Public Sub Fill_Liste(ByVal ds_Liste As DataSet, ByVal dt_Champs As dsListeConfig.dtListeChampDataTable, ByVal p_Demande_Requete As eDemandeRequeteSQL) Implements IAppListeParam.Fill_Liste
+
+        Preparer_Champs_Liste(dt_Champs)
+
+        _dalTache.Fill_Liste_Parametrable_Taches(ds_Liste, p_Demande_Requete)
+
+        If p_Demande_Requete <> eDemandeRequeteSQL.Normal Then Exit Sub
+
+        f_Ajouter_colonne_icone_ligne(ds_Liste)
+
+    End Sub
+
     Public Function Get_RowCount(ByVal dt_Champs As dsListeConfig.dtListeChampDataTable) As Integer Implements IAppListeParam.Get_RowCount
 
         Preparer_Champs_Liste(dt_Champs)
