@@ -60,8 +60,8 @@ Partial Public Class frmCube
     End Property
 
 
-    Private _AxeCube_Col As iReflexAxis
-    Private _AxeCube_Row As iReflexAxis
+    Private _AxeCube_Col As CtlPanelAxeCube
+    Private _AxeCube_Row As CtlPanelAxeCube
 
     Public Property AxeCol() As CtlPanelAxeCube
         Get
@@ -123,7 +123,7 @@ Partial Public Class frmCube
     ''' Bound 9 gives ten formats, indexed 0 to 9.
     ''' </summary>
     Private _CubeFormat(9) As VSCubeFormat
-    Private WithEvents _oCube As cxVSTable
+    Private WithEvents _oCube As VSCube
 
 #End Region
 
