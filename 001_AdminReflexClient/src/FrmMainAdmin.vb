@@ -112,4 +112,128 @@ Partial Public Class frmMainAdmin
 
 #End Region
 
+#Region "Démarrage"
+
+    ''' <summary>
+    ''' The main window of the running program (claWin2Layer and claWin2Print use it).
+    ''' </summary>
+    Public Shared ReadOnly Property DefInstance() As frmMainAdmin
+        Get
+            Return s_DefInstance
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Created by the start once the licence is accepted, with the session bag it made.
+    ''' </summary>
+    Public Sub New(ByVal p_oBag As claBag)
+        InitializeComponent()
+        _oBag = p_oBag
+        s_DefInstance = Me
+    End Sub
+
+    ''' <summary>
+    ''' Shows this machine's SQL Server as client and server host, lists the licensed cubes on the
+    ''' server tab (item i stands for Liste_Cube_Licence(i)), then fills both lists of bases. With
+    ''' /basedemo on the command line, the demonstration base is built at once.
+    ''' </summary>
+    Private Sub frmMainAdmin_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        txt_CliHost.BoxText = My.Computer.Name & g_AppLayer.SQLServer_Instance
+        txt_Serveur_Host.BoxText = txt_CliHost.BoxText
+        For Each oTypeCube As eTypeCube In claAppCubeProvider.Liste_Cube_Licence
+            chklis_Serveur_Cubes.Items.Add("cube " & claAppCubeProvider.dt_CubeInfoLicence.FindByTypeCube(oTypeCube).NomCube, False)
+        Next
+        ActualiserListeBases(eConnexion.eAdministrateur)
+        _FormulaireCharge = True
+        If g_WinLayer.Argument_Creer_BaseDemo Then CreerDataBase_Demo()
+    End Sub
+
+    Private Sub SetWaitCursor()
+        Me.Cursor = Cursors.WaitCursor
+    End Sub
+
+    Private Sub SetDefaultCursor()
+        Me.Cursor = Cursors.Default
+    End Sub
+
+    ''' <summary>
+    ''' Reloads both lists of bases, then selects the base just created in the list that holds it,
+    ''' which shows its panel and its next step; a list without it shows no base. The lists are read
+    ''' the same way whatever connection the caller worked with.
+    ''' </summary>
+    Private Sub ActualiserListeBases(ByVal p_Connexion As eConnexion)
+        f_Remplir_Listes_Bases()
+        If lst_BasesLocales.Items.Contains(_BaseJustCreated) Then lst_BasesLocales.SelectedItem = _BaseJustCreated Else AfficherInfoBase()
+        If lst_Serveur_BasesLocales.Items.Contains(_BaseJustCreated) Then lst_Serveur_BasesLocales.SelectedItem = _BaseJustCreated Else AfficherInfoBase_Serveur()
+    End Sub
+
+    ''' <summary>
+    ''' Reloads both lists and selects the new client base without showing it: the declaration
+    ''' that follows shows it.
+    ''' </summary>
+    Private Sub ActualiserListeBases_Demo(ByVal p_NomBase As String)
+        f_Remplir_Listes_Bases()
+        _ChargementListeEnCours = True
+        lst_BasesLocales.SelectedItem = p_NomBase
+        _ChargementListeEnCours = False
+    End Sub
+
+    ''' <summary>
+    ''' The client and server bases of this machine's SQL Server, read through the administrator
+    ''' connection on master. Ends the list loading (_ChargementListeEnCours) that a deletion starts.
+    ''' </summary>
+    Private Sub f_Remplir_Listes_Bases()
+        _ChargementListeEnCours = True
+        lst_BasesLocales.Items.Clear()
+        lst_Serveur_BasesLocales.Items.Clear()
+        If g_AppLayer.Connexion_Admin_User_ReflexClient("master") AndAlso g_AppLayer.Fill_Liste_SQLServer_Bases() Then
+            lst_BasesLocales.Items.AddRange(g_AppLayer.ListeBasesClient.ToArray())
+            lst_Serveur_BasesLocales.Items.AddRange(g_AppLayer.ListeBasesServeur.ToArray())
+        Else
+            MsgBox(g_Local.GetText(IdRes, "_#0036", "La mise à jour de la liste des bases a échouée.") & " : " & vbCrLf & g_AppLayer.ErrorMsg, MsgBoxStyle.Exclamation, "ReflexClient-Administration")
+        End If
+        _ChargementListeEnCours = False
+    End Sub
+
+    ''' <summary>
+    ''' The cubes of the selected client base, as its server declares them: display only.
+    ''' </summary>
+    Private Sub Cubes_Charger_Checklist_Client()
+        chklis_Client_Cubes.Items.Clear()
+        chklis_Client_Cubes.Sorted = False
+        For Each oTypeCube As eTypeCube In g_AppLayer.Liste_Cube_Serveur
+            chklis_Client_Cubes.Items.Add("cube " & claAppCubeProvider.dt_CubeInfoLicence.FindByTypeCube(oTypeCube).NomCube, True)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Starts the client program, installed beside this one, on the base the demonstration made
+    ''' its last base.
+    ''' </summary>
+    Private Sub Formulaire_Lancer_ReflexClient()
+        Try
+            Process.Start(IO.Path.Combine(Application.StartupPath, "ReflexClient.exe"))
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "ReflexClient-Administration")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Progress of the client base's loading; only automatic mode opens a progress window.
+    ''' </summary>
+    Private Sub RafraichirFenetreSynchro()
+        If _frmSynchro Is Nothing OrElse _frmSynchro.IsDisposed Then Exit Sub
+        _frmSynchro.ModifieEtatProgression2(CShort(_AppSynchro.PourcentageProgression), _AppSynchro.EtatProgression)
+    End Sub
+
+    Private Sub f_Rafraichir_Fenetre_Progression_AppLayer()
+        _frmSynchro.ModifieEtatProgression2(CShort(g_AppLayer.PourcentageProgression), g_AppLayer.EtatProgression)
+    End Sub
+
+    Private Sub f_Rafraichir_Fenetre_Progression_AppCube()
+        _frmSynchro.ModifieEtatProgression2(CShort(_App_Cube.PourcentageProgression), _App_Cube.EtatProgression)
+    End Sub
+
+#End Region
+
 End Class

@@ -26,6 +26,13 @@ Public Class claWin2Layer
 		End Set
 	End Property
 
+	''' <summary>
+	''' Reports through OnApplicationError every unhandled exception of the windows.
+	''' </summary>
+	Public Sub New()
+		AddHandler Application.ThreadException, AddressOf OnApplicationError
+	End Sub
+
 	Private Sub Evt_Arret_Application()
 
 		'Termine le programme

@@ -437,7 +437,7 @@ Partial Public Class frmMainAdmin
     Private Function CreerDataBase_Client(ByVal p_ModeExecution As _eModeExecution) As Boolean
 
         ' Création de la base
-        If p_ModeExecution = _eModeExecution.Manuelle Then
+        If p_ModeExecution = _eModeExecution.Manuel Then
             If MsgBox(g_Local.GetText(IdRes, "_#0095", "Voulez-vous vraiment créer une nouvelle base locale ?"), MsgBoxStyle.YesNo, "ReflexClient-Administration") <> MsgBoxResult.Yes Then
                 Exit Function
             End If
@@ -454,7 +454,7 @@ Partial Public Class frmMainAdmin
             Return False
         End If
 
-        If p_ModeExecution = _eModeExecution.Manuelle Then
+        If p_ModeExecution = _eModeExecution.Manuel Then
             SetDefaultCursor()
             MsgBox(g_Local.GetText(IdRes, "_#0097", "La création de la base %1 a été réalisée avec succès.", g_AppLayer.Nom_BaseCree), MsgBoxStyle.Information, "ReflexClient-Administration")
             SetWaitCursor()
@@ -483,7 +483,7 @@ Partial Public Class frmMainAdmin
         ' Sauvegarde des informations sur la création de la base cliente : home client et date création
         g_AppLayer.Sauvegarder_Infos_CreationBase()
 
-        If p_ModeExecution = _eModeExecution.Manuelle Then
+        If p_ModeExecution = _eModeExecution.Manuel Then
             ActualiserListeBases(eConnexion.eAdministrateur)
             SetDefaultCursor()
             Application.DoEvents()
@@ -595,7 +595,7 @@ Partial Public Class frmMainAdmin
             Return False
         End If
 
-        If p_ModeExecution = _eModeExecution.Manuelle Then SetWaitCursor()
+        If p_ModeExecution = _eModeExecution.Manuel Then SetWaitCursor()
 
         ' The host, base, owner and description entered here are saved before the server
         ' declaration starts. They therefore stay stored even if a later step fails.
@@ -645,7 +645,7 @@ Partial Public Class frmMainAdmin
             Return False
         End If
 
-        If p_ModeExecution = _eModeExecution.Manuelle Then
+        If p_ModeExecution = _eModeExecution.Manuel Then
             ' The super-user password is asked only in manual mode. Automatic declaration skips
             ' it.
             If Not SaisiePassword_SuperUser(eConnexion.eNone, Nothing, _AppSynchro) Then
