@@ -423,7 +423,7 @@ Partial Class frmAdminClient
         'txt_InfoSize
         '
         Me.txt_InfoSize.Autoscaling = True
-        Me.txt_InfoSize.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal2Unsigned
+        Me.txt_InfoSize.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal
         Me.txt_InfoSize.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoSize.DecimalDigits = 3
         Me.txt_InfoSize.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -434,7 +434,7 @@ Partial Class frmAdminClient
         Me.txt_InfoSize.ReadOnly = True
         Me.txt_InfoSize.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_InfoSize.ThousandsVisible = True
-        Me.txt_InfoSize.ZeroValue = CalreVo.Controls.eTextBoxZero.ShowValue
+        Me.txt_InfoSize.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'lbl_Fichiers
         '
@@ -445,7 +445,7 @@ Partial Class frmAdminClient
         '
         resources.ApplyResources(Me.VsLine5, "VsLine5")
         Me.VsLine5.Name = "VsLine5"
-        Me.VsLine5.Style = CalreVo.Controls.VSLine.VSLine_STYLE.eLine_CUSTOM
+        Me.VsLine5.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine5.TabStop = False
         '
         'VsLine6
@@ -453,14 +453,14 @@ Partial Class frmAdminClient
         resources.ApplyResources(Me.VsLine6, "VsLine6")
         Me.VsLine6.Name = "VsLine6"
         Me.VsLine6.Orientation = System.Windows.Forms.Orientation.Vertical
-        Me.VsLine6.Style = CalreVo.Controls.VSLine.VSLine_STYLE.eLine_CUSTOM
+        Me.VsLine6.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine6.TabStop = False
         '
         'VsLine2
         '
         resources.ApplyResources(Me.VsLine2, "VsLine2")
         Me.VsLine2.Name = "VsLine2"
-        Me.VsLine2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.eLine_CUSTOM
+        Me.VsLine2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine2.TabStop = False
         '
         'VsLine4
@@ -468,20 +468,20 @@ Partial Class frmAdminClient
         resources.ApplyResources(Me.VsLine4, "VsLine4")
         Me.VsLine4.Name = "VsLine4"
         Me.VsLine4.Orientation = System.Windows.Forms.Orientation.Vertical
-        Me.VsLine4.Style = CalreVo.Controls.VSLine.VSLine_STYLE.eLine_CUSTOM
+        Me.VsLine4.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine4.TabStop = False
         '
         'VsLine1
         '
         resources.ApplyResources(Me.VsLine1, "VsLine1")
         Me.VsLine1.Name = "VsLine1"
-        Me.VsLine1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.eLine_CUSTOM
+        Me.VsLine1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine1.TabStop = False
         '
         'txt_InfoUnused
         '
         Me.txt_InfoUnused.Autoscaling = True
-        Me.txt_InfoUnused.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal2Unsigned
+        Me.txt_InfoUnused.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal
         Me.txt_InfoUnused.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoUnused.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_InfoUnused, "txt_InfoUnused")
@@ -495,7 +495,7 @@ Partial Class frmAdminClient
         'txt_InfoUnallocated
         '
         Me.txt_InfoUnallocated.Autoscaling = True
-        Me.txt_InfoUnallocated.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal2Unsigned
+        Me.txt_InfoUnallocated.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal
         Me.txt_InfoUnallocated.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoUnallocated.DecimalDigits = 3
         Me.txt_InfoUnallocated.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -510,7 +510,7 @@ Partial Class frmAdminClient
         'txt_InfoSize_Index
         '
         Me.txt_InfoSize_Index.Autoscaling = True
-        Me.txt_InfoSize_Index.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal2Unsigned
+        Me.txt_InfoSize_Index.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal
         Me.txt_InfoSize_Index.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoSize_Index.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_InfoSize_Index, "txt_InfoSize_Index")
@@ -520,12 +520,12 @@ Partial Class frmAdminClient
         Me.txt_InfoSize_Index.ReadOnly = True
         Me.txt_InfoSize_Index.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_InfoSize_Index.ThousandsVisible = True
-        Me.txt_InfoSize_Index.ZeroValue = CalreVo.Controls.eTextBoxZero.ShowValue
+        Me.txt_InfoSize_Index.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_InfoSize_Data
         '
         Me.txt_InfoSize_Data.Autoscaling = True
-        Me.txt_InfoSize_Data.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal2Unsigned
+        Me.txt_InfoSize_Data.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal
         Me.txt_InfoSize_Data.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoSize_Data.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_InfoSize_Data, "txt_InfoSize_Data")
@@ -535,12 +535,12 @@ Partial Class frmAdminClient
         Me.txt_InfoSize_Data.ReadOnly = True
         Me.txt_InfoSize_Data.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_InfoSize_Data.ThousandsVisible = True
-        Me.txt_InfoSize_Data.ZeroValue = CalreVo.Controls.eTextBoxZero.ShowValue
+        Me.txt_InfoSize_Data.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_InfoReserved
         '
         Me.txt_InfoReserved.Autoscaling = True
-        Me.txt_InfoReserved.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal2Unsigned
+        Me.txt_InfoReserved.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal
         Me.txt_InfoReserved.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoReserved.BoxText = "0"
         Me.txt_InfoReserved.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -551,12 +551,12 @@ Partial Class frmAdminClient
         Me.txt_InfoReserved.ReadOnly = True
         Me.txt_InfoReserved.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_InfoReserved.ThousandsVisible = True
-        Me.txt_InfoReserved.ZeroValue = CalreVo.Controls.eTextBoxZero.ShowValue
+        Me.txt_InfoReserved.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_InfoFileData
         '
         Me.txt_InfoFileData.Autoscaling = True
-        Me.txt_InfoFileData.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal2Unsigned
+        Me.txt_InfoFileData.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal
         Me.txt_InfoFileData.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoFileData.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_InfoFileData, "txt_InfoFileData")
@@ -570,7 +570,7 @@ Partial Class frmAdminClient
         'txt_InfoFileLog
         '
         Me.txt_InfoFileLog.Autoscaling = True
-        Me.txt_InfoFileLog.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal2Unsigned
+        Me.txt_InfoFileLog.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal
         Me.txt_InfoFileLog.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoFileLog.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_InfoFileLog, "txt_InfoFileLog")
@@ -586,7 +586,7 @@ Partial Class frmAdminClient
         resources.ApplyResources(Me.VsLine3, "VsLine3")
         Me.VsLine3.Name = "VsLine3"
         Me.VsLine3.Orientation = System.Windows.Forms.Orientation.Vertical
-        Me.VsLine3.Style = CalreVo.Controls.VSLine.VSLine_STYLE.eLine_CUSTOM
+        Me.VsLine3.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine3.TabStop = False
         '
         'ong_Tables
@@ -733,7 +733,7 @@ Partial Class frmAdminClient
         'txt_FiltreModifCleTable
         '
         Me.txt_FiltreModifCleTable.Autoscaling = True
-        Me.txt_FiltreModifCleTable.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal2Unsigned
+        Me.txt_FiltreModifCleTable.BoxDataType = CalreVo.Controls.eTextBoxDataType.Decimal
         Me.txt_FiltreModifCleTable.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_FiltreModifCleTable.BoxWidth = 50
         Me.txt_FiltreModifCleTable.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))

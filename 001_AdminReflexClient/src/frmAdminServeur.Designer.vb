@@ -583,7 +583,7 @@ Partial Class frmAdminServeur
         'txt_pref_HttpTimeOut
         '
         Me.txt_pref_HttpTimeOut.Autoscaling = True
-        Me.txt_pref_HttpTimeOut.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_pref_HttpTimeOut.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_pref_HttpTimeOut.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_pref_HttpTimeOut.BoxWidth = 50
         Me.txt_pref_HttpTimeOut.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -612,7 +612,7 @@ Partial Class frmAdminServeur
         'txt_SmtpPort
         '
         Me.txt_SmtpPort.Autoscaling = True
-        Me.txt_SmtpPort.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_SmtpPort.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_SmtpPort.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_SmtpPort.BoxWidth = 50
         Me.txt_SmtpPort.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -629,7 +629,7 @@ Partial Class frmAdminServeur
         'txt_NbJours_Password
         '
         Me.txt_NbJours_Password.Autoscaling = True
-        Me.txt_NbJours_Password.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_NbJours_Password.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_NbJours_Password.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_NbJours_Password.BoxText = "0"
         Me.txt_NbJours_Password.BoxWidth = 54
@@ -638,7 +638,7 @@ Partial Class frmAdminServeur
         Me.txt_NbJours_Password.MaxValue = 365
         Me.txt_NbJours_Password.Name = "txt_NbJours_Password"
         Me.txt_NbJours_Password.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.txt_NbJours_Password.ZeroValue = CalreVo.Controls.eTextBoxZero.blank_if_null
+        Me.txt_NbJours_Password.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYesHide
         '
         'VsLine_Pref5
         '
@@ -988,7 +988,7 @@ Partial Class frmAdminServeur
         'txt_InfoSize
         '
         Me.txt_InfoSize.Autoscaling = True
-        Me.txt_InfoSize.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_InfoSize.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_InfoSize.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoSize.DecimalDigits = 3
         Me.txt_InfoSize.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -998,7 +998,7 @@ Partial Class frmAdminServeur
         Me.txt_InfoSize.ReadOnly = True
         Me.txt_InfoSize.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_InfoSize.ThousandsVisible = True
-        Me.txt_InfoSize.ZeroValue = CalreVo.Controls.eTextBoxZero.zero_if_null
+        Me.txt_InfoSize.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'lbl_Fichiers
         '
@@ -1009,7 +1009,7 @@ Partial Class frmAdminServeur
         '
         resources.ApplyResources(Me.VsLine5, "VsLine5")
         Me.VsLine5.Name = "VsLine5"
-        Me.VsLine5.Style = CalreVo.Controls.VSLine.VSLine_STYLE.SIMPLE
+        Me.VsLine5.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine5.TabStop = False
         '
         'VsLine6
@@ -1017,14 +1017,14 @@ Partial Class frmAdminServeur
         resources.ApplyResources(Me.VsLine6, "VsLine6")
         Me.VsLine6.Name = "VsLine6"
         Me.VsLine6.Orientation = System.Windows.Forms.Orientation.Vertical
-        Me.VsLine6.Style = CalreVo.Controls.VSLine.VSLine_STYLE.SIMPLE
+        Me.VsLine6.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine6.TabStop = False
         '
         'VsLine2
         '
         resources.ApplyResources(Me.VsLine2, "VsLine2")
         Me.VsLine2.Name = "VsLine2"
-        Me.VsLine2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.SIMPLE
+        Me.VsLine2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine2.TabStop = False
         '
         'VsLine4
@@ -1032,20 +1032,20 @@ Partial Class frmAdminServeur
         resources.ApplyResources(Me.VsLine4, "VsLine4")
         Me.VsLine4.Name = "VsLine4"
         Me.VsLine4.Orientation = System.Windows.Forms.Orientation.Vertical
-        Me.VsLine4.Style = CalreVo.Controls.VSLine.VSLine_STYLE.SIMPLE
+        Me.VsLine4.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine4.TabStop = False
         '
         'VsLine1
         '
         resources.ApplyResources(Me.VsLine1, "VsLine1")
         Me.VsLine1.Name = "VsLine1"
-        Me.VsLine1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.SIMPLE
+        Me.VsLine1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine1.TabStop = False
         '
         'txt_InfoUnused
         '
         Me.txt_InfoUnused.Autoscaling = True
-        Me.txt_InfoUnused.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_InfoUnused.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_InfoUnused.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoUnused.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_InfoUnused, "txt_InfoUnused")
@@ -1058,7 +1058,7 @@ Partial Class frmAdminServeur
         'txt_InfoUnallocated
         '
         Me.txt_InfoUnallocated.Autoscaling = True
-        Me.txt_InfoUnallocated.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_InfoUnallocated.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_InfoUnallocated.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoUnallocated.DecimalDigits = 3
         Me.txt_InfoUnallocated.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -1072,7 +1072,7 @@ Partial Class frmAdminServeur
         'txt_InfoSize_Index
         '
         Me.txt_InfoSize_Index.Autoscaling = True
-        Me.txt_InfoSize_Index.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_InfoSize_Index.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_InfoSize_Index.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoSize_Index.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_InfoSize_Index, "txt_InfoSize_Index")
@@ -1081,12 +1081,12 @@ Partial Class frmAdminServeur
         Me.txt_InfoSize_Index.ReadOnly = True
         Me.txt_InfoSize_Index.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_InfoSize_Index.ThousandsVisible = True
-        Me.txt_InfoSize_Index.ZeroValue = CalreVo.Controls.eTextBoxZero.zero_if_null
+        Me.txt_InfoSize_Index.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_InfoSize_Data
         '
         Me.txt_InfoSize_Data.Autoscaling = True
-        Me.txt_InfoSize_Data.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_InfoSize_Data.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_InfoSize_Data.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoSize_Data.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_InfoSize_Data, "txt_InfoSize_Data")
@@ -1095,12 +1095,12 @@ Partial Class frmAdminServeur
         Me.txt_InfoSize_Data.ReadOnly = True
         Me.txt_InfoSize_Data.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_InfoSize_Data.ThousandsVisible = True
-        Me.txt_InfoSize_Data.ZeroValue = CalreVo.Controls.eTextBoxZero.zero_if_null
+        Me.txt_InfoSize_Data.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_InfoReserved
         '
         Me.txt_InfoReserved.Autoscaling = True
-        Me.txt_InfoReserved.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_InfoReserved.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_InfoReserved.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoReserved.BoxText = "0"
         Me.txt_InfoReserved.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -1110,12 +1110,12 @@ Partial Class frmAdminServeur
         Me.txt_InfoReserved.ReadOnly = True
         Me.txt_InfoReserved.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_InfoReserved.ThousandsVisible = True
-        Me.txt_InfoReserved.ZeroValue = CalreVo.Controls.eTextBoxZero.zero_if_null
+        Me.txt_InfoReserved.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_InfoFileData
         '
         Me.txt_InfoFileData.Autoscaling = True
-        Me.txt_InfoFileData.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_InfoFileData.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_InfoFileData.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoFileData.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_InfoFileData, "txt_InfoFileData")
@@ -1128,7 +1128,7 @@ Partial Class frmAdminServeur
         'txt_InfoFileLog
         '
         Me.txt_InfoFileLog.Autoscaling = True
-        Me.txt_InfoFileLog.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_InfoFileLog.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_InfoFileLog.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_InfoFileLog.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_InfoFileLog, "txt_InfoFileLog")
@@ -1143,7 +1143,7 @@ Partial Class frmAdminServeur
         resources.ApplyResources(Me.VsLine3, "VsLine3")
         Me.VsLine3.Name = "VsLine3"
         Me.VsLine3.Orientation = System.Windows.Forms.Orientation.Vertical
-        Me.VsLine3.Style = CalreVo.Controls.VSLine.VSLine_STYLE.SIMPLE
+        Me.VsLine3.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine3.TabStop = False
         '
         'ong_Tables
@@ -1346,7 +1346,7 @@ Partial Class frmAdminServeur
         'txt_FiltreSessionLimite
         '
         Me.txt_FiltreSessionLimite.Autoscaling = True
-        Me.txt_FiltreSessionLimite.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_FiltreSessionLimite.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_FiltreSessionLimite.BoxLeft = 0
         Me.txt_FiltreSessionLimite.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_FiltreSessionLimite.BoxWidth = 50
@@ -1393,7 +1393,7 @@ Partial Class frmAdminServeur
         'txt_FiltreSessionId
         '
         Me.txt_FiltreSessionId.Autoscaling = True
-        Me.txt_FiltreSessionId.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_FiltreSessionId.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_FiltreSessionId.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_FiltreSessionId.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_FiltreSessionId, "txt_FiltreSessionId")
@@ -1418,7 +1418,7 @@ Partial Class frmAdminServeur
         'txt_FiltreSessionBase
         '
         Me.txt_FiltreSessionBase.Autoscaling = True
-        Me.txt_FiltreSessionBase.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_FiltreSessionBase.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_FiltreSessionBase.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_FiltreSessionBase.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_FiltreSessionBase, "txt_FiltreSessionBase")
@@ -1499,7 +1499,7 @@ Partial Class frmAdminServeur
         'txt_FiltreModifHistoBase
         '
         Me.txt_FiltreModifHistoBase.Autoscaling = True
-        Me.txt_FiltreModifHistoBase.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_FiltreModifHistoBase.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_FiltreModifHistoBase.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_FiltreModifHistoBase.BoxText = "0"
         Me.txt_FiltreModifHistoBase.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -1513,7 +1513,7 @@ Partial Class frmAdminServeur
         'txt_FiltreModifHistoCleTable
         '
         Me.txt_FiltreModifHistoCleTable.Autoscaling = True
-        Me.txt_FiltreModifHistoCleTable.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_FiltreModifHistoCleTable.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_FiltreModifHistoCleTable.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_FiltreModifHistoCleTable.BoxText = "0"
         Me.txt_FiltreModifHistoCleTable.BoxWidth = 50
@@ -1528,7 +1528,7 @@ Partial Class frmAdminServeur
         'txt_FiltreModifHistoSession
         '
         Me.txt_FiltreModifHistoSession.Autoscaling = True
-        Me.txt_FiltreModifHistoSession.BoxDataType = CalreVo.Controls.eTextBoxDataType.numeric
+        Me.txt_FiltreModifHistoSession.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_FiltreModifHistoSession.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_FiltreModifHistoSession.BoxText = "0"
         Me.txt_FiltreModifHistoSession.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))

@@ -94,7 +94,7 @@ Partial Public Class frmDialogBaseERP
         Me.txt_Databasename.TabIndex = 1
         'txt_Id_session_sync
         Me.txt_Id_session_sync.Autoscaling = True
-        Me.txt_Id_session_sync.BoxDataType = CalreVo.Controls.eTextBoxDataType.vsInteger
+        Me.txt_Id_session_sync.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
         Me.txt_Id_session_sync.BoxWidth = 140
         Me.txt_Id_session_sync.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Id_session_sync.LabelText = "Id dernière session"
@@ -125,7 +125,7 @@ Partial Public Class frmDialogBaseERP
         Me.chk_Actif.Size = New System.Drawing.Size(200, 16)
         Me.chk_Actif.TabIndex = 4
         'dat_date_session_sync
-        Me.dat_date_session_sync.BoxDataType = CalreVo.Controls.eDateTimeBoxDataType.vsDateTime
+        Me.dat_date_session_sync.BoxDataType = CalreVo.Controls.eDateTimeBoxDataType.DateTime
         Me.dat_date_session_sync.BoxLeft = 160
         Me.dat_date_session_sync.BoxTime = New Date(CType(0, Long))
         Me.dat_date_session_sync.Controle_Reference = Nothing

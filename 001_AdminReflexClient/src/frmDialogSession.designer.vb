@@ -67,7 +67,7 @@ Partial Class frmDialogSession
 		'txt_Id_base
 		'
 		Me.txt_Id_base.Autoscaling = True
-		Me.txt_Id_base.BoxDataType = CalreVo.Controls.eTextBoxDataType.txt_Int
+		Me.txt_Id_base.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
 		Me.txt_Id_base.BoxWidth = 140
 		Me.txt_Id_base.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
 		Me.txt_Id_base.LabelText = "Id base"
@@ -105,7 +105,7 @@ Partial Class frmDialogSession
 		'
 		'dat_date_debut
 		'
-		Me.dat_date_debut.BoxDataType = CalreVo.Controls.eDateTimeBoxDataType.txt_DateTime
+		Me.dat_date_debut.BoxDataType = CalreVo.Controls.eDateTimeBoxDataType.DateTime
 		Me.dat_date_debut.BoxLeft = 155
 		Me.dat_date_debut.BoxTime = New Date(CType(0, Long))
 		Me.dat_date_debut.BoxWidth = 75
@@ -135,7 +135,7 @@ Partial Class frmDialogSession
 		'txt_nb_modifs_in
 		'
 		Me.txt_nb_modifs_in.Autoscaling = True
-		Me.txt_nb_modifs_in.BoxDataType = CalreVo.Controls.eTextBoxDataType.txt_Int
+		Me.txt_nb_modifs_in.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
 		Me.txt_nb_modifs_in.BoxLeft = 155
 		Me.txt_nb_modifs_in.BoxWidth = 140
 		Me.txt_nb_modifs_in.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -152,7 +152,7 @@ Partial Class frmDialogSession
 		'txt_nb_modifs_out
 		'
 		Me.txt_nb_modifs_out.Autoscaling = True
-		Me.txt_nb_modifs_out.BoxDataType = CalreVo.Controls.eTextBoxDataType.txt_Int
+		Me.txt_nb_modifs_out.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
 		Me.txt_nb_modifs_out.BoxLeft = 155
 		Me.txt_nb_modifs_out.BoxWidth = 140
 		Me.txt_nb_modifs_out.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -168,7 +168,7 @@ Partial Class frmDialogSession
 		'
 		'dat_date_fin
 		'
-		Me.dat_date_fin.BoxDataType = CalreVo.Controls.eDateTimeBoxDataType.txt_DateTime
+		Me.dat_date_fin.BoxDataType = CalreVo.Controls.eDateTimeBoxDataType.DateTime
 		Me.dat_date_fin.BoxLeft = 155
 		Me.dat_date_fin.BoxTime = New Date(CType(0, Long))
 		Me.dat_date_fin.BoxWidth = 75
@@ -185,7 +185,7 @@ Partial Class frmDialogSession
 		'txt_duree
 		'
 		Me.txt_duree.Autoscaling = True
-		Me.txt_duree.BoxDataType = CalreVo.Controls.eTextBoxDataType.txt_Int
+		Me.txt_duree.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
 		Me.txt_duree.BoxLeft = 155
 		Me.txt_duree.BoxWidth = 140
 		Me.txt_duree.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -198,12 +198,12 @@ Partial Class frmDialogSession
 		Me.txt_duree.Size = New System.Drawing.Size(296, 20)
 		Me.txt_duree.TabIndex = 1
 		Me.txt_duree.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-		Me.txt_duree.ZeroValue = CalreVo.Controls.eTextBoxZero.IsShown
+		Me.txt_duree.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
 		'
 		'txt_nb_erreurs
 		'
 		Me.txt_nb_erreurs.Autoscaling = True
-		Me.txt_nb_erreurs.BoxDataType = CalreVo.Controls.eTextBoxDataType.txt_Int
+		Me.txt_nb_erreurs.BoxDataType = CalreVo.Controls.eTextBoxDataType.Integer
 		Me.txt_nb_erreurs.BoxWidth = 140
 		Me.txt_nb_erreurs.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
 		Me.txt_nb_erreurs.LabelText = "Nombre d'erreurs"
@@ -214,7 +214,7 @@ Partial Class frmDialogSession
 		Me.txt_nb_erreurs.Size = New System.Drawing.Size(296, 20)
 		Me.txt_nb_erreurs.TabIndex = 1
 		Me.txt_nb_erreurs.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-		Me.txt_nb_erreurs.ZeroValue = CalreVo.Controls.eTextBoxZero.IsShown
+		Me.txt_nb_erreurs.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
 		'
 		'txt_message_erreur
 		'
