@@ -85,8 +85,8 @@ Partial Public Class frmPickerSauvegarde
 
     Private Sub gri_Liste_LeftClick(ByVal sender As Object, ByVal e As CalreVo.Controls.VSCellPositionEventArgs) Handles gri_Liste.LeftClick
         ' The tooltip shows the full text of the clicked cell; DBNull cells are skipped.
-        If IsDBNull(gri_Liste(e.Row, e.Column)) = False Then
-            _ToolTip.SetToolTip(gri_Liste, gri_Liste(e.Row, e.Column))
+        If IsDBNull(gri_Liste.Item(e.Row, e.Column)) = False Then
+            _ToolTip.SetToolTip(gri_Liste, gri_Liste.Item(e.Row, e.Column))
         End If
     End Sub
 
