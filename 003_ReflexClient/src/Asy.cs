@@ -4,5 +4,18 @@ namespace ReflexClient
     {
         // ReSharper disable once UnusedMember.Global
         public static int IdRes { get; }
+
+        // Text keys of the synchronisation messages (MainViewModel.5): GetText shows the text given
+        // beside the key while the resource has none.
+        public const string XML_SU = "XML_SU";
+        public const string XML_UoY = "XML_UoY";
+        public const string XML_PoFIU = "XML_PoFIU";
+        public const string XML_doooRIU = "XML_doooRIU";
+        public const string XML_IUoYo = "XML_IUoYo";
+        public const string XML_SYoYOk = "XML_SYoYOk";
+        public const string XML_SAoYOk = "XML_SAoYOk";
+        public const string XML_SAioAT = "XML_SAioAT";
+        public const string XML_SAoAScs = "XML_SAoAScs";
+        public const string XML_SAsStSCrAoAC = "XML_SAsStSCrAoAC";
     }
 }

@@ -74,9 +74,11 @@ namespace ReflexClient
       claGlobalInfo.Version_Produit = string.Format("Reflex Cloud {0}.{1}{2} V{3}", (object) version.Major, (object) version.Minor, (object) ReflexClient.Properties.Resources.e, (object) version.Build);
       this.bag.UserGlobalSettings.Load(this.bag.Local.Language);
       this.appLayer = new ClaAppLayer(this.bag);
+      this.Lire_Options(Environment.GetCommandLineArgs());
+      if (!this.Initialiser_CRM())
+        return false;
       this.rfxLN = new claRfxLN(this.bag, this.appLayer, this.winUser);
-      this.Lire_Options();
-      if (!this.rfxLN.Controler_Licence() || !this.Initialiser_CRM() || (!this.Controler_Consolidation() || !this.Poser_Lock()))
+      if (!this.rfxLN.Controler_Licence() || (!this.Controler_Consolidation() || !this.Poser_Lock()))
         return false;
       this.bag.AddTraceOut("Identification");
       return true;
@@ -200,11 +202,10 @@ namespace ReflexClient
       return false;
     }
 
-    private void Lire_Options()
+    private void Lire_Options(string[] commandLineArgs)
     {
       string login = "";
       this.bag.AddTraceIn("Initialisation des options");
-      string[] commandLineArgs = Environment.GetCommandLineArgs();
       ArrayList arrayList = new ArrayList();
       int index = 0;
       while (index < commandLineArgs.Length)
@@ -214,9 +215,9 @@ namespace ReflexClient
           this.tenant = "tenant" + lower.Substring(3);
         else if (lower.StartsWith("-l") && lower.Length > 3)
           login = lower.Substring(3);
-        else if (lower.StartsWith("-cltr") && lower.Length > 3)
+        else if (lower.StartsWith("-cltr") && lower.Length > 6)
         {
-          string str3 = lower.Substring(3);
+          string str3 = lower.Substring(6);
           if (str3.IndexOf(',') == -1)
           {
             arrayList.Add((object) str3);
@@ -241,22 +242,22 @@ namespace ReflexClient
           string str1 = (string) enumerator.Current;
           switch (str1)
           {
-            case "Appli0":
+            case "appli0":
               this.bag.Batch.Synchronisation_CRM = true;
               continue;
-            case "CubeC1":
+            case "cubec1":
               this.bag.Batch.Synchronisation_CRM = true;
               this.bag.Batch.Synchronisation_CRM_Level = (short) 0;
               continue;
-            case "CubeC2":
+            case "cubec2":
               this.bag.Batch.Synchronisation_CRM = true;
               this.bag.Batch.Synchronisation_CRM_Level = (short) 1;
               continue;
-            case "CubeC3":
+            case "cubec3":
               this.bag.Batch.Synchronisation_CRM = true;
               this.bag.Batch.Synchronisation_CRM_Level = (short) 2;
               continue;
-            case "CubeC4":
+            case "cubec4":
               this.bag.Batch.Synchronisation_CRM = true;
               this.bag.Batch.Synchronisation_CRM_ERP = true;
               continue;
@@ -314,7 +315,7 @@ namespace ReflexClient
     public void f_Purger_Dossier_Temp()
     {
       string path = string.Empty;
-      path = Path.GetTempPath() + RfxTools.FolderRoot;
+      path = Path.GetTempPath() + "ReflexClient";
       if (!Directory.Exists(path))
         return;
       string[] files = Directory.GetFiles(path, "*.*", SearchOption.AllDirectories);

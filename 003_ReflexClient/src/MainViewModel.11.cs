@@ -7,31 +7,6 @@ namespace ReflexClient
 {
   public partial class MainViewModel : ViewModelBase
   {
-        #region Traitement verrouillé
-
-        // Verrouille la saisie, contrôle les verrous CRM et Agenda puis lance le traitement en tâche de fond.
-        // En cas de verrou déjà posé, la saisie est déverrouillée et rien n'est lancé.
-        private async void Application_Lancer_Traitement()
-        {
-            if (!Application_Verrouiller_Saisie("", true)) return;
-
-            if (!Synchronisation_Controler_Verrou_CRM(false))
-            {
-                Application_Deverrouiller_Saisie();
-                return;
-            }
-
-            if (!Synchronisation_Controler_Verrou_Agenda(false))
-            {
-                Application_Deverrouiller_Saisie();
-                return;
-            }
-
-            await Task.Run(new Func<bool>(Traitement_Executer)).ContinueWith(new Action<Task<bool>>(Traitement_Terminer));
-        }
-
-        #endregion
-
         #region Fermeture de l'application
 
         // Ferme les fenêtres et l'onglet courant, mémorise l'apparence (thème et couleur d'accent)

@@ -45,11 +45,11 @@ namespace ReflexClient
             Model.Acces_Admin_Users = _oBag.UserInfo.Privilege.Get(ePrivilege.Admin_Users);
             Model.Acces_Admin_Profils = Model.Acces_Admin_Users;
             Model.Acces_Admin_Param = _oBag.UserInfo.Privilege.Get(ePrivilege.Admin_Parametres);
-            Model.Acces_Admin_Champs_param = Model.Acces_Admin_Param && rb.Option_CRM_Acceder_Admin_Uniquement;
+            Model.Acces_Admin_Champs_param = Model.Acces_Admin_Param && WinUser.Option_CRM_Acceder_Admin_Uniquement;
             if ((Model.Acces_Admin_Users || Model.Acces_Admin_Param)) Model.Acces_Admin = true;
 
             //Module Geoloc 
-            if (rb.Profil_Geolocalisation) _oBag.UserInfo.Privilege.Get(ePrivilege.Admin_Parametres);
+            if (WinUser.Profil_Geolocalisation) _oBag.UserInfo.Privilege.Get(ePrivilege.Admin_Parametres);
 
             Model.Lib_User = _oBag.UserInfo.Nom_Prenom;
             Model.Lib_Login = _oLocal.GetText(Asy.IdRes, "Mode admin de ", "Administration") + " : " + _oBag.UserInfo.Login;
@@ -72,7 +72,7 @@ namespace ReflexClient
             Model.Acces_Cubes = false;
             Model.Acces_Synchro_Cubes = false;
             if (_oBag.UserInfo.Id_User != 0)
-                if (rb.Liste_Cube_User.Count > 0)
+                if (WinUser.Liste_Cube_User.Count > 0)
                 {
                     Model.Acces_Cubes = true;
 
@@ -212,6 +212,13 @@ namespace ReflexClient
                 case ePage.Page_CRM_Opportunite_List:
                 case ePage.Page_CRM_Opportunite:
                 case ePage.Page_Adm_CRM_Champs_param:
+                case ePage.GROUPES:
+                case ePage.NOTES:
+                case ePage.AGENDA:
+                case ePage.RDV:
+                case ePage.TACHES:
+                case ePage.ABSENCES:
+                case ePage.ANNONCES:
                     _IsPageAutorisee = Model.Acces_CRM;
                     break;
 
@@ -228,13 +235,13 @@ namespace ReflexClient
                     break;
             }
 
-            if (_IsPageAutorisee && rs.ContainsKey(page))
+            if (_IsPageAutorisee && _pages.ContainsKey(page))
             {
-                CurrentPageViewModel = rs[page];
+                CurrentPageViewModel = _pages[page];
             }
             else
             {
-                CurrentPageViewModel = rs[rt];
+                CurrentPageViewModel = _pages[_pageCourante];
             }
         }
 
@@ -244,58 +251,6 @@ namespace ReflexClient
                 async () =>
                 await ExecuterSynchroForceeAsync());
 
-        }
-
-        //-----------------------------------------------------------------
-        private async void ExecuterSynchroForceeCRM()
-        {
-            if (_oBag.UserInfo.Id_Env != 1 && _oBaseCliente.Registry_Srv_Option_Consolidation == false) return;
-
-            CSServeur.eResultat rsVer = CSServeur.eResultat.ErrInit;
-            CSServeur.eResultat rs = CSServeur.eResultat.ErrInit;
-
-            Msg_Afficher_CommandeMessageBox = new Actions.ActionModel.CommandeMessageBoxInfo(
-                    _oLocal.GetText(Asy.IdRes, "Information", "Information", ""),
-                    _oLocal.GetText(Asy.IdRes, "Le serveur de synchronisation est arrêté, aucune nouvelle donnée CRM ne pourra être envoyée ou récupérée.", "The synchronization server has stopped, no new CRM data can be sent or recovered.", ""),
-                    "Synchronisation",
-                    Actions.ActionModel.eMessageBoxAvecIcone.OK);
-
-            //Ouverture du context
-            _oBag.OEFDat.OpenAccess();
-            
-            //-- Version serveur
-            rsVer = CSSyncData.Binary_And_Db_Version_Valid;
-            //-- Option Sync Avant Ouverture CRM
-            if (_oBaseCliente.Registry_Srv_Option_Sync_Force_Avant_Ouverture_CRM)
-            {
-                //-- Synchro CRM
-                rs = CSSyncData.Snd_Rcv_CRM(); 
-            }
-
-            _oBag.OEFDat.CloseAccess();
-            
-            //Message
-            if (_oBaseCliente.Registry_Srv_Option_Sync_Force_Avant_Ouverture_CRM)
-            {
-                if (rsVer != CSServeur.eResultat.OK)
-                {
-                    Msg_Version_CommandeMessageBox = new Actions.ActionModel.CommandeMessageBoxInfo(
-                        _oLocal.GetText(Asy.IdRes, "Information", "Information", ""),
-                        _oLocal.GetText(Asy.IdRes, "La base est en cours de mise à jour, aucune nouvelle donnée CRM ne pourra être envoyée ou récupérée.", "The database is being updated, no new CRM data can be sent or received.", ""),
-                        "Synchronisation",
-                        Actions.ActionModel.eMessageBoxAvecIcone.OK);
-                    return;
-                }
-                else if (rs == CSServeur.eResultat.ErrSocket)
-                {
-                    Msg_Version_CommandeMessageBox = new Actions.ActionModel.CommandeMessageBoxInfo(
-                        _oLocal.GetText(Asy.IdRes, "Information", "Information", ""),
-                        _oLocal.GetText(Asy.IdRes, "Serveur", "Serveur", "") + " " + _oBaseCliente.Registry_Srv_IP + " " + _oLocal.GetText(Asy.IdRes, "non joignable", "Serveur non joignable", "") + ".",
-                        "Synchronisation",
-                        Actions.ActionModel.eMessageBoxAvecIcone.OK);
-                    return;
-                }
-            }
         }
     }
 

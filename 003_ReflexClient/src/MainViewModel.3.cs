@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Threading.Tasks;
 using ReflexClient.Classes;
-using ReflexClient.UserControls;
 using System.Windows;
 using ReflexClient.ViewModels;
 using MahApps.Metro.IconPacks;
@@ -25,23 +24,7 @@ namespace ReflexClient
         }
         private void Executer_Synchronisation_CRM_Apres_Admin_Meta()
         {
-            an();
-        }
-
-        private async void Lancer_Refaire_Listing()
-        {
-            await System.Threading.Tasks.Task.Run(() =>
-            {
-                Refaire_Listing_Objets_Modifies();
-            });
-        }
-
-        private async void Refaire_Listing_Objets_Modifies()
-        {
-            await System.Threading.Tasks.Task.Run(() =>
-            {
-                _oBaseCliente.Refaire_Listing_Modified_Objects(claEnums.IN("", "HyGYJ2W58MhiFf.61bBRcCwjDO"));
-            });
+            OnSynchroCRM_Start(null);
         }
 
         public void Action_Deconnecter_User()
@@ -57,43 +40,43 @@ namespace ReflexClient
 
             bool x = false;
 
-            if (rp == false && Model.Synchronisation_Auto_CRM_Active == true)
+            if (_indicateur1 == false && Model.Synchronisation_Auto_CRM_Active == true)
             {
-                ri.Declenchement_CRM_Eclair = true;
+                _timer.Declenchement_CRM_Eclair = true;
                 x = true;
             }
 
-            if (rq == false && Model.Synchronisation_Auto_Agenda_Active == true || _oBaseCliente.Config_Synchro_Agenda.Est_Premiere == true)
+            if (_indicateur2 == false && Model.Synchronisation_Auto_Agenda_Active == true || _oBaseCliente.Config_Synchro_Agenda.Est_Premiere == true)
             {
-                ri.Declenchement_Agenda_Eclair = true;
+                _timer.Declenchement_Agenda_Eclair = true;
                 x = true;
             }
 
-            if (rr == false && Model.Synchronisation_Auto_Contact_Active == true || _oBaseCliente.Config_Synchro_Contacts.Est_Premiere == true)
+            if (_indicateur3 == false && Model.Synchronisation_Auto_Contact_Active == true || _oBaseCliente.Config_Synchro_Contacts.Est_Premiere == true)
             {
-                ri.Declenchement_Contact_Eclair = true;
+                _timer.Declenchement_Contact_Eclair = true;
                 x = true;
             }
 
-            ar(x);
+            _timer.Demarrer(x);
         }
         public void Action_Continuer_Timer()
         {
-            ar(false);
+            _timer.Demarrer(false);
         }
         public void Action_Arreter_Timer()
         {
-            @as();
+            _timer.Arreter();
         }
 
         private void Afficher_Apropos()
         {
 
-            var lo_LN = rh.LN;
+            var lo_LN = _session.LN;
 
             lo_LN.Afficher_Fenetre_Apropos(false);
 
-            if (rh.LN.Modifiee)
+            if (_session.LN.Modifiee)
             {
                 Application.Current.Shutdown();
             }
@@ -105,27 +88,27 @@ namespace ReflexClient
         public void frmProg_ModifierProgression1(int p_Pourcentage, string p_Etat)
         {
 
-            if (ru != null)
+            if (_progression != null)
             {
-                ru.ModifierProgression1((short)p_Pourcentage, p_Etat);
-                ru.BringToFront();
+                _progression.ModifierProgression1((short)p_Pourcentage, p_Etat);
+                _progression.BringToFront();
             }
 
         }
 
         public void frmProg_Fermer()
         {
-            if (ru != null)
+            if (_progression != null)
             {
-                ru.Close();
-                ru.Dispose();
+                _progression.Close();
+                _progression.Dispose();
             }
         }
 
         public void Application_Fermer_SplashScreen()
         {
-            if (rv != null)
-                rv.Close();
+            if (_splash != null)
+                _splash.Close();
         }
 
 
@@ -176,7 +159,7 @@ namespace ReflexClient
         {
             _oBaseCliente.Recharger_Apres_Synchro();
 
-            if (rb.Recharger_User_Interactif() == false)
+            if (WinUser.Recharger_User_Interactif() == false)
             {
                 Application.Current.Shutdown();
                 return;
@@ -190,83 +173,83 @@ namespace ReflexClient
         {
             #region CreatePagesViewModel
 
-            rs.Add(ePage.Page_Accueil, new VM_PageAccueil(ePage.Page_Accueil));
+            _pages.Add(ePage.Page_Accueil, new VM_PageAccueil(ePage.Page_Accueil));
 
-            var lo_Page01 = new al(_oBag, _oBaseCliente, rb, ePage.Page_Annonces);
+            var lo_Page01 = new VM_ListeCRM(_oBag, _oBaseCliente, WinUser, ePage.Page_Annonces);
             lo_Page01.ViewTitle = _oBag.Local.GetText(
                             Asy.IdRes,
                             "Announces_s",
                             "Announce(s)"
                         );
-            rs.Add(ePage.Page_Annonces, lo_Page01);
+            _pages.Add(ePage.Page_Annonces, lo_Page01);
 
-            var lo_Page04 = new al(_oBag, _oBaseCliente, rb, ePage.Page_ListUser);
+            var lo_Page04 = new VM_ListeCRM(_oBag, _oBaseCliente, WinUser, ePage.Page_ListUser);
             lo_Page04.ViewTitle = _oBag.Local.GetText(
                     Asy.IdRes,
                     "UserList",
                     "User List"
                 );
-            rs.Add(ePage.Page_ListUser, lo_Page04);
+            _pages.Add(ePage.Page_ListUser, lo_Page04);
 
-            var lo_Page02 = new al(_oBag, _oBaseCliente, rb, ePage.Page_Compte);
+            var lo_Page02 = new VM_ListeCRM(_oBag, _oBaseCliente, WinUser, ePage.Page_Compte);
             lo_Page02.ViewTitle = _oBag.Local.GetText(
                     Asy.IdRes,
                     "Company",
                     "Account"
                 );
-            rs.Add(ePage.Page_Compte, lo_Page02);
+            _pages.Add(ePage.Page_Compte, lo_Page02);
 
-            var lo_Page07 = new al(_oBag, _oBaseCliente, rb, ePage.Page_Services);
+            var lo_Page07 = new VM_ListeCRM(_oBag, _oBaseCliente, WinUser, ePage.Page_Services);
             lo_Page07.ViewTitle = _oBag.Local.GetText(
                     Asy.IdRes,
                     "Services",
                     "Services"
                 );
-            rs.Add(ePage.Page_Services, lo_Page07);
+            _pages.Add(ePage.Page_Services, lo_Page07);
 
-            var lo_Page08 = new al(_oBag, _oBaseCliente, rb, ePage.Page_Equipes);
+            var lo_Page08 = new VM_ListeCRM(_oBag, _oBaseCliente, WinUser, ePage.Page_Equipes);
             lo_Page08.ViewTitle = _oBag.Local.GetText(
                     Asy.IdRes,
                     "Teams",
                     "Teams"
                 );
-            rs.Add(ePage.Page_Equipes, lo_Page08);
+            _pages.Add(ePage.Page_Equipes, lo_Page08);
 
-            rs.Add(ePage.Page_Agenda, new VM_PageAgenda(_oBag, _oBaseCliente, ePage.Page_Agenda));
+            _pages.Add(ePage.Page_Agenda, new VM_PageAgenda(_oBag, _oBaseCliente, ePage.Page_Agenda));
 
-            var lo_Page09 = new al(_oBag, _oBaseCliente, rb, ePage.Page_BilanAdmin);
+            var lo_Page09 = new VM_ListeCRM(_oBag, _oBaseCliente, WinUser, ePage.Page_BilanAdmin);
             lo_Page09.ViewTitle = _oBag.Local.GetText(
                             Asy.IdRes,
                             "AdminDashboard",
                             "Admin Dashboard"
                         );
-            rs.Add(ePage.Page_BilanAdmin, lo_Page09);
+            _pages.Add(ePage.Page_BilanAdmin, lo_Page09);
 
-            var lo_Page10 = new al(_oBag, _oBaseCliente, rb, ePage.Page_AdminListeProfil);
+            var lo_Page10 = new VM_ListeCRM(_oBag, _oBaseCliente, WinUser, ePage.Page_AdminListeProfil);
             lo_Page10.ViewTitle = _oBag.Local.GetText(
                             Asy.IdRes,
                             "UserProfiles_uf",
                             "User profiles"
                         );
-            rs.Add(ePage.Page_AdminListeProfil, lo_Page10);
+            _pages.Add(ePage.Page_AdminListeProfil, lo_Page10);
 
-            var lo_Page11 = new al(_oBag, _oBaseCliente, rb, ePage.Page_AdminListeUser);
+            var lo_Page11 = new VM_ListeCRM(_oBag, _oBaseCliente, WinUser, ePage.Page_AdminListeUser);
             lo_Page11.ViewTitle = _oBag.Local.GetText(
                             Asy.IdRes,
                             "Administration",
                             "Administration"
                         );
-            rs.Add(ePage.Page_AdminListeUser, lo_Page11);
+            _pages.Add(ePage.Page_AdminListeUser, lo_Page11);
 
-            var lo_Page13 = new al(_oBag, _oBaseCliente, rb, ePage.Page_AutresPlanifies);
+            var lo_Page13 = new VM_ListeCRM(_oBag, _oBaseCliente, WinUser, ePage.Page_AutresPlanifies);
             lo_Page13.ViewTitle = _oBag.Local.GetText(
                             Asy.IdRes,
                             "Agenda_RdvTachesAbsences_tlc",
                             "Agenda (appointments, tasks or absences)"
                         );
-            rs.Add(ePage.Page_AutresPlanifies, lo_Page13);
+            _pages.Add(ePage.Page_AutresPlanifies, lo_Page13);
 
-            rs.Add(ePage.Page_Cubes, new VM_PageCubes(_oBag, _oBaseCliente, rb, ePage.Page_Cubes));
+            _pages.Add(ePage.Page_Cubes, new VM_PageCubes(_oBag, _oBaseCliente, WinUser, ePage.Page_Cubes));
 
             #endregion
 
@@ -285,7 +268,7 @@ namespace ReflexClient
         public void Application_Raffraichir_Pages(bool p_page_courante_immediatement)
         {
 
-            foreach (var page_vm in rs.Values)
+            foreach (var page_vm in _pages.Values)
             {
 
                 page_vm.Page_doit_etre_raffraichie = true;
@@ -333,7 +316,7 @@ namespace ReflexClient
         {
             try
             {
-                rh.Terminer();
+                _session.Terminer();
 
                 if (p_WindowsShutdownInProgress == false)
                     _oBag.AddTrace("Application closed by the user", 0);

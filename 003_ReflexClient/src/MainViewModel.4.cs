@@ -1,6 +1,5 @@
 using System;
 using System.Windows;
-using MahApps.Metro.Controls.Dialogs;
 using CalreVo.Kernel;
 using ReflexClient.Classes;
 using ReflexClient.Fenetres;
@@ -28,7 +27,7 @@ namespace ReflexClient
 
                 ls = _oBaseCliente.Registry_Version_App_Avant_Maj;
 
-               // premier run de l'app entière
+               // premier run de l'app entiè_appGroupe
                if (string.IsNullOrEmpty( ls ))
                {
                    lh = true;
@@ -66,7 +65,7 @@ namespace ReflexClient
 
         private void AfficherNotificationMajEffectuee(WindowBase p_winParent = null)
         {        
-            this.Toaster_Send_Success(_oLocal.GetText( Asy.IdRes, "Main.Recharger.MesgTitre", "{0} a effectué la mise à jour" ,_oBag.ApplicationShortName), "");
+            this.Toaster_Send_Success(_oLocal.GetText( Asy.IdRes, "Main.Recharger.MesgTitre", "{0} a effectué la mise à jour" , "ReflexClient"), "");
             Fenetres.WinMajPlusInfos wPlus = new Fenetres.WinMajPlusInfos(_oBag, _oBaseCliente);
             wPlus.f_Afficher( false, p_winParent );
         }
@@ -110,10 +109,10 @@ namespace ReflexClient
             string       ls="";
 
             // synchro en cours
-            if (rm.Flag_Synchronisation_en_cours == true)
+            if (_synchroCRM.Flag_Synchronisation_en_cours == true)
             {
                 ls = _oLocal.GetText(Asy.IdRes, "WinCRM.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
-                ls += Environment.NewLine + rm.Message_statut_en_cours;
+                ls += Environment.NewLine + _synchroCRM.Message_statut_en_cours;
                 if (p_envoyer_toast==true) this.Toaster_Send_Information(ls, "");
                 goto FIN;
             }
@@ -133,10 +132,10 @@ namespace ReflexClient
             string ls = "";
 
             // synchro en cours
-            if ((rn.Flag_Synchronisation_en_cours == true) || (rn.Flag_Operation_en_cours == true) )
+            if ((_synchroAgenda.Flag_Synchronisation_en_cours == true) || (_synchroAgenda.Flag_Operation_en_cours == true) )
             {
                 ls = _oLocal.GetText(Asy.IdRes, "WinAgenda.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
-                ls += Environment.NewLine + rn.Message_statut_en_cours;
+                ls += Environment.NewLine + _synchroAgenda.Message_statut_en_cours;
                 if (p_envoyer_toast == true) this.Toaster_Send_Information(ls, "");
                 goto FIN;
             }
@@ -156,10 +155,10 @@ namespace ReflexClient
             string ls = "";
 
             // synchro en cours
-            if ((ro.Flag_Synchronisation_en_cours == true) || (ro.Flag_Operation_en_cours == true))
+            if ((_synchroContact.Flag_Synchronisation_en_cours == true) || (_synchroContact.Flag_Operation_en_cours == true))
             {
                 ls = _oLocal.GetText(Asy.IdRes, "WinContact.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
-                ls += Environment.NewLine + ro.Message_statut_en_cours;
+                ls += Environment.NewLine + _synchroContact.Message_statut_en_cours;
                 if (p_envoyer_toast == true) this.Toaster_Send_Information(ls, "");
                 goto FIN;
             }

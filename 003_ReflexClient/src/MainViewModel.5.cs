@@ -7,11 +7,9 @@ using ICSharpCode.AvalonEdit.Highlighting;
 using ICSharpCode.AvalonEdit.Highlighting.Xshd;
 using LiveCharts;
 using LiveCharts.Wpf;
-using MahApps.Metro.Controls.Dialogs;
 using ReflexClient.AppLayer;
 using ReflexClient.Classes;
 using ReflexClient.Common;
-using ReflexClient.Common.BasesComptables;
 using ReflexClient.ViewModels;
 using ReflexClient.WinForm;
 
@@ -28,9 +26,9 @@ namespace ReflexClient
             Model.Synchronisation_En_Cours = false;
 
             Synchronisation_Terminer();
-            Page_Actualiser(rt);
+            Page_Actualiser(_pageCourante);
             Synchronisation_Construire_Textes_Statut();
-            rh.Calculer_Duree_Demarrage();
+            _session.Calculer_Duree_Demarrage();
 
             _oBag.AddTraceOut(@"");
             _oBag.AddTraceSeparator();
@@ -42,13 +40,13 @@ namespace ReflexClient
             }
             else
             {
-                if (rm.Retour_Erreur_Grave)
+                if (_synchroCRM.Retour_Erreur_Grave)
                 {
                     Toaster_Send_Warning(_oLocal.GetText(Asy.IdRes, Asy.XML_SYoYOk, "Session - IU", null), "");
                 }
             }
 
-            if (!task.IsFaulted && task.Result && !(rb.Liste_Cube_User.Count <= 0))
+            if (!task.IsFaulted && task.Result && !(WinUser.Liste_Cube_User.Count <= 0))
             {
                 if (!_oBaseCliente.UserBaseSettings.Pref_Synchronisation_CUBE_Auto_Start_Disabled)
                     ExecuterCubeWindow();
@@ -69,7 +67,7 @@ namespace ReflexClient
 
             try
             {
-                bOk = rm.Synchroniser_CRM_Interactif(eModeSynchro.Session, false);
+                bOk = _synchroCRM.Synchroniser_CRM_Interactif(eModeSynchro.Session, false);
             }
             catch (Exception ex)
             {
@@ -77,14 +75,14 @@ namespace ReflexClient
 
                 string oMess = _oLocal.GetText(Asy.IdRes, Asy.XML_IUoYo, "", null) + Environment.NewLine + ex.Message;
                 _oBaseCliente.Ajouter_Info_Journal(oMess);
-                _oBag.AddTrace(oMess, (int)eReflexReportTraceSeverity.Error);
+                _oBag.AddTrace(oMess, 0);
             }
 
-            Model.Echec_Connexion_Serveur = rm.Retour_Echec_Connexion_Serveur;
-            if (rm.Retour_Echec_Connexion_Serveur)
+            Model.Echec_Connexion_Serveur = _synchroCRM.Retour_Echec_Connexion_Serveur;
+            if (_synchroCRM.Retour_Echec_Connexion_Serveur)
                 Model.Synchronisation_Auto_CRM_Active_SESSION = false; // Changer le statut de synchro auto CRM
 
-            if (rm.Retour_Recharger_Donnees)
+            if (_synchroCRM.Retour_Recharger_Donnees)
             {
                 Application_Recharger_User_apres_synchro(false, true);
 
@@ -103,7 +101,7 @@ namespace ReflexClient
 
             Application_Afficher_BusyMessage(oMsg_AvantSynchro);
 
-            rm.Synchroniser_Admin_Users(bSimuler);
+            _synchroCRM.Synchroniser_Admin_Users(bSimuler);
 
             if (!bSimuler)
             {
@@ -112,7 +110,7 @@ namespace ReflexClient
                 Application_Raffraichir_Pages(true);
             }
 
-            return rm.Retour_Synchro_OK;
+            return _synchroCRM.Retour_Synchro_OK;
         }
         #endregion
 
@@ -132,7 +130,7 @@ namespace ReflexClient
             {
                 String sMessage = _oLocal.GetText(Asy.IdRes, Asy.XML_SU, "Ecran - Administration",
                     null);
-                MessageBox_Show(rm.Retour_CompteRendu_Complet, sMessage, MessageBoxImage.Warning, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+                MessageBox_Show(_synchroCRM.Retour_CompteRendu_Complet, sMessage, MessageBoxImage.Warning, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
             }
         }
         #endregion
@@ -145,7 +143,7 @@ namespace ReflexClient
 
             Application_Afficher_BusyMessage(oMsg_AvantSynchro);
             
-            rm.Synchroniser_Admin_Profils(bSimuler);
+            _synchroCRM.Synchroniser_Admin_Profils(bSimuler);
 
             if (!bSimuler)
             {
@@ -154,7 +152,7 @@ namespace ReflexClient
                 Application_Raffraichir_Pages(true);
             }
 
-            return rm.Retour_Synchro_OK;
+            return _synchroCRM.Retour_Synchro_OK;
         }
         #endregion
 
@@ -174,7 +172,7 @@ namespace ReflexClient
             {
                 String sMessage = _oLocal.GetText(Asy.IdRes, Asy.XML_SU, "Ecran - Administration",
                     null);
-                MessageBox_Show(rm.Retour_CompteRendu_Complet, sMessage, MessageBoxImage.Warning, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+                MessageBox_Show(_synchroCRM.Retour_CompteRendu_Complet, sMessage, MessageBoxImage.Warning, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
             }
         }
         #endregion
@@ -187,7 +185,7 @@ namespace ReflexClient
 
             Application_Afficher_BusyMessage(oMsg_AvantSynchro);
             
-            rm.Synchroniser_Admin_Restrictions(bSimuler);
+            _synchroCRM.Synchroniser_Admin_Restrictions(bSimuler);
 
             if (!bSimuler)
             {
@@ -196,7 +194,7 @@ namespace ReflexClient
                 Application_Raffraichir_Pages(true);
             }
 
-            return rm.Retour_Synchro_OK;
+            return _synchroCRM.Retour_Synchro_OK;
         }
         #endregion
 
@@ -216,7 +214,7 @@ namespace ReflexClient
             {
                 String sMessage = _oLocal.GetText(Asy.IdRes, Asy.XML_SU, "Ecran - Administration",
                     null);
-                MessageBox_Show(rm.Retour_CompteRendu_Complet, sMessage, MessageBoxImage.Warning, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+                MessageBox_Show(_synchroCRM.Retour_CompteRendu_Complet, sMessage, MessageBoxImage.Warning, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
             }
         }
         #endregion
@@ -229,22 +227,22 @@ namespace ReflexClient
             try
             {
                 String oMsg_AvantSynchro = _oLocal.GetText(Asy.IdRes, Asy.XML_SAoYOk, "Session - IU", null) + "...";
-                if (rn.Flag_Synchronisation_en_cours)
+                if (_synchroAgenda.Flag_Synchronisation_en_cours)
                 {
-                    Application_Afficher_BusyMessage(rn.Message_statut_en_cours);
+                    Application_Afficher_BusyMessage(_synchroAgenda.Message_statut_en_cours);
 
-                    while (rn.Flag_Synchronisation_en_cours)
+                    while (_synchroAgenda.Flag_Synchronisation_en_cours)
                     {
                         Thread.Sleep(1000);
                     }
 
                     Application_Afficher_BusyMessage(oMsg_AvantSynchro);
                 }
-                if (ro.Flag_Synchronisation_en_cours)
+                if (_synchroContact.Flag_Synchronisation_en_cours)
                 {
-                    Application_Afficher_BusyMessage(ro.Message_statut_en_cours);
+                    Application_Afficher_BusyMessage(_synchroContact.Message_statut_en_cours);
 
-                    while (ro.Flag_Synchronisation_en_cours)
+                    while (_synchroContact.Flag_Synchronisation_en_cours)
                     {
                         Thread.Sleep(1000);
                     }
@@ -265,9 +263,9 @@ namespace ReflexClient
 
         private bool OnSynchroAgenda_Execute(object obj)
         {
-            bool bOk = rn.Synchroniser_Agenda_Interactif(eModeSynchro.Session);
+            bool bOk = _synchroAgenda.Synchroniser_Agenda_Interactif(eModeSynchro.Session);
 
-            if (rn.Retour_Echec_Connexion)
+            if (_synchroAgenda.Retour_Echec_Connexion)
                 Model.Synchronisation_Auto_Agenda_Active_SESSION = false;
 
             return bOk;
@@ -278,9 +276,9 @@ namespace ReflexClient
 
         private bool OnSynchroContact_Execute(object obj)
         {
-            bool bOk = ro.Synchroniser_Contact_Interactif(eModeSynchro.Session);
+            bool bOk = _synchroContact.Synchroniser_Contact_Interactif(eModeSynchro.Session);
 
-            if(ro.Retour_Echec_Connexion)
+            if(_synchroContact.Retour_Echec_Connexion)
                 Model.Synchronisation_Auto_Contact_Active_SESSION = false;
 
             return bOk;
@@ -304,20 +302,20 @@ namespace ReflexClient
 
             if (task.Result)
             {
-                Toaster_Send_Success(_oLocal.GetText(Asy.IdRes, Asy.XML_SAoAScs, "Session - IU", new string[] { _oBaseCliente.Config_Synchro_Contacts.Libelle_Source }), "");
+                Toaster_Send_Success(_oLocal.GetText(Asy.IdRes, Asy.XML_SAoAScs, "Session - IU", new string[] { _oBaseCliente.Config_Synchro_Agenda.Libelle_Source }), "");
             }
             else
             {
-                if (ro.Flag_Operation_en_cours || ro.Flag_Synchronisation_en_cours ||
-                    ro.Retour_Echec_Connexion)
+                if (_synchroAgenda.Flag_Operation_en_cours || _synchroAgenda.Flag_Synchronisation_en_cours ||
+                    _synchroAgenda.Retour_Echec_Connexion)
                 {
-                    Toaster_Send_Warning(ro.Retour_CompteRendu_Complet, "");
+                    Toaster_Send_Warning(_synchroAgenda.Retour_CompteRendu_Complet, "");
                     return;
                 }
                 else
                 {
                     String sMessage = _oLocal.GetText(Asy.IdRes, Asy.XML_SAsStSCrAoAC, "Session - IU", null);
-                    MessageBox_Show(ro.Retour_CompteRendu_Complet, sMessage, MessageBoxImage.Exclamation, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+                    MessageBox_Show(_synchroAgenda.Retour_CompteRendu_Complet, sMessage, MessageBoxImage.Exclamation, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
                 }
             }
         }
@@ -337,7 +335,7 @@ namespace ReflexClient
             if (frmDetailSociete.DefInstance == null)
             {
                 frmDetailSociete ofrm = new frmDetailSociete();
-                ofrm.Formulaire_Initialiser(_oBag, rb, _oBaseCliente);
+                ofrm.Formulaire_Initialiser(_oBag, WinUser, _oBaseCliente);
             }
 
             frmDetailSociete.DefInstance.ds_ListeSociete = ds_ListeSociete;

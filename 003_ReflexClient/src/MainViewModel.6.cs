@@ -1,3 +1,4 @@
+using ReflexClient.Classes;
 using ReflexClient.WinForm;
 using System;
 using System.Collections.Generic;
@@ -65,7 +66,7 @@ namespace ReflexClient
 			{
 				frmDetailSociete.UnloadDefInstance(true);
 			}
-			rc = new ReflexClient.AppLayer.claAppSociete(_oBag);
+			_appSociete = new ReflexClient.AppLayer.claAppSociete(_oBag);
 			using (List<ReflexClient.Common.claElement>.Enumerator enumerator = ((List<ReflexClient.Common.claElement>)p_Selection.ItemList).GetEnumerator())
 			{
 				while (enumerator.MoveNext())
@@ -74,7 +75,7 @@ namespace ReflexClient
 					this.Societe_Supprimer_Element(element);
 				}
 			}
-			rc = null;
+			_appSociete = null;
 			Societe_Charger_Liste();
 		}
 
@@ -82,8 +83,8 @@ namespace ReflexClient
 		{
 			string p_Txt;
 			string caption;
-			eSchemaTypeRelation typeRelation = rc.Get_Type_Relation(a.Id);
-			if (!rb.Profil.TestRegistre_Suppression_Societe(typeRelation))
+			eSchemaTypeRelation typeRelation = _appSociete.Get_Type_Relation(a.Id);
+			if (!WinUser.Profil.TestRegistre_Suppression_Societe(typeRelation))
 			{
 				caption = _oLocal.GetText(Asy.IdRes, ar.a("", 58469), ar.a("", 61275));
 				p_Txt = _oLocal.GetText(Asy.IdRes, ar.a("", 57999), ar.a("", 62862), a.Libelle) + ar.a("", 59280);
@@ -98,11 +99,11 @@ namespace ReflexClient
 			{
 				return false;
 			}
-			if (!rc.Remove_Societe(a.Id))
+			if (!_appSociete.Remove_Societe(a.Id))
 			{
 				caption = _oLocal.GetText(Asy.IdRes, ar.a("", 58469), ar.a("", 61275));
 				p_Txt = _oLocal.GetText(Asy.IdRes, ar.a("", 57999), ar.a("", 62862), a.Libelle) + ar.a("", 59280);
-				StringTools.ConcatNewLine(ref p_Txt, rc.ErrorMsg);
+				StringTools.ConcatNewLine(ref p_Txt, _appSociete.ErrorMsg);
 				MessageBox_Show(p_Txt, caption, MessageBoxImage.Hand, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
 				return false;
 			}
@@ -120,7 +121,7 @@ namespace ReflexClient
 			ReflexClient.WinForm.frmDetailContact defInstance = frmDetailContact.DefInstance;
 			if (defInstance == null)
 			{
-				new frmDetailContact().Formulaire_Initialiser(_oBag, rb, _oBaseCliente);
+				new frmDetailContact().Formulaire_Initialiser(_oBag, WinUser, _oBaseCliente);
 			}
 			frmDetailContact.DefInstance.ds_ListeSociete = ds_ListeSociete;
 			frmDetailContact.DefInstance.ds_ListeContact = ds_ListeContact;
@@ -200,27 +201,27 @@ namespace ReflexClient
 			{
 				return;
 			}
-			ro.Verrouiller_Operation_en_cours();
+			_synchroContact.Verrouiller_Operation_en_cours();
 			ReflexClient.WinForm.frmDetailContact defInstance = frmDetailContact.DefInstance;
 			if (defInstance != null && p_Selection.ItemList.Contains(frmDetailContact.DefInstance.Id_Contact_Courant))
 			{
 				frmDetailContact.UnloadDefInstance(true);
 			}
-			rd = new ReflexClient.AppLayer.claAppContact(_oBag);
-			rc = new ReflexClient.AppLayer.claAppSociete(_oBag);
+			_appContact = new ReflexClient.AppLayer.claAppContact(_oBag);
+			_appSociete = new ReflexClient.AppLayer.claAppSociete(_oBag);
 			ReflexClient.Common.claElement a;
 			using (List<ReflexClient.Common.claElement>.Enumerator enumerator = ((List<ReflexClient.Common.claElement>)p_Selection.ItemList).GetEnumerator())
 			{
 				while (enumerator.MoveNext())
 				{
 					a = enumerator.Current;
-					this.ai(a);
+					this.Supprimer_Contact(a);
 				}
 			}
-			rd = null;
-			rc = null;
+			_appContact = null;
+			_appSociete = null;
 			Contact_Charger_Liste();
-			ro.Deverrouiller_Operation_en_cours();
+			_synchroContact.Deverrouiller_Operation_en_cours();
 		}
 	}
 }

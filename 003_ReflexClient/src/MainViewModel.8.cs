@@ -23,7 +23,7 @@ namespace ReflexClient
                 return;
             }
 
-            rn.Verrouiller_Operation_en_cours();
+            _synchroAgenda.Verrouiller_Operation_en_cours();
 
             string message = xcaption;
 
@@ -39,7 +39,7 @@ namespace ReflexClient
                     xcontent = _oLocal.GetText(Asy.IdRes, "I003_84", "I003_84", p_Selection.ItemList[0].Libelle) + "\r\n";
                     StringTools.ConcatNewLine(ref xcontent, appal.ErrorMsg);
                     MessageBox_Show(xcontent, message, MessageBoxImage.Error, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
-                    rn.Deverrouiller_Operation_en_cours();
+                    _synchroAgenda.Deverrouiller_Operation_en_cours();
                     return;
                 }
 
@@ -57,7 +57,7 @@ namespace ReflexClient
 
             if ((MessageBox_Show(xcontent, message, MessageBoxImage.Warning, MessageBoxButton.YesNo, MessageBoxResult.None, MessageBoxOptions.None) == MessageBoxResult.No))
             {
-                rn.Deverrouiller_Operation_en_cours();
+                _synchroAgenda.Deverrouiller_Operation_en_cours();
                 return;
             }
 
@@ -80,9 +80,9 @@ namespace ReflexClient
                                                               eMessengerContext.SUPPRESSION);
             }
 
-            rn.Deverrouiller_Operation_en_cours();
+            _synchroAgenda.Deverrouiller_Operation_en_cours();
 
-            ri.Declenchement_Agenda_Eclair = true;
+            _timer.Declenchement_Agenda_Eclair = true;
         }
         #endregion
 
@@ -142,7 +142,7 @@ namespace ReflexClient
                 return;
             }
 
-            rn.Verrouiller_Operation_en_cours();
+            _synchroAgenda.Verrouiller_Operation_en_cours();
 
             string message = xcaption;
 
@@ -158,7 +158,7 @@ namespace ReflexClient
                     xcontent = _oLocal.GetText(Asy.IdRes, "I003_93", "I003_93", p_Selection.ItemList[0].Libelle) + "\r\n";
                     StringTools.ConcatNewLine(ref xcontent, appal.ErrorMsg);
                     MessageBox_Show(xcontent, message, MessageBoxImage.Error, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
-                    rn.Deverrouiller_Operation_en_cours();
+                    _synchroAgenda.Deverrouiller_Operation_en_cours();
                     return;
                 }
                 if ((string.IsNullOrEmpty(p_Selection.ItemList[0].Libelle) == false))
@@ -182,7 +182,7 @@ namespace ReflexClient
 
             if ((MessageBox_Show(xcontent, message, MessageBoxImage.Warning, MessageBoxButton.YesNo, MessageBoxResult.None, MessageBoxOptions.None) == MessageBoxResult.No))
             {
-                rn.Deverrouiller_Operation_en_cours();
+                _synchroAgenda.Deverrouiller_Operation_en_cours();
                 return;
             }
 
@@ -205,9 +205,9 @@ namespace ReflexClient
                                                               eMessengerContext.SUPPRESSION);
             }
 
-            rn.Deverrouiller_Operation_en_cours();
+            _synchroAgenda.Deverrouiller_Operation_en_cours();
 
-            ri.Declenchement_Agenda_Eclair = true;
+            _timer.Declenchement_Agenda_Eclair = true;
         }
         #endregion
         /// <summary>

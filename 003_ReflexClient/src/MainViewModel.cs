@@ -9,12 +9,9 @@ using System.Windows.Markup;
 using ReflexClient.AppLayer;
 using ReflexClient.Classes;
 using ReflexClient.Common;
-using ReflexClient.Common.Controls.ScheduleBar;
 using ReflexClient.Fenetres;
 using ReflexClient.ViewModels;
 using ReflexClient.WinForm;
-using ReflexClient.Wpf;
-using Callero.WinForm.Comux;
 using CalreVo.Wpf;
 using System.Windows.Controls;
 using System.Threading.Tasks;
@@ -225,9 +222,9 @@ namespace ReflexClient
 
             this._oBag.AddTrace("", 1);
             System.Windows.Forms.Application.EnableVisualStyles();
-            System.Windows.Application.Current.DispatcherUnhandledException += new DispatcherUnhandledExceptionEventHandler(Current_DispatcherUnhandledException);
-            AppDomain.CurrentDomain.UnhandledException += new UnhandledExceptionEventHandler(CurrentDomain_UnhandledException);
-            TaskScheduler.UnobservedTaskException += new EventHandler<UnobservedTaskExceptionEventArgs>(TaskScheduler_UnobservedTaskException);
+            System.Windows.Application.Current.DispatcherUnhandledException += new DispatcherUnhandledExceptionEventHandler(OnApplicationDispatcherError);
+            AppDomain.CurrentDomain.UnhandledException += new UnhandledExceptionEventHandler(OnApplicationError);
+            TaskScheduler.UnobservedTaskException += new EventHandler<UnobservedTaskExceptionEventArgs>(OnTaskError);
 
             Model = new MainModel();
             this._soundex1 = new claSoundex();

@@ -23,7 +23,7 @@ namespace ReflexClient
 
             try
             {
-                rd.Fill_Detail_Contact(dsC, dsM, p_Element.Id);
+                _appContact.Fill_Detail_Contact(dsC, dsM, p_Element.Id);
                 id_Societe = ((dsContact0.crmd_contactRow)(dsC.crmd_contact).Rows[0]).id_societe;
             }
             catch (Exception)
@@ -33,8 +33,8 @@ namespace ReflexClient
 
             if (id_Societe > 0)
             {
-                eSchemaTypeRelation eType = rc.Get_Type_Relation(id_Societe);
-                if (rb.Profil.TestRegistre_Suppression_Contact(eType) == false)
+                eSchemaTypeRelation eType = _appSociete.Get_Type_Relation(id_Societe);
+                if (WinUser.Profil.TestRegistre_Suppression_Contact(eType) == false)
                 {
                     strTitle = _oLocal.GetText(Asy.IdRes, "$7_Title_MsgBox--61442", "Suppression", new string[0]);
                     strMessage = _oLocal.GetText(Asy.IdRes, "$7_SupErreur--61395", "Le contact ne peut pas être supprimé !", new string[] { p_Element.Libelle }) + "\n";
@@ -52,11 +52,11 @@ namespace ReflexClient
                 return false;
             }
 
-            if (rd.Remove_Contact(p_Element.Id) == false)
+            if (_appContact.Remove_Contact(p_Element.Id) == false)
             {
                 strTitle = _oLocal.GetText(Asy.IdRes, "$7_Title_MsgBox--61442", "Suppression", new string[0]);
                 strMessage = _oLocal.GetText(Asy.IdRes, "$7_SupErreur--61395", "Le contact ne peut pas être supprimé !", new string[] { p_Element.Libelle }) + "\n";
-                StringTools.ConcatNewLine(ref strMessage, rd.ErrorMsg);
+                StringTools.ConcatNewLine(ref strMessage, _appContact.ErrorMsg);
                 MessageBox_Show(strMessage, strTitle, System.Windows.MessageBoxImage.Stop);                
                 return false;
             }

@@ -11,7 +11,7 @@ namespace ReflexClient
         {
             if (frmDetailGroupe.DefInstance == null)
             {
-                new frmDetailGroupe().Formulaire_Initialiser(_oBag, rb, _oBaseCliente);
+                new frmDetailGroupe().Formulaire_Initialiser(_oBag, WinUser, _oBaseCliente);
             }
             frmDetailGroupe.DefInstance.ds_ListeSociete = ds_ListeSociete;
             frmDetailGroupe.DefInstance.ds_ListeContact = ds_ListeContact;            
@@ -85,12 +85,12 @@ namespace ReflexClient
                 }                
             }
 
-            re = new AppLayer.claAppGroupe(_oBag);
+            _appGroupe = new AppLayer.claAppGroupe(_oBag);
             foreach (claElement oRow in p_Selection.ItemList)
             {
                 Suppression_Groupe(oRow);
             }
-            re = null;            
+            _appGroupe = null;            
         }
     }
 }

@@ -11,7 +11,7 @@ namespace ReflexClient
         {
             if (frmDetailOpport.DefInstance == null)
             {
-                new frmDetailOpport().Formulaire_Initialiser(_oBag, rb, _oBaseCliente);
+                new frmDetailOpport().Formulaire_Initialiser(_oBag, WinUser, _oBaseCliente);
             }
             frmDetailOpport.DefInstance.ds_ListeSociete = ds_ListeSociete;
             frmDetailOpport.DefInstance.ds_ListeContact = ds_ListeContact;            
@@ -78,25 +78,6 @@ namespace ReflexClient
             if (frmDetailOpport.DefInstance.Formulaire_Configurer(eModeSaisie.Consultation) == false) return;
 
             Opport_show_formulaire_detail();
-        }
-        
-        public void Opport_Supprimer(ActionRequestEventArgs p_Selection)
-        {
-            if (Synchronisation_Controler_Verrou_CRM(false) == false) return;
-            if (frmDetailOpport.DefInstance != null)
-            {                
-                if (p_Selection.ItemList.Contains(frmDetailOpport.DefInstance.Id_Opport_Courant))
-                {
-                    frmDetailOpport.UnloadDefInstance(true);
-                }                
-            }
-
-            rf = new AppLayer.claAppOpport(_oBag);
-            foreach (claElement oRow in p_Selection.ItemList)
-            {
-                Suppression_Opport(oRow);
-            }
-            rf = null;            
         }
     }
 }

@@ -252,11 +252,11 @@ namespace ReflexClient
         private void OPP_Generer()
         {
             // Binding 
-            Binding oBinding_PageCompte = new Binding("Page_Files_Visible"); oBinding_PageCompte.Converter = new BooleanToVisibleConverter();
-            Binding oBinding_PageHistory = new Binding("Page_Compte_Visible"); oBinding_PageHistory.Converter = new BooleanToVisibleConverter();
-            Binding oBinding_PageStatistiques = new Binding("Page_Equipe_Visible"); oBinding_PageStatistiques.Converter = new BooleanToVisibleConverter();
-            Binding oBinding_PageEquipe = new Binding("Page_Statistiques_Visible"); oBinding_PageEquipe.Converter = new BooleanToVisibleConverter();
-            Binding oBinding_PageAdministration = new Binding("Page_Administration_Visible"); oBinding_PageAdministration.Converter = new BooleanToVisibleConverter();
+            Binding oBinding_PageCompte = new Binding("Page_Files_Visible"); oBinding_PageCompte.Converter = new BooleanToVisibilityConverter();
+            Binding oBinding_PageHistory = new Binding("Page_Compte_Visible"); oBinding_PageHistory.Converter = new BooleanToVisibilityConverter();
+            Binding oBinding_PageStatistiques = new Binding("Page_Equipe_Visible"); oBinding_PageStatistiques.Converter = new BooleanToVisibilityConverter();
+            Binding oBinding_PageEquipe = new Binding("Page_Statistiques_Visible"); oBinding_PageEquipe.Converter = new BooleanToVisibilityConverter();
+            Binding oBinding_PageAdministration = new Binding("Page_Administration_Visible"); oBinding_PageAdministration.Converter = new BooleanToVisibilityConverter();
 
             
             // enum_Idx_Page.Synthese

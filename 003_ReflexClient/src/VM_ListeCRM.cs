@@ -35,7 +35,7 @@ namespace ReflexClient
             ReflexClient.Common.claBag oBag,
             ReflexClient.AppLayer.ClaAppLayer oAppLayer,
             ReflexClient.WinForm.claWinUser oWinUser,
-            ReflexClient.ePage idPage) : base(oBag, oAppLayer, oWinUser, idPage)
+            global::ePage idPage) : base(oBag, oAppLayer, oWinUser, idPage)
         {
             switch (_Id_Page)
             {
@@ -95,7 +95,7 @@ namespace ReflexClient
             // ----------------------
             _oAppXmldoc = new ReflexClient.AppLayer.claAppXmldoc(
                 _oBag,
-                ReflexClient.eDomaineDoc.CRM,
+                global::eDomaineDoc.CRM,
                 (byte)(Int32)_Id_Page);
             // ----------------------
             _ds_Xmldoc = new dsXmldoc0();

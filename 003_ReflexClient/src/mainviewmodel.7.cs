@@ -3,12 +3,9 @@ using System.Collections.Generic;
 using System.Windows;
 
 using ReflexClient.AppLayer;
-using ReflexClient.AppLayer.Factories;
 using ReflexClient.Classes;
 using ReflexClient.Common;
-using ReflexClient.Controllers;
 using ReflexClient.Fenetres;
-using ReflexClient.Utils;
 
 using CalreVo;
 using CalreVo.Kernel;
@@ -26,7 +23,7 @@ namespace ReflexClient
             if (!this.Synchronisation_Controler_Verrou_CRM(false)) return;
             if (!Synchronisation_Controler_Verrou_Agenda(false)) return;
 
-            rn.Verrouiller_Operation_en_cours();
+            _synchroAgenda.Verrouiller_Operation_en_cours();
 
             claAppRdv oApp = new claAppRdv(_oBag, _oBaseCliente);
 
@@ -43,7 +40,7 @@ namespace ReflexClient
 
                     MessageBox_Show(szMessage, sMessageTitre, MessageBoxImage.Hand, MessageBoxButton.OK);
 
-                    rn.Deverrouiller_Operation_en_cours();
+                    _synchroAgenda.Deverrouiller_Operation_en_cours();
 
                     return;
                 }
@@ -77,7 +74,7 @@ namespace ReflexClient
 
                     MessageBox_Show(szMessage, sMessageTitre, MessageBoxImage.Hand, MessageBoxButton.OK);
 
-                    rn.Deverrouiller_Operation_en_cours();
+                    _synchroAgenda.Deverrouiller_Operation_en_cours();
 
                     return;
                 }
@@ -100,7 +97,7 @@ namespace ReflexClient
 
             if (MessageBox_Show(szMessage, sMessageTitre, MessageBoxImage.Exclamation, MessageBoxButton.YesNo) == MessageBoxResult.No)
             {
-                rn.Deverrouiller_Operation_en_cours();
+                _synchroAgenda.Deverrouiller_Operation_en_cours();
 
                 return;
             }
@@ -124,9 +121,9 @@ namespace ReflexClient
                     Messenger.Default.Send(new claMessengerSelection(eSchemaTable.Rendezvous, oElement.Id), eMessengerContext.ReflexSynchro);
             }
 
-            rn.Deverrouiller_Operation_en_cours();
+            _synchroAgenda.Deverrouiller_Operation_en_cours();
 
-            ri.Declenchement_Agenda_Eclair = true;
+            _timer.Declenchement_Agenda_Eclair = true;
         }
 
         public void Absence_Supprimer(ActionRequestEventArgs p_Selection)
@@ -137,7 +134,7 @@ namespace ReflexClient
             if (!this.Synchronisation_Controler_Verrou_CRM(false)) return;
             if (!Synchronisation_Controler_Verrou_Agenda(false)) return;
 
-           rn.Verrouiller_Operation_en_cours();
+           _synchroAgenda.Verrouiller_Operation_en_cours();
 
             claAppAbsence oApp = new claAppAbsence(_oBag, _oBaseCliente);
 
@@ -154,7 +151,7 @@ namespace ReflexClient
 
                     MessageBox_Show(szMessage, sMessageTitre, MessageBoxImage.Hand, MessageBoxButton.OK);
 
-                    rn.Deverrouiller_Operation_en_cours();
+                    _synchroAgenda.Deverrouiller_Operation_en_cours();
 
                     return;
                 }
@@ -168,7 +165,7 @@ namespace ReflexClient
 
             if (MessageBox_Show(szMessage, sMessageTitre, MessageBoxImage.Exclamation, MessageBoxButton.YesNo) == MessageBoxResult.No)
             {
-                rn.Deverrouiller_Operation_en_cours();
+                _synchroAgenda.Deverrouiller_Operation_en_cours();
 
                 return;
             }
@@ -192,9 +189,9 @@ namespace ReflexClient
                     Messenger.Default.Send(new claMessengerSelection(eSchemaTable.Absence, oElement.Id), eMessengerContext.ReflexSynchro);
             }
 
-            rn.Deverrouiller_Operation_en_cours();
+            _synchroAgenda.Deverrouiller_Operation_en_cours();
 
-            ri.Declenchement_Agenda_Eclair = true;
+            _timer.Declenchement_Agenda_Eclair = true;
         }
 
         public void Annonce_Ouvrir_Detail(ActionRequestEventArgs p_Selection)

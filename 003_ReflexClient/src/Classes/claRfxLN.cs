@@ -56,7 +56,7 @@ namespace ReflexClient.Classes
             mykLicenceManager.Nom_Version = claGlobalInfo.Version_Produit;
             mykLicenceManager.LIC_CEV = "QMd#dsy3]=2";
             mykLicenceManager.Texte_Application = "Reflex";
-            using (Stream stream = Application.GetResourceStream(new Uri("/Splash_WPF;component/resources/Favicon.ico", UriKind.Relative)).Stream)
+            using (Stream stream = Application.GetResourceStream(new Uri("/ReflexClient;component/resources/Favicon.ico", UriKind.Relative)).Stream)
             {
                 mykLicenceManager.Icon = new Icon(stream);
 

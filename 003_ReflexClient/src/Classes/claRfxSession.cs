@@ -485,30 +485,22 @@ namespace ReflexClient.Classes
         /// <param name="p_NotePad"></param>
         public void Localiser_NotePad(VSNotePad p_NotePad)
         {
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.Save,
-                                 mBag.Local.GetText(Asy.IdRes, "NotePad_Enregistrer", "Enregistrer", new string[] { }));
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.Cut,
+            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.EditCut,
                                  mBag.Local.GetText(Asy.IdRes, "NotePad_Couper", "Couper", new string[] { }));
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.Copy,
+            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.EditCopy,
                                  mBag.Local.GetText(Asy.IdRes, "NotePad_Copier", "Copier", new string[] { }));
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.Paste,
+            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.EditPast,
                                  mBag.Local.GetText(Asy.IdRes, "NotePad_Coller", "Coller", new string[] { }));
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.NewNote,
-                                 mBag.Local.GetText(Asy.IdRes, "NotePad_NouvelleNote", "Nouvelle note", new string[] { }));
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.Delete,
+            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.EditDelete,
                                  mBag.Local.GetText(Asy.IdRes, "NotePad_Supprimer", "Supprimer", new string[] { }));
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.Bold,
+            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.FormatBold,
                                  mBag.Local.GetText(Asy.IdRes, "NotePad_Gras", "Gras", new string[] { }));
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.SetBullet,
+            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.FormatList,
                                  mBag.Local.GetText(Asy.IdRes, "NotePad_Puces", "Puces", new string[] { }));
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.SetNumber,
-                                 mBag.Local.GetText(Asy.IdRes, "NotePad_Numerotation", "Numérotation", new string[] { }));
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.Underline,
+            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.FormatUnderline,
                                  mBag.Local.GetText(Asy.IdRes, "NotePad_Souligne", "Souligné", new string[] { }));
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.Italic,
+            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.FormatItalic,
                                  mBag.Local.GetText(Asy.IdRes, "NotePad_Italique", "Italique", new string[] { }));
-            p_NotePad.SetToolTip(VSNotePad.eVSNotePadControl.WordCount,
-                                 mBag.Local.GetText(Asy.IdRes, "NotePad_NombreMots", "Nombre de mots", new string[] { }));
             p_NotePad.SetFontText(mBag.Local.GetText(Asy.IdRes, "NotePad_Police", "Police", new string[] { }),
                                   mBag.Local.GetText(Asy.IdRes, "NotePad_Taille", "Taille", new string[] { }),
                                   mBag.Local.GetText(Asy.IdRes, "NotePad_Couleur", "Couleur", new string[] { }));

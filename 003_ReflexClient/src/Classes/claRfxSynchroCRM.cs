@@ -3,7 +3,7 @@ using ReflexClient.Common;
 
 namespace ReflexClient.Classes
 {
-	public class claRfxSynchroCRM
+	public partial class claRfxSynchroCRM
 	{
 		// ----------------------------------------------------------------------
 		// MEMBER
@@ -137,7 +137,7 @@ namespace ReflexClient.Classes
 				}
 				fBaseCliente.Ajouter_Info_Journal(string.Format("AccueilFlashRfxSynchroCRM : " + "Début de synchronisation des actions flash -> Id= {0:d}",oSynchroAdmin.CompteRendu_Session));
 				// sauvegarde le compte rendu
-				fBag.AddTrace(oSynchroAdmin.CompteRendu_Session,eLogEvent.Information);
+				fBag.AddTrace(oSynchroAdmin.CompteRendu_Session,0);
 			}
 			// liberation de l'objet de synchro
 			oSynchroAdmin = null;
@@ -203,7 +203,7 @@ namespace ReflexClient.Classes
 					{
 						string msg="Erreur de synchronisation des bases ERP" + System.Environment.NewLine + excep.Message;
 						fBaseCliente.Ajouter_Info_Journal(msg);
-						fBag.AddTrace(msg,eLogEvent.Information);
+						fBag.AddTrace(msg,0);
 					}
 				}
 				oSynchroParameter.Flag_SessionCreee=true;
@@ -220,7 +220,7 @@ namespace ReflexClient.Classes
 				// erreur serveur
 				string msg="Serveur CRM inaccessible" + System.Environment.NewLine + excep.Message;
 				fBaseCliente.Ajouter_Info_Journal(msg);
-				fBag.AddTrace(msg,eLogEvent.Information);
+				fBag.AddTrace(msg,0);
 			}
 
 			if(fBaseCliente.Registry_Cli_Sync_ERP && fBaseCliente.UserBaseSettings.Pref_Synchronisation_ERP && oSynchroParameter.Flag_Synchro_Retour_ERP)
@@ -233,7 +233,7 @@ namespace ReflexClient.Classes
 				{
 					string msg="Erreur de synchronisation des bases ERP" + System.Environment.NewLine + excep.Message;
 					fBaseCliente.Ajouter_Info_Journal(msg);
-					fBag.AddTrace(msg,eLogEvent.Information);
+					fBag.AddTrace(msg,0);
 				}
 				fBaseCliente.Lock.Read_Lock_Acces_CRM_Local();
 			}
@@ -253,7 +253,7 @@ namespace ReflexClient.Classes
 						// erreur serveur
 						string msg="Erreur de synchronisation des documents joints" + System.Environment.NewLine + excep.Message;
 						fBaseCliente.Ajouter_Info_Journal(msg);
-						fBag.AddTrace(msg,eLogEvent.Information);
+						fBag.AddTrace(msg,0);
 					}
 				}
 			}
@@ -273,7 +273,7 @@ namespace ReflexClient.Classes
 				fMessageJournal_session = fLoc.GetText(Asy.IdRes,"_claRfxSynchroCRM.Synchroniser_CRM_Interactif(msg)2","Sync Errors");
 				fMessageJournal_session = fMessageJournal_session + System.Environment.NewLine + new String('-',60) + System.Environment.NewLine + oSynchroParameter.CompteRendu;
 			}
-			fBag.AddTrace(fMessageJournal_session,eLogEvent.Information);
+			fBag.AddTrace(fMessageJournal_session,0);
 			fBag.AddTraceOut("claRfxSynchroCRM_Synchroniser_CRM_Interactif");
 			return !oSynchroParameter.Flag_Erreur;
 		}
@@ -798,7 +798,7 @@ namespace ReflexClient.Classes
 				succes = false;
 				string msg="Erreur de connexion au serveur CRM" + System.Environment.NewLine + excep.Message;
 				fBaseCliente.Ajouter_Info_Journal(msg);
-				fBag.AddTrace(msg,eLogEvent.Information);
+				fBag.AddTrace(msg,0);
 			}
 			if(!succes)
 			{
@@ -807,7 +807,7 @@ namespace ReflexClient.Classes
 				fMessageJournal_session = oSynchroAdmin.CompteRendu_Session;
 				fBaseCliente.Ajouter_Info_Journal(string.Format("Synchronisation : {0}",oSynchroAdmin.CompteRendu_Session));
 				// sauve le compte rendu
-				fBag.AddTrace(oSynchroAdmin.CompteRendu_Session,eLogEvent.Information);
+				fBag.AddTrace(oSynchroAdmin.CompteRendu_Session,0);
 			}
 			return succes;
 		}
@@ -824,7 +824,7 @@ namespace ReflexClient.Classes
 			if(!EstModifierNonSynchro)
 			{
 				fBaseCliente.Ajouter_Info_Journal(string.Format("AccueilData : Synchroniser_CRM_Interactif {0} : {1}",p_ModeSynchro.ToString(),"Aucune modification en attente de synchronisation"));
-				fBag.AddTrace("Aucune modification en attente de synchronisation",eLogEvent.Information);
+				fBag.AddTrace("Aucune modification en attente de synchronisation",0);
 			}
 			return EstModifierNonSynchro;
 		}

@@ -1,14 +1,7 @@
 using Microsoft.Win32;
 using ReflexClient.AppLayer;
-using ReflexClient.AppLayer.NiveauIntermediaire;
-using ReflexClient.CommandesCsln;
 using ReflexClient.Common;
-using ReflexClient.Factory;
-using ReflexClient.Factory.Claviers;
-using ReflexClient.Factory.Contextuel;
-using ReflexClient.Factory.tablo;
 using ReflexClient.Fenetres;
-using ReflexClient.Interfaces;
 using ReflexClient.Models;
 using System;
 using System.Globalization;
@@ -17,7 +10,6 @@ using System.Windows.Controls;
 using System.Windows.Threading;
 using CalreVo.Kernel;
 using CalreVo.Wpf;
-using CalreVo.Wpf.Commands;
 
 namespace ReflexClient.ViewModels
 {

@@ -4,10 +4,8 @@ using System.Linq;
 using System.Windows;
 
 using CalreVo.Kernel;
-using CalreVo.Server;
 using ReflexClient.Fenetres;
 using ReflexClient.AppLayer;
-using ReflexClient.BlocNotes;
 using ReflexClient.Common;
 
 using ICSharpCode.AvalonEdit.Document;
@@ -16,7 +14,6 @@ using System.Printing;
 using System.Data.SqlClient;
 using Microsoft.Win32;
 using System.Data.Common;
-using ReflexClient.Windows;
 
 namespace ReflexClient.ViewModels
 {

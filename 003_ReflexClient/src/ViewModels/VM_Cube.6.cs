@@ -5,7 +5,6 @@ using ReflexClient.Common;
 using ReflexClient.Controles.Cube;
 using ReflexClient.DataAccess;
 using ReflexClient.Models;
-using ReflexClient.Reporting_Cube;
 
 namespace ReflexClient.ViewModels
 {

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Windows;
 using System.Windows.Controls;
-using ReflexClient.Action;
 using ReflexClient.AppLayer;
 using ReflexClient.Controles;
 using ReflexClient.Controles.Cube;

@@ -1,14 +1,11 @@
-using ReflexClient.Common.Classes;
 using ReflexClient.Common.dsCubeConfig;
 using ReflexClient.Controles.Cube;
 using ReflexClient.Models;
 using ReflexClient.ViewModels;
-using ReflexClient.Views.Sous_Fenetre.Options_Tableau;
 using System.Data;
 using System.Linq;
 using System.Windows;
 using System.Windows.Threading;
-using VSFramework.UIEnvVariables;
 using vsclient = ReflexClient.Common;
 
 namespace ReflexClient.ViewModels

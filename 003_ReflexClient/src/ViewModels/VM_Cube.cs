@@ -1,15 +1,10 @@
 using LiveCharts;
 using LiveCharts.Defaults;
-using ReflexClient.Adresses;
 using ReflexClient.Common;
 using static ReflexClient.Common.dsCubeConfig;
-using ReflexClient.Common.dsCubeConfigTableAdapters;
 using static ReflexClient.Common.dsCubeSchema;
-using ReflexClient.Common.dsCubeSchemaTableAdapters;
 using ReflexClient.Fenetres;
 using ReflexClient.Models;
-using ReflexClient.ViewModels.Cube;
-using ReflexClient.ViewModels.Cube.Reseau;
 using System;
 using System.Collections.Generic;
 using System.Data;

@@ -1,12 +1,10 @@
 using CalreVo.Wpf;
 
 using ReflexClient.Common;
-using ReflexClient.Common.DragDrop;
 using ReflexClient.AppLayer;
 using ReflexClient.Models;
 using ReflexClient.Fenetres;
 
-using static ReflexClient.Common.DragDrop.ClaDragDropHandler;
 
 namespace ReflexClient.ViewModels
 {

@@ -2,7 +2,6 @@ using ReflexClient.Models;
 using System;
 using CalreVo.Kernel;
 using MahApps.Metro.IconPacks;
-using static ReflexClient.Common.Common_Methods;
 using ReflexClient.Common;
 
 namespace ReflexClient.ViewModels

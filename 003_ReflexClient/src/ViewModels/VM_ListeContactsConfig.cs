@@ -4,9 +4,6 @@ using ReflexClient.AppLayer;
 using MahApps.Metro.Controls.Dialogs;
 using ReflexClient.Models;
 using System.Windows;
-using ReflexClient.Commun.Dto;
-using ReflexClient.Commandes;
-using ReflexCubeSrv;
 using CalreVo.Kernel;
 
 namespace ReflexClient.ViewModels

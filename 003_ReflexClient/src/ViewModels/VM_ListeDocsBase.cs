@@ -5,15 +5,11 @@ using System.Data;
 using System.Linq;
 using System.Windows;
 using System.Windows.Input;
-using ReflexClient.ViewModels.TabMenuContextuel;
 using CalreVo.Wpf;
 using Constantes = ReflexClient.Common.StaticValues;
 using ReflexClient.Common;
 using ReflexClient.Fenetres;
-using static ReflexClient.Win32LowLevel;
-using static ReflexClient.StaticHelper;
 using ReflexClient.AppLayer;
-using ReflexClient.Converter;
 using ReflexClient.WinForm;
 
 namespace ReflexClient.ViewModels

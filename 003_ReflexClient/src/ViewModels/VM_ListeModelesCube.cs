@@ -1,7 +1,6 @@
 using ReflexClient.AppLayer;
 using ReflexClient.Common;
 using ReflexClient.Fenetres;
-using ReflexClient.Resources;
 using ReflexClient.WinForm;
 using ReflexCube;
 using System;
@@ -11,7 +10,6 @@ using System.Windows;
 using System.Windows.Input;
 using CalreVo.Kernel;
 using CalreVo.Wpf;
-using CalreVo.Wpf.ViewModels;
 
 namespace ReflexClient.ViewModels
 {

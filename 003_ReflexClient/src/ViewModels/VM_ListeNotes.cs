@@ -7,13 +7,11 @@ using CalreVo.Wpf;
 
 using ReflexClient.AppLayer;
 using ReflexClient.Common;
-using ReflexClient.Enums;
 using ReflexClient.Fenetres;
 using ReflexClient.Models;
 
 using ReflexClient;
 
-using ReflexClient.General.MemChange;
 
 namespace ReflexClient.ViewModels
 {

@@ -1,7 +1,6 @@
 using CalreVo.Kernel;
 using CalreVo.Wpf;
 using ReflexClient.Common;
-using CalreVo.TWin;
 using System.Data;
 using ReflexClient.AppLayer;
 using ReflexClient.Models;

@@ -4,7 +4,6 @@ using System.Windows;
 using CalreVo.Kernel;
 using ReflexClient.Common;
 using ReflexClient.Models;
-using ReflexClient.DairLib.dair_base;
 using ReflexClient.Fenetres;
 
 namespace ReflexClient.ViewModels

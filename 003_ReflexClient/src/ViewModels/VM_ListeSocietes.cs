@@ -14,7 +14,7 @@ namespace ReflexClient.ViewModels
 		/// Constructeur du ViewModel VM_ListeSocietes qui amène les actions et les fonctions.
 		/// </summary>
 		public VM_ListeSocietes(ReflexClient.Common.claBag p_oBag, ReflexClient.AppLayer.ClaAppLayer p_oBaseCliente)
-			: base(p_oBag, p_oBaseCliente, ReflexClient.Common.ePage.e004, ReflexClient.Common.eSchemaTable.listesocietes)
+			: base(p_oBag, p_oBaseCliente, global::ePage.e004, global::eSchemaTable.listesocietes)
 		{
 			this._vm_Config = new VM_ListeSocietesConfig(this._oBag, p_oBaseCliente, this);
 
@@ -61,7 +61,7 @@ namespace ReflexClient.ViewModels
 		{
 			base.Initialiser();
 
-			this._App_Doc = new ReflexClient.AppLayer.claAppXmldoc(this._oBag, ReflexClient.Common.eDomaineDoc.module,
+			this._App_Doc = new ReflexClient.AppLayer.claAppXmldoc(this._oBag, global::eDomaineDoc.module,
 																											this.int_cId_Page);
 			this._iAppListeParam = new ReflexClient.AppLayer.claAppSociete(this._oBag);
 			

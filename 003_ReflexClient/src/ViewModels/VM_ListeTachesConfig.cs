@@ -3,11 +3,8 @@ using System.Data;
 using System.Windows;
 using System.Windows.Controls;
 using ToastNotifications.Messages;
-using Tools;
-using VM.Tools;
 using CalreVo.Kernel;
 
-using ReflexClient.ViewModels.Common;
 using ReflexClient.Common;
 using ReflexClient.AppLayer;
 using ReflexClient.Models;

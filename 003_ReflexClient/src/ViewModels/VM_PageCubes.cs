@@ -1,5 +1,4 @@
 using ReflexClient.Common;
-using ReflexClient.Settings;
 using ReflexCube;
 using System;
 using System.Linq;

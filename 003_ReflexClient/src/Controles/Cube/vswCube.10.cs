@@ -1,7 +1,6 @@
 using System;
 using System.Collections;
 using ReflexClient.Common;
-using ReflexClient.Methodes;
 
 
 namespace ReflexClient.Controles.Cube

@@ -1,8 +1,6 @@
 using System;
 using System.Windows;
 using System.Windows.Controls;
-using Reflex.Cube;
-using Reflex.Cube.Format;
 
 namespace ReflexClient.Controles.Cube
 {

@@ -7,7 +7,6 @@ using System.Windows.Markup;
 using System.Windows.Xps.Packaging;
 using System.Windows.Controls;
 using System.Windows.Input;
-using ReflexClient.Variables;
 using ReflexClient.Common;
 using ReflexClient;
 using ReflexClient.Fenetres;

@@ -5,7 +5,6 @@ using System.ComponentModel;
 using System.Data;
 using System.Windows.Media;
 using System.Windows;
-using ReflexDLL.Local;
 using System.Windows.Controls;
 using System.Windows.Threading;
 

@@ -4,7 +4,6 @@ using System.Globalization;
 using ReflexClient.Fenetres;
 using System.Windows;
 using ReflexClient.DataAccess;
-using ReflexClient.DataAccess.Repositories;
 using ReflexClient.ViewModels;
 
 namespace ReflexClient.Controles.Cube

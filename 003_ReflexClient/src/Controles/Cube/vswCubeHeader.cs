@@ -2,9 +2,7 @@ using System;
 using System.Windows;
 using System.Windows.Media;
 using ReflexClient.Common;
-using ReflexClient.XLIB;
 using ReflexClient.ViewModels;
-using ReflexClient.PublicXLIB;
 using System.Xml.Serialization;
 using System.Windows.Controls;
 using System.Windows.Markup;
@@ -13,7 +11,6 @@ using ReflexClient.Fenetres;
 using ReflexClient.Tools;
 using System.Collections;
 
-using vsCubeFormat;
 
 namespace ReflexClient.Controles.Cube
 {

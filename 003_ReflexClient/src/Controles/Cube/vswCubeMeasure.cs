@@ -1,6 +1,5 @@
 using System.Windows;
 
-using MP_CCL;
 
 using ReflexClient.Common;
 

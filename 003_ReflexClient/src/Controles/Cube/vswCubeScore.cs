@@ -4,7 +4,6 @@ using System.Linq;
 
 using System.Windows;
 
-using MP_CCL;
 
 using ReflexClient.Common;
 
