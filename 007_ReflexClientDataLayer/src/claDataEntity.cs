@@ -157,7 +157,7 @@ namespace ReflexClient.DataLayer
 
             if (_dt_Champs.FieldChecked("_Cle"))
             {
-                p_requete.AddSelectAlias(_oSchemaTable.Alias_Table + "." + _oSchemaTable.Col_Libelle, "_Cle", true);
+                p_requete.AddSelectAlias(_oSchemaTable.Alias_Colonne, "_Cle", true);
                 p_requete.AddJoin("INNER JOIN " + _oSchemaTable.Alias_Table + " ON " + _oSchemaTable.Alias_Table + "." + _oSchemaTable.Col_Cle + " = " +
                 _oSchemaTable.Alias_Table + "._Id");
             }
@@ -207,7 +207,7 @@ namespace ReflexClient.DataLayer
                 oAdapter.SelectText = p_requete.Command;
                 _LastRequest = oAdapter.SelectText;
 
-                oAdapter.AddTableMappings(_oSchemaTable.Nom_Table);
+                oAdapter.AddTableMappings(_oSchemaTable.NomPhysique);
 
                 if (p_Demande_Requete != eDemandeRequeteSQL.Prepare) //Si Prepare, la requete est inutile, car elle ne tournera pas
                 {

@@ -124,7 +124,7 @@ Public Class claDataBase
         '------------------------------------------------------------------------
         ' Initialiser les Infos connexion : chargement dataBaseInfo 
         '------------------------------------------------------------------------
-        _InfoBase = claDataBaseInfoRow.ToDataBaseInfo(p_rowBase)
+        _InfoBase = p_rowBase.ToDataBaseInfo
         _InfoBase.ConnectionTimeOut = p_TimeOut
         Return fb_Initialiser_Infos_Connexion()
     End Function

@@ -29,7 +29,7 @@ Public Class claDataCubeConso
 
     Public Sub New(ByVal p_Base As claDataBase)
         MyBase.New()
-        omObject = New claDataObjectProvider(p_Base.Cnx)
+        omObject = New claDataObjectProvider(p_Base.Connection)
         PopulateCommands()
     End Sub
 
@@ -286,7 +286,7 @@ Public Class claDataCubeConso
             .SelectText += L_Remanent.Requete_Liste_Codes_Suite5
             .SelectText += L_Remanent.Requete_Liste_Codes_Table & CStr(p_Id_Table)
             .SelectText += L_Remanent.Requete_Liste_Codes_Fin
-            .AddTableMappings("table_liste_codes")
+            .AddTableMappings(ds.crmks_consolidation.TableName)
             If Not .Fill(ds) Then
                 RaiseError(.ErrorMsg, "Fill_Liste_Codes")
             Else
@@ -318,7 +318,7 @@ Public Class claDataCubeConso
             .SelectText += L_Remanent.Requete_Liste_Codes_Enfant_Suite7
             .SelectText += L_Remanent.Requete_Liste_Codes_Enfant_Table & CStr(p_Id_Table)
             .SelectText += L_Remanent.Requete_Liste_Codes_Enfant_Fin
-            .AddTableMappings("table_liste_codes")
+            .AddTableMappings(ds.crmks_consolidation.TableName)
             If Not .Fill(ds) Then
                 RaiseError(.ErrorMsg, "Fill_Liste_Codes")
             Else
@@ -343,7 +343,7 @@ Public Class claDataCubeConso
             .SelectText += L_Remanent.Requete_Liste_Codes_Consolides_Suite2
             .SelectText += L_Remanent.Requete_Liste_Codes_Consolides_Table & CStr(p_Id_Table) & L_Remanent.Requete_Liste_Codes_Consolides_Table_Fin
             .SelectText += L_Remanent.Requete_Liste_Codes_Consolides_Fin
-            .AddTableMappings("table_liste_codes")
+            .AddTableMappings(L_Remanent.Table_Consolidation)
             If Not .Fill(ds) Then
                 RaiseError(.ErrorMsg, "Fill_Liste_Codes_Consolides")
             Else

@@ -5,6 +5,7 @@ Partial Public Class claDataERPPrileza
     Inherits claDataERPAbstract
 
     Private _dsDescripteur As DataSet = Nothing
+    Private Const cPREFIXE_VERSION_ERP_PRILEZA As String = "VS7"
 
 #Region " New DataERP"
 
@@ -54,6 +55,34 @@ Partial Public Class claDataERPPrileza
 
 		Return True
 
+	End Function
+
+	' Paramètres p_ColonneCle de la table p_Table de la société, lus dans la table #DESC du descripteur
+	Private Function gt(ByVal ds As DataSet, ByVal p_Table As String, ByVal p_ColonneCle As String) As Boolean
+		Dim oAdapter As claDataAdapter = _oDataObjectProvider.NewDataAdapter()
+		oAdapter.SelectText = "SELECT CODE AS COD, LIB FROM TABREPAL WHERE NFOIS <> 9 AND SOC = '" & Replace(_societeCode, "'", "''") &
+			"' AND IDTABLE = '" & p_Table & "' AND CODE = '" & p_ColonneCle & "' ORDER BY CODE"
+		oAdapter.AddTableMappings("#DESC")
+		If oAdapter.Fill(ds) = False Then
+			f_Catch_Error(oAdapter.ErrorMsg, oAdapter.SelectText, "Error_Access_Paradox", p_Table)
+			Return False
+		End If
+		Return True
+	End Function
+
+	' Libellé du paramètre générique p_Indice, lu dans le descripteur
+	Private Function gw(ByVal p_Indice As Integer) As Boolean
+		_parameterActive = False
+		_parameterLabel = ""
+		If Init_Dataset_Descripteur() = False Then Return False
+		For Each oLigne As DataRow In _dsDescripteur.Tables("#DESC").Select(String.Format("COD LIKE '{0}_%'", p_Indice))
+			If CStr(oLigne.Item(0)).Length > 20 Then
+				_parameterActive = True
+				_parameterLabel = CStr(oLigne.Item(0)).Substring(20)
+				Exit For
+			End If
+		Next
+		Return True
 	End Function
 
 #End Region
@@ -172,7 +201,7 @@ Partial Public Class claDataERPPrileza
 				ByVal p_AbreviationTableCube As String, _
 				ByVal p_AbreviationCube As String) As Boolean
 		'
-		Dim sFiltre As String = "#STRLIST_" & p_AbreviationTableCube.ToUpper & "_LABELS.DB"
+		Dim sFiltre As String = "COD LIKE '" & p_AbreviationTableCube.ToUpper & "_%'"
 		Dim iPosition As Integer
 		Dim sLigne As String
 		Dim oMesure As dsMesureConfig.dtMesureRow

@@ -59,7 +59,7 @@ Partial Public Class claDataSynchroCRM
     Public Function Existe_Modifs_Attente_Client() As Boolean
         Dim Dc As claDataCommand = _Client.DataObjectProvider.NewDataCommand
 
-        Dc.CommandText = "SELECT COUNT(id_modif) FROM ta_modif WHERE synchro_modif" & " is null"
+        Dc.CommandText = "SELECT COUNT(id_modif) FROM crms_modif WHERE synchro_modif" & " is null"
         If Not Dc.ExecuteScalar Then
             f_Throw_Error(Dc.ErrorMsg, Dc.CommandText, "Existe_Modifs_Attente_Client", "")
             Existe_Modifs_Attente_Client = False
@@ -104,11 +104,11 @@ Partial Public Class claDataSynchroCRM
     '==========================================================================================
     Private Sub initialiser_Adaptaters()
         _Da_Detail_Reference = _Client.DataObjectProvider.NewDataAdapter
-        _Da_Detail_Reference.AddTableMappings("ta_modif")
+        _Da_Detail_Reference.AddTableMappings("crms_reference_erp")
 
         Dim Da As claDataAdapter = _Da_Detail_Reference
 
-        Da.SelectText = "SELECT * FROM ta_modif_ref_erp WHERE (id_table = @id_table" _
+        Da.SelectText = "SELECT * FROM crms_reference_erp WHERE (id_table = @id_table" _
                                                           & " AND id_cle_table = @id_cle_table" _
                                                           & " AND id_colonne = @id_colonne)"
         Da.AddSelectParameter("@id_table", "id_table", eDataType.Smallint, False)
@@ -180,7 +180,7 @@ Partial Public Class claDataSynchroCRM
                     ' Test : clé serveur existante
                     '------------------------------------------------------------------------------------------
                     With _Dc_Exist_Serveur
-                        .Parameters("@id_cle_client") = id_cle_client
+                        .Parameters("k") = id_cle_client
                         If Not .ExecuteScalar Then
                             f_Catch_Error(.ErrorMsg, .CommandText, "nombre de clés serveurs", CStr(id_cle_client))
                             Construit_Liste_Cle_Client = False
@@ -208,6 +208,22 @@ Partial Public Class claDataSynchroCRM
         '------------------------------------------------------------------------------------------
 
     End Function
+    '==========================================================================================
+    Private Sub initialiser_Datareader_Datacommand()
+        _Da_Liste_Modif = _Client.DataObjectProvider.NewDataAdapter
+        _Da_Liste_Modif.AddTableMappings("crms_modif")
+        _Da_Liste_Modif.SelectText = "SELECT * FROM crms_modif WHERE id_table = @id_modif_table ORDER BY id_cle_table, id_modif"
+        _Da_Liste_Modif.AddSelectParameter("@id_modif_table", "id_table", eDataType.Smallint, False)
+        _Da_Liste_Modif.DeleteText = "DELETE FROM crms_modif WHERE id_modif = @id_modif"
+        _Da_Liste_Modif.AddDeleteParameter("@id_modif", "id_modif", eDataType.Integer, True)
+    End Sub
+    '==========================================================================================
+    Public Sub Initialiser_Liste_Cle_Client(ByVal p_id_table As eSchemaTable, ByVal p_id_base As Int16, ByVal p_id_env_unique As Int16)
+        f_Raz_Result()
+        _Cles_a_Creer.Clear()
+        _Datareader_Liste_Client = _Client.Get_Datareader_Liste_Cles(p_id_table, p_id_base, p_id_env_unique)
+        _Dc_Exist_Serveur = _Serveur.Get_Datacommand_Existence_Cle(p_id_table)
+    End Sub
     '==========================================================================================
     ' février 2009 : ajout de p_id_env_unique dans la liste des paramètres de Get_Datareader_Liste_Cles
     Public Sub Initialiser_Liste_Cle_Serveur(ByVal p_id_table As eSchemaTable, ByVal p_id_env_unique As Int16)
@@ -248,7 +264,7 @@ Partial Public Class claDataSynchroCRM
                     ' Test : clé serveur existante
                     '------------------------------------------------------------------------------------------
                     With _Dc_Exist_Client
-                        .Parameters("@id_cle_serveur") = id_cle_serveur
+                        .Parameters("k") = id_cle_serveur
                         If Not .ExecuteScalar Then
                             f_Catch_Error(.ErrorMsg, .CommandText, "nombre de clés clients", CStr(id_cle_serveur))
                             Construit_Liste_Cle_Serveur = False

@@ -214,7 +214,7 @@ Public Class claDataSynchroCRMBase
 
         lo_DataCommand = Me._oDataObjectProvider.NewDataCommand()
 
-        lo_DataCommand.CommandText = "SELECT * FROM " & lo_Table_Client.Nom_Table _
+        lo_DataCommand.CommandText = "SELECT COUNT(*) FROM " & lo_Table_Client.Nom_Table _
                                     & " WHERE " & lo_Table_Client.Col_Cle & " = @k"
 
         '--> Preparation le la commande 
@@ -222,6 +222,22 @@ Public Class claDataSynchroCRMBase
 
         Get_Datacommand_Existence_Cle = lo_DataCommand
 
+    End Function
+
+    ' Lecteur des clés de la table, à partir de la première clé de la base quand p_id_base n'est pas -1
+    ' (la tranche que compte Calculer_CheckSum_Integrite sur SQL Server)
+    Public Function Get_Datareader_Liste_Cles(p_id_table As eSchemaTable, p_id_base As Short, p_id_env_unique As Short) As claDataReader
+        Dim lo_Table As claSchemaTable = Me._oSchema_CRM.Tables(p_id_table)
+        Dim lo_DataReader As claDataReader = Me._oDataObjectProvider.NewDataReader()
+        Me.f_Raz_Result()
+        lo_DataReader.CommandText = "SELECT " & lo_Table.Col_Cle & " FROM " & lo_Table.Nom_Table
+        If p_id_base <> -1 Then
+            lo_DataReader.CommandText &= " WHERE " & lo_Table.Col_Cle & " >= @id_base"
+            lo_DataReader.AddParameter("@id_base", lo_Table.Col_Cle, eDataType.Integer, False)
+            lo_DataReader.Parameters("@id_base") = p_id_base
+        End If
+        lo_DataReader.CommandText &= " ORDER BY " & lo_Table.Col_Cle
+        Return lo_DataReader
     End Function
 
     Public Function Init_Adapter_Generique_Reparation_Client(ds As DataSet _

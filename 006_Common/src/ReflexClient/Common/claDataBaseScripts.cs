@@ -146,6 +146,15 @@ namespace ReflexClient.Common
 		}
        
 		/// <summary>
+		/// Changement de version de la base Reflex : démarre la liste des scripts, que le changement de version
+		/// des cubes complète. Les versions minimale et actuelle de la base sont les mêmes (4.2.0) : aucune étape.
+		/// </summary>
+		public void LoadScript_ChangementVersion(string p_NomBase, string p_VersionBaseDepart)
+		{
+			vm = new ArrayList();
+		}
+
+		/// <summary>
 		/// Changement de version des cubes OLAP -> base Reflex
 		/// </summary>
         public void LoadScript_Cubes_ChangementVersion(string p_NomBase, string p_VersionBaseCubeDepart)

@@ -61,6 +61,18 @@ namespace ReflexClient.Common
             get { return _Alias_Table; }
             set { _Alias_Table = value; }
         }
+
+        /// <summary>Nom de la table dans la base</summary>
+        public string NomPhysique
+        {
+            get { return _Nom_Schema; }
+        }
+
+        /// <summary>Colonne libellé préfixée de l'alias de la table</summary>
+        public string Alias_Colonne
+        {
+            get { return _Alias_Table + "." + _Col_Libelle; }
+        }
         public Int16 Domaine
         {
             get { return _Domaine; }

@@ -55,8 +55,6 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmx_baseDataTable : global::System.Data.TypedTableBase<crmx_baseRow> {
             
-            private global::System.Data.DataColumn columnToDataBaseInfo;
-            
             private global::System.Data.DataColumn columnactif;
             
             private global::System.Data.DataColumn columndatabasename;
@@ -96,12 +94,6 @@ namespace ReflexClient.Common {
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
-            }
-            
-            public global::System.Data.DataColumn ToDataBaseInfoColumn {
-                get {
-                    return this.columnToDataBaseInfo;
-                }
             }
             
             public global::System.Data.DataColumn actifColumn {
@@ -238,7 +230,6 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
-                this.columnToDataBaseInfo = base.Columns["ToDataBaseInfo"];
                 this.columnactif = base.Columns["actif"];
                 this.columndatabasename = base.Columns["databasename"];
                 this.columndatasourcename = base.Columns["datasourcename"];
@@ -259,8 +250,6 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
-                this.columnToDataBaseInfo = new global::System.Data.DataColumn("ToDataBaseInfo", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnToDataBaseInfo);
                 this.columnactif = new global::System.Data.DataColumn("actif", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnactif);
                 this.columndatabasename = new global::System.Data.DataColumn("databasename", typeof(string), null, global::System.Data.MappingType.Element);
@@ -319,18 +308,21 @@ namespace ReflexClient.Common {
                 this.tablecrmx_base = ((crmx_baseDataTable)(this.Table));
             }
             
-            public string ToDataBaseInfo {
-                get {
-                    try {
-                        return ((string)(this[this.tablecrmx_base.ToDataBaseInfoColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'ToDataBaseInfo\' in table \'crmx_base\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tablecrmx_base.ToDataBaseInfoColumn] = value;
-                }
+            /// <summary>Informations de connexion de la base décrite par la ligne.</summary>
+            public claDataBaseInfo ToDataBaseInfo() {
+                claDataBaseInfo info = new claDataBaseInfo();
+                info.Moteur = this.Valeur(this.tablecrmx_base.type_moteurColumn);
+                info.DataSourceName = this.Valeur(this.tablecrmx_base.datasourcenameColumn);
+                info.DataBaseName = this.Valeur(this.tablecrmx_base.databasenameColumn);
+                info.DriverName = this.Valeur(this.tablecrmx_base.drivernameColumn);
+                info.Login = this.Valeur(this.tablecrmx_base.loginColumn);
+                info.Password = this.Valeur(this.tablecrmx_base.passwordColumn);
+                info.Nom_Base = this.Valeur(this.tablecrmx_base.nom_baseColumn);
+                return info;
+            }
+            
+            private string Valeur(global::System.Data.DataColumn column) {
+                return this.IsNull(column) ? "" : ((string)(this[column]));
             }
             
             public bool actif {

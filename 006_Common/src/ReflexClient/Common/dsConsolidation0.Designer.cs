@@ -67,6 +67,8 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnlib_consolidation;
             
+            private global::System.Data.DataColumn columncod_env_consolidation;
+            
             public crmks_consolidationDataTable() {
                 this.TableName = "crmks_consolidation";
                 this.BeginInit();
@@ -148,6 +150,7 @@ namespace ReflexClient.Common {
                 this.columnid_env_source = base.Columns["id_env_source"];
                 this.columnid_table = base.Columns["id_table"];
                 this.columnlib_consolidation = base.Columns["lib_consolidation"];
+                this.columncod_env_consolidation = base.Columns["cod_env_consolidation"];
             }
             
             private void InitClass() {
@@ -163,6 +166,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_table);
                 this.columnlib_consolidation = new global::System.Data.DataColumn("lib_consolidation", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlib_consolidation);
+                this.columncod_env_consolidation = new global::System.Data.DataColumn("cod_env_consolidation", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columncod_env_consolidation);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
