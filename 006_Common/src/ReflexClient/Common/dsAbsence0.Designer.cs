@@ -55,6 +55,16 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_absenceDataTable : global::System.Data.TypedTableBase<crmd_absenceRow> {
             
+            private global::System.Data.DataColumn columnid_user_modif;
+            
+            private global::System.Data.DataColumn columndate_modif;
+            
+            private global::System.Data.DataColumn columndate_consultation;
+            
+            private global::System.Data.DataColumn columnid_env;
+            
+            private global::System.Data.DataColumn columndate_creation;
+            
             private global::System.Data.DataColumn columnagenda_annule;
             
             private global::System.Data.DataColumn columnagenda_uid;
@@ -214,6 +224,36 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public global::System.Data.DataColumn id_user_modifColumn {
+                get {
+                    return this.columnid_user_modif;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_modifColumn {
+                get {
+                    return this.columndate_modif;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_consultationColumn {
+                get {
+                    return this.columndate_consultation;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_creationColumn {
+                get {
+                    return this.columndate_creation;
+                }
+            }
+            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -251,6 +291,11 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_user_modif = base.Columns["id_user_modif"];
+                this.columndate_modif = base.Columns["date_modif"];
+                this.columndate_consultation = base.Columns["date_consultation"];
+                this.columnid_env = base.Columns["id_env"];
+                this.columndate_creation = base.Columns["date_creation"];
                 this.columnagenda_annule = base.Columns["agenda_annule"];
                 this.columnagenda_uid = base.Columns["agenda_uid"];
                 this.columnannule = base.Columns["annule"];
@@ -273,6 +318,16 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnid_user_modif = new global::System.Data.DataColumn("id_user_modif", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_modif);
+                this.columndate_modif = new global::System.Data.DataColumn("date_modif", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_modif);
+                this.columndate_consultation = new global::System.Data.DataColumn("date_consultation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_consultation);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
+                this.columndate_creation = new global::System.Data.DataColumn("date_creation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_creation);
                 this.columnagenda_annule = new global::System.Data.DataColumn("agenda_annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnagenda_annule);
                 this.columnagenda_uid = new global::System.Data.DataColumn("agenda_uid", typeof(string), null, global::System.Data.MappingType.Element);

@@ -55,6 +55,46 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_contactDataTable : global::System.Data.TypedTableBase<crmd_contactRow> {
             
+            private global::System.Data.DataColumn columnid_service;
+            
+            private global::System.Data.DataColumn columnsignataire;
+            
+            private global::System.Data.DataColumn columndecideur;
+            
+            private global::System.Data.DataColumn columnid_titre;
+            
+            private global::System.Data.DataColumn columnid_civilite;
+            
+            private global::System.Data.DataColumn columnfax;
+            
+            private global::System.Data.DataColumn columnpager;
+            
+            private global::System.Data.DataColumn columndate_naissance;
+            
+            private global::System.Data.DataColumn columnid_nationalite;
+            
+            private global::System.Data.DataColumn columnnom_assistant;
+            
+            private global::System.Data.DataColumn columnprenom_assistant;
+            
+            private global::System.Data.DataColumn columnmemo_titre;
+            
+            private global::System.Data.DataColumn columndate_consultation;
+            
+            private global::System.Data.DataColumn columnid_env;
+            
+            private global::System.Data.DataColumn columnid_user_creation;
+            
+            private global::System.Data.DataColumn columnid_user_modif;
+            
+            private global::System.Data.DataColumn columndate_creation;
+            
+            private global::System.Data.DataColumn columndate_modif;
+            
+            private global::System.Data.DataColumn columncontact_uid;
+            
+            private global::System.Data.DataColumn columnsync_date_modif;
+            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columnemail_perso;
@@ -198,6 +238,126 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public global::System.Data.DataColumn id_serviceColumn {
+                get {
+                    return this.columnid_service;
+                }
+            }
+            
+            public global::System.Data.DataColumn signataireColumn {
+                get {
+                    return this.columnsignataire;
+                }
+            }
+            
+            public global::System.Data.DataColumn decideurColumn {
+                get {
+                    return this.columndecideur;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_titreColumn {
+                get {
+                    return this.columnid_titre;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_civiliteColumn {
+                get {
+                    return this.columnid_civilite;
+                }
+            }
+            
+            public global::System.Data.DataColumn faxColumn {
+                get {
+                    return this.columnfax;
+                }
+            }
+            
+            public global::System.Data.DataColumn pagerColumn {
+                get {
+                    return this.columnpager;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_naissanceColumn {
+                get {
+                    return this.columndate_naissance;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_nationaliteColumn {
+                get {
+                    return this.columnid_nationalite;
+                }
+            }
+            
+            public global::System.Data.DataColumn nom_assistantColumn {
+                get {
+                    return this.columnnom_assistant;
+                }
+            }
+            
+            public global::System.Data.DataColumn prenom_assistantColumn {
+                get {
+                    return this.columnprenom_assistant;
+                }
+            }
+            
+            public global::System.Data.DataColumn memo_titreColumn {
+                get {
+                    return this.columnmemo_titre;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_consultationColumn {
+                get {
+                    return this.columndate_consultation;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_user_creationColumn {
+                get {
+                    return this.columnid_user_creation;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_user_modifColumn {
+                get {
+                    return this.columnid_user_modif;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_creationColumn {
+                get {
+                    return this.columndate_creation;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_modifColumn {
+                get {
+                    return this.columndate_modif;
+                }
+            }
+            
+            public global::System.Data.DataColumn contact_uidColumn {
+                get {
+                    return this.columncontact_uid;
+                }
+            }
+            
+            public global::System.Data.DataColumn sync_date_modifColumn {
+                get {
+                    return this.columnsync_date_modif;
+                }
+            }
+            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -230,6 +390,26 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_service = base.Columns["id_service"];
+                this.columnsignataire = base.Columns["signataire"];
+                this.columndecideur = base.Columns["decideur"];
+                this.columnid_titre = base.Columns["id_titre"];
+                this.columnid_civilite = base.Columns["id_civilite"];
+                this.columnfax = base.Columns["fax"];
+                this.columnpager = base.Columns["pager"];
+                this.columndate_naissance = base.Columns["date_naissance"];
+                this.columnid_nationalite = base.Columns["id_nationalite"];
+                this.columnnom_assistant = base.Columns["nom_assistant"];
+                this.columnprenom_assistant = base.Columns["prenom_assistant"];
+                this.columnmemo_titre = base.Columns["memo_titre"];
+                this.columndate_consultation = base.Columns["date_consultation"];
+                this.columnid_env = base.Columns["id_env"];
+                this.columnid_user_creation = base.Columns["id_user_creation"];
+                this.columnid_user_modif = base.Columns["id_user_modif"];
+                this.columndate_creation = base.Columns["date_creation"];
+                this.columndate_modif = base.Columns["date_modif"];
+                this.columncontact_uid = base.Columns["contact_uid"];
+                this.columnsync_date_modif = base.Columns["sync_date_modif"];
                 this.columnannule = base.Columns["annule"];
                 this.columnemail_perso = base.Columns["email_perso"];
                 this.columnemail_pro = base.Columns["email_pro"];
@@ -250,6 +430,46 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnid_service = new global::System.Data.DataColumn("id_service", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_service);
+                this.columnsignataire = new global::System.Data.DataColumn("signataire", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnsignataire);
+                this.columndecideur = new global::System.Data.DataColumn("decideur", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndecideur);
+                this.columnid_titre = new global::System.Data.DataColumn("id_titre", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_titre);
+                this.columnid_civilite = new global::System.Data.DataColumn("id_civilite", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_civilite);
+                this.columnfax = new global::System.Data.DataColumn("fax", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnfax);
+                this.columnpager = new global::System.Data.DataColumn("pager", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnpager);
+                this.columndate_naissance = new global::System.Data.DataColumn("date_naissance", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_naissance);
+                this.columnid_nationalite = new global::System.Data.DataColumn("id_nationalite", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_nationalite);
+                this.columnnom_assistant = new global::System.Data.DataColumn("nom_assistant", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnom_assistant);
+                this.columnprenom_assistant = new global::System.Data.DataColumn("prenom_assistant", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnprenom_assistant);
+                this.columnmemo_titre = new global::System.Data.DataColumn("memo_titre", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnmemo_titre);
+                this.columndate_consultation = new global::System.Data.DataColumn("date_consultation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_consultation);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
+                this.columnid_user_creation = new global::System.Data.DataColumn("id_user_creation", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_creation);
+                this.columnid_user_modif = new global::System.Data.DataColumn("id_user_modif", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_modif);
+                this.columndate_creation = new global::System.Data.DataColumn("date_creation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_creation);
+                this.columndate_modif = new global::System.Data.DataColumn("date_modif", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_modif);
+                this.columncontact_uid = new global::System.Data.DataColumn("contact_uid", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columncontact_uid);
+                this.columnsync_date_modif = new global::System.Data.DataColumn("sync_date_modif", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnsync_date_modif);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columnemail_perso = new global::System.Data.DataColumn("email_perso", typeof(string), null, global::System.Data.MappingType.Element);

@@ -55,6 +55,26 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_groupeDataTable : global::System.Data.TypedTableBase<crmd_groupeRow> {
             
+            private global::System.Data.DataColumn columnsite_web;
+            
+            private global::System.Data.DataColumn columnnb_sites;
+            
+            private global::System.Data.DataColumn columnnb_salaries;
+            
+            private global::System.Data.DataColumn columnid_nationalite;
+            
+            private global::System.Data.DataColumn columnid_user_creation;
+            
+            private global::System.Data.DataColumn columnid_user_modif;
+            
+            private global::System.Data.DataColumn columndate_creation;
+            
+            private global::System.Data.DataColumn columndate_modif;
+            
+            private global::System.Data.DataColumn columndate_consultation;
+            
+            private global::System.Data.DataColumn columnid_env;
+            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columnfavori;
@@ -102,6 +122,66 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public global::System.Data.DataColumn site_webColumn {
+                get {
+                    return this.columnsite_web;
+                }
+            }
+            
+            public global::System.Data.DataColumn nb_sitesColumn {
+                get {
+                    return this.columnnb_sites;
+                }
+            }
+            
+            public global::System.Data.DataColumn nb_salariesColumn {
+                get {
+                    return this.columnnb_salaries;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_nationaliteColumn {
+                get {
+                    return this.columnid_nationalite;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_user_creationColumn {
+                get {
+                    return this.columnid_user_creation;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_user_modifColumn {
+                get {
+                    return this.columnid_user_modif;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_creationColumn {
+                get {
+                    return this.columndate_creation;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_modifColumn {
+                get {
+                    return this.columndate_modif;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_consultationColumn {
+                get {
+                    return this.columndate_consultation;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
+            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -134,6 +214,16 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnsite_web = base.Columns["site_web"];
+                this.columnnb_sites = base.Columns["nb_sites"];
+                this.columnnb_salaries = base.Columns["nb_salaries"];
+                this.columnid_nationalite = base.Columns["id_nationalite"];
+                this.columnid_user_creation = base.Columns["id_user_creation"];
+                this.columnid_user_modif = base.Columns["id_user_modif"];
+                this.columndate_creation = base.Columns["date_creation"];
+                this.columndate_modif = base.Columns["date_modif"];
+                this.columndate_consultation = base.Columns["date_consultation"];
+                this.columnid_env = base.Columns["id_env"];
                 this.columnannule = base.Columns["annule"];
                 this.columnfavori = base.Columns["favori"];
                 this.columnid_groupe = base.Columns["id_groupe"];
@@ -142,6 +232,26 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnsite_web = new global::System.Data.DataColumn("site_web", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnsite_web);
+                this.columnnb_sites = new global::System.Data.DataColumn("nb_sites", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnb_sites);
+                this.columnnb_salaries = new global::System.Data.DataColumn("nb_salaries", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnb_salaries);
+                this.columnid_nationalite = new global::System.Data.DataColumn("id_nationalite", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_nationalite);
+                this.columnid_user_creation = new global::System.Data.DataColumn("id_user_creation", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_creation);
+                this.columnid_user_modif = new global::System.Data.DataColumn("id_user_modif", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_modif);
+                this.columndate_creation = new global::System.Data.DataColumn("date_creation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_creation);
+                this.columndate_modif = new global::System.Data.DataColumn("date_modif", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_modif);
+                this.columndate_consultation = new global::System.Data.DataColumn("date_consultation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_consultation);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columnfavori = new global::System.Data.DataColumn("favori", typeof(bool), null, global::System.Data.MappingType.Element);

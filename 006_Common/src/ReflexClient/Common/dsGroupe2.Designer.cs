@@ -55,11 +55,27 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_groupeDataTable : global::System.Data.TypedTableBase<crmd_groupeRow> {
             
+            private global::System.Data.DataColumn columnid_groupe;
+            
+            private global::System.Data.DataColumn columnid_env;
+            
             public crmd_groupeDataTable() {
                 this.TableName = "crmd_groupe";
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
+            }
+            
+            public global::System.Data.DataColumn id_groupeColumn {
+                get {
+                    return this.columnid_groupe;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
             }
             
             [global::System.ComponentModel.Browsable(false)]
@@ -94,9 +110,15 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_groupe = base.Columns["id_groupe"];
+                this.columnid_env = base.Columns["id_env"];
             }
             
             private void InitClass() {
+                this.columnid_groupe = new global::System.Data.DataColumn("id_groupe", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_groupe);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {

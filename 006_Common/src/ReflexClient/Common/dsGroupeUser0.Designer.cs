@@ -73,6 +73,10 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_groupe_userDataTable : global::System.Data.TypedTableBase<crmp_groupe_userRow> {
             
+            private global::System.Data.DataColumn columnid_env;
+            
+            private global::System.Data.DataColumn columnannule;
+            
             private global::System.Data.DataColumn columnid_groupe_user;
             
             private global::System.Data.DataColumn columnlib_groupe_user;
@@ -93,6 +97,18 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn lib_groupe_userColumn {
                 get {
                     return this.columnlib_groupe_user;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
+            
+            public global::System.Data.DataColumn annuleColumn {
+                get {
+                    return this.columnannule;
                 }
             }
             
@@ -128,11 +144,17 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_env = base.Columns["id_env"];
+                this.columnannule = base.Columns["annule"];
                 this.columnid_groupe_user = base.Columns["id_groupe_user"];
                 this.columnlib_groupe_user = base.Columns["lib_groupe_user"];
             }
             
             private void InitClass() {
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
+                this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnannule);
                 this.columnid_groupe_user = new global::System.Data.DataColumn("id_groupe_user", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_groupe_user);
                 this.columnlib_groupe_user = new global::System.Data.DataColumn("lib_groupe_user", typeof(string), null, global::System.Data.MappingType.Element);
@@ -223,11 +245,35 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_groupe_user_detDataTable : global::System.Data.TypedTableBase<crmp_groupe_user_detRow> {
             
+            private global::System.Data.DataColumn columnid_groupe_user_det;
+            
+            private global::System.Data.DataColumn columnid_groupe_user;
+            
+            private global::System.Data.DataColumn columnid_user;
+            
             public crmp_groupe_user_detDataTable() {
                 this.TableName = "crmp_groupe_user_det";
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
+            }
+            
+            public global::System.Data.DataColumn id_groupe_user_detColumn {
+                get {
+                    return this.columnid_groupe_user_det;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_groupe_userColumn {
+                get {
+                    return this.columnid_groupe_user;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_userColumn {
+                get {
+                    return this.columnid_user;
+                }
             }
             
             [global::System.ComponentModel.Browsable(false)]
@@ -262,9 +308,18 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_groupe_user_det = base.Columns["id_groupe_user_det"];
+                this.columnid_groupe_user = base.Columns["id_groupe_user"];
+                this.columnid_user = base.Columns["id_user"];
             }
             
             private void InitClass() {
+                this.columnid_groupe_user_det = new global::System.Data.DataColumn("id_groupe_user_det", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_groupe_user_det);
+                this.columnid_groupe_user = new global::System.Data.DataColumn("id_groupe_user", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_groupe_user);
+                this.columnid_user = new global::System.Data.DataColumn("id_user", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {

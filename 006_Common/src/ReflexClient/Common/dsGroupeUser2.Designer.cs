@@ -14,6 +14,8 @@ namespace ReflexClient.Common {
         
         private groupes_et_usersDataTable tablegroupes_et_users;
         
+        private groupe_detailDataTable tablegroupe_detail;
+        
         public dsGroupeUser2() {
             this.BeginInit();
             this.InitClass();
@@ -28,6 +30,14 @@ namespace ReflexClient.Common {
             }
         }
         
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public groupe_detailDataTable groupe_detail {
+            get {
+                return this.tablegroupe_detail;
+            }
+        }
+        
         public override global::System.Data.DataSet Clone() {
             dsGroupeUser2 cln = ((dsGroupeUser2)(base.Clone()));
             cln.InitVars();
@@ -39,6 +49,7 @@ namespace ReflexClient.Common {
             if ((this.tablegroupes_et_users != null)) {
                 this.tablegroupes_et_users.InitVars();
             }
+            this.tablegroupe_detail = ((groupe_detailDataTable)(base.Tables["groupe_detail"]));
         }
         
         private void InitClass() {
@@ -46,6 +57,22 @@ namespace ReflexClient.Common {
             this.EnforceConstraints = true;
             this.tablegroupes_et_users = new groupes_et_usersDataTable();
             base.Tables.Add(this.tablegroupes_et_users);
+            this.tablegroupe_detail = new groupe_detailDataTable();
+            base.Tables.Add(this.tablegroupe_detail);
+        }
+        
+        /// <summary>
+        ///Represents the strongly named DataTable class (its columns come from the query that fills it).
+        ///</summary>
+        public partial class groupe_detailDataTable : global::System.Data.DataTable {
+            
+            public groupe_detailDataTable() {
+                this.TableName = "groupe_detail";
+            }
+            
+            protected override global::System.Data.DataTable CreateInstance() {
+                return new groupe_detailDataTable();
+            }
         }
         
         public delegate void groupes_et_usersRowChangeEventHandler(object sender, groupes_et_usersRowChangeEvent e);

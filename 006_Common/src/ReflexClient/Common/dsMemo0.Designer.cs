@@ -55,6 +55,10 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_memoDataTable : global::System.Data.TypedTableBase<crmd_memoRow> {
             
+            private global::System.Data.DataColumn columndate_consultation;
+            
+            private global::System.Data.DataColumn columnid_env;
+            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columncode_couleur;
@@ -158,6 +162,18 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public global::System.Data.DataColumn date_consultationColumn {
+                get {
+                    return this.columndate_consultation;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
+            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -190,6 +206,8 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columndate_consultation = base.Columns["date_consultation"];
+                this.columnid_env = base.Columns["id_env"];
                 this.columnannule = base.Columns["annule"];
                 this.columncode_couleur = base.Columns["code_couleur"];
                 this.columndate_creation = base.Columns["date_creation"];
@@ -205,6 +223,10 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columndate_consultation = new global::System.Data.DataColumn("date_consultation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_consultation);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columncode_couleur = new global::System.Data.DataColumn("code_couleur", typeof(string), null, global::System.Data.MappingType.Element);

@@ -1222,6 +1222,8 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_rdv_participDataTable : global::System.Data.TypedTableBase<crmd_rdv_participRow> {
             
+            private global::System.Data.DataColumn columnsync_annule;
+            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columnemail;
@@ -1285,6 +1287,12 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public global::System.Data.DataColumn sync_annuleColumn {
+                get {
+                    return this.columnsync_annule;
+                }
+            }
+            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -1322,6 +1330,7 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnsync_annule = base.Columns["sync_annule"];
                 this.columnannule = base.Columns["annule"];
                 this.columnemail = base.Columns["email"];
                 this.columnid_env = base.Columns["id_env"];
@@ -1332,6 +1341,8 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnsync_annule = new global::System.Data.DataColumn("sync_annule", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnsync_annule);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columnemail = new global::System.Data.DataColumn("email", typeof(string), null, global::System.Data.MappingType.Element);

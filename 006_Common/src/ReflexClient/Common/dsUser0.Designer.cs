@@ -73,6 +73,8 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmp_userDataTable : global::System.Data.TypedTableBase<crmp_userRow> {
             
+            private global::System.Data.DataColumn columndate_modif;
+            
             private global::System.Data.DataColumn columnactif;
             
             private global::System.Data.DataColumn columndate_maj_password;
@@ -216,6 +218,12 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public global::System.Data.DataColumn date_modifColumn {
+                get {
+                    return this.columndate_modif;
+                }
+            }
+            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -248,6 +256,7 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columndate_modif = base.Columns["date_modif"];
                 this.columnactif = base.Columns["actif"];
                 this.columndate_maj_password = base.Columns["date_maj_password"];
                 this.columnemail = base.Columns["email"];
@@ -268,6 +277,8 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columndate_modif = new global::System.Data.DataColumn("date_modif", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_modif);
                 this.columnactif = new global::System.Data.DataColumn("actif", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnactif);
                 this.columndate_maj_password = new global::System.Data.DataColumn("date_maj_password", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
@@ -324,6 +335,20 @@ namespace ReflexClient.Common {
             internal crmp_userRow(global::System.Data.DataRowBuilder rb) : 
                     base(rb) {
                 this.tablecrmp_user = ((crmp_userDataTable)(this.Table));
+            }
+            
+            public global::System.DateTime date_modif {
+                get {
+                    try {
+                        return ((global::System.DateTime)(this[this.tablecrmp_user.date_modifColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'date_modif\' in table \'crmp_user\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_user.date_modifColumn] = value;
+                }
             }
             
             public bool actif {

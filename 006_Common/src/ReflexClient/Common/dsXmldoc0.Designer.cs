@@ -73,6 +73,16 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_xmldocDataTable : global::System.Data.TypedTableBase<crmd_xmldocRow> {
             
+            private global::System.Data.DataColumn columnid_user_creation;
+            
+            private global::System.Data.DataColumn columnid_user_modif;
+            
+            private global::System.Data.DataColumn columndate_modif;
+            
+            private global::System.Data.DataColumn columnfavori;
+            
+            private global::System.Data.DataColumn columndate_consultation;
+            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columndate_creation;
@@ -216,6 +226,36 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public global::System.Data.DataColumn id_user_creationColumn {
+                get {
+                    return this.columnid_user_creation;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_user_modifColumn {
+                get {
+                    return this.columnid_user_modif;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_modifColumn {
+                get {
+                    return this.columndate_modif;
+                }
+            }
+            
+            public global::System.Data.DataColumn favoriColumn {
+                get {
+                    return this.columnfavori;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_consultationColumn {
+                get {
+                    return this.columndate_consultation;
+                }
+            }
+            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -248,6 +288,11 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_user_creation = base.Columns["id_user_creation"];
+                this.columnid_user_modif = base.Columns["id_user_modif"];
+                this.columndate_modif = base.Columns["date_modif"];
+                this.columnfavori = base.Columns["favori"];
+                this.columndate_consultation = base.Columns["date_consultation"];
                 this.columnannule = base.Columns["annule"];
                 this.columndate_creation = base.Columns["date_creation"];
                 this.columndate_maj_data = base.Columns["date_maj_data"];
@@ -268,6 +313,16 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnid_user_creation = new global::System.Data.DataColumn("id_user_creation", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_creation);
+                this.columnid_user_modif = new global::System.Data.DataColumn("id_user_modif", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_modif);
+                this.columndate_modif = new global::System.Data.DataColumn("date_modif", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_modif);
+                this.columnfavori = new global::System.Data.DataColumn("favori", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnfavori);
+                this.columndate_consultation = new global::System.Data.DataColumn("date_consultation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_consultation);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columndate_creation = new global::System.Data.DataColumn("date_creation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
@@ -606,6 +661,8 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmd_xmldoc_partDataTable : global::System.Data.TypedTableBase<crmd_xmldoc_partRow> {
             
+            private global::System.Data.DataColumn columnniveau_part;
+            
             private global::System.Data.DataColumn columnannule;
             
             private global::System.Data.DataColumn columnid_enreg;
@@ -661,6 +718,12 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public global::System.Data.DataColumn niveau_partColumn {
+                get {
+                    return this.columnniveau_part;
+                }
+            }
+            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -693,6 +756,7 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnniveau_part = base.Columns["niveau_part"];
                 this.columnannule = base.Columns["annule"];
                 this.columnid_enreg = base.Columns["id_enreg"];
                 this.columnid_env = base.Columns["id_env"];
@@ -702,6 +766,8 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnniveau_part = new global::System.Data.DataColumn("niveau_part", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnniveau_part);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columnid_enreg = new global::System.Data.DataColumn("id_enreg", typeof(int), null, global::System.Data.MappingType.Element);
