@@ -9,6 +9,8 @@ namespace ReflexClient.DataLayer
 {
    public partial class claDataOpport: claDataEntity
    {
+      private claDataAdapter _oDataAdapter;
+
       private void fv_Set_CommandText()
       {
          string v_SQL, v_SQL_Jointures, v_SQL_Restriction;
@@ -109,7 +111,7 @@ ref            l_SQL_Colonnes
 
          _oDataAdapter.AddTableMappings("com_Opportunite");
 
-         _oDataAdapter.AddSelectParameter("@COM_TIERS_ID", "", eDataType.Guid, false);
+         _oDataAdapter.AddSelectParameter("@COM_TIERS_ID", "", eDataType.String, false);
       }
    }
 }

@@ -35,6 +35,26 @@ namespace ReflexClient.DataLayer
 		}
 
 
+		/// <summary>
+		/// Lecture et écriture d'une restriction (table crmp_restriction de dsRestriction0) par son identifiant
+		/// </summary>
+		private void Init_DataAdapter_RestrictionDetail()
+		{
+			dsRestriction0.crmp_restrictionDataTable dt = new dsRestriction0.crmp_restrictionDataTable();
+
+			mDataAdapter_RestrictionDetail = _oDataObjectProvider.NewDataAdapter();
+			mDataAdapter_RestrictionDetail.AddTableMappings(dt.TableName);
+			mDataAdapter_RestrictionDetail.AddSelectParameter(dt.id_restrictionColumn, false);
+			mDataAdapter_RestrictionDetail.SelectText = "SELECT * FROM " + dt.TableName + " WHERE id_restriction = @id_restriction";
+			mDataAdapter_RestrictionDetail.AddWriteParameter(dt.lib_restrictionColumn, false);
+			mDataAdapter_RestrictionDetail.AddWriteParameter(dt.requete_sqlColumn, false);
+			mDataAdapter_RestrictionDetail.AddWriteParameter(dt.serialColumn, false);
+			mDataAdapter_RestrictionDetail.AddWriteParameter(dt.actifColumn, false);
+			mDataAdapter_RestrictionDetail.AddInsertParameter(dt.id_restrictionColumn, false);
+			mDataAdapter_RestrictionDetail.AddWhereParameter(dt.id_restrictionColumn, false);
+			mDataAdapter_RestrictionDetail.BuildWriteCommands();
+		}
+
 		public bool Fill_Detail_Restriction(dsRestriction0 ds, int p_id_restriction)
 		{
 			///////
@@ -51,7 +71,7 @@ namespace ReflexClient.DataLayer
 			///////
 			/// Step2
 			///////
-			mDataAdapter_RestrictionDetail.SelectParameters(p_id_restriction);
+			mDataAdapter_RestrictionDetail.set_SelectParameters("@id_restriction", p_id_restriction);
 
 			///////
 			/// Step3
@@ -109,7 +129,7 @@ namespace ReflexClient.DataLayer
 			///////
 			/// Step3
 			///////
-			_data_adapter.AddTableMappings("RestrictionList");
+			_data_adapter.AddTableMappings(ds.crmp_restriction.TableName);
 			if (!_data_adapter.Fill(ds)) {
 				f_Throw_Error(_data_adapter.ErrorMsg, _data_adapter.SelectText, // Sql
 					"Fill_Liste_Restriction", "");
@@ -166,7 +186,7 @@ namespace ReflexClient.DataLayer
 			///////
 			/// Step2
 			///////
-			_data_Command.CommandText = "Update crmt_restriction set validation_restriction = " + _oDataObjectProvider.SQLvalue_DATETIME(mClient.f_Tt2000_To_DateTime(0))
+			_data_Command.CommandText = "Update crmt_restriction set validation_restriction = " + _oDataObjectProvider.SQLvalue_DateTime(new DateTime(2000, 1, 1))
 				+ " where id_restriction = " + p_id_restriction.ToString();
 
 			///////

@@ -55,7 +55,7 @@ namespace ReflexClient.Common {
         }
         
         internal void InitVars() {
-            this.tabledtSociete = ((dtSocieteDataTable)(base.Tables["dtSociete"]));
+            this.tabledtSociete = ((dtSocieteDataTable)(base.Tables["crmd_societe"]));
             if ((this.tabledtSociete != null)) {
                 this.tabledtSociete.InitVars();
             }
@@ -112,7 +112,7 @@ namespace ReflexClient.Common {
             private global::System.Data.DataColumn columnville;
             
             public dtSocieteDataTable() {
-                this.TableName = "dtSociete";
+                this.TableName = "crmd_societe";
                 this.BeginInit();
                 this.InitClass();
                 this.EndInit();
