@@ -141,7 +141,7 @@ namespace ReflexClient.DataLayer
             SqlTools.addOr(ref s_Where, "");
 
             _Adapter_Liste.SelectText += " FROM " + Ici_requete + " WHERE " + s_Where;
-            _Adapter_Liste.AddTableMappings("table1");
+            _Adapter_Liste.AddTableMappings(ds.crmd_contact.TableName);
 
             if (_Adapter_Liste.Fill(ds) == false)
             {

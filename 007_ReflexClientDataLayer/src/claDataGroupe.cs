@@ -135,7 +135,7 @@ namespace ReflexClient.DataLayer
 
             _Adapter_Group_ToolTip = _oDataObjectProvider.NewDataAdapter();
 
-            _Adapter_Group_ToolTip.AddTableMappings("Groupe");
+            _Adapter_Group_ToolTip.AddTableMappings(t_Groupe.TableName);
 
             _Adapter_Group_ToolTip.AddSelectParameter(t_Groupe.id_groupeColumn);
             _Adapter_Group_ToolTip.AddSelectParameter(t_Groupe.id_envColumn);
