@@ -1,3 +1,4 @@
+using ReflexCube;
 using System;
 using System.Collections.Generic;
 using ReflexClient.AppLayer;
@@ -158,11 +159,11 @@ namespace ReflexClient.ViewModels
 
         private void m_Set_Formats_Mesures()
         {
-            this.fj = new Dictionary<eCubeStyleMesure, vswCubeFormat>();
+            this.fj = new Dictionary<eCubeStyleMesure, VSCubeFormat>();
 
             foreach (eCubeStyleMesure mtyp in Enum.GetValues(typeof(eCubeStyleMesure)))
             {
-                this.fj.Add(mtyp, new vswCubeFormat(mtyp));
+                this.fj.Add(mtyp, new VSCubeFormat(mtyp));
             }
 
             //'taille
@@ -223,7 +224,7 @@ namespace ReflexClient.ViewModels
             this.fj[eCubeStyleMesure.cmPourcentage].Sign = eCubeSign.cmToutesNegatives;
             this.fj[eCubeStyleMesure.cmPourcentage].Zero = eCubeZero.cmToujours;
 
-            foreach (vswCubeFormat fmt in this.fj.Values)
+            foreach (VSCubeFormat fmt in this.fj.Values)
             {
                 fmt.Set_ExcelFormatString(_ExcelFormatCulture, _ExcelFormatCurrencySymbol);
             }

@@ -83,7 +83,7 @@ namespace ReflexClient.ViewModels
     private Boolean                               _flag_Interne_2;
     private Boolean                               _flag_Interne_3;
     //
-    private Dictionary<eCubeStyleMesure, vswCubeFormat> _dic_StyleMesure;
+    private Dictionary<eCubeStyleMesure, VSCubeFormat> _dic_StyleMesure;
 
     public Boolean                                _flag_Calcul_Existe_Categorie_Mesures = false;
     private Boolean                               _flag_Travail_Affecter_Axes_Derniers = false;

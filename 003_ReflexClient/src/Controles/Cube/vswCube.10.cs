@@ -18,26 +18,26 @@ namespace ReflexClient.Controles.Cube
             string logic_sign = "";
             int hdr_level = 0, lastrow = 0;
 
-            if (afh.ReportSumFirstIndex > -1)
+            if (_AxisRow.ReportSumFirstIndex > -1)
             {
-                lastrow = afh.ReportSumFirstIndex - 1;
-                keys_headers = afh[afh.ReportSumFirstIndex].GetDataRowKey();
-                hdr_level = afh[afh.ReportSumFirstIndex].Calc.Level;
-                query_lines += "[" + aff.Columns[hdr_level].ColumnName + "] = " + ca(keys_headers[hdr_level]);
+                lastrow = _AxisRow.ReportSumFirstIndex - 1;
+                keys_headers = _AxisRow[_AxisRow.ReportSumFirstIndex].GetDataRowKey();
+                hdr_level = _AxisRow[_AxisRow.ReportSumFirstIndex].Calc.Level;
+                query_lines += "[" + _ReportTable.Columns[hdr_level].ColumnName + "] = " + ca(keys_headers[hdr_level]);
             }
             else
             {
-                lastrow = afh.Count - 1;
+                lastrow = _AxisRow.Count - 1;
             }
 
             for (int i = 0; i <= lastrow; i++)
             {
-                if (afh[i].IsCalc && !afh[i].Calc.HighlightVisible)
+                if (_AxisRow[i].IsCalc && !_AxisRow[i].Calc.HighlightVisible)
                 {
-                    keys_headers = afh[i].GetDataRowKey();
-                    hdr_level = afh[i].Calc.Level;
+                    keys_headers = _AxisRow[i].GetDataRowKey();
+                    hdr_level = _AxisRow[i].Calc.Level;
 
-                    logic_sign = "[" + aff.Columns[hdr_level].ColumnName + "] = " + ca(keys_headers[hdr_level]);
+                    logic_sign = "[" + _ReportTable.Columns[hdr_level].ColumnName + "] = " + ca(keys_headers[hdr_level]);
                     if (!query_lines.Contains(logic_sign))
                     {
                         if (query_lines.Length > 0)
@@ -58,18 +58,18 @@ namespace ReflexClient.Controles.Cube
         {
             float[] values = new float[4];
 
-            if (ahb == eCubeDimension.Dim1)
+            if (_MeasureDimension == eCubeDimension.Dim1)
             {
-                for (int i = 0; i < afm.Count; i++)
+                for (int i = 0; i < _MeasureList.Count; i++)
                 {
-                    if (!afm[i].IsCalc)
+                    if (!_MeasureList[i].IsCalc)
                     {
                         values = bo(cbh_Header, highlight_group, i);
                         //[0] NegativeMax, [1] NegativeMin, [2] PositiveMin, [3] PositiveMax
-                        cbh_Header.Highlight_NegativeMax.Add(afm[i].CubeName, values[0]);
-                        cbh_Header.Highlight_NegativeMin.Add(afm[i].CubeName, values[1]);
-                        cbh_Header.Highlight_PositiveMin.Add(afm[i].CubeName, values[2]);
-                        cbh_Header.Highlight_PositiveMax.Add(afm[i].CubeName, values[3]);
+                        cbh_Header.Highlight_NegativeMax.Add(_MeasureList[i].CubeName, values[0]);
+                        cbh_Header.Highlight_NegativeMin.Add(_MeasureList[i].CubeName, values[1]);
+                        cbh_Header.Highlight_PositiveMin.Add(_MeasureList[i].CubeName, values[2]);
+                        cbh_Header.Highlight_PositiveMax.Add(_MeasureList[i].CubeName, values[3]);
                     }
                 }
             }
@@ -109,16 +109,16 @@ namespace ReflexClient.Controles.Cube
             int j;
             bool itsFirst = true;
 
-            for (j = 0; j < afi.Count; j++)
+            for (j = 0; j < _AxisColumn.Count; j++)
             {
-                if (afi[j].IsCalc == false)
+                if (_AxisColumn[j].IsCalc == false)
                 {
                     if (itsFirst == true)
                     {
-                        ht_NegMax = (Hashtable)afi[j].Highlight_NegativeMax.Clone();
-                        ht_NegMin = (Hashtable)afi[j].Highlight_NegativeMin.Clone();
-                        ht_PosMin = (Hashtable)afi[j].Highlight_PositiveMin.Clone();
-                        ht_PosMax = (Hashtable)afi[j].Highlight_PositiveMax.Clone();
+                        ht_NegMax = (Hashtable)_AxisColumn[j].Highlight_NegativeMax.Clone();
+                        ht_NegMin = (Hashtable)_AxisColumn[j].Highlight_NegativeMin.Clone();
+                        ht_PosMin = (Hashtable)_AxisColumn[j].Highlight_PositiveMin.Clone();
+                        ht_PosMax = (Hashtable)_AxisColumn[j].Highlight_PositiveMax.Clone();
                         itsFirst = false;
                     }
                     else
@@ -129,15 +129,15 @@ namespace ReflexClient.Controles.Cube
             }
 
             /// Establishing Max and Min in each row's cell     
-            for (j = 0; j < afi.Count; j++)
+            for (j = 0; j < _AxisColumn.Count; j++)
             {
-                if (afi[j].IsCalc == false)
+                if (_AxisColumn[j].IsCalc == false)
                 {
-                    afi[j].Highlight_NegativeMax = (Hashtable)ht_NegMax.Clone();
-                    afi[j].Highlight_NegativeMin = (Hashtable)ht_NegMin.Clone();
-                    afi[j].Highlight_PositiveMin = (Hashtable)ht_PosMin.Clone();
-                    afi[j].Highlight_PositiveMax = (Hashtable)ht_PosMax.Clone();
-                    afi[j].Highlight_IsEqualized = true;
+                    _AxisColumn[j].Highlight_NegativeMax = (Hashtable)ht_NegMax.Clone();
+                    _AxisColumn[j].Highlight_NegativeMin = (Hashtable)ht_NegMin.Clone();
+                    _AxisColumn[j].Highlight_PositiveMin = (Hashtable)ht_PosMin.Clone();
+                    _AxisColumn[j].Highlight_PositiveMax = (Hashtable)ht_PosMax.Clone();
+                    _AxisColumn[j].Highlight_IsEqualized = true;
                 }
             }
         }
@@ -150,16 +150,16 @@ namespace ReflexClient.Controles.Cube
             bool itsFirst = true;
             int i;
 
-            for (i = 0; i < afi.Count; i++)
+            for (i = 0; i < _AxisColumn.Count; i++)
             {
-                if ((afi[i].IsCalc == false) && (afi[i].MeasureCubeName == name))
+                if ((_AxisColumn[i].IsCalc == false) && (_AxisColumn[i].MeasureCubeName == name))
                 {
                     if (itsFirst == true)
                     {
-                        neg_max = (float)afi[i].Highlight_NegativeMax[highlight_value];
-                        neg_min = (float)afi[i].Highlight_NegativeMin[highlight_value];
-                        pos_min = (float)afi[i].Highlight_PositiveMin[highlight_value];
-                        pos_max = (float)afi[i].Highlight_PositiveMax[highlight_value];
+                        neg_max = (float)_AxisColumn[i].Highlight_NegativeMax[highlight_value];
+                        neg_min = (float)_AxisColumn[i].Highlight_NegativeMin[highlight_value];
+                        pos_min = (float)_AxisColumn[i].Highlight_PositiveMin[highlight_value];
+                        pos_max = (float)_AxisColumn[i].Highlight_PositiveMax[highlight_value];
                         itsFirst = false;
                     }
                     else
@@ -170,17 +170,17 @@ namespace ReflexClient.Controles.Cube
             }
 
             /// Establishing Max and Min in each row's cell     
-            for (i = 0; i < afi.Count; i++)
+            for (i = 0; i < _AxisColumn.Count; i++)
             {
-                if (afi[i].IsCalc == false)
+                if (_AxisColumn[i].IsCalc == false)
                 {
-                    if (afi[i].MeasureCubeName == name)
+                    if (_AxisColumn[i].MeasureCubeName == name)
                     {
-                        afi[i].Highlight_NegativeMax[highlight_value] = neg_max;
-                        afi[i].Highlight_NegativeMin[highlight_value] = neg_min;
-                        afi[i].Highlight_PositiveMin[highlight_value] = pos_min;
-                        afi[i].Highlight_PositiveMax[highlight_value] = pos_max;
-                        afi[i].Highlight_IsEqualized = true;
+                        _AxisColumn[i].Highlight_NegativeMax[highlight_value] = neg_max;
+                        _AxisColumn[i].Highlight_NegativeMin[highlight_value] = neg_min;
+                        _AxisColumn[i].Highlight_PositiveMin[highlight_value] = pos_min;
+                        _AxisColumn[i].Highlight_PositiveMax[highlight_value] = pos_max;
+                        _AxisColumn[i].Highlight_IsEqualized = true;
                     }
                 }
             }
@@ -194,16 +194,16 @@ namespace ReflexClient.Controles.Cube
             bool itsFirst = true;
             int i;
 
-            for (i = 0; i < afi.Count; i++)
+            for (i = 0; i < _AxisColumn.Count; i++)
             {
-                if ((afi[i].IsCalc == true) && (afi[i].MeasureCubeName == name) && (afi[i].Calc.HighlightGroup == highlight_group))
+                if ((_AxisColumn[i].IsCalc == true) && (_AxisColumn[i].MeasureCubeName == name) && (_AxisColumn[i].Calc.HighlightGroup == highlight_group))
                 {
                     if (itsFirst == true)
                     {
-                        neg_max = (float)afi[i].Highlight_NegativeMax[highlight_value];
-                        neg_min = (float)afi[i].Highlight_NegativeMin[highlight_value];
-                        pos_min = (float)afi[i].Highlight_PositiveMin[highlight_value];
-                        pos_max = (float)afi[i].Highlight_PositiveMax[highlight_value];
+                        neg_max = (float)_AxisColumn[i].Highlight_NegativeMax[highlight_value];
+                        neg_min = (float)_AxisColumn[i].Highlight_NegativeMin[highlight_value];
+                        pos_min = (float)_AxisColumn[i].Highlight_PositiveMin[highlight_value];
+                        pos_max = (float)_AxisColumn[i].Highlight_PositiveMax[highlight_value];
                         itsFirst = false;
                     }
                     else
@@ -214,53 +214,53 @@ namespace ReflexClient.Controles.Cube
             }
 
             /// Establishing Max and Min in each row's cell     
-            for (i = 0; i < afi.Count; i++)
+            for (i = 0; i < _AxisColumn.Count; i++)
             {
-                if ((afi[i].IsCalc == true) && (afi[i].MeasureCubeName == name) && (afi[i].Calc.HighlightGroup == highlight_group))
+                if ((_AxisColumn[i].IsCalc == true) && (_AxisColumn[i].MeasureCubeName == name) && (_AxisColumn[i].Calc.HighlightGroup == highlight_group))
                 {
-                    afi[i].Highlight_NegativeMax[highlight_value] = neg_max;
-                    afi[i].Highlight_NegativeMin[highlight_value] = neg_min;
-                    afi[i].Highlight_PositiveMin[highlight_value] = pos_min;
-                    afi[i].Highlight_PositiveMax[highlight_value] = pos_max;
-                    afi[i].Highlight_IsEqualized = true;
+                    _AxisColumn[i].Highlight_NegativeMax[highlight_value] = neg_max;
+                    _AxisColumn[i].Highlight_NegativeMin[highlight_value] = neg_min;
+                    _AxisColumn[i].Highlight_PositiveMin[highlight_value] = pos_min;
+                    _AxisColumn[i].Highlight_PositiveMax[highlight_value] = pos_max;
+                    _AxisColumn[i].Highlight_IsEqualized = true;
                 }
             }
         }
 
         private void MergeRowHighlightTables(ref Hashtable ht_NegMax, ref Hashtable ht_NegMin, ref Hashtable ht_PosMin, ref Hashtable ht_PosMax, int j)
         {
-            foreach (string highlight in afi[j].Highlight_NegativeMax.Keys)
+            foreach (string highlight in _AxisColumn[j].Highlight_NegativeMax.Keys)
             {
-                if ((float)afi[j].Highlight_NegativeMax[highlight] < (float)ht_NegMax[highlight])
+                if ((float)_AxisColumn[j].Highlight_NegativeMax[highlight] < (float)ht_NegMax[highlight])
                 {
-                    ht_NegMax[highlight] = afi[j].Highlight_NegativeMax[highlight];
+                    ht_NegMax[highlight] = _AxisColumn[j].Highlight_NegativeMax[highlight];
                 }
             }
-            foreach (string highlight in afi[j].Highlight_NegativeMin.Keys)
+            foreach (string highlight in _AxisColumn[j].Highlight_NegativeMin.Keys)
             {
-                if ((float)afi[j].Highlight_NegativeMin[highlight] < 0)
+                if ((float)_AxisColumn[j].Highlight_NegativeMin[highlight] < 0)
                 {
-                    if (((float)afi[j].Highlight_NegativeMin[highlight] > (float)ht_NegMin[highlight]) || ((float)ht_NegMin[highlight] == 0))
+                    if (((float)_AxisColumn[j].Highlight_NegativeMin[highlight] > (float)ht_NegMin[highlight]) || ((float)ht_NegMin[highlight] == 0))
                     {
-                        ht_NegMin[highlight] = afi[j].Highlight_NegativeMin[highlight];
+                        ht_NegMin[highlight] = _AxisColumn[j].Highlight_NegativeMin[highlight];
                     }
                 }
             }
-            foreach (string highlight in afi[j].Highlight_PositiveMin.Keys)
+            foreach (string highlight in _AxisColumn[j].Highlight_PositiveMin.Keys)
             {
-                if ((float)afi[j].Highlight_PositiveMin[highlight] > 0)
+                if ((float)_AxisColumn[j].Highlight_PositiveMin[highlight] > 0)
                 {
-                    if (((float)afi[j].Highlight_PositiveMin[highlight] < (float)ht_PosMin[highlight]) || ((float)ht_PosMin[highlight] == 0))
+                    if (((float)_AxisColumn[j].Highlight_PositiveMin[highlight] < (float)ht_PosMin[highlight]) || ((float)ht_PosMin[highlight] == 0))
                     {
-                        ht_PosMin[highlight] = afi[j].Highlight_PositiveMin[highlight];
+                        ht_PosMin[highlight] = _AxisColumn[j].Highlight_PositiveMin[highlight];
                     }
                 }
             }
-            foreach (string highlight in afi[j].Highlight_PositiveMax.Keys)
+            foreach (string highlight in _AxisColumn[j].Highlight_PositiveMax.Keys)
             {
-                if ((float)afi[j].Highlight_PositiveMax[highlight] > (float)ht_PosMax[highlight])
+                if ((float)_AxisColumn[j].Highlight_PositiveMax[highlight] > (float)ht_PosMax[highlight])
                 {
-                    ht_PosMax[highlight] = afi[j].Highlight_PositiveMax[highlight];
+                    ht_PosMax[highlight] = _AxisColumn[j].Highlight_PositiveMax[highlight];
                 }
             }
         }
@@ -270,30 +270,30 @@ namespace ReflexClient.Controles.Cube
             string highlight = "1Row";
             float value;
 
-            if ((float)afi[j].Highlight_NegativeMax[highlight] < neg_max)
+            if ((float)_AxisColumn[j].Highlight_NegativeMax[highlight] < neg_max)
             {
-                value = (float)afi[j].Highlight_NegativeMax[highlight];
+                value = (float)_AxisColumn[j].Highlight_NegativeMax[highlight];
                 neg_max = value;
             }
-            if ((float)afi[j].Highlight_NegativeMin[highlight] < 0)
+            if ((float)_AxisColumn[j].Highlight_NegativeMin[highlight] < 0)
             {
-                if (((float)afi[j].Highlight_NegativeMin[highlight] > neg_min) || (neg_min == 0))
+                if (((float)_AxisColumn[j].Highlight_NegativeMin[highlight] > neg_min) || (neg_min == 0))
                 {
-                    value = (float)afi[j].Highlight_NegativeMin[highlight];
+                    value = (float)_AxisColumn[j].Highlight_NegativeMin[highlight];
                     neg_min = value;
                 }
             }
-            if ((float)afi[j].Highlight_PositiveMin[highlight] > 0)
+            if ((float)_AxisColumn[j].Highlight_PositiveMin[highlight] > 0)
             {
-                if (((float)afi[j].Highlight_PositiveMin[highlight] < pos_min) || (pos_min == 0))
+                if (((float)_AxisColumn[j].Highlight_PositiveMin[highlight] < pos_min) || (pos_min == 0))
                 {
-                    value = (float)afi[j].Highlight_PositiveMin[highlight];
+                    value = (float)_AxisColumn[j].Highlight_PositiveMin[highlight];
                     pos_min = value;
                 }
             }
-            if ((float)afi[j].Highlight_PositiveMax[highlight] > pos_max)
+            if ((float)_AxisColumn[j].Highlight_PositiveMax[highlight] > pos_max)
             {
-                value = (float)afi[j].Highlight_PositiveMax[highlight];
+                value = (float)_AxisColumn[j].Highlight_PositiveMax[highlight];
                 pos_max = value;
             }
         }

@@ -13,13 +13,13 @@ namespace ReflexClient.Controles.Cube
         public void Set_Format_Cell(ref vswCubeCell p_Cell, int p_idx_row, int p_idx_Column)
         {
             vswCubeHeader header = null;
-            if (f(p_idx_row, p_idx_Column)) // ligne le plus précis
+            if (mfln_CheckSpecificDate(p_idx_row, p_idx_Column)) // ligne le plus précis
             {
-                header = afh[p_idx_row];
+                header = _AxisRow[p_idx_row];
             }
             else // sinon colonne
             {
-                header = afi[p_idx_Column];
+                header = _AxisColumn[p_idx_Column];
             }
 
             if (header.Style == null) return;
@@ -32,23 +32,23 @@ namespace ReflexClient.Controles.Cube
         // attribution des réglages distinctifs par ligne / colonne
         public void Set_Style_Cell(ref vswCubeCell p_Cell, int p_idx_row, int p_idx_ColumnAxis)
         {
-            if ((afh[p_idx_row].IsCalc == true && (afi[p_idx_ColumnAxis].IsCalc == false || agf == eCubeDimension.X)) || (afh[p_idx_row].IsCalc == false && afi[p_idx_ColumnAxis].IsCalc == false && ahb == eCubeDimension.X))
+            if ((_AxisRow[p_idx_row].IsCalc == true && (_AxisColumn[p_idx_ColumnAxis].IsCalc == false || _ColorOrderDimension == eCubeDimension.X)) || (_AxisRow[p_idx_row].IsCalc == false && _AxisColumn[p_idx_ColumnAxis].IsCalc == false && _MeasureDimension == eCubeDimension.X))
             {
-                p_Cell.ForeColor = afh[p_idx_row].Style.ForeColor;
-                p_Cell.Typeface = afh[p_idx_row].Style.Typeface;
-                p_Cell.FontSize = afh[p_idx_row].Style.FontSize;
-                p_Cell.BarLightColor = afh[p_idx_row].Style.BarLightColor;
-                p_Cell.BarDarkColor = afh[p_idx_row].Style.BarDarkColor;
-                p_Cell.BackColor = afh[p_idx_row].Style.BackColor;
+                p_Cell.ForeColor = _AxisRow[p_idx_row].Style.ForeColor;
+                p_Cell.Typeface = _AxisRow[p_idx_row].Style.Typeface;
+                p_Cell.FontSize = _AxisRow[p_idx_row].Style.FontSize;
+                p_Cell.BarLightColor = _AxisRow[p_idx_row].Style.BarLightColor;
+                p_Cell.BarDarkColor = _AxisRow[p_idx_row].Style.BarDarkColor;
+                p_Cell.BackColor = _AxisRow[p_idx_row].Style.BackColor;
             }
             else
             {
-                p_Cell.ForeColor = afi[p_idx_ColumnAxis].Style.ForeColor;
-                p_Cell.BarDarkColor = afi[p_idx_ColumnAxis].Style.BarDarkColor;
-                p_Cell.BarLightColor = afi[p_idx_ColumnAxis].Style.BarLightColor;
-                p_Cell.BackColor = afi[p_idx_ColumnAxis].Style.BackColor;
-                p_Cell.Typeface = afi[p_idx_ColumnAxis].Style.Typeface;
-                p_Cell.FontSize = afi[p_idx_ColumnAxis].Style.FontSize;
+                p_Cell.ForeColor = _AxisColumn[p_idx_ColumnAxis].Style.ForeColor;
+                p_Cell.BarDarkColor = _AxisColumn[p_idx_ColumnAxis].Style.BarDarkColor;
+                p_Cell.BarLightColor = _AxisColumn[p_idx_ColumnAxis].Style.BarLightColor;
+                p_Cell.BackColor = _AxisColumn[p_idx_ColumnAxis].Style.BackColor;
+                p_Cell.Typeface = _AxisColumn[p_idx_ColumnAxis].Style.Typeface;
+                p_Cell.FontSize = _AxisColumn[p_idx_ColumnAxis].Style.FontSize;
             }
 
             p_Cell.BarValue = -1;
@@ -61,12 +61,12 @@ namespace ReflexClient.Controles.Cube
         {
             vswCubeHitTestInfo info = new vswCubeHitTestInfo();
 
-            if (X < afi.X)
+            if (X < _AxisColumn.X)
             {
-                if (Y >= afh.Y)
+                if (Y >= _AxisRow.Y)
                 {
                     // Gauche
-                    info.HeaderBox = afh.h(X, Y);
+                    info.HeaderBox = _AxisRow.h(X, Y);
                     if (info.HeaderBox != null)
                     {
                         info.Area = eCubeArea.RowHeader;
@@ -78,9 +78,9 @@ namespace ReflexClient.Controles.Cube
             else
             {
                 // Haut
-                if (Y < afh.Y)
+                if (Y < _AxisRow.Y)
                 {
-                    info.HeaderBox = afi.h(X, Y);
+                    info.HeaderBox = _AxisColumn.h(X, Y);
                     if (info.HeaderBox != null)
                     {
                         info.Area = eCubeArea.ColumnHeader;
@@ -92,15 +92,15 @@ namespace ReflexClient.Controles.Cube
                 {
                     // Données
 
-                    info.ColumnHeader = afi.i(X);
-                    info.RowHeader = afh.i(Y);
+                    info.ColumnHeader = _AxisColumn.i(X);
+                    info.RowHeader = _AxisRow.i(Y);
 
                     if (info.ColumnHeader != null)
                     {
                         if (info.RowHeader != null)
                         {
                             info.Area = eCubeArea.Datacell;
-                            info.Rect = new Rect(afh.X + afh.Width + info.ColumnHeader.X, afi.Y + afi.Height + info.RowHeader.Y, info.ColumnHeader.Width, info.RowHeader.Height);
+                            info.Rect = new Rect(_AxisRow.X + _AxisRow.Width + info.ColumnHeader.X, _AxisColumn.Y + _AxisColumn.Height + info.RowHeader.Y, info.ColumnHeader.Width, info.RowHeader.Height);
                         }
                     }
                 }
@@ -111,22 +111,22 @@ namespace ReflexClient.Controles.Cube
 
         private bool bw(int a)
         {
-            if (afh.ExistTopRows()) return true;
+            if (_AxisRow.ExistTopRows()) return true;
 
-            if (agr) return true;
+            if (_NoDraw) return true;
 
-            vswCubeBuildConfirmEventArgs args = new vswCubeBuildConfirmEventArgs(a, afh.Count * afi.Count);
-            if (aia != null) aia(this, ref args);
-            agr = args.NoDrawing;
+            vswCubeBuildConfirmEventArgs args = new vswCubeBuildConfirmEventArgs(a, _AxisRow.Count * _AxisColumn.Count);
+            if (BuildConfirm != null) BuildConfirm(this, ref args);
+            _NoDraw = args.NoDrawing;
             return !args.Cancel;
         }
 
         private bool bx(int a, string b = "", bool c = false)
         {
-            if (b.Length > 0) ahv = b;
+            if (b.Length > 0) _Code = b;
 
-            vswCubeProcessingStepEventArgs args = new vswCubeProcessingStepEventArgs(a, ahv);
-            if (aib != null) aib(this, ref args);
+            vswCubeProcessingStepEventArgs args = new vswCubeProcessingStepEventArgs(a, _Code);
+            if (ProcessingStep != null) ProcessingStep(this, ref args);
             return !args.Cancel;
         }
 
@@ -152,49 +152,49 @@ namespace ReflexClient.Controles.Cube
 
         private bool cb()
         {
-            if (afe == null)
+            if (_CubeRawTable == null)
             {
                 System.Windows.MessageBox.Show("No data");
                 return false;
             }
 
-            if (afe.Rows.Count == 0)
+            if (_CubeRawTable.Rows.Count == 0)
             {
-                agq = true;
+                _ReportOK = true;
 
                 // relancer des variables
-                agp = true;
-                agr = false;
-                ags = false;
-                agt = false;
-                ahf = 2;
+                _ReportEmpty = true;
+                _NoDraw = false;
+                _Option1 = false;
+                _Option2 = false;
+                _ErrorNumber = 2;
                 return false;
             }
 
-            if (afj[2].FieldName.Length == 0)
+            if (_ColLevels[2].FieldName.Length == 0)
             {
                 System.Windows.MessageBox.Show("No column X");
                 return false;
             }
 
-            if (afk[2].FieldName.Length == 0)
+            if (_RowLevels[2].FieldName.Length == 0)
             {
                 System.Windows.MessageBox.Show("No column Y");
                 return false;
             }
 
-            if (afj[0].FieldName.Length > 0)
+            if (_ColLevels[0].FieldName.Length > 0)
             {
-                if (afj[1].FieldName.Length == 0)
+                if (_ColLevels[1].FieldName.Length == 0)
                 {
                     System.Windows.MessageBox.Show("One level of X given only. We need 2 levels to have passage from a level to another one");
                     return false;
                 }
             }
 
-            if (afk[0].FieldName.Length > 0)
+            if (_RowLevels[0].FieldName.Length > 0)
             {
-                if (afk[1].FieldName.Length == 0)
+                if (_RowLevels[1].FieldName.Length == 0)
                 {
                     System.Windows.MessageBox.Show("One level of Y given only. We need 2 levels to have passage from a level to another one");
                     return false;
@@ -203,48 +203,48 @@ namespace ReflexClient.Controles.Cube
 
             for (int i = 0; i <= 2; i++)
             {
-                if (afj[i].FieldName.Length > 0)
+                if (_ColLevels[i].FieldName.Length > 0)
                 {
-                    if (afe.Columns.Contains(afj[i].FieldName) == false)
+                    if (_CubeRawTable.Columns.Contains(_ColLevels[i].FieldName) == false)
                     {
-                        System.Windows.MessageBox.Show("X column " + afj[i].FieldName + " not found");
+                        System.Windows.MessageBox.Show("X column " + _ColLevels[i].FieldName + " not found");
                         return false;
                     }
                 }
 
-                if (afj[i].DisplayFieldName.Length > 0)
+                if (_ColLevels[i].DisplayFieldName.Length > 0)
                 {
-                    if (afe.Columns.Contains(afj[i].DisplayFieldName) == false)
+                    if (_CubeRawTable.Columns.Contains(_ColLevels[i].DisplayFieldName) == false)
                     {
-                        System.Windows.MessageBox.Show("X column " + afj[i].DisplayFieldName + " not found");
+                        System.Windows.MessageBox.Show("X column " + _ColLevels[i].DisplayFieldName + " not found");
                         return false;
                     }
                 }
 
-                if (afk[i].FieldName.Length > 0)
+                if (_RowLevels[i].FieldName.Length > 0)
                 {
-                    if (afe.Columns.Contains(afk[i].FieldName) == false)
+                    if (_CubeRawTable.Columns.Contains(_RowLevels[i].FieldName) == false)
                     {
-                        System.Windows.MessageBox.Show("Y column " + afk[i].FieldName + " not found");
+                        System.Windows.MessageBox.Show("Y column " + _RowLevels[i].FieldName + " not found");
                         return false;
                     }
                 }
 
-                if (afk[i].DisplayFieldName.Length > 0)
+                if (_RowLevels[i].DisplayFieldName.Length > 0)
                 {
-                    if (afe.Columns.Contains(afk[i].DisplayFieldName) == false)
+                    if (_CubeRawTable.Columns.Contains(_RowLevels[i].DisplayFieldName) == false)
                     {
-                        System.Windows.MessageBox.Show("Y column " + afk[i].DisplayFieldName + " not found");
+                        System.Windows.MessageBox.Show("Y column " + _RowLevels[i].DisplayFieldName + " not found");
                         return false;
                     }
                 }
             }
 
-            for (int i = 0; i < afm.Count; i++)
+            for (int i = 0; i < _MeasureList.Count; i++)
             {
-                if (afm[i].IsCalc == false && afe.Columns.Contains(afm[i].Key.Code) == false)
+                if (_MeasureList[i].IsCalc == false && _CubeRawTable.Columns.Contains(_MeasureList[i].Key.Code) == false)
                 {
-                    System.Windows.MessageBox.Show("Measure: column '" + afm[i].Key.Code + "' not found");
+                    System.Windows.MessageBox.Show("Measure: column '" + _MeasureList[i].Key.Code + "' not found");
                     return false;
                 }
             }

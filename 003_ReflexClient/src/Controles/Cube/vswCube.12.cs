@@ -13,40 +13,40 @@ namespace ReflexClient.Controles.Cube
         /// </summary>
         private bool CheckSortLevels()
         {
-            if (this.afk[0].FieldName.Length > 0 && this.afk[0].SortDataColumnKey.Length > 0)
+            if (this._RowLevels[0].FieldName.Length > 0 && this._RowLevels[0].SortDataColumnKey.Length > 0)
             {
-                if (this.afk[0].z.Code.Length == 0)
+                if (this._RowLevels[0].z.Code.Length == 0)
                 {
                     MessageBox.Show(ar.a("", 62019));
                     return false;
                 }
-                if (!this.afg.Columns.Contains(this.afk[0].SortDataColumnKey))
+                if (!this._CubeTable.Columns.Contains(this._RowLevels[0].SortDataColumnKey))
                 {
-                    this.afk[0].b();
+                    this._RowLevels[0].b();
                 }
             }
-            bool flag3 = this.afk[1].FieldName.Length <= 0 || this.afk[1].SortDataColumnKey.Length <= 0;
+            bool flag3 = this._RowLevels[1].FieldName.Length <= 0 || this._RowLevels[1].SortDataColumnKey.Length <= 0;
             if (!flag3)
             {
-                bool flag4 = this.afk[1].z.Code.Length == 0;
+                bool flag4 = this._RowLevels[1].z.Code.Length == 0;
                 if (flag4)
                 {
                     MessageBox.Show(ar.a("", 62271));
                     return false;
                 }
-                bool flag5 = !this.afg.Columns.Contains(this.afk[1].SortDataColumnKey);
+                bool flag5 = !this._CubeTable.Columns.Contains(this._RowLevels[1].SortDataColumnKey);
                 if (flag5)
                 {
-                    this.afk[1].b();
+                    this._RowLevels[1].b();
                 }
             }
-            bool flag6 = this.afk[2].SortDataColumnKey.Length <= 0;
+            bool flag6 = this._RowLevels[2].SortDataColumnKey.Length <= 0;
             if (!flag6)
             {
-                bool flag7 = !this.afg.Columns.Contains(this.afk[2].SortDataColumnKey);
+                bool flag7 = !this._CubeTable.Columns.Contains(this._RowLevels[2].SortDataColumnKey);
                 if (flag7)
                 {
-                    this.afk[2].b();
+                    this._RowLevels[2].b();
                 }
             }
             return true;
@@ -60,60 +60,60 @@ namespace ReflexClient.Controles.Cube
         /// </summary>
         public void Clear()
         {
-            this.agv = "";
-            this.agw = "";
-            this.agx = "";
-            this.agy = "";
-            this.ahe.BaseYearDate = DateTime.Today;
-            this.afz = ar.a("", 59833);
-            this.afw = (Color)ColorConverter.ConvertFromString(ar.a("", 59346));
-            this.afv = System.Windows.Media.Colors.Black;
-            this.aga = new vswCubeScore();
-            this.agb = eCubeDimension.None;
-            this.agc = false;
-            this.agd = false;
-            this.age = eCubeHighlightType.Background;
-            this.ahb = eCubeDimension.None;
-            this.afn = "";
-            this.agf = eCubeDimension.None;
-            this.afq = 0;
-            this.afr = 0;
-            this.agl = new vswCubeTitle();
-            this.agm = new vswCubeTitle();
-            this.agn = new vswCubeTitle();
-            this.ago = new vswCubeTitle();
-            this.ahy = new Typeface(new FontFamily(ar.a("", 60222)), FontStyles.Normal, FontWeights.Regular, FontStretches.Normal);
-            this.ahz = 12.0;
-            this.afo = 80;
-            this.afs = 6;
-            this.aft = 8;
-            this.afu = 20000;
-            this.ahe.Clear();
-            this.afl.Clear();
-            this.afm.Clear();
-            this.afg = new DataTable();
-            this.aff = new DataTable();
-            this.afh = new vswCubeAxis(this, eCubeDimension.X);
-            this.afi = new vswCubeAxis(this, eCubeDimension.Y);
+            this._Text1 = "";
+            this._Text2 = "";
+            this._Text3 = "";
+            this._Text4 = "";
+            this._CubeDate.BaseYearDate = DateTime.Today;
+            this._DateFieldName = ar.a("", 59833);
+            this._SumBackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 59346));
+            this._SumForeColor = System.Windows.Media.Colors.Black;
+            this._Score = new vswCubeScore();
+            this._ScoreDimension = eCubeDimension.None;
+            this._ScoreVisible = false;
+            this._Highlight = false;
+            this._HighlightType = eCubeHighlightType.Background;
+            this._MeasureDimension = eCubeDimension.None;
+            this._PrimaryMeasureCubeName = "";
+            this._ColorOrderDimension = eCubeDimension.None;
+            this._CubeWidth = 0;
+            this._CubeHeight = 0;
+            this._Title = new vswCubeTitle();
+            this._SubTitle = new vswCubeTitle();
+            this._AxisTitle = new vswCubeTitle();
+            this._EmptyCubeText = new vswCubeTitle();
+            this._Typeface = new Typeface(new FontFamily(ar.a("", 60222)), FontStyles.Normal, FontWeights.Regular, FontStretches.Normal);
+            this._FontSize = 12.0;
+            this._CellWidth = 80;
+            this._ColumnHeadersCount = 6;
+            this._RowHeadersCount = 8;
+            this._MaxCellsCount = 20000;
+            this._CubeDate.Clear();
+            this._CalcList.Clear();
+            this._MeasureList.Clear();
+            this._CubeTable = new DataTable();
+            this._ReportTable = new DataTable();
+            this._AxisRow = new vswCubeAxis(this, eCubeDimension.X);
+            this._AxisColumn = new vswCubeAxis(this, eCubeDimension.Y);
             for (int i = 0; i <= 2; i++)
             {
-                this.afj[i] = new vswCubeAxisLevel(this, eCubeDimension.Y, i);
-                this.afk[i] = new vswCubeAxisLevel(this, eCubeDimension.X, i);
+                this._ColLevels[i] = new vswCubeAxisLevel(this, eCubeDimension.Y, i);
+                this._RowLevels[i] = new vswCubeAxisLevel(this, eCubeDimension.X, i);
             }
             this.SetDefaultFont(this.Typeface, this.FontSize);
-            this.afj[0].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 63164));
-            this.afj[1].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 61720));
-            this.afj[2].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 57760));
-            this.afk[0].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 61958));
-            this.afk[1].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 62799));
-            this.afk[2].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 61283));
-            this.afj[2].a(5);
-            this.agq = false;
-            this.agp = false;
-            this.agr = false;
-            this.ags = false;
-            this.agt = false;
-            this.agu = false;
+            this._ColLevels[0].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 63164));
+            this._ColLevels[1].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 61720));
+            this._ColLevels[2].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 57760));
+            this._RowLevels[0].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 61958));
+            this._RowLevels[1].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 62799));
+            this._RowLevels[2].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 61283));
+            this._ColLevels[2].a(5);
+            this._ReportOK = false;
+            this._ReportEmpty = false;
+            this._NoDraw = false;
+            this._Option1 = false;
+            this._Option2 = false;
+            this._Option3 = false;
         }
         /// <summary>
         /// Vide les tris des niveaux d'axe
@@ -122,7 +122,7 @@ namespace ReflexClient.Controles.Cube
         {
             for (int i = 0; i <= 2; i++)
             {
-                this.afk[i].b();
+                this._RowLevels[i].b();
             }
         }
         /// <summary>
@@ -132,39 +132,39 @@ namespace ReflexClient.Controles.Cube
         {
             this.Typeface = p_Typeface;
             this.FontSize = p_FontSize;
-            this.agl.TextTypeface = p_Typeface;
-            this.agl.TextFontSize = p_FontSize;
-            this.agm.TextTypeface = p_Typeface;
-            this.agm.TextFontSize = p_FontSize;
+            this._Title.TextTypeface = p_Typeface;
+            this._Title.TextFontSize = p_FontSize;
+            this._SubTitle.TextTypeface = p_Typeface;
+            this._SubTitle.TextFontSize = p_FontSize;
             for (int i = 0; i <= 2; i++)
             {
-                this.afk[i].Style.Typeface = p_Typeface;
-                this.afk[i].Style.FontSize = p_FontSize;
-                this.afj[i].Style.Typeface = p_Typeface;
-                this.afj[i].Style.FontSize = p_FontSize;
+                this._RowLevels[i].Style.Typeface = p_Typeface;
+                this._RowLevels[i].Style.FontSize = p_FontSize;
+                this._ColLevels[i].Style.Typeface = p_Typeface;
+                this._ColLevels[i].Style.FontSize = p_FontSize;
             }
-            this.afp = this.GetTextHeight(1, this.ahy, this.ahz);
-            this.afp += 6;
+            this._CellHeight = this.GetTextHeight(1, this._Typeface, this._FontSize);
+            this._CellHeight += 6;
         }
         /// <summary>
         /// Construit le véritable "Cube".
         /// </summary>
         public bool Build()
         {
-            this.agq = false;
-            this.agp = false;
-            this.agr = false;
-            this.ags = false;
-            this.agt = false;
-            this.agu = false;
-            this.ahf = 1;
+            this._ReportOK = false;
+            this._ReportEmpty = false;
+            this._NoDraw = false;
+            this._Option1 = false;
+            this._Option2 = false;
+            this._Option3 = false;
+            this._ErrorNumber = 1;
             this.ShowStatus(ar.a("", 59991));
             this.ShowStatus(ar.a("", 57994));
-            if (!this.bx(40, this.agg, false))
+            if (!this.bx(40, this._InitStepMessage, false))
             {
                 return false;
             }
-            this.a();
+            this.Add_MeasureFieldColumn();
             if (!this.bx(42, "", false))
             {
                 return false;
@@ -177,21 +177,21 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.g())
+            if (!this.mfln_ExplodeCalcAndMeasures())
             {
                 return false;
             }
-            this.i();
+            this.ExtractCalcDateParts();
             if (!this.cb())
             {
                 return false;
             }
-            this.c();
-            if (!this.bx(50, this.agh, false))
+            this.RenvoiLargeurColScore();
+            if (!this.bx(50, this._AxesStepMessage, false))
             {
                 return false;
             }
-            if (!this.n())
+            if (!this.BuildAxes())
             {
                 return false;
             }
@@ -199,19 +199,19 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.am(false))
+            if (!this.SetCubeSizeCount(false))
             {
                 return false;
             }
-            if (!this.ak())
+            if (!this.CreateDataTable_Column())
             {
                 return false;
             }
-            if (!this.bx(70, this.agi, false))
+            if (!this.bx(70, this._CubeStepMessage, false))
             {
                 return false;
             }
-            if (!this.al())
+            if (!this.PopulateDataTable_Column())
             {
                 return false;
             }
@@ -219,20 +219,20 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.ao())
+            if (!this.PopulateDataTable_Cube())
             {
                 return false;
             }
-            this.ap();
+            this.HideZeroHeaders();
             if (!this.p())
             {
                 return false;
             }
-            if (!this.bx(77, this.agj, false))
+            if (!this.bx(77, this._CalcStepMessage, false))
             {
                 return false;
             }
-            if (!this.au())
+            if (!this.CheckRowCalculations())
             {
                 return false;
             }
@@ -244,14 +244,14 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            this.afg = this.aff.Copy();
-            this.agq = true;
+            this._CubeTable = this._ReportTable.Copy();
+            this._ReportOK = true;
             this.ShowStatus(ar.a("", 62205));
             if (!this.Sort())
             {
                 return false;
             }
-            if (this.agu)
+            if (this._Option3)
             {
                 if (!this.Sort())
                 {
@@ -265,26 +265,26 @@ namespace ReflexClient.Controles.Cube
         /// </summary>
         public bool Sort()
         {
-            this.ahf = 1;
-            if (!this.agq)
+            this._ErrorNumber = 1;
+            if (!this._ReportOK)
             {
                 MessageBox.Show(ar.a("", 62232));
                 return false;
             }
-            if (this.agp)
+            if (this._ReportEmpty)
             {
                 this.ShowStatus(ar.a("", 63252));
-                this.ahf = 0;
+                this._ErrorNumber = 0;
                 return true;
             }
             this.ShowStatus(ar.a("", 58262));
-            if (!this.bx(82, this.agk, false))
+            if (!this.bx(82, this._SortStepMessage, false))
             {
                 return false;
             }
-            this.agq = false;
-            this.ags = false;
-            this.agt = false;
+            this._ReportOK = false;
+            this._Option1 = false;
+            this._Option2 = false;
             this.ai();
             if (!this.CheckSortLevels())
             {
@@ -294,21 +294,21 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            this.afe = this.aff.Copy();
-            if (!this.o())
+            this._CubeRawTable = this._ReportTable.Copy();
+            if (!this.BuildXAxis())
             {
                 return false;
             }
-            if (!this.q())
+            if (!this.RefreshAxes())
             {
                 return false;
             }
-            if (!this.am(true))
+            if (!this.SetCubeSizeCount(true))
             {
                 return false;
             }
             this.aj();
-            if (!this.ak())
+            if (!this.CreateDataTable_Column())
             {
                 return false;
             }
@@ -320,19 +320,19 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.av())
+            if (!this.CheckColumnCalculations())
             {
                 return false;
             }
-            if (!this.agu)
+            if (!this._Option3)
             {
-                if (this.ahb == eCubeDimension.X)
+                if (this._MeasureDimension == eCubeDimension.X)
                 {
-                    this.ar();
+                    this.DeleteZeroColumnRows();
                 }
                 else
                 {
-                    this.aq();
+                    this.DeleteEmptyRows();
                 }
             }
             if (!this.bk())
@@ -340,9 +340,9 @@ namespace ReflexClient.Controles.Cube
                 return false;
             }
             this.bg();
-            this.agq = true;
+            this._ReportOK = true;
             this.ShowStatus(ar.a("", 62712));
-            this.ahf = 0;
+            this._ErrorNumber = 0;
             return true;
         }
         /// <summary>
@@ -350,13 +350,13 @@ namespace ReflexClient.Controles.Cube
         /// </summary>
         public void Refresh()
         {
-            bool flag = this.agq;
+            bool flag = this._ReportOK;
             if (!flag)
             {
                 return;
             }
-            this.ags = false;
-            this.agt = false;
+            this._Option1 = false;
+            this._Option2 = false;
         }
 
 		public void AddCalc(vswCubeCalc CubeCalc)
@@ -365,11 +365,11 @@ namespace ReflexClient.Controles.Cube
 			{
 				CubeCalc.Style.Typeface = Typeface;
 			}
-			afl.Add(CubeCalc);
+			_CalcList.Add(CubeCalc);
 		}
         public bool ExistsCalc(string p_CalcCode)
         {
-            foreach (vswCubeCalc CubeCalc in afl)
+            foreach (vswCubeCalc CubeCalc in _CalcList)
             {
                 if (CubeCalc.CalcCode == p_CalcCode)
                 {
@@ -396,7 +396,7 @@ namespace ReflexClient.Controles.Cube
                 p_Measure.Style.Typeface = Typeface;
                 p_Measure.Style.FontSize = FontSize;
             }
-            afm.Add(p_Measure);
+            _MeasureList.Add(p_Measure);
         }
     }
 }

@@ -20,30 +20,30 @@ namespace ReflexClient.Controles.Cube
 
             rInfos += Environment.NewLine + new string('=', 50) + Environment.NewLine + Environment.NewLine + "MESURES :" + Environment.NewLine;
 
-            foreach (vswCubeMeasure wMeasure in this.afm)
+            foreach (vswCubeMeasure wMeasure in this._MeasureList)
             {
                 rInfos += wMeasure.GetDebugInfos();
             }
 
             rInfos += Environment.NewLine + new string('=', 50) + Environment.NewLine + Environment.NewLine + "HEADERS X :" + Environment.NewLine + Environment.NewLine;
-            for (int wIndex = (3 - this.afi.NbLevels); wIndex <= 2; wIndex++)
+            for (int wIndex = (3 - this._AxisColumn.NbLevels); wIndex <= 2; wIndex++)
             {
-                rInfos += this.afi.Level[wIndex].GetDebugInfos();
+                rInfos += this._AxisColumn.Level[wIndex].GetDebugInfos();
             }
 
-            foreach (vswCubeHeader wHeader in this.afi.Headers)
+            foreach (vswCubeHeader wHeader in this._AxisColumn.Headers)
             {
                 rInfos += wHeader.GetDebugInfos();
             }
 
             rInfos += Environment.NewLine + new string('=', 50) + Environment.NewLine + Environment.NewLine + "HEADERS Y :" + Environment.NewLine + Environment.NewLine;
-            for (int wIndex = (3 - this.afh.NbLevels); wIndex <= 2; wIndex++)
+            for (int wIndex = (3 - this._AxisRow.NbLevels); wIndex <= 2; wIndex++)
             {
-                rInfos += this.afh.Level[wIndex].GetDebugInfos();
+                rInfos += this._AxisRow.Level[wIndex].GetDebugInfos();
             }
 
             int wCount = 0;
-            foreach (vswCubeHeader wHeader in this.afh.Headers)
+            foreach (vswCubeHeader wHeader in this._AxisRow.Headers)
             {
                 wCount++;
                 if (wCount > 100)
@@ -64,7 +64,7 @@ namespace ReflexClient.Controles.Cube
 
             rInfos += "Liste des mesures du cube : " + Environment.NewLine;
 
-            foreach (vswCubeMeasure wMeasure in this.afm)
+            foreach (vswCubeMeasure wMeasure in this._MeasureList)
             {
                 rInfos += Environment.NewLine + wMeasure.Key.Code + " \t" + wMeasure.Key.CondensedText;
             }
@@ -78,13 +78,13 @@ namespace ReflexClient.Controles.Cube
 
             bool wFind = false;
 
-            for (int wIndex = this.afh.Count - 1; wIndex >= 0; wIndex--)
+            for (int wIndex = this._AxisRow.Count - 1; wIndex >= 0; wIndex--)
             {
-                vswCubeHeader wHeader = this.afh[wIndex];
+                vswCubeHeader wHeader = this._AxisRow[wIndex];
 
                 if (wHeader.IsCalc
                     && wHeader.Calc.IsTotal
-                    && wHeader.Calc.UpFieldName.ToUpper() == this.afh.ReportFieldName)
+                    && wHeader.Calc.UpFieldName.ToUpper() == this._AxisRow.ReportFieldName)
                 {
                     rValues = this.GetValues_RowAxis(p_ColumnLevelIndex, p_MeasureList, wHeader);
                     wFind = true;
@@ -108,13 +108,13 @@ namespace ReflexClient.Controles.Cube
             bool wFind = false;
 
             //  Calcul de la ligne de total :
-            for (int wIndex = this.afi.Count - 1; wIndex >= 0; wIndex--)
+            for (int wIndex = this._AxisColumn.Count - 1; wIndex >= 0; wIndex--)
             {
-                vswCubeHeader wHeader = this.afi[wIndex];
+                vswCubeHeader wHeader = this._AxisColumn[wIndex];
 
                 if (wHeader.IsCalc
                     && wHeader.Calc.IsTotal
-                    && wHeader.Calc.UpFieldName.ToUpper() == this.afi.ReportFieldName)
+                    && wHeader.Calc.UpFieldName.ToUpper() == this._AxisColumn.ReportFieldName)
                 {
                     rValues = this.GetValues_ColumnAxis(p_RowLevelIndex, p_MeasureList, wHeader, p_IgnorerAutres);
                     wFind = true;
@@ -135,7 +135,7 @@ namespace ReflexClient.Controles.Cube
         {
             ArrayList wValues = new ArrayList();
 
-            if (p_RowLevelIndex > this.afk.GetUpperBound(0))
+            if (p_RowLevelIndex > this._RowLevels.GetUpperBound(0))
             {
                 MessageBox.Show("Error niveau mesure : " + p_RowLevelIndex.ToString());
                 return (double[])wValues.ToArray(System.Type.GetType("System.Double"));
@@ -148,32 +148,32 @@ namespace ReflexClient.Controles.Cube
             }
             else
             {
-                wIgnoredHeaderIndex = this.afh.OtherRowIndex;
+                wIgnoredHeaderIndex = this._AxisRow.OtherRowIndex;
             }
 
-            if (p_RowLevelIndex < this.afh.FirstLevelndex)
+            if (p_RowLevelIndex < this._AxisRow.FirstLevelndex)
             {
                 MessageBox.Show("Error niveau mesure : " + p_RowLevelIndex.ToString());
                 return (double[])wValues.ToArray(System.Type.GetType("System.Double"));
             }
 
-            Dictionary<string, string> wMeasureDico = this.afh.GetDico(p_RowLevelIndex, p_MeasureList);
+            Dictionary<string, string> wMeasureDico = this._AxisRow.GetDico(p_RowLevelIndex, p_MeasureList);
 
             bool wAddTotalCalc = false;
-            if (p_RowLevelIndex == 2 && this.afh.NbLevels > 1 && this.afh.Level[2].IsMeasure)
+            if (p_RowLevelIndex == 2 && this._AxisRow.NbLevels > 1 && this._AxisRow.Level[2].IsMeasure)
             {
                 wAddTotalCalc = true;
             }
 
-            for (int wIndex = 0; wIndex < this.afh.Count; wIndex++)
+            for (int wIndex = 0; wIndex < this._AxisRow.Count; wIndex++)
             {
-                if (false == this.afh[wIndex].Visible)
+                if (false == this._AxisRow[wIndex].Visible)
                 {
                     continue;
                 }
-                if (this.afh[wIndex].IsCalc)
+                if (this._AxisRow[wIndex].IsCalc)
                 {
-                    if (false == this.afh[wIndex].Calc.IsVisibleInGraph)
+                    if (false == this._AxisRow[wIndex].Calc.IsVisibleInGraph)
                     {
                         continue;
                     }
@@ -185,29 +185,29 @@ namespace ReflexClient.Controles.Cube
 
                     if (wAddTotalCalc)
                     {
-                        if (this.afh[wIndex].IsLevelCalc
-                            && this.afh[wIndex].Calc.IsReportTotal
-                            && this.afh[wIndex].MeasureCubeName == wMeasure.Key)
+                        if (this._AxisRow[wIndex].IsLevelCalc
+                            && this._AxisRow[wIndex].Calc.IsReportTotal
+                            && this._AxisRow[wIndex].MeasureCubeName == wMeasure.Key)
                         {
                             wMeasureMatch = true;
                         }
                     }
                     else if (wMeasure.Value.Length == 0)
                     {
-                        if (!this.afh[wIndex].IsLevelCalc || wIndex == wIgnoredHeaderIndex)
+                        if (!this._AxisRow[wIndex].IsLevelCalc || wIndex == wIgnoredHeaderIndex)
                         {
                             if (this.MeasureDimension != eCubeDimension.eRows
-                                || this.afh[wIndex].MeasureCubeName == wMeasure.Key)
+                                || this._AxisRow[wIndex].MeasureCubeName == wMeasure.Key)
                             {
                                 wMeasureMatch = true;
                             }
                         }
                     }
-                    else if (this.afh[wIndex].Group[(p_RowLevelIndex + 1)].Key.Code == wMeasure.Value
+                    else if (this._AxisRow[wIndex].Group[(p_RowLevelIndex + 1)].Key.Code == wMeasure.Value
                         || wIndex == wIgnoredHeaderIndex)
                     {
                         if (this.MeasureDimension != eCubeDimension.eRows
-                            || this.afh[wIndex].MeasureCubeName == wMeasure.Key)
+                            || this._AxisRow[wIndex].MeasureCubeName == wMeasure.Key)
                         {
                             wMeasureMatch = true;
                         }
@@ -215,15 +215,15 @@ namespace ReflexClient.Controles.Cube
 
                     if (wMeasureMatch)
                     {
-                        DataRowCollection wRows = this.aff.Rows;
-                        object[] wKeyTrouve = this.afh.Headers[wIndex].GetDataRowKey();
+                        DataRowCollection wRows = this._ReportTable.Rows;
+                        object[] wKeyTrouve = this._AxisRow.Headers[wIndex].GetDataRowKey();
 
                         DataRow wRow;
                         wRow = wRows.Find(wKeyTrouve);
 
                         if (null == wRow)
                         {
-                            MessageBox.Show("Header " + this.afh.Headers[wIndex].GetDataColumnKey() + " non trouvé. Vous ne verrez pas la ligne");
+                            MessageBox.Show("Header " + this._AxisRow.Headers[wIndex].GetDataColumnKey() + " non trouvé. Vous ne verrez pas la ligne");
                             break;
                         }
                         else
@@ -242,7 +242,7 @@ namespace ReflexClient.Controles.Cube
         public string GetCondensedMeasureName(string p_MeasureCubeName)
         {
             string rCondensed = "";
-            foreach(vswCubeMeasure wMeasure in this.afm)
+            foreach(vswCubeMeasure wMeasure in this._MeasureList)
             {
                 if (wMeasure.CubeName == p_MeasureCubeName)
                 {
@@ -258,7 +258,7 @@ namespace ReflexClient.Controles.Cube
         {
             int rCount = 0;
 
-            foreach(vswCubeMeasure wMeasure in this.afm)
+            foreach(vswCubeMeasure wMeasure in this._MeasureList)
             {
                 if (wMeasure.Visible)
                 {

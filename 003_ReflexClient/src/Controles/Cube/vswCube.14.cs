@@ -1,3 +1,4 @@
+using ReflexCube;
 using System;
 using System.Windows;
 using System.Windows.Controls;
@@ -12,21 +13,21 @@ namespace ReflexClient.Controles.Cube
         /// Returns null when the header chosen for this cell has no style; callers must handle a
         /// null format.
         /// </summary>
-        public vswCubeFormat GetCellFormat(int p_idx_row, int p_idx_Column)
+        public VSCubeFormat GetCellFormat(int p_idx_row, int p_idx_Column)
         {
-            vswCubeFormat cf = null;
+            VSCubeFormat cf = null;
             // When f holds for the row and column, the row header wins, and the column header is
             // never consulted, even if the row has no style.
-            if (f(p_idx_row, p_idx_Column))
+            if (mfln_CheckSpecificDate(p_idx_row, p_idx_Column))
             {
-                if (afh[p_idx_row].Style != null)
+                if (_AxisRow[p_idx_row].Style != null)
                 {
-                    return afh[p_idx_row].Style.Format;
+                    return _AxisRow[p_idx_row].Style.Format;
                 }
             }
-            else if (afi[p_idx_Column].Style != null)
+            else if (_AxisColumn[p_idx_Column].Style != null)
             {
-                return afi[p_idx_Column].Style.Format;
+                return _AxisColumn[p_idx_Column].Style.Format;
             }
             return cf;
         }
@@ -35,11 +36,11 @@ namespace ReflexClient.Controles.Cube
         {
             vswCubeHeader l_HY = null;
             vswCubeHeader l_HX = null;
-            l_HX = afi.m(p_idx_Column);
-            l_HY = afh.m(p_idx_row);
+            l_HX = _AxisColumn.m(p_idx_Column);
+            l_HY = _AxisRow.m(p_idx_row);
             // Unlike GetCellFormat, f gets the headers' own Index values, not the raw positions
             // passed in.
-            if (f(l_HY.Index, l_HX.Index))
+            if (mfln_CheckSpecificDate(l_HY.Index, l_HX.Index))
             {
                 return l_HY.Style;
             }

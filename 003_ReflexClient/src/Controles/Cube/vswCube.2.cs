@@ -14,29 +14,29 @@ namespace ReflexClient.Controles.Cube
 
         private void FixeCouleurs()
         {
-            ahc[0] = (Color)ColorConverter.ConvertFromString(TheApp.a(58324));
-            ahc[1] = (Color)ColorConverter.ConvertFromString(TheApp.a(61506));
-            ahc[2] = (Color)ColorConverter.ConvertFromString(TheApp.a(60443));
-            ahc[3] = (Color)ColorConverter.ConvertFromString(TheApp.a(59710));
-            ahc[4] = (Color)ColorConverter.ConvertFromString(TheApp.a(57839));
-            ahc[5] = (Color)ColorConverter.ConvertFromString(TheApp.a(62688));
-            ahc[6] = (Color)ColorConverter.ConvertFromString(TheApp.a(60848));
-            ahc[7] = (Color)ColorConverter.ConvertFromString(TheApp.a(58039));
-            ahc[8] = (Color)ColorConverter.ConvertFromString(TheApp.a(62403));
-            ahc[9] = (Color)ColorConverter.ConvertFromString(TheApp.a(59536));
-            ahc[10] = (Color)ColorConverter.ConvertFromString(TheApp.a(57878));
+            _PaletteCalcFontColor[0] = (Color)ColorConverter.ConvertFromString(TheApp.a(58324));
+            _PaletteCalcFontColor[1] = (Color)ColorConverter.ConvertFromString(TheApp.a(61506));
+            _PaletteCalcFontColor[2] = (Color)ColorConverter.ConvertFromString(TheApp.a(60443));
+            _PaletteCalcFontColor[3] = (Color)ColorConverter.ConvertFromString(TheApp.a(59710));
+            _PaletteCalcFontColor[4] = (Color)ColorConverter.ConvertFromString(TheApp.a(57839));
+            _PaletteCalcFontColor[5] = (Color)ColorConverter.ConvertFromString(TheApp.a(62688));
+            _PaletteCalcFontColor[6] = (Color)ColorConverter.ConvertFromString(TheApp.a(60848));
+            _PaletteCalcFontColor[7] = (Color)ColorConverter.ConvertFromString(TheApp.a(58039));
+            _PaletteCalcFontColor[8] = (Color)ColorConverter.ConvertFromString(TheApp.a(62403));
+            _PaletteCalcFontColor[9] = (Color)ColorConverter.ConvertFromString(TheApp.a(59536));
+            _PaletteCalcFontColor[10] = (Color)ColorConverter.ConvertFromString(TheApp.a(57878));
 
-            ahd[0] = (Color)ColorConverter.ConvertFromString(TheApp.a(58324));
-            ahd[1] = (Color)ColorConverter.ConvertFromString(TheApp.a(60509));
-            ahd[2] = (Color)ColorConverter.ConvertFromString(TheApp.a(58274));
-            ahd[3] = (Color)ColorConverter.ConvertFromString(TheApp.a(60201));
-            ahd[4] = (Color)ColorConverter.ConvertFromString(TheApp.a(62304));
-            ahd[5] = (Color)ColorConverter.ConvertFromString(TheApp.a(61040));
-            ahd[6] = (Color)ColorConverter.ConvertFromString(TheApp.a(58422));
-            ahd[7] = (Color)ColorConverter.ConvertFromString(TheApp.a(59642));
-            ahd[8] = (Color)ColorConverter.ConvertFromString(TheApp.a(61676));
-            ahd[9] = (Color)ColorConverter.ConvertFromString(TheApp.a(58406));
-            ahd[10] = (Color)ColorConverter.ConvertFromString(TheApp.a(62982));
+            _PaletteCalcBackColor[0] = (Color)ColorConverter.ConvertFromString(TheApp.a(58324));
+            _PaletteCalcBackColor[1] = (Color)ColorConverter.ConvertFromString(TheApp.a(60509));
+            _PaletteCalcBackColor[2] = (Color)ColorConverter.ConvertFromString(TheApp.a(58274));
+            _PaletteCalcBackColor[3] = (Color)ColorConverter.ConvertFromString(TheApp.a(60201));
+            _PaletteCalcBackColor[4] = (Color)ColorConverter.ConvertFromString(TheApp.a(62304));
+            _PaletteCalcBackColor[5] = (Color)ColorConverter.ConvertFromString(TheApp.a(61040));
+            _PaletteCalcBackColor[6] = (Color)ColorConverter.ConvertFromString(TheApp.a(58422));
+            _PaletteCalcBackColor[7] = (Color)ColorConverter.ConvertFromString(TheApp.a(59642));
+            _PaletteCalcBackColor[8] = (Color)ColorConverter.ConvertFromString(TheApp.a(61676));
+            _PaletteCalcBackColor[9] = (Color)ColorConverter.ConvertFromString(TheApp.a(58406));
+            _PaletteCalcBackColor[10] = (Color)ColorConverter.ConvertFromString(TheApp.a(62982));
         }
 
         private void RenvoiLargeurColScore()
@@ -54,12 +54,12 @@ namespace ReflexClient.Controles.Cube
 
             l_lst_largeurcols = new List<string>();
 
-            if (agc)
+            if (_ScoreVisible)
                 l_bln_hid = true;
             else
             {
                 // calcul largeurs des colonnes de score
-                foreach (vswCubeCalc l_calc in afl)
+                foreach (vswCubeCalc l_calc in _CalcList)
                 {
                     if (l_calc.ScoreVisible)
                     {
@@ -70,10 +70,10 @@ namespace ReflexClient.Controles.Cube
             }
 
             if (l_bln_hid)
-                afo += 15;
+                _CellWidth += 15;
 
             // calcul mesures liées aux colonnes
-            foreach (vswCubeMeasure l_mesure in afm)
+            foreach (vswCubeMeasure l_mesure in _MeasureList)
             {
                 if (!l_mesure.Visible)
                     continue;
@@ -94,7 +94,7 @@ namespace ReflexClient.Controles.Cube
                     l_fl_maxW = Math.Max(l_fl_maxW, Convert.ToSingle(l_wid));
                 }
                 // Ajout de 2 pixels de marge intérieure et extérieure en largeur
-                afo += Convert.ToInt32(Math.Ceiling(l_fl_maxW) + 4);
+                _CellWidth += Convert.ToInt32(Math.Ceiling(l_fl_maxW) + 4);
 
             }
         }
@@ -126,19 +126,19 @@ namespace ReflexClient.Controles.Cube
 
             aAxeD.RequiredKeys = new List<vswCubeKey>();
 
-            larr_DateCodes = (ahe.FieldName_to_DateCodes((aAxeD.FieldName)));
+            larr_DateCodes = (_CubeDate.FieldName_to_DateCodes((aAxeD.FieldName)));
             if (larr_DateCodes.GetUpperBound(0) == -1)
                 return true;
 
             // Ajout de la colonne avec le bon format
-            l_strDisplayColName = ahe.Get_DisplayFieldName_DatePart(larr_DateCodes[0]);
+            l_strDisplayColName = _CubeDate.Get_DisplayFieldName_DatePart(larr_DateCodes[0]);
 
             l_drDc = new DataColumn(aAxeD.FieldName, Type.GetType("System.String"));
-            afe.Columns.Add(l_drDc);
+            _CubeRawTable.Columns.Add(l_drDc);
             if (l_strDisplayColName.Length > 0)
             {
                 l_drDc = new DataColumn(l_strDisplayColName, Type.GetType("System.String"));
-                afe.Columns.Add(l_drDc);
+                _CubeRawTable.Columns.Add(l_drDc);
                 aAxeD.DisplayFieldName = l_strDisplayColName;
             }
 
@@ -146,9 +146,9 @@ namespace ReflexClient.Controles.Cube
             // donc pour les années on met la date avec le bon format
             if (!Char.IsDigit(aAxeD.FieldName, aAxeD.FieldName.Length - 1))
             {
-                foreach (DataRow l_dr in afe.Rows)
+                foreach (DataRow l_dr in _CubeRawTable.Rows)
                 {
-                    l_dr[aAxeD.FieldName] = ahe.Extract_DatePart((DateTime)(l_dr[afz]), larr_DateCodes[0], ref l_strColName);
+                    l_dr[aAxeD.FieldName] = _CubeDate.Extract_DatePart((DateTime)(l_dr[_DateFieldName]), larr_DateCodes[0], ref l_strColName);
                     if ((string)l_dr[aAxeD.FieldName] == larr_DateCodes[0])
                     {
                         MessageBox.Show(TheApp.a(61657) + larr_DateCodes[0] + TheApp.a(63069));
@@ -164,7 +164,7 @@ namespace ReflexClient.Controles.Cube
             for (int Idx = 0; Idx <= larr_DateCodes.GetUpperBound(0); Idx++)
             {
                 l_dsDb = new vswCubeKey();
-                l_dsDb.Code = ahe.Extract_DatePart(ahe.BaseYearDate, larr_DateCodes[Idx], ref l_strColName);
+                l_dsDb.Code = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, larr_DateCodes[Idx], ref l_strColName);
                 if (l_dsDb.Code == larr_DateCodes[Idx])
                 {
                     MessageBox.Show(TheApp.a(61657) + l_dsDb.Code + TheApp.a(63069));
@@ -176,21 +176,21 @@ namespace ReflexClient.Controles.Cube
                 larr_DateCodes[Idx] = larr_DateCodes[Idx][0] + TheApp.a(59445);
             }
 
-            foreach (DataRow l_dr in afe.Rows)
+            foreach (DataRow l_dr in _CubeRawTable.Rows)
             {
                 l_dr[aAxeD.FieldName] = TheApp.a(59445);
                 for (int i = 0; i <= larr_DateCodes.GetUpperBound(0); i++)
                 {
-                    if (ahe.Extract_DatePart((DateTime)(l_dr[afz]), larr_DateCodes[i], ref l_strColName) != aAxeD.RequiredKeys[i].Code)
+                    if (_CubeDate.Extract_DatePart((DateTime)(l_dr[_DateFieldName]), larr_DateCodes[i], ref l_strColName) != aAxeD.RequiredKeys[i].Code)
                         continue;
                     l_dr[aAxeD.FieldName] = aAxeD.RequiredKeys[i].Code;
                     break;
                 }
             }
 
-            if (agv.Length > 0)
-                agv += TheApp.a(58165);
-            agv = agv + TheApp.a(61206) + aAxeD.FieldName + TheApp.a(60876);
+            if (_Text1.Length > 0)
+                _Text1 += TheApp.a(58165);
+            _Text1 = _Text1 + TheApp.a(61206) + aAxeD.FieldName + TheApp.a(60876);
 
             return true;
         }
@@ -204,7 +204,7 @@ namespace ReflexClient.Controles.Cube
             #endregion
 
 
-            mintTyp = ahb;
+            mintTyp = _MeasureDimension;
             switch (mintTyp)
             {
                 // Si l'axe de date est vertical
@@ -212,15 +212,15 @@ namespace ReflexClient.Controles.Cube
 
                     //Si la colonne traitée est un calcul
 
-                    if (afi.Headers[IdxR].IsCalc)
-                        if (afi.Headers[IdxR].Calc.IsPriorityFormat)
+                    if (_AxisColumn.Headers[IdxR].IsCalc)
+                        if (_AxisColumn.Headers[IdxR].Calc.IsPriorityFormat)
                             return false;
                     break;
 
                 default:
                     //Si la ligne traité est un calcul
-                    if (afh.Headers[IdxC].IsCalc)
-                        if (afh.Headers[IdxC].Calc.IsPriorityFormat)
+                    if (_AxisRow.Headers[IdxC].IsCalc)
+                        if (_AxisRow.Headers[IdxC].Calc.IsPriorityFormat)
                             return true;
                     return false;
             }
@@ -241,7 +241,7 @@ namespace ReflexClient.Controles.Cube
             #endregion
 
             #region Vérification de la présence d'au moins une mesure
-            if (afm.Count == 0)
+            if (_MeasureList.Count == 0)
             {
                 MessageBox.Show(TheApp.a(58128));
                 return false;
@@ -249,10 +249,10 @@ namespace ReflexClient.Controles.Cube
             #endregion
 
             #region Recherche de la première mesure qui n'est pas un calcul
-            for (int Idx = 0; Idx < afm.Count; Idx++)
-                if (!afm[Idx].IsCalc)
+            for (int Idx = 0; Idx < _MeasureList.Count; Idx++)
+                if (!_MeasureList[Idx].IsCalc)
                 {
-                    l_mesureX = afm[Idx];
+                    l_mesureX = _MeasureList[Idx];
                     break;
                 }
 
@@ -270,7 +270,7 @@ namespace ReflexClient.Controles.Cube
 
             while (l_idx <= 2)
             {
-                if (afj[l_idx].IsMeasure)
+                if (_ColLevels[l_idx].IsMeasure)
                 {
                     if (sbln_WritableCubeDetected)
                     {
@@ -278,19 +278,19 @@ namespace ReflexClient.Controles.Cube
                         return false;
                     }
                     // La mesure détectée est appliquée au niveau de l'axe
-                    mfln_Cube_AddMeasure(ref afj[l_idx], l_mesureX);
-                    ahb = eCubeDimension.Horizontal;
+                    mfln_Cube_AddMeasure(ref _ColLevels[l_idx], l_mesureX);
+                    _MeasureDimension = eCubeDimension.Horizontal;
                     sbln_WritableCubeDetected = true;
                 }
-                if (afk[l_idx].IsMeasure)
+                if (_RowLevels[l_idx].IsMeasure)
                 {
                     if (sbln_WritableCubeDetected)
                     {
                         MessageBox.Show(TheApp.a(61693));
                         return false;
                     }
-                    mfln_Cube_AddMeasure(ref afk[l_idx], l_mesureX);
-                    ahb = eCubeDimension.Vertical;
+                    mfln_Cube_AddMeasure(ref _RowLevels[l_idx], l_mesureX);
+                    _MeasureDimension = eCubeDimension.Vertical;
                     sbln_WritableCubeDetected = true;
                 }
                 if (l_idx == 2)
@@ -303,9 +303,9 @@ namespace ReflexClient.Controles.Cube
 
             if (!sbln_WritableCubeDetected)
             {
-                ahb = eCubeDimension.NoCube;
+                _MeasureDimension = eCubeDimension.NoCube;
 
-                if (afm.Count > 1)
+                if (_MeasureList.Count > 1)
                 {
                     MessageBox.Show(TheApp.a(63502));
                     return false;

@@ -2,7 +2,6 @@ using System;
 using System.Data;
 using CalreVo.Kernel;
 using ReflexClient.Common;
-using ReflexClient.Fenetres;
 using System.Windows.Input;
 using System.Windows;
 
@@ -18,13 +17,13 @@ namespace ReflexClient.Controles.Cube
             value = "";
             level.DisplayFieldName = "";
             column = new DataColumn("A" + measure.Key.Code, System.Type.GetType("System.String"));
-            afe.Columns.Add(column);
+            _CubeRawTable.Columns.Add(column);
             value = measure.Key.Code;
 
-            foreach (DataRow row in afe.Rows)
+            foreach (DataRow row in _CubeRawTable.Rows)
                 row[column] = value;
 
-            foreach (vswCubeMeasure item in afm)
+            foreach (vswCubeMeasure item in _MeasureList)
             {
                 vswCubeKey key = (vswCubeKey) item.Key.Clone();
                 level.RequiredKeys.Add(key);
@@ -33,35 +32,35 @@ namespace ReflexClient.Controles.Cube
 
         private void ExtractCalcDateParts()
         {
-            foreach (vswCubeMeasure item in afm)
+            foreach (vswCubeMeasure item in _MeasureList)
                 if (item.IsCalc) ExtractDateParts(item.Calc);
 
-            foreach (vswCubeCalc item in afl)
+            foreach (vswCubeCalc item in _CalcList)
                 ExtractDateParts(item);
         }
         private void ExtractDateParts(vswCubeCalc calc)
         {
             string part = "";
 
-            calc.z = ahe.Extract_DatePart(ahe.BaseYearDate, calc.WantedCode0, ref part);
-            calc.aa = ahe.Extract_DatePart(ahe.BaseYearDate, calc.WantedCode1, ref part);
-            calc.OperandA.e = ahe.Extract_DatePart(ahe.BaseYearDate, calc.OperandA.WantedCode0, ref part);
-            calc.OperandA.f = ahe.Extract_DatePart(ahe.BaseYearDate, calc.OperandA.WantedCode1, ref part);
-            calc.OperandA.g = ahe.Extract_DatePart(ahe.BaseYearDate, calc.OperandA.WantedCode2, ref part);
-            calc.OperandB.e = ahe.Extract_DatePart(ahe.BaseYearDate, calc.OperandB.WantedCode0, ref part);
-            calc.OperandB.f = ahe.Extract_DatePart(ahe.BaseYearDate, calc.OperandB.WantedCode1, ref part);
-            calc.OperandB.g = ahe.Extract_DatePart(ahe.BaseYearDate, calc.OperandB.WantedCode2, ref part);
+            calc.z = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.WantedCode0, ref part);
+            calc.aa = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.WantedCode1, ref part);
+            calc.OperandA.OperandCode0 = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.OperandA.WantedCode0, ref part);
+            calc.OperandA.OperandCode1 = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.OperandA.WantedCode1, ref part);
+            calc.OperandA.OperandCode2 = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.OperandA.WantedCode2, ref part);
+            calc.OperandB.OperandCode0 = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.OperandB.WantedCode0, ref part);
+            calc.OperandB.OperandCode1 = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.OperandB.WantedCode1, ref part);
+            calc.OperandB.OperandCode2 = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.OperandB.WantedCode2, ref part);
         }
         private vswCubeMeasure FindMeasure(string cubeName)
         {
             int index;
             vswCubeMeasure measure = null;
 
-            for (index = 0; index < afm.Count; index++)
+            for (index = 0; index < _MeasureList.Count; index++)
             {
-                if (afm[index].CubeName == cubeName)
+                if (_MeasureList[index].CubeName == cubeName)
                 {
-                    measure = afm[index];
+                    measure = _MeasureList[index];
                     break;
                 }
             }
@@ -75,11 +74,11 @@ namespace ReflexClient.Controles.Cube
             int index;
 
             filter = "";
-            if (ahb == eCubeDimension.PositionX)
+            if (_MeasureDimension == eCubeDimension.PositionX)
                 return filter;
 
-            for (index = 0; index < afm.Count; index++)
-                if (!afm[index].IsCalc) SqlTools.addOr(ref filter, afm[index].CubeName + " <> ''");
+            for (index = 0; index < _MeasureList.Count; index++)
+                if (!_MeasureList[index].IsCalc) SqlTools.addOr(ref filter, _MeasureList[index].CubeName + " <> ''");
 
             return filter;
         }
@@ -89,10 +88,10 @@ namespace ReflexClient.Controles.Cube
 
             filter = "";
 
-            if (ahb == eCubeDimension.PositionX)
+            if (_MeasureDimension == eCubeDimension.PositionX)
                 return filter;
 
-            foreach (vswCubeHeader header in afi.Headers)
+            foreach (vswCubeHeader header in _AxisColumn.Headers)
             {
                 if (!header.IsMeasureCalc) continue;
                 SqlTools.addOr(ref filter, "A" + header.GetDataColumnKey() + " <> ''");
@@ -105,165 +104,165 @@ namespace ReflexClient.Controles.Cube
             string tag;
 
             tag = "";
-            cd(tag);
+            ShowStatus(tag);
 
-            afe.CaseSensitive = true;
-            agx = "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionZ).ToString();
-            if (agv.Length > 0) SqlTools.addAnd(ref agx, agv);
-            SqlTools.addOr(ref agx, "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionY).ToString());
+            _CubeRawTable.CaseSensitive = true;
+            _Text3 = "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionZ).ToString();
+            if (_Text1.Length > 0) SqlTools.addAnd(ref _Text3, _Text1);
+            SqlTools.addOr(ref _Text3, "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionY).ToString());
 
-            agy = "";
-            afi = new vswCubeAxis(this, eCubeDimension.PositionY);
-            afi.Level = afj;
+            _Text4 = "";
+            _AxisColumn = new vswCubeAxis(this, eCubeDimension.PositionY);
+            _AxisColumn.Level = _ColLevels;
 
-            if (afj[0].FieldName.Length == 0 && afj[1].FieldName.Length == 0)
+            if (_ColLevels[0].FieldName.Length == 0 && _ColLevels[1].FieldName.Length == 0)
             {
-                afj[2].e(ref agy);
-                afi.NbLevels = 1;
-                afi.ai();
+                _ColLevels[2].e(ref _Text4);
+                _AxisColumn.NbLevels = 1;
+                _AxisColumn.ai();
 
                 ae(2);
 
-                if (!r(ref afi, afj, false))
+                if (!build_engine(ref _AxisColumn, _ColLevels, false))
                     return false;
             }
-            else if (afj[0].FieldName.Length == 0)
+            else if (_ColLevels[0].FieldName.Length == 0)
             {
-                afj[1].e(ref agy);
-                afj[2].e(ref agy);
-                afi.NbLevels = 2;
-                afi.ai();
+                _ColLevels[1].e(ref _Text4);
+                _ColLevels[2].e(ref _Text4);
+                _AxisColumn.NbLevels = 2;
+                _AxisColumn.ai();
 
                 ae(1);
 
-                if (!s(ref afi, afj, false))
+                if (!build_engineWithoutCalcs(ref _AxisColumn, _ColLevels, false))
                     return false;
             }
             else
             {
-                afj[0].e(ref agy);
-                afj[1].e(ref agy);
-                afj[2].e(ref agy);
-                afi.NbLevels = 3;
-                afi.ai();
+                _ColLevels[0].e(ref _Text4);
+                _ColLevels[1].e(ref _Text4);
+                _ColLevels[2].e(ref _Text4);
+                _AxisColumn.NbLevels = 3;
+                _AxisColumn.ai();
                 ae(0);
 
-                if (!t(ref afi, afj, false))
+                if (!_limit_control(ref _AxisColumn, _ColLevels, false))
                     return false;
             }
 
-            if (afi.VisibleCount == 0)
+            if (_AxisColumn.VisibleCount == 0)
             {
-                agq = true;
-                agp = true;
-                agr = ags = agt = false;
+                _ReportOK = true;
+                _ReportEmpty = true;
+                _NoDraw = _Option1 = _Option2 = false;
 
-                ahf = 3;
+                _ErrorNumber = 3;
                 return false;
             }
 
-            agx = "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionZ).ToString();
-            if (agv.Length > 0) SqlTools.addAnd(ref agx, agv);
+            _Text3 = "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionZ).ToString();
+            if (_Text1.Length > 0) SqlTools.addAnd(ref _Text3, _Text1);
 
-            SqlTools.addOr(ref agx, "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionX).ToString());
+            SqlTools.addOr(ref _Text3, "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionX).ToString());
 
-            SqlTools.addParentheses(ref agx);
-            SqlTools.addAnd(ref agx, GetMeasureFilter());
+            SqlTools.addParentheses(ref _Text3);
+            SqlTools.addAnd(ref _Text3, GetMeasureFilter());
 
-            agy = "";
-            if (!bx(60, agh, false))
+            _Text4 = "";
+            if (!bx(60, _AxesStepMessage, false))
                 return false;
 
-            afh = new vswCubeAxis(this, eCubeDimension.PositionX);
-            afh.Level = afk;
+            _AxisRow = new vswCubeAxis(this, eCubeDimension.PositionX);
+            _AxisRow.Level = _RowLevels;
 
-            if (afk[0].FieldName.Length == 0 && afk[1].FieldName.Length == 0)
+            if (_RowLevels[0].FieldName.Length == 0 && _RowLevels[1].FieldName.Length == 0)
             {
-                agy = afk[2].FieldName;
-                afh.NbLevels = 1;
-                afh.ai();
+                _Text4 = _RowLevels[2].FieldName;
+                _AxisRow.NbLevels = 1;
+                _AxisRow.ai();
 
-                if (!r(ref afh, afk, false))
+                if (!build_engine(ref _AxisRow, _RowLevels, false))
                     return false;
             }
-            else if (afk[0].FieldName.Length == 0)
+            else if (_RowLevels[0].FieldName.Length == 0)
             {
-                agy = afk[1].FieldName + ", " + afk[2].FieldName;
-                afh.NbLevels = 2;
-                afh.ai();
+                _Text4 = _RowLevels[1].FieldName + ", " + _RowLevels[2].FieldName;
+                _AxisRow.NbLevels = 2;
+                _AxisRow.ai();
 
-                if (!s(ref afh, afk, false))
+                if (!build_engineWithoutCalcs(ref _AxisRow, _RowLevels, false))
                     return false;
             }
             else
             {
-                agy = afk[0].FieldName + ", " + afk[1].FieldName + ", " + afk[2].FieldName;
-                afh.NbLevels = 3;
-                afh.ai();
+                _Text4 = _RowLevels[0].FieldName + ", " + _RowLevels[1].FieldName + ", " + _RowLevels[2].FieldName;
+                _AxisRow.NbLevels = 3;
+                _AxisRow.ai();
 
-                if (!t(ref afh, afk, false))
+                if (!_limit_control(ref _AxisRow, _RowLevels, false))
                     return false;
             }
 
-            if (afh.VisibleCount == 0)
+            if (_AxisRow.VisibleCount == 0)
             {
-                agq = true;
-                agp = true;
-                agr = ags = agt = false;
+                _ReportOK = true;
+                _ReportEmpty = true;
+                _NoDraw = _Option1 = _Option2 = false;
 
-                ahf = 4;
+                _ErrorNumber = 4;
                 return false;
             }
 
-            afh.p();
+            _AxisRow.p();
 
-            afi.p();
+            _AxisColumn.p();
 
-            afi.SetCalcColumnKey();
+            _AxisColumn.SetCalcColumnKey();
 
             return true;
         }
         private bool BuildXAxis()
         {
-            agx = "StatutCourant = " + Convert.ToInt32(eCubeHeaderStatus.HighlightAndEnabled).ToString();
+            _Text3 = "StatutCourant = " + Convert.ToInt32(eCubeHeaderStatus.HighlightAndEnabled).ToString();
 
             #region axe des X
-            agy = "";
+            _Text4 = "";
 
-            afh = new vswCubeAxis(this, eCubeDimension.PositionX);
-            afh.Level = afk;
-            if (afk[0].FieldName.Length == 0 && afk[1].FieldName.Length == 0)
+            _AxisRow = new vswCubeAxis(this, eCubeDimension.PositionX);
+            _AxisRow.Level = _RowLevels;
+            if (_RowLevels[0].FieldName.Length == 0 && _RowLevels[1].FieldName.Length == 0)
             {
-                afh.NbLevels = 1;
+                _AxisRow.NbLevels = 1;
                 ah();
-                if (!r(ref afh, afk, true))
+                if (!build_engine(ref _AxisRow, _RowLevels, true))
                     return false;
             }
-            else if (afk[0].FieldName.Length == 0)
+            else if (_RowLevels[0].FieldName.Length == 0)
             {
-                afh.NbLevels = 2;
+                _AxisRow.NbLevels = 2;
                 ag();
                 ah();
-                if (!s(ref afh, afk, true))
+                if (!build_engineWithoutCalcs(ref _AxisRow, _RowLevels, true))
                     return false;
             }
             else
             {
-                afh.NbLevels = 3;
+                _AxisRow.NbLevels = 3;
                 af();
                 ag();
                 ah();
-                if (!t(ref afh, afk, true))
+                if (!_limit_control(ref _AxisRow, _RowLevels, true))
                     return false;
             }
 
-            if (afh.VisibleCount == 0)
+            if (_AxisRow.VisibleCount == 0)
             {
-                agq = true;
-                agp = true;
-                agr = ags = agt = false;
+                _ReportOK = true;
+                _ReportEmpty = true;
+                _NoDraw = _Option1 = _Option2 = false;
 
-                ahf = 4;
+                _ErrorNumber = 4;
                 return false;
             }
 
@@ -276,23 +275,23 @@ namespace ReflexClient.Controles.Cube
         {
             vswCubeAxis axis;
 
-            axis = afh;
+            axis = _AxisRow;
             axis.y();
 
-            if (agb == eCubeDimension.PositionY && ahb == eCubeDimension.PositionX)
-                afi.s();
+            if (_ScoreDimension == eCubeDimension.PositionY && _MeasureDimension == eCubeDimension.PositionX)
+                _AxisColumn.s();
 
-            if (agb == eCubeDimension.PositionX && ahb == eCubeDimension.PositionY)
-                afh.s();
+            if (_ScoreDimension == eCubeDimension.PositionX && _MeasureDimension == eCubeDimension.PositionY)
+                _AxisRow.s();
 
-            if (agb == eCubeDimension.PositionX)
-                afh.t();
-            else if (agb == eCubeDimension.PositionY)
-                afi.t();
+            if (_ScoreDimension == eCubeDimension.PositionX)
+                _AxisRow.t();
+            else if (_ScoreDimension == eCubeDimension.PositionY)
+                _AxisColumn.t();
 
-            afh.n();
-            afh.v();
-            afh.o();
+            _AxisRow.n();
+            _AxisRow.v();
+            _AxisRow.o();
 
             return true;
         }

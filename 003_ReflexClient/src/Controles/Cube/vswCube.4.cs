@@ -12,12 +12,12 @@ namespace ReflexClient.Controles.Cube
             int AddRowCount = 0;
             int AddToAxis = 0;
             int MaxRows = 0;
-            var Engines = new vswCubeEngineController[3];
+            var Engines = new VSCubeEngineController[3];
             for (int iEngine = 0; iEngine <= 2; iEngine++)
-                Engines[iEngine] = new vswCubeEngineController();
-            if ((this.afk[1].TopRows) > 0)
+                Engines[iEngine] = new VSCubeEngineController();
+            if ((this._RowLevels[1].TopRows) > 0)
                 bHeaderLimitControl = false;
-            AddToAxis = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? this.afi.Count : 1;
+            AddToAxis = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? this._AxisColumn.Count : 1;
             MaxRows = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? 65 : 55;
             if (bDeleteTopRows)
             {
@@ -28,9 +28,9 @@ namespace ReflexClient.Controles.Cube
                 }
             }
 
-            string DataFilter = this.agx;
-            string SortFilter = this.agy;
-            foreach (System.Data.DataRow r in this.afe.Select(DataFilter, SortFilter))
+            string DataFilter = this._Text3;
+            string SortFilter = this._Text4;
+            foreach (System.Data.DataRow r in this._CubeRawTable.Select(DataFilter, SortFilter))
             {
                 oParentHeader = null;
                 if (bFirst || !ValuesEqual(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]) || !ValuesEqual(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
@@ -102,7 +102,7 @@ namespace ReflexClient.Controles.Cube
 
         private bool build_engineWithoutCalcs(ref vswCubeAxis oAxis, vswCubeAxisLevel[] oLevels, bool bDeleteTopRows)
         {
-            var Engines = new vswCubeEngineController[3];
+            var Engines = new VSCubeEngineController[3];
             bool bFirst = true;
             bool bHeaderLimitControl = true;
             vswCubeHeader oParentHeader = null;
@@ -111,10 +111,10 @@ namespace ReflexClient.Controles.Cube
             int AddToAxis = 0;
             int MaxRows = 0;
             for (int iEngine = 0; iEngine <= 2; iEngine++)
-                Engines[iEngine] = new vswCubeEngineController();
-            if ((this.afk[0].TopRows) > 0)
+                Engines[iEngine] = new VSCubeEngineController();
+            if ((this._RowLevels[0].TopRows) > 0)
                 bHeaderLimitControl = false;
-            AddToAxis = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? this.afi.Count : 1;
+            AddToAxis = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? this._AxisColumn.Count : 1;
             MaxRows = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? 65 : 55;
             if (bDeleteTopRows)
             {
@@ -125,9 +125,9 @@ namespace ReflexClient.Controles.Cube
                 }
             }
 
-            string DataFilter = this.agx;
-            string SortFilter = this.agy;
-            foreach (System.Data.DataRow row in this.afe.Select(DataFilter, SortFilter))
+            string DataFilter = this._Text3;
+            string SortFilter = this._Text4;
+            foreach (System.Data.DataRow row in this._CubeRawTable.Select(DataFilter, SortFilter))
             {
                 oParentHeader = null;
                 if (bFirst || !ValuesEqual(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]) || !ValuesEqual(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]) || !ValuesEqual(Engines[2].Last_CodeValue, row[oLevels[2].FieldName]))
@@ -248,25 +248,25 @@ namespace ReflexClient.Controles.Cube
                 rupture_add_last(ref oAxis, Engines, bDeleteTopRows);
             }
 
-            this.afh.OtherRowVisible = true;
+            this._AxisRow.OtherRowVisible = true;
             return true;
         }
 
         private bool _limit_control(ref vswCubeAxis oAxis, ref int AddRowCount, ref bool bHeaderLimitControl, int MaxRows)
         {
-            if (AddRowCount > this.afu)
+            if (AddRowCount > this._MaxCellsCount)
             {
                 if (bHeaderLimitControl)
                 {
-                    this.ahf = (oAxis.Dimension != ReflexClient.Common.eCubeDimension.Dimension2) ? 7 : 8;
-                    if (!ConfirmHeaderLimit(this.ahf))
+                    this._ErrorNumber = (oAxis.Dimension != ReflexClient.Common.eCubeDimension.Dimension2) ? 7 : 8;
+                    if (!ConfirmHeaderLimit(this._ErrorNumber))
                         return false;
-                    this.ahf = 0;
+                    this._ErrorNumber = 0;
                     bHeaderLimitControl = false;
                 }
                 else
                 {
-                    if (!CheckMaxRows(MaxRows, this.agh, true))
+                    if (!CheckMaxRows(MaxRows, this._AxesStepMessage, true))
                         return false;
                     AddRowCount = 0;
                 }
@@ -281,7 +281,7 @@ namespace ReflexClient.Controles.Cube
             vswCubeMeasure cm = null;
             vswCubeHeader init_header = null;
             init_header = new vswCubeHeader(oAxis);
-            init_header.ScoreVisible = this.agc;
+            init_header.ScoreVisible = this._ScoreVisible;
             iLevel = oAxis.FirstLevelndex;
             for (; iLevel <= 2; iLevel++)
             {
@@ -293,7 +293,7 @@ namespace ReflexClient.Controles.Cube
                     init_header[iLevel].ToolTipText = fLevels[iLevel].LongName + CstColor.CarReturn + init_header[iLevel].Key.GetLabel(ReflexClient.Common.eCubeTitleDisplay.Code, false, CstColor.defaultColorCodeStyleWinPicker);
                 }
             }
-            if (! (this.ahb == ReflexClient.Common.eCubeDimension.Dimension1))
+            if (! (this._MeasureDimension == ReflexClient.Common.eCubeDimension.Dimension1))
             {
                 for (iLevel = oAxis.FirstLevelndex; iLevel <= 2; iLevel++)
                 {
@@ -308,12 +308,12 @@ namespace ReflexClient.Controles.Cube
                     }
                 }
             }
-            if ((this.ahb == ReflexClient.Common.eCubeDimension.Dimension1) && (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3))
-                init_header.AddMeasure(this.afm[0]);
+            if ((this._MeasureDimension == ReflexClient.Common.eCubeDimension.Dimension1) && (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3))
+                init_header.AddMeasure(this._MeasureList[0]);
             return init_header;
         }
 
-        private void rupture_add_measure(ref vswCubeAxis oAxis, vswCubeEngineController[] Engines, vswCubeCalc Calc, vswCubeHeader oHead)
+        private void rupture_add_measure(ref vswCubeAxis oAxis, VSCubeEngineController[] Engines, vswCubeCalc Calc, vswCubeHeader oHead)
         {
             vswCubeHeader oHeadCalc = new vswCubeHeader(oAxis);
             vswCubeMeasure CMes = null;
@@ -343,7 +343,7 @@ namespace ReflexClient.Controles.Cube
             oHeadCalc.Calc.OperandB.LevelCode2 = Name.Code;
             oHeadCalc.SourceIndex = oHead.Index;
             // add header with calculed value 
-            if ((oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3) && ((this.afj[2].IsMeasure) || (this.afj[1].IsMeasure)))
+            if ((oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3) && ((this._ColLevels[2].IsMeasure) || (this._ColLevels[1].IsMeasure)))
             {
                 aCalcNames = new string[0];
                 oHeadCalc.Group[0].Key.BuildText("", "", Calc, Calc.CalcName, aCalcNames);
@@ -377,7 +377,7 @@ namespace ReflexClient.Controles.Cube
             }
         }
 
-        private void rupture_add_calc(ref vswCubeAxis oAxis, string Prefix, vswCubeEngineController[] Engines, vswCubeCalc Calc)
+        private void rupture_add_calc(ref vswCubeAxis oAxis, string Prefix, VSCubeEngineController[] Engines, vswCubeCalc Calc)
         {
             vswCubeHeader oHeadCalc = new vswCubeHeader(oAxis);
             vswCubeKey ParentValue = new vswCubeKey();
@@ -397,7 +397,7 @@ namespace ReflexClient.Controles.Cube
                 oHeadCalc.Calc.Style.BackColor = (System.Windows.Media.Color)System.Windows.Media.ColorConverter.ConvertFromString(CstColor.defaultColorTotals);
             aCalcNames[0] = CodeValue.Text;
 
-            if ((oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3) && (this.afj[2].IsMeasure))
+            if ((oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3) && (this._ColLevels[2].IsMeasure))
             {
                 aSegments = Calc.Get_CalcName_2Segments();
                 oHeadCalc.Group[0].Key.Text = ParentValue.Text;

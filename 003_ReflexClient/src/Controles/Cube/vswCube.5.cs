@@ -1,3 +1,4 @@
+using ReflexCube;
 using System;
 using System.Linq;
 using System.Data;
@@ -9,12 +10,11 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using ReflexClient.Common;
 using ReflexClient;
-using ReflexClient.Fenetres;
 
 namespace ReflexClient.Controles.Cube {
     public partial class vswCube {
 
-        private void ac(ref vswCubeAxis axis, string prefix, vswCubeEngineController[] controllers, vswCubeCalc calc, vswCubeHeader source) {
+        private void ac(ref vswCubeAxis axis, string prefix, VSCubeEngineController[] controllers, vswCubeCalc calc, vswCubeHeader source) {
             vswCubeMeasure measure;
             vswCubeKey firstKey;
             vswCubeKey lastKey;
@@ -31,18 +31,18 @@ namespace ReflexClient.Controles.Cube {
             header.j(calc, 1);
 
             if (axis.Level[0].IsMeasure) {
-                measure = k(firstKey.Code);
+                measure = FindMeasure(firstKey.Code);
                 header.m(measure, 0, calc.StyleMustBeDuplicated);
 
             } else if (axis.Level[2].IsMeasure) {
-                measure = k(lastKey.Code);
+                measure = FindMeasure(lastKey.Code);
                 header.m(measure, 2, calc.StyleMustBeDuplicated);
             }
 
-            header.Calc.OperandA.g = lastKey.Code;
-            header.Calc.OperandB.g = lastKey.Code;
+            header.Calc.OperandA.OperandCode2 = lastKey.Code;
+            header.Calc.OperandB.OperandCode2 = lastKey.Code;
             header.SourceIndex = source.Index;
-            if (axis.Dimension == eCubeDimension.Column && afj[2].IsMeasure) {
+            if (axis.Dimension == eCubeDimension.Column && _ColLevels[2].IsMeasure) {
                 values = new string[0];
                 header.Group[0].Key.Text = firstKey.Text;
                 header.Group[1].Key.BuildText(prefix, firstKey.Code, calc, calc.CalcName, values);
@@ -72,7 +72,7 @@ namespace ReflexClient.Controles.Cube {
             }
         }
 
-        private void ad(ref vswCubeAxis axis, string prefix, vswCubeEngineController[] controllers, vswCubeCalc calc)
+        private void ad(ref vswCubeAxis axis, string prefix, VSCubeEngineController[] controllers, vswCubeCalc calc)
         {
             vswCubeKey firstKey;
             vswCubeKey secondKey;
@@ -113,12 +113,12 @@ namespace ReflexClient.Controles.Cube {
             vswCubeCalc calc = null;
             vswCubeHeader header = null;
             int count = 0;
-            for (int index = 0; index < this.afl.Count; index++)
+            for (int index = 0; index < this._CalcList.Count; index++)
             {
-                calc = this.afl[index];
-                if (calc.UpFieldName.ToUpper() == this.afi.ReportFieldName && calc.IsRanking) {
+                calc = this._CalcList[index];
+                if (calc.UpFieldName.ToUpper() == this._AxisColumn.ReportFieldName && calc.IsRanking) {
                     calc.Style.BackColor = (System.Windows.Media.Color)System.Windows.Media.ColorConverter.ConvertFromString("#FFF6F6F6");
-                    header = new vswCubeHeader(this.afi);
+                    header = new vswCubeHeader(this._AxisColumn);
                     header.j(calc, level);
                     if (level == 0)
                     {
@@ -126,7 +126,7 @@ namespace ReflexClient.Controles.Cube {
                         header.Group[0].Key.Text = calc.CalcName;
                         header.Group[1].Key.Code = "";
                         header.Group[2].Key.Code = "";
-                        this.afi.a(header, true);
+                        this._AxisColumn.a(header, true);
                     }
                     else if (level == 1)
                     {
@@ -134,7 +134,7 @@ namespace ReflexClient.Controles.Cube {
                         header.Group[1].Key.Code = calc.CalcCode;
                         header.Group[1].Key.Text = calc.CalcName;
                         header.Group[2].Key.Code = "";
-                        this.afi.b(header, -1, true);
+                        this._AxisColumn.b(header, -1, true);
                     }
                     else
                     {
@@ -142,7 +142,7 @@ namespace ReflexClient.Controles.Cube {
                         header.Group[1].Key.Code = "";
                         header.Group[2].Key.Code = calc.CalcCode;
                         header.Group[2].Key.Text = calc.CalcName;
-                        this.afi.c(header, -1, -1);
+                        this._AxisColumn.c(header, -1, -1);
                     }
                     header.Group[level].ToolTipText = calc.CalcName;
                     count++;
@@ -156,30 +156,30 @@ namespace ReflexClient.Controles.Cube {
             DataRow row = null;
             decimal sortValue = 0;
             int index;
-            if (this.afk[1].SortDataColumnKey.Length > 0) {
-                for (index = this.afe.Rows.Count - 1; index >= 0; index--) {
-                    row = this.afe.Rows[index];
-                    if ((bool)row["FZ.TOTAUX"] && (string)row[2] == this.afk[1].z.Code) {
-                        sortValue = System.Convert.ToDecimal(row[this.afk[1].SortDataColumnKey]);
+            if (this._RowLevels[1].SortDataColumnKey.Length > 0) {
+                for (index = this._CubeRawTable.Rows.Count - 1; index >= 0; index--) {
+                    row = this._CubeRawTable.Rows[index];
+                    if ((bool)row["FZ.TOTAUX"] && (string)row[2] == this._RowLevels[1].z.Code) {
+                        sortValue = System.Convert.ToDecimal(row[this._RowLevels[1].SortDataColumnKey]);
                         continue;
                     }
                     row["FZ.DEFAUT_TRI"] = sortValue;
                 }
-                if (this.agy.Length > 0) {
-                    this.agy += ", ";
+                if (this._Text4.Length > 0) {
+                    this._Text4 += ", ";
                 }
-                this.agy += "FZ.DEFAUT_TRI";
-                if (this.afk[1].DescendingSort) {
-                    this.agy += " DESC";
+                this._Text4 += "FZ.DEFAUT_TRI";
+                if (this._RowLevels[1].DescendingSort) {
+                    this._Text4 += " DESC";
                 }
-                this.agy = this.agy + ", " + this.afk[1].FieldName;
+                this._Text4 = this._Text4 + ", " + this._RowLevels[1].FieldName;
             } else {
-                this.afk[1].e(ref this.agy);
+                this._RowLevels[1].e(ref this._Text4);
             }
         }
 
         private void ah() {
-            this.afk[2].e(ref this.agy);
+            this._RowLevels[2].e(ref this._Text4);
         }
 
         private bool ai()
@@ -187,13 +187,13 @@ namespace ReflexClient.Controles.Cube {
             string datePart = "";
             for (int level = 0; level <= 2; level++)
             {
-                if (this.afk[level].SortValue[0].Length > 0 || this.afk[level].SortValue[1].Length > 0 || this.afk[level].SortValue[2].Length > 0)
+                if (this._RowLevels[level].SortValue[0].Length > 0 || this._RowLevels[level].SortValue[1].Length > 0 || this._RowLevels[level].SortValue[2].Length > 0)
                 {
                     for (int index = 0; index <= 2; index++)
                     {
-                        this.afk[level].SortKey[index].Code = this.ahe.Extract_DatePart(this.ahe.BaseYearDate, this.afk[level].SortValue[index], ref datePart);
+                        this._RowLevels[level].SortKey[index].Code = this._CubeDate.Extract_DatePart(this._CubeDate.BaseYearDate, this._RowLevels[level].SortValue[index], ref datePart);
                     }
-                    this.afk[level].SortDataColumnKey = string.Concat(new string[] { this.afk[level].SortKey[0].Code, ".", this.afk[level].SortKey[1].Code, ".", this.afk[level].SortKey[2].Code });
+                    this._RowLevels[level].SortDataColumnKey = string.Concat(new string[] { this._RowLevels[level].SortKey[0].Code, ".", this._RowLevels[level].SortKey[1].Code, ".", this._RowLevels[level].SortKey[2].Code });
                 }
             }
             return true;
@@ -201,12 +201,12 @@ namespace ReflexClient.Controles.Cube {
 
         private void aj() {
             vswCubeHeader header = null;
-            this.afi.Init_SortArrows();
-            for (int level = 3 - this.afh.NbLevels; level <= 2; level++) {
-                if (this.afk[level].SortKey.Length != 0 || this.afk[level].SortValue[1].Length > 0 || this.afk[level].SortValue[2].Length > 0) {
-                    header = this.afi.k(this.afk[level].GetSortKeyCode());
+            this._AxisColumn.Init_SortArrows();
+            for (int level = 3 - this._AxisRow.NbLevels; level <= 2; level++) {
+                if (this._RowLevels[level].SortKey.Length != 0 || this._RowLevels[level].SortValue[1].Length > 0 || this._RowLevels[level].SortValue[2].Length > 0) {
+                    header = this._AxisColumn.k(this._RowLevels[level].GetSortKeyCode());
                     if (header != null && header.LastBox != null) {
-                        header.LastBox.SortArrows.LevelSort[level] = (sbyte)(this.afk[level].DescendingSort ? -1 : 1);
+                        header.LastBox.SortArrows.LevelSort[level] = (sbyte)(this._RowLevels[level].DescendingSort ? -1 : 1);
                     }
                 }
             }

@@ -15,7 +15,7 @@ namespace ReflexClient.Controles.Cube
         {
             DataColumn KeyDataColumn = null, measureDataColumn;
 
-            dt_column = new DataTable("columnTable");
+            _ReportTable = new DataTable("columnTable");
 
             DataColumn[] KeyTab = new DataColumn[3];
             DataColumn[] sKeyTab = new DataColumn[3];
@@ -23,99 +23,99 @@ namespace ReflexClient.Controles.Cube
 
             // Clés
 
-            if (_AxisRowLevels[0].FieldName.Length == 0)
+            if (_RowLevels[0].FieldName.Length == 0)
             {
                 KeyTab[0] = new DataColumn("Key0", System.Type.GetType("System.String"));
             }
             else
             {
-                KeyTab[0] = new DataColumn(_AxisRowLevels[0].FieldName, System.Type.GetType("System.String"));
+                KeyTab[0] = new DataColumn(_RowLevels[0].FieldName, System.Type.GetType("System.String"));
             }
 
-            if (_AxisRowLevels[1].FieldName.Length == 0)
+            if (_RowLevels[1].FieldName.Length == 0)
             {
                 KeyTab[1] = new DataColumn("Key1", System.Type.GetType("System.String"));
             }
             else
             {
-                KeyTab[1] = new DataColumn(_AxisRowLevels[1].FieldName, System.Type.GetType("System.String"));
+                KeyTab[1] = new DataColumn(_RowLevels[1].FieldName, System.Type.GetType("System.String"));
             }
 
-            KeyTab[2] = new DataColumn(_AxisRowLevels[2].FieldName, System.Type.GetType("System.String"));
+            KeyTab[2] = new DataColumn(_RowLevels[2].FieldName, System.Type.GetType("System.String"));
 
-            dt_column.Columns.AddRange(KeyTab);
+            _ReportTable.Columns.AddRange(KeyTab);
 
-            if (_AxisRowLevels[0].DisplayFieldName.Length == 0)
+            if (_RowLevels[0].DisplayFieldName.Length == 0)
             {
                 sKeyTab[0] = new DataColumn("sKey0", System.Type.GetType("System.String"));
             }
             else
             {
-                sKeyTab[0] = new DataColumn(_AxisRowLevels[0].DisplayFieldName, System.Type.GetType("System.String"));
+                sKeyTab[0] = new DataColumn(_RowLevels[0].DisplayFieldName, System.Type.GetType("System.String"));
             }
 
-            if (_AxisRowLevels[1].DisplayFieldName.Length == 0)
+            if (_RowLevels[1].DisplayFieldName.Length == 0)
             {
                 sKeyTab[1] = new DataColumn("sKey1", System.Type.GetType("System.String"));
             }
             else
             {
-                sKeyTab[1] = new DataColumn(_AxisRowLevels[1].DisplayFieldName, System.Type.GetType("System.String"));
+                sKeyTab[1] = new DataColumn(_RowLevels[1].DisplayFieldName, System.Type.GetType("System.String"));
             }
 
-            if (_AxisRowLevels[2].DisplayFieldName.Length == 0)
+            if (_RowLevels[2].DisplayFieldName.Length == 0)
             {
                 sKeyTab[2] = new DataColumn("sKey2", System.Type.GetType("System.String"));
             }
             else
             {
-                sKeyTab[2] = new DataColumn(_AxisRowLevels[2].DisplayFieldName, System.Type.GetType("System.String"));
+                sKeyTab[2] = new DataColumn(_RowLevels[2].DisplayFieldName, System.Type.GetType("System.String"));
             }
 
-            dt_column.Columns.AddRange(sKeyTab);
+            _ReportTable.Columns.AddRange(sKeyTab);
 
             // Colonnes de calcul, de mesure, de rang et de graphe
 
             KeyDataColumn = new DataColumn("CalcType", System.Type.GetType("System.Boolean"));
-            dt_column.Columns.Add(KeyDataColumn);
+            _ReportTable.Columns.Add(KeyDataColumn);
             KeyDataColumn = new DataColumn("CalcSum", System.Type.GetType("System.Boolean"));
-            dt_column.Columns.Add(KeyDataColumn);
+            _ReportTable.Columns.Add(KeyDataColumn);
             KeyDataColumn = new DataColumn("CubeName", System.Type.GetType("System.String"));
-            dt_column.Columns.Add(KeyDataColumn);
+            _ReportTable.Columns.Add(KeyDataColumn);
 
             iKeyTab[0] = new DataColumn("RankCheck", System.Type.GetType("System.Double"));
             iKeyTab[1] = new DataColumn("RankIndex", System.Type.GetType("System.Double"));
-            dt_column.Columns.AddRange(iKeyTab);
+            _ReportTable.Columns.AddRange(iKeyTab);
 
             KeyDataColumn = new DataColumn("Graph", System.Type.GetType("System.String"));
-            dt_column.Columns.Add(KeyDataColumn);
+            _ReportTable.Columns.Add(KeyDataColumn);
 
-            // Création des colonnes dans dt_column
+            // Création des colonnes dans _ReportTable
 
-            for (int i = 0; i < cubeColumnAxis.Count; i++)
+            for (int i = 0; i < _AxisColumn.Count; i++)
             {
-                if (i == cubeColumnAxis.RankingColumnIndex)
+                if (i == _AxisColumn.RankingColumnIndex)
                 {
-                    measureDataColumn = new DataColumn(cubeColumnAxis.Headers[i].GetDataColumnKey(), System.Type.GetType("System.String"));
+                    measureDataColumn = new DataColumn(_AxisColumn.Headers[i].GetDataColumnKey(), System.Type.GetType("System.String"));
                 }
                 else
                 {
-                    measureDataColumn = new DataColumn(cubeColumnAxis.Headers[i].GetDataColumnKey(), System.Type.GetType("System.Double"));
+                    measureDataColumn = new DataColumn(_AxisColumn.Headers[i].GetDataColumnKey(), System.Type.GetType("System.Double"));
                 }
-                dt_column.Columns.Add(measureDataColumn);
+                _ReportTable.Columns.Add(measureDataColumn);
             }
 
-            int HeaderCount = cubeColumnAxis.Count;
+            int HeaderCount = _AxisColumn.Count;
 
             for (int i = 0; i < HeaderCount; i++)
             {
-                if (cubeColumnAxis.Headers[i].IsCalc)
+                if (_AxisColumn.Headers[i].IsCalc)
                 {
                     string Expr = null;
 
-                    DataColumn oxi = dt_column.Columns[cubeColumnAxis.Headers[i].GetDataColumnKey()];
+                    DataColumn oxi = _ReportTable.Columns[_AxisColumn.Headers[i].GetDataColumnKey()];
 
-                    Expr = EcrireCalcul(cubeColumnAxis.Headers[i]);
+                    Expr = EcrireCalcul(_AxisColumn.Headers[i]);
 
                     try
                     {
@@ -123,17 +123,17 @@ namespace ReflexClient.Controles.Cube
                     }
                     catch (Exception err)
                     {
-                        System.Windows.MessageBox.Show("EX025D - " + cubeColumnAxis.Headers[i].GetDataColumnKey() + Environment.NewLine + "Expr : " + Expr + Environment.NewLine + " Message : " + err.Message);
+                        System.Windows.MessageBox.Show("EX025D - " + _AxisColumn.Headers[i].GetDataColumnKey() + Environment.NewLine + "Expr : " + Expr + Environment.NewLine + " Message : " + err.Message);
                         return false;
                     }
 
-                    cubeColumnAxis.Headers[i].Expression = oxi.Expression;
+                    _AxisColumn.Headers[i].Expression = oxi.Expression;
                 }
             }
 
-            dt_column.PrimaryKey = KeyTab;
+            _ReportTable.PrimaryKey = KeyTab;
 
-            dt_column.CaseSensitive = true;
+            _ReportTable.CaseSensitive = true;
 
             return true;
         }
@@ -143,43 +143,43 @@ namespace ReflexClient.Controles.Cube
         {
             int i;
 
-            for (i = 0; i < cubeRowAxis.Count; i++)
+            for (i = 0; i < _AxisRow.Count; i++)
             {
                 DataRow row;
-                DataRowCollection rows = dt_column.Rows;
+                DataRowCollection rows = _ReportTable.Rows;
 
-                object[] size = { cubeRowAxis.Headers[i].Group[0].Key.Code, cubeRowAxis.Headers[i].Group[1].Key.Code, cubeRowAxis.Headers[i].Group[2].Key.Code };
+                object[] size = { _AxisRow.Headers[i].Group[0].Key.Code, _AxisRow.Headers[i].Group[1].Key.Code, _AxisRow.Headers[i].Group[2].Key.Code };
                 row = rows.Find(size);
                 if (row != null)
                 {
-                    System.Windows.MessageBox.Show("EX025E - " + cubeRowAxis.Headers[i].GetDataColumnKey() + " existe déjà");
+                    System.Windows.MessageBox.Show("EX025E - " + _AxisRow.Headers[i].GetDataColumnKey() + " existe déjà");
                     return false;
                 }
 
-                row = dt_column.NewRow();
-                row[3] = cubeRowAxis.Headers[i].Group[0].Key.Text;
-                row[4] = cubeRowAxis.Headers[i].Group[1].Key.Text;
-                row[5] = cubeRowAxis.Headers[i].Group[2].Key.Text;
-                row[0] = cubeRowAxis.Headers[i].Group[0].Key.Code;
-                row[1] = cubeRowAxis.Headers[i].Group[1].Key.Code;
-                row[2] = cubeRowAxis.Headers[i].Group[2].Key.Code;
-                row["CalcType"] = cubeRowAxis.Headers[i].IsCalc;
-                row["CalcSum"] = cubeRowAxis.Headers[i].IsCalc && cubeRowAxis.Headers[i].Calc.Operat == "Somme";
+                row = _ReportTable.NewRow();
+                row[3] = _AxisRow.Headers[i].Group[0].Key.Text;
+                row[4] = _AxisRow.Headers[i].Group[1].Key.Text;
+                row[5] = _AxisRow.Headers[i].Group[2].Key.Text;
+                row[0] = _AxisRow.Headers[i].Group[0].Key.Code;
+                row[1] = _AxisRow.Headers[i].Group[1].Key.Code;
+                row[2] = _AxisRow.Headers[i].Group[2].Key.Code;
+                row["CalcType"] = _AxisRow.Headers[i].IsCalc;
+                row["CalcSum"] = _AxisRow.Headers[i].IsCalc && _AxisRow.Headers[i].Calc.Operat == "Somme";
                 
-                row["CubeName"] = cubeRowAxis.Headers[i].MeasureCubeName;
+                row["CubeName"] = _AxisRow.Headers[i].MeasureCubeName;
                 row["RankCheck"] = 0;
                 row["RankIndex"] = 0;
 
                 row["Graph"] = "";
                 
-                for (int j = 12; j < dt_column.Columns.Count; j++)
+                for (int j = 12; j < _ReportTable.Columns.Count; j++)
                 {
                     row[j] = 0;
                 }
 
-                dt_column.Rows.Add(row);
+                _ReportTable.Rows.Add(row);
             }
-            dt_column.AcceptChanges();
+            _ReportTable.AcceptChanges();
 
             return true;
         }
@@ -191,10 +191,10 @@ namespace ReflexClient.Controles.Cube
             // Largeur
             if (!bHeightOnly)
             {
-                if (cubeRowAxis.Width + cubeColumnAxis.Width + VepBorderWidth * 2 > 32767)
+                if (_AxisRow.Width + _AxisColumn.Width + VepBorderWidth * 2 > 32767)
                 {
                     // Nombre d'entrées en colonne tel que la largeur n'est pas dépassée
-                    cubeColumnAxis.MaxCount = (32767 - cubeRowAxis.Width - VepBorderWidth * 2) / ColumnStringLevelsSize;
+                    _AxisColumn.MaxCount = (32767 - _AxisRow.Width - VepBorderWidth * 2) / ColumnStringLevelsSize;
 
                     if (!ApplyCubeStep(5))
                     {
@@ -205,12 +205,12 @@ namespace ReflexClient.Controles.Cube
             }
 
             // Hauteur
-            if ((!bHeightOnly && cubeRowAxis.ExistTopRows()) || sTopHeight + cubeColumnAxis.Height + cubeRowAxis.Height + sBottomHeight <= 32767)
+            if ((!bHeightOnly && _AxisRow.ExistTopRows()) || sTopHeight + _AxisColumn.Height + _AxisRow.Height + sBottomHeight <= 32767)
             {
                 return true;
             }
 
-            cubeRowAxis.MaxCount = (32767 - sTopHeight - ColumnAxis.Height - sBottomHeight) / RowStringLevelsSize;
+            _AxisRow.MaxCount = (32767 - sTopHeight - ColumnAxis.Height - sBottomHeight) / RowStringLevelsSize;
 
             if (!ApplyCubeStep(6))
             {
@@ -221,7 +221,7 @@ namespace ReflexClient.Controles.Cube
             return true;
         }
 
-        // Remplissage de dt_column à partir de dt_cube
+        // Remplissage de _ReportTable à partir de _CubeRawTable
         private bool PopulateDataTable_Cube()
         {
             DataRow row = null;
@@ -231,76 +231,76 @@ namespace ReflexClient.Controles.Cube
             string[] aKey = new string[3];
             string measureName = "";
 
-            if (strCubeFilterColumnCode.Length > 0)
-                this.strCubeFilterColumnCodeFinal = "CubeFilter=" + Convert.ToInt32(eCubeDimension.Entier).ToString() + " and column like '" + strCubeFilterColumnCode;
+            if (_Text1.Length > 0)
+                this._Text3 = "CubeFilter=" + Convert.ToInt32(eCubeDimension.Entier).ToString() + " and column like '" + _Text1;
             else
-                this.strCubeFilterColumnCodeFinal = "CubeFilter=" + Convert.ToInt32(eCubeDimension.Entier).ToString();
+                this._Text3 = "CubeFilter=" + Convert.ToInt32(eCubeDimension.Entier).ToString();
 
-            this.sColumnFirstLevelKeyCode = "";
+            this._Text4 = "";
 
-            foreach (DataRow dt_cubeRow in dt_cube.Select(strCubeFilterColumnCodeFinal, ""))
+            foreach (DataRow dt_cubeRow in _CubeRawTable.Select(_Text3, ""))
             {
-                for (int i = 0; i < cubeMeasures.Count; i++)
+                for (int i = 0; i < _MeasureList.Count; i++)
                 {
-                    if (!cubeMeasures[i].IsCalc)
+                    if (!_MeasureList[i].IsCalc)
                     {
                         _expression = "";
 
                         if (_pivotMode == eCubeDimension.Entier)
-                            measureName = cubeMeasures[0].CubeName;
+                            measureName = _MeasureList[0].CubeName;
                         else
                             measureName = "";
 
                         // Décomposition des axes
 
                         // Axe1
-                        if (cubeColumnAxis.NbLevels == 3)
+                        if (_AxisColumn.NbLevels == 3)
                         {
-                            if (_AxisColLevels[0].IsMeasure)
+                            if (_ColLevels[0].IsMeasure)
                             {
-                                measureName = cubeMeasures[i].CubeName;
+                                measureName = _MeasureList[i].CubeName;
                                 _expression = measureName;
                             }
-                            else if (!Convert.IsDBNull(dt_cubeRow[_AxisColLevels[0].FieldName]))
+                            else if (!Convert.IsDBNull(dt_cubeRow[_ColLevels[0].FieldName]))
                             {
-                                _expression = Convert.ToString(dt_cubeRow[_AxisColLevels[0].FieldName]).TrimEnd();
+                                _expression = Convert.ToString(dt_cubeRow[_ColLevels[0].FieldName]).TrimEnd();
                             }
                         }
                         _expression += "@";
 
 
                         // Axe2
-                        if (cubeColumnAxis.NbLevels >= 2)
+                        if (_AxisColumn.NbLevels >= 2)
                         {
-                            if (_AxisColLevels[1].IsMeasure)
+                            if (_ColLevels[1].IsMeasure)
                             {
-                                measureName = cubeMeasures[i].CubeName;
+                                measureName = _MeasureList[i].CubeName;
                                 _expression += measureName;
                             }
-                            else if (!Convert.IsDBNull(dt_cubeRow[_AxisColLevels[1].FieldName]))
-                                _expression += Convert.ToString(dt_cubeRow[_AxisColLevels[1].FieldName]).TrimEnd();
+                            else if (!Convert.IsDBNull(dt_cubeRow[_ColLevels[1].FieldName]))
+                                _expression += Convert.ToString(dt_cubeRow[_ColLevels[1].FieldName]).TrimEnd();
                         }
                         _expression += "@";
 
                         // Axe3
-                        if (_AxisColLevels[2].IsMeasure)
+                        if (_ColLevels[2].IsMeasure)
                         {
-                            measureName = cubeMeasures[i].CubeName;
+                            measureName = _MeasureList[i].CubeName;
                             _expression += measureName;
                         }
-                        else if (!Convert.IsDBNull(dt_cubeRow[_AxisColLevels[2].FieldName]))
-                            _expression += Convert.ToString(dt_cubeRow[_AxisColLevels[2].FieldName]).TrimEnd();
+                        else if (!Convert.IsDBNull(dt_cubeRow[_ColLevels[2].FieldName]))
+                            _expression += Convert.ToString(dt_cubeRow[_ColLevels[2].FieldName]).TrimEnd();
 
                         // Crosstab avec trois entrées en lignes
-                        if (cubeRowAxis.NbLevels == 3)
+                        if (_AxisRow.NbLevels == 3)
                         {
-                            if (_AxisRowLevels[0].IsMeasure)
+                            if (_RowLevels[0].IsMeasure)
                             {
-                                measureName = cubeMeasures[i].CubeName;
+                                measureName = _MeasureList[i].CubeName;
                                 aKey[0] = measureName;
                             }
-                            else if (!Convert.IsDBNull(dt_cubeRow[_AxisRowLevels[0].FieldName]))
-                                aKey[0] = Convert.ToString(dt_cubeRow[_AxisRowLevels[0].FieldName]).TrimEnd();
+                            else if (!Convert.IsDBNull(dt_cubeRow[_RowLevels[0].FieldName]))
+                                aKey[0] = Convert.ToString(dt_cubeRow[_RowLevels[0].FieldName]).TrimEnd();
                             else
                                 aKey[0] = "";
                         }
@@ -310,15 +310,15 @@ namespace ReflexClient.Controles.Cube
                         }
 
                         // Crosstab avec deux entrées en lignes
-                        if (cubeRowAxis.NbLevels >= 2)
+                        if (_AxisRow.NbLevels >= 2)
                         {
-                            if (_AxisRowLevels[1].IsMeasure)
+                            if (_RowLevels[1].IsMeasure)
                             {
-                                measureName = cubeMeasures[i].CubeName;
+                                measureName = _MeasureList[i].CubeName;
                                 aKey[1] = measureName;
                             }
-                            else if (!Convert.IsDBNull(dt_cubeRow[_AxisRowLevels[1].FieldName]))
-                                aKey[1] = Convert.ToString(dt_cubeRow[_AxisRowLevels[1].FieldName]).TrimEnd();
+                            else if (!Convert.IsDBNull(dt_cubeRow[_RowLevels[1].FieldName]))
+                                aKey[1] = Convert.ToString(dt_cubeRow[_RowLevels[1].FieldName]).TrimEnd();
                             else
                                 aKey[1] = "";
                         }
@@ -328,13 +328,13 @@ namespace ReflexClient.Controles.Cube
                         }
 
 
-                        if (_AxisRowLevels[2].IsMeasure)
+                        if (_RowLevels[2].IsMeasure)
                         {
-                            measureName = cubeMeasures[i].CubeName;
+                            measureName = _MeasureList[i].CubeName;
                             aKey[2] = measureName;
                         }
-                        else if (!Convert.IsDBNull(dt_cubeRow[_AxisRowLevels[2].FieldName]))
-                            aKey[2] = Convert.ToString(dt_cubeRow[_AxisRowLevels[2].FieldName]).TrimEnd();
+                        else if (!Convert.IsDBNull(dt_cubeRow[_RowLevels[2].FieldName]))
+                            aKey[2] = Convert.ToString(dt_cubeRow[_RowLevels[2].FieldName]).TrimEnd();
                         else
                             aKey[2] = "";
 
@@ -348,7 +348,7 @@ namespace ReflexClient.Controles.Cube
                         // Valeur null ou 0 ne sont pas pris en compte
                         if (Convert.IsDBNull(dt_cubeRow[measureName]) == false && (Convert.ToDecimal(dt_cubeRow[measureName]) != 0))
                         {
-                            DataRowCollection rows = dt_column.Rows;
+                            DataRowCollection rows = _ReportTable.Rows;
                             object[] size = aKey;
                             row = rows.Find(size);
 
@@ -359,7 +359,7 @@ namespace ReflexClient.Controles.Cube
                             }
                             else
                             {
-                                if (dt_column.Columns.Contains(_expression) == false)
+                                if (_ReportTable.Columns.Contains(_expression) == false)
                                 {
                                     System.Windows.MessageBox.Show("EX027 - Colonne : " + _expression + " existe pas.");
                                     return false;

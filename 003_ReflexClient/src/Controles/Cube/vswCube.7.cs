@@ -10,7 +10,6 @@ using System.Windows.Input;
 using System.Data;
 using CalreVo.Kernel;
 using ReflexClient.Common;
-using ReflexClient.Fenetres;
 
 namespace ReflexClient.Controles.Cube
 {
@@ -23,20 +22,20 @@ namespace ReflexClient.Controles.Cube
             bool levelRequired = false;
 
             // OPTIMISATION PAR LEVEL
-            if (afi.Level[afi.Level.GetUpperBound(0)].RequiredKeys.Count == 0)
-                for (int lvl = 0; lvl < afi.Level.GetUpperBound(0); lvl++)
-                    if (afi.Level[lvl].RequiredKeys.Count > 0)
+            if (_AxisColumn.Level[_AxisColumn.Level.GetUpperBound(0)].RequiredKeys.Count == 0)
+                for (int lvl = 0; lvl < _AxisColumn.Level.GetUpperBound(0); lvl++)
+                    if (_AxisColumn.Level[lvl].RequiredKeys.Count > 0)
                     { levelRequired = true; break; }
 
             if (!levelRequired)
                 return;
 
-            foreach (vswCubeHeader colFil in afi.Headers)
+            foreach (vswCubeHeader colFil in _AxisColumn.Headers)
                 if (colFil.Visible)
                     if (colFil.IsLevelCalc == false)
                     {
-                        if (agc == false | colFil.Score.ScoreType == eCubeScoreType.NoScore)     // sauf pour le total
-                            if ((Convert.ToDouble(aff.Compute(string.Format("IsNull({0}, -999999999999.9999)", colFil.GetDataColumnKey_ForExpression()), "")) == 0))
+                        if (_ScoreVisible == false | colFil.Score.ScoreType == eCubeScoreType.NoScore)     // sauf pour le total
+                            if ((Convert.ToDouble(_ReportTable.Compute(string.Format("IsNull({0}, -999999999999.9999)", colFil.GetDataColumnKey_ForExpression()), "")) == 0))
                                 // CA MASQUE TOUTES LES CELLULES D'UNE RUBRIQUE DE 0
                                 colFil.Visible = false;
                     }
@@ -47,9 +46,9 @@ namespace ReflexClient.Controles.Cube
         {
             // parcours et suppression des DataRow totalement vide
 
-            List<string> lstColKey = afi.Get_Visible_DataColumnKey_List();
+            List<string> lstColKey = _AxisColumn.Get_Visible_DataColumnKey_List();
 
-            foreach (DataRow eln in aff.Rows)
+            foreach (DataRow eln in _ReportTable.Rows)
             {
                 bool ko = true;
 
@@ -60,10 +59,10 @@ namespace ReflexClient.Controles.Cube
                 if (ko)
                 {
                     eln.Delete();
-                    agu = true;
+                    _Option3 = true;
                 }
             }
-            aff.AcceptChanges();
+            _ReportTable.AcceptChanges();
         }
 
         //------------------------------------------------------------------------------------------------------------------
@@ -81,9 +80,9 @@ namespace ReflexClient.Controles.Cube
             int lin = 0;
             DataRow colFil = null;
 
-            for (int col = 0; col < afh.Count; col++)
+            for (int col = 0; col < _AxisRow.Count; col++)
             {
-                dataColumnKey = afh[col].GetDataColumnKey_WithoutMeasure();
+                dataColumnKey = _AxisRow[col].GetDataColumnKey_WithoutMeasure();
 
                 //si la colonne est déjà suivie
                 if (colZero.ContainsKey(dataColumnKey))
@@ -97,17 +96,17 @@ namespace ReflexClient.Controles.Cube
                     colZero.Add(dataColumnKey, true);
 
                 // on retrouve notre cellule du cube
-                colFil = aff.Rows.Find(afh[col].GetDataRowKey());
+                colFil = _ReportTable.Rows.Find(_AxisRow[col].GetDataRowKey());
 
                 if (colFil == null)
                 {   // probleme pour retrouver les cellules de départ ???
-                    MessageBox.Show("CET USERCONTROLE N'A PERDU LES VALEURS INITIALES  " + afh[col].GetDataColumnKey());
+                    MessageBox.Show("CET USERCONTROLE N'A PERDU LES VALEURS INITIALES  " + _AxisRow[col].GetDataColumnKey());
                     return;
                 }
                 else
                 {
                     //on regarde si toutes les lignes de la colonne courante sont à zéro
-                    lstColKey = afi.Get_Visible_DataColumnKey_List();
+                    lstColKey = _AxisColumn.Get_Visible_DataColumnKey_List();
                     foreach (string colKey in lstColKey)
                         if (Convert.ToDecimal(colFil[colKey]) != decimal.Zero)
                         {   //si une cellule ne vaut pas zéro alors on enregistre la valeur dans le dico comme quoi cette colonne ne doit pas être supprimée
@@ -118,18 +117,18 @@ namespace ReflexClient.Controles.Cube
             }
 
             // parcours et suppression des DataRow de val 99 99 99 etc
-            for (lin = 0; lin < afh.Count; lin++)
+            for (lin = 0; lin < _AxisRow.Count; lin++)
             {
-                dataColumnKey = afh[lin].GetDataColumnKey_WithoutMeasure();
+                dataColumnKey = _AxisRow[lin].GetDataColumnKey_WithoutMeasure();
 
                 if (colZero[dataColumnKey] == false)
                     continue;
 
-                colFil = aff.Rows.Find(afh[lin].GetDataRowKey());
+                colFil = _ReportTable.Rows.Find(_AxisRow[lin].GetDataRowKey());
                 colFil.Delete();
-                agu = true;
+                _Option3 = true;
             }
-            aff.AcceptChanges();
+            _ReportTable.AcceptChanges();
         }
 
         //------------------------------------------------------------------------------------------------------------------
@@ -137,14 +136,14 @@ namespace ReflexClient.Controles.Cube
         {
             if (header.Calc.Operat == claDataColumnExpression.SumAbsolute)
             {
-                if (afi.Count <= 256)
+                if (_AxisColumn.Count <= 256)
                     // du moins non hard code
                     return GetSubtotalExpression(header);
                 return "";
             }
 
             // hard code
-            return new claDataColumnExpression() { Operat = header.Calc.Operat, OperandA = header.Calc.OperandA.h, OperandB = header.Calc.OperandB.h, Expression = header.Calc.Expression }.Construire_Expression();
+            return new claDataColumnExpression() { Operat = header.Calc.Operat, OperandA = header.Calc.OperandA.ExtraCode, OperandB = header.Calc.OperandB.ExtraCode, Expression = header.Calc.Expression }.Construire_Expression();
         }
 
         //------------------------------------------------------------------------------------------------------------------
@@ -155,28 +154,28 @@ namespace ReflexClient.Controles.Cube
             switch (header.Calc.Level)
             {
                 case 0:
-                    if (header.Calc.UpFieldName.ToUpper() == afi.ReportFieldName)
+                    if (header.Calc.UpFieldName.ToUpper() == _AxisColumn.ReportFieldName)
                         for (int i = 0; i < header.Index; i++)
-                            if (!afi.Headers[i].IsCalc)
-                                if (string.IsNullOrEmpty(header.Calc.MeasureCubeName) || header.Calc.MeasureCubeName == afi.Headers[i].MeasureCubeName)
-                                    expression = SqlTools.addOperateur("+", expression, afi.Headers[i].GetDataColumnKey_ForExpression());
+                            if (!_AxisColumn.Headers[i].IsCalc)
+                                if (string.IsNullOrEmpty(header.Calc.MeasureCubeName) || header.Calc.MeasureCubeName == _AxisColumn.Headers[i].MeasureCubeName)
+                                    expression = SqlTools.addOperateur("+", expression, _AxisColumn.Headers[i].GetDataColumnKey_ForExpression());
                     break;
 
                 case 1:
                     for (int i = 0; i < header.Index; i++)
-                        if (!afi.Headers[i].IsCalc)
-                            if (afi.Headers[i].Group[0].Key.Code == header.Group[0].Key.Code)
-                                if (string.IsNullOrEmpty(header.Calc.MeasureCubeName) || header.Calc.MeasureCubeName == afi.Headers[i].MeasureCubeName)
-                                    expression = SqlTools.addOperateur("+", expression, afi.Headers[i].GetDataColumnKey_ForExpression());
+                        if (!_AxisColumn.Headers[i].IsCalc)
+                            if (_AxisColumn.Headers[i].Group[0].Key.Code == header.Group[0].Key.Code)
+                                if (string.IsNullOrEmpty(header.Calc.MeasureCubeName) || header.Calc.MeasureCubeName == _AxisColumn.Headers[i].MeasureCubeName)
+                                    expression = SqlTools.addOperateur("+", expression, _AxisColumn.Headers[i].GetDataColumnKey_ForExpression());
                     break;
 
                 default:
                     for (int i = 0; i < header.Index; i++)
-                        if (!afi.Headers[i].IsCalc)
-                            if (afi.Headers[i].Group[0].Key.Code == header.Group[0].Key.Code)
-                                if (afi.Headers[i].Group[1].Key.Code == header.Group[1].Key.Code)
-                                    if (string.IsNullOrEmpty(header.Calc.MeasureCubeName) || header.Calc.MeasureCubeName == afi.Headers[i].MeasureCubeName)
-                                        expression = SqlTools.addOperateur("+", expression, afi.Headers[i].GetDataColumnKey_ForExpression());
+                        if (!_AxisColumn.Headers[i].IsCalc)
+                            if (_AxisColumn.Headers[i].Group[0].Key.Code == header.Group[0].Key.Code)
+                                if (_AxisColumn.Headers[i].Group[1].Key.Code == header.Group[1].Key.Code)
+                                    if (string.IsNullOrEmpty(header.Calc.MeasureCubeName) || header.Calc.MeasureCubeName == _AxisColumn.Headers[i].MeasureCubeName)
+                                        expression = SqlTools.addOperateur("+", expression, _AxisColumn.Headers[i].GetDataColumnKey_ForExpression());
                     break;
             }
             return expression;
@@ -192,14 +191,14 @@ namespace ReflexClient.Controles.Cube
             string[] dataRowKey = new string[3];
             DataRow dataRow = null;
 
-            for (int lin = 0; lin < afh.Count; lin++)
-                if (afh.Headers[lin].IsCalc)
-                    if (afh.Headers[lin].Calc.Operat == claDataColumnExpression.SumRelative)
+            for (int lin = 0; lin < _AxisRow.Count; lin++)
+                if (_AxisRow.Headers[lin].IsCalc)
+                    if (_AxisRow.Headers[lin].Calc.Operat == claDataColumnExpression.SumRelative)
                     {
-                        dataRowKey[0] = afh.Headers[lin].Group[0].Key.Code;
-                        dataRowKey[1] = afh.Headers[lin].Group[1].Key.Code;
-                        dataRowKey[2] = afh.Headers[lin].Group[2].Key.Code;
-                        dataRow = aff.Rows.Find(dataRowKey);
+                        dataRowKey[0] = _AxisRow.Headers[lin].Group[0].Key.Code;
+                        dataRowKey[1] = _AxisRow.Headers[lin].Group[1].Key.Code;
+                        dataRowKey[2] = _AxisRow.Headers[lin].Group[2].Key.Code;
+                        dataRow = _ReportTable.Rows.Find(dataRowKey);
                         if (dataRow == null)
                         {
                             MessageBox.Show("DONNÉES SOURCE PERDUES DANS LE CUBE VSW  " + dataRowKey[0] + ", " + dataRowKey[1] + ", " + dataRowKey[2]);
@@ -211,18 +210,18 @@ namespace ReflexClient.Controles.Cube
                     }
 
             // verif pour chaque axe Rawber
-            for (int col = 0; col < afi.Count; col++)
-                if (afi[col].IsCalc)
+            for (int col = 0; col < _AxisColumn.Count; col++)
+                if (_AxisColumn[col].IsCalc)
                 {
-                    string op = afi[col].Calc.Operat;
+                    string op = _AxisColumn[col].Calc.Operat;
                     if (op == claDataColumnExpression.SumRelative)
                     {
-                        if (afi.Count > 256 && !az(afi[col]))
+                        if (_AxisColumn.Count > 256 && !ComputeTotal(_AxisColumn[col]))
                             return false;
                     }
                     else if (op == claDataColumnExpression.SumAbsolute)
                     {
-                        if (ba(afi[col]) == false)
+                        if (ComputePercentOfTotal(_AxisColumn[col]) == false)
                             return false;
                     }
                 }
@@ -237,36 +236,36 @@ namespace ReflexClient.Controles.Cube
 
             // verif pour chaque axe Ligne
             // a) calcul des colonnes sous totaux  dont la somme doit etre a toujours à zero (non hard)
-            for (int lin = 0; lin < afh.Count; lin++)
-                if (afh[lin].IsCalc)
+            for (int lin = 0; lin < _AxisRow.Count; lin++)
+                if (_AxisRow[lin].IsCalc)
                 {
-                    string op = afh[lin].Calc.Operat;
+                    string op = _AxisRow[lin].Calc.Operat;
                     if (op == claDataColumnExpression.AvgMove)
                     {
-                        if (bd(afh[lin]) == false)
+                        if (bd(_AxisRow[lin]) == false)
                             return false;
                     }
                     else if (op == claDataColumnExpression.AvgYear)
                     {
-                        if (be(afh[lin]) == false)
+                        if (be(_AxisRow[lin]) == false)
                             return false;
                     }
                 }
 
             // b) ces 2 calculs (%) est hard car etape intermediaire dans la construction du cube
             // utile particulierement avec le plus avec le filtre personnalisé
-            for (int col = 0; col < afi.Count; col++)
-                if (afi[col].IsCalc)
+            for (int col = 0; col < _AxisColumn.Count; col++)
+                if (_AxisColumn[col].IsCalc)
                 {
-                    string op = afi[col].Calc.Operat;
+                    string op = _AxisColumn[col].Calc.Operat;
                     if (op == claDataColumnExpression.SumAbsolute)
                     {
-                        if (bb(afi[col], false) == false)
+                        if (bb(_AxisColumn[col], false) == false)
                             return false;
                     }
                     else if (op == claDataColumnExpression.SumRelative)
                     {
-                        if (bb(afi[col], true) == false)
+                        if (bb(_AxisColumn[col], true) == false)
                             return false;
                     }
                 }
@@ -283,15 +282,15 @@ namespace ReflexClient.Controles.Cube
             string expression = null;
             string rowFilter = "";
 
-            if (!this.ax(index, ref rowFilter))
+            if (!this.GetCalcLevelExpression(index, ref rowFilter))
                 return false;
 
-            for (int col = 0; col < afi.Count; col++)
+            for (int col = 0; col < _AxisColumn.Count; col++)
             {
-                if (afi[col].IsCalc == false)
+                if (_AxisColumn[col].IsCalc == false)
                 {
-                    expression = string.Format("SUM ({0})", afi[col].GetDataColumnKey_ForExpression());
-                    dataRow[afi[col].GetDataColumnKey()] = aff.Compute(expression, rowFilter);
+                    expression = string.Format("SUM ({0})", _AxisColumn[col].GetDataColumnKey_ForExpression());
+                    dataRow[_AxisColumn[col].GetDataColumnKey()] = _ReportTable.Compute(expression, rowFilter);
                 }
             }
             return true;

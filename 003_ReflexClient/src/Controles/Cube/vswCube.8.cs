@@ -8,7 +8,6 @@ using CalreVo.Kernel;
 using System.Text.RegularExpressions;
 using System.Windows.Controls;
 using ReflexClient.Common;
-using ReflexClient.ViewModels;
 using System.Dynamic;
 using System.Windows.Threading;
 using MahApps.Metro.IconPacks;
@@ -28,15 +27,15 @@ namespace ReflexClient.Controles.Cube
         private bool GetCalcLevelExpression(int lIndex,
                         ref string sResult)
         {
-            switch (afh[lIndex].Calc.Level)
+            switch (_AxisRow[lIndex].Calc.Level)
             {
                 case 0:
                     sResult = "1=1";
                     break;
                 case 1:
-                    if (afk[0].FieldName.Length != 0)
+                    if (_RowLevels[0].FieldName.Length != 0)
                     {
-                        sResult = "IIF(" + afk[0].FieldName + " = " + ca(afh[lIndex].Group[0].Key.Code);
+                        sResult = "IIF(" + _RowLevels[0].FieldName + " = " + ca(_AxisRow[lIndex].Group[0].Key.Code);
                     }
                     else
                     {
@@ -44,29 +43,29 @@ namespace ReflexClient.Controles.Cube
                     }
                     break;
                 case 2:
-                    if (afk[1].FieldName.Length == 0)
+                    if (_RowLevels[1].FieldName.Length == 0)
                     {
                         sResult = "1=1";
                     }
-                    else if (afk[0].FieldName.Length == 0)
+                    else if (_RowLevels[0].FieldName.Length == 0)
                     {
-                        sResult = "IIF(" + afk[1].FieldName + " = " + ca(afh[lIndex].Group[1].Key.Code);
+                        sResult = "IIF(" + _RowLevels[1].FieldName + " = " + ca(_AxisRow[lIndex].Group[1].Key.Code);
                     }
                     else
                     {
-                        sResult = "IIF(" + afk[0].FieldName + " = " + ca(afh[lIndex].Group[0].Key.Code) + " AND " + afk[1].FieldName + " = " + ca(afh[lIndex].Group[1].Key.Code);
+                        sResult = "IIF(" + _RowLevels[0].FieldName + " = " + ca(_AxisRow[lIndex].Group[0].Key.Code) + " AND " + _RowLevels[1].FieldName + " = " + ca(_AxisRow[lIndex].Group[1].Key.Code);
                     }
                     break;
             }
 
-            if (ahb == eCubeDimension.C1F0M1)
+            if (_MeasureDimension == eCubeDimension.C1F0M1)
             {
-                if (string.IsNullOrEmpty(afh[lIndex].Calc.MeasureCubeName))
+                if (string.IsNullOrEmpty(_AxisRow[lIndex].Calc.MeasureCubeName))
                 {
-                    MessageBox.Show("Mesure du cube de calcul absente : " + afh[lIndex].Calc.CalcName);
+                    MessageBox.Show("Mesure du cube de calcul absente : " + _AxisRow[lIndex].Calc.CalcName);
                     return false;
                 }
-                sResult = sResult + ", " + ca(afh[lIndex].Calc.MeasureCubeName);
+                sResult = sResult + ", " + ca(_AxisRow[lIndex].Calc.MeasureCubeName);
             }
             return true;
         }
@@ -80,55 +79,55 @@ namespace ReflexClient.Controles.Cube
         /// <returns></returns>
         private bool GetCalcTotalExpression(int lIndex, ref string sResult)
         {
-            switch (afh[lIndex].Calc.Level)
+            switch (_AxisRow[lIndex].Calc.Level)
             {
                 case 0:
                     sResult = "1=1";
-                    sResult = sResult + " AND " + afk[2].FieldName + " IS NULL";
-                    sResult = sResult + " AND " + afk[1].FieldName + " IS NULL";
+                    sResult = sResult + " AND " + _RowLevels[2].FieldName + " IS NULL";
+                    sResult = sResult + " AND " + _RowLevels[1].FieldName + " IS NULL";
                     break;
                 case 1:
-                    if (afk[0].FieldName.Length == 0)
+                    if (_RowLevels[0].FieldName.Length == 0)
                     {
                         sResult = "1=1";
-                        sResult = sResult + " AND " + afk[2].FieldName + " IS NULL";
+                        sResult = sResult + " AND " + _RowLevels[2].FieldName + " IS NULL";
                     }
-                    else if (afk[2].IsMeasure)
+                    else if (_RowLevels[2].IsMeasure)
                     {
                         sResult = "1=1";
-                        sResult = sResult + " AND " + afk[0].FieldName + " = " + ca(afh[lIndex].Group[0].Key.Code);
+                        sResult = sResult + " AND " + _RowLevels[0].FieldName + " = " + ca(_AxisRow[lIndex].Group[0].Key.Code);
                     }
                     else
                     {
                         sResult = "1=1";
-                        sResult = sResult + " AND " + afk[0].FieldName + " = " + ca(afh[lIndex].Group[0].Key.Code);
-                        sResult = sResult + " AND " + afk[2].FieldName + " IS NULL";
+                        sResult = sResult + " AND " + _RowLevels[0].FieldName + " = " + ca(_AxisRow[lIndex].Group[0].Key.Code);
+                        sResult = sResult + " AND " + _RowLevels[2].FieldName + " IS NULL";
                     }
                     break;
                 case 2:
-                    if (afk[1].FieldName.Length == 0)
+                    if (_RowLevels[1].FieldName.Length == 0)
                     {
                         sResult = "1=1";
                     }
-                    else if (afk[0].FieldName.Length == 0)
+                    else if (_RowLevels[0].FieldName.Length == 0)
                     {
-                        sResult = "IIF(" + afk[1].FieldName + " = " + ca(afh[lIndex].Group[1].Key.Code);
+                        sResult = "IIF(" + _RowLevels[1].FieldName + " = " + ca(_AxisRow[lIndex].Group[1].Key.Code);
                     }
                     else
                     {
-                        sResult = "IIF(" + afk[0].FieldName + " = " + ca(afh[lIndex].Group[0].Key.Code) + " AND " + afk[1].FieldName + " = " + ca(afh[lIndex].Group[1].Key.Code);
+                        sResult = "IIF(" + _RowLevels[0].FieldName + " = " + ca(_AxisRow[lIndex].Group[0].Key.Code) + " AND " + _RowLevels[1].FieldName + " = " + ca(_AxisRow[lIndex].Group[1].Key.Code);
                     }
                     break;
             }
 
-            if (ahb == eCubeDimension.C1F0M1)
+            if (_MeasureDimension == eCubeDimension.C1F0M1)
             {
-                if (string.IsNullOrEmpty(afh[lIndex].Calc.MeasureCubeName))
+                if (string.IsNullOrEmpty(_AxisRow[lIndex].Calc.MeasureCubeName))
                 {
-                    MessageBox.Show("Mesure du cube de calcul absente : " + afh[lIndex].Calc.CalcName);
+                    MessageBox.Show("Mesure du cube de calcul absente : " + _AxisRow[lIndex].Calc.CalcName);
                     return false;
                 }
-                sResult = sResult + " , " + ca(afh[lIndex].Calc.MeasureCubeName);
+                sResult = sResult + " , " + ca(_AxisRow[lIndex].Calc.MeasureCubeName);
             }
             return true;
         }
@@ -150,26 +149,26 @@ namespace ReflexClient.Controles.Cube
             {
                 case 0:
                     // Total par ligne sur les colonnes finales
-                    colTotal = aff.Columns[vswCubeHeader.GetDataColumnKey()];
-                    rows = aff.Select();
+                    colTotal = _ReportTable.Columns[vswCubeHeader.GetDataColumnKey()];
+                    rows = _ReportTable.Select();
                     for (int lRow = 0; lRow < rows.Length; lRow++)
                     {
                         row = rows[lRow];
                         dTotal = 0.00;
-                        if (vswCubeHeader.Calc.UpFieldName.ToUpper() == afi.ReportFieldName)
+                        if (vswCubeHeader.Calc.UpFieldName.ToUpper() == _AxisColumn.ReportFieldName)
                         {
                             for (int lCol = 0; lCol < vswCubeHeader.Index; lCol++)
                             {
-                                if (afi[lCol].IsCalc)
+                                if (_AxisColumn[lCol].IsCalc)
                                 {
                                     continue;
                                 }
-                                if ((!string.IsNullOrEmpty(vswCubeHeader.Calc.MeasureCubeName)) && (vswCubeHeader.Calc.MeasureCubeName != afi[lCol].MeasureCubeName))
+                                if ((!string.IsNullOrEmpty(vswCubeHeader.Calc.MeasureCubeName)) && (vswCubeHeader.Calc.MeasureCubeName != _AxisColumn[lCol].MeasureCubeName))
                                 {
                                     // N'inclue pas les mesures non concernées
                                     continue;
                                 }
-                                colValue = aff.Columns[afi[lCol].GetDataColumnKey()];
+                                colValue = _ReportTable.Columns[_AxisColumn[lCol].GetDataColumnKey()];
                                 if (!Convert.IsDBNull(row[colValue]))
                                 {
                                     dTotal += Convert.ToDouble(row[colValue]);
@@ -181,28 +180,28 @@ namespace ReflexClient.Controles.Cube
                     break;
                 case 1:
                     // Total par colonne sur les lignes finales
-                    colTotal = aff.Columns[vswCubeHeader.GetDataColumnKey()];
-                    rows = aff.Select();
+                    colTotal = _ReportTable.Columns[vswCubeHeader.GetDataColumnKey()];
+                    rows = _ReportTable.Select();
                     for (int lRow = 0; lRow < rows.Length; lRow++)
                     {
                         row = rows[lRow];
                         dTotal = 0.00;
                         for (int lCol = 0; lCol < vswCubeHeader.Index; lCol++)
                         {
-                            if (afi[lCol].IsCalc)
+                            if (_AxisColumn[lCol].IsCalc)
                             {
                                 continue;
                             }
-                            if (afi[lCol].Group[0].Key.Code != vswCubeHeader.Group[0].Key.Code)
+                            if (_AxisColumn[lCol].Group[0].Key.Code != vswCubeHeader.Group[0].Key.Code)
                             {
                                 continue;
                             }
-                            if ((!string.IsNullOrEmpty(vswCubeHeader.Calc.MeasureCubeName)) && (vswCubeHeader.Calc.MeasureCubeName != afi[lCol].MeasureCubeName))
+                            if ((!string.IsNullOrEmpty(vswCubeHeader.Calc.MeasureCubeName)) && (vswCubeHeader.Calc.MeasureCubeName != _AxisColumn[lCol].MeasureCubeName))
                             {
                                 // N'inclue pas les mesures non concernées
                                 continue;
                             }
-                            colValue = aff.Columns[afi[lCol].GetDataColumnKey()];
+                            colValue = _ReportTable.Columns[_AxisColumn[lCol].GetDataColumnKey()];
                             if (!Convert.IsDBNull(row[colValue]))
                             {
                                 dTotal += Convert.ToDouble(row[colValue]);
@@ -213,32 +212,32 @@ namespace ReflexClient.Controles.Cube
                     break;
                 default:
                     // Total par parent de moitié de lignes
-                    colTotal = aff.Columns[vswCubeHeader.GetDataColumnKey()];
-                    rows = aff.Select();
+                    colTotal = _ReportTable.Columns[vswCubeHeader.GetDataColumnKey()];
+                    rows = _ReportTable.Select();
                     for (int lRow = 0; lRow < rows.Length; lRow++)
                     {
                         row = rows[lRow];
                         dTotal = 0.00;
                         for (int lCol = 0; lCol < vswCubeHeader.Index; lCol++)
                         {
-                            if (afi[lCol].IsCalc)
+                            if (_AxisColumn[lCol].IsCalc)
                             {
                                 continue;
                             }
-                            if (afi[lCol].Group[0].Key.Code != vswCubeHeader.Group[0].Key.Code)
+                            if (_AxisColumn[lCol].Group[0].Key.Code != vswCubeHeader.Group[0].Key.Code)
                             {
                                 continue;
                             }
-                            if (afi[lCol].Group[1].Key.Code != vswCubeHeader.Group[1].Key.Code)
+                            if (_AxisColumn[lCol].Group[1].Key.Code != vswCubeHeader.Group[1].Key.Code)
                             {
                                 continue;
                             }
-                            if ((!string.IsNullOrEmpty(vswCubeHeader.Calc.MeasureCubeName)) && (vswCubeHeader.Calc.MeasureCubeName != afi[lCol].MeasureCubeName))
+                            if ((!string.IsNullOrEmpty(vswCubeHeader.Calc.MeasureCubeName)) && (vswCubeHeader.Calc.MeasureCubeName != _AxisColumn[lCol].MeasureCubeName))
                             {
                                 // N'inclue pas les mesures non concernées
                                 continue;
                             }
-                            colValue = aff.Columns[afi[lCol].GetDataColumnKey()];
+                            colValue = _ReportTable.Columns[_AxisColumn[lCol].GetDataColumnKey()];
                             if (!Convert.IsDBNull(row[colValue]))
                             {
                                 dTotal += Convert.ToDouble(row[colValue]);
@@ -267,43 +266,43 @@ namespace ReflexClient.Controles.Cube
             DataRow[] rows = default;
             string[] keys = new string[3];
 
-            if (!afi.l(vswCubeHeader.Calc.OperandA.d))
+            if (!_AxisColumn.l(vswCubeHeader.Calc.OperandA.OperandCodeArray))
             {
-                MessageBox.Show("fp" + vswCubeHeader.Calc.OperandA.h);
+                MessageBox.Show("fp" + vswCubeHeader.Calc.OperandA.ExtraCode);
                 return false;
             }
 
             string sSourceColumn;
-            sSourceColumn = vswCubeHeader.Calc.OperandA.h;
-            DataColumn colResult = aff.Columns[vswCubeHeader.GetDataColumnKey()];
-            if (ahb == eCubeDimension.C1F0M1)
+            sSourceColumn = vswCubeHeader.Calc.OperandA.ExtraCode;
+            DataColumn colResult = _ReportTable.Columns[vswCubeHeader.GetDataColumnKey()];
+            if (_MeasureDimension == eCubeDimension.C1F0M1)
             {
                 // On doit réaliser un calcul sur la mesure correspondante
                 // Type d'algo choisi : calcul du total de la mesure
-                for (int lMeasure = 0; lMeasure < afm.Count; lMeasure++)
+                for (int lMeasure = 0; lMeasure < _MeasureList.Count; lMeasure++)
                 {
-                    if (afm[lMeasure].IsCalc)
+                    if (_MeasureList[lMeasure].IsCalc)
                     {
                         continue;
                     }
                     sExpression = "[" + CalreVo.Kernel.DatasetTools.PrepareColumnName(sSourceColumn) + "]";
-                    sFilter = "[" + ca(afm[lMeasure].CubeName);
-                    totals.Add(afm[lMeasure].CubeName, Convert.ToDouble(aff.Compute(sExpression, sFilter)));
+                    sFilter = "[" + ca(_MeasureList[lMeasure].CubeName);
+                    totals.Add(_MeasureList[lMeasure].CubeName, Convert.ToDouble(_ReportTable.Compute(sExpression, sFilter)));
                 }
 
-                for (int lRow = 0; lRow < afh.Count; lRow++)
+                for (int lRow = 0; lRow < _AxisRow.Count; lRow++)
                 {
-                    keys[0] = afh[lRow].Group[0].Key.Code;
-                    keys[1] = afh[lRow].Group[1].Key.Code;
-                    keys[2] = afh[lRow].Group[2].Key.Code;
-                    row = aff.Rows.Find(keys);
+                    keys[0] = _AxisRow[lRow].Group[0].Key.Code;
+                    keys[1] = _AxisRow[lRow].Group[1].Key.Code;
+                    keys[2] = _AxisRow[lRow].Group[2].Key.Code;
+                    row = _ReportTable.Rows.Find(keys);
                     if (row == null)
                     {
                         MessageBox.Show("Erreur : Ligne absente du buffer " + keys[0] + " / " + keys[1] + " / " + keys[2]);
                         return false;
                     }
 
-                    sMeasure = afh[lRow].MeasureCubeName;
+                    sMeasure = _AxisRow[lRow].MeasureCubeName;
                     if (totals.ContainsKey(sMeasure) == false)
                     {
                         MessageBox.Show("Erreur : Mesure absente du buffer " + sMeasure + ".");
@@ -324,8 +323,8 @@ namespace ReflexClient.Controles.Cube
             {
                 sExpression = "[" + CalreVo.Kernel.DatasetTools.PrepareColumnName(sSourceColumn) + "]";
                 sFilter = "1=1";
-                dTotal = Convert.ToDouble(aff.Compute(sExpression, sFilter));
-                rows = aff.Select();
+                dTotal = Convert.ToDouble(_ReportTable.Compute(sExpression, sFilter));
+                rows = _ReportTable.Select();
                 for (int lRow = 0; lRow < rows.Length; lRow++)
                 {
                     row = rows[lRow];

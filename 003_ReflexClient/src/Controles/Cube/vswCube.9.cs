@@ -12,50 +12,50 @@ namespace ReflexClient.Controles.Cube
         private void bc()
         {
             string previousValue = "";
-            int rankColumn = this.afi.RankingColumnIndex + 12;
+            int rankColumn = this._AxisColumn.RankingColumnIndex + 12;
             int levelColumn = 0;
-            if (this.afi.RankingColumnIndex == -1)
+            if (this._AxisColumn.RankingColumnIndex == -1)
             {
                 return;
             }
             int rank = 0;
-            if (this.afh.NbLevels > 1)
+            if (this._AxisRow.NbLevels > 1)
             {
-                levelColumn = 3 - this.afh.NbLevels;
-                for (int i = 0; i < this.aff.Rows.Count; i++)
+                levelColumn = 3 - this._AxisRow.NbLevels;
+                for (int i = 0; i < this._ReportTable.Rows.Count; i++)
                 {
-                    if ((bool)this.aff.Rows[i][0])
+                    if ((bool)this._ReportTable.Rows[i][0])
                     {
-                        if (Convert.ToString(this.aff.Rows[i][levelColumn + 1]) == this.afk[levelColumn].z.Code)
+                        if (Convert.ToString(this._ReportTable.Rows[i][levelColumn + 1]) == this._RowLevels[levelColumn].z.Code)
                         {
-                            this.aff.Rows[i][rankColumn] = rank;
+                            this._ReportTable.Rows[i][rankColumn] = rank;
                         }
                         else
                         {
-                            this.aff.Rows[i][rankColumn] = "";
+                            this._ReportTable.Rows[i][rankColumn] = "";
                         }
                     }
                     else
                     {
-                        if (Convert.ToString(this.aff.Rows[i][levelColumn]) != previousValue)
+                        if (Convert.ToString(this._ReportTable.Rows[i][levelColumn]) != previousValue)
                         {
                             rank++;
                         }
-                        previousValue = Convert.ToString(this.aff.Rows[i][levelColumn]);
+                        previousValue = Convert.ToString(this._ReportTable.Rows[i][levelColumn]);
                     }
                 }
                 return;
             }
-            for (int j = 0; j < this.aff.Rows.Count; j++)
+            for (int j = 0; j < this._ReportTable.Rows.Count; j++)
             {
-                if ((bool)this.aff.Rows[j][0])
+                if ((bool)this._ReportTable.Rows[j][0])
                 {
-                    this.aff.Rows[j][rankColumn] = "";
+                    this._ReportTable.Rows[j][rankColumn] = "";
                 }
                 else
                 {
                     rank++;
-                    this.aff.Rows[j][rankColumn] = rank;
+                    this._ReportTable.Rows[j][rankColumn] = rank;
                 }
             }
         }
@@ -120,26 +120,26 @@ namespace ReflexClient.Controles.Cube
             DataRow dataRow = null;
             string measureName = null;
 
-            scores = new string[this.aff.Columns.Count - 12];
-            for (int i = 0; i < this.afh.Count; i++)
+            scores = new string[this._ReportTable.Columns.Count - 12];
+            for (int i = 0; i < this._AxisRow.Count; i++)
             {
                 scoreVisible = false;
-                if (this.agb == eCubeDimension._2_DIME)
+                if (this._ScoreDimension == eCubeDimension._2_DIME)
                 {
-                    scoreVisible = this.afh[i].ScoreVisible;
+                    scoreVisible = this._AxisRow[i].ScoreVisible;
                 }
-                else if (this.agb == eCubeDimension._1_DIME)
+                else if (this._ScoreDimension == eCubeDimension._1_DIME)
                 {
                     scoreVisible = true;
                 }
 
-                if (this.afh[i].IsCalc)
+                if (this._AxisRow[i].IsCalc)
                 {
-                    highlightVisible = this.afh[i].Calc.HighlightVisible;
+                    highlightVisible = this._AxisRow[i].Calc.HighlightVisible;
                 }
                 else
                 {
-                    highlightVisible = this.agd;
+                    highlightVisible = this._Highlight;
                 }
 
                 if (!(scoreVisible | highlightVisible))
@@ -147,13 +147,13 @@ namespace ReflexClient.Controles.Cube
                     continue;
                 }
 
-                dataRow = this.aff.Rows.Find(this.afh[i].GetDataRowKey());
+                dataRow = this._ReportTable.Rows.Find(this._AxisRow[i].GetDataRowKey());
                 if (dataRow == null)
                 {
                     continue;
                 }
 
-                for (int j = 0; j < this.afi.Count; j++)
+                for (int j = 0; j < this._AxisColumn.Count; j++)
                 {
                     column = j + 12;
                     cellHighlightVisible = false;
@@ -162,21 +162,21 @@ namespace ReflexClient.Controles.Cube
 
                     if (scoreVisible)
                     {
-                        if (this.agb == eCubeDimension._1_DIME)
+                        if (this._ScoreDimension == eCubeDimension._1_DIME)
                         {
-                            imageIndex = this.bi(this.afh[i], dataRow, j);
+                            imageIndex = this.bi(this._AxisRow[i], dataRow, j);
                         }
                         else
                         {
-                            imageIndex = this.bh(this.afi[j], dataRow);
+                            imageIndex = this.bh(this._AxisColumn[j], dataRow);
                         }
                     }
 
                     if (highlightVisible)
                     {
-                        if (this.afi[j].IsCalc)
+                        if (this._AxisColumn[j].IsCalc)
                         {
-                            cellHighlightVisible = this.afi[j].Calc.HighlightVisible;
+                            cellHighlightVisible = this._AxisColumn[j].Calc.HighlightVisible;
                         }
                         else
                         {
@@ -185,23 +185,23 @@ namespace ReflexClient.Controles.Cube
 
                         if (cellHighlightVisible)
                         {
-                            if (this.ahb == eCubeDimension._1_DIME)
+                            if (this._MeasureDimension == eCubeDimension._1_DIME)
                             {
-                                measureName = this.afh[i].MeasureCubeName;
-                                negativeMax = (float)this.afi[j].Highlight_NegativeMax[measureName];
-                                negativeMin = (float)this.afi[j].Highlight_NegativeMin[measureName];
-                                positiveMin = (float)this.afi[j].Highlight_PositiveMin[measureName];
-                                positiveMax = (float)this.afi[j].Highlight_PositiveMax[measureName];
+                                measureName = this._AxisRow[i].MeasureCubeName;
+                                negativeMax = (float)this._AxisColumn[j].Highlight_NegativeMax[measureName];
+                                negativeMin = (float)this._AxisColumn[j].Highlight_NegativeMin[measureName];
+                                positiveMin = (float)this._AxisColumn[j].Highlight_PositiveMin[measureName];
+                                positiveMax = (float)this._AxisColumn[j].Highlight_PositiveMax[measureName];
                             }
                             else
                             {
-                                negativeMax = (float)this.afi[j].Highlight_NegativeMax[""];
-                                negativeMin = (float)this.afi[j].Highlight_NegativeMin[""];
-                                positiveMin = (float)this.afi[j].Highlight_PositiveMin[""];
-                                positiveMax = (float)this.afi[j].Highlight_PositiveMax[""];
+                                negativeMax = (float)this._AxisColumn[j].Highlight_NegativeMax[""];
+                                negativeMin = (float)this._AxisColumn[j].Highlight_NegativeMin[""];
+                                positiveMin = (float)this._AxisColumn[j].Highlight_PositiveMin[""];
+                                positiveMax = (float)this._AxisColumn[j].Highlight_PositiveMax[""];
                             }
 
-                            if (this.age == eCubeHighlightType.SolvingForce)
+                            if (this._HighlightType == eCubeHighlightType.SolvingForce)
                             {
                                 if (positiveMax > 0f)
                                 {
@@ -212,7 +212,7 @@ namespace ReflexClient.Controles.Cube
                                     percent = 0f;
                                 }
                             }
-                            else if (this.age == eCubeHighlightType.Const)
+                            else if (this._HighlightType == eCubeHighlightType.Const)
                             {
                                 if (Convert.ToSingle(dataRow[column]) < 0f)
                                 {
@@ -320,7 +320,7 @@ namespace ReflexClient.Controles.Cube
             decimal current = default(decimal);
             int imageIndex = -1;
             int column = 0;
-            if (!this.afi[columnIndex].ScoreVisible)
+            if (!this._AxisColumn[columnIndex].ScoreVisible)
             {
                 return imageIndex;
             }
@@ -331,7 +331,7 @@ namespace ReflexClient.Controles.Cube
                     return imageIndex;
                 }
                 column = columnIndex + 12;
-                previous = Convert.ToDecimal(this.aff.Rows[this.afh[header.Index].ScoreProgressionIndex][column]);
+                previous = Convert.ToDecimal(this._ReportTable.Rows[this._AxisRow[header.Index].ScoreProgressionIndex][column]);
                 current = Convert.ToDecimal(row[column]);
                 imageIndex = header.Score.GetImageIndex(this.bf(previous, current));
             }
@@ -345,50 +345,50 @@ namespace ReflexClient.Controles.Cube
 
         private bool bj()
         {
-            string tt1 = this.bl();
-            for (int i = 0; i < this.afi.Count; i++)
+            string tt1 = this.GetHighlightRowsQuery();
+            for (int i = 0; i < this._AxisColumn.Count; i++)
             {
-                if (this.afi[i].IsCalc)
+                if (this._AxisColumn[i].IsCalc)
                 {
-                    if (this.afi[i].Calc.HighlightVisible)
+                    if (this._AxisColumn[i].Calc.HighlightVisible)
                     {
-                        this.bm(this.afi[i], tt1);
+                        this.SetHeaderHighlightValues(this._AxisColumn[i], tt1);
                     }
                 }
                 else
                 {
-                    this.bm(this.afi[i], tt1);
+                    this.SetHeaderHighlightValues(this._AxisColumn[i], tt1);
                 }
             }
 
-            this.afi.x();
-            if (this.afi.Count <= 1)
+            this._AxisColumn.x();
+            if (this._AxisColumn.Count <= 1)
             {
                 return true;
             }
 
-            if (this.ahb == eCubeDimension._2_DIME)
+            if (this._MeasureDimension == eCubeDimension._2_DIME)
             {
-                for (int j = 0; j < this.afi.Count; j++)
+                for (int j = 0; j < this._AxisColumn.Count; j++)
                 {
-                    if (!this.afi[j].IsCalc && !this.afi[j].Highlight_IsEqualized)
+                    if (!this._AxisColumn[j].IsCalc && !this._AxisColumn[j].Highlight_IsEqualized)
                     {
-                        this.bs(this.afi[j].MeasureCubeName);
+                        this.EqualizeMeasureHighlight(this._AxisColumn[j].MeasureCubeName);
                     }
-                    if (this.afi[j].IsCalc && this.afi[j].Calc.HighlightVisible && !this.afi[j].Highlight_IsEqualized)
+                    if (this._AxisColumn[j].IsCalc && this._AxisColumn[j].Calc.HighlightVisible && !this._AxisColumn[j].Highlight_IsEqualized)
                     {
-                        this.bt(this.afi[j].MeasureCubeName, this.afi[j].Calc.HighlightGroup);
+                        this.EqualizeMeasureGroupHighlight(this._AxisColumn[j].MeasureCubeName, this._AxisColumn[j].Calc.HighlightGroup);
                     }
                 }
                 return true;
             }
 
-            this.bq();
-            for (int k = 0; k < this.afi.Count; k++)
+            this.EqualizeRowsHighlight();
+            for (int k = 0; k < this._AxisColumn.Count; k++)
             {
-                if (this.afi[k].IsCalc && this.afi[k].Calc.HighlightVisible && !this.afi[k].Highlight_IsEqualized)
+                if (this._AxisColumn[k].IsCalc && this._AxisColumn[k].Calc.HighlightVisible && !this._AxisColumn[k].Highlight_IsEqualized)
                 {
-                    this.br(this.afi[k].Calc.HighlightGroup);
+                    this.br(this._AxisColumn[k].Calc.HighlightGroup);
                 }
             }
             return true;
@@ -396,13 +396,13 @@ namespace ReflexClient.Controles.Cube
 
         private bool bk()
         {
-            string tt1 = this.bl();
-            for (int i = 0; i < this.afi.Count; i++)
+            string tt1 = this.GetHighlightRowsQuery();
+            for (int i = 0; i < this._AxisColumn.Count; i++)
             {
-                if (this.afi[i].IsCalc && this.afi[i].Calc.OperandCumExists && this.afi[i].Calc.HighlightVisible)
+                if (this._AxisColumn[i].IsCalc && this._AxisColumn[i].Calc.OperandCumExists && this._AxisColumn[i].Calc.HighlightVisible)
                 {
-                    this.afi[i].v();
-                    this.bm(this.afi[i], tt1);
+                    this._AxisColumn[i].v();
+                    this.SetHeaderHighlightValues(this._AxisColumn[i], tt1);
                 }
             }
             return true;

@@ -1,3 +1,4 @@
+using ReflexCube;
 using System;
 using System.Data;
 using System.Windows;
@@ -254,7 +255,7 @@ namespace ReflexClient.Controles.Cube
             return GetLabelList(p_LevelIndex, p_MeasureList, p_IgnorerAutres, false).ToLabelArray();
         }
         // ----------------------------------------
-        public vswCubeItemList GetLabelList(int p_LevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres, bool p_Grouper)
+        public VSCubeItemList GetLabelList(int p_LevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres, bool p_Grouper)
         // ----------------------------------------
         {
             bool flag_Sum_forcée = false;
@@ -262,7 +263,7 @@ namespace ReflexClient.Controles.Cube
             if (p_LevelIndex < FirstLevelndex || p_LevelIndex > m_Level.GetUpperBound(0))
             {
                 System.Windows.MessageBox.Show("Error: p_LevelIndex >this.LastLevel !!" + p_LevelIndex.ToString());
-                return new vswCubeItemList();
+                return new VSCubeItemList();
             }
 
             if (p_LevelIndex == 2 && this.m_NbLevels > 1 && !this.m_Level[2].IsMeasure
@@ -276,12 +277,12 @@ namespace ReflexClient.Controles.Cube
             
         }
         // ----------------------------------------
-        public vswCubeItemList GetLabelList_Mesures_Isolees(int p_LastLevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres)
+        public VSCubeItemList GetLabelList_Mesures_Isolees(int p_LastLevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres)
         // ----------------------------------------
         {
             Dictionary<string, string> vNumerateurs;
-            vswCubeItemList vList = new vswCubeItemList();
-            vswCubeItem vItem;
+            VSCubeItemList vList = new VSCubeItemList();
+            VSCubeItem vItem;
 
             vNumerateurs = GetNumerateurs(p_LastLevelIndex, p_MeasureList);
 
@@ -299,7 +300,7 @@ namespace ReflexClient.Controles.Cube
                                 {
                                     if (m_Headers[h].MeasureCubeName == vNum.Key)
                                     {
-                                        vItem = new vswCubeItem();
+                                        vItem = new VSCubeItem();
                                         vItem.Text = m_Cube.GetCondensedMeasureName(vNum.Key);
                                         vItem.Code = m_Headers[h].Group[p_LastLevelIndex].Key.Code;
                                         vList.Items.Add(vItem);
@@ -314,12 +315,12 @@ namespace ReflexClient.Controles.Cube
             return vList;
         }
         // ----------------------------------------
-        public vswCubeItemList GetLabelList_Standard(int p_LastLevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres, bool p_Grouper)
+        public VSCubeItemList GetLabelList_Standard(int p_LastLevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres, bool p_Grouper)
         // ----------------------------------------
         {
-            vswCubeItemList vList = new vswCubeItemList();
+            VSCubeItemList vList = new VSCubeItemList();
 
-            vswCubeItem vItem;
+            VSCubeItem vItem;
             vswCubeHeaderGroup vHeaderGroup;
 
             int vbi_firstLevel;
@@ -380,7 +381,7 @@ namespace ReflexClient.Controles.Cube
 
                         if (vflag_Ajouter)
                         {
-                            vItem = new vswCubeItem();
+                            vItem = new VSCubeItem();
                             vItem.Labels = m_Headers[h].GetLabelFromGroup(vbi_firstLevel, p_LastLevelIndex, vflag_motd);
                             vItem.Code = m_Headers[h].Group[p_LastLevelIndex].Key.Code;
                             vList.Items.Add(vItem);

@@ -1,3 +1,4 @@
+using ReflexCube;
 using System;
 using System.Collections.Generic;
 
@@ -27,7 +28,7 @@ namespace ReflexClient.Controles.Cube
         private int topRows = 0;
         private bool splitOtherKeys = false;
         private int nbSubLevels = 0;
-        private List<vswCubeAxisSubLevel> subLevels = new List<vswCubeAxisSubLevel>();
+        private List<VSCubeAxisSubLevel> subLevels = new List<VSCubeAxisSubLevel>();
 
         public vswCubeAxisLevel(vswCube p_Cube, Common.eCubeDimension p_Dimension, int p_Index)
         {
@@ -185,7 +186,7 @@ namespace ReflexClient.Controles.Cube
             set { nbSubLevels = value; }
         }
 
-        public List<vswCubeAxisSubLevel> SubLevel
+        public List<VSCubeAxisSubLevel> SubLevel
         {
             get { return subLevels; }
             set { subLevels = value; }
@@ -210,7 +211,7 @@ namespace ReflexClient.Controles.Cube
             height = 0;
             if (nbSubLevels > 0)
             {
-                foreach (vswCubeAxisSubLevel subLevel in subLevels)
+                foreach (VSCubeAxisSubLevel subLevel in subLevels)
                 {
                     subLevel.Height = vswCube.GetTextHeight(subLevel.NbLines, Style.Typeface, Style.FontSize);
 

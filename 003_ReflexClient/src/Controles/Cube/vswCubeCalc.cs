@@ -1,5 +1,4 @@
 using System;
-using ReflexClient.Fenetres;
 
 namespace ReflexClient.Controles.Cube
 {

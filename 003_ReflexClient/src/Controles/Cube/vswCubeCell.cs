@@ -1,3 +1,4 @@
+using ReflexCube;
 using Microsoft.VisualBasic;
 using ReflexClient.Common;
 using System;
@@ -31,7 +32,7 @@ namespace ReflexClient.Controles.Cube
 		private System.Windows.Media.Color vForeColor;
 		private System.Windows.Media.Color vBarDarkColor;
 		private System.Windows.Media.Color vBarLightColor;
-		private vswCubeFormat vFormat;
+		private VSCubeFormat vFormat;
 
 		private int vColorization;
 		private System.Windows.Media.SolidColorBrush vForeBrush;
@@ -60,7 +61,7 @@ namespace ReflexClient.Controles.Cube
 			this.vTextBrush = this.vForeBrush;
 			this.vSquareVisible = false;
 			this.vSquareColor = System.Windows.Media.Colors.White;
-			this.vFormat = new vswCubeFormat(eCubeStyleMesure.Free);
+			this.vFormat = new VSCubeFormat(eCubeStyleMesure.Free);
 			this.vColorization = 1;
 			this.vColorization_NegativeBrush = new System.Windows.Media.SolidColorBrush(System.Windows.Media.Colors.Red);
 			this.vColorization_ZeroBrush = new System.Windows.Media.SolidColorBrush(System.Windows.Media.Colors.Gray);
@@ -160,7 +161,7 @@ namespace ReflexClient.Controles.Cube
 			get { return vColumnHeader; }
 			set { vColumnHeader = value; }
 		}
-		public vswCubeFormat Format
+		public VSCubeFormat Format
 		{
 			get { return vFormat; }
 			set { vFormat = value; }

@@ -1,10 +1,8 @@
 using System;
 using ReflexClient.Common;
 using System.Globalization;
-using ReflexClient.Fenetres;
 using System.Windows;
 using ReflexClient.DataAccess;
-using ReflexClient.ViewModels;
 
 namespace ReflexClient.Controles.Cube
 {

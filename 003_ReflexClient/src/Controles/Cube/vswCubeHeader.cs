@@ -2,12 +2,10 @@ using System;
 using System.Windows;
 using System.Windows.Media;
 using ReflexClient.Common;
-using ReflexClient.ViewModels;
 using System.Xml.Serialization;
 using System.Windows.Controls;
 using System.Windows.Markup;
 using System.Collections.Generic;
-using ReflexClient.Fenetres;
 using ReflexClient.Tools;
 using System.Collections;
 
@@ -595,46 +593,46 @@ namespace ReflexClient.Controles.Cube
 				case 0:
 					if (m_IsLevelCalc)
 					{
-						p_Operand.f = global::ar.a("", 60041);
-						p_Operand.g = global::ar.a("", 60041);
+						p_Operand.OperandCode1 = global::ar.a("", 60041);
+						p_Operand.OperandCode2 = global::ar.a("", 60041);
 					}
 					else
 					{
-						if (p_Operand.f.Length == 0)
+						if (p_Operand.OperandCode1.Length == 0)
 						{
-							p_Operand.f = m_Groups[1].Key.Code;
+							p_Operand.OperandCode1 = m_Groups[1].Key.Code;
 						}
-						if (p_Operand.g.Length == 0)
+						if (p_Operand.OperandCode2.Length == 0)
 						{
-							p_Operand.g = m_Groups[2].Key.Code;
+							p_Operand.OperandCode2 = m_Groups[2].Key.Code;
 						}
 					}
 					break;
 				case 1:
-					if (p_Operand.e.Length == 0)
+					if (p_Operand.OperandCode0.Length == 0)
 					{
-						p_Operand.e = m_Groups[0].Key.Code;
+						p_Operand.OperandCode0 = m_Groups[0].Key.Code;
 					}
 					if (m_IsLevelCalc)
 					{
-						p_Operand.g = global::ar.a("", 60041);
+						p_Operand.OperandCode2 = global::ar.a("", 60041);
 					}
 					else
 					{
-						if (p_Operand.g.Length == 0)
+						if (p_Operand.OperandCode2.Length == 0)
 						{
-							p_Operand.g = m_Groups[2].Key.Code;
+							p_Operand.OperandCode2 = m_Groups[2].Key.Code;
 						}
 					}
 					break;
 				case 2:
-					if (p_Operand.e.Length == 0)
+					if (p_Operand.OperandCode0.Length == 0)
 					{
-						p_Operand.e = m_Groups[0].Key.Code;
+						p_Operand.OperandCode0 = m_Groups[0].Key.Code;
 					}
-					if (p_Operand.f.Length == 0)
+					if (p_Operand.OperandCode1.Length == 0)
 					{
-						p_Operand.f = m_Groups[1].Key.Code;
+						p_Operand.OperandCode1 = m_Groups[1].Key.Code;
 					}
 					break;
 			}
@@ -651,13 +649,13 @@ namespace ReflexClient.Controles.Cube
 			}
 			for (int i = 0; i <= m_Axis.Count - 1; i++)
 			{
-				if ((m_Axis[i].Group[0].Key.Code == t_Calc.OperandA.e) && (m_Axis[i].Group[1].Key.Code == t_Calc.OperandA.f) && (m_Axis[i].Group[2].Key.Code == t_Calc.OperandA.g))
+				if ((m_Axis[i].Group[0].Key.Code == t_Calc.OperandA.OperandCode0) && (m_Axis[i].Group[1].Key.Code == t_Calc.OperandA.OperandCode1) && (m_Axis[i].Group[2].Key.Code == t_Calc.OperandA.OperandCode2))
 				{
-					t_Calc.OperandA.h = m_Axis[i].GetDataColumnKey();
+					t_Calc.OperandA.ExtraCode = m_Axis[i].GetDataColumnKey();
 				}
-				if ((m_Axis[i].Group[0].Key.Code == t_Calc.OperandB.e) && (m_Axis[i].Group[1].Key.Code == t_Calc.OperandB.f) && (m_Axis[i].Group[2].Key.Code == t_Calc.OperandB.g))
+				if ((m_Axis[i].Group[0].Key.Code == t_Calc.OperandB.OperandCode0) && (m_Axis[i].Group[1].Key.Code == t_Calc.OperandB.OperandCode1) && (m_Axis[i].Group[2].Key.Code == t_Calc.OperandB.OperandCode2))
 				{
-					t_Calc.OperandB.h = m_Axis[i].GetDataColumnKey();
+					t_Calc.OperandB.ExtraCode = m_Axis[i].GetDataColumnKey();
 				}
 			}
 		}
@@ -856,7 +854,7 @@ namespace ReflexClient.Controles.Cube
 			{
 				if (m_IsLevelCalc)
 				{
-					if (m_Calc.Style.k == false) // Style du label, pas encore mis
+					if (m_Calc.Style.IsColorSet == false) // Style du label, pas encore mis
 					{
 						if (m_Calc.Level == (3 - m_Axis.NbLevels))
 						{
@@ -872,7 +870,7 @@ namespace ReflexClient.Controles.Cube
 				}
 				if (m_IsCalc)
 				{
-					if (m_Calc.Style.l == false) // Style du label
+					if (m_Calc.Style.IsFontSet == false) // Style du label
 					{
 						m_Style.Typeface = m_Axis.Level[m_Calc.Level].Style.Typeface;
 					}
