@@ -141,6 +141,7 @@ namespace ReflexClient
 
             // Créer les OPP Button
             this.OPP_Generer();
+            this.OPP_Generer_Pages();
 
             // Synchronisation en mode auto
             this._oMainViewModel.Action_Synchroniser_CRM_AutoStart();

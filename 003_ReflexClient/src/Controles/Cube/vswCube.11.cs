@@ -66,7 +66,7 @@ namespace ReflexClient.Controles.Cube
                 if (Y >= _AxisRow.Y)
                 {
                     // Gauche
-                    info.HeaderBox = _AxisRow.h(X, Y);
+                    info.HeaderBox = _AxisRow.GetHeaderBox(X, Y);
                     if (info.HeaderBox != null)
                     {
                         info.Area = eCubeArea.RowHeader;
@@ -80,7 +80,7 @@ namespace ReflexClient.Controles.Cube
                 // Haut
                 if (Y < _AxisRow.Y)
                 {
-                    info.HeaderBox = _AxisColumn.h(X, Y);
+                    info.HeaderBox = _AxisColumn.GetHeaderBox(X, Y);
                     if (info.HeaderBox != null)
                     {
                         info.Area = eCubeArea.ColumnHeader;
@@ -92,8 +92,8 @@ namespace ReflexClient.Controles.Cube
                 {
                     // Données
 
-                    info.ColumnHeader = _AxisColumn.i(X);
-                    info.RowHeader = _AxisRow.i(Y);
+                    info.ColumnHeader = _AxisColumn.GetHeaderOnVisibleIndex(X);
+                    info.RowHeader = _AxisRow.GetHeaderOnVisibleIndex(Y);
 
                     if (info.ColumnHeader != null)
                     {

@@ -15,20 +15,20 @@ namespace ReflexClient.Controles.Cube
         {
             if (this._RowLevels[0].FieldName.Length > 0 && this._RowLevels[0].SortDataColumnKey.Length > 0)
             {
-                if (this._RowLevels[0].z.Code.Length == 0)
+                if (this._RowLevels[0].PerformanceKey.Code.Length == 0)
                 {
                     MessageBox.Show(ar.a("", 62019));
                     return false;
                 }
                 if (!this._CubeTable.Columns.Contains(this._RowLevels[0].SortDataColumnKey))
                 {
-                    this._RowLevels[0].b();
+                    this._RowLevels[0].ResetSort();
                 }
             }
             bool flag3 = this._RowLevels[1].FieldName.Length <= 0 || this._RowLevels[1].SortDataColumnKey.Length <= 0;
             if (!flag3)
             {
-                bool flag4 = this._RowLevels[1].z.Code.Length == 0;
+                bool flag4 = this._RowLevels[1].PerformanceKey.Code.Length == 0;
                 if (flag4)
                 {
                     MessageBox.Show(ar.a("", 62271));
@@ -37,7 +37,7 @@ namespace ReflexClient.Controles.Cube
                 bool flag5 = !this._CubeTable.Columns.Contains(this._RowLevels[1].SortDataColumnKey);
                 if (flag5)
                 {
-                    this._RowLevels[1].b();
+                    this._RowLevels[1].ResetSort();
                 }
             }
             bool flag6 = this._RowLevels[2].SortDataColumnKey.Length <= 0;
@@ -46,7 +46,7 @@ namespace ReflexClient.Controles.Cube
                 bool flag7 = !this._CubeTable.Columns.Contains(this._RowLevels[2].SortDataColumnKey);
                 if (flag7)
                 {
-                    this._RowLevels[2].b();
+                    this._RowLevels[2].ResetSort();
                 }
             }
             return true;
@@ -85,7 +85,7 @@ namespace ReflexClient.Controles.Cube
             this._Typeface = new Typeface(new FontFamily(ar.a("", 60222)), FontStyles.Normal, FontWeights.Regular, FontStretches.Normal);
             this._FontSize = 12.0;
             this._CellWidth = 80;
-            this._ColumnHeadersCount = 6;
+            this._LevelMargin = 6;
             this._RowHeadersCount = 8;
             this._MaxCellsCount = 20000;
             this._CubeDate.Clear();
@@ -107,7 +107,7 @@ namespace ReflexClient.Controles.Cube
             this._RowLevels[0].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 61958));
             this._RowLevels[1].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 62799));
             this._RowLevels[2].Style.BackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 61283));
-            this._ColLevels[2].a(5);
+            this._ColLevels[2].SetLevelMode(5);
             this._ReportOK = false;
             this._ReportEmpty = false;
             this._NoDraw = false;
@@ -122,7 +122,7 @@ namespace ReflexClient.Controles.Cube
         {
             for (int i = 0; i <= 2; i++)
             {
-                this._RowLevels[i].b();
+                this._RowLevels[i].ResetSort();
             }
         }
         /// <summary>

@@ -157,7 +157,7 @@ namespace ReflexClient.Controles.Cube
                 return (double[])wValues.ToArray(System.Type.GetType("System.Double"));
             }
 
-            Dictionary<string, string> wMeasureDico = this._AxisRow.GetDico(p_RowLevelIndex, p_MeasureList);
+            Dictionary<string, string> wMeasureDico = this._AxisRow.GetNumerateurs(p_RowLevelIndex, p_MeasureList);
 
             bool wAddTotalCalc = false;
             if (p_RowLevelIndex == 2 && this._AxisRow.NbLevels > 1 && this._AxisRow.Level[2].IsMeasure)

@@ -36,8 +36,8 @@ namespace ReflexClient.Controles.Cube
         {
             vswCubeHeader l_HY = null;
             vswCubeHeader l_HX = null;
-            l_HX = _AxisColumn.m(p_idx_Column);
-            l_HY = _AxisRow.m(p_idx_row);
+            l_HX = _AxisColumn.GetHeaderFromVisibleIndex(p_idx_Column);
+            l_HY = _AxisRow.GetHeaderFromVisibleIndex(p_idx_row);
             // Unlike GetCellFormat, f gets the headers' own Index values, not the raw positions
             // passed in.
             if (mfln_CheckSpecificDate(l_HY.Index, l_HX.Index))

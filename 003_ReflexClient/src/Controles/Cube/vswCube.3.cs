@@ -117,9 +117,9 @@ namespace ReflexClient.Controles.Cube
 
             if (_ColLevels[0].FieldName.Length == 0 && _ColLevels[1].FieldName.Length == 0)
             {
-                _ColLevels[2].e(ref _Text4);
+                _ColLevels[2].AppendSortString(ref _Text4);
                 _AxisColumn.NbLevels = 1;
-                _AxisColumn.ai();
+                _AxisColumn.Complete_CubeTable();
 
                 ae(2);
 
@@ -128,10 +128,10 @@ namespace ReflexClient.Controles.Cube
             }
             else if (_ColLevels[0].FieldName.Length == 0)
             {
-                _ColLevels[1].e(ref _Text4);
-                _ColLevels[2].e(ref _Text4);
+                _ColLevels[1].AppendSortString(ref _Text4);
+                _ColLevels[2].AppendSortString(ref _Text4);
                 _AxisColumn.NbLevels = 2;
-                _AxisColumn.ai();
+                _AxisColumn.Complete_CubeTable();
 
                 ae(1);
 
@@ -140,11 +140,11 @@ namespace ReflexClient.Controles.Cube
             }
             else
             {
-                _ColLevels[0].e(ref _Text4);
-                _ColLevels[1].e(ref _Text4);
-                _ColLevels[2].e(ref _Text4);
+                _ColLevels[0].AppendSortString(ref _Text4);
+                _ColLevels[1].AppendSortString(ref _Text4);
+                _ColLevels[2].AppendSortString(ref _Text4);
                 _AxisColumn.NbLevels = 3;
-                _AxisColumn.ai();
+                _AxisColumn.Complete_CubeTable();
                 ae(0);
 
                 if (!_limit_control(ref _AxisColumn, _ColLevels, false))
@@ -180,7 +180,7 @@ namespace ReflexClient.Controles.Cube
             {
                 _Text4 = _RowLevels[2].FieldName;
                 _AxisRow.NbLevels = 1;
-                _AxisRow.ai();
+                _AxisRow.Complete_CubeTable();
 
                 if (!build_engine(ref _AxisRow, _RowLevels, false))
                     return false;
@@ -189,7 +189,7 @@ namespace ReflexClient.Controles.Cube
             {
                 _Text4 = _RowLevels[1].FieldName + ", " + _RowLevels[2].FieldName;
                 _AxisRow.NbLevels = 2;
-                _AxisRow.ai();
+                _AxisRow.Complete_CubeTable();
 
                 if (!build_engineWithoutCalcs(ref _AxisRow, _RowLevels, false))
                     return false;
@@ -198,7 +198,7 @@ namespace ReflexClient.Controles.Cube
             {
                 _Text4 = _RowLevels[0].FieldName + ", " + _RowLevels[1].FieldName + ", " + _RowLevels[2].FieldName;
                 _AxisRow.NbLevels = 3;
-                _AxisRow.ai();
+                _AxisRow.Complete_CubeTable();
 
                 if (!_limit_control(ref _AxisRow, _RowLevels, false))
                     return false;
@@ -214,9 +214,9 @@ namespace ReflexClient.Controles.Cube
                 return false;
             }
 
-            _AxisRow.p();
+            _AxisRow.Init_LevelKeys();
 
-            _AxisColumn.p();
+            _AxisColumn.Init_LevelKeys();
 
             _AxisColumn.SetCalcColumnKey();
 
@@ -276,22 +276,22 @@ namespace ReflexClient.Controles.Cube
             vswCubeAxis axis;
 
             axis = _AxisRow;
-            axis.y();
+            axis.ClearSpan();
 
             if (_ScoreDimension == eCubeDimension.PositionY && _MeasureDimension == eCubeDimension.PositionX)
-                _AxisColumn.s();
+                _AxisColumn.Init_Scores();
 
             if (_ScoreDimension == eCubeDimension.PositionX && _MeasureDimension == eCubeDimension.PositionY)
-                _AxisRow.s();
+                _AxisRow.Init_Scores();
 
             if (_ScoreDimension == eCubeDimension.PositionX)
-                _AxisRow.t();
+                _AxisRow.ReCalc_ScoreProgression();
             else if (_ScoreDimension == eCubeDimension.PositionY)
-                _AxisColumn.t();
+                _AxisColumn.ReCalc_ScoreProgression();
 
-            _AxisRow.n();
-            _AxisRow.v();
-            _AxisRow.o();
+            _AxisRow.Build_TextToWrite();
+            _AxisRow.RedimColonnes();
+            _AxisRow.ComputeLayout();
 
             return true;
         }

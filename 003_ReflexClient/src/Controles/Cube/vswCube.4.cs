@@ -1,3 +1,4 @@
+using ReflexCube;
 namespace ReflexClient.Controles.Cube
 {
 
@@ -42,7 +43,7 @@ namespace ReflexClient.Controles.Cube
                             if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
                                 return false;
                             oParentHeader = init_header(ref oAxis, oLevels, r);
-                            oAxis.build_get_index(oParentHeader, Engines[0].Index, Engines[1].Index);
+                            oAxis.AddHeader_Measure(oParentHeader, Engines[0].Index, Engines[1].Index);
                             Engines[1].calculs_rupture_faits = false;
                             if (oParentHeader.Visible)
                                 Engines[2].HeaderCount += 1;
@@ -63,7 +64,7 @@ namespace ReflexClient.Controles.Cube
                         if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
                             return false;
                         oParentHeader = init_header(ref oAxis, oLevels, r);
-                        Engines[1].Index = oAxis.build_get_index(oParentHeader, Engines[0].Index, false);
+                        Engines[1].Index = oAxis.AddHeader(oParentHeader, Engines[0].Index, false);
                         Engines[1].calculs_rupture_faits = false;
                         if (oParentHeader.Visible)
                         {
@@ -144,7 +145,7 @@ namespace ReflexClient.Controles.Cube
                                     if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
                                         return false;
                                     oParentHeader = init_header(ref oAxis, oLevels, row);
-                                    oAxis.build_get_index(oParentHeader, Engines[0].Index, Engines[1].Index);
+                                    oAxis.AddHeader_Measure(oParentHeader, Engines[0].Index, Engines[1].Index);
                                     Engines[0].calculs_rupture_faits = false;
                                     Engines[1].calculs_rupture_faits = false;
                                     if (oParentHeader.Visible)
@@ -162,7 +163,7 @@ namespace ReflexClient.Controles.Cube
                                     if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
                                         return false;
                                     oParentHeader = init_header(ref oAxis, oLevels, row);
-                                    Engines[1].Index = oAxis.build_get_index(oParentHeader, Engines[0].Index, false);
+                                    Engines[1].Index = oAxis.AddHeader(oParentHeader, Engines[0].Index, false);
                                     Engines[0].calculs_rupture_faits = false;
                                     Engines[1].calculs_rupture_faits = false;
                                     if (oParentHeader.Visible)
@@ -200,7 +201,7 @@ namespace ReflexClient.Controles.Cube
                         if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
                             return false;
                         oParentHeader = init_header(ref oAxis, oLevels, row);
-                        Engines[0].Index = oAxis.build_get_index(oParentHeader, false);
+                        Engines[0].Index = oAxis.AddHeader(oParentHeader, false);
                         Engines[1].Index = Engines[0].Index;
                         if (oParentHeader.Visible)
                         {
@@ -299,17 +300,17 @@ namespace ReflexClient.Controles.Cube
                 {
                     if ((fLevels[iLevel].IsMeasure == true))
                     {
-                        cm = this.SearchMeasure(init_header[iLevel].Key.Code);
-                        init_header.SetMeasureLevelAttributes(cm, iLevel);
+                        cm = this.FindMeasure(init_header[iLevel].Key.Code);
+                        init_header.Set_MeasureProperties(cm, iLevel);
                         if (! (cm.IsCalc == true))
                             break;
-                        init_header.SetCalcMeasureStyle(cm.Calc, iLevel);
+                        init_header.Set_CalcProperties_NotDuplicatingColumns(cm.Calc, iLevel);
                         break;
                     }
                 }
             }
             if ((this._MeasureDimension == ReflexClient.Common.eCubeDimension.Dimension1) && (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3))
-                init_header.AddMeasure(this._MeasureList[0]);
+                init_header.Set_MeasureProperties(this._MeasureList[0]);
             return init_header;
         }
 
@@ -325,16 +326,16 @@ namespace ReflexClient.Controles.Cube
             oHeadCalc.Group[0].Key.Code = Calc.CalcCode;
             oHeadCalc.Group[1].Key.Code = CodeValue.Code;
             oHeadCalc.Group[2].Key.Code = Name.Code;
-            oHeadCalc.SetCalc(Calc, 0);
+            oHeadCalc.Set_CalcProperties_DuplicatingColumns(Calc, 0);
             if ((oAxis.Level[1].IsMeasure == true))
             {
-                CMes = this.SearchMeasure(CodeValue.Code);
-                oHeadCalc.SetMeasureLevelAttributes(CMes, 1, Calc.StyleMustBeDuplicated);
+                CMes = this.FindMeasure(CodeValue.Code);
+                oHeadCalc.Set_MeasureProperties(CMes, 1, Calc.StyleMustBeDuplicated);
             }
             else if ((oAxis.Level[2].IsMeasure == true))
             {
-                CMes = this.SearchMeasure(Name.Code);
-                oHeadCalc.SetMeasureLevelAttributes(CMes, 2, Calc.StyleMustBeDuplicated);
+                CMes = this.FindMeasure(Name.Code);
+                oHeadCalc.Set_MeasureProperties(CMes, 2, Calc.StyleMustBeDuplicated);
             }
 
             oHeadCalc.Calc.OperandA.LevelCode1 = CodeValue.Code;
@@ -351,25 +352,25 @@ namespace ReflexClient.Controles.Cube
                 oHeadCalc.Group[2].Key.Text = oHead.Group[2].Key.Text;
                 if (Engines[0].Last_Index == -1 || System.Convert.ToString(Engines[0].Last_CodeValue) != oHeadCalc.Group[0].Key.Text)
                 {
-                    Engines[0].Last_Index = oAxis.build_get_calc_index(oHeadCalc, -1, -1);
+                    Engines[0].Last_Index = oAxis.AddMeasure(oHeadCalc, -1, -1);
                     Engines[1].Last_Index = Engines[0].Last_Index;
                     Engines[0].Last_CodeValue = oHeadCalc.Group[0].Key.Text;
                     Engines[1].Last_CodeValue = oHeadCalc.Group[1].Key.Text;
                 }
                 else if (System.Convert.ToString(Engines[1].Last_CodeValue) != oHeadCalc.Group[1].Key.Text)
                 {
-                    Engines[1].Last_Index = oAxis.build_get_calc_index(oHeadCalc, Engines[0].Last_Index, -1);
+                    Engines[1].Last_Index = oAxis.AddMeasure(oHeadCalc, Engines[0].Last_Index, -1);
                     Engines[1].Last_CodeValue = oHeadCalc.Group[1].Key.Text;
                 }
                 else
-                    oAxis.build_get_calc_index(oHeadCalc, Engines[0].Last_Index, Engines[1].Last_Index);
+                    oAxis.AddMeasure(oHeadCalc, Engines[0].Last_Index, Engines[1].Last_Index);
             }
             else
             {
                 aCalcNames = new string[2];
                 aCalcNames[0] = CodeValue.GenericText;
                 aCalcNames[1] = Name.Text;
-                oAxis.build_get_index(oHeadCalc, true);
+                oAxis.AddHeader(oHeadCalc, true);
                 oHeadCalc.Group[0].Key.BuildText("", "", Calc, Calc.CalcName, aCalcNames);
                 oHeadCalc.Group[1].Key.Text = "";
                 oHeadCalc.Group[2].Key.Text = "";
@@ -391,7 +392,7 @@ namespace ReflexClient.Controles.Cube
             oHeadCalc.Group[0].Key.Code = ParentValue.Code;
             oHeadCalc.Group[1].Key.Code = Calc.CalcCode;
             oHeadCalc.Group[2].Key.Code = CodeValue.Code;
-            oHeadCalc.SetCalc(Calc, 1);
+            oHeadCalc.Set_CalcProperties_DuplicatingColumns(Calc, 1);
             Operat = Calc.Operat;
             if ((Operat == CstCube.cstCalcOperatEgal) || (Operat == CstCube.cstCalcOperatEgalInvisible))
                 oHeadCalc.Calc.Style.BackColor = (System.Windows.Media.Color)System.Windows.Media.ColorConverter.ConvertFromString(CstColor.defaultColorTotals);
@@ -405,15 +406,15 @@ namespace ReflexClient.Controles.Cube
                 oHeadCalc.Group[2].Key.BuildText(Prefix, ParentValue.Code, Calc, aSegments[1], aCalcNames);
                 if (Engines[1].Last_Index == -1 || System.Convert.ToString(Engines[1].Last_CodeValue) != oHeadCalc.Group[1].Key.Text)
                 {
-                    Engines[1].Last_Index = oAxis.build_get_calc_index(oHeadCalc, Engines[0].Index, -1);
+                    Engines[1].Last_Index = oAxis.AddMeasure(oHeadCalc, Engines[0].Index, -1);
                     Engines[1].Last_CodeValue = oHeadCalc.Group[1].Key.Text;
                 }
                 else
-                    oAxis.build_get_calc_index(oHeadCalc, Engines[0].Index, Engines[1].Last_Index);
+                    oAxis.AddMeasure(oHeadCalc, Engines[0].Index, Engines[1].Last_Index);
             }
             else
             {
-                oAxis.build_get_index(oHeadCalc, Engines[0].Index, true);
+                oAxis.AddHeader(oHeadCalc, Engines[0].Index, true);
                 oHeadCalc.Group[0].Key.Text = ParentValue.Text;
                 oHeadCalc.Group[1].Key.BuildText(Prefix, ParentValue.Code, Calc, Calc.CalcName, aCalcNames);
                 oHeadCalc.Group[2].Key.Text = "";

@@ -28,15 +28,15 @@ namespace ReflexClient.Controles.Cube {
             header.Group[0].Key.Code = firstKey.Code;
             header.Group[1].Key.Code = calc.CalcCode;
             header.Group[2].Key.Code = lastKey.Code;
-            header.j(calc, 1);
+            header.Set_CalcProperties_DuplicatingColumns(calc, 1);
 
             if (axis.Level[0].IsMeasure) {
                 measure = FindMeasure(firstKey.Code);
-                header.m(measure, 0, calc.StyleMustBeDuplicated);
+                header.Set_MeasureProperties(measure, 0, calc.StyleMustBeDuplicated);
 
             } else if (axis.Level[2].IsMeasure) {
                 measure = FindMeasure(lastKey.Code);
-                header.m(measure, 2, calc.StyleMustBeDuplicated);
+                header.Set_MeasureProperties(measure, 2, calc.StyleMustBeDuplicated);
             }
 
             header.Calc.OperandA.OperandCode2 = lastKey.Code;
@@ -48,18 +48,18 @@ namespace ReflexClient.Controles.Cube {
                 header.Group[1].Key.BuildText(prefix, firstKey.Code, calc, calc.CalcName, values);
                 header.Group[2].Key.Text = source.Group[2].Key.Text;
                 if (controllers[1].Last_Index != -1 && System.Convert.ToString(controllers[1].Last_CodeValue) == header.Group[1].Key.Text) {
-                    axis.e(header, controllers[0].Index, controllers[1].Last_Index);
+                    axis.AddMeasure(header, controllers[0].Index, controllers[1].Last_Index);
                     return;
                 }
 
-                controllers[1].Last_Index = axis.e(header, controllers[0].Index, -1);
+                controllers[1].Last_Index = axis.AddMeasure(header, controllers[0].Index, -1);
                 controllers[1].Last_CodeValue = header.Group[1].Key.Text;
                 return;
             }
 
             values = new string[1];
             values[0] = lastKey.GenericText;
-            axis.b(header, controllers[0].Index, true);
+            axis.AddHeader(header, controllers[0].Index, true);
             header.Group[0].Key.Text = firstKey.Text;
             header.Group[1].Key.BuildText(prefix, firstKey.Code, calc, calc.CalcName, values);
             header.Group[2].Key.Text = "";
@@ -88,13 +88,13 @@ namespace ReflexClient.Controles.Cube {
             header.Group[0].Key.Code = firstKey.Code;
             header.Group[1].Key.Code = secondKey.Code;
             header.Group[2].Key.Code = calc.CalcCode;
-            header.j(calc, 2);
+            header.Set_CalcProperties_DuplicatingColumns(calc, 2);
             string operat = calc.Operat;
             if (operat != null && operat == "/")
             {
                 header.Calc.Style.BackColor = (System.Windows.Media.Color)System.Windows.Media.ColorConverter.ConvertFromString("#F8E0E0");
             }
-            axis.c(header, controllers[0].Index, controllers[1].Index);
+            axis.AddHeader_Measure(header, controllers[0].Index, controllers[1].Index);
             header.Group[0].Key.Text = firstKey.Text;
             header.Group[1].Key.Text = secondKey.Text;
             header.Group[2].Key.BuildText(prefix, secondKey.Code, calc, calc.CalcName, values);
@@ -119,14 +119,14 @@ namespace ReflexClient.Controles.Cube {
                 if (calc.UpFieldName.ToUpper() == this._AxisColumn.ReportFieldName && calc.IsRanking) {
                     calc.Style.BackColor = (System.Windows.Media.Color)System.Windows.Media.ColorConverter.ConvertFromString("#FFF6F6F6");
                     header = new vswCubeHeader(this._AxisColumn);
-                    header.j(calc, level);
+                    header.Set_CalcProperties_DuplicatingColumns(calc, level);
                     if (level == 0)
                     {
                         header.Group[0].Key.Code = calc.CalcCode;
                         header.Group[0].Key.Text = calc.CalcName;
                         header.Group[1].Key.Code = "";
                         header.Group[2].Key.Code = "";
-                        this._AxisColumn.a(header, true);
+                        this._AxisColumn.AddHeader(header, true);
                     }
                     else if (level == 1)
                     {
@@ -134,7 +134,7 @@ namespace ReflexClient.Controles.Cube {
                         header.Group[1].Key.Code = calc.CalcCode;
                         header.Group[1].Key.Text = calc.CalcName;
                         header.Group[2].Key.Code = "";
-                        this._AxisColumn.b(header, -1, true);
+                        this._AxisColumn.AddHeader(header, -1, true);
                     }
                     else
                     {
@@ -142,7 +142,7 @@ namespace ReflexClient.Controles.Cube {
                         header.Group[1].Key.Code = "";
                         header.Group[2].Key.Code = calc.CalcCode;
                         header.Group[2].Key.Text = calc.CalcName;
-                        this._AxisColumn.c(header, -1, -1);
+                        this._AxisColumn.AddHeader_Measure(header, -1, -1);
                     }
                     header.Group[level].ToolTipText = calc.CalcName;
                     count++;
@@ -159,7 +159,7 @@ namespace ReflexClient.Controles.Cube {
             if (this._RowLevels[1].SortDataColumnKey.Length > 0) {
                 for (index = this._CubeRawTable.Rows.Count - 1; index >= 0; index--) {
                     row = this._CubeRawTable.Rows[index];
-                    if ((bool)row["FZ.TOTAUX"] && (string)row[2] == this._RowLevels[1].z.Code) {
+                    if ((bool)row["FZ.TOTAUX"] && (string)row[2] == this._RowLevels[1].PerformanceKey.Code) {
                         sortValue = System.Convert.ToDecimal(row[this._RowLevels[1].SortDataColumnKey]);
                         continue;
                     }
@@ -174,12 +174,12 @@ namespace ReflexClient.Controles.Cube {
                 }
                 this._Text4 = this._Text4 + ", " + this._RowLevels[1].FieldName;
             } else {
-                this._RowLevels[1].e(ref this._Text4);
+                this._RowLevels[1].AppendSortString(ref this._Text4);
             }
         }
 
         private void ah() {
-            this._RowLevels[2].e(ref this._Text4);
+            this._RowLevels[2].AppendSortString(ref this._Text4);
         }
 
         private bool ai()
@@ -204,7 +204,7 @@ namespace ReflexClient.Controles.Cube {
             this._AxisColumn.Init_SortArrows();
             for (int level = 3 - this._AxisRow.NbLevels; level <= 2; level++) {
                 if (this._RowLevels[level].SortKey.Length != 0 || this._RowLevels[level].SortValue[1].Length > 0 || this._RowLevels[level].SortValue[2].Length > 0) {
-                    header = this._AxisColumn.k(this._RowLevels[level].GetSortKeyCode());
+                    header = this._AxisColumn.GetHeaderFromCdePg(this._RowLevels[level].GetSortKeyCode());
                     if (header != null && header.LastBox != null) {
                         header.LastBox.SortArrows.LevelSort[level] = (sbyte)(this._RowLevels[level].DescendingSort ? -1 : 1);
                     }

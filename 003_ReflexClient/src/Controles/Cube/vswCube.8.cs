@@ -266,7 +266,7 @@ namespace ReflexClient.Controles.Cube
             DataRow[] rows = default;
             string[] keys = new string[3];
 
-            if (!_AxisColumn.l(vswCubeHeader.Calc.OperandA.OperandCodeArray))
+            if (!_AxisColumn.Exists_DataColumnKey(vswCubeHeader.Calc.OperandA.OperandCodeArray))
             {
                 MessageBox.Show("fp" + vswCubeHeader.Calc.OperandA.ExtraCode);
                 return false;

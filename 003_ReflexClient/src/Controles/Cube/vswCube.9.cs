@@ -26,7 +26,7 @@ namespace ReflexClient.Controles.Cube
                 {
                     if ((bool)this._ReportTable.Rows[i][0])
                     {
-                        if (Convert.ToString(this._ReportTable.Rows[i][levelColumn + 1]) == this._RowLevels[levelColumn].z.Code)
+                        if (Convert.ToString(this._ReportTable.Rows[i][levelColumn + 1]) == this._RowLevels[levelColumn].PerformanceKey.Code)
                         {
                             this._ReportTable.Rows[i][rankColumn] = rank;
                         }
@@ -361,7 +361,7 @@ namespace ReflexClient.Controles.Cube
                 }
             }
 
-            this._AxisColumn.x();
+            this._AxisColumn.Clear_Highlight();
             if (this._AxisColumn.Count <= 1)
             {
                 return true;
@@ -401,7 +401,7 @@ namespace ReflexClient.Controles.Cube
             {
                 if (this._AxisColumn[i].IsCalc && this._AxisColumn[i].Calc.OperandCumExists && this._AxisColumn[i].Calc.HighlightVisible)
                 {
-                    this._AxisColumn[i].v();
+                    this._AxisColumn[i].f_AppendHighlightToCache();
                     this.SetHeaderHighlightValues(this._AxisColumn[i], tt1);
                 }
             }

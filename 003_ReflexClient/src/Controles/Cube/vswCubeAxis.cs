@@ -543,7 +543,7 @@ namespace ReflexClient.Controles.Cube
             else
                 vVisibleIndex = -1;
 
-            p_Header.SetIndex(m_Headers.Count, vVisibleIndex);
+            p_Header.f_SetVisibleIndex(m_Headers.Count, vVisibleIndex);
             m_Headers.Add(p_Header);
             p_Header.CellHeight = m_Cube.CellHeight;
             if (p_Header.CellWidth == -1)
@@ -583,7 +583,7 @@ namespace ReflexClient.Controles.Cube
                     vVisibleIndex = m_VisibleCount++;
                 else
                     vVisibleIndex = -1;
-                vHeader.SetVisibleIndex(vVisibleIndex);
+                vHeader.f_SetIndex(vVisibleIndex);
             }
         }
         // ----------------------------------------
@@ -593,7 +593,7 @@ namespace ReflexClient.Controles.Cube
             vswCubeHeaderBox vHeaderBox = null;
             foreach (vswCubeHeader vHeader in m_Headers)
             {
-                vHeaderBox = vHeader.GetHeaderBox(p_X, p_Y);
+                vHeaderBox = vHeader.f_FindBoxInGroups(p_X, p_Y);
                 if (vHeaderBox != null)
                     return vHeaderBox;
             }
@@ -608,7 +608,7 @@ namespace ReflexClient.Controles.Cube
             {
                 foreach (vswCubeHeader header in m_Headers)
                 {
-                    if (header.GetFirstIndex(p_Index) > -1)
+                    if (header.f_IsPointVerticallyInThisHeader(p_Index) > -1)
                     {
                         headerTrouve = header;
                         break;
@@ -619,7 +619,7 @@ namespace ReflexClient.Controles.Cube
             {
                 foreach (vswCubeHeader header in m_Headers)
                 {
-                    if (header.GetLastIndex(p_Index) > -1)
+                    if (header.f_IsPointHorizontallyInThisHeader(p_Index) > -1)
                     {
                         headerTrouve = header;
                         break;
@@ -686,7 +686,7 @@ namespace ReflexClient.Controles.Cube
             foreach (vswCubeHeader vHeader in m_Headers)
             {
                 if (vHeader.IsCalc)
-                    vHeader.SetCalcColumnKey();
+                    vHeader.f_SetAttributeWithAxisLookupRules();
             }
         }
         // ----------------------------------------
@@ -700,8 +700,8 @@ namespace ReflexClient.Controles.Cube
         internal void Init_LevelKeys()
         // ----------------------------------------
         {
-            m_Level[0].SelectedKey = new vswCubeKey();
-            m_Level[1].SelectedKey = new vswCubeKey();
+            m_Level[0].PerformanceKey = new vswCubeKey();
+            m_Level[1].PerformanceKey = new vswCubeKey();
 
             switch (m_NbLevels)
             {
@@ -712,7 +712,7 @@ namespace ReflexClient.Controles.Cube
                     {
                         if (m_Headers[h].IsCalc && m_Headers[h].Calc.Operat == "" && m_Headers[h].Calc.Level == 2)
                         {
-                            m_Level[1].SelectedKey.Code = m_Headers[h].Group[2].Key.Code;
+                            m_Level[1].PerformanceKey.Code = m_Headers[h].Group[2].Key.Code;
                             return;
                         }
                     }
@@ -724,11 +724,11 @@ namespace ReflexClient.Controles.Cube
                             continue;
                         if (m_Headers[h].Calc.Level == 1)
                         {
-                            m_Level[0].SelectedKey.Code = m_Headers[h].Group[1].Key.Code;
+                            m_Level[0].PerformanceKey.Code = m_Headers[h].Group[1].Key.Code;
                             return;
                         }
                         if (m_Headers[h].Calc.Level == 2)
-                            m_Level[1].SelectedKey.Code = m_Headers[h].Group[2].Key.Code;
+                            m_Level[1].PerformanceKey.Code = m_Headers[h].Group[2].Key.Code;
                     }
                     break;
             }
@@ -870,11 +870,11 @@ namespace ReflexClient.Controles.Cube
                 if (!vHeader.Visible) continue;
 
                 if (m_NbLevels == 3 && vHeader[0].Span > 0 && !vHeader.IsCalc)
-                    vHeader.UpdateLevelWidth(ref m_Level[0]);
+                    vHeader.Fit_Headers(ref m_Level[0]);
                 if (m_NbLevels >= 2 && vHeader[1].Span > 0 && !vHeader.IsCalc)
-                    vHeader.UpdateLevelWidth(ref m_Level[1]);
+                    vHeader.Fit_Headers(ref m_Level[1]);
                 if (vHeader[2].Span > 0)
-                    vHeader.UpdateLevelWidth(ref m_Level[2]);
+                    vHeader.Fit_Headers(ref m_Level[2]);
             }
 
             if (m_NbLevels >= 2)
@@ -960,7 +960,7 @@ namespace ReflexClient.Controles.Cube
             }
 
             for (int i = FirstLevelndex; i <= 2; i++)
-                m_Level[i].Calculate_NumberOfLine();
+                m_Level[i].ComputeHeight();
         }
         // ----------------------------------------
         internal void Clear_Highlight()

@@ -932,7 +932,7 @@ namespace ReflexClient.Controles.Cube
 		{
 			int t_Width = 0;
 			t_Width = vswCube.GetTextWidth(m_Groups[p_Level.Index].Key.GetLabel(p_Level.TitleDisplay, (p_Level.DisplayFieldName.Length > 0), global::ar.a("", 62319)), p_Level.Style.Typeface, p_Level.Style.FontSize);
-			t_Width += m_Axis.Cube.m_LC_LabelSymbol;
+			t_Width += m_Axis.Cube.LevelMargin;
 			if (t_Width > p_Level.Width)
 			{
 				p_Level.Width = t_Width;

@@ -1,5 +1,7 @@
 using System.Windows;
 using System.Windows.Controls;
+using CalreVo.Wpf;
+using MahApps.Metro.IconPacks;
 using ReflexClient.Common;
 
 namespace ReflexClient
@@ -28,6 +30,21 @@ namespace ReflexClient
         private static void Statut_Base_Ajouter(StackPanel p_Panel, string p_Libelle, string p_Valeur)
         {
             p_Panel.Children.Add(new TextBlock() { Text = p_Libelle + " : " + p_Valeur, Margin = new Thickness(0, 2, 0, 2) });
+        }
+
+        /// <summary>
+        /// One button of the application bar for each page the user may open (MainViewModel's
+        /// pages); its key is the page, as OPP_AppBarRadioButton_CheckedChanged expects.
+        /// </summary>
+        private void OPP_Generer_Pages()
+        {
+            foreach (global::ePage v_Page in _oMainViewModel.Pages_Utilisateur)
+            {
+                MetroAppRadioButton v_Bouton = new MetroAppRadioButton() { Text = _oLocal.GetText(Asy.IdRes, "Page_" + v_Page.ToString(), v_Page.ToString(), new string[] { }), MinWidth = _iSizeMini_Metro_Ligth_Button };
+                v_Bouton.SetValue(MetroBaseBar.KeyProperty, v_Page);
+                v_Bouton.SetIcon(new PackIconMaterial() { Kind = PackIconMaterialKind.Hexagram, Width = _iSizeMini_OPP_Button, Height = _iSizeMini_OPP_Button });
+                this._AppBar.LeftItems.Add(v_Bouton);
+            }
         }
     }
 }
