@@ -34,9 +34,9 @@ namespace ReflexClient.Controles.Cube
             foreach (System.Data.DataRow r in this._CubeRawTable.Select(DataFilter, SortFilter))
             {
                 oParentHeader = null;
-                if (bFirst || !ValuesEqual(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]) || !ValuesEqual(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
+                if (bFirst || !by(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]) || !by(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
                 {
-                    if (!bFirst && ValuesEqual(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]))
+                    if (!bFirst && by(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]))
                     {
                         if (Engines[2].CanAddHeader())
                         {
@@ -131,14 +131,14 @@ namespace ReflexClient.Controles.Cube
             foreach (System.Data.DataRow row in this._CubeRawTable.Select(DataFilter, SortFilter))
             {
                 oParentHeader = null;
-                if (bFirst || !ValuesEqual(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]) || !ValuesEqual(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]) || !ValuesEqual(Engines[2].Last_CodeValue, row[oLevels[2].FieldName]))
+                if (bFirst || !by(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]) || !by(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]) || !by(Engines[2].Last_CodeValue, row[oLevels[2].FieldName]))
                 {
-                    if (!bFirst && ValuesEqual(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]))
+                    if (!bFirst && by(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]))
                     {
                         if (!Engines[1].TopRows_atteint)
                         {
 
-                            if (ValuesEqual(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]))
+                            if (by(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]))
                             {
                                 if (Engines[2].CanAddHeader())
                                 {
@@ -260,14 +260,14 @@ namespace ReflexClient.Controles.Cube
                 if (bHeaderLimitControl)
                 {
                     this._ErrorNumber = (oAxis.Dimension != ReflexClient.Common.eCubeDimension.Dimension2) ? 7 : 8;
-                    if (!ConfirmHeaderLimit(this._ErrorNumber))
+                    if (!bw(this._ErrorNumber))
                         return false;
                     this._ErrorNumber = 0;
                     bHeaderLimitControl = false;
                 }
                 else
                 {
-                    if (!CheckMaxRows(MaxRows, this._AxesStepMessage, true))
+                    if (!bx(MaxRows, this._AxesStepMessage, true))
                         return false;
                     AddRowCount = 0;
                 }

@@ -191,30 +191,30 @@ namespace ReflexClient.Controles.Cube
             // Largeur
             if (!bHeightOnly)
             {
-                if (_AxisRow.Width + _AxisColumn.Width + VepBorderWidth * 2 > 32767)
+                if (_AxisRow.Width + _AxisColumn.Width + _HorizontalMargin * 2 > 32767)
                 {
                     // Nombre d'entrées en colonne tel que la largeur n'est pas dépassée
-                    _AxisColumn.MaxCount = (32767 - _AxisRow.Width - VepBorderWidth * 2) / ColumnStringLevelsSize;
+                    _AxisColumn.MaxCount = (32767 - _AxisRow.Width - _HorizontalMargin * 2) / _CellWidth;
 
-                    if (!ApplyCubeStep(5))
+                    if (!bw(5))
                     {
-                        _errorCodeStep = 5;
+                        _ErrorNumber = 5;
                         return false;
                     }
                 }
             }
 
             // Hauteur
-            if ((!bHeightOnly && _AxisRow.ExistTopRows()) || sTopHeight + _AxisColumn.Height + _AxisRow.Height + sBottomHeight <= 32767)
+            if ((!bHeightOnly && _AxisRow.ExistTopRows()) || _VerticalMargin + _AxisColumn.Height + _AxisRow.Height + _VerticalMargin <= 32767)
             {
                 return true;
             }
 
-            _AxisRow.MaxCount = (32767 - sTopHeight - ColumnAxis.Height - sBottomHeight) / RowStringLevelsSize;
+            _AxisRow.MaxCount = (32767 - _VerticalMargin - ColumnAxis.Height - _VerticalMargin) / _CellHeight;
 
-            if (!ApplyCubeStep(6))
+            if (!bw(6))
             {
-                _errorCodeStep = 6;
+                _ErrorNumber = 6;
                 return false;
             }
 
