@@ -2,14 +2,13 @@ using System;
 using ReflexClient.Common;
 using System.Globalization;
 using System.Windows;
-using ReflexClient.DataAccess;
 
 namespace ReflexClient.Controles.Cube
 {
     /// <summary>
     /// Cette classe permet de gérer les libellés des périodes sur le cube
     /// </summary>
-    public class vswCubeDate
+    public partial class vswCubeDate
     {
         private int _MonthLag = 0;
         private eCubeDayNumbering _DayNumbering = eCubeDayNumbering._numNone;
