@@ -130,7 +130,7 @@ Partial Public Class claDataERPPasserelle
     Public Overrides Function Init_Libelle_Environnement() As Boolean
         Dim IsClee As Boolean = False
         Dim oDataCommand As claDataCommand = Nothing
-        SelectParameter()
+        Init_Erreur()
 
         _envDistantLabel = ""
         oDataCommand = _oDataObjectProvider.NewDataCommand()

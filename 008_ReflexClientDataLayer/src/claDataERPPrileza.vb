@@ -35,6 +35,52 @@ Partial Public Class claDataERPPrileza
 
 	End Function
 
+	' Préfixe des versions de base de l'ERP
+	Private Const cPREFIXE_VERSION_ERP_PRILEZA As String = "VS7"
+
+	' Lire dans le DataSet les codes et libellés d'une table de paramètres de la société (table "parametre")
+	Private Function Load_Liste_Of(ByVal ds As DataSet, ByVal p_Table As String, ByVal p_ColonneCle As String) As Boolean
+
+		Dim da As claDataAdapter = _oDataObjectProvider.NewDataAdapter()
+
+		da.SelectText = "SELECT CODE AS COD, LIB FROM TABREPAL WHERE NFOIS <> 9 AND SOC = @SOC AND IDTABLE = @IDTABLE AND CODE = @CODE ORDER BY CODE"
+		da.AddSelectParameter("@SOC", "SOC", eDataType.String, False)
+		da.AddSelectParameter("@IDTABLE", "IDTABLE", eDataType.String, False)
+		da.AddSelectParameter("@CODE", "CODE", eDataType.String, False)
+		da.SelectParameters("@SOC") = _societeCode
+		da.SelectParameters("@IDTABLE") = p_Table
+		da.SelectParameters("@CODE") = p_ColonneCle
+		da.AddTableMappings("parametre")
+
+		If Not da.Fill(ds) Then
+			f_Catch_Error(da.ErrorMsg, da.SelectText, "Erreur au chargement des parametres", p_Table & " sur colonne " & p_ColonneCle)
+			Return False
+		End If
+
+		Return True
+
+	End Function
+
+	' Libellé de la mesure générique numéro p_NumMesure, lu dans les paramètres chargés
+	Private Function Get_Libelle_Mesure(ByVal p_NumMesure As Integer) As Boolean
+
+		_parameterActive = False
+		_parameterLabel = ""
+
+		If Not Init_Dataset_Descripteur() Then Return False
+
+		For Each oLigne As DataRow In _dsDescripteur.Tables("parametre").Select(String.Format("COD LIKE '{0}_%'", p_NumMesure))
+			Dim sMesure As String = CStr(oLigne(1))
+			If sMesure.Length <= 20 Then Continue For
+			_parameterActive = True
+			_parameterLabel = sMesure.Substring(20)
+			Return True
+		Next
+
+		Return True
+
+	End Function
+
 	Private Function Init_Dataset_Descripteur() As Boolean
 
 		If _dsDescripteur Is Nothing = False Then
@@ -48,7 +94,7 @@ Partial Public Class claDataERPPrileza
 		dtDescripteur = New DataTable("#TREEFAMILY")
 		_dsDescripteur.Tables.Add(dtDescripteur)
 
-		If gt(_dsDescripteur, "#PROGRAM", "#ALLPARAMS") = False Then
+		If Load_Liste_Of(_dsDescripteur, "#PROGRAM", "#ALLPARAMS") = False Then
 			Return False
 		End If
 
@@ -232,7 +278,7 @@ Partial Public Class claDataERPPrileza
 
 			Case eParametreERP.Génériques
 
-				CF_ReturnCode = gw(p_Indice)
+				CF_ReturnCode = Get_Libelle_Mesure(p_Indice)
 
             Case Else
 				CF_ReturnCode = Get_Libelle_Simple(p_ParametreERP, p_Indice)

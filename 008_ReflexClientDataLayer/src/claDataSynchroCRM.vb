@@ -102,6 +102,12 @@ Partial Public Class claDataSynchroCRM
         Update_Liste_Modif = True
     End Function
     '==========================================================================================
+    Private Sub initialiser_Datareader_Datacommand()
+        _Da_Liste_Modif = _Client.DataObjectProvider.NewGenericDataAdapter(New dsModif0.crms_modifDataTable)
+        _Da_Liste_Modif.SelectText = "SELECT * FROM crms_modif WHERE id_table = @id_modif_table"
+        _Da_Liste_Modif.AddSelectParameter("@id_modif_table", "id_table", eDataType.Smallint, False)
+    End Sub
+    '==========================================================================================
     Private Sub initialiser_Adaptaters()
         _Da_Detail_Reference = _Client.DataObjectProvider.NewDataAdapter
         _Da_Detail_Reference.AddTableMappings("ta_modif")
@@ -180,7 +186,7 @@ Partial Public Class claDataSynchroCRM
                     ' Test : clé serveur existante
                     '------------------------------------------------------------------------------------------
                     With _Dc_Exist_Serveur
-                        .Parameters("@id_cle_client") = id_cle_client
+                        .Parameters("k") = id_cle_client
                         If Not .ExecuteScalar Then
                             f_Catch_Error(.ErrorMsg, .CommandText, "nombre de clés serveurs", CStr(id_cle_client))
                             Construit_Liste_Cle_Client = False
@@ -248,7 +254,7 @@ Partial Public Class claDataSynchroCRM
                     ' Test : clé serveur existante
                     '------------------------------------------------------------------------------------------
                     With _Dc_Exist_Client
-                        .Parameters("@id_cle_serveur") = id_cle_serveur
+                        .Parameters("k") = id_cle_serveur
                         If Not .ExecuteScalar Then
                             f_Catch_Error(.ErrorMsg, .CommandText, "nombre de clés clients", CStr(id_cle_serveur))
                             Construit_Liste_Cle_Serveur = False

@@ -201,6 +201,35 @@ Public Class claDataSynchroCRMBase
 
     End Function
 
+    ''' Lecteur des clés d'une table : toutes, ou à partir de la tranche de clés d'une base (p_id_base), pour l'environnement unique
+    Public Function Get_Datareader_Liste_Cles(p_id_table As eSchemaTable, p_id_base As Short, p_id_env_unique As Short) As claDataReader
+
+        Dim lo_Table As claSchemaTable = Me._oSchema_CRM.Tables(p_id_table)
+        Dim lo_DataReader As claDataReader = Me._oDataObjectProvider.NewDataReader()
+        Dim ls_Where As String = String.Empty
+
+        Me.f_Raz_Result()
+
+        If p_id_base <> -1 Then CalreVo.Kernel.SqlTools.addAnd(ls_Where, lo_Table.Col_Cle & " >= @id_base")
+        If lo_Table.Cle_AvecIdEnv Then CalreVo.Kernel.SqlTools.addAnd(ls_Where, "id_env = @id_env")
+
+        lo_DataReader.CommandText = "SELECT " & lo_Table.Col_Cle & " FROM " & lo_Table.Nom_Table
+        If Not String.IsNullOrWhiteSpace(ls_Where) Then lo_DataReader.CommandText &= " WHERE " & ls_Where
+        lo_DataReader.CommandText &= " ORDER BY " & lo_Table.Col_Cle
+
+        If p_id_base <> -1 Then
+            lo_DataReader.AddParameter("@id_base", lo_Table.Col_Cle, eDataType.Integer, False)
+            lo_DataReader.Parameters("@id_base") = p_id_base
+        End If
+        If lo_Table.Cle_AvecIdEnv Then
+            lo_DataReader.AddParameter("@id_env", "id_env", eDataType.Smallint, False)
+            lo_DataReader.Parameters("@id_env") = p_id_env_unique
+        End If
+
+        Return lo_DataReader
+
+    End Function
+
     Public Function Get_Datacommand_Existence_Cle(p_id_table As eSchemaTable) As claDataCommand
 
         Dim lo_Table_Client As claSchemaTable
@@ -214,11 +243,11 @@ Public Class claDataSynchroCRMBase
 
         lo_DataCommand = Me._oDataObjectProvider.NewDataCommand()
 
-        lo_DataCommand.CommandText = "SELECT * FROM " & lo_Table_Client.Nom_Table _
+        lo_DataCommand.CommandText = "SELECT COUNT(*) FROM " & lo_Table_Client.Nom_Table _
                                     & " WHERE " & lo_Table_Client.Col_Cle & " = @k"
 
         '--> Preparation le la commande 
-        lo_DataCommand.AddParameter("k", lo_Table_Client.Col_Cle, eDataType.Text, False)
+        lo_DataCommand.AddParameter("k", lo_Table_Client.Col_Cle, eDataType.Integer, False)
 
         Get_Datacommand_Existence_Cle = lo_DataCommand
 
