@@ -274,6 +274,17 @@ Partial Public Class ClaAppLayer
     End Sub
 #End Region
 
+#Region "Tables de la base"
+
+    ''' <summary>La table existe dans la base client courante (elle peut être comptée).</summary>
+    Private Function Table_Existe(ByVal p_Table As eSchemaTable) As Boolean
+        Dim l_Nom As String = m_DataBase.Schema.Get_NomTable(p_Table)
+        If String.IsNullOrEmpty(l_Nom) Then Return False
+        Return New DataLayer.claDataGenerique(0, m_DataBase).Count_NbEnr_Table(l_Nom)
+    End Function
+
+#End Region
+
 #Region "Méthodes Base Consolidation"
 
     ''' <summary>

@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-Imports dk = dicTypeExportFichier.claTypeExportFichier
+Imports dk = ReflexClient.AppLayer.dicTypeExportFichier.claTypeExportFichier
 
 Partial Public Class ClaAppLayer
 
@@ -56,10 +56,10 @@ Partial Public Class ClaAppLayer
     Private m_Version_App As String = ""
     Private m_Version_App_Avant_Maj As String = ""
     ' Pas de date de derniere synchro....
-    Private m_Date_Synchro_CRM As Date = ctDATE_MIN
-    Private m_Date_Synchro_Agenda As Date = ctDATE_MIN
+    Private m_Date_Synchro_CRM As Date = Constantes.ctDATE_MIN
+    Private m_Date_Synchro_Agenda As Date = Constantes.ctDATE_MIN
     Private m_Retour_Synchro_Agenda As Boolean = True
-    Private m_Date_Synchro_Contact As Date = ctDATE_MIN
+    Private m_Date_Synchro_Contact As Date = Constantes.ctDATE_MIN
     Private m_Retour_Synchro_Contact As Boolean = True
     Private m_Pref_Serveur As claAppPrefServeur
     Private m_Config_Synchro_Agenda As claAppConfigSynchroAgenda

@@ -269,12 +269,31 @@ Sortie:
 
     End Function
     '-------------------------------------------------------------------------------
+    ' Mettre à jour le registre de la base maître avec les bases client présentes sur le serveur
+    '-------------------------------------------------------------------------------
+    Function MAJ_Liste_Bases_Client() As Boolean
+
+        Try
+            Nettoyer_Chapitre_Base()
+
+            For Each l_NomBase As String In Get_Liste_Bases_Reelles()
+                MAJ_Base_Client(l_NomBase)
+            Next
+        Catch ex As Exception
+            _sErrorMsg = ex.Message
+            Return False
+        End Try
+
+        Return True
+
+    End Function
+    '-------------------------------------------------------------------------------
     ' Verif Creation Base Client
     '-------------------------------------------------------------------------------
     Private Function Verif_Creation_Base_Client() As Boolean
         Dim bOk As Boolean
 
-        bOk = _oDB.ExisteDataBase("REFLEXCLIENT")
+        bOk = CType(_oDB.Connection, CalreVo.Data.claSQLConnection).ExisteDataBase("REFLEXCLIENT")
 
         If Not bOk Then
 

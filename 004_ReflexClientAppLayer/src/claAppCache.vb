@@ -250,7 +250,7 @@ Public Class claAppCache
     Private Function f_Personne_par_email(ByVal p_Email As String, ByVal p_Table As eSchemaTable) As dsPersonne.dtPersonneRow
         If String.IsNullOrWhiteSpace(p_Email) Then Return Nothing
         For Each l_Row As dsPersonne.dtPersonneRow In ds_Personne.dtPersonne
-            If l_Row.id_table = CInt(p_Table) AndAlso Not l_Row.IsemailNull AndAlso
+            If l_Row.id_table = CInt(p_Table) AndAlso Not l_Row.IsNull("email") AndAlso
                String.Equals(l_Row.email.Trim(), p_Email.Trim(), StringComparison.OrdinalIgnoreCase) Then Return l_Row
         Next
         Return Nothing
@@ -366,7 +366,7 @@ Public Class claAppCache
         End Select
         Dim l_Sql As New System.Text.StringBuilder("CASE " & p_Colonne)
         For Each l_Libelle As KeyValuePair(Of Integer, String) In l_Libelles
-            l_Sql.Append(" WHEN " & l_Libelle.Key & " THEN " & CalreVo.Kernel.SqlTools.PrepareString(l_Libelle.Value))
+            l_Sql.Append(" WHEN " & l_Libelle.Key & " THEN " & CalreVo.Kernel.SqlTools.PrepareString(l_Libelle.Value, True))
         Next
         l_Sql.Append(" ELSE '' END AS " & p_Alias)
         Return l_Sql.ToString()

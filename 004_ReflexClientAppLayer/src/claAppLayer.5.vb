@@ -19,6 +19,32 @@ Partial Public Class ClaAppLayer
     Private abq As String                ' Modèle parent
     Private abr As String                ' Répertoire du modèle parent universel
 
+    ' Textes et noms de ce traitement (séparateurs, extensions, noms de tables et de dossiers modèles, messages) :
+    ' STR_ChaineRes les lisait dans une ressource chiffrée qui n'est pas dans les sources. Textes cachés : rien
+    ' n'est décodé, ils restent vides.
+    Private STR_ANTISLASH As String = ""
+    Private STR_SLASH As String = ""
+    Private STR_tiret_du_8 As String = ""
+    Private STR_EXTENSION_XML As String = ""
+    Private STR_BASE_MODELE_PARENT_UNIVERSELLE As String = ""
+    Private STR_SEG_DU_BUDGET As String = ""
+    Private STR_NOM_DATATABLE_PLAN_COMPTABLE_REFLEX As String = ""
+    Private STR_AD_User As String = ""
+    Private STR_Client_ As String = ""
+    Private STR_Client_User_1 As String = ""
+    Private STR_User_1 As String = ""
+    Private STR_KEY_DERNIERE_REORGANISATION_BASE As String = ""
+    Private STR_Chemin_directory_invalide As String = ""
+    Private STR_FICHIER_INTROUVABLE As String = ""
+    Private STR_Fin_du_rangement_des_tables_systemes As String = ""
+    Private STR_ShrinkError As String = ""
+    Private STR_ET_SI_TELLE_VIRGULE As String = ""
+    Private STR_Version_non_Concordante_Avec_Setup As String = ""
+
+    ''' <summary>Chargement des textes cachés de ce traitement : leur ressource est absente, rien n'est décodé.</summary>
+    Private Sub STR_ChaineRes()
+    End Sub
+
 #End Region
 
 #Region "Mise à jour de la base de données"

@@ -27,7 +27,7 @@ Public Class claAppMetaConfig
         Get
             If _ds_MetaList Is Nothing Then
                 _ds_MetaList = New dsMetaList0
-                f_Executer(Sub() New claDataGenerique(_Id_env, oDataBase).Fill_Liste_Rapide_avec_Env(_ds_MetaList, _ds_MetaList.Tables(0).TableName, "id_meta_list"))
+                f_Executer(Sub() Call New claDataGenerique(_Id_env, oDataBase).Fill_Liste_Rapide_avec_Env(_ds_MetaList, _ds_MetaList.Tables(0).TableName, "id_meta_list"))
             End If
             Return _ds_MetaList
         End Get

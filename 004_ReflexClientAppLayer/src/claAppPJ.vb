@@ -560,11 +560,11 @@ Partial Public Class claAppPJ
 
             ' D'abord on supprime dans BODY 
             oDataBase.UseBaseDoc()
-            _oData.Delete_Doc_Body(CInt(drw_Doc(dsDocHeader1.crmd_doc_headerRow.l_CHAMP_ID_DOC)))
+            _oData.Delete_Doc_Body(CInt(drw_Doc("id_doc")))
             oDataBase.UseBaseCRM()
 
             ' Puis on nettoie HEADER
-            If Not _oData.Epurer_Doc_Header(CInt(drw_Doc(dsDocHeader1.crmd_doc_headerRow.l_CHAMP_ID_DOC))) Then
+            If Not _oData.Epurer_Doc_Header(CInt(drw_Doc("id_doc"))) Then
                 _ErrorMsg = _oData.ErrorMsg
                 Return False
             End If

@@ -2,6 +2,7 @@ Imports ReflexClient.Common
 Imports ReflexClient.DataLayer
 Public Class claAppPrefServeur
 
+    Private Const KEY_GEOLOCALISATION As String = "Geolocalisation"
     Private gblnGeolocalisation As Boolean = True
 
     Private gstrPaysDefaut As String = ""

@@ -41,6 +41,21 @@ Public Class claAppSchemaBase
 
     End Property
     '---------------------------------------------------------------------------------------------------------------------------------------
+    ''' <summary>Tables du cube (principales et annexes), sans les tables jumelles.</summary>
+    Public Sub Init_TablesCube()
+
+        Me.tTablesCube = New Dictionary(Of Short, String)
+
+        For Each taSchemaTable As claSchemaTable In CType(oDataBase, claDataBaseReflex).Schema.Tables.Values
+            Select Case taSchemaTable.Domaine
+                Case eSchemaDomaineBase.CUBE_Principal, eSchemaDomaineBase.CUBE_Annexe
+                    Me.tTablesCube.Add(taSchemaTable.Id_Table, taSchemaTable.Nom_Table)
+            End Select
+        Next
+
+    End Sub
+
+    '---------------------------------------------------------------------------------------------------------------------------------------
     Public Sub Init_TablesCube_Avec_Jumelles()
 
         ' ----- Initialisation de la table alimentée par le schéma
@@ -53,7 +68,7 @@ Public Class claAppSchemaBase
 
             Select Case taSchemaTable.Domaine  'tous sauf fact et autres
 
-                Case TypeTable.Analyse, TypeTable.Annexe, TypeTable.SousTotaux
+                Case eSchemaDomaineBase.CUBE_Principal, eSchemaDomaineBase.CUBE_Annexe, eSchemaDomaineBase.CUBE_Jumelle
 
                     Me.tTablesCube.Add(taSchemaTable.Id_Table, taSchemaTable.Nom_Table)
 
@@ -76,7 +91,7 @@ Public Class claAppSchemaBase
 
             Select Case taSchemaTable.Domaine
 
-                Case TypeTable.Annexe
+                Case eSchemaDomaineBase.CUBE_Annexe
 
                     Me.tTablesCube.Add(taSchemaTable.Id_Table, taSchemaTable.Nom_Table)
 
@@ -99,7 +114,7 @@ Public Class claAppSchemaBase
 
             Select Case taSchemaTable.Domaine
 
-                Case TypeTable.Annexe
+                Case eSchemaDomaineBase.CUBE_Annexe
 
                     If Not taSchemaTable.Consolidable Then Continue For
 

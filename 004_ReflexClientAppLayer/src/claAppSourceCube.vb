@@ -105,7 +105,7 @@ Public Class claAppSourceCube
         End If
 
         Dim oSchema As ReflexClient.Common.claSchemaTable
-        oSchema = Bag.DataBaseReflex.Schema.Find_Schema(p_NomTable)
+        oSchema = CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Schema.Find_Schema(p_NomTable)
 
         _oSchemaTable = oSchema
 
@@ -122,18 +122,18 @@ Public Class claAppSourceCube
         For Each col As DataColumn In _dt_Source.Columns
 
             Select Case col.DataType.ToString
-                Case c_string
+                Case GetType(String).ToString
                     If col.MaxLength >= 3 Then
                         dr.Item(col) = ""
                     Else
                         dr.Item(col) = ""
                     End If
 
-                Case c_date
+                Case GetType(Date).ToString
 
                     dr.Item(col) = Constantes.ctDATE_MIN
 
-                Case c_boolean
+                Case GetType(Boolean).ToString
 
                     dr.Item(col) = False
 
@@ -187,7 +187,7 @@ Public Class claAppSourceCube
             f_Generer_Exception(Loc.GetText(Asy.IdRes, "Err_143", "La colonne '{0}' n'existe pas dans la table.", p_ColumnName))
         End If
 
-        If p_ColumnName = gc_Col_Id_Bag OrElse p_ColumnName = gc_Col_ID_Utilisateur OrElse p_ColumnName = "" Then
+        If p_ColumnName = gc_Col_Cle_Cube_DBOrigine OrElse p_ColumnName = gc_Col_ID_Utilisateur OrElse p_ColumnName = "" Then
             f_Generer_Exception(Loc.GetText(Asy.IdRes, "Err_144", "La colonne '{0}' constitue une clé reservée, elle ne peut etre utilisée par l'utilisateur.", p_ColumnName))
         End If
 
@@ -311,6 +311,17 @@ Public Class claAppSourceCube
 
     End Sub
 
+
+    ''' <summary>
+    ''' Ajouter au dataset une table vide ayant les colonnes (types, tailles, clé primaire) de la table de la base client
+    ''' </summary>
+    Protected Sub fa_Add_Datatable_FromSchema(p_ds As DataSet, p_NomTable As String)
+        Dim l_Adapter As CalreVo.Data.claDataAdapter = oDataBase.Provider.NewDataAdapter
+        l_Adapter.SelectText = "SELECT * FROM " & p_NomTable & " WHERE 1 = 0"
+        If Not l_Adapter.FillSchema(p_ds, p_NomTable) Then
+            f_Generer_Exception(l_Adapter.ErrorMsg)
+        End If
+    End Sub
 
     Protected Sub f_Generer_Exception(p_Msg As String)
         Dim l_msgErr As String = Loc.GetText(Asy.IdRes, "Err_151", "Erreur") & " : "

@@ -77,7 +77,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         'Charger le fichier de données
         Ecrire_Phase(Loc.GetText(Asy.IdRes, "Chargement du fichier pour la table", "") & " : " & _oSchemaTable.Nom_Table, 1)
         If _ds_Source.Tables.Contains(_oSchemaTable.Nom_Table) = False Then
-            Add_Datatable_FromSchema(_ds_Source, _oSchemaTable.Nom_Table)
+            fa_Add_Datatable_FromSchema(_ds_Source, _oSchemaTable.Nom_Table)
         End If
 
         _dt_Source = _ds_Source.Tables(_oSchemaTable.Nom_Table)

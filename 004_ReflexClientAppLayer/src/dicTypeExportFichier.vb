@@ -34,6 +34,13 @@ Public Class dicTypeExportFichier
             Return [Enum].GetName(GetType(eTypeExportFichier), Id)
         End Function
 
+        ''' <summary>Dossier des fichiers produits par l'application (journaux, exports) : un sous-dossier des données de l'utilisateur, créé au besoin.</summary>
+        Public Shared Function ObtenirCheminDossierExportVS2015(ByVal p_SousDossier As String) As String
+            Dim l_Dossier As String = System.IO.Path.Combine(CalreVo.Kernel.claXmlIniManager.Get_UserAppData_Path(), p_SousDossier)
+            System.IO.Directory.CreateDirectory(l_Dossier)
+            Return l_Dossier
+        End Function
+
     End Class
 
     Public Property Profil As eProfilExportFichier
@@ -144,4 +151,15 @@ Public Class dicTypeExportFichier
 
     End Sub
 
+End Class
+
+''' <summary>Clés et textes de traduction des types de fichier d'export.</summary>
+Public NotInheritable Class claTranslationKey
+    Public Const FileSourceExport_TypeExportFichier_Tableur_xlsx As String = "FileSourceExport_TypeExportFichier_Tableur_xlsx"
+    Public Const Reflex_Import_Format_CSV_Pointvirgule1 As String = "Reflex_Import_Format_CSV_Pointvirgule"
+    Public Const Reflex_Import_Format_CSV_Pointvirgule2 As String = "Fichier CSV (séparateur point-virgule)"
+    Public Const Reflex_Import_Format_CSV_Virgule1 As String = "Reflex_Import_Format_CSV_Virgule"
+    Public Const Reflex_Import_Format_CSV_Virgule2 As String = "Fichier CSV (séparateur virgule)"
+    Public Const Reflex_Import_Format_TXT_Tabulation1 As String = "Reflex_Import_Format_TXT_Tabulation"
+    Public Const Reflex_Import_Format_TXT_Tabulation2 As String = "Fichier texte (séparateur tabulation)"
 End Class
