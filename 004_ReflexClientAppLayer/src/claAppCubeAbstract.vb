@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports ReflexClient.Common
 Imports ReflexClient.Utility
 
 Imports ReflexClient.DataLayer
@@ -27,6 +28,57 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
     Private _InfoMsg As String
 
 #End Region
+
+#End Region
+
+
+#Region "Configuration du cube (renseignée par chaque cube avant Initialiser_Cube)"
+
+    Protected _TypeCube As eTypeCube
+    Protected _TypeCubeParent As eTypeCube
+    Protected _IdTableCube As eSchemaTable
+    Protected _PrimaryKeyTableCube As String = ""
+    Protected _Cle_Registre_RestrictionCodesERP As String = ""
+    Protected _Config_DepuisTablesCRM As Boolean
+    Protected _Config_frmListe_Options As Boolean
+    Protected _Config_FiltreCommerciaux As Boolean
+    Protected _Config_FiltreAcheteurs As Boolean
+    Protected _Config_FiltreCommandes As Boolean
+    Protected _Config_FiltreDevis As Boolean
+    Protected _Config_FiltreOpport As Boolean
+    Protected _Config_FiltrePrixRevient As Boolean
+    Protected _Config_FiltreAffretement As Boolean
+
+    ''' <summary>Le cube est ouvert par la synchronisation.</summary>
+    Protected _DepuisSynchro As Boolean
+    ''' <summary>Le cube est ouvert depuis la fiche d'une société.</summary>
+    Protected _DepuisFicheSociete As Boolean
+    ''' <summary>Cube allégé.</summary>
+    Protected _Lite As Boolean
+
+#End Region
+
+#Region "Constructeur"
+
+    Protected Sub New(ByVal p_oBag As ReflexClient.Common.claBag, ByVal p_Id_env As Integer,
+                      ByVal p_DepuisSynchro As Boolean, ByVal p_DepuisFicheSociete As Boolean, ByVal p_Lite As Boolean)
+        MyBase.New(p_oBag)
+        _Id_env = p_Id_env
+        _DepuisSynchro = p_DepuisSynchro
+        _DepuisFicheSociete = p_DepuisFicheSociete
+        _Lite = p_Lite
+    End Sub
+
+    ''' <summary>
+    ''' Créer le schéma du cube et les accès aux données de sa table, une fois la configuration du cube renseignée
+    ''' (type, table, abréviation).
+    ''' </summary>
+    Protected Sub Initialiser_Cube()
+        _dsCubeSchema = New dsCubeSchema
+        _CodeCube = _Abreviation
+        _oDataCube = New claDataCube(CByte(_Id_env), oDataBase, _dsCubeSchema, _NomTableCube)
+        _oDataExtractor = New claDataCubeExtractor(CByte(_Id_env), oDataBase, _dsCubeSchema, _NomTableCube)
+    End Sub
 
 #End Region
 

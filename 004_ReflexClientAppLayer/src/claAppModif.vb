@@ -18,7 +18,7 @@ Partial Public Class claAppModif
     End Sub
 
     Public Sub New(ByVal p_Base As ClaAppLayer)
-        m_DataModif = New DataLayer.claDataModif(DirectCast(p_Base.DataLayer, DataLayer.claDataBase))
+        m_DataModif = New DataLayer.claDataModif(DirectCast(p_Base.DataBaseClient, DataLayer.claDataBase))
     End Sub
 
     Friend Sub New(ByVal p_db As DataLayer.claDataBase)
@@ -48,6 +48,84 @@ Partial Public Class claAppModif
                 p_msg_erreur & ")")
     End Sub
 
+
+#End Region
+
+#Region "pr_Add"
+
+    ''' <summary>
+    ''' Enregistrer une modification (table, colonne, clé et nouvelle valeur : texte, entier ou date) dans le
+    ''' journal des modifications à synchroniser.
+    ''' </summary>
+    Private Function pr_Add(ByVal p_id_table As eSchemaTable _
+                            , ByVal p_id_column As Integer _
+                            , ByVal p_id_cle_table As Integer _
+                            , ByVal p_val_text As Object _
+                            , ByVal p_val_entiere As Object _
+                            , ByVal p_val_datetime As Object) As Boolean
+        ResetErrorMsg()
+
+        Dim ds As New Common.dsModif0
+        Dim rw As Common.dsModif0.crms_modifRow = ds.crms_modif.Newcrms_modifRow
+        rw.id_table = CInt(p_id_table)
+        rw.id_colonne = p_id_column
+        rw.id_cle_table = p_id_cle_table
+        rw.date_modif = DateTimeTools.NowInSeconds()
+        rw("val_text") = p_val_text
+        rw("val_entiere") = If(TypeOf p_val_entiere Is Boolean, CInt(If(CBool(p_val_entiere), 1, 0)), p_val_entiere)
+        rw("val_datetime") = p_val_datetime
+        ds.crms_modif.Addcrms_modifRow(rw)
+
+        If Not m_DataModif.Update_Liste_Modif(ds) Then
+            _ErrorMsg = m_DataModif.ErrorMsg
+            Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Enregistrer dans le journal des modifications chaque colonne changée des lignes modifiées de la table
+    ''' p_NomTable du dataset (la première table si le dataset n'en a pas de ce nom), et les lignes ajoutées.
+    ''' </summary>
+    Public Function Extract_Changes(ByVal ds As DataSet _
+                                    , ByVal p_id_table As eSchemaTable _
+                                    , ByVal p_id_cle_table As Integer _
+                                    , ByVal p_NomTable As String _
+                                    , ByVal p_Complement As String) As Boolean
+        ResetErrorMsg()
+
+        If ds Is Nothing OrElse ds.Tables.Count = 0 Then Return True
+        Dim l_Table As DataTable = If(Not String.IsNullOrEmpty(p_NomTable) AndAlso ds.Tables.Contains(p_NomTable), ds.Tables(p_NomTable), ds.Tables(0))
+
+        For Each l_Row As DataRow In l_Table.Rows
+            Select Case l_Row.RowState
+                Case DataRowState.Added
+                    If Not Trace_Add(p_id_table, p_id_cle_table) Then Return False
+                Case DataRowState.Modified
+                    For Each l_Col As DataColumn In l_Table.Columns
+                        If Object.Equals(l_Row(l_Col, DataRowVersion.Original), l_Row(l_Col, DataRowVersion.Current)) Then Continue For
+                        Dim l_Id_Colonne As Integer = ColumnName_2_IdColumn(l_Table, l_Col.ColumnName)
+                        If l_Id_Colonne <= 0 Then Continue For
+                        Dim l_Valeur As Object = l_Row(l_Col)
+                        Dim l_Ok As Boolean
+                        If IsDBNull(l_Valeur) Then
+                            l_Ok = pr_Add(p_id_table, l_Id_Colonne, p_id_cle_table, Convert.DBNull, Convert.DBNull, Convert.DBNull)
+                        ElseIf TypeOf l_Valeur Is Date Then
+                            l_Ok = Trace_Update(p_id_table, l_Id_Colonne, p_id_cle_table, CDate(l_Valeur))
+                        ElseIf TypeOf l_Valeur Is Boolean Then
+                            l_Ok = Trace_Update(p_id_table, l_Id_Colonne, p_id_cle_table, CBool(l_Valeur))
+                        ElseIf TypeOf l_Valeur Is Byte OrElse TypeOf l_Valeur Is Short OrElse TypeOf l_Valeur Is Integer Then
+                            l_Ok = Trace_Update(p_id_table, l_Id_Colonne, p_id_cle_table, CInt(l_Valeur))
+                        Else
+                            l_Ok = Trace_Update(p_id_table, l_Id_Colonne, p_id_cle_table, Convert.ToString(l_Valeur))
+                        End If
+                        If Not l_Ok Then Return False
+                    Next
+            End Select
+        Next
+
+        Return True
+    End Function
 
 #End Region
 
@@ -364,17 +442,17 @@ Partial Public Class claAppModif
     Public Function Get_Dataset_ByIdTable(ByVal p_id_table As eSchemaTable) As DataSet
 
         Select Case p_id_table
-            Case CType(rContactTable.crmd_societe, eSchemaTable)
+            Case eSchemaTable.crmd_societe
                 Dim oDs As New Common.dsSociete0
                 oDs.crmd_societe.IdentifyColumns()
                 Return oDs
 
-            Case CType(rContactTable.crmd_contact, eSchemaTable)
+            Case eSchemaTable.crmd_contact
                 Dim oDs As New Common.dsContact0
                 oDs.crmd_contact.IdentifyColumns()
                 Return oDs
 
-            Case CType(rContactTable.crmd_etablissement, eSchemaTable)
+            Case eSchemaTable.crmd_etablissement
                 Dim oDs As New Common.dsEtablissement0
                 oDs.crmd_etablissement.IdentifyColumns()
                 Return oDs

@@ -103,6 +103,23 @@ Public MustInherit Class claAppRoot
 
 
   ''' <summary>
+  ''' Marquer la date et l'auteur de la modification
+  ''' </summary>
+  Protected Sub f_Set_tracabilite_datarow_UPDATE(ByVal p_Row As DataRow)
+    Dim dt_MAJ As Date = CalreVo.Kernel.DateTimeTools.NowInSeconds()
+
+    'auteur_modif
+    p_Row(dicColSaveFile.kC_Id_user_modif) = _Id_user
+
+    'date_modif
+    p_Row(dicColSaveFile.kC_Date_modif) = dt_MAJ
+    'date_synchro
+    p_Row(dicColSaveFile.kC_Date_synchro) = dt_MAJ
+
+  End Sub
+
+
+  ''' <summary>
   ''' Ajouter la colonne pour affichage des icone dans le dgv
   ''' </summary>
   Protected Overridable Sub f_Ajouter_colonne_icone_ligne(ByVal ds As DataSet)

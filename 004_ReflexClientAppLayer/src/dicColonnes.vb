@@ -37,3 +37,20 @@ Public Enum eNiveauFiltre As Short
     ''' <summary>Et ceux des fiches dont il est l'utilisateur ou l'un des commerciaux affectés, et les favoris.</summary>
     AFfaffecteCOMMERCIAUX = 1
 End Enum
+
+''' <summary>
+''' Colonnes du journal des modifications, et clé des propriétés étendues qui portent l'identifiant
+''' d'une colonne de table (donné par IdentifyColumns des tables typées).
+''' </summary>
+Public NotInheritable Class DmColonne
+    Public Const I_PROP_IDCOLONNE As String = "IdColonne"
+    Public Const I_FLD_ID_TABLE As String = "id_table"
+    Public Const I_FLD_ID_COLONNE As String = "id_colonne"
+    Public Const S_FLD_LIB_TABLE As String = "lib_table"
+    Public Const S_FLD_LIB_COLONNE As String = "lib_colonne"
+End Class
+
+''' <summary>Formats d'affichage des valeurs du journal des modifications.</summary>
+Public NotInheritable Class ModifConst
+    Public Const S_FMT_DATETIME As String = "dd/MM/yyyy HH:mm:ss"
+End Class
