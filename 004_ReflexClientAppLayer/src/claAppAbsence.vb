@@ -171,7 +171,7 @@ Partial Public Class claAppAbsence
         ' Aucun identifiant trouvé : il n'y en a pas, à priori.
         If m_oDataAbsence.Result_Id <= 0 Then Return True
 
-        _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 62444, 61113) ' Cette absence existe déjà.
+        _ErrorMsg = Loc.GetText(Asy.IdRes, 62444, t.bdy("", 61113)) ' Cette absence existe déjà.
         Return False
 
     End Function
@@ -270,7 +270,7 @@ Partial Public Class claAppAbsence
         End If
 
         If dr.annule Then
-            _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 62776, 63154) ' Cette situation est déjà annulée.
+            _ErrorMsg = Loc.GetText(Asy.IdRes, 62776, t.bdy("", 63154)) ' Cette situation est déjà annulée.
             Return False
         End If
 
@@ -299,7 +299,7 @@ Partial Public Class claAppAbsence
         End If
 
         If dr.annule Then
-            _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 57742, 58804) ' Cette situation est déjà annulée.
+            _ErrorMsg = Loc.GetText(Asy.IdRes, 57742, t.bdy("", 58804)) ' Cette situation est déjà annulée.
             Return False
         End If
 
@@ -365,17 +365,17 @@ Partial Public Class claAppAbsence
 
         Dim d As DateTime = x.date_debut
         If d.Year < 2000 Then
-            _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 58598, 61535) ' Date de début incorrecte.
+            _ErrorMsg = Loc.GetText(Asy.IdRes, 58598, t.bdy("", 61535)) ' Date de début incorrecte.
             Return False
         End If
 
         If x.date_fin.Year > Today.Year + 9 Then
-            _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 60634, 62032) ' Date de fin incorrecte.
+            _ErrorMsg = Loc.GetText(Asy.IdRes, 60634, t.bdy("", 62032)) ' Date de fin incorrecte.
             Return False
         End If
 
         If x.date_fin < x.date_debut Then
-            _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 60992, 59166) ' Date de fin antérieure à la Date de début.
+            _ErrorMsg = Loc.GetText(Asy.IdRes, 60992, t.bdy("", 59166)) ' Date de fin antérieure à la Date de début.
             Return False
         End If
 
@@ -406,7 +406,7 @@ Partial Public Class claAppAbsence
                     ' OK.
                 End If
             Else
-                _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 58985, 60502)
+                _ErrorMsg = Loc.GetText(Asy.IdRes, 58985, t.bdy("", 60502))
                 Return False
             End If
         Else

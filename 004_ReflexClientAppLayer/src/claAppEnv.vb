@@ -6,12 +6,12 @@ Public Class claAppEnv : Inherits claAppRoot
 
 	Public Sub New(p_Bag As Common.claBag)
 		MyBase.New(p_Bag)
-		_oDalEnv = New DataLayer.claDataEnv(_oDalBaseObject)
+		_oDalEnv = New DataLayer.claDataEnv(oDataBase)
 	End Sub
 
 	Public Sub New(p_Bag As Common.claBag, p_Base As ClaAppLayer)
 		MyBase.New(p_Bag)
-		_oDalEnv = New DataLayer.claDataEnv(p_Base._oDalBaseObject)
+		_oDalEnv = New DataLayer.claDataEnv(oDataBase)
 	End Sub
 
 	Public Sub Fill_Liste_Env(ds As Common.dsEnv0, p_Avec_Env_0 As Boolean)

@@ -12,7 +12,7 @@ Public Class claAppOpportConfig
     Sub New(p_oBag As claBag, ByVal p_Id_env As Integer)
         MyBase.New(p_oBag)
         _Id_env = p_Id_env
-        cs = New claDataOpportEtape(_Id_env, _oBag.DataReflex)
+        cs = New claDataOpportEtape(_Id_env, oDataBase)
 
     End Sub
 

@@ -71,7 +71,7 @@ Public Class claAppOpportPart
 
         vl_rec.id_opport_part = oDataBase.GetNextId(eSchemaTable.crmd_opport_part)
         If vl_rec.id_opport_part = 0 Then
-            _ErrorMsg = vb2005.GetMsgErr(60327) + oDataBase.ErrorMsg
+            _ErrorMsg = t.bdy("", 60327) + oDataBase.ErrorMsg
             oDataBase.Rollback()
             Add_Detail_Opport_Part = False
             Exit Function
@@ -188,7 +188,7 @@ Public Class claAppOpportPart
         End If
 
         If Not oDataBase.Commit() Then
-            Me._ErrorMsg = Me._oDataBaseReflex.ErrorMsg
+            Me._ErrorMsg = oDataBase.ErrorMsg
             Remove_Opport_Part = False
             If Not Remove_Opport_Part Then Exit Function
         End If
@@ -207,7 +207,7 @@ Public Class claAppOpportPart
         If x.objet_part.Trim.Length = 0 Then
             While vl_Id > 0
                 vl_Ind += 1
-                x.objet_part = Loc.GetText(Asy.IdRes, 58437, 60372) + "-" + vl_Ind.ToString
+                x.objet_part = Loc.GetText(Asy.IdRes, 58437, t.bdy("", 60372)) + "-" + vl_Ind.ToString
                 If Not _dataOp.GetId_ByObjet(x.objet_part) Then
                     If Not Test_NomPartMotCle Then Exit Function
                 End If
@@ -225,7 +225,7 @@ Public Class claAppOpportPart
         Test_Doublon = False
 
         If x.id_societe <= 0 Then
-            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 61893, 63331)
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 61893, t.bdy("", 63331))
 
             If Not Test_Doublon Then Exit Function
         End If
@@ -236,7 +236,7 @@ Public Class claAppOpportPart
         End If
 
         If _dataOp.Result_Id = x.id_societe Then
-            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 61016, 61312)
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 61016, t.bdy("", 61312))
 
             If Not Test_Doublon Then Exit Function
         End If
@@ -246,7 +246,7 @@ Public Class claAppOpportPart
         End If
 
         If _dataOp.Result_Count > 0 Then
-            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 60009, 62463)
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 60009, t.bdy("", 62463))
 
             If Not Test_Doublon Then Exit Function
         End If
@@ -259,7 +259,7 @@ Public Class claAppOpportPart
         End If
 
         If _dataConc.Result_Count > 0 Then
-            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 60516, 57873)
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, 60516, t.bdy("", 57873))
 
             If Not Test_Doublon Then Exit Function
         End If
