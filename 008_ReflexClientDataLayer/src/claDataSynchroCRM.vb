@@ -102,6 +102,12 @@ Partial Public Class claDataSynchroCRM
         Update_Liste_Modif = True
     End Function
     '==========================================================================================
+    Private Sub initialiser_Datareader_Datacommand()
+        _Da_Liste_Modif = _Client.DataObjectProvider.NewGenericDataAdapter(New dsModif0.crms_modifDataTable)
+        _Da_Liste_Modif.SelectText = "SELECT * FROM crms_modif WHERE id_table = @id_modif_table"
+        _Da_Liste_Modif.AddSelectParameter("@id_modif_table", "id_table", eDataType.Smallint, False)
+    End Sub
+    '==========================================================================================
     Private Sub initialiser_Adaptaters()
         _Da_Detail_Reference = _Client.DataObjectProvider.NewDataAdapter
         _Da_Detail_Reference.AddTableMappings("crms_reference_erp")
@@ -208,15 +214,6 @@ Partial Public Class claDataSynchroCRM
         '------------------------------------------------------------------------------------------
 
     End Function
-    '==========================================================================================
-    Private Sub initialiser_Datareader_Datacommand()
-        _Da_Liste_Modif = _Client.DataObjectProvider.NewDataAdapter
-        _Da_Liste_Modif.AddTableMappings("crms_modif")
-        _Da_Liste_Modif.SelectText = "SELECT * FROM crms_modif WHERE id_table = @id_modif_table ORDER BY id_cle_table, id_modif"
-        _Da_Liste_Modif.AddSelectParameter("@id_modif_table", "id_table", eDataType.Smallint, False)
-        _Da_Liste_Modif.DeleteText = "DELETE FROM crms_modif WHERE id_modif = @id_modif"
-        _Da_Liste_Modif.AddDeleteParameter("@id_modif", "id_modif", eDataType.Integer, True)
-    End Sub
     '==========================================================================================
     Public Sub Initialiser_Liste_Cle_Client(ByVal p_id_table As eSchemaTable, ByVal p_id_base As Int16, ByVal p_id_env_unique As Int16)
         f_Raz_Result()

@@ -1,3 +1,4 @@
+using ReflexCube;
 namespace ReflexClient.Controles.Cube
 {
 
@@ -12,12 +13,12 @@ namespace ReflexClient.Controles.Cube
             int AddRowCount = 0;
             int AddToAxis = 0;
             int MaxRows = 0;
-            var Engines = new vswCubeEngineController[3];
+            var Engines = new VSCubeEngineController[3];
             for (int iEngine = 0; iEngine <= 2; iEngine++)
-                Engines[iEngine] = new vswCubeEngineController();
-            if ((this.afk[1].TopRows) > 0)
+                Engines[iEngine] = new VSCubeEngineController();
+            if ((this._RowLevels[1].TopRows) > 0)
                 bHeaderLimitControl = false;
-            AddToAxis = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? this.afi.Count : 1;
+            AddToAxis = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? this._AxisColumn.Count : 1;
             MaxRows = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? 65 : 55;
             if (bDeleteTopRows)
             {
@@ -28,21 +29,21 @@ namespace ReflexClient.Controles.Cube
                 }
             }
 
-            string DataFilter = this.agx;
-            string SortFilter = this.agy;
-            foreach (System.Data.DataRow r in this.afe.Select(DataFilter, SortFilter))
+            string DataFilter = this._Text3;
+            string SortFilter = this._Text4;
+            foreach (System.Data.DataRow r in this._CubeRawTable.Select(DataFilter, SortFilter))
             {
                 oParentHeader = null;
-                if (bFirst || !ValuesEqual(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]) || !ValuesEqual(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
+                if (bFirst || !by(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]) || !by(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
                 {
-                    if (!bFirst && ValuesEqual(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]))
+                    if (!bFirst && by(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]))
                     {
                         if (Engines[2].CanAddHeader())
                         {
                             if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
                                 return false;
                             oParentHeader = init_header(ref oAxis, oLevels, r);
-                            oAxis.build_get_index(oParentHeader, Engines[0].Index, Engines[1].Index);
+                            oAxis.AddHeader_Measure(oParentHeader, Engines[0].Index, Engines[1].Index);
                             Engines[1].calculs_rupture_faits = false;
                             if (oParentHeader.Visible)
                                 Engines[2].HeaderCount += 1;
@@ -63,7 +64,7 @@ namespace ReflexClient.Controles.Cube
                         if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
                             return false;
                         oParentHeader = init_header(ref oAxis, oLevels, r);
-                        Engines[1].Index = oAxis.build_get_index(oParentHeader, Engines[0].Index, false);
+                        Engines[1].Index = oAxis.AddHeader(oParentHeader, Engines[0].Index, false);
                         Engines[1].calculs_rupture_faits = false;
                         if (oParentHeader.Visible)
                         {
@@ -102,7 +103,7 @@ namespace ReflexClient.Controles.Cube
 
         private bool build_engineWithoutCalcs(ref vswCubeAxis oAxis, vswCubeAxisLevel[] oLevels, bool bDeleteTopRows)
         {
-            var Engines = new vswCubeEngineController[3];
+            var Engines = new VSCubeEngineController[3];
             bool bFirst = true;
             bool bHeaderLimitControl = true;
             vswCubeHeader oParentHeader = null;
@@ -111,10 +112,10 @@ namespace ReflexClient.Controles.Cube
             int AddToAxis = 0;
             int MaxRows = 0;
             for (int iEngine = 0; iEngine <= 2; iEngine++)
-                Engines[iEngine] = new vswCubeEngineController();
-            if ((this.afk[0].TopRows) > 0)
+                Engines[iEngine] = new VSCubeEngineController();
+            if ((this._RowLevels[0].TopRows) > 0)
                 bHeaderLimitControl = false;
-            AddToAxis = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? this.afi.Count : 1;
+            AddToAxis = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? this._AxisColumn.Count : 1;
             MaxRows = (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension2) ? 65 : 55;
             if (bDeleteTopRows)
             {
@@ -125,26 +126,26 @@ namespace ReflexClient.Controles.Cube
                 }
             }
 
-            string DataFilter = this.agx;
-            string SortFilter = this.agy;
-            foreach (System.Data.DataRow row in this.afe.Select(DataFilter, SortFilter))
+            string DataFilter = this._Text3;
+            string SortFilter = this._Text4;
+            foreach (System.Data.DataRow row in this._CubeRawTable.Select(DataFilter, SortFilter))
             {
                 oParentHeader = null;
-                if (bFirst || !ValuesEqual(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]) || !ValuesEqual(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]) || !ValuesEqual(Engines[2].Last_CodeValue, row[oLevels[2].FieldName]))
+                if (bFirst || !by(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]) || !by(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]) || !by(Engines[2].Last_CodeValue, row[oLevels[2].FieldName]))
                 {
-                    if (!bFirst && ValuesEqual(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]))
+                    if (!bFirst && by(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]))
                     {
                         if (!Engines[1].TopRows_atteint)
                         {
 
-                            if (ValuesEqual(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]))
+                            if (by(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]))
                             {
                                 if (Engines[2].CanAddHeader())
                                 {
                                     if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
                                         return false;
                                     oParentHeader = init_header(ref oAxis, oLevels, row);
-                                    oAxis.build_get_index(oParentHeader, Engines[0].Index, Engines[1].Index);
+                                    oAxis.AddHeader_Measure(oParentHeader, Engines[0].Index, Engines[1].Index);
                                     Engines[0].calculs_rupture_faits = false;
                                     Engines[1].calculs_rupture_faits = false;
                                     if (oParentHeader.Visible)
@@ -162,7 +163,7 @@ namespace ReflexClient.Controles.Cube
                                     if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
                                         return false;
                                     oParentHeader = init_header(ref oAxis, oLevels, row);
-                                    Engines[1].Index = oAxis.build_get_index(oParentHeader, Engines[0].Index, false);
+                                    Engines[1].Index = oAxis.AddHeader(oParentHeader, Engines[0].Index, false);
                                     Engines[0].calculs_rupture_faits = false;
                                     Engines[1].calculs_rupture_faits = false;
                                     if (oParentHeader.Visible)
@@ -200,7 +201,7 @@ namespace ReflexClient.Controles.Cube
                         if (!_limit_control(ref oAxis, ref AddRowCount, ref bHeaderLimitControl, MaxRows))
                             return false;
                         oParentHeader = init_header(ref oAxis, oLevels, row);
-                        Engines[0].Index = oAxis.build_get_index(oParentHeader, false);
+                        Engines[0].Index = oAxis.AddHeader(oParentHeader, false);
                         Engines[1].Index = Engines[0].Index;
                         if (oParentHeader.Visible)
                         {
@@ -248,25 +249,25 @@ namespace ReflexClient.Controles.Cube
                 rupture_add_last(ref oAxis, Engines, bDeleteTopRows);
             }
 
-            this.afh.OtherRowVisible = true;
+            this._AxisRow.OtherRowVisible = true;
             return true;
         }
 
         private bool _limit_control(ref vswCubeAxis oAxis, ref int AddRowCount, ref bool bHeaderLimitControl, int MaxRows)
         {
-            if (AddRowCount > this.afu)
+            if (AddRowCount > this._MaxCellsCount)
             {
                 if (bHeaderLimitControl)
                 {
-                    this.ahf = (oAxis.Dimension != ReflexClient.Common.eCubeDimension.Dimension2) ? 7 : 8;
-                    if (!ConfirmHeaderLimit(this.ahf))
+                    this._ErrorNumber = (oAxis.Dimension != ReflexClient.Common.eCubeDimension.Dimension2) ? 7 : 8;
+                    if (!bw(this._ErrorNumber))
                         return false;
-                    this.ahf = 0;
+                    this._ErrorNumber = 0;
                     bHeaderLimitControl = false;
                 }
                 else
                 {
-                    if (!CheckMaxRows(MaxRows, this.agh, true))
+                    if (!bx(MaxRows, this._AxesStepMessage, true))
                         return false;
                     AddRowCount = 0;
                 }
@@ -281,7 +282,7 @@ namespace ReflexClient.Controles.Cube
             vswCubeMeasure cm = null;
             vswCubeHeader init_header = null;
             init_header = new vswCubeHeader(oAxis);
-            init_header.ScoreVisible = this.agc;
+            init_header.ScoreVisible = this._ScoreVisible;
             iLevel = oAxis.FirstLevelndex;
             for (; iLevel <= 2; iLevel++)
             {
@@ -293,27 +294,27 @@ namespace ReflexClient.Controles.Cube
                     init_header[iLevel].ToolTipText = fLevels[iLevel].LongName + CstColor.CarReturn + init_header[iLevel].Key.GetLabel(ReflexClient.Common.eCubeTitleDisplay.Code, false, CstColor.defaultColorCodeStyleWinPicker);
                 }
             }
-            if (! (this.ahb == ReflexClient.Common.eCubeDimension.Dimension1))
+            if (! (this._MeasureDimension == ReflexClient.Common.eCubeDimension.Dimension1))
             {
                 for (iLevel = oAxis.FirstLevelndex; iLevel <= 2; iLevel++)
                 {
                     if ((fLevels[iLevel].IsMeasure == true))
                     {
-                        cm = this.SearchMeasure(init_header[iLevel].Key.Code);
-                        init_header.SetMeasureLevelAttributes(cm, iLevel);
+                        cm = this.FindMeasure(init_header[iLevel].Key.Code);
+                        init_header.Set_MeasureProperties(cm, iLevel);
                         if (! (cm.IsCalc == true))
                             break;
-                        init_header.SetCalcMeasureStyle(cm.Calc, iLevel);
+                        init_header.Set_CalcProperties_NotDuplicatingColumns(cm.Calc, iLevel);
                         break;
                     }
                 }
             }
-            if ((this.ahb == ReflexClient.Common.eCubeDimension.Dimension1) && (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3))
-                init_header.AddMeasure(this.afm[0]);
+            if ((this._MeasureDimension == ReflexClient.Common.eCubeDimension.Dimension1) && (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3))
+                init_header.Set_MeasureProperties(this._MeasureList[0]);
             return init_header;
         }
 
-        private void rupture_add_measure(ref vswCubeAxis oAxis, vswCubeEngineController[] Engines, vswCubeCalc Calc, vswCubeHeader oHead)
+        private void rupture_add_measure(ref vswCubeAxis oAxis, VSCubeEngineController[] Engines, vswCubeCalc Calc, vswCubeHeader oHead)
         {
             vswCubeHeader oHeadCalc = new vswCubeHeader(oAxis);
             vswCubeMeasure CMes = null;
@@ -325,16 +326,16 @@ namespace ReflexClient.Controles.Cube
             oHeadCalc.Group[0].Key.Code = Calc.CalcCode;
             oHeadCalc.Group[1].Key.Code = CodeValue.Code;
             oHeadCalc.Group[2].Key.Code = Name.Code;
-            oHeadCalc.SetCalc(Calc, 0);
+            oHeadCalc.Set_CalcProperties_DuplicatingColumns(Calc, 0);
             if ((oAxis.Level[1].IsMeasure == true))
             {
-                CMes = this.SearchMeasure(CodeValue.Code);
-                oHeadCalc.SetMeasureLevelAttributes(CMes, 1, Calc.StyleMustBeDuplicated);
+                CMes = this.FindMeasure(CodeValue.Code);
+                oHeadCalc.Set_MeasureProperties(CMes, 1, Calc.StyleMustBeDuplicated);
             }
             else if ((oAxis.Level[2].IsMeasure == true))
             {
-                CMes = this.SearchMeasure(Name.Code);
-                oHeadCalc.SetMeasureLevelAttributes(CMes, 2, Calc.StyleMustBeDuplicated);
+                CMes = this.FindMeasure(Name.Code);
+                oHeadCalc.Set_MeasureProperties(CMes, 2, Calc.StyleMustBeDuplicated);
             }
 
             oHeadCalc.Calc.OperandA.LevelCode1 = CodeValue.Code;
@@ -343,7 +344,7 @@ namespace ReflexClient.Controles.Cube
             oHeadCalc.Calc.OperandB.LevelCode2 = Name.Code;
             oHeadCalc.SourceIndex = oHead.Index;
             // add header with calculed value 
-            if ((oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3) && ((this.afj[2].IsMeasure) || (this.afj[1].IsMeasure)))
+            if ((oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3) && ((this._ColLevels[2].IsMeasure) || (this._ColLevels[1].IsMeasure)))
             {
                 aCalcNames = new string[0];
                 oHeadCalc.Group[0].Key.BuildText("", "", Calc, Calc.CalcName, aCalcNames);
@@ -351,25 +352,25 @@ namespace ReflexClient.Controles.Cube
                 oHeadCalc.Group[2].Key.Text = oHead.Group[2].Key.Text;
                 if (Engines[0].Last_Index == -1 || System.Convert.ToString(Engines[0].Last_CodeValue) != oHeadCalc.Group[0].Key.Text)
                 {
-                    Engines[0].Last_Index = oAxis.build_get_calc_index(oHeadCalc, -1, -1);
+                    Engines[0].Last_Index = oAxis.AddMeasure(oHeadCalc, -1, -1);
                     Engines[1].Last_Index = Engines[0].Last_Index;
                     Engines[0].Last_CodeValue = oHeadCalc.Group[0].Key.Text;
                     Engines[1].Last_CodeValue = oHeadCalc.Group[1].Key.Text;
                 }
                 else if (System.Convert.ToString(Engines[1].Last_CodeValue) != oHeadCalc.Group[1].Key.Text)
                 {
-                    Engines[1].Last_Index = oAxis.build_get_calc_index(oHeadCalc, Engines[0].Last_Index, -1);
+                    Engines[1].Last_Index = oAxis.AddMeasure(oHeadCalc, Engines[0].Last_Index, -1);
                     Engines[1].Last_CodeValue = oHeadCalc.Group[1].Key.Text;
                 }
                 else
-                    oAxis.build_get_calc_index(oHeadCalc, Engines[0].Last_Index, Engines[1].Last_Index);
+                    oAxis.AddMeasure(oHeadCalc, Engines[0].Last_Index, Engines[1].Last_Index);
             }
             else
             {
                 aCalcNames = new string[2];
                 aCalcNames[0] = CodeValue.GenericText;
                 aCalcNames[1] = Name.Text;
-                oAxis.build_get_index(oHeadCalc, true);
+                oAxis.AddHeader(oHeadCalc, true);
                 oHeadCalc.Group[0].Key.BuildText("", "", Calc, Calc.CalcName, aCalcNames);
                 oHeadCalc.Group[1].Key.Text = "";
                 oHeadCalc.Group[2].Key.Text = "";
@@ -377,7 +378,7 @@ namespace ReflexClient.Controles.Cube
             }
         }
 
-        private void rupture_add_calc(ref vswCubeAxis oAxis, string Prefix, vswCubeEngineController[] Engines, vswCubeCalc Calc)
+        private void rupture_add_calc(ref vswCubeAxis oAxis, string Prefix, VSCubeEngineController[] Engines, vswCubeCalc Calc)
         {
             vswCubeHeader oHeadCalc = new vswCubeHeader(oAxis);
             vswCubeKey ParentValue = new vswCubeKey();
@@ -391,13 +392,13 @@ namespace ReflexClient.Controles.Cube
             oHeadCalc.Group[0].Key.Code = ParentValue.Code;
             oHeadCalc.Group[1].Key.Code = Calc.CalcCode;
             oHeadCalc.Group[2].Key.Code = CodeValue.Code;
-            oHeadCalc.SetCalc(Calc, 1);
+            oHeadCalc.Set_CalcProperties_DuplicatingColumns(Calc, 1);
             Operat = Calc.Operat;
             if ((Operat == CstCube.cstCalcOperatEgal) || (Operat == CstCube.cstCalcOperatEgalInvisible))
                 oHeadCalc.Calc.Style.BackColor = (System.Windows.Media.Color)System.Windows.Media.ColorConverter.ConvertFromString(CstColor.defaultColorTotals);
             aCalcNames[0] = CodeValue.Text;
 
-            if ((oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3) && (this.afj[2].IsMeasure))
+            if ((oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3) && (this._ColLevels[2].IsMeasure))
             {
                 aSegments = Calc.Get_CalcName_2Segments();
                 oHeadCalc.Group[0].Key.Text = ParentValue.Text;
@@ -405,15 +406,15 @@ namespace ReflexClient.Controles.Cube
                 oHeadCalc.Group[2].Key.BuildText(Prefix, ParentValue.Code, Calc, aSegments[1], aCalcNames);
                 if (Engines[1].Last_Index == -1 || System.Convert.ToString(Engines[1].Last_CodeValue) != oHeadCalc.Group[1].Key.Text)
                 {
-                    Engines[1].Last_Index = oAxis.build_get_calc_index(oHeadCalc, Engines[0].Index, -1);
+                    Engines[1].Last_Index = oAxis.AddMeasure(oHeadCalc, Engines[0].Index, -1);
                     Engines[1].Last_CodeValue = oHeadCalc.Group[1].Key.Text;
                 }
                 else
-                    oAxis.build_get_calc_index(oHeadCalc, Engines[0].Index, Engines[1].Last_Index);
+                    oAxis.AddMeasure(oHeadCalc, Engines[0].Index, Engines[1].Last_Index);
             }
             else
             {
-                oAxis.build_get_index(oHeadCalc, Engines[0].Index, true);
+                oAxis.AddHeader(oHeadCalc, Engines[0].Index, true);
                 oHeadCalc.Group[0].Key.Text = ParentValue.Text;
                 oHeadCalc.Group[1].Key.BuildText(Prefix, ParentValue.Code, Calc, Calc.CalcName, aCalcNames);
                 oHeadCalc.Group[2].Key.Text = "";

@@ -1,3 +1,4 @@
+using ReflexCube;
 using System;
 using System.Data;
 using System.Windows;
@@ -254,7 +255,7 @@ namespace ReflexClient.Controles.Cube
             return GetLabelList(p_LevelIndex, p_MeasureList, p_IgnorerAutres, false).ToLabelArray();
         }
         // ----------------------------------------
-        public vswCubeItemList GetLabelList(int p_LevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres, bool p_Grouper)
+        public VSCubeItemList GetLabelList(int p_LevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres, bool p_Grouper)
         // ----------------------------------------
         {
             bool flag_Sum_forcée = false;
@@ -262,7 +263,7 @@ namespace ReflexClient.Controles.Cube
             if (p_LevelIndex < FirstLevelndex || p_LevelIndex > m_Level.GetUpperBound(0))
             {
                 System.Windows.MessageBox.Show("Error: p_LevelIndex >this.LastLevel !!" + p_LevelIndex.ToString());
-                return new vswCubeItemList();
+                return new VSCubeItemList();
             }
 
             if (p_LevelIndex == 2 && this.m_NbLevels > 1 && !this.m_Level[2].IsMeasure
@@ -276,12 +277,12 @@ namespace ReflexClient.Controles.Cube
             
         }
         // ----------------------------------------
-        public vswCubeItemList GetLabelList_Mesures_Isolees(int p_LastLevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres)
+        public VSCubeItemList GetLabelList_Mesures_Isolees(int p_LastLevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres)
         // ----------------------------------------
         {
             Dictionary<string, string> vNumerateurs;
-            vswCubeItemList vList = new vswCubeItemList();
-            vswCubeItem vItem;
+            VSCubeItemList vList = new VSCubeItemList();
+            VSCubeItem vItem;
 
             vNumerateurs = GetNumerateurs(p_LastLevelIndex, p_MeasureList);
 
@@ -299,7 +300,7 @@ namespace ReflexClient.Controles.Cube
                                 {
                                     if (m_Headers[h].MeasureCubeName == vNum.Key)
                                     {
-                                        vItem = new vswCubeItem();
+                                        vItem = new VSCubeItem();
                                         vItem.Text = m_Cube.GetCondensedMeasureName(vNum.Key);
                                         vItem.Code = m_Headers[h].Group[p_LastLevelIndex].Key.Code;
                                         vList.Items.Add(vItem);
@@ -314,12 +315,12 @@ namespace ReflexClient.Controles.Cube
             return vList;
         }
         // ----------------------------------------
-        public vswCubeItemList GetLabelList_Standard(int p_LastLevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres, bool p_Grouper)
+        public VSCubeItemList GetLabelList_Standard(int p_LastLevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres, bool p_Grouper)
         // ----------------------------------------
         {
-            vswCubeItemList vList = new vswCubeItemList();
+            VSCubeItemList vList = new VSCubeItemList();
 
-            vswCubeItem vItem;
+            VSCubeItem vItem;
             vswCubeHeaderGroup vHeaderGroup;
 
             int vbi_firstLevel;
@@ -380,7 +381,7 @@ namespace ReflexClient.Controles.Cube
 
                         if (vflag_Ajouter)
                         {
-                            vItem = new vswCubeItem();
+                            vItem = new VSCubeItem();
                             vItem.Labels = m_Headers[h].GetLabelFromGroup(vbi_firstLevel, p_LastLevelIndex, vflag_motd);
                             vItem.Code = m_Headers[h].Group[p_LastLevelIndex].Key.Code;
                             vList.Items.Add(vItem);
@@ -542,7 +543,7 @@ namespace ReflexClient.Controles.Cube
             else
                 vVisibleIndex = -1;
 
-            p_Header.SetIndex(m_Headers.Count, vVisibleIndex);
+            p_Header.f_SetVisibleIndex(m_Headers.Count, vVisibleIndex);
             m_Headers.Add(p_Header);
             p_Header.CellHeight = m_Cube.CellHeight;
             if (p_Header.CellWidth == -1)
@@ -582,7 +583,7 @@ namespace ReflexClient.Controles.Cube
                     vVisibleIndex = m_VisibleCount++;
                 else
                     vVisibleIndex = -1;
-                vHeader.SetVisibleIndex(vVisibleIndex);
+                vHeader.f_SetIndex(vVisibleIndex);
             }
         }
         // ----------------------------------------
@@ -592,7 +593,7 @@ namespace ReflexClient.Controles.Cube
             vswCubeHeaderBox vHeaderBox = null;
             foreach (vswCubeHeader vHeader in m_Headers)
             {
-                vHeaderBox = vHeader.GetHeaderBox(p_X, p_Y);
+                vHeaderBox = vHeader.f_FindBoxInGroups(p_X, p_Y);
                 if (vHeaderBox != null)
                     return vHeaderBox;
             }
@@ -607,7 +608,7 @@ namespace ReflexClient.Controles.Cube
             {
                 foreach (vswCubeHeader header in m_Headers)
                 {
-                    if (header.GetFirstIndex(p_Index) > -1)
+                    if (header.f_IsPointVerticallyInThisHeader(p_Index) > -1)
                     {
                         headerTrouve = header;
                         break;
@@ -618,7 +619,7 @@ namespace ReflexClient.Controles.Cube
             {
                 foreach (vswCubeHeader header in m_Headers)
                 {
-                    if (header.GetLastIndex(p_Index) > -1)
+                    if (header.f_IsPointHorizontallyInThisHeader(p_Index) > -1)
                     {
                         headerTrouve = header;
                         break;
@@ -685,7 +686,7 @@ namespace ReflexClient.Controles.Cube
             foreach (vswCubeHeader vHeader in m_Headers)
             {
                 if (vHeader.IsCalc)
-                    vHeader.SetCalcColumnKey();
+                    vHeader.f_SetAttributeWithAxisLookupRules();
             }
         }
         // ----------------------------------------
@@ -699,8 +700,8 @@ namespace ReflexClient.Controles.Cube
         internal void Init_LevelKeys()
         // ----------------------------------------
         {
-            m_Level[0].SelectedKey = new vswCubeKey();
-            m_Level[1].SelectedKey = new vswCubeKey();
+            m_Level[0].PerformanceKey = new vswCubeKey();
+            m_Level[1].PerformanceKey = new vswCubeKey();
 
             switch (m_NbLevels)
             {
@@ -711,7 +712,7 @@ namespace ReflexClient.Controles.Cube
                     {
                         if (m_Headers[h].IsCalc && m_Headers[h].Calc.Operat == "" && m_Headers[h].Calc.Level == 2)
                         {
-                            m_Level[1].SelectedKey.Code = m_Headers[h].Group[2].Key.Code;
+                            m_Level[1].PerformanceKey.Code = m_Headers[h].Group[2].Key.Code;
                             return;
                         }
                     }
@@ -723,11 +724,11 @@ namespace ReflexClient.Controles.Cube
                             continue;
                         if (m_Headers[h].Calc.Level == 1)
                         {
-                            m_Level[0].SelectedKey.Code = m_Headers[h].Group[1].Key.Code;
+                            m_Level[0].PerformanceKey.Code = m_Headers[h].Group[1].Key.Code;
                             return;
                         }
                         if (m_Headers[h].Calc.Level == 2)
-                            m_Level[1].SelectedKey.Code = m_Headers[h].Group[2].Key.Code;
+                            m_Level[1].PerformanceKey.Code = m_Headers[h].Group[2].Key.Code;
                     }
                     break;
             }
@@ -869,11 +870,11 @@ namespace ReflexClient.Controles.Cube
                 if (!vHeader.Visible) continue;
 
                 if (m_NbLevels == 3 && vHeader[0].Span > 0 && !vHeader.IsCalc)
-                    vHeader.UpdateLevelWidth(ref m_Level[0]);
+                    vHeader.Fit_Headers(ref m_Level[0]);
                 if (m_NbLevels >= 2 && vHeader[1].Span > 0 && !vHeader.IsCalc)
-                    vHeader.UpdateLevelWidth(ref m_Level[1]);
+                    vHeader.Fit_Headers(ref m_Level[1]);
                 if (vHeader[2].Span > 0)
-                    vHeader.UpdateLevelWidth(ref m_Level[2]);
+                    vHeader.Fit_Headers(ref m_Level[2]);
             }
 
             if (m_NbLevels >= 2)
@@ -959,7 +960,7 @@ namespace ReflexClient.Controles.Cube
             }
 
             for (int i = FirstLevelndex; i <= 2; i++)
-                m_Level[i].Calculate_NumberOfLine();
+                m_Level[i].ComputeHeight();
         }
         // ----------------------------------------
         internal void Clear_Highlight()

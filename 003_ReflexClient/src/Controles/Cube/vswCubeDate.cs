@@ -1,17 +1,14 @@
 using System;
 using ReflexClient.Common;
 using System.Globalization;
-using ReflexClient.Fenetres;
 using System.Windows;
-using ReflexClient.DataAccess;
-using ReflexClient.ViewModels;
 
 namespace ReflexClient.Controles.Cube
 {
     /// <summary>
     /// Cette classe permet de gérer les libellés des périodes sur le cube
     /// </summary>
-    public class vswCubeDate
+    public partial class vswCubeDate
     {
         private int _MonthLag = 0;
         private eCubeDayNumbering _DayNumbering = eCubeDayNumbering._numNone;
