@@ -30,6 +30,11 @@ namespace ReflexClient.Common
 
     public partial class dsContact0
     {
+        public partial class crmd_contactRow
+        {
+            public crmd_contactDataTable crmd_contactTable => this.tablecrmd_contact;
+        }
+
         public partial class crmd_contactDataTable
         {
             public crmd_contactRow AddNewRow(int p_Id, byte p_Id_env) => TypedDataTableTools.Nouvel_Enregistrement(this, p_Id, p_Id_env);
@@ -47,6 +52,11 @@ namespace ReflexClient.Common
 
     public partial class dsGroupe0
     {
+        public partial class crmd_groupeRow
+        {
+            public crmd_groupeDataTable crmd_groupeTable => this.tablecrmd_groupe;
+        }
+
         public partial class crmd_groupeDataTable
         {
             public crmd_groupeRow AddNewRow(int p_Id, byte p_Id_env) => TypedDataTableTools.Nouvel_Enregistrement(this, p_Id, p_Id_env);
@@ -572,6 +582,18 @@ namespace ReflexClient.Common
 
     public partial class dsCubeSchema
     {
+        /// <summary>The position after the last field of the group (1 for a group with no field yet).</summary>
+        public int GetNewPosition(string p_GroupName)
+        {
+            int l_Max = 0;
+            foreach (dtCubeChampRow l_Row in this.dtCubeChamp.Rows)
+            {
+                if (l_Row.RowState == DataRowState.Deleted || l_Row.IsNull("Position")) continue;
+                if (string.Equals(l_Row.IsNull("GroupName") ? "" : l_Row.GroupName, p_GroupName ?? "", StringComparison.OrdinalIgnoreCase) && l_Row.Position > l_Max) l_Max = l_Row.Position;
+            }
+            return l_Max + 1;
+        }
+
         public partial class dtCubeChampDataTable
         {
             /// <summary>A new field of the cube, unless the schema already has it (then null).</summary>
@@ -653,6 +675,22 @@ namespace ReflexClient.Common
     }
 
     #endregion
+
+    public partial class dsSociete0
+    {
+        public partial class crmd_societeRow
+        {
+            public crmd_societeDataTable crmd_societeTable => this.tablecrmd_societe;
+        }
+    }
+
+    public partial class dsEtapeVente0
+    {
+        public partial class crmp_etape_venteDataTable
+        {
+            public crmp_etape_venteRow FindByid_etape_vente(int p_id_etape_vente) => (crmp_etape_venteRow)this.Rows.Find(p_id_etape_vente);
+        }
+    }
 
     public partial class dsSociete
     {

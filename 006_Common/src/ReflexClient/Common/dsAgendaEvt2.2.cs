@@ -157,17 +157,11 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnDateFinUtc;
             
-            private global::System.Data.DataColumn columnDescription;
-            
             private global::System.Data.DataColumn columnEstRecurrence;
             
             private global::System.Data.DataColumn columnICalUid;
             
-            private global::System.Data.DataColumn columnLieu;
-            
             private global::System.Data.DataColumn columnListeParticipant;
-            
-            private global::System.Data.DataColumn columnTitre;
             
             private global::System.Data.DataColumn columnTouteJournee;
             
@@ -380,12 +374,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn DescriptionColumn {
-                get {
-                    return this.columnDescription;
-                }
-            }
-            
             public global::System.Data.DataColumn EstRecurrenceColumn {
                 get {
                     return this.columnEstRecurrence;
@@ -398,21 +386,9 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn LieuColumn {
-                get {
-                    return this.columnLieu;
-                }
-            }
-            
             public global::System.Data.DataColumn ListeParticipantColumn {
                 get {
                     return this.columnListeParticipant;
-                }
-            }
-            
-            public global::System.Data.DataColumn TitreColumn {
-                get {
-                    return this.columnTitre;
                 }
             }
             
@@ -506,18 +482,12 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnDateDebUtc);
                 this.columnDateFinUtc = new global::System.Data.DataColumn("DateFinUtc", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnDateFinUtc);
-                this.columnDescription = new global::System.Data.DataColumn("Description", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnDescription);
                 this.columnEstRecurrence = new global::System.Data.DataColumn("EstRecurrence", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnEstRecurrence);
                 this.columnICalUid = new global::System.Data.DataColumn("ICalUid", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnICalUid);
-                this.columnLieu = new global::System.Data.DataColumn("Lieu", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnLieu);
                 this.columnListeParticipant = new global::System.Data.DataColumn("ListeParticipant", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnListeParticipant);
-                this.columnTitre = new global::System.Data.DataColumn("Titre", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columnTitre);
                 this.columnTouteJournee = new global::System.Data.DataColumn("TouteJournee", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnTouteJournee);
             }
@@ -550,6 +520,30 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class dtEvenementRow : global::System.Data.DataRow {
+
+            public bool Issync_date_debutNull() {
+                return this.IsNull(this.tabledtEvenement.sync_date_debutColumn);
+            }
+
+            public void Setsync_date_debutNull() {
+                this[this.tabledtEvenement.sync_date_debutColumn] = global::System.Convert.DBNull;
+            }
+
+            public bool Issync_date_finNull() {
+                return this.IsNull(this.tabledtEvenement.sync_date_finColumn);
+            }
+
+            public void Setsync_date_finNull() {
+                this[this.tabledtEvenement.sync_date_finColumn] = global::System.Convert.DBNull;
+            }
+
+            public bool Issync_lieuNull() {
+                return this.IsNull(this.tabledtEvenement.sync_lieuColumn);
+            }
+
+            public void Setsync_lieuNull() {
+                this[this.tabledtEvenement.sync_lieuColumn] = global::System.Convert.DBNull;
+            }
             
             private dtEvenementDataTable tabledtEvenement;
             
@@ -1020,20 +1014,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string Description {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtEvenement.DescriptionColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Description\' in table \'dtEvenement\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtEvenement.DescriptionColumn] = value;
-                }
-            }
-            
             public string EstRecurrence {
                 get {
                     try {
@@ -1062,20 +1042,6 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string Lieu {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtEvenement.LieuColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Lieu\' in table \'dtEvenement\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtEvenement.LieuColumn] = value;
-                }
-            }
-            
             public string ListeParticipant {
                 get {
                     try {
@@ -1087,20 +1053,6 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tabledtEvenement.ListeParticipantColumn] = value;
-                }
-            }
-            
-            public string Titre {
-                get {
-                    try {
-                        return ((string)(this[this.tabledtEvenement.TitreColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'Titre\' in table \'dtEvenement\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtEvenement.TitreColumn] = value;
                 }
             }
             
@@ -1155,6 +1107,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class dtEvenement_participDataTable : global::System.Data.TypedTableBase<dtEvenement_participRow> {
+
+            private global::System.Data.DataColumn columnid_enreg;
+
+            public global::System.Data.DataColumn id_enregColumn {
+                get {
+                    return this.columnid_enreg;
+                }
+            }
+
+            private global::System.Data.DataColumn columnreponse;
+
+            public global::System.Data.DataColumn reponseColumn {
+                get {
+                    return this.columnreponse;
+                }
+            }
             
             private global::System.Data.DataColumn columnannule;
             
@@ -1231,6 +1199,8 @@ namespace ReflexClient.Common {
                 this.columndtEvenementRowParent = base.Columns["dtEvenementRowParent"];
                 this.columnemail = base.Columns["email"];
                 this.columnid_rdv_particip = base.Columns["id_rdv_particip"];
+                this.columnid_enreg = base.Columns["id_enreg"];
+                this.columnreponse = base.Columns["reponse"];
             }
             
             private void InitClass() {
@@ -1242,6 +1212,10 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnemail);
                 this.columnid_rdv_particip = new global::System.Data.DataColumn("id_rdv_particip", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_rdv_particip);
+                this.columnid_enreg = new global::System.Data.DataColumn("id_enreg", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_enreg);
+                this.columnreponse = new global::System.Data.DataColumn("reponse", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnreponse);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -1258,6 +1232,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class dtEvenement_participRow : global::System.Data.DataRow {
+
+            public int id_enreg {
+                get {
+                    try {
+                        return ((int)(this[this.tabledtEvenement_particip.id_enregColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_enreg\' in table \'dtEvenement_particip\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvenement_particip.id_enregColumn] = value;
+                }
+            }
+
+            public byte reponse {
+                get {
+                    try {
+                        return ((byte)(this[this.tabledtEvenement_particip.reponseColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'reponse\' in table \'dtEvenement_particip\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvenement_particip.reponseColumn] = value;
+                }
+            }
             
             private dtEvenement_participDataTable tabledtEvenement_particip;
             
@@ -1355,6 +1357,30 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class dtEvtSynchroniseDataTable : global::System.Data.TypedTableBase<dtEvtSynchroniseRow> {
+
+            private global::System.Data.DataColumn columnagenda_uid;
+
+            public global::System.Data.DataColumn agenda_uidColumn {
+                get {
+                    return this.columnagenda_uid;
+                }
+            }
+
+            private global::System.Data.DataColumn columnid_enreg;
+
+            public global::System.Data.DataColumn id_enregColumn {
+                get {
+                    return this.columnid_enreg;
+                }
+            }
+
+            private global::System.Data.DataColumn columntitre;
+
+            public global::System.Data.DataColumn titreColumn {
+                get {
+                    return this.columntitre;
+                }
+            }
             
             private global::System.Data.DataColumn columnid_table;
             
@@ -1422,6 +1448,9 @@ namespace ReflexClient.Common {
                 this.columnid_table = base.Columns["id_table"];
                 this.columnid_user_agenda = base.Columns["id_user_agenda"];
                 this.columnplanifie = base.Columns["planifie"];
+                this.columnagenda_uid = base.Columns["agenda_uid"];
+                this.columnid_enreg = base.Columns["id_enreg"];
+                this.columntitre = base.Columns["titre"];
             }
             
             private void InitClass() {
@@ -1431,6 +1460,12 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_user_agenda);
                 this.columnplanifie = new global::System.Data.DataColumn("planifie", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnplanifie);
+                this.columnagenda_uid = new global::System.Data.DataColumn("agenda_uid", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnagenda_uid);
+                this.columnid_enreg = new global::System.Data.DataColumn("id_enreg", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_enreg);
+                this.columntitre = new global::System.Data.DataColumn("titre", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columntitre);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -1447,6 +1482,48 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class dtEvtSynchroniseRow : global::System.Data.DataRow {
+
+            public string agenda_uid {
+                get {
+                    try {
+                        return ((string)(this[this.tabledtEvtSynchronise.agenda_uidColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'agenda_uid\' in table \'dtEvtSynchronise\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvtSynchronise.agenda_uidColumn] = value;
+                }
+            }
+
+            public int id_enreg {
+                get {
+                    try {
+                        return ((int)(this[this.tabledtEvtSynchronise.id_enregColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_enreg\' in table \'dtEvtSynchronise\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvtSynchronise.id_enregColumn] = value;
+                }
+            }
+
+            public string titre {
+                get {
+                    try {
+                        return ((string)(this[this.tabledtEvtSynchronise.titreColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'titre\' in table \'dtEvtSynchronise\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvtSynchronise.titreColumn] = value;
+                }
+            }
             
             private dtEvtSynchroniseDataTable tabledtEvtSynchronise;
             

@@ -54,6 +54,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_annonceDataTable : global::System.Data.TypedTableBase<crmd_annonceRow> {
+
+            private global::System.Data.DataColumn columnid_env;
+
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
+
+            private global::System.Data.DataColumn columnid_user_creation;
+
+            public global::System.Data.DataColumn id_user_creationColumn {
+                get {
+                    return this.columnid_user_creation;
+                }
+            }
             
             private global::System.Data.DataColumn columnagenda_annule;
             
@@ -198,6 +214,8 @@ namespace ReflexClient.Common {
                 this.columnplanifie = base.Columns["planifie"];
                 this.columnsync_uid_non_trouve = base.Columns["sync_uid_non_trouve"];
                 this.columntitre = base.Columns["titre"];
+                this.columnid_env = base.Columns["id_env"];
+                this.columnid_user_creation = base.Columns["id_user_creation"];
             }
             
             private void InitClass() {
@@ -226,6 +244,10 @@ namespace ReflexClient.Common {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_annonce}, true));
                 this.columnid_annonce.AllowDBNull = false;
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
+                this.columnid_user_creation = new global::System.Data.DataColumn("id_user_creation", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_creation);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -242,6 +264,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_annonceRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_annonce.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_annonce\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_annonce.id_envColumn] = value;
+                }
+            }
+
+            public short id_user_creation {
+                get {
+                    try {
+                        return ((short)(this[this.tablecrmd_annonce.id_user_creationColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_user_creation\' in table \'crmd_annonce\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_annonce.id_user_creationColumn] = value;
+                }
+            }
             
             private crmd_annonceDataTable tablecrmd_annonce;
             

@@ -520,6 +520,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_contactRow : global::System.Data.DataRow {
+
+            public string contact_uid {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.contact_uidColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'contact_uid\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.contact_uidColumn] = value;
+                }
+            }
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_contact.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.id_envColumn] = value;
+                }
+            }
             
             private crmd_contactDataTable tablecrmd_contact;
             

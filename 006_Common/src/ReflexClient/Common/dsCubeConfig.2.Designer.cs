@@ -620,7 +620,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnParentFieldName);
                 this.columnPosition = new global::System.Data.DataColumn("Position", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnPosition);
-                this.columnRowAxis = new global::System.Data.DataColumn("RowAxis", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnRowAxis = new global::System.Data.DataColumn("RowAxis", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnRowAxis);
                 this.columnSQLSelect = new global::System.Data.DataColumn("SQLSelect", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnSQLSelect);
@@ -921,10 +921,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string RowAxis {
+            public bool RowAxis {
                 get {
                     try {
-                        return ((string)(this[this.tabledtCubeCategorie.RowAxisColumn]));
+                        return ((bool)(this[this.tabledtCubeCategorie.RowAxisColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'RowAxis\' in table \'dtCubeCategorie\' is DBNull.", e);
@@ -1210,6 +1210,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class dtCubeMesureDataTable : global::System.Data.TypedTableBase<dtCubeMesureRow> {
+
+            private global::System.Data.DataColumn columnOperandA;
+
+            public global::System.Data.DataColumn OperandAColumn {
+                get {
+                    return this.columnOperandA;
+                }
+            }
+
+            private global::System.Data.DataColumn columnOperandB;
+
+            public global::System.Data.DataColumn OperandBColumn {
+                get {
+                    return this.columnOperandB;
+                }
+            }
             
             private global::System.Data.DataColumn columnColorization;
             
@@ -1426,6 +1442,8 @@ namespace ReflexClient.Common {
                 this.columnSchemaShortName = base.Columns["SchemaShortName"];
                 this.columnStandard = base.Columns["Standard"];
                 this.columnid_Style = base.Columns["id_Style"];
+                this.columnOperandA = base.Columns["OperandA"];
+                this.columnOperandB = base.Columns["OperandB"];
             }
             
             private void InitClass() {
@@ -1470,6 +1488,10 @@ namespace ReflexClient.Common {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnFieldName}, true));
                 this.columnFieldName.AllowDBNull = false;
+                this.columnOperandA = new global::System.Data.DataColumn("OperandA", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnOperandA);
+                this.columnOperandB = new global::System.Data.DataColumn("OperandB", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnOperandB);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -1486,6 +1508,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class dtCubeMesureRow : global::System.Data.DataRow {
+
+            public string OperandA {
+                get {
+                    try {
+                        return ((string)(this[this.tabledtCubeMesure.OperandAColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'OperandA\' in table \'dtCubeMesure\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtCubeMesure.OperandAColumn] = value;
+                }
+            }
+
+            public string OperandB {
+                get {
+                    try {
+                        return ((string)(this[this.tabledtCubeMesure.OperandBColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'OperandB\' in table \'dtCubeMesure\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtCubeMesure.OperandBColumn] = value;
+                }
+            }
             
             private dtCubeMesureDataTable tabledtCubeMesure;
             

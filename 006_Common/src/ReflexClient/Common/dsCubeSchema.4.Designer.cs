@@ -2524,6 +2524,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class dtExternalPushDataTable : global::System.Data.TypedTableBase<dtExternalPushRow> {
+
+            private global::System.Data.DataColumn columnFieldName;
+
+            public global::System.Data.DataColumn FieldNameColumn {
+                get {
+                    return this.columnFieldName;
+                }
+            }
             
             public dtExternalPushDataTable() {
                 this.TableName = "dtExternalPush";
@@ -2564,9 +2572,12 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnFieldName = base.Columns["FieldName"];
             }
             
             private void InitClass() {
+                this.columnFieldName = new global::System.Data.DataColumn("FieldName", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnFieldName);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -2583,6 +2594,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class dtExternalPushRow : global::System.Data.DataRow {
+
+            public string FieldName {
+                get {
+                    try {
+                        return ((string)(this[this.tabledtExternalPush.FieldNameColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'FieldName\' in table \'dtExternalPush\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtExternalPush.FieldNameColumn] = value;
+                }
+            }
             
             private dtExternalPushDataTable tabledtExternalPush;
             
@@ -2624,6 +2649,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class dtListColumnsDataTable : global::System.Data.TypedTableBase<dtListColumnsRow> {
+
+            private global::System.Data.DataColumn columnFieldName;
+
+            public global::System.Data.DataColumn FieldNameColumn {
+                get {
+                    return this.columnFieldName;
+                }
+            }
+
+            private global::System.Data.DataColumn columnDisplay_Order;
+
+            public global::System.Data.DataColumn Display_OrderColumn {
+                get {
+                    return this.columnDisplay_Order;
+                }
+            }
             
             public dtListColumnsDataTable() {
                 this.TableName = "dtListColumns";
@@ -2664,9 +2705,15 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnFieldName = base.Columns["FieldName"];
+                this.columnDisplay_Order = base.Columns["Display_Order"];
             }
             
             private void InitClass() {
+                this.columnFieldName = new global::System.Data.DataColumn("FieldName", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnFieldName);
+                this.columnDisplay_Order = new global::System.Data.DataColumn("Display_Order", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnDisplay_Order);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -2683,6 +2730,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class dtListColumnsRow : global::System.Data.DataRow {
+
+            public string FieldName {
+                get {
+                    try {
+                        return ((string)(this[this.tabledtListColumns.FieldNameColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'FieldName\' in table \'dtListColumns\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtListColumns.FieldNameColumn] = value;
+                }
+            }
+
+            public int Display_Order {
+                get {
+                    try {
+                        return ((int)(this[this.tabledtListColumns.Display_OrderColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'Display_Order\' in table \'dtListColumns\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtListColumns.Display_OrderColumn] = value;
+                }
+            }
             
             private dtListColumnsDataTable tabledtListColumns;
             

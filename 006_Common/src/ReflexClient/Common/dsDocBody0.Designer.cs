@@ -155,7 +155,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columncrc_ori);
                 this.columncrc_zip = new global::System.Data.DataColumn("crc_zip", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columncrc_zip);
-                this.columndata_bin = new global::System.Data.DataColumn("data_bin", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columndata_bin = new global::System.Data.DataColumn("data_bin", typeof(byte[]), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columndata_bin);
                 this.columnid_doc = new global::System.Data.DataColumn("id_doc", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_doc);
@@ -215,10 +215,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string data_bin {
+            public byte[] data_bin {
                 get {
                     try {
-                        return ((string)(this[this.tablecrmd_doc_body.data_binColumn]));
+                        return ((byte[])(this[this.tablecrmd_doc_body.data_binColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'data_bin\' in table \'crmd_doc_body\' is DBNull.", e);

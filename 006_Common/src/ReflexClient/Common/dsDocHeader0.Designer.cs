@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_doc_headerDataTable : global::System.Data.TypedTableBase<crmd_doc_headerRow> {
+
+            private global::System.Data.DataColumn columnid_env;
+
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
             
             private global::System.Data.DataColumn columnbody_epure;
             
@@ -193,6 +201,7 @@ namespace ReflexClient.Common {
                 this.columnid_user_creation = base.Columns["id_user_creation"];
                 this.columnnom_fichier = base.Columns["nom_fichier"];
                 this.columntaille_ori = base.Columns["taille_ori"];
+                this.columnid_env = base.Columns["id_env"];
             }
             
             private void InitClass() {
@@ -218,6 +227,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnnom_fichier);
                 this.columntaille_ori = new global::System.Data.DataColumn("taille_ori", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columntaille_ori);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -234,6 +245,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_doc_headerRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_doc_header.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_doc_header\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_doc_header.id_envColumn] = value;
+                }
+            }
             
             private crmd_doc_headerDataTable tablecrmd_doc_header;
             

@@ -54,6 +54,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmp_envDataTable : global::System.Data.TypedTableBase<crmp_envRow> {
+
+            private global::System.Data.DataColumn columnnum_ordre;
+
+            public global::System.Data.DataColumn num_ordreColumn {
+                get {
+                    return this.columnnum_ordre;
+                }
+            }
+
+            private global::System.Data.DataColumn columnannule;
+
+            public global::System.Data.DataColumn annuleColumn {
+                get {
+                    return this.columnannule;
+                }
+            }
             
             private global::System.Data.DataColumn columncod_env_consolidation;
             
@@ -135,6 +151,8 @@ namespace ReflexClient.Common {
                 this.columncod_erp = base.Columns["cod_erp"];
                 this.columnid_env = base.Columns["id_env"];
                 this.columnlib_env = base.Columns["lib_env"];
+                this.columnnum_ordre = base.Columns["num_ordre"];
+                this.columnannule = base.Columns["annule"];
             }
             
             private void InitClass() {
@@ -149,6 +167,10 @@ namespace ReflexClient.Common {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_env}, true));
                 this.columnid_env.AllowDBNull = false;
+                this.columnnum_ordre = new global::System.Data.DataColumn("num_ordre", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnum_ordre);
+                this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnannule);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -165,6 +187,42 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmp_envRow : global::System.Data.DataRow {
+
+            public byte num_ordre {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmp_env.num_ordreColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'num_ordre\' in table \'crmp_env\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_env.num_ordreColumn] = value;
+                }
+            }
+
+            public bool annule {
+                get {
+                    try {
+                        return ((bool)(this[this.tablecrmp_env.annuleColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'annule\' in table \'crmp_env\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_env.annuleColumn] = value;
+                }
+            }
+
+            public bool Iscod_erpNull() {
+                return this.IsNull(this.tablecrmp_env.cod_erpColumn);
+            }
+
+            public void Setcod_erpNull() {
+                this[this.tablecrmp_env.cod_erpColumn] = global::System.Convert.DBNull;
+            }
             
             private crmp_envDataTable tablecrmp_env;
             
@@ -231,10 +289,6 @@ namespace ReflexClient.Common {
             
             public bool Iscod_env_consolidationNull() {
                 return this.IsNull(this.tablecrmp_env.cod_env_consolidationColumn);
-            }
-            
-            public bool Iscod_erpNull() {
-                return this.IsNull(this.tablecrmp_env.cod_erpColumn);
             }
             
         }

@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_etablissementDataTable : global::System.Data.TypedTableBase<crmd_etablissementRow> {
+
+            private global::System.Data.DataColumn columnid_type_relation;
+
+            public global::System.Data.DataColumn id_type_relationColumn {
+                get {
+                    return this.columnid_type_relation;
+                }
+            }
             
             private global::System.Data.DataColumn columnannule;
             
@@ -180,6 +188,7 @@ namespace ReflexClient.Common {
                 this.columnlib_type_etablis = base.Columns["lib_type_etablis"];
                 this.columnlib_type_relation = base.Columns["lib_type_relation"];
                 this.columnville = base.Columns["ville"];
+                this.columnid_type_relation = base.Columns["id_type_relation"];
             }
             
             private void InitClass() {
@@ -204,6 +213,8 @@ namespace ReflexClient.Common {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_etablissement}, true));
                 this.columnid_etablissement.AllowDBNull = false;
+                this.columnid_type_relation = new global::System.Data.DataColumn("id_type_relation", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_type_relation);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -220,6 +231,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_etablissementRow : global::System.Data.DataRow {
+
+            public byte id_type_relation {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_etablissement.id_type_relationColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_type_relation\' in table \'crmd_etablissement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_etablissement.id_type_relationColumn] = value;
+                }
+            }
             
             private crmd_etablissementDataTable tablecrmd_etablissement;
             

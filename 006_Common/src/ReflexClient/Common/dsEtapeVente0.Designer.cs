@@ -54,6 +54,46 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmp_etape_venteDataTable : global::System.Data.TypedTableBase<crmp_etape_venteRow> {
+
+            private global::System.Data.DataColumn columnid_etape_vente;
+
+            public global::System.Data.DataColumn id_etape_venteColumn {
+                get {
+                    return this.columnid_etape_vente;
+                }
+            }
+
+            private global::System.Data.DataColumn columnid_env;
+
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
+
+            private global::System.Data.DataColumn columnlib_etape_vente;
+
+            public global::System.Data.DataColumn lib_etape_venteColumn {
+                get {
+                    return this.columnlib_etape_vente;
+                }
+            }
+
+            private global::System.Data.DataColumn columnnum_ordre;
+
+            public global::System.Data.DataColumn num_ordreColumn {
+                get {
+                    return this.columnnum_ordre;
+                }
+            }
+
+            private global::System.Data.DataColumn columnannule;
+
+            public global::System.Data.DataColumn annuleColumn {
+                get {
+                    return this.columnannule;
+                }
+            }
             
             public crmp_etape_venteDataTable() {
                 this.TableName = "crmp_etape_vente";
@@ -94,9 +134,27 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_etape_vente = base.Columns["id_etape_vente"];
+                this.columnid_env = base.Columns["id_env"];
+                this.columnlib_etape_vente = base.Columns["lib_etape_vente"];
+                this.columnnum_ordre = base.Columns["num_ordre"];
+                this.columnannule = base.Columns["annule"];
             }
             
             private void InitClass() {
+                this.columnid_etape_vente = new global::System.Data.DataColumn("id_etape_vente", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_etape_vente);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
+                this.columnlib_etape_vente = new global::System.Data.DataColumn("lib_etape_vente", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_etape_vente);
+                this.columnnum_ordre = new global::System.Data.DataColumn("num_ordre", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnum_ordre);
+                this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnannule);
+                this.PrimaryKey = new global::System.Data.DataColumn[] {
+                        this.columnid_etape_vente
+                };
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -113,6 +171,76 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmp_etape_venteRow : global::System.Data.DataRow {
+
+            public int id_etape_vente {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_etape_vente.id_etape_venteColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_etape_vente\' in table \'crmp_etape_vente\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_etape_vente.id_etape_venteColumn] = value;
+                }
+            }
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmp_etape_vente.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmp_etape_vente\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_etape_vente.id_envColumn] = value;
+                }
+            }
+
+            public string lib_etape_vente {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_etape_vente.lib_etape_venteColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_etape_vente\' in table \'crmp_etape_vente\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_etape_vente.lib_etape_venteColumn] = value;
+                }
+            }
+
+            public int num_ordre {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_etape_vente.num_ordreColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'num_ordre\' in table \'crmp_etape_vente\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_etape_vente.num_ordreColumn] = value;
+                }
+            }
+
+            public bool annule {
+                get {
+                    try {
+                        return ((bool)(this[this.tablecrmp_etape_vente.annuleColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'annule\' in table \'crmp_etape_vente\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_etape_vente.annuleColumn] = value;
+                }
+            }
             
             private crmp_etape_venteDataTable tablecrmp_etape_vente;
             

@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_filialeDataTable : global::System.Data.TypedTableBase<crmd_filialeRow> {
+
+            private global::System.Data.DataColumn columnid_env;
+
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
             
             private global::System.Data.DataColumn columnid_filiale;
             
@@ -139,6 +147,7 @@ namespace ReflexClient.Common {
                 this.columnid_societe_filiale = base.Columns["id_societe_filiale"];
                 this.columnid_societe_mere = base.Columns["id_societe_mere"];
                 this.columnpourcentage = base.Columns["pourcentage"];
+                this.columnid_env = base.Columns["id_env"];
             }
             
             private void InitClass() {
@@ -152,6 +161,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_societe_mere);
                 this.columnpourcentage = new global::System.Data.DataColumn("pourcentage", typeof(decimal), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnpourcentage);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -168,6 +179,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_filialeRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_filiale.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_filiale\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_filiale.id_envColumn] = value;
+                }
+            }
             
             private crmd_filialeDataTable tablecrmd_filiale;
             

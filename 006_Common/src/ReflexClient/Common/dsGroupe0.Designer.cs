@@ -278,6 +278,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_groupeRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_groupe.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_groupe\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_groupe.id_envColumn] = value;
+                }
+            }
             
             private crmd_groupeDataTable tablecrmd_groupe;
             

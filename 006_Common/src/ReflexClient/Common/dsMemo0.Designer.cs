@@ -267,6 +267,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_memoRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_memo.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_memo\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_memo.id_envColumn] = value;
+                }
+            }
             
             private crmd_memoDataTable tablecrmd_memo;
             

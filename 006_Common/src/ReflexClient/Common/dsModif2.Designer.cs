@@ -72,6 +72,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crms_modif_dDataTable : global::System.Data.TypedTableBase<crms_modif_dRow> {
+
+            private global::System.Data.DataColumn columnid_table;
+
+            public global::System.Data.DataColumn id_tableColumn {
+                get {
+                    return this.columnid_table;
+                }
+            }
+
+            private global::System.Data.DataColumn columnid_colonne;
+
+            public global::System.Data.DataColumn id_colonneColumn {
+                get {
+                    return this.columnid_colonne;
+                }
+            }
             
             private global::System.Data.DataColumn columnlib_colonne;
             
@@ -157,6 +173,8 @@ namespace ReflexClient.Common {
                 this.columnval_datetime = base.Columns["val_datetime"];
                 this.columnval_entiere = base.Columns["val_entiere"];
                 this.columnval_text = base.Columns["val_text"];
+                this.columnid_table = base.Columns["id_table"];
+                this.columnid_colonne = base.Columns["id_colonne"];
             }
             
             private void InitClass() {
@@ -170,6 +188,10 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnval_entiere);
                 this.columnval_text = new global::System.Data.DataColumn("val_text", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnval_text);
+                this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_table);
+                this.columnid_colonne = new global::System.Data.DataColumn("id_colonne", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_colonne);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -186,6 +208,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crms_modif_dRow : global::System.Data.DataRow {
+
+            public short id_table {
+                get {
+                    try {
+                        return ((short)(this[this.tablecrms_modif_d.id_tableColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_table\' in table \'crms_modif_d\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrms_modif_d.id_tableColumn] = value;
+                }
+            }
+
+            public int id_colonne {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrms_modif_d.id_colonneColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_colonne\' in table \'crms_modif_d\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrms_modif_d.id_colonneColumn] = value;
+                }
+            }
             
             private crms_modif_dDataTable tablecrms_modif_d;
             
@@ -313,6 +363,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crms_modif_eDataTable : global::System.Data.TypedTableBase<crms_modif_eRow> {
+
+            private global::System.Data.DataColumn columnid_table;
+
+            public global::System.Data.DataColumn id_tableColumn {
+                get {
+                    return this.columnid_table;
+                }
+            }
             
             private global::System.Data.DataColumn columnlib_table;
             
@@ -362,11 +420,14 @@ namespace ReflexClient.Common {
             
             internal void InitVars() {
                 this.columnlib_table = base.Columns["lib_table"];
+                this.columnid_table = base.Columns["id_table"];
             }
             
             private void InitClass() {
                 this.columnlib_table = new global::System.Data.DataColumn("lib_table", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlib_table);
+                this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_table);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -383,6 +444,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crms_modif_eRow : global::System.Data.DataRow {
+
+            public short id_table {
+                get {
+                    try {
+                        return ((short)(this[this.tablecrms_modif_e.id_tableColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_table\' in table \'crms_modif_e\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrms_modif_e.id_tableColumn] = value;
+                }
+            }
             
             private crms_modif_eDataTable tablecrms_modif_e;
             

@@ -72,6 +72,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmx_modif_histo_dDataTable : global::System.Data.TypedTableBase<crmx_modif_histo_dRow> {
+
+            private global::System.Data.DataColumn columnid_table;
+
+            public global::System.Data.DataColumn id_tableColumn {
+                get {
+                    return this.columnid_table;
+                }
+            }
+
+            private global::System.Data.DataColumn columnlib_colonne;
+
+            public global::System.Data.DataColumn lib_colonneColumn {
+                get {
+                    return this.columnlib_colonne;
+                }
+            }
             
             private global::System.Data.DataColumn columndate_modif;
             
@@ -139,6 +155,8 @@ namespace ReflexClient.Common {
                 this.columndate_modif = base.Columns["date_modif"];
                 this.columnid_colonne = base.Columns["id_colonne"];
                 this.columnid_session = base.Columns["id_session"];
+                this.columnid_table = base.Columns["id_table"];
+                this.columnlib_colonne = base.Columns["lib_colonne"];
             }
             
             private void InitClass() {
@@ -148,6 +166,10 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_colonne);
                 this.columnid_session = new global::System.Data.DataColumn("id_session", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_session);
+                this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_table);
+                this.columnlib_colonne = new global::System.Data.DataColumn("lib_colonne", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_colonne);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -164,6 +186,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmx_modif_histo_dRow : global::System.Data.DataRow {
+
+            public short id_table {
+                get {
+                    try {
+                        return ((short)(this[this.tablecrmx_modif_histo_d.id_tableColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_table\' in table \'crmx_modif_histo_d\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_modif_histo_d.id_tableColumn] = value;
+                }
+            }
+
+            public string lib_colonne {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmx_modif_histo_d.lib_colonneColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_colonne\' in table \'crmx_modif_histo_d\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_modif_histo_d.lib_colonneColumn] = value;
+                }
+            }
             
             private crmx_modif_histo_dDataTable tablecrmx_modif_histo_d;
             
@@ -247,6 +297,38 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmx_modif_histo_eDataTable : global::System.Data.TypedTableBase<crmx_modif_histo_eRow> {
+
+            private global::System.Data.DataColumn columnid_cle_table;
+
+            public global::System.Data.DataColumn id_cle_tableColumn {
+                get {
+                    return this.columnid_cle_table;
+                }
+            }
+
+            private global::System.Data.DataColumn columnid_table;
+
+            public global::System.Data.DataColumn id_tableColumn {
+                get {
+                    return this.columnid_table;
+                }
+            }
+
+            private global::System.Data.DataColumn columnlib_table;
+
+            public global::System.Data.DataColumn lib_tableColumn {
+                get {
+                    return this.columnlib_table;
+                }
+            }
+
+            private global::System.Data.DataColumn columnlib_Table_ID;
+
+            public global::System.Data.DataColumn lib_Table_IDColumn {
+                get {
+                    return this.columnlib_Table_ID;
+                }
+            }
             
             private global::System.Data.DataColumn columnid_base;
             
@@ -296,11 +378,23 @@ namespace ReflexClient.Common {
             
             internal void InitVars() {
                 this.columnid_base = base.Columns["id_base"];
+                this.columnid_cle_table = base.Columns["id_cle_table"];
+                this.columnid_table = base.Columns["id_table"];
+                this.columnlib_table = base.Columns["lib_table"];
+                this.columnlib_Table_ID = base.Columns["lib_Table_ID"];
             }
             
             private void InitClass() {
                 this.columnid_base = new global::System.Data.DataColumn("id_base", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_base);
+                this.columnid_cle_table = new global::System.Data.DataColumn("id_cle_table", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_cle_table);
+                this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_table);
+                this.columnlib_table = new global::System.Data.DataColumn("lib_table", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_table);
+                this.columnlib_Table_ID = new global::System.Data.DataColumn("lib_Table_ID", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_Table_ID);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -317,6 +411,62 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmx_modif_histo_eRow : global::System.Data.DataRow {
+
+            public int id_cle_table {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmx_modif_histo_e.id_cle_tableColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_cle_table\' in table \'crmx_modif_histo_e\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_modif_histo_e.id_cle_tableColumn] = value;
+                }
+            }
+
+            public short id_table {
+                get {
+                    try {
+                        return ((short)(this[this.tablecrmx_modif_histo_e.id_tableColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_table\' in table \'crmx_modif_histo_e\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_modif_histo_e.id_tableColumn] = value;
+                }
+            }
+
+            public string lib_table {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmx_modif_histo_e.lib_tableColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_table\' in table \'crmx_modif_histo_e\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_modif_histo_e.lib_tableColumn] = value;
+                }
+            }
+
+            public string lib_Table_ID {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmx_modif_histo_e.lib_Table_IDColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_Table_ID\' in table \'crmx_modif_histo_e\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_modif_histo_e.lib_Table_IDColumn] = value;
+                }
+            }
             
             private crmx_modif_histo_eDataTable tablecrmx_modif_histo_e;
             

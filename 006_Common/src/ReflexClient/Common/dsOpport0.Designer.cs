@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_opport_infoDataTable : global::System.Data.TypedTableBase<crmd_opport_infoRow> {
+
+            private global::System.Data.DataColumn columnid_env;
+
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
             
             private global::System.Data.DataColumn columndate_cloture;
             
@@ -166,6 +174,7 @@ namespace ReflexClient.Common {
                 this.columnid_scenario_vente = base.Columns["id_scenario_vente"];
                 this.columnid_societe = base.Columns["id_societe"];
                 this.columnobjet = base.Columns["objet"];
+                this.columnid_env = base.Columns["id_env"];
             }
             
             private void InitClass() {
@@ -185,6 +194,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_societe);
                 this.columnobjet = new global::System.Data.DataColumn("objet", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnobjet);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -201,6 +212,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_opport_infoRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_opport_info.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_opport_info\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_info.id_envColumn] = value;
+                }
+            }
             
             private crmd_opport_infoDataTable tablecrmd_opport_info;
             

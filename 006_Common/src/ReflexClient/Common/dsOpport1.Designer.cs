@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_opport_infoDataTable : global::System.Data.TypedTableBase<crmd_opport_infoRow> {
+
+            private global::System.Data.DataColumn columnid_etat_opport;
+
+            public global::System.Data.DataColumn id_etat_opportColumn {
+                get {
+                    return this.columnid_etat_opport;
+                }
+            }
             
             private global::System.Data.DataColumn columnid_opport;
             
@@ -162,6 +170,7 @@ namespace ReflexClient.Common {
                 this.columnobjet = base.Columns["objet"];
                 this.columnprobabilite = base.Columns["probabilite"];
                 this.columnrang = base.Columns["rang"];
+                this.columnid_etat_opport = base.Columns["id_etat_opport"];
             }
             
             private void InitClass() {
@@ -182,6 +191,8 @@ namespace ReflexClient.Common {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_opport}, true));
                 this.columnid_opport.AllowDBNull = false;
+                this.columnid_etat_opport = new global::System.Data.DataColumn("id_etat_opport", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_etat_opport);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -198,6 +209,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_opport_infoRow : global::System.Data.DataRow {
+
+            public int id_etat_opport {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_opport_info.id_etat_opportColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_etat_opport\' in table \'crmd_opport_info\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_info.id_etat_opportColumn] = value;
+                }
+            }
             
             private crmd_opport_infoDataTable tablecrmd_opport_info;
             

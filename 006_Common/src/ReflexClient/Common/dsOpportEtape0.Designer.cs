@@ -197,6 +197,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_opport_etapeDataTable : global::System.Data.TypedTableBase<crmd_opport_etapeRow> {
+
+            private global::System.Data.DataColumn columnid_env;
+
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
+
+            private global::System.Data.DataColumn columnid_opport;
+
+            public global::System.Data.DataColumn id_opportColumn {
+                get {
+                    return this.columnid_opport;
+                }
+            }
             
             private global::System.Data.DataColumn columndate_deb_etape;
             
@@ -363,6 +379,8 @@ namespace ReflexClient.Common {
                 this.columnmontant_pondere = base.Columns["montant_pondere"];
                 this.columnprix_mille = base.Columns["prix_mille"];
                 this.columnprobabilite = base.Columns["probabilite"];
+                this.columnid_env = base.Columns["id_env"];
+                this.columnid_opport = base.Columns["id_opport"];
             }
             
             private void InitClass() {
@@ -394,6 +412,10 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnprix_mille);
                 this.columnprobabilite = new global::System.Data.DataColumn("probabilite", typeof(decimal), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnprobabilite);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
+                this.columnid_opport = new global::System.Data.DataColumn("id_opport", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_opport);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -410,6 +432,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_opport_etapeRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_opport_etape.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_opport_etape\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_etape.id_envColumn] = value;
+                }
+            }
+
+            public int id_opport {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_opport_etape.id_opportColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_opport\' in table \'crmd_opport_etape\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_etape.id_opportColumn] = value;
+                }
+            }
             
             private crmd_opport_etapeDataTable tablecrmd_opport_etape;
             

@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_opport_partDataTable : global::System.Data.TypedTableBase<crmd_opport_partRow> {
+
+            private global::System.Data.DataColumn columnmemo_part;
+
+            public global::System.Data.DataColumn memo_partColumn {
+                get {
+                    return this.columnmemo_part;
+                }
+            }
             
             private global::System.Data.DataColumn columnid_opport_part;
             
@@ -112,6 +120,7 @@ namespace ReflexClient.Common {
             internal void InitVars() {
                 this.columnid_opport_part = base.Columns["id_opport_part"];
                 this.columnlib_societe = base.Columns["lib_societe"];
+                this.columnmemo_part = base.Columns["memo_part"];
             }
             
             private void InitClass() {
@@ -119,6 +128,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_opport_part);
                 this.columnlib_societe = new global::System.Data.DataColumn("lib_societe", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlib_societe);
+                this.columnmemo_part = new global::System.Data.DataColumn("memo_part", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnmemo_part);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -135,6 +146,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_opport_partRow : global::System.Data.DataRow {
+
+            public string memo_part {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_opport_part.memo_partColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'memo_part\' in table \'crmd_opport_part\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_part.memo_partColumn] = value;
+                }
+            }
             
             private crmd_opport_partDataTable tablecrmd_opport_part;
             

@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_opport_prodDataTable : global::System.Data.TypedTableBase<crmd_opport_prodRow> {
+
+            private global::System.Data.DataColumn columnid_env;
+
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
             
             private global::System.Data.DataColumn columnid_opport;
             
@@ -130,6 +138,7 @@ namespace ReflexClient.Common {
                 this.columnid_opport_prod = base.Columns["id_opport_prod"];
                 this.columnid_produit_serv = base.Columns["id_produit_serv"];
                 this.columnordre_interet = base.Columns["ordre_interet"];
+                this.columnid_env = base.Columns["id_env"];
             }
             
             private void InitClass() {
@@ -141,6 +150,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_produit_serv);
                 this.columnordre_interet = new global::System.Data.DataColumn("ordre_interet", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnordre_interet);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -157,6 +168,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_opport_prodRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_opport_prod.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_opport_prod\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_prod.id_envColumn] = value;
+                }
+            }
             
             private crmd_opport_prodDataTable tablecrmd_opport_prod;
             

@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_projetDataTable : global::System.Data.TypedTableBase<crmd_projetRow> {
+
+            private global::System.Data.DataColumn columnid_env;
+
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
             
             private global::System.Data.DataColumn columnid_projet;
             
@@ -112,6 +120,7 @@ namespace ReflexClient.Common {
             internal void InitVars() {
                 this.columnid_projet = base.Columns["id_projet"];
                 this.columnlib_projet = base.Columns["lib_projet"];
+                this.columnid_env = base.Columns["id_env"];
             }
             
             private void InitClass() {
@@ -119,6 +128,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_projet);
                 this.columnlib_projet = new global::System.Data.DataColumn("lib_projet", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlib_projet);
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -135,6 +146,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_projetRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_projet.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_projet\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_projet.id_envColumn] = value;
+                }
+            }
             
             private crmd_projetDataTable tablecrmd_projet;
             

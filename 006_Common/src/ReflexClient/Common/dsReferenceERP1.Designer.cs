@@ -54,6 +54,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crms_reference_erpDataTable : global::System.Data.TypedTableBase<crms_reference_erpRow> {
+
+            private global::System.Data.DataColumn columnid_table;
+
+            public global::System.Data.DataColumn id_tableColumn {
+                get {
+                    return this.columnid_table;
+                }
+            }
+
+            private global::System.Data.DataColumn columnid_colonne;
+
+            public global::System.Data.DataColumn id_colonneColumn {
+                get {
+                    return this.columnid_colonne;
+                }
+            }
             
             private global::System.Data.DataColumn columnlib_colonne;
             
@@ -112,6 +128,8 @@ namespace ReflexClient.Common {
             internal void InitVars() {
                 this.columnlib_colonne = base.Columns["lib_colonne"];
                 this.columnlib_table = base.Columns["lib_table"];
+                this.columnid_table = base.Columns["id_table"];
+                this.columnid_colonne = base.Columns["id_colonne"];
             }
             
             private void InitClass() {
@@ -119,6 +137,10 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnlib_colonne);
                 this.columnlib_table = new global::System.Data.DataColumn("lib_table", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlib_table);
+                this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_table);
+                this.columnid_colonne = new global::System.Data.DataColumn("id_colonne", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_colonne);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -135,6 +157,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crms_reference_erpRow : global::System.Data.DataRow {
+
+            public short id_table {
+                get {
+                    try {
+                        return ((short)(this[this.tablecrms_reference_erp.id_tableColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_table\' in table \'crms_reference_erp\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrms_reference_erp.id_tableColumn] = value;
+                }
+            }
+
+            public int id_colonne {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrms_reference_erp.id_colonneColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_colonne\' in table \'crms_reference_erp\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrms_reference_erp.id_colonneColumn] = value;
+                }
+            }
             
             private crms_reference_erpDataTable tablecrms_reference_erp;
             

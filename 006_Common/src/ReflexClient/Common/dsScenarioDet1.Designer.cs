@@ -54,6 +54,46 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmp_scenario_detDataTable : global::System.Data.TypedTableBase<crmp_scenario_detRow> {
+
+            private global::System.Data.DataColumn columnid_env;
+
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
+
+            private global::System.Data.DataColumn columnid_scenario_vente;
+
+            public global::System.Data.DataColumn id_scenario_venteColumn {
+                get {
+                    return this.columnid_scenario_vente;
+                }
+            }
+
+            private global::System.Data.DataColumn columnid_etape_vente;
+
+            public global::System.Data.DataColumn id_etape_venteColumn {
+                get {
+                    return this.columnid_etape_vente;
+                }
+            }
+
+            private global::System.Data.DataColumn columnlib_etape_vente;
+
+            public global::System.Data.DataColumn lib_etape_venteColumn {
+                get {
+                    return this.columnlib_etape_vente;
+                }
+            }
+
+            private global::System.Data.DataColumn columnnum_ordre;
+
+            public global::System.Data.DataColumn num_ordreColumn {
+                get {
+                    return this.columnnum_ordre;
+                }
+            }
             
             public crmp_scenario_detDataTable() {
                 this.TableName = "crmp_scenario_det";
@@ -94,9 +134,24 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_env = base.Columns["id_env"];
+                this.columnid_scenario_vente = base.Columns["id_scenario_vente"];
+                this.columnid_etape_vente = base.Columns["id_etape_vente"];
+                this.columnlib_etape_vente = base.Columns["lib_etape_vente"];
+                this.columnnum_ordre = base.Columns["num_ordre"];
             }
             
             private void InitClass() {
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
+                this.columnid_scenario_vente = new global::System.Data.DataColumn("id_scenario_vente", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_scenario_vente);
+                this.columnid_etape_vente = new global::System.Data.DataColumn("id_etape_vente", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_etape_vente);
+                this.columnlib_etape_vente = new global::System.Data.DataColumn("lib_etape_vente", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_etape_vente);
+                this.columnnum_ordre = new global::System.Data.DataColumn("num_ordre", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnum_ordre);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -113,6 +168,76 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmp_scenario_detRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmp_scenario_det.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmp_scenario_det\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_scenario_det.id_envColumn] = value;
+                }
+            }
+
+            public byte id_scenario_vente {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmp_scenario_det.id_scenario_venteColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_scenario_vente\' in table \'crmp_scenario_det\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_scenario_det.id_scenario_venteColumn] = value;
+                }
+            }
+
+            public int id_etape_vente {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_scenario_det.id_etape_venteColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_etape_vente\' in table \'crmp_scenario_det\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_scenario_det.id_etape_venteColumn] = value;
+                }
+            }
+
+            public string lib_etape_vente {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_scenario_det.lib_etape_venteColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_etape_vente\' in table \'crmp_scenario_det\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_scenario_det.lib_etape_venteColumn] = value;
+                }
+            }
+
+            public int num_ordre {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_scenario_det.num_ordreColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'num_ordre\' in table \'crmp_scenario_det\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_scenario_det.num_ordreColumn] = value;
+                }
+            }
             
             private crmp_scenario_detDataTable tablecrmp_scenario_det;
             

@@ -54,6 +54,46 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmx_sessionDataTable : global::System.Data.TypedTableBase<crmx_sessionRow> {
+
+            private global::System.Data.DataColumn columnid_base;
+
+            public global::System.Data.DataColumn id_baseColumn {
+                get {
+                    return this.columnid_base;
+                }
+            }
+
+            private global::System.Data.DataColumn columnnom_base;
+
+            public global::System.Data.DataColumn nom_baseColumn {
+                get {
+                    return this.columnnom_base;
+                }
+            }
+
+            private global::System.Data.DataColumn columnnom_machine;
+
+            public global::System.Data.DataColumn nom_machineColumn {
+                get {
+                    return this.columnnom_machine;
+                }
+            }
+
+            private global::System.Data.DataColumn columntype_session;
+
+            public global::System.Data.DataColumn type_sessionColumn {
+                get {
+                    return this.columntype_session;
+                }
+            }
+
+            private global::System.Data.DataColumn columnlib_type_session;
+
+            public global::System.Data.DataColumn lib_type_sessionColumn {
+                get {
+                    return this.columnlib_type_session;
+                }
+            }
             
             public crmx_sessionDataTable() {
                 this.TableName = "crmx_session";
@@ -94,9 +134,24 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_base = base.Columns["id_base"];
+                this.columnnom_base = base.Columns["nom_base"];
+                this.columnnom_machine = base.Columns["nom_machine"];
+                this.columntype_session = base.Columns["type_session"];
+                this.columnlib_type_session = base.Columns["lib_type_session"];
             }
             
             private void InitClass() {
+                this.columnid_base = new global::System.Data.DataColumn("id_base", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_base);
+                this.columnnom_base = new global::System.Data.DataColumn("nom_base", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnom_base);
+                this.columnnom_machine = new global::System.Data.DataColumn("nom_machine", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnom_machine);
+                this.columntype_session = new global::System.Data.DataColumn("type_session", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columntype_session);
+                this.columnlib_type_session = new global::System.Data.DataColumn("lib_type_session", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_type_session);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -113,6 +168,76 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmx_sessionRow : global::System.Data.DataRow {
+
+            public int id_base {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmx_session.id_baseColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_base\' in table \'crmx_session\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_session.id_baseColumn] = value;
+                }
+            }
+
+            public string nom_base {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmx_session.nom_baseColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'nom_base\' in table \'crmx_session\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_session.nom_baseColumn] = value;
+                }
+            }
+
+            public string nom_machine {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmx_session.nom_machineColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'nom_machine\' in table \'crmx_session\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_session.nom_machineColumn] = value;
+                }
+            }
+
+            public string type_session {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmx_session.type_sessionColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'type_session\' in table \'crmx_session\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_session.type_sessionColumn] = value;
+                }
+            }
+
+            public string lib_type_session {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmx_session.lib_type_sessionColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_type_session\' in table \'crmx_session\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_session.lib_type_sessionColumn] = value;
+                }
+            }
             
             private crmx_sessionDataTable tablecrmx_session;
             

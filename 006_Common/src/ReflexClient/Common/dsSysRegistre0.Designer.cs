@@ -54,6 +54,38 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class sys_registreDataTable : global::System.Data.TypedTableBase<sys_registreRow> {
+
+            private global::System.Data.DataColumn columnchapitre;
+
+            public global::System.Data.DataColumn chapitreColumn {
+                get {
+                    return this.columnchapitre;
+                }
+            }
+
+            private global::System.Data.DataColumn columnsous_chapitre;
+
+            public global::System.Data.DataColumn sous_chapitreColumn {
+                get {
+                    return this.columnsous_chapitre;
+                }
+            }
+
+            private global::System.Data.DataColumn columncle;
+
+            public global::System.Data.DataColumn cleColumn {
+                get {
+                    return this.columncle;
+                }
+            }
+
+            private global::System.Data.DataColumn columnvaleur;
+
+            public global::System.Data.DataColumn valeurColumn {
+                get {
+                    return this.columnvaleur;
+                }
+            }
             
             public sys_registreDataTable() {
                 this.TableName = "sys_registre";
@@ -94,9 +126,26 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnchapitre = base.Columns["chapitre"];
+                this.columnsous_chapitre = base.Columns["sous_chapitre"];
+                this.columncle = base.Columns["cle"];
+                this.columnvaleur = base.Columns["valeur"];
             }
             
             private void InitClass() {
+                this.columnchapitre = new global::System.Data.DataColumn("chapitre", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnchapitre);
+                this.columnsous_chapitre = new global::System.Data.DataColumn("sous_chapitre", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnsous_chapitre);
+                this.columncle = new global::System.Data.DataColumn("cle", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columncle);
+                this.columnvaleur = new global::System.Data.DataColumn("valeur", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnvaleur);
+                this.PrimaryKey = new global::System.Data.DataColumn[] {
+                        this.columnchapitre,
+                        this.columnsous_chapitre,
+                        this.columncle
+                };
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -113,6 +162,62 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class sys_registreRow : global::System.Data.DataRow {
+
+            public string chapitre {
+                get {
+                    try {
+                        return ((string)(this[this.tablesys_registre.chapitreColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'chapitre\' in table \'sys_registre\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablesys_registre.chapitreColumn] = value;
+                }
+            }
+
+            public string sous_chapitre {
+                get {
+                    try {
+                        return ((string)(this[this.tablesys_registre.sous_chapitreColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'sous_chapitre\' in table \'sys_registre\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablesys_registre.sous_chapitreColumn] = value;
+                }
+            }
+
+            public string cle {
+                get {
+                    try {
+                        return ((string)(this[this.tablesys_registre.cleColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'cle\' in table \'sys_registre\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablesys_registre.cleColumn] = value;
+                }
+            }
+
+            public string valeur {
+                get {
+                    try {
+                        return ((string)(this[this.tablesys_registre.valeurColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'valeur\' in table \'sys_registre\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablesys_registre.valeurColumn] = value;
+                }
+            }
             
             private sys_registreDataTable tablesys_registre;
             

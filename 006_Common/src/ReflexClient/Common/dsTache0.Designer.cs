@@ -1040,6 +1040,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_tacheDataTable : global::System.Data.TypedTableBase<crmd_tacheRow> {
+
+            private global::System.Data.DataColumn columnid_env;
+
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
             
             private global::System.Data.DataColumn columnagenda_annule;
             
@@ -1346,6 +1354,7 @@ namespace ReflexClient.Common {
                 this.columnsync_titre = base.Columns["sync_titre"];
                 this.columnsync_uid_non_trouve = base.Columns["sync_uid_non_trouve"];
                 this.columntitre = base.Columns["titre"];
+                this.columnid_env = base.Columns["id_env"];
             }
             
             private void InitClass() {
@@ -1410,6 +1419,8 @@ namespace ReflexClient.Common {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_tache}, true));
                 this.columnid_tache.AllowDBNull = false;
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -1426,6 +1437,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_tacheRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmd_tache.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmd_tache\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_tache.id_envColumn] = value;
+                }
+            }
             
             private crmd_tacheDataTable tablecrmd_tache;
             
