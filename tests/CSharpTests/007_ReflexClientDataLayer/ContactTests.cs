@@ -6,6 +6,7 @@ using Xunit;
 
 namespace ReflexClient.Tests.DataLayer
 {
+    [Collection("Base sans serveur")]
     public class ContactTests
     {
         [Fact]

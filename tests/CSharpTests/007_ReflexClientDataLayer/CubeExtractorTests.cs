@@ -7,6 +7,7 @@ using Xunit;
 
 namespace ReflexClient.Tests.DataLayer
 {
+    [Collection("Base sans serveur")]
     public class CubeExtractorTests
     {
         // A server base whose connection is built from its settings; no server answers on localhost.

@@ -1,0 +1,39 @@
+using System;
+using System.Data;
+using ReflexClient.Common;
+using ReflexClient.DataLayer;
+using Xunit;
+
+namespace ReflexClient.Tests.DataLayer
+{
+    [Collection("Base sans serveur")]
+    public class SocieteTests
+    {
+        [Fact]
+        public void ParametrableListKeepsOneCompanyOnlyWhenAsked()
+        {
+            // A server base whose connection is built from its settings; no server answers on localhost.
+            var oBase = new claDataBaseServeur
+            {
+                Srv_Host = "localhost", Srv_DataBaseName = "ReflexServeur", Srv_Login = "reflex", Srv_Password = "reflex",
+                Srv_Connection_TimeOut = 2
+            };
+            Assert.False(oBase.Initialize());
+            oBase.Schema.Tables[eSchemaTable.crmd_societe] = new claSchemaTable { Nom_Table = "crmd_societe", Alias_Table = "soc", Col_Cle = "id_societe" };
+            var oSociete = new claDataSociete(3, new claUserInfo(), oBase)
+            {
+                dt_Champs = new dsListeConfig.dtListeChampDataTable(),
+                ListeParam_Filtre = "(soc.ville = 'Lyon')"
+            };
+
+            Assert.ThrowsAny<Exception>(() => oSociete.Fill_Liste_Parametrable_Societes(new DataSet(), eDemandeRequeteSQL.Count));
+            Assert.StartsWith("Select count(*) from crmd_societe soc ", oSociete.LastRequest);
+            Assert.Contains("(soc.ville = 'Lyon')", oSociete.LastRequest);
+            Assert.DoesNotContain("soc.id_societe", oSociete.LastRequest);
+
+            oSociete.ListeParam_Id_Societe = 12;
+            Assert.ThrowsAny<Exception>(() => oSociete.Fill_Liste_Parametrable_Societes(new DataSet(), eDemandeRequeteSQL.Count));
+            Assert.Contains("(soc.id_societe = 12)", oSociete.LastRequest);
+        }
+    }
+}
