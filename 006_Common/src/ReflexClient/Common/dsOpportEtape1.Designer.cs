@@ -163,6 +163,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnlib_etape_vente);
                 this.columnmemo_etape = new global::System.Data.DataColumn("memo_etape", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnmemo_etape);
+                this.PrimaryKey = new global::System.Data.DataColumn[] {
+                        this.columnid_etape_vente};
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
