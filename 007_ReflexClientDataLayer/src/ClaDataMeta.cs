@@ -223,5 +223,36 @@ namespace ReflexClient.DataLayer
 
             return true;
         }
+
+		/// <summary>Le bloc de données complémentaires d'une fiche : table, fiche et numéro de bloc (centaine).</summary>
+		public bool Fill_Detail_Meta_Data_ByCleParent(dsMetaData0 ds, byte p_id_table, int p_id_cle_table, int p_num_bloc_centaine)
+		{
+			f_Raz_Result();
+			return fa_Remplir_Detail(ds, "Fill_Detail_Meta_Data_ByCleParent", p_id_cle_table.ToString(),
+				"select * from crmd_meta_data where id_table = @id_table and id_cle_table = @id_cle_table and num_bloc_centaine = @num_bloc_centaine",
+				"crmd_meta_data",
+				("@id_table", eDataType.Smallint, (short)p_id_table), ("@id_cle_table", eDataType.Integer, p_id_cle_table),
+				("@num_bloc_centaine", eDataType.Integer, p_num_bloc_centaine));
+		}
+		//***************************************************************
+		/// <summary>Annule (suppression logique) un bloc de données complémentaires.</summary>
+		public bool Remove_Meta_Data_ById(int p_id_meta_data)
+		{
+			return f_Annuler_Meta_Data(p_id_meta_data, true);
+		}
+		//***************************************************************
+		/// <summary>Remet en service un bloc de données complémentaires annulé.</summary>
+		public bool UnRemove_Meta_Data_ById(int p_id_meta_data)
+		{
+			return f_Annuler_Meta_Data(p_id_meta_data, false);
+		}
+
+		private bool f_Annuler_Meta_Data(int p_id_meta_data, bool p_annule)
+		{
+			f_Raz_Result();
+			return fa_Executer(claMessage.CST_DATA_ERROR_DATA_UPDATE, p_id_meta_data.ToString(),
+				"update crmd_meta_data set annule = @annule where id_meta_data = @id_meta_data",
+				("@annule", eDataType.Boolean, p_annule), ("@id_meta_data", eDataType.Integer, p_id_meta_data));
+		}
     }
 }

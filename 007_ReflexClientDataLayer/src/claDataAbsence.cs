@@ -259,5 +259,22 @@ namespace ReflexClient.DataLayer
             }
         }
 
+
+        /// <summary>
+        /// Liste paramétrable : les champs cochés de dt_Champs, avec le filtre, les annulées ou non, les colonnes
+        /// récent/nouveau et mes absences, restreinte aux agendas que l'utilisateur peut voir.
+        /// </summary>
+        public void Fill_Liste_Parametrable_Absences(DataSet ds, eDemandeRequeteSQL p_Demande_Requete)
+        {
+            claRequeteSQL oRequete = new claRequeteSQL();
+
+            f_Raz_Result();
+            oRequete.ListeParam_Ajouter_Champs_Simples(_dt_Champs, new dsAbsence0.crmd_absenceDataTable(), new System.Collections.Generic.List<string>(), _oSchemaTable.Alias_Table);
+            fa_ListeParam_Construire_SQL_Commun(ref oRequete);
+            fa_Construire_SQL_Recent_Nouveau(ref oRequete, _oSchemaTable.Alias_Table);
+            Construire_SQL_Mes_Absences(ref oRequete);
+            Construire_SQL_Restriction_Mon_Agenda(ref oRequete);
+            fa_ListeParam_Lancer_Requete(ds, p_Demande_Requete, oRequete);
+        }
     }
 }

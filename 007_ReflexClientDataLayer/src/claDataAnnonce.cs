@@ -96,7 +96,7 @@ namespace ReflexClient.DataLayer
                 ("@id_user", eDataType.Smallint, _Id_User));
         }
 
-        /// <summary>Liste paramétrable : les champs cochés de dt_Champs, avec le filtre et les annulées ou non.</summary>
+        /// <summary>Liste paramétrable : les champs cochés de dt_Champs et les colonnes récent/nouveau, avec le filtre et les annulées ou non.</summary>
         public void Fill_Liste_Parametrable_Annonces(DataSet ds, eDemandeRequeteSQL p_Demande_Requete)
         {
             claRequeteSQL oRequete = new claRequeteSQL();
@@ -104,6 +104,7 @@ namespace ReflexClient.DataLayer
             f_Raz_Result();
             oRequete.ListeParam_Ajouter_Champs_Simples(_dt_Champs, new dsAnnonce0.crmd_annonceDataTable(), new List<string>(), _oSchemaTable.Alias_Table);
             fa_ListeParam_Construire_SQL_Commun(ref oRequete);
+            fa_Construire_SQL_Recent_Nouveau(ref oRequete, _oSchemaTable.Alias_Table);
             fa_ListeParam_Lancer_Requete(ds, p_Demande_Requete, oRequete);
         }
     }

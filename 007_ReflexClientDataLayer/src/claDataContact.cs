@@ -859,5 +859,48 @@ namespace ReflexClient.DataLayer
 
         #endregion
 
+
+        /// <summary>Nombre de contacts actifs d'un établissement (Result_Count).</summary>
+        public bool Count_ByIdEtablissement(int p_id_Etablissement)
+        {
+            return fa_Compter("Count_ByIdEtablissement", p_id_Etablissement.ToString(),
+                "SELECT COUNT(*) FROM crmd_contact WHERE id_etablissement = @id_etablissement AND annule = 0",
+                ("@id_etablissement", eDataType.Integer, p_id_Etablissement));
+        }
+
+        /// <summary>Le contact principal d'un établissement (Result_Id et Result_Nom_Prenom ; 0 et "" s'il n'y en a pas).</summary>
+        public bool Get_Contact_Principal_Etablis(int p_id_Etablissement)
+        {
+            f_Raz_Result();
+            _Result_Id = 0;
+            _Result_Nom_Prenom = "";
+            claDataReader oReader = fa_Lecteur("SELECT TOP 1 crmd_contact.id_contact, crmd_contact.nom + ' ' + ISNULL(crmd_contact.prenom, '') FROM crmd_contact"
+                + " JOIN crmd_contact_etablissement ON crmd_contact.id_contact = crmd_contact_etablissement.id_contact"
+                + " WHERE crmd_contact_etablissement.principal_etablis = 1 AND crmd_contact_etablissement.annule = 0"
+                + " AND crmd_contact_etablissement.id_etablissement = @id_etablissement ORDER BY date_consultation DESC, nom ASC",
+                ("@id_etablissement", eDataType.Integer, p_id_Etablissement));
+            if (!oReader.ExecuteReader())
+            {
+                f_Catch_Error(oReader.ErrorMsg, oReader.CommandText, "Get_Contact_Principal_Etablis", p_id_Etablissement.ToString());
+                return false;
+            }
+            if (oReader.Read())
+            {
+                _Result_Id = oReader.GetInt32(0);
+                _Result_Nom_Prenom = oReader.IsDBNull(1) ? "" : oReader.GetString(1).Trim();
+            }
+            oReader.Close();
+            return true;
+        }
+
+        /// <summary>Détache de la source de synchronisation le contact qui porte cet identifiant de synchronisation.</summary>
+        public bool Reset_Contact_UID_Sync(string p_contact_uid)
+        {
+            f_Raz_Result();
+            if (string.IsNullOrEmpty(p_contact_uid)) return true;
+            return fa_Executer("Reset_Contact_UID_Sync", p_contact_uid,
+                "UPDATE crmd_contact SET contact_uid = NULL, sync_date_modif = NULL WHERE contact_uid = @contact_uid",
+                ("@contact_uid", eDataType.String, p_contact_uid));
+        }
     }
 }

@@ -173,5 +173,27 @@ namespace ReflexClient.DataLayer
 
             _Result_Count = (int)_DCmd.Result;
         }
+
+        /// <summary>Nombre de filiales d'une société mère (Result_Count).</summary>
+        public void Count_ByIdSocieteMere(int id_Societe_Mere)
+        {
+            if (!fa_Compter("Count_ByIdSocieteMere", id_Societe_Mere.ToString(),
+                "SELECT COUNT(*) FROM crmd_filiale WHERE id_societe_mere = @id_societe_mere", ("@id_societe_mere", eDataType.Integer, id_Societe_Mere)))
+            {
+                throw new System.Exception(_ErrorMsg);
+            }
+        }
+
+        /// <summary>Part du capital d'une filiale déjà détenue par ses sociétés mères, en % (Result_Capitalisation).</summary>
+        public bool GetCapitalisation(int id_Societe_Filiale)
+        {
+            f_Raz_Result();
+            _Result_Capitalisation = 0;
+            if (!fa_Lire_Valeur(out object oValeur, "GetCapitalisation", id_Societe_Filiale.ToString(),
+                "SELECT SUM(pourcentage) FROM crmd_filiale WHERE id_societe_filiale = @id_societe_filiale",
+                ("@id_societe_filiale", eDataType.Integer, id_Societe_Filiale))) return false;
+            if (oValeur != null) _Result_Capitalisation = System.Convert.ToInt32(oValeur);
+            return true;
+        }
     }
 }

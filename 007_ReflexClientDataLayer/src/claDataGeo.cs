@@ -223,5 +223,54 @@ order by cod_departement";
 			return code;
 		}
 
+
+		/// <summary>Département (les deux premiers chiffres du code postal) et région d'un code postal : true s'ils sont trouvés.</summary>
+		public bool Get_DepartementRegion(string p_Code_Postal)
+		{
+			bool l_Trouve = false;
+
+			f_Raz_Result();
+			_Cod_Departement_Fr = _Lib_Departement_Fr = _Cod_Region_Fr = _Lib_Region_Fr = "";
+			if (p_Code_Postal == null || p_Code_Postal.Trim().Length < 2) return false;
+
+			_oReaderDepartement.set_Parameters("@Cod_Departement_Fr", p_Code_Postal.Trim().Substring(0, 2));
+			_oReaderDepartement.set_Parameters("@Cod_Departement_Fr2", p_Code_Postal.Trim().Substring(0, 2));
+			if (_oReaderDepartement.ExecuteReader() == false)
+			{
+				f_Catch_Error(_oReaderDepartement.ErrorMsg, _oReaderDepartement.CommandText, "Get_DepartementRegion", p_Code_Postal);
+				_oReaderDepartement.Close();
+				return false;
+			}
+			if (_oReaderDepartement.Read())
+			{
+				_Cod_Departement_Fr = _oReaderDepartement.IsDBNull(0) ? "" : _oReaderDepartement.GetString(0);
+				_Lib_Departement_Fr = _oReaderDepartement.IsDBNull(1) ? "" : _oReaderDepartement.GetString(1);
+				_Cod_Region_Fr = _oReaderDepartement.IsDBNull(2) ? "" : _oReaderDepartement.GetString(2);
+				_Lib_Region_Fr = _oReaderDepartement.IsDBNull(3) ? "" : _oReaderDepartement.GetString(3);
+				l_Trouve = true;
+			}
+			_oReaderDepartement.Close();
+			return l_Trouve;
+		}
+		//************************************************************
+		public void Fill_Liste_CodeLibelle_Regions(DataSet ds)
+		{
+			f_Raz_Result();
+			fa_Remplir(ds, "Fill_Liste_CodeLibelle_Regions", "select distinct cod_region, libelle_region from regions order by cod_region",
+				"ReadOnlyMasterDetail1CodeLibelleRegion");
+		}
+		//************************************************************
+		public void Fill_Liste_CodeLibelle_Pays(DataSet ds)
+		{
+			f_Raz_Result();
+			fa_Remplir(ds, "Fill_Liste_CodeLibelle_Pays", "select cod_pays, lib_pays from crmp_pays order by lib_pays",
+				"ReadOnlyMasterDetail1CodeLibellePays");
+		}
+		//************************************************************
+		public bool Existe_Pays(string p_cod_pays)
+		{
+			return fa_Compter("Existe_Pays", p_cod_pays, "select count(*) from crmp_pays where cod_pays = @cod_pays",
+				("@cod_pays", eDataType.String, p_cod_pays)) && _Result_Count > 0;
+		}
 	}
 }

@@ -284,5 +284,25 @@ namespace ReflexClient.DataLayer
             }
         }
         #endregion
+
+        /// <summary>Id du groupe de l'environnement qui porte ce nom (casse ignorée), 0 si aucun.</summary>
+        public bool GetId_ByLibelle(string p_lib_groupe)
+        {
+            return fa_Lire_Id("GetId_ByLibelle", p_lib_groupe,
+                "SELECT TOP 1 id_groupe FROM crmd_groupe WHERE id_env = @id_env AND UPPER(lib_groupe) = UPPER(@lib_groupe) ORDER BY id_groupe",
+                ("@id_env", eDataType.Tinyint, _Id_env), ("@lib_groupe", eDataType.String, p_lib_groupe));
+        }
+
+        /// <summary>Liste paramétrable : les champs cochés de dt_Champs, avec le filtre, les annulés ou non et les colonnes récent/nouveau.</summary>
+        public void Fill_Liste_Parametrable_Groupes(DataSet ds, eDemandeRequeteSQL p_Demande_Requete)
+        {
+            claRequeteSQL oRequete = new claRequeteSQL();
+
+            f_Raz_Result();
+            oRequete.ListeParam_Ajouter_Champs_Simples(_dt_Champs, new dsGroupe0.crmd_groupeDataTable(), new List<string>(), _oSchemaTable.Alias_Table);
+            fa_ListeParam_Construire_SQL_Commun(ref oRequete);
+            fa_Construire_SQL_Recent_Nouveau(ref oRequete, _oSchemaTable.Alias_Table);
+            fa_ListeParam_Lancer_Requete(ds, p_Demande_Requete, oRequete);
+        }
     }
 }

@@ -529,5 +529,28 @@ namespace ReflexClient.DataLayer
             }
             return sSQL_Result;
         }
+
+        /// <summary>Les mémos actifs d'une fiche (de la table du mémo) créés jusqu'à une date, les plus récents d'abord.</summary>
+        public void Fill_Liste_Memo(dsMemo1 ds, int p_id_cle_table, DateTime p_date_max)
+        {
+            f_Raz_Result();
+            fa_Remplir(ds, "Fill_Liste_Memo",
+                "SELECT id_memo, titre, memo, id_categorie_memo, date_creation, date_modif, id_user_creation FROM crmd_memo"
+                + " WHERE id_table = @id_table AND id_cle_table = @id_cle_table AND annule = 0 AND date_creation <= @date_max ORDER BY date_creation DESC",
+                "crmd_memo",
+                ("@id_table", eDataType.Smallint, (short)_Id_Table), ("@id_cle_table", eDataType.Integer, p_id_cle_table),
+                ("@date_max", eDataType.Date, p_date_max));
+        }
+
+        /// <summary>Un mémo avec les libellés de sa catégorie et de ses auteurs (bulle d'aide).</summary>
+        public bool Fill_Detail_Memo_ToolTip(ReflexClient.Common.Datasets_dérivés.dsMemo2 ds, int p_id_memo)
+        {
+            f_Raz_Result();
+            return fa_Remplir_Detail(ds, "Fill_Detail_Memo_ToolTip", p_id_memo.ToString(),
+                "SELECT m.*, cat.lib_categorie_memo, uc.nom + ' ' + ISNULL(uc.prenom, '') AS lib_user_creation, um.nom + ' ' + ISNULL(um.prenom, '') AS lib_user_modif"
+                + " FROM crmd_memo m LEFT JOIN crmp_categorie_mem cat ON cat.id_categorie_memo = m.id_categorie_memo"
+                + " LEFT JOIN crmp_user uc ON uc.id_user = m.id_user_creation LEFT JOIN crmp_user um ON um.id_user = m.id_user_modif"
+                + " WHERE m.id_memo = @id_memo", "crmd_memo", ("@id_memo", eDataType.Integer, p_id_memo));
+        }
     }
 }

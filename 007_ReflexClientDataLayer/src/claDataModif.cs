@@ -114,5 +114,12 @@ namespace  ReflexClient.DataLayer
 
       	}
 
+
+	/// <summary>Les colonnes des tables tenues par référence à l'ERP (table et colonne).</summary>
+	public 	void  Fill_Liste_ReferenceERP(ReflexClient.Common.dsReferenceERP1 ds)
+		{
+			f_Raz_Result();
+			fa_Remplir(ds, "Fill_Liste_ReferenceERP", "SELECT * FROM crms_reference_erp ORDER BY id_table, id_colonne", "crms_reference_erp");
+		}
   }
 }

@@ -244,5 +244,27 @@ namespace ReflexClient.DataLayer
                 p_Liste_Colonnes.Add(_col.ColumnName);
             }
         }
+
+        public bool Count_ByIdEtablis(int p_id_etablissement)
+        {
+            return fa_Compter("Count_ByIdEtablis", p_id_etablissement.ToString(),
+                "SELECT COUNT(*) FROM crmd_opport_info WHERE id_etablissement = @id_etablissement",
+                ("@id_etablissement", eDataType.Integer, p_id_etablissement));
+        }
+
+        public bool Count_ByIdProjet(int p_id_projet)
+        {
+            return fa_Compter("Count_ByIdProjet", p_id_projet.ToString(),
+                "SELECT COUNT(*) FROM crmd_opport_info WHERE id_projet = @id_projet",
+                ("@id_projet", eDataType.Integer, p_id_projet));
+        }
+
+        /// <summary>Id de l'opportunité de l'environnement qui porte cet objet (casse ignorée), 0 si aucune.</summary>
+        public bool GetId_ByObjet(string p_objet)
+        {
+            return fa_Lire_Id("GetId_ByObjet", p_objet,
+                "SELECT TOP 1 id_opport FROM crmd_opport_info WHERE id_env = @id_env AND UPPER(objet) = UPPER(@objet) ORDER BY id_opport",
+                ("@id_env", eDataType.Tinyint, _Id_env), ("@objet", eDataType.String, p_objet));
+        }
     }
 }

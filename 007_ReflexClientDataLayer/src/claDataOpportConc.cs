@@ -239,5 +239,20 @@ namespace ReflexClient.DataLayer
 
 #endregion Public
 
+
+        /// <summary>Nombre de fiches concurrents actives qui citent le contact (Result_Count).</summary>
+        public bool Count_ByContact(int p_id_contact)
+        {
+            return fa_Compter("Count_ByContact", p_id_contact.ToString(),
+                "SELECT COUNT(*) FROM crmd_opport_conc WHERE id_contact = @id_contact AND annule = 0", ("@id_contact", CalreVo.Data.eDataType.Integer, p_id_contact));
+        }
+
+        /// <summary>Id du concurrent de l'environnement qui porte cet objet (casse ignorée), 0 si aucun.</summary>
+        public bool GetId_ByObjet(string p_objet)
+        {
+            return fa_Lire_Id("GetId_ByObjet", p_objet,
+                "SELECT TOP 1 id_opport_conc FROM crmd_opport_conc WHERE id_env = @id_env AND UPPER(objet_conc) = UPPER(@objet) ORDER BY id_opport_conc",
+                ("@id_env", CalreVo.Data.eDataType.Tinyint, _Id_env), ("@objet", CalreVo.Data.eDataType.String, p_objet));
+        }
     }
 }

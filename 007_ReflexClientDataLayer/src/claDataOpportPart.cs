@@ -242,5 +242,12 @@ namespace ReflexClient.DataLayer
             _Result_Count = (int)oCmd.Result;
             return -1;
         }
+
+        /// <summary>Nombre de fiches partenaires actives qui citent le contact (Result_Count).</summary>
+        public bool Count_ByContact(int p_id_contact)
+        {
+            return fa_Compter("Count_ByContact", p_id_contact.ToString(),
+                "SELECT COUNT(*) FROM crmd_opport_part WHERE id_contact = @id_contact AND annule = 0", ("@id_contact", CalreVo.Data.eDataType.Integer, p_id_contact));
+        }
     }
 }

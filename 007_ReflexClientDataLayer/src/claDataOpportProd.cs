@@ -102,5 +102,15 @@ namespace ReflexClient.DataLayer
             }
             return true;
         }
+
+        /// <summary>Valeurs d'une nouvelle ligne produit d'opportunité de l'environnement.</summary>
+        public void Init_Row_Opport_prod(dsOpportProd0.crmd_opport_prodRow Row)
+        {
+            Row.id_env = _Id_env;
+            Row.id_opport_prod = 0;
+            Row.id_opport = 0;
+            Row.id_produit_serv = 0;
+            Row.ordre_interet = 0;
+        }
     }
 }

@@ -230,5 +230,13 @@ namespace ReflexClient.DataLayer
       }
       return false;
     }
+
+    /// <summary>Vrai si un profil porte déjà ce nom (son id dans Result_Id).</summary>
+    public bool GetId_ByProfil(string p_lib_profil)
+    {
+      return fa_Lire_Id("GetId_ByProfil", p_lib_profil,
+        "SELECT TOP 1 id_profil FROM crmp_profil WHERE UPPER(lib_profil) = UPPER(@lib_profil) ORDER BY id_profil",
+        ("@lib_profil", eDataType.String, p_lib_profil)) && _Result_Id > 0;
+    }
   }
 }

@@ -120,7 +120,7 @@ namespace ReflexClient.DataLayer
         }
 
         /// <summary>
-        /// Liste paramétrable : les champs cochés de dt_Champs, avec le filtre, les annulées ou non, et
+        /// Liste paramétrable : les champs cochés de dt_Champs, les colonnes récent/nouveau, avec le filtre, les annulées ou non, et
         /// éventuellement une seule société (ListeParam_Id_Societe).
         /// </summary>
         public void Fill_Liste_Parametrable_Societes(DataSet ds, eDemandeRequeteSQL p_Demande_Requete)
@@ -130,6 +130,7 @@ namespace ReflexClient.DataLayer
             f_Raz_Result();
             oRequete.ListeParam_Ajouter_Champs_Simples(_dt_Champs, new dsSociete0.crmd_societeDataTable(), new List<string>(), _oSchemaTable.Alias_Table);
             fa_ListeParam_Construire_SQL_Commun(ref oRequete);
+            fa_Construire_SQL_Recent_Nouveau(ref oRequete, _oSchemaTable.Alias_Table);
             if (_ListeParam_Id_Societe > 0)
             {
                 oRequete.AddWhere(string.Format("({0}.{1} = {2})", _oSchemaTable.Alias_Table, _oSchemaTable.Col_Cle, _ListeParam_Id_Societe));

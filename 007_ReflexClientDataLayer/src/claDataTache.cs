@@ -275,5 +275,19 @@ namespace ReflexClient.DataLayer
 
         #endregion
         #endregion
+
+        /// <summary>Tâches planifiées de l'agenda de l'utilisateur connecté à synchroniser sur la période.</summary>
+        public void Fill_Liste_Synchro_Agenda(dsAgendaEvt2 ds, DateTime p_date_debut, DateTime p_date_fin)
+        {
+            f_Raz_Result();
+            fa_Remplir(ds, "Fill_Liste_Synchro_Agenda",
+                "SELECT @id_table AS id_table, t.id_tache AS id_enreg, t.titre, t.description, t.date_planif AS date_debut, t.date_fin_planif AS date_fin,"
+                + " t.journee_entiere, t.annule, t.agenda_annule, t.agenda_uid, t.id_user_creation, t.id_origine_creation, t.sync_uid_non_trouve,"
+                + " t.sync_titre, t.sync_date_debut, t.sync_date_fin, t.sync_journee_entiere, t.sync_annule, t.date_modif FROM crmd_tache t"
+                + " WHERE t.id_user_agenda = @id_user AND t.planifie = 1 AND t.date_planif < @date_fin AND t.date_fin_planif >= @date_debut",
+                ds.dtEvenement.TableName,
+                ("@id_table", eDataType.Smallint, (short)eSchemaTable.crmd_tache), ("@id_user", eDataType.Smallint, _Id_User),
+                ("@date_debut", eDataType.Date, p_date_debut.Date), ("@date_fin", eDataType.Date, p_date_fin.Date.AddDays(1)));
+        }
     }
 }

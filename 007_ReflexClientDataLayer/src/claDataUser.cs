@@ -783,5 +783,14 @@ namespace ReflexClient.DataLayer
         #endregion
         #endregion Groupe Généraux
         #endregion Methodes Publiques
+
+        /// <summary>Code et nom des utilisateurs de l'environnement, par nom.</summary>
+        public void Fill_Liste_CodeLibelle(DataSet ds, byte p_Id_env)
+        {
+            f_Raz_Result();
+            fa_Remplir(ds, "Fill_Liste_CodeLibelle",
+                "SELECT id_user, nom + ' ' + ISNULL(prenom, '') AS nom_prenom_user FROM crmp_user WHERE id_env = @id_env ORDER BY nom, prenom",
+                "crmp_user", ("@id_env", eDataType.Tinyint, p_Id_env));
+        }
     }
 }

@@ -476,5 +476,30 @@ namespace ReflexClient.DataLayer
 		}
 
         #endregion
+
+        /// <summary>
+        /// Id du document actif du domaine qui porte ce nom (casse ignorée) parmi ceux de l'utilisateur, ou de
+        /// tous les utilisateurs ; 0 si aucun.
+        /// </summary>
+        public bool GetId_ByLibelle(string p_lib_xmldoc, bool p_Tous_Utilisateurs)
+        {
+            return fa_Lire_Id("GetId_ByLibelle", p_lib_xmldoc,
+                "SELECT TOP 1 id_xmldoc FROM crmd_xmldoc WHERE id_env = @id_env AND id_domaine = @id_domaine AND id_sous_domaine = @id_sous_domaine"
+                + " AND annule = 0 AND UPPER(lib_xmldoc) = UPPER(@lib_xmldoc)" + (p_Tous_Utilisateurs ? "" : " AND id_user_prop = @id_user") + " ORDER BY id_xmldoc",
+                ("@id_env", eDataType.Tinyint, _Id_env), ("@id_domaine", eDataType.Tinyint, (byte)m_eDomaine),
+                ("@id_sous_domaine", eDataType.Tinyint, m_Id_Sous_Domaine), ("@lib_xmldoc", eDataType.String, p_lib_xmldoc),
+                ("@id_user", eDataType.Smallint, _Id_User));
+        }
+
+        /// <summary>Tous les documents actifs du domaine, de tous les utilisateurs, avec leur contenu.</summary>
+        public void Admin_Fill_Liste_Xmldoc_Complete_Domaine(DataSet ds)
+        {
+            f_Raz_Result();
+            fa_Remplir(ds, "Admin_Fill_Liste_Xmldoc_Complete_Domaine",
+                "SELECT id_xmldoc, lib_xmldoc, serial FROM crmd_xmldoc WHERE id_env = @id_env AND id_domaine = @id_domaine"
+                + " AND id_sous_domaine = @id_sous_domaine AND annule = 0 ORDER BY id_xmldoc", "crmd_xmldoc",
+                ("@id_env", eDataType.Tinyint, _Id_env), ("@id_domaine", eDataType.Tinyint, (byte)m_eDomaine),
+                ("@id_sous_domaine", eDataType.Tinyint, m_Id_Sous_Domaine));
+        }
     }
 }
