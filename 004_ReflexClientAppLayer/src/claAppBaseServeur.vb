@@ -972,7 +972,7 @@ ShrinkBase_and_Reorganize_Or_rebuild_All_Indexes_Continu01:
 
             'reorganisation de la base documentaire
             l_sNomBaseDoc = "Doc_" & p_NomBase
-            If oDataBase.ExisteDataBase(l_sNomBaseDoc) Then
+            If CType(oDataBase.Connection, CalreVo.Data.claSQLConnection).ExisteDataBase(l_sNomBaseDoc) Then
                 If Me.mo_DB.ShrinkBase(l_sNomBaseDoc) = False Then
                     ms_ErrorMsg = l_sNomBaseDoc & "Compactage impossible : " & Me.mo_DB.ErrorMsg
                     Me.mo_DB.UseBase(p_NomBase)

@@ -205,7 +205,7 @@ Sortie:
 
 		sNomBaseDoc = "" & p_NomBase
 
-		If m_DataBase.ExisteDataBase(sNomBaseDoc) Then
+		If CType(m_DataBase.Connection, CalreVo.Data.claSQLConnection).ExisteDataBase(sNomBaseDoc) Then
 			If Not (m_DataBase.DropDataBase(sNomBaseDoc)) Then
 				m_ErrorMsg = m_DataBase.ErrorMsg
 				bRes = False

@@ -81,7 +81,7 @@ Partial Public Class ClaAppLayer
 33:     End If
 
 40:     l_NomBaseDoc = "" & Nom_BaseClient
-41:     If Not m_DataBase.ExisteDataBase(l_NomBaseDoc) Then
+41:     If Not CType(m_DataBase.Connection, CalreVo.Data.claSQLConnection).ExisteDataBase(l_NomBaseDoc) Then
 42:         If Not m_DataBase.CreateDataBase_Doc(Nom_BaseClient) Then
 43:             m_ErrorMsg = m_DataBase.ErrorMsg
 44:             Return False
@@ -306,7 +306,7 @@ Partial Public Class ClaAppLayer
 #Region "Modifications sur les bases de données (Shrink, Reorganize_Or_rebuild)"
 
     Public Function ExisteDataBase(p_NomBase As String) As Boolean
-        Return m_DataBase.ExisteDataBase(p_NomBase)
+        Return CType(m_DataBase.Connection, CalreVo.Data.claSQLConnection).ExisteDataBase(p_NomBase)
     End Function
 
     ''' ---------------------------------------------------------------------------------------
