@@ -218,7 +218,7 @@ Partial Public Class claDataERPPrileza
 				ByVal p_AbreviationTableCube As String, _
 				ByVal p_AbreviationCube As String) As Boolean
 		'
-		Dim sFiltre As String = "#STRLIST_" & p_AbreviationTableCube.ToUpper & "_LABELS.DB"
+		Dim sFiltre As String = "COD LIKE '" & p_AbreviationTableCube.ToUpper & "_%'"
 		Dim iPosition As Integer
 		Dim sLigne As String
 		Dim oMesure As dsMesureConfig.dtMesureRow
@@ -228,7 +228,7 @@ Partial Public Class claDataERPPrileza
 			Return False
 		End If
 
-		For Each oLigne As DataRow In _dsDescripteur.Tables("#DESC").Select(sFiltre)
+		For Each oLigne As DataRow In _dsDescripteur.Tables("parametre").Select(sFiltre)
 
 			sLigne = CStr(oLigne.Item(0))
 

@@ -59,7 +59,7 @@ Partial Public Class claDataSynchroCRM
     Public Function Existe_Modifs_Attente_Client() As Boolean
         Dim Dc As claDataCommand = _Client.DataObjectProvider.NewDataCommand
 
-        Dc.CommandText = "SELECT COUNT(id_modif) FROM ta_modif WHERE synchro_modif" & " is null"
+        Dc.CommandText = "SELECT COUNT(id_modif) FROM crms_modif WHERE synchro_modif" & " is null"
         If Not Dc.ExecuteScalar Then
             f_Throw_Error(Dc.ErrorMsg, Dc.CommandText, "Existe_Modifs_Attente_Client", "")
             Existe_Modifs_Attente_Client = False
@@ -110,11 +110,11 @@ Partial Public Class claDataSynchroCRM
     '==========================================================================================
     Private Sub initialiser_Adaptaters()
         _Da_Detail_Reference = _Client.DataObjectProvider.NewDataAdapter
-        _Da_Detail_Reference.AddTableMappings("ta_modif")
+        _Da_Detail_Reference.AddTableMappings("crms_reference_erp")
 
         Dim Da As claDataAdapter = _Da_Detail_Reference
 
-        Da.SelectText = "SELECT * FROM ta_modif_ref_erp WHERE (id_table = @id_table" _
+        Da.SelectText = "SELECT * FROM crms_reference_erp WHERE (id_table = @id_table" _
                                                           & " AND id_cle_table = @id_cle_table" _
                                                           & " AND id_colonne = @id_colonne)"
         Da.AddSelectParameter("@id_table", "id_table", eDataType.Smallint, False)
@@ -214,6 +214,13 @@ Partial Public Class claDataSynchroCRM
         '------------------------------------------------------------------------------------------
 
     End Function
+    '==========================================================================================
+    Public Sub Initialiser_Liste_Cle_Client(ByVal p_id_table As eSchemaTable, ByVal p_id_base As Int16, ByVal p_id_env_unique As Int16)
+        f_Raz_Result()
+        _Cles_a_Creer.Clear()
+        _Datareader_Liste_Client = _Client.Get_Datareader_Liste_Cles(p_id_table, p_id_base, p_id_env_unique)
+        _Dc_Exist_Serveur = _Serveur.Get_Datacommand_Existence_Cle(p_id_table)
+    End Sub
     '==========================================================================================
     ' février 2009 : ajout de p_id_env_unique dans la liste des paramètres de Get_Datareader_Liste_Cles
     Public Sub Initialiser_Liste_Cle_Serveur(ByVal p_id_table As eSchemaTable, ByVal p_id_env_unique As Int16)
