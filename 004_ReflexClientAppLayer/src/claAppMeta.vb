@@ -78,6 +78,42 @@ Partial Public Class claAppMeta
 
         Completer_Blocs_Meta_data(ds)
     End Sub
+    ''' <summary>Ajoute au dataset la ligne vide du bloc de cent champs p_Num_Bloc.</summary>
+    Private Sub Ajouter_Bloc_Meta_data(ByVal ds As dsMetaData0, ByVal p_Num_Bloc As Integer)
+        Dim l_Row As dsMetaData0.crmd_meta_dataRow = ds.crmd_meta_data.Newcrmd_meta_dataRow()
+        l_Row.id_meta_data = -(ds.crmd_meta_data.Rows.Count + 1)
+        l_Row.id_table = CByte(_ID_table)
+        l_Row.id_cle_table = 0
+        l_Row.num_bloc_centaine = CByte(p_Num_Bloc)
+        l_Row.annule = False
+        ds.crmd_meta_data.Addcrmd_meta_dataRow(l_Row)
+    End Sub
+
+    ''' <summary>
+    ''' Enregistre les blocs de l'enregistrement p_id_cle_table : les blocs ajoutés prennent sa clé, les changements
+    ''' des blocs lus sont journalisés, puis tout est écrit.
+    ''' </summary>
+    Public Function Update_Blocs_Meta_data(ByVal ds As dsMetaData0, ByVal p_id_cle_table As Integer) As Boolean
+        f_Raz_indicateurs()
+
+        If ds Is Nothing OrElse ds.HasChanges() = False Then Return True
+
+        For Each l_Row As dsMetaData0.crmd_meta_dataRow In ds.crmd_meta_data.Rows
+            If l_Row.RowState = DataRowState.Added Then l_Row.id_cle_table = p_id_cle_table
+        Next
+        If Not _oAppModif.Extract_Changes(ds, eSchemaTable.crmd_meta_data, p_id_cle_table, ds.crmd_meta_data.TableName, "") Then
+            _ErrorMsg = _oAppModif.ErrorMsg
+            Return False
+        End If
+
+        If Not _oDona.Update_Detail_Meta_Data(ds) Then
+            _ErrorMsg = _oDona.ErrorMsg
+            Return False
+        End If
+        ds.AcceptChanges()
+        Return True
+    End Function
+
     Public Function Remove_Meta_data_ByCle(ByVal p_id_cle_table As Integer) As Boolean
         f_Raz_indicateurs()
 
