@@ -34,7 +34,7 @@ Partial Public Class claAppSynchroCRM
         vl_ServLib = Loc.GetText(Asy.IdRes, "", "") & ""
 
         '------------------------------ Purge serveur  -------------------------------
-        Affiche_Avancement(7, vl_ServLib & "")
+        riseProgress(7, vl_ServLib & "")
         If Not m_oReflexDbServeur.Delete_Total_Table("") Then
             _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             vb_Temoin = False
@@ -42,7 +42,7 @@ Partial Public Class claAppSynchroCRM
 
         End If
 
-        Affiche_Avancement(7, vl_ServLib & "")
+        riseProgress(7, vl_ServLib & "")
         If Not m_oReflexDbClientLocale.Delete_Total_Table("") Then
             _ErrorMsg = m_oReflexDbClientLocale.ErrorMsg
             vb_Temoin = False
@@ -51,7 +51,7 @@ Partial Public Class claAppSynchroCRM
         End If
 
         For vl_i = _NbTable To 1 Step -1
-            Affiche_Avancement(9 + _NbTable - vl_i, vl_ServLib & _ListeTable(vl_i))
+            riseProgress(9 + _NbTable - vl_i, vl_ServLib & _ListeTable(vl_i))
             If _TableVersClient Then
                 If _ListeTable(vl_i) = "" Then GoTo Boucle_Suivante
             End If
@@ -86,7 +86,7 @@ Sortie:
 
         vl_ServLib = Loc.GetText(Asy.IdRes, "", "") & ""
 
-        Affiche_Avancement(7, vl_ServLib & "")
+        riseProgress(7, vl_ServLib & "")
         If Not m_oReflexDbClientLocale.Delete_Total_Table("") Then
             _ErrorMsg = m_oReflexDbClientLocale.ErrorMsg
             vb_Temoin = False
@@ -95,7 +95,7 @@ Sortie:
         End If
 
         For vl_i = _NbTable To 1 Step -1
-            Affiche_Avancement(10 + _NbTable - vl_i, vl_ServLib & _ListeTable(vl_i))
+            riseProgress(10 + _NbTable - vl_i, vl_ServLib & _ListeTable(vl_i))
             If _TableVersClient Then
                 If _ListeTable(vl_i) = "" Then GoTo Boucle_Suivante
             End If
@@ -131,7 +131,7 @@ Sortie:
         vl_Lib = Loc.GetText(Asy.IdRes, "", "") & ""
 
         For vl_i = 1 To _NbTable
-            Affiche_Avancement(50 + vl_i, vl_Lib & _ListeTable(vl_i))
+            riseProgress(50 + vl_i, vl_Lib & _ListeTable(vl_i))
             If _TableVersClient Then
                 If _ListeTable(vl_i) = "" Then GoTo Boucle_Suivante
             End If
@@ -163,7 +163,7 @@ Sortie:
         vl_Lib = Loc.GetText(Asy.IdRes, "", "") & ""
 
         For vl_i = 1 To _NbTable
-            Affiche_Avancement(CInt(IIf(vl_i < 40, 50 + vl_i, 90)), vl_Lib & _ListeTable(vl_i))
+            riseProgress(CInt(IIf(vl_i < 40, 50 + vl_i, 90)), vl_Lib & _ListeTable(vl_i))
             If _TableVersClient Then
                 If _ListeTable(vl_i) = "" Then GoTo Boucle_Suivante
             End If

@@ -122,7 +122,7 @@ Partial Public Class claAppSynchroCRM
         Dim l_has_error As Boolean
         l_top_all_ok = False
         'Exécution de la phase de déclaration de la base cliente
-        l_has_error = Not bbg(p_nom_base, p_nom_machine, p_datasourcename, p_nom_erp)
+        l_has_error = Not Pas_Effectue_Config(p_nom_base, p_nom_machine, p_datasourcename, p_nom_erp)
         If l_has_error Then
             atl = Loc.GetText(Asy.IdRes,
                           "Déclaration",
@@ -163,9 +163,9 @@ Partial Public Class claAppSynchroCRM
                 atl = _ErrorMsg
                 l_top_all_ok = False
             Else
-                Call bcc(5, Loc.GetText(Asy.IdRes, "Déclaration de la base", "", {}))
+                Call riseProgress(5, Loc.GetText(Asy.IdRes, "Déclaration de la base", "", {}))
                 ath = ""
-                l_has_error = Not ayg()
+                l_has_error = Not f_Ouvrir_session()
                 If l_has_error Then
                     atf += 1
                     atl = Loc.GetText(Asy.IdRes, "", "", {})
@@ -178,7 +178,7 @@ Partial Public Class claAppSynchroCRM
                         atl = Loc.GetText(Asy.IdRes, "", "", {})
                         atl = atl + Environment.NewLine + _ErrorMsg
                         ath = ""
-                        Call ayh()
+                        Call f_Fermer_session()
                         l_top_all_ok = False
                     Else
                         l_top_all_ok = True

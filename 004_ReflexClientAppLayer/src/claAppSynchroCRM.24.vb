@@ -39,7 +39,7 @@ Partial Public Class claAppSynchroCRM
 
 				atf += 1
 
-				ayh()
+				f_Fermer_session()
 				Exit Sub
 
 			End If
@@ -48,7 +48,7 @@ Partial Public Class claAppSynchroCRM
 
 		ath = t.bdy("0012426", 61627)
 
-		ayh()
+		f_Fermer_session()
 
 	End Sub
 
@@ -66,7 +66,7 @@ Partial Public Class claAppSynchroCRM
 
 				atf += 1
 
-				ayh()
+				f_Fermer_session()
 				Exit Sub
 
 			End If
@@ -87,12 +87,12 @@ Partial Public Class claAppSynchroCRM
 
 			atf += 1
 
-			ayh()
+			f_Fermer_session()
 			Exit Sub
 
 		End If
 
-		ayh()
+		f_Fermer_session()
 
 	End Sub
 
@@ -118,7 +118,7 @@ Partial Public Class claAppSynchroCRM
 
 				atf += 1
 
-				ayh()
+				f_Fermer_session()
 				Exit Sub
 
 			End If
@@ -127,7 +127,7 @@ Partial Public Class claAppSynchroCRM
 
 		ath = t.bdy("0012426", 60120)
 
-		ayh()
+		f_Fermer_session()
 
 	End Sub
 
@@ -147,12 +147,12 @@ Partial Public Class claAppSynchroCRM
 
 			atf += 1
 
-			ayh()
+			f_Fermer_session()
 			Exit Sub
 
 		End If
 
-		ayh()
+		f_Fermer_session()
 
 	End Sub
 
@@ -172,12 +172,12 @@ Partial Public Class claAppSynchroCRM
 
 			atf += 1
 
-			ayh()
+			f_Fermer_session()
 			Exit Sub
 
 		End If
 
-		ayh()
+		f_Fermer_session()
 
 	End Sub
 

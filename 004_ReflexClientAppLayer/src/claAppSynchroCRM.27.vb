@@ -30,7 +30,7 @@ Partial Public Class claAppSynchroCRM
         oDS_Doc = New dsDocBody0
 
         iId_action = p_iId_Action
-        Afficher_Progression(iId_action, "")
+        riseProgress(iId_action, "")
 
         If Not _obj_DBAppli_Doc_Source.Fill_Detail_Doc_Body(oDS_Doc, p_iId_Ligne) Then
             _ErrorMsg = _obj_DBAppli_Doc_Source.ErrorMsg
@@ -40,7 +40,7 @@ Partial Public Class claAppSynchroCRM
         If oDS_Doc.crmd_doc_body.Rows.Count = 1 Then Return True
 
         iId_action += p_iIncrement_Action
-        Afficher_Progression(iId_action, "")
+        riseProgress(iId_action, "")
 
         If Not _obj_DBAppli_Doc_Destination.Fill_Detail_Doc_Body(oDS_Doc, p_iId_Ligne) Then
             _ErrorMsg = _obj_DBAppli_Doc_Destination.ErrorMsg
@@ -55,7 +55,7 @@ Partial Public Class claAppSynchroCRM
         oDS_Doc.crmd_doc_body.Rows(0).SetAdded()
 
         iId_action += p_iIncrement_Action
-        Afficher_Progression(iId_action, "")
+        riseProgress(iId_action, "")
 
         If Not _obj_DBAppli_Doc_Source.Update_Detail_Doc_Body(oDS_Doc) Then
             _ErrorMsg = _obj_DBAppli_Doc_Source.ErrorMsg
@@ -63,7 +63,7 @@ Partial Public Class claAppSynchroCRM
         End If
 
         iId_action += p_iIncrement_Action
-        Afficher_Progression(iId_action, "")
+        riseProgress(iId_action, "")
 
         Return True
 
@@ -75,7 +75,7 @@ Partial Public Class claAppSynchroCRM
         m_oReflexDbServeur.UseBaseDoc()
 
         If _bErase_GCV Then
-            Afficher_Progression(10, Loc.GetText(Asy.IdRes, "", "", New String() {}))
+            riseProgress(10, Loc.GetText(Asy.IdRes, "", "", New String() {}))
             If Not _obj_DBAppli_Doc_Source.Delete_Doc_Bodys_Annules() Then
                 _ErrorMsg = _obj_DBAppli_Doc_Source.ErrorMsg
                 Return False
@@ -83,7 +83,7 @@ Partial Public Class claAppSynchroCRM
         End If
 
         If _bEpurerPJ Then
-            Afficher_Progression(15, Loc.GetText(Asy.IdRes, "", "", New String() {}))
+            riseProgress(15, Loc.GetText(Asy.IdRes, "", "", New String() {}))
             If Not _obj_DBAppli_Doc_Destination.Delete_Doc_Bodys_Annules() Then
                 _ErrorMsg = _obj_DBAppli_Doc_Destination.ErrorMsg
                 Return False
@@ -124,7 +124,7 @@ Partial Public Class claAppSynchroCRM
         If _oBag.GlobalInfo.ModeBatch Then
             _oBag.Batch.Journal.AjouterInfo(Loc.GetText(Asy.IdRes, "", "", New String() {}))
         End If
-        Afficher_Progression(80, Loc.GetText(Asy.IdRes, "", "", New String() {}))
+        riseProgress(80, Loc.GetText(Asy.IdRes, "", "", New String() {}))
 
         m_oAppPJ = New claAppPJ(_oBag, eSchemaTable.Defaut)
 

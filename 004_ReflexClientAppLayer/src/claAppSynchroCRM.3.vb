@@ -22,12 +22,12 @@ Partial Public Class claAppSynchroCRM
             strMessage = Loc.GetText(Asy.IdRes, "Msg_6358", "Connexion_en_cours")
         End If
 
-        Afficher_Progression(3, strMessage)
+        riseProgress(3, strMessage)
 
         'Init connection base client 
         If Not Me.Init_Connexion_Client() Then
             Nb_Erreurs += 1
-            Afficher_Progression(-1, "")
+            riseProgress(-1, "")
             Str_Message = Loc.GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & _ErrorMsg & "."
             If Not _oBag.GlobalInfo.ModeBatch Then
                 Str_Message &= Str_Complement_Message
@@ -38,7 +38,7 @@ Partial Public Class claAppSynchroCRM
         'Init connection base CRM
         If Not Me.Connecter_Serveur() Then
             Nb_Erreurs += 1
-            Afficher_Progression(-1, "")
+            riseProgress(-1, "")
             Str_Message = Loc.GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & Loc.GetText(Asy.IdRes, "Msg_Connexion_Serveur_Impossible", "Connexion au serveur {0} impossible", m_oReflexDbServeur.Srv_Machine)
             If Not _oBag.GlobalInfo.ModeBatch Then
                 Str_Message &= Str_Complement_Message
@@ -62,10 +62,10 @@ Partial Public Class claAppSynchroCRM
     Private Sub Fin_Process(ByVal strMessage As String)
 
         If strMessage.Length > 0 Then
-            Afficher_Progression(100, strMessage)
+            riseProgress(100, strMessage)
         End If
         Me.Terminate_SynchroCRM()
-        Afficher_Progression(-1, "")
+        riseProgress(-1, "")
 
     End Sub
 

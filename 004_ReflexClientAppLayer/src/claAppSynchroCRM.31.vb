@@ -208,11 +208,11 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		bcc(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
+		riseProgress(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
 
 		_Phase_En_Cours = ""
 
-		If ayg() = False Then
+		If f_Ouvrir_session() = False Then
 
 			_Nb_Tentative_Avant_Echec += 1
 
@@ -240,7 +240,7 @@ Partial Public Class claAppSynchroCRM
 
 			_Phase_En_Cours = ""
 
-			ayh()
+			f_Fermer_session()
 
 			b = False
 
@@ -262,7 +262,7 @@ Partial Public Class claAppSynchroCRM
 
 			_Phase_En_Cours = ""
 
-			ayh()
+			f_Fermer_session()
 
 			b = False
 
@@ -276,7 +276,7 @@ Partial Public Class claAppSynchroCRM
 
 		_Phase_En_Cours = ""
 
-		ayh()
+		f_Fermer_session()
 
 		Return True
 
@@ -318,11 +318,11 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		bcc(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
+		riseProgress(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
 
 		_Phase_En_Cours = ""
 
-		If ayg() = False Then
+		If f_Ouvrir_session() = False Then
 
 			_Nb_Tentative_Avant_Echec += 1
 
@@ -350,7 +350,7 @@ Partial Public Class claAppSynchroCRM
 
 			_Phase_En_Cours = ""
 
-			ayh()
+			f_Fermer_session()
 
 			b = False
 
@@ -372,7 +372,7 @@ Partial Public Class claAppSynchroCRM
 
 			_Phase_En_Cours = ""
 
-			ayh()
+			f_Fermer_session()
 
 			b = False
 
@@ -384,9 +384,9 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		ayp()
+		pMiseAJourRegistre()
 
-		ayq()
+		pMiseAJourReflexParamSystem()
 
 		Mettre_A_Jour_Visibilite_Reconstruction()
 
@@ -394,7 +394,7 @@ Partial Public Class claAppSynchroCRM
 
 		_Phase_En_Cours = ""
 
-		ayh()
+		f_Fermer_session()
 
 		Return True
 

@@ -26,10 +26,10 @@ Partial Public Class claAppSynchroCRM
             Return False
         End If
 
-        bcc(5, Loc.GetText(Asy.IdRes, "Synchro session started", "Session Synchro démarrée", New String() {}))
+        riseProgress(5, Loc.GetText(Asy.IdRes, "Synchro session started", "Session Synchro démarrée", New String() {}))
         bby("1ere Passe - Serveur --> Client")
 
-        If Not ayg() Then
+        If Not f_Ouvrir_session() Then
             atf += 1
             atl = Loc.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
             _oBag.AddTraceOut("Effectue_Session_Synchro_Client_Serveur")
@@ -41,20 +41,20 @@ Partial Public Class claAppSynchroCRM
             atl = Loc.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
             bby("Effectue_Session_Synchro_Client_Serveur - KO BREAK 0")
             _oBag.AddTraceOut("Effectue_Session_Synchro_Client_Serveur")
-            ayh()
+            f_Fermer_session()
             Return False
         End If
 
-        bcc(48, Loc.GetText(Asy.IdRes, "Processing skipped as no new data since last synchro", "Traitement ignoré car pas de nouvelles données depuis dernière synchro", New String() {}))
-        ayp()
-        ayq()
+        riseProgress(48, Loc.GetText(Asy.IdRes, "Processing skipped as no new data since last synchro", "Traitement ignoré car pas de nouvelles données depuis dernière synchro", New String() {}))
+        pMiseAJourRegistre()
+        pMiseAJourReflexParamSystem()
 
         If Not baw() Then
             atf += 1
             atl = Loc.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
             bby("Effectue_Session_Synchro_Client_Serveur - KO BREAK A")
             _oBag.AddTraceOut("Effectue_Session_Synchro_Client_Serveur")
-            ayh()
+            f_Fermer_session()
             Return False
         End If
 
@@ -63,7 +63,7 @@ Partial Public Class claAppSynchroCRM
             atl = Loc.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
             bby("Effectue_Session_Synchro_Client_Serveur - KO BREAK B")
             _oBag.AddTraceOut("Effectue_Session_Synchro_Client_Serveur")
-            ayh()
+            f_Fermer_session()
             Return False
         End If
 
@@ -72,12 +72,12 @@ Partial Public Class claAppSynchroCRM
             atl = Loc.GetText(Asy.IdRes, "Synchro session ended with technical error", "Session Synchro terminée avec erreur technique", New String() {}) & System.Environment.NewLine & _ErrorMsg
             bby("Effectue_Session_Synchro_Client_Serveur - KO BREAK C")
             _oBag.AddTraceOut("Effectue_Session_Synchro_Client_Serveur")
-            ayh()
+            f_Fermer_session()
             Return False
         End If
 
         bby("Fin de session synchro")
-        ayh()
+        f_Fermer_session()
         Return True
 
     End Function
@@ -86,19 +86,19 @@ Partial Public Class claAppSynchroCRM
         Supprimer_Lock_Synchronisation()
 
         If p_avec_message Then
-            axq(Loc.GetText(Asy.IdRes, "End of Synchro session Client/Server", "Fin Synchro session Client/Serveur", New String() {}))
+            Fin_Process(Loc.GetText(Asy.IdRes, "End of Synchro session Client/Server", "Fin Synchro session Client/Serveur", New String() {}))
         Else
-            axq("")
+            Fin_Process("")
         End If
     End Sub
 
     Public Function Debute_Synchro_Documents_Ponctuelle() As Boolean
         _oBag.AddTraceIn("Debute_Synchro_Documents_Ponctuelle")
 
-        axn("Démarrage Session Synchro des Documents Ponctuels")
+        InitSession("Démarrage Session Synchro des Documents Ponctuels")
         arm = Loc.GetText(Asy.IdRes, "Error receiving data from server.", "Erreur à la réception des données du serveur.", New String() {})
 
-        If Not axp("") Then
+        If Not Pb_init("") Then
             _oBag.AddTraceOut("Debute_Synchro_Documents_Ponctuelle")
             Return False
         End If
@@ -114,17 +114,17 @@ Partial Public Class claAppSynchroCRM
     End Function
 
     Public Sub Termine_Synchro_Documents_Ponctuelle()
-        axq(Loc.GetText(Asy.IdRes, "End of Synchro of Punctual Documents", "Fin Synchro des Documents Ponctuels", New String() {}))
-        axq("")
+        Fin_Process(Loc.GetText(Asy.IdRes, "End of Synchro of Punctual Documents", "Fin Synchro des Documents Ponctuels", New String() {}))
+        Fin_Process("")
     End Sub
 
     Public Function Reconstruction_Complete_du_Serveur(ByVal p_Flag_Ignorer_commune_fr As Boolean) As Boolean
         Dim lMessageAffiche As String
 
         lMessageAffiche = "Reconstruction_Complete_du_Serveur"
-        axn(lMessageAffiche)
+        InitSession(lMessageAffiche)
 
-        If Not axp("") Then
+        If Not Pb_init("") Then
             Return False
         End If
 
@@ -135,7 +135,7 @@ Partial Public Class claAppSynchroCRM
             Supprimer_Lock_Synchronisation()
         End If
 
-        axq(Loc.GetText(Asy.IdRes, "End of Complete Rebuild of Server", "Fin de Reconstruction Complete du Serveur", New String() {}))
+        Fin_Process(Loc.GetText(Asy.IdRes, "End of Complete Rebuild of Server", "Fin de Reconstruction Complete du Serveur", New String() {}))
         Return (atf = 0)
     End Function
 
