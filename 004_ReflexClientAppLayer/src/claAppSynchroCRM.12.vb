@@ -41,7 +41,7 @@ Partial Public Class claAppSynchroCRM
         End If
 
         If arx Then
-            If Not bbh(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, p_oRow.id_session, CInt(p_oRow.id_modif)) Then
+            If Not Pas_Effectue_Synchro(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, p_oRow.id_session, CInt(p_oRow.id_modif)) Then
                 Return False
             End If
         End If
@@ -79,7 +79,7 @@ Partial Public Class claAppSynchroCRM
         End If
 
         If arx Then
-            If Not bbh(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, p_oRow.id_session, CInt(p_oRow.id_modif)) Then
+            If Not Pas_Effectue_Synchro(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, p_oRow.id_session, CInt(p_oRow.id_modif)) Then
                 Return False
             End If
         End If
