@@ -399,7 +399,7 @@ Partial Public Class claAppAbsence
                     If x.id_user_agenda = _oBag.UserInfo.Id_User Then
                         ' Il est créateur de l'événement, ou, ce qui se pratique souvent, bénéficiant du droit de placer l'événement.
                     Else
-                        _ErrorMsg = Loc.GetText(claCacheTexte.IdRes, 57670, 62217, m_oBaseCliente.Cache.Get_Nom_User(x.id_user_agenda)) ' Vous ne pouvez pas créer ou modifier une absence pour cet utilisateur car son agenda ne vous est pas partagé.
+                        _ErrorMsg = Loc.GetText(Asy.IdRes, 57670, t.bdy("", 62217), m_oBaseCliente.Cache.Get_Nom_User(x.id_user_agenda)) ' Vous ne pouvez pas créer ou modifier une absence pour cet utilisateur car son agenda ne vous est pas partagé.
                         Return False
                     End If
                 Else
@@ -450,6 +450,18 @@ Partial Public Class claAppAbsence
         Return m_oDataAbsence.Result_Count
 
     End Function
+
+    Private Sub Construire_ListeParam_Select(ByVal dt_Champs As dsListeConfig.dtListeChampDataTable)
+
+        With m_oDataAbsence
+            .dt_Champs = dt_Champs
+            .ListeParam_Select = m_ListeParam_Select
+            .ListeParam_Filtre = m_Filtre_DataBase
+            .ListeParam_InclureAnnules = m_InclureAnnules
+            .ListeParam_Id_ToRefresh = m_Id_Unique
+        End With
+
+    End Sub
 
     Public Function Construire_Filtre_soundex(p_oSoundex As claSoundex, p_Texte_saisi As String, p_Nom_colonne_soundex As String) As String Implements IAppListeParam.Construire_Filtre_soundex
 

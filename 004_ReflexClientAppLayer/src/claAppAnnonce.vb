@@ -22,6 +22,14 @@ Public Class claAppAnnonce : Inherits claAppRoot : Implements IAppListeParam
 
   Private _ListeParam_Select As String = ""
 
+  ' Colonne clé de la liste (cLISTE_ALIAS + cNUM_COLONNE_ALIAS), préfixe d'une recherche par numéro,
+  ' et habillage de la colonne du titre dans le filtre de recherche.
+  Private Const cLISTE_ALIAS As String = "id_"
+  Private Const cNUM_COLONNE_ALIAS As String = "annonce"
+  Private Const cSTAR As String = "*"
+  Private Const cPREFIXE_ENTITY_ALIAS As String = ""
+  Private Const cSUFFIXE_COL_ALIAS_SOUND As String = ""
+
 #End Region
 
 #Region " Properties "
@@ -393,7 +401,7 @@ Error_transaction:
 
     ' Suppression interdite s'il n'est pas annulé 
     If Not x.annule Then
-      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Error_Supress1", "Suppression_Reglement")
+      _ErrorMsg = Loc.GetText(Asy.IdRes, "Error_Supress1", "Suppression_Reglement")
       Return (False)
     End If
 
@@ -425,7 +433,7 @@ Error_transaction:
 
     ' Suppression interdite s'il n'est pas annulé 
     If Not dt.annule Then
-      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Error_Supress1", "Suppression_Annonce")
+      _ErrorMsg = Loc.GetText(Asy.IdRes, "Error_Supress1", "Suppression_Annonce")
       Return (False)
     End If
 
@@ -533,18 +541,18 @@ Error_transaction:
 
     ' Date de début
     If x.date_debut.Year < 2000 Then
-      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Date_debut_invalide", "Date_debut")
+      _ErrorMsg = Loc.GetText(Asy.IdRes, "Date_debut_invalide", "Date_debut")
       Return (False)
     End If
 
     ' Date de fin
     If x.date_fin.Year > Today.Year + 9 Then
-      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Date_fin_invalide", "Date_fin")
+      _ErrorMsg = Loc.GetText(Asy.IdRes, "Date_fin_invalide", "Date_fin")
       Return (False)
     End If
 
     If x.date_fin < x.date_debut Then
-      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Date_fin_anterieure", "Date_debut")
+      _ErrorMsg = Loc.GetText(Asy.IdRes, "Date_fin_anterieure", "Date_debut")
       Return (False)
     End If
 
@@ -564,7 +572,7 @@ Error_transaction:
 
     ' Titre
     If (x.titre.Trim().Length = 0) Then
-      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Titre_Manquant", "Annonce")
+      _ErrorMsg = Loc.GetText(Asy.IdRes, "Titre_Manquant", "Annonce")
       Return (False)
     End If
 
@@ -579,12 +587,12 @@ Error_transaction:
     End If
 
     If Not _oBag.UserInfo.Modification_CRM_Autorisee Then
-      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "User_Modif", "Modif_Reglement")
+      _ErrorMsg = Loc.GetText(Asy.IdRes, "User_Modif", "Modif_Reglement")
       Return (False)
     End If
 
     If (x.id_user_creation <> _oBag.UserInfo.Id_User) Then
-      _ErrorMsg = Loc.GetText(ClientReflex.IdRes, "Wrong_user", "Annonce_alt")
+      _ErrorMsg = Loc.GetText(Asy.IdRes, "Wrong_user", "Annonce_alt")
       Return (False)
     Else
 

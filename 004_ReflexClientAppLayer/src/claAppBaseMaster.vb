@@ -38,7 +38,7 @@ Partial Public Class claAppBaseMaster
         _oDrw.id_session_sync = 0
         _oDrw.sync_a_distance = False
         _oDrw.type_client = ""
-        _oDrw.type_moteur = "MSSQL"
+        _oDrw.type_moteur = ct.ENGINE_TYPE_CLIENT
         _oDrw.datasourcename = _oBag.GlobalInfo.SQLServer_Instance
         _oDrw.databasename = "cloud_isaDM"
         _oDrw.login = ""

@@ -691,14 +691,14 @@ Supprimer_BaseCliente_Exit:
             'TABLES CRM
             l_iNb = .NbTables
             For l_iIdx = 1 To l_iNb
-                Call claAppBaseServeur_ExportXML(.Tables.Item(l_iIdx), l_sDossier)
+                Call claAppBaseServeur_ExportXML(.Tables(l_iIdx), l_sDossier)
             Next
 
             'TABLES SYSTEMES
             .InitTablesSysteme()
             l_iNb = .NbTablesSysteme
             For l_iIdx = 1 To l_iNb
-                Call claAppBaseServeur_ExportXML(.TablesSysteme.Item(l_iIdx), l_sDossier)
+                Call claAppBaseServeur_ExportXML(.TablesSysteme(l_iIdx), l_sDossier)
             Next
 
             'TABLES DOCUMENTAIRES

@@ -743,6 +743,13 @@ Partial Public Class claAppContact
         Return True
     End Function
 
+    ''' <summary>
+    ''' Retire le principal d'une société ou d'un contact. Le principal d'une société se lit sur le drapeau de ses
+    ''' contacts (Get_Contact_Principal), que l'appelant a déjà changé et tracé : rien d'autre n'est stocké.
+    ''' </summary>
+    Private Sub Detail_Remove_Principal(ByVal p_Id_Table As eSchemaTable, ByVal p_Id_Cle As Integer)
+    End Sub
+
     Private Function Detail_UnRemove_A_Jours_cliente(ByVal x As Integer) As Boolean
 
         Return True

@@ -166,6 +166,64 @@ Partial Public Class claAppEtablis
 
     End Sub
 
+    ''' <summary>Détail d'un établissement et son complément (contact principal) ; dataset vide si absent.</summary>
+    Public Sub Fill_Detail_Etablis(ds As dsEtablissement0, p_id_etablissement As Integer)
+        Dim dr_complement As dsEtablissement0.complementRow
+
+        ds.Clear()
+        _oDataEtablis.Fill_Detail_Etablis(ds, p_id_etablissement)
+        If ds.crmd_etablissement.Rows.Count = 0 Then Exit Sub
+
+        dr_complement = ds.complement.NewcomplementRow()
+        dr_complement.nom_prenom_contact_etablis = Get_Contact_Principal(p_id_etablissement).Libelle
+        ds.complement.AddcomplementRow(dr_complement)
+
+        Init_Complement_Etablis(ds)
+        ds.AcceptChanges()
+    End Sub
+
+    ''' <summary>Le complément est calculé, pas saisi : il ne compte pas comme une modification.</summary>
+    Private Sub Init_Complement_Etablis(ds As dsEtablissement0)
+        ds.complement.AcceptChanges()
+    End Sub
+
+    ''' <summary>Création d'un établissement : libellé, identifiant, traçabilité puis enregistrement.</summary>
+    Public Function Add_Detail_Etablis(ds As dsEtablissement0) As Boolean
+        Dim dr_etablis As dsEtablissement0.crmd_etablissementRow = ds.crmd_etablissement.Rows(0)
+
+        f_Raz_indicateurs()
+
+        f_Set_tracabilite_datarow_ADD(dr_etablis)
+        oDataBase.BeginTransaction()
+
+        If CheckLibelle(dr_etablis) = False Then GoTo Rollback_Return
+
+        dr_etablis.id_etablissement = oDataBase.GetNextId(eSchemaTable.crmd_etablissement)
+        If dr_etablis.id_etablissement = 0 Then
+            MyBase._ErrorMsg = oDataBase.ErrorMsg
+            GoTo Rollback_Return
+        End If
+
+        If _oAppModif.Trace_Add(eSchemaTable.crmd_etablissement, dr_etablis.id_etablissement) = False Then
+            MyBase._ErrorMsg = _oAppModif.ErrorMsg
+            GoTo Rollback_Return
+        End If
+
+        If _oDataEtablis.Update_Detail_Etablis(ds) = False Then
+            MyBase._ErrorMsg = _oDataEtablis.ErrorMsg
+            GoTo Rollback_Return
+        End If
+
+        If oDataBase.Commit = False Then
+            MyBase._ErrorMsg = oDataBase.ErrorMsg
+            Return False
+        End If
+        Return True
+Rollback_Return:   'Add_Detail_Etablis
+        oDataBase.Rollback()
+        Return False
+    End Function
+
     Public Function Update_Detail_Etablis(ds As dsEtablissement0) As Boolean
         Dim dr_etablis As dsEtablissement0.crmd_etablissementRow, dr_complement As dsEtablissement0.complementRow
 
@@ -208,7 +266,7 @@ Rollback_Return:   'Update_Detail_Etablis
         dtCRM = dsCRM.crmd_etablissement
         dtCRM.IdentifyColumns()
         If Not _oDataEtablis.Fill_Detail_Etablis(dsCRM, p_id_Etablissement) Then
-            MyBase._ErrorMsg = _oDataSociete.ErrorMsg
+            MyBase._ErrorMsg = _oDataEtablis.ErrorMsg
             Return False
         End If
 
@@ -251,7 +309,7 @@ IsAlreadyAnnule:
         dsCRM = New dsEtablissement0()
         dsCRM.crmd_etablissement.IdentifyColumns()
         If Not _oDataEtablis.Fill_Detail_Etablis(dsCRM, p_id_Etablissement) Then
-            MyBase._ErrorMsg = _oDataSociete.ErrorMsg
+            MyBase._ErrorMsg = _oDataEtablis.ErrorMsg
             Return False
         End If
 
@@ -337,7 +395,7 @@ IsNotAnnule:    'Unremove_etablis
         ok = _oDataEtablis.Update_Detail_Etablis(ds)
 
         If ok = False Then
-            _ErrorMsg = _oDataSociete.ErrorMsg
+            _ErrorMsg = _oDataEtablis.ErrorMsg
             Return False
         End If
 

@@ -240,6 +240,12 @@ Partial Public Class claAppGeo
 
     End Function
 
+    ''' <summary>Charge la table de paramètres d'un dataset (adapter générique sur le nom de sa table).</summary>
+    Private Sub zInitDs(ByVal ds As DataSet)
+        cDg.Initialiser_Adapter_Liste(ds, ds.Tables(0).TableName)
+        cDg.Fill_Liste(ds)
+    End Sub
+
     Public Sub Refresh()
 
         If dsPays Is Nothing Then
@@ -340,6 +346,14 @@ Partial Public Class claAppGeo
 
 
     End Function
+
+    Public Sub Clear_DepartementRegion()
+        mCod_departem_fr = ""
+        mLib_departem_fr = ""
+        mCod_region_fr = ""
+        mLib_region_fr = ""
+        mCod_departement_voisins = New ArrayList
+    End Sub
 
     Public Function Get_DepartementsVoisins(ByVal p_Code_Postal As String) As Boolean
 

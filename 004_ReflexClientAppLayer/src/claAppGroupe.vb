@@ -25,6 +25,19 @@ Partial Public Class claAppGroupe
     Private _Tables_Liees As List(Of eSchemaTable) = New List(Of eSchemaTable)
     Private _ListeParam_Select As String = ""
 
+    Private Const col_id As String = "id_groupe"
+    Private Const costAntislash As String = "\"
+    Private Const msgIdcompta As String = "Identifiant de groupe non attribué : "
+    Private Const msgtitre_Supprimer As String = "Supprimer"
+    Private Const msgcd_Compte_Deja_Supprime As String = "Ce groupe est déjà supprimé."
+    Private Const msgcd_Compte_Deja_UnSupprime As String = "Ce groupe n'est pas supprimé."
+    Private Const msgLibellé As String = "Groupe"
+    Private Const msgErreur As String = "Erreur"
+    Private Const msgdéjà_utilisé As String = "Le libellé %1 est déjà utilisé."
+    Private Const msgAttention As String = "Attention"
+    Private Const msgsoci_élément_lié As String = "Une société est rattachée à ce groupe."
+    Private Const msgsoci_élément_li_et As String = "%1 sociétés sont rattachées à ce groupe."
+
 #End Region
 
 #Region "NEW"
@@ -32,10 +45,10 @@ Partial Public Class claAppGroupe
     Public Sub New(ByVal p_Bag As claBag)
         MyBase.New(p_Bag)
 
-        _Data = New claDataGroupe(_Id_env, _oBag.UserInfo, _DataBase)
+        _Data = New claDataGroupe(_Id_env, _oBag.UserInfo, oDataBase)
         _Data.Date_Recent = _oBag.UserGlobalSettings.Date_Recent
         _Data.Date_Nouveau = _oBag.UserGlobalSettings.Date_Nouveau
-        _DataGenerique = New claDataGenerique(_Id_env, _DataBase)
+        _DataGenerique = New claDataGenerique(_Id_env, oDataBase)
         _oAppModif = New claAppModif()
         _DataSociete = Nothing
         _mySoundex = New CalreVo.Kernel.claSoundex
@@ -149,34 +162,34 @@ Partial Public Class claAppGroupe
 
         Call Me.f_Set_tracabilite_datarow_ADD(drGroupe)
 
-        _DataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not f_AdoSoundex(drGroupe) Then
-            _DataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        drGroupe.id_groupe = _DataBase.GetNextId(eSchemaTable.Crm_Groupe)
+        drGroupe.id_groupe = oDataBase.GetNextId(eSchemaTable.Crm_Groupe)
         If drGroupe.id_groupe = Nothing Then
-            _ErrorMsg = msgIdcompta & _DataBase.ErrorMsg
-            _DataBase.Rollback()
+            _ErrorMsg = msgIdcompta & oDataBase.ErrorMsg
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not _oAppModif.Trace_Add(eSchemaTable.Crm_Groupe, drGroupe.id_groupe) Then
             _ErrorMsg = _oAppModif.ErrorMsg
-            _DataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not _Data.Update_Detail_groupe(ds) Then
             _ErrorMsg = _Data.ErrorMsg
-            _DataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not _DataBase.Commit Then
-            _ErrorMsg = _DataBase.ErrorMsg
+        If Not oDataBase.Commit Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -208,20 +221,20 @@ Partial Public Class claAppGroupe
 
         Call Me.f_Set_tracabilite_datarow_UPDATE(row)
 
-        _DataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not CanRemove_Groupe(p_id_Groupe) Then
-            _DataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not Update_Entity_Groupe(dsGroupe, p_id_Groupe) Then
-            _DataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not _DataBase.Commit Then
-            _ErrorMsg = _DataBase.ErrorMsg
+        If Not oDataBase.Commit Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -248,20 +261,20 @@ Partial Public Class claAppGroupe
         row.annule = False
         Call Me.f_Set_tracabilite_datarow_UPDATE(row)
 
-        _DataBase.BeginTransaction()
+        oDataBase.BeginTransaction()
 
         If Not CanUnRemove_Groupe(p_id_Groupe) Then
-            _DataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
         If Not Update_Entity_Groupe(dsGroupe, row.id_groupe) Then
-            _DataBase.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        If Not _DataBase.Commit Then
-            _ErrorMsg = _DataBase.ErrorMsg
+        If Not oDataBase.Commit Then
+            _ErrorMsg = oDataBase.ErrorMsg
             Return False
         End If
 
@@ -358,7 +371,7 @@ Partial Public Class claAppGroupe
 
     Private Function CanRemove_Groupe(ByVal x As Integer) As Boolean
         Dim nb_Users As Integer
-        If _DataSociete Is Nothing Then _DataSociete = New claDataSociete(_Id_env, _oBag.UserInfo, _DataBase)
+        If _DataSociete Is Nothing Then _DataSociete = New claDataSociete(_Id_env, _oBag.UserInfo, oDataBase)
 
         If Not _DataSociete.Count_ByIdGroupe(x) Then
             _ErrorMsg = _DataSociete.ErrorMsg
@@ -387,6 +400,20 @@ Partial Public Class claAppGroupe
 
 
 #Region "LISTING PARAMETRABLE"
+
+    Private Sub Manage_ListeParam_Select(ByVal dt_Champs As dsListeConfig.dtListeChampDataTable)
+        With _Data
+            .dt_Champs = dt_Champs
+            .ListeParam_Select = _ListeParam_Select
+            .ListeParam_Filtre = _Filtre_DataBase
+            .ListeParam_InclureAnnules = _InclureAnnules
+            .ListeParam_Id_Groupe = _Id_Unique
+        End With
+    End Sub
+
+    ''' <summary>Une ligne de la liste des groupes n'a pas de colonnes de filtre (mes, équipe, visible) : rien à poser.</summary>
+    Private Sub Set_Filter_Row(ByVal p_row As dsGroupe1.crmd_groupeRow)
+    End Sub
 
     ' Fonction permettant d'obtenir un nombre de lignes pour une requete donnée 
     Public Function Get_RowCount(ByVal dt_Champs As dsListeConfig.dtListeChampDataTable) As Integer Implements IAppListeParam.Get_RowCount

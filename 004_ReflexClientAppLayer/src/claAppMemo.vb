@@ -50,7 +50,7 @@ Partial Public Class claAppMemo
         _Data.Date_Recent = _oBag.UserGlobalSettings.Date_Recent
 
         _DataSoc = New DataLayer.claDataSociete(CByte(_Id_env), _oBag.UserInfo, oDataBase)
-        _Data.Lib_SansSociete = gGetText(TradReflex.TextsIdRes.Contact_Memo, 0) ' 'cependant, aucune modification n'a été effectuée'"   '@20902**
+        _Data.Lib_SansSociete = Loc.GetText(Asy.IdRes, "Contact_Memo") ' 'cependant, aucune modification n'a été effectuée'"   '@20902**
 
         _DataGen = New DataLayer.claDataGenerique(_Id_env, oDataBase)
 
@@ -87,7 +87,7 @@ Partial Public Class claAppMemo
     Public ReadOnly Property Prefixe_Colonnes As String _
            Implements IAppListeParam.Prefixe_Colonnes
         Get
-            Return gEntityOwner.GetSQLName(_Id_Table)
+            Return oDataBase.Schema.Get_NomTable(_Id_Table)
         End Get
     End Property
 
@@ -236,7 +236,7 @@ Partial Public Class claAppMemo
 
             dr.id_memo = CInt(oDataBase.GetNextId(eSchemaTable.crmd_memo))
             If dr.id_memo = 0 Then
-                _ErrorMsg = gGetText(TradReflex.TextsIdRes.The_creation_of_the_note_failed_0) &
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "The_creation_of_the_note_failed_0") &
                        oDataBase.ErrorMsg
                 oDataBase.Rollback()
                 bOk = False
@@ -341,7 +341,7 @@ Partial Public Class claAppMemo
 
                 'Tag du memo comme effacé
                 If drMemo.annule Then
-                    _ErrorMsg = gGetText(TradReflex.TextsIdRes.YesNo_Delete, gcst_Msgbox_Info)
+                    _ErrorMsg = Loc.GetText(Asy.IdRes, "YesNo_Delete")
                     Exit Do
                 End If
 
@@ -394,19 +394,19 @@ Partial Public Class claAppMemo
 
         Select Case lIdTable
             Case eSchemaTable.pmeg_gen_activite
-                Return gGetText(TradReflex.TextsIdRes.ActivitiesHeader_1, gcst_Msg_Header_1) ' "Activités"   '@20603
+                Return Loc.GetText(Asy.IdRes, "ActivitiesHeader_1") ' "Activités"   '@20603
             Case eSchemaTable.pmeg_gen_groupe_personne
-                Return gGetText(TradReflex.TextsIdRes.ResourcesGroupsHeader_1, gcst_Msg_Header_1) ' "Groupes de personnes"   '@20608
+                Return Loc.GetText(Asy.IdRes, "ResourcesGroupsHeader_1") ' "Groupes de personnes"   '@20608
             Case eSchemaTable.pmeg_gen_fonction
-                Return gGetText(TradReflex.TextsIdRes.FunctionsHeader_1, gcst_Msg_Header_1) ' "Fonctions"                    '@20605
+                Return Loc.GetText(Asy.IdRes, "FunctionsHeader_1") ' "Fonctions"                    '@20605
             Case eSchemaTable.pmeg_gen_type_lien_personne
-                Return gGetText(TradReflex.TextsIdRes.LinksListsHeader_1, gcst_Msg_Header_1) ' "Etats de liaison"          '@20609
+                Return Loc.GetText(Asy.IdRes, "LinksListsHeader_1") ' "Etats de liaison"          '@20609
             Case eSchemaTable.pmeg_gen_service
-                Return gGetText(TradReflex.TextsIdRes.DepartementsHeader_1, gcst_Msg_Header_1) ' "Services"                    '@20606
+                Return Loc.GetText(Asy.IdRes, "DepartementsHeader_1") ' "Services"                    '@20606
             Case eSchemaTable.sy_Signet
-                Return gGetText(TradReflex.TextsIdRes.Bookmark, 30) ' "signet"                    '@20640
+                Return Loc.GetText(Asy.IdRes, "Bookmark") ' "signet"                    '@20640
             Case eSchemaTable.cribl_liste
-                Return gGetText(TradReflex.TextsIdRes.Campaign, 20) ' "liste de suivi"                    '@20639
+                Return Loc.GetText(Asy.IdRes, "Campaign") ' "liste de suivi"                    '@20639
             Case eSchemaTable.unknown
                 Return String.Empty
         End Select
@@ -421,7 +421,7 @@ Partial Public Class claAppMemo
         bOk = False
         Do While bOk = False
 
-            If _AppModif.Extract_Changes(dsMemo, eSchemaTable.crmd_memo, p_Id_memo, gGetText(TradReflex.TextsIdRes.Close_Note_Suppress, 0), String.Empty) = False Then
+            If _AppModif.Extract_Changes(dsMemo, eSchemaTable.crmd_memo, p_Id_memo, Loc.GetText(Asy.IdRes, "Close_Note_Suppress"), String.Empty) = False Then
                 _ErrorMsg = _AppModif.ErrorMsg
                 bOk = False
                 Exit Do
@@ -463,9 +463,9 @@ Partial Public Class claAppMemo
         Dim oAppSoc As New claAppSociete(_oBag)
 
         'Requêtage de la liste des Memos
-        dt_Champs.RequireField(gGetText(TradReflex.TextsIdRes.Time_1, gcst_Msg_Champ_Obligatoire))     'Date de début de période   '@20997
-        dt_Champs.RequireField(gGetText(TradReflex.TextsIdRes.Weekly_1, gcst_Msg_Champ_Obligatoire))    'Date de fin de période     '@20998
-        dt_Champs.RequireField(gGetText(TradReflex.TextsIdRes.Modified_1, gcst_Msg_Champ_Obligatoire))  'Fichier des PJ            '@21045
+        dt_Champs.RequireField(Loc.GetText(Asy.IdRes, "Time_1"))     'Date de début de période   '@20997
+        dt_Champs.RequireField(Loc.GetText(Asy.IdRes, "Weekly_1"))    'Date de fin de période     '@20998
+        dt_Champs.RequireField(Loc.GetText(Asy.IdRes, "Modified_1"))  'Fichier des PJ            '@21045
         dt_Champs.RequireField("")
         dt_Champs.RequireField("")
 
@@ -487,7 +487,7 @@ Partial Public Class claAppMemo
         Dim sFiltre As String = String.Empty
         Dim idSign As Integer
 
-        If p_Texte_saisi.StartsWith(gcst_SoundexPrefixForID) Then
+        If p_Texte_saisi.StartsWith(cFirstLetter_Filtre_Soundex_Prefix) Then
             If p_Texte_saisi.Length > 1 Then
                 idSign = -1
                 If Integer.TryParse(p_Texte_saisi.Substring(1), idSign) = False Then
@@ -585,7 +585,7 @@ Partial Public Class claAppMemo
     Private Function f_Controle_Saisie_Memo(dr As dsMemo0.crmd_memoRow) As Boolean
 
         If dr.titre.Trim.Length = 0 Then
-            _ErrorMsg = gGetText(TradReflex.TextsIdRes.The_title_is_empty_0)
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "The_title_is_empty_0")
             Return False
         End If
 

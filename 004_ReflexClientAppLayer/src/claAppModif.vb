@@ -737,6 +737,16 @@ Partial Public Class claAppModif
         ds.AcceptChanges()
     End Sub
 
+    ''' <summary>
+    ''' Libellé de la clé d'un enregistrement modifié : colonne clé de sa table et valeur ("id_societe = 12").
+    ''' </summary>
+    Public Function Get_TableIdValue(ByVal p_id_cle_table As Int32, ByVal p_id_table As Int32) As String
+        Dim l_Avec_Id_Env As Boolean
+        Dim l_Schema As Common.claSchemaBase = DirectCast(oDataBase, DataLayer.claDataBaseReflex).Schema
+        If Not l_Schema.Tables.ContainsKey(CType(p_id_table, eSchemaTable)) Then Return p_id_cle_table.ToString
+        Return l_Schema.Get_PrimaryKeyTable(CType(p_id_table, eSchemaTable), l_Avec_Id_Env) & " = " & p_id_cle_table.ToString
+    End Function
+
 #Region "Fill_Liste_ReferenceERP"
 
     ''' <summary>

@@ -226,7 +226,7 @@ Partial Public Class claAppOpport
 
         'le scénario de vente est obligatoire pour créer la premiere etape de l'opportunité
         If l_oDrOpport.id_scenario_vente = 0 Then
-            Me._ErrorMsg = Loc.GetText(eFixedMessage.IdRes, "Scénario de vente", "obligatoire")
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "Scénario de vente", "obligatoire")
             oDataBase.Rollback()
             l_Result = False
             Return l_Result
@@ -238,7 +238,7 @@ Partial Public Class claAppOpport
         l_DrOpportEtape = CType(l_Ds_Op_etape.crmd_opport_etape.Rows(0), dsOpportEtape0.crmd_opport_etapeRow)
 
         If l_DrOpportEtape.id_etape_vente = 0 Then
-            Me._ErrorMsg = Loc.GetText(eFixedMessage.IdRes, "Etape", "obligatoire")
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "Etape", "obligatoire")
             oDataBase.Rollback()
             l_Result = False
             Return l_Result
@@ -295,7 +295,7 @@ Partial Public Class claAppOpport
 
         If l_DrOpport_New.id_etat_opport <> 0 Then
             If l_DrOpport_New.id_motif_cloture = 0 Then
-                Me._ErrorMsg = Loc.GetText(eFixedMessage.IdRes, "Motif de clôture", "obligatoire")
+                Me._ErrorMsg = Loc.GetText(Asy.IdRes, "Motif de clôture", "obligatoire")
                 oDataBase.Rollback()
                 l_Result = False
                 Return l_Result
@@ -668,7 +668,7 @@ Partial Public Class claAppOpport
         If p_DrOpport.id_societe > 0 Then
             l_Result = True
         Else
-            Me._ErrorMsg = Loc.GetText(eFixedMessage.IdRes, "", "")
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "", "")
             l_Result = False
         End If
 
@@ -686,7 +686,7 @@ Partial Public Class claAppOpport
         If p_DrOpport.objet.Trim().Length = 0 Then
             Do While l_Id_trouve > 0
                 l_Compteur += 1
-                p_DrOpport.objet = Loc.GetText(eFixedMessage.IdRes, "", "") & "" & l_Compteur.ToString()
+                p_DrOpport.objet = Loc.GetText(Asy.IdRes, "", "") & "" & l_Compteur.ToString()
                 If Not Me._oDataOpport.GetId_ByObjet(p_DrOpport.objet) Then
                     Me._ErrorMsg = Me._oDataOpport.ErrorMsg
                     l_Result = False

@@ -11,7 +11,7 @@ Public Class claAppOpportEtape
 	Public Sub New(p_oBag As Common.claBag)
 		MyBase.New(p_oBag)
 
-		m_DataOpportEtape = New DataLayer.claDataOpportEtape(_Id_env, DataBase)
+		m_DataOpportEtape = New DataLayer.claDataOpportEtape(_Id_env, oDataBase)
 		m_AppOpport = New claAppOpport(_oBag)
 		m_AppModif = New claAppModif()
 	End Sub
@@ -99,6 +99,90 @@ Public Class claAppOpportEtape
 		Return True
 	End Function
 
+	''' <summary>
+	''' Nouvelle étape d'une opportunité pour l'étape de vente d'une ligne de la liste des étapes (détail et complément).
+	''' </summary>
+	Public Sub New_Detail_opport_etape(ds As Common.dsOpportEtape0, p_Id_Opport As Integer, p_Row_Etape_vente As Common.dsOpportEtape1.crmd_opport_etapeRow)
+		Dim l_R As Common.dsOpportEtape0.crmd_opport_etapeRow
+		Dim l_C As Common.dsOpportEtape0.complementRow
+
+		ds.Clear()
+
+		l_R = ds.crmd_opport_etape.Newcrmd_opport_etapeRow()
+		l_R.id_opport_etape = 0
+		l_R.id_env = CByte(_Id_env)
+		l_R.id_opport = p_Id_Opport
+		l_R.id_etape_vente = If(p_Row_Etape_vente Is Nothing, 0, p_Row_Etape_vente.id_etape_vente)
+		l_R.date_deb_etape = Today
+		l_R.Setdate_echean_etapeNull()
+		l_R.Setdate_sign_prevueNull()
+		l_R.probabilite = 0
+		l_R.montant = 0
+		l_R.montant_pondere = 0
+		l_R.marge = 0
+		l_R.marge_pondere = 0
+		l_R.prix_mille = 0
+		l_R.indicateur = "0"
+		l_R.indicateur_pondere = "0"
+		l_R.memo_etape = ""
+		ds.crmd_opport_etape.Addcrmd_opport_etapeRow(l_R)
+
+		l_C = ds.complement.NewcomplementRow
+		l_C.lib_etape_vente = If(p_Row_Etape_vente Is Nothing, "", p_Row_Etape_vente.lib_etape_vente)
+		ds.complement.AddcomplementRow(l_C)
+	End Sub
+
+	''' <summary>
+	''' Première étape d'une nouvelle opportunité : la première étape de vente de son scénario (aucune : étape 0).
+	''' </summary>
+	Public Sub NewFirst_Detail_opport_etape(ds As Common.dsOpportEtape0, p_Id_Opport As Integer, p_Id_Scenario_vente As Integer)
+		Dim l_DS As New Common.dsOpportEtape1
+
+		m_DataOpportEtape.Fill_Liste_Etape_vente(l_DS, p_Id_Scenario_vente)
+
+		New_Detail_opport_etape(ds, p_Id_Opport, If(l_DS.crmd_opport_etape.Rows.Count = 0, Nothing, l_DS.crmd_opport_etape(0)))
+	End Sub
+
+	''' <summary>
+	''' Enregistre les changements d'une étape (valeurs calculées, journal, opportunité tracée).
+	''' </summary>
+	Public Function Update_Detail_opport_etape(ds As Common.dsOpportEtape0) As Boolean
+		Dim l_R As Common.dsOpportEtape0.crmd_opport_etapeRow = ds.crmd_opport_etape.Rows(0)
+
+		Me.f_Raz_indicateurs()
+
+		oDataBase.BeginTransaction()
+
+		If Me.f_Controle_Detail_Opport_etape(l_R) = False Then
+			GoTo Rollback_
+		End If
+		m_Calcul_Detail_opport_etape(l_R)
+
+		If m_AppModif.Extract_Changes(ds, eSchemaTable._crmd_opport_etape, l_R.id_opport_etape, "", "") = False Then
+			_ErrorMsg = m_AppModif.ErrorMsg
+			GoTo Rollback_
+		End If
+
+		If m_DataOpportEtape.Update_Detail_opport_etape(ds) = False Then
+			_ErrorMsg = m_DataOpportEtape.ErrorMsg
+			GoTo Rollback_
+		End If
+
+		If m_AppOpport.Tracer_Modification_Opport(l_R.id_opport) = False Then
+			_ErrorMsg = m_AppOpport.ErrorMsg
+			GoTo Rollback_
+		End If
+
+		If oDataBase.Commit Then Return True
+
+		_ErrorMsg = oDataBase.ErrorMsg
+		Return False
+
+Rollback_:
+		oDataBase.Rollback()
+		Return False
+	End Function
+
 	Public Function Add_Detail_opport_etape(ds As Common.dsOpportEtape0, Optional ByVal p_TransactionStarted As Boolean = False) As Boolean
 		Dim l_OK As Boolean = False
 		Dim l_Reflex_Updated As Boolean = False
@@ -107,16 +191,16 @@ Public Class claAppOpportEtape
 		Me.f_Raz_indicateurs()
 
 		If p_TransactionStarted = False Then
-			DataBase.BeginTransaction()
+			oDataBase.BeginTransaction()
 		End If
 
 		If Me.f_Controle_Detail_Opport_etape(l_R) = False Then
 			GoTo Rollback_
 		End If
 		m_Calcul_Detail_opport_etape(l_R)
-		l_R.id_opport_etape = DataBase.GetNextId(eSchemaTable._crmd_opport_etape)
+		l_R.id_opport_etape = oDataBase.GetNextId(eSchemaTable._crmd_opport_etape)
 		If l_R.id_opport_etape = 0 Then
-			_ErrorMsg = "[EN] " & DataBase.ErrorMsg
+			_ErrorMsg = "[EN] " & oDataBase.ErrorMsg
 			GoTo Rollback_
 		End If
 
@@ -135,17 +219,17 @@ Public Class claAppOpportEtape
 			GoTo Rollback_
 		End If
 
-		If p_TransactionStarted OrElse DataBase.Commit Then
+		If p_TransactionStarted OrElse oDataBase.Commit Then
 			l_OK = True
 			Return l_OK
 		End If
 
-		_ErrorMsg = DataBase.ErrorMsg
+		_ErrorMsg = oDataBase.ErrorMsg
 		l_OK = False
 		Return l_OK
 
 Rollback_:
-		DataBase.Rollback()
+		oDataBase.Rollback()
 		l_OK = False
 
 		Return l_OK
@@ -158,7 +242,7 @@ Rollback_:
 
 		f_Raz_indicateurs()
 
-		DataBase.BeginTransaction()
+		oDataBase.BeginTransaction()
 
 		l_R.Setdate_deb_etapeNull()
 		l_R.Setdate_echean_etapeNull()
@@ -182,17 +266,17 @@ Rollback_:
 			GoTo Rollback_
 		End If
 
-		If DataBase.Commit Then
+		If oDataBase.Commit Then
 			l_OK = True
 			Return l_OK
 		End If
 
-		_ErrorMsg = DataBase.ErrorMsg
+		_ErrorMsg = oDataBase.ErrorMsg
 		l_OK = False
 		Return l_OK
 
 Rollback_:
-		DataBase.Rollback()
+		oDataBase.Rollback()
 		l_OK = False
 
 		Return l_OK
@@ -213,7 +297,7 @@ Rollback_:
 		Dim l_OK As Boolean = False
 
 		If r.Isdate_deb_etapeNull Then
-			_ErrorMsg = Loc.GetText(eTextSource.IdRes, dicAppl.APPL_RES_9600, dicItem.ITEM_10001, New String() {})
+			_ErrorMsg = Loc.GetText(Asy.IdRes, "APPL_RES_9600", "ITEM_10001", New String() {})
 			l_OK = False
 			Return l_OK
 		Else

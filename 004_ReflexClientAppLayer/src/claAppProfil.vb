@@ -6,7 +6,7 @@ Public Class claAppProfil
     Inherits claAppRoot
 
     ' Définition de la couche Data
-    Dim _data As New claDataProfil(_Id_env, aan)
+    Dim _data As New claDataProfil(_Id_env, oDataBase)
     Dim _dsProfil As dsProfil1
 
 
@@ -72,7 +72,7 @@ Public Class claAppProfil
     Public Sub GetNextIdProfilRegis(ByRef p_id_profil_regis As Integer)
 
         If p_id_profil_regis = -1 Then
-            p_id_profil_regis = aan.GetNextId(eSchemaTable.crmp_profil_regis)
+            p_id_profil_regis = oDataBase.GetNextId(eSchemaTable.crmp_profil_regis)
         Else
             p_id_profil_regis += 1
         End If
@@ -88,7 +88,7 @@ Public Class claAppProfil
                                      ByRef p_id_profil_champ As Integer) As Boolean
 
         If p_id_profil_champ = -1 Then
-            p_id_profil_champ = aan.GetNextId(eSchemaTable.crmp_profil_champ)
+            p_id_profil_champ = oDataBase.GetNextId(eSchemaTable.crmp_profil_champ)
         Else
             p_id_profil_champ += 1
         End If
@@ -111,15 +111,15 @@ Public Class claAppProfil
         Dim id_profil As Integer
 
         Try
-            aan.BeginTransaction()
+            oDataBase.BeginTransaction()
             _Row = p_ds.crmp_profil(0)
 
             If Not Controle_Valeur_Enregistrements(p_ds) Then
-                aan.Rollback()
+                oDataBase.Rollback()
                 Return False
             End If
 
-            id_profil = aan.GetNextId(eSchemaTable.crmp_profil)
+            id_profil = oDataBase.GetNextId(eSchemaTable.crmp_profil)
 
             For Each RowLie As dsProfil1.crmp_profil_regisRow In p_ds.crmp_profil_regis.Rows
                 RowLie.id_profil = id_profil
@@ -129,15 +129,15 @@ Public Class claAppProfil
             _Row.id_profil = id_profil
 
             If Not _data.Update(p_ds) Then
-                aan.Rollback()
+                oDataBase.Rollback()
                 Me._ErrorMsg = _data.ErrorMsg
                 Return False
             End If
 
-            aan.Commit()
+            oDataBase.Commit()
 
         Catch ex As Exception
-            aan.Rollback()
+            oDataBase.Rollback()
             Me._ErrorMsg = ex.Message
             Return False
         End Try
@@ -163,20 +163,20 @@ Public Class claAppProfil
         End If
 
         Try
-            aan.BeginTransaction()
+            oDataBase.BeginTransaction()
 
             If Not Controle_Valeur_Enregistrements(p_ds) Then
-                aan.Rollback()
+                oDataBase.Rollback()
                 Return False
             End If
             If Not _data.Update(p_ds) Then
-                aan.Rollback()
-                _ErrorMsg = aan.ErrorMsg
+                oDataBase.Rollback()
+                _ErrorMsg = oDataBase.ErrorMsg
                 Return False
             End If
-            aan.Commit()
+            oDataBase.Commit()
         Catch ex As Exception
-            aan.Rollback()
+            oDataBase.Rollback()
             _ErrorMsg = ex.Message
             Return False
         End Try
@@ -211,14 +211,14 @@ Public Class claAppProfil
             Return False
         End If
 
-        aan.BeginTransaction()
+        oDataBase.BeginTransaction()
         If Not _data.Desactiver_Profil(p_id_profil) Then
             Me._ErrorMsg = _data.ErrorMsg
-            aan.Rollback()
+            oDataBase.Rollback()
             Return False
         End If
 
-        Return aan.Commit
+        Return oDataBase.Commit
 
     End Function
 
@@ -229,7 +229,7 @@ Public Class claAppProfil
     Private Function DesactiverProfil_Check_User(ByVal p_id_profil As Integer) As Boolean
         Dim bln As Boolean
 
-        Dim _data As New DataLayer.claDataUser(aan)
+        Dim _data As New DataLayer.claDataUser(oDataBase)
         Dim _ds As New dsUser1
         Dim _dsAdmin As New dsUser0
 

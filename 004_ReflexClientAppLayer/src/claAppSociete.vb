@@ -664,10 +664,10 @@ Public Class claAppSociete
             If _DataContact.Result_Id <> Nothing Then
                 Return New claElement(_DataContact.Result_Id, _DataContact.Result_Nom_Prenom, False)
             Else
-                Return New claElement(Nothing, Get_Nom_Prenom, False)
+                Return New claElement(0, Get_Nom_Prenom, False)
             End If
         Else
-            Return New claElement(Nothing, "", False)
+            Return New claElement(0, "", False)
         End If
     End Function
 

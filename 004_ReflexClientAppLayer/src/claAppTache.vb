@@ -132,6 +132,13 @@ Partial Public Class claAppTache
 
     End Sub
 
+    ''' <summary>Un groupe par état de tâche lu par la liste des tâches non planifiées (0, 1 et 2).</summary>
+    Private Sub Initialiser_Groupes(ByVal ds As dsAgendaEvt3)
+        For i As Integer = 0 To 2
+            ds.dtGroupe.AdddtGroupeRow(ds.dtGroupe.NewdtGroupeRow())
+        Next
+    End Sub
+
     Public Function Fill_Detail_Tache(ByVal ds As dsTache0, ByVal p_id_tache As Integer) As Boolean
 
         Dim rowTache As dsTache0.crmd_tacheRow

@@ -33,3 +33,12 @@ Public Module modChainesCachees
     End Function
 
 End Module
+
+''' <summary>Hidden strings: the text of an id is hidden and absent; decodes nothing and returns an empty text.</summary>
+Public NotInheritable Class Res
+
+    Public Shared Function Code(ByVal p_Id As Integer) As String
+        Return String.Empty
+    End Function
+
+End Class
