@@ -1,4 +1,4 @@
-' Hidden strings of this part: the calls t.bdy(text, id), t.t(text, id), Traducteur.Chaine(text, id) and
+' Hidden strings of this part: the calls t.bdy(text, id), t.t(text, id), t.Swr(text), Traducteur.Chaine(text, id) and
 ' Utf8ToStr(id) stood for texts kept in an encoded resource that is not in the tree. These helpers decode
 ' nothing: they return the text argument unchanged (Utf8ToStr has none and returns an empty text).
 
@@ -10,6 +10,10 @@ Public NotInheritable Class t
     End Function
 
     Public Shared Function t(ByVal p_Texte As String, ByVal p_Id As Integer) As String
+        Return p_Texte
+    End Function
+
+    Public Shared Function Swr(ByVal p_Texte As String) As String
         Return p_Texte
     End Function
 
