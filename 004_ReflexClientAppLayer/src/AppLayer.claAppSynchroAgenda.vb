@@ -6,19 +6,15 @@ Imports ReflexClient.DataLayer
 Partial Public Class claAppSynchroAgenda
     Inherits claAppRoot
 
-    Private _dsEvt As dsAgendaEvt2
     Private _list_Uid As List(Of String)
 
-    Private _date_min, _date_max, _date_ref, _date_ref_max As Date
 
 #Region "Evénement"
     Private Function evt_txtSujet(ByVal x As dsAgendaEvt2.dtEvenementRow) As String
         Dim r As String
         Select Case CType(x.id_table, eSchemaTable)
-            Case eSchemaTable.RDV
-                r = claAppAbsence.Construire_Texte_Evenement(True, x.lib_annexe, x.titre, x.titre_prive)
             Case eSchemaTable.ABSENCE
-                r = dicAppAgendaSynchroRemoteType.Absence
+                r = claAppAbsence.Construire_Texte_Evenement(True, x.lib_annexe, x.titre, x.titre_prive)
             Case Else
                 r = x.titre
         End Select
@@ -34,7 +30,7 @@ Partial Public Class claAppSynchroAgenda
 
         'exportation des participants
         participants.Clear()
-        xPart = CType(x.GetChildRows("Evt_Particip"), dsAgendaEvt2.dtEvenement_participRow())
+        xPart = CType(x.GetChildRows(C_Relation_Participant), dsAgendaEvt2.dtEvenement_participRow())
         i = 0
         r = True
         Do While i < xPart.Length
@@ -49,7 +45,7 @@ Partial Public Class claAppSynchroAgenda
                         participants.Add(participant)
                     End If
                 Else
-                    _oJournal.AjouterInfo(t.t("", 4671) & Me.RDV_Lib(rPart.dtEvenementRowParent) & String.Format(t.t("", 4670), rPart.id_rdv_particip))
+                    m_Journal.AjouterInfo(t.t("", 4671) & ObjetEtatennuiAffichageCourt(rPart.dtEvenementRowParent) & String.Format(t.t("", 4670), rPart.id_rdv_particip))
                 End If
             End If
             i += 1
@@ -72,7 +68,7 @@ Partial Public Class claAppSynchroAgenda
             p = New claParticipant(x.email, e)
             b = True
         Catch err
-            _oJournal.AjouterInfo(t.t("", 4662) & Me.RDV_Lib(x.dtEvenementRowParent) & String.Format(t.t("", 4661), x.id_rdv_particip, x.email, err.Message))
+            m_Journal.AjouterInfo(t.t("", 4662) & ObjetEtatennuiAffichageCourt(x.dtEvenementRowParent) & String.Format(t.t("", 4661), x.id_rdv_particip, x.email, err.Message))
         End Try
 
         Return b
@@ -80,18 +76,18 @@ Partial Public Class claAppSynchroAgenda
 
 #End Region
     Private Sub Liste_Synchro_Agenda_Lire()
-        _oJournal.AjouterInfo(t.t("", 3784))
+        m_Journal.AjouterInfo(t.t("", 3784))
 
-        _dsEvt = New dsAgendaEvt2
+        m_synchroEvtArray = New dsAgendaEvt2
         Dim blRdv As New claDataRdv(_Id_env, _oBag.UserInfo, oDataBase)
-        blRdv.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max, False)
-        blRdv.Fill_Liste_Synchro_Agenda(_dsEvt, _date_ref, _date_ref_max, True)
+        blRdv.Fill_Liste_Synchro_Agenda(m_synchroEvtArray, m_dtDebut_Synchro, m_dtFin_Synchro, False)
+        blRdv.Fill_Liste_Synchro_Agenda(m_synchroEvtArray, m_dtDebut_Synchro_Retro_Active, m_dtFin_Synchro_Retro_Active, True)
         Dim blAbsence As New claDataAbsence(_Id_env, _oBag.UserInfo, oDataBase)
-        blAbsence.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max)
+        blAbsence.Fill_Liste_Synchro_Agenda(m_synchroEvtArray, m_dtDebut_Synchro, m_dtFin_Synchro)
         Dim blTache As New claDataTache(_Id_env, _oBag.UserInfo, oDataBase)
-        blTache.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max)
+        blTache.Fill_Liste_Synchro_Agenda(m_synchroEvtArray, m_dtDebut_Synchro, m_dtFin_Synchro)
         Dim blAnnonce As New claDataAnnonce(_Id_env, _oBag.UserInfo, oDataBase)
-        blAnnonce.Fill_Liste_Synchro_Agenda(_dsEvt, _date_min, _date_max)
+        blAnnonce.Fill_Liste_Synchro_Agenda(m_synchroEvtArray, m_dtDebut_Synchro, m_dtFin_Synchro)
 
     End Sub
 
@@ -113,7 +109,7 @@ Partial Public Class claAppSynchroAgenda
         Dim xxx() As dsAgendaEvt2.dtEvenementRow
         Dim r As dsAgendaEvt2.dtEvenementRow
 
-        xxx = CType(_dsEvt.dtEvenement.Select(String.Format("id_rdv_particip='{0}'", x)), dsAgendaEvt2.dtEvenementRow())
+        xxx = CType(m_synchroEvtArray.dtEvenement.Select(String.Format("agenda_uid='{0}'", x)), dsAgendaEvt2.dtEvenementRow())
         If xxx.Length > 0 Then
             r = xxx(0)
         Else
@@ -126,7 +122,7 @@ Partial Public Class claAppSynchroAgenda
         Dim xxx() As dsAgendaEvt2.dtEvtSynchroniseRow
         Dim r As dsAgendaEvt2.dtEvtSynchroniseRow
 
-        xxx = CType(_dsEvt.dtEvtSynchronise.Select(String.Format("id_synchro='{0}'", x)), dsAgendaEvt2.dtEvtSynchroniseRow())
+        xxx = CType(m_synchroEvtArray.dtEvtSynchronise.Select(String.Format("id_synchro='{0}'", x)), dsAgendaEvt2.dtEvtSynchroniseRow())
         If xxx.Length > 0 Then
             r = xxx(0)
         Else
@@ -143,7 +139,7 @@ Partial Public Class claAppSynchroAgenda
         '1) pas de d'import et pas d'export
         'et synchro possible
 
-        xxx = CType(_dsEvt.dtEvenement.Select(String.Format("id_etat<>{1} and date_debut_utc='{0}'",
+        xxx = CType(m_synchroEvtArray.dtEvenement.Select(String.Format("id_etat<>{1} and date_debut_utc='{0}'",
             SqlTools.PrepareDateTime(reflexEvt.DateDebUtc), x)), dsAgendaEvt2.dtEvenementRow())
         If xxx.Length > 0 Then
             i = 0

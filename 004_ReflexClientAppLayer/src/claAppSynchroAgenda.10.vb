@@ -12,10 +12,6 @@ Partial Public Class claAppSynchroAgenda
 
   Inherits claAppRoot
 
-  Private _sourceSyncAgenda As ISourceSyncAgenda
-  'Utilisé pour la journalisation, peut changer en cours de traitement
-  Private _info_responsable As String
-  Private _journal_synchro As claJournal
 
   Private Function CreerEvtOutlook(x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow) As Boolean
 
@@ -25,18 +21,18 @@ Partial Public Class claAppSynchroAgenda
     'DetailLog est passé par référence et contient les messages à ajouter au cas par cas par SourceSyncAgenda
     Dim _evt = New CalreVo.Sync.CalendarEvent()
 
-    If Not _evt.Initialiser(x.agenda_uid, x.titre, Nothing, x.date_debut, x.date_fin, x.lieu, x.journee_entiere, GetTexteRecurrence(x.id_table, x.occurrence),
+    If Not _evt.Initialiser(x.agenda_uid, x.titre, Nothing, DateTime.SpecifyKind(x.date_debut, DateTimeKind.Utc), DateTime.SpecifyKind(x.date_fin, DateTimeKind.Utc), x.lieu, x.journee_entiere, ObtListTypeEvt(x.id_table, x.occurrence),
                             True, detailLog, Nothing, Nothing, Nothing, False) _
                        Then
 
-      _journal_synchro.AjouterInfo(t.bdy("16/01/2009 09:48:09 (ab-pu)", 60684) &
-                   String.Format(t.bdy("02/04/2010 17:19:02 (cd-pu)", 58709), x.id_enreg, _info_responsable))
-      _journal_synchro.AjouterInfo(detailLog)
+      m_Journal.AjouterInfo(t.bdy("16/01/2009 09:48:09 (ab-pu)", 60684) &
+                   String.Format(t.bdy("02/04/2010 17:19:02 (cd-pu)", 58709), x.id_enreg, m_libelle_source))
+      m_Journal.AjouterInfo(detailLog)
       Return False
 
     End If
 
-    If Not String.IsNullOrWhiteSpace(detailLog) Then _journal_synchro.AjouterInfo(detailLog)
+    If Not String.IsNullOrWhiteSpace(detailLog) Then m_Journal.AjouterInfo(detailLog)
 
     _succes = _ModifierEvenementDansOutlook(x, _evt, "")
 
@@ -52,34 +48,34 @@ Partial Public Class claAppSynchroAgenda
 
     Try
 
-      If Not _sourceSyncAgenda.ModifierDatesDebFinEvt(_evt, True) Then
+      If Not m_synchroAgenda.ModifierDatesDebFinEvt(_evt, True) Then
 
-        _journal_synchro.AjouterInfo(t.bdy("21/09/2010 17:23:47 (Martin)", 60460) &
+        m_Journal.AjouterInfo(t.bdy("21/09/2010 17:23:47 (Martin)", 60460) &
                                     String.Format(t.bdy("21/09/2010 17:23:47 (Martin)", 57394), _evt.Titre))
-        _journal_synchro.AjouterInfo(_sourceSyncAgenda.MsgLog)
+        m_Journal.AjouterInfo(m_synchroAgenda.MsgLog)
         Return False
 
       End If
 
       Dim msgLog As String = String.Format(t.bdy(" Réflex:{0} -> Outlook:{1}", 63487),
-                                           iso(_evt.DateDebUtc, _evt.TouteJournee, False),
-                                           iso(_evt.DateFinUtc, _evt.TouteJournee, False))
+                                           TheDateGmt(_evt.DateDebUtc, _evt.TouteJournee, False),
+                                           TheDateGmt(_evt.DateFinUtc, _evt.TouteJournee, False))
 
-      _journal_synchro.AjouterInfo(detailLog & t.bdy("06/11/2009 12:52:01 (?-?)", 63553) &
-                                   objncod(x) &
-                                   String.Format(t.bdy("q", 63267), _info_responsable) & msgLog)
+      m_Journal.AjouterInfo(detailLog & t.bdy("06/11/2009 12:52:01 (?-?)", 63553) &
+                                   ObjetEtatennuiAffichageCourt(x) &
+                                   String.Format(t.bdy("q", 63267), m_libelle_source) & msgLog)
 
     Catch ex As Exception
 
-      _journal_synchro.AjouterInfo(t.bdy("21/09/2010 17:23:47 (Martin)", 60460) &
+      m_Journal.AjouterInfo(t.bdy("21/09/2010 17:23:47 (Martin)", 60460) &
                                   String.Format(t.bdy("21/09/2010 17:23:47 (Martin)", 57394), _evt.Titre))
-      _journal_synchro.AjouterInfo(ex.Message)
+      m_Journal.AjouterInfo(ex.Message)
 
       Return False
 
     End Try
 
-    If Not String.IsNullOrWhiteSpace(_sourceSyncAgenda.MsgLog) Then Me._journal_synchro.AjouterInfo(_sourceSyncAgenda.MsgLog)
+    If Not String.IsNullOrWhiteSpace(m_synchroAgenda.MsgLog) Then Me.m_Journal.AjouterInfo(m_synchroAgenda.MsgLog)
 
     Return True
 
@@ -123,30 +119,30 @@ Partial Public Class claAppSynchroAgenda
   Private Function ModifierTitreEvt(x As CalreVo.Sync.CalendarEvent, titre As String) As Boolean
 
     Try
-      If Not _sourceSyncAgenda.ModifierTitreEvt(x.ICalUid, x.DateDebUtc, titre, False) Then
+      If Not m_synchroAgenda.ModifierTitreEvt(x.ICalUid, x.DateDebUtc, titre, False) Then
 
-        _journal_synchro.AjouterInfo(t.bdy("17/01/2009 16:19:32 (ab-pu)", 57853))
-        _journal_synchro.AjouterInfo(_sourceSyncAgenda.MsgLog)
+        m_Journal.AjouterInfo(t.bdy("17/01/2009 16:19:32 (ab-pu)", 57853))
+        m_Journal.AjouterInfo(m_synchroAgenda.MsgLog)
         Return False
 
       End If
 
-      _journal_synchro.AjouterInfo(t.bdy("", 59928) &
-                                   String.Format(t.bdy("", 63110), _info_responsable, titre))
+      m_Journal.AjouterInfo(t.bdy("", 59928) &
+                                   String.Format(t.bdy("", 63110), m_libelle_source, titre))
 
     Catch ex As Exception
 
-      _journal_synchro.AjouterInfo(t.bdy("17/01/2009 16:19:32 (ab-pu)", 57853))
-      _journal_synchro.AjouterInfo(ex.Message)
+      m_Journal.AjouterInfo(t.bdy("17/01/2009 16:19:32 (ab-pu)", 57853))
+      m_Journal.AjouterInfo(ex.Message)
       Return False
 
     End Try
 
-    If Not String.IsNullOrWhiteSpace(_sourceSyncAgenda.MsgLog) Then _
-      Me._journal_synchro.AjouterInfo(
+    If Not String.IsNullOrWhiteSpace(m_synchroAgenda.MsgLog) Then _
+      Me.m_Journal.AjouterInfo(
                       t.bdy("10/02/2011 13:20:26 Durand",
                             63609) &
-                      _sourceSyncAgenda.MsgLog)
+                      m_synchroAgenda.MsgLog)
 
     Return True
 
@@ -159,36 +155,36 @@ Partial Public Class claAppSynchroAgenda
     Try
 
       Dim modifierPlageHoraire As Boolean = (x.date_debut >= Date.UtcNow.Date)
-      Dim ok As Boolean = _sourceSyncAgenda.ModifierTitreEvt(x.agenda_uid, dateUTC, titreNonTronqué, modifierPlageHoraire)
+      Dim ok As Boolean = m_synchroAgenda.ModifierTitreEvt(x.agenda_uid, dateUTC, titreNonTronqué, modifierPlageHoraire)
 
       If Not ok Then
 
-        _journal_synchro.AjouterInfo(t.bdy("21/09/2010 17:16:43 (Martin)", 63553) &
+        m_Journal.AjouterInfo(t.bdy("21/09/2010 17:16:43 (Martin)", 63553) &
                                     String.Format(t.bdy("21/09/2010 17:16:43 (Martin)", 62772), x.id_enreg))
-        _journal_synchro.AjouterInfo(_sourceSyncAgenda.MsgLog)
+        m_Journal.AjouterInfo(m_synchroAgenda.MsgLog)
 
         Return False
 
       End If
 
-      _journal_synchro.AjouterInfo(t.bdy("", 58464) &
-                                   objncod(x) &
-                                   String.Format(t.bdy("26/03/2010 16:00:00 (ab-pu)", 62940), _info_responsable, titreNonTronqué))
+      m_Journal.AjouterInfo(t.bdy("", 58464) &
+                                   ObjetEtatennuiAffichageCourt(x) &
+                                   String.Format(t.bdy("26/03/2010 16:00:00 (ab-pu)", 62940), m_libelle_source, titreNonTronqué))
 
     Catch ex As Exception
 
-      _journal_synchro.AjouterInfo(t.bdy("06/11/2009 12:52:01 (?-?)", 63553) &
-                                   String.Format(t.bdy("", 63541), _info_responsable, x.id_enreg))
-      _journal_synchro.AjouterInfo(ex.Message)
+      m_Journal.AjouterInfo(t.bdy("06/11/2009 12:52:01 (?-?)", 63553) &
+                                   String.Format(t.bdy("", 63541), m_libelle_source, x.id_enreg))
+      m_Journal.AjouterInfo(ex.Message)
 
       Return False
 
     End Try
 
-    If Not String.IsNullOrWhiteSpace(_sourceSyncAgenda.MsgLog) Then _
-      Me._journal_synchro.AjouterInfo(
+    If Not String.IsNullOrWhiteSpace(m_synchroAgenda.MsgLog) Then _
+      Me.m_Journal.AjouterInfo(
                                        t.bdy("06/11/2009 12:52:01 (?-?)", 63553) &
-                                       _sourceSyncAgenda.MsgLog)
+                                       m_synchroAgenda.MsgLog)
 
     Return True
 
@@ -197,31 +193,31 @@ Partial Public Class claAppSynchroAgenda
   Private Function ModifierLieuEvt(x As CalreVo.Sync.CalendarEvent, lieu As String) As Boolean
 
     Try
-      If Not _sourceSyncAgenda.ModifierLieuEvt(x.ICalUid, x.DateDebUtc, lieu, False) Then
+      If Not m_synchroAgenda.ModifierLieuEvt(x.ICalUid, x.DateDebUtc, lieu, False) Then
 
-        _journal_synchro.AjouterInfo(t.bdy("06/02/2009 17:29:23 (ab-pu)", 58999) &
-                                     String.Format(t.bdy("", 60616), _info_responsable))
-        _journal_synchro.AjouterInfo(_sourceSyncAgenda.MsgLog)
+        m_Journal.AjouterInfo(t.bdy("06/02/2009 17:29:23 (ab-pu)", 58999) &
+                                     String.Format(t.bdy("", 60616), m_libelle_source))
+        m_Journal.AjouterInfo(m_synchroAgenda.MsgLog)
         Return False
 
       End If
 
-      _journal_synchro.AjouterInfo(t.bdy("", 62685) &
-                                   String.Format(t.bdy("", 60749), _info_responsable, lieu))
+      m_Journal.AjouterInfo(t.bdy("", 62685) &
+                                   String.Format(t.bdy("", 60749), m_libelle_source, lieu))
 
     Catch ex As Exception
 
-      _journal_synchro.AjouterInfo(t.bdy("06/02/2009 17:29:23 (ab-pu)", 58999) &
-                                   String.Format(t.bdy("", 60616), _info_responsable))
-      _journal_synchro.AjouterInfo(ex.Message)
+      m_Journal.AjouterInfo(t.bdy("06/02/2009 17:29:23 (ab-pu)", 58999) &
+                                   String.Format(t.bdy("", 60616), m_libelle_source))
+      m_Journal.AjouterInfo(ex.Message)
       Return False
 
     End Try
 
-    If Not String.IsNullOrWhiteSpace(_sourceSyncAgenda.MsgLog) Then _
-      Me._journal_synchro.AjouterInfo(
+    If Not String.IsNullOrWhiteSpace(m_synchroAgenda.MsgLog) Then _
+      Me.m_Journal.AjouterInfo(
                                         t.bdy("06/02/2009 17:29:23 (ab-pu)", 58999) &
-                                        _sourceSyncAgenda.MsgLog)
+                                        m_synchroAgenda.MsgLog)
 
     Return True
 

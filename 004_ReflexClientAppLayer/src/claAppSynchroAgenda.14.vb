@@ -4,15 +4,6 @@ Imports CalreVo.Sync
 Partial Public Class claAppSynchroAgenda
     Inherits claAppRoot
 
-    Private m_Appli As ClaAppLayer
-    Private m_AppTache As claAppTache
-    Private m_AppConge As claAppAbsence
-
-    'Declaration des cache
-    Private m_uid_traites As List(Of String)
-    Private m_uid_annules As List(Of String)
-
-    Private m_IdEvtModifies As Dictionary(Of eSchemaTable, Common.claMessengerSelection)
     '==================================================================================
     'Gestion du journal
     '==================================================================================
@@ -27,17 +18,17 @@ Partial Public Class claAppSynchroAgenda
             Exit Sub
         End If
 
-        Dim tp As String = construire_titre_privé(x)
+        Dim tp As String = NettoyerTitreEvt(x)
 
         'verif sur la creation
-        Dim ok = If(m_AppConge.Can_Add_Absence(tp, x.DateDebUtc), 1, 0)
+        Dim ok = If(m_appAbsence.Can_Add_Absence(tp, x.DateDebUtc), 1, 0)
         If ok = 0 Then
-            m_Journal.AjouterInfo(t.bdy("", 61235) & m_AppConge.ErrorMsg)
+            m_Journal.AjouterInfo(t.bdy("", 61235) & m_appAbsence.ErrorMsg)
 
             Exit Sub
         End If
 
-        m_AppConge.New_Detail_Absence(ds_cree)
+        m_appAbsence.New_Detail_Absence(ds_cree)
 
         With ds_cree.crmd_absence(0)
             .id_user_agenda = _Id_user
@@ -45,7 +36,7 @@ Partial Public Class claAppSynchroAgenda
             If id_motif_abs > 0 Then
                 .id_motif_absence = id_motif_abs
             Else
-                .id_motif_absence = m_Appli.Cache.ds_MotifAbsence.crmp_motif_absence(0).id_motif_absence
+                .id_motif_absence = m_bd.Cache.ds_MotifAbsence.crmp_motif_absence(0).id_motif_absence
             End If
 
             .date_debut = x.DateDebUtc
@@ -55,7 +46,7 @@ Partial Public Class claAppSynchroAgenda
             .titre_prive = tp
             .complement_public = ""
             .id_origine_creation = as_origine
-            .sync_titre = claAppAbsence.Construire_Texte_Evenement(True, m_Appli.Cache.Get_Lib_Motif_Absence(.id_motif_absence), .complement_public, .titre_prive)
+            .sync_titre = claAppAbsence.Construire_Texte_Evenement(True, m_bd.Cache.Get_Lib_Motif_Absence(.id_motif_absence), .complement_public, .titre_prive)
             .sync_uid_non_trouve = False
             .sync_annule = False
             .sync_date_debut = .date_debut
@@ -63,23 +54,23 @@ Partial Public Class claAppSynchroAgenda
             .sync_journee_entiere = .journee_entiere
 
             If .sync_titre <> x.Titre Then
-                Amettre_A_Jour_Le_Titre(x, .sync_titre)
+                ModifierTitreEvt(x, .sync_titre)
             End If
         End With
 
-        Update_Version_Info(x, eTypeEvt.Absence)
-        Desactiver_Garde_Special(ds_cree.crmd_absence(0).agenda_uid)
-        If m_AppConge.Add_Detail_Absence(ds_cree) = False Then
+        _ModifierTypeEvt(x, eTypeEvt.Absence)
+        VerifierDoublonsIUid(ds_cree.crmd_absence(0).agenda_uid)
+        If m_appAbsence.Add_Detail_Absence(ds_cree) = False Then
             m_Journal.AjouterInfo(t.bdy("", 62382) & String.Format(t.bdy("", 63120), x.Titre))
-            m_Journal.AjouterInfo(t.bdy("", 61226) & m_AppConge.ErrorMsg)
+            m_Journal.AjouterInfo(t.bdy("", 61226) & m_appAbsence.ErrorMsg)
             Exit Sub
         End If
         'FIN
 
         m_Journal.AjouterInfo(t.bdy("", 58003) & String.Format(t.bdy("", 61686), ds_cree.crmd_absence(0).complement_public, ds_cree.crmd_absence(0).id_absence))
 
-        m_IdEvtModifies(eSchemaTable.crmd_absence).ItemList.Add(ds_cree.crmd_absence(0).id_absence, "", False)
-        m_uid_traites.Add(x.ICalUid) 'Evenement traité
+        m_list_Messenger(eSchemaTable.crmd_absence).ItemList.Add(ds_cree.crmd_absence(0).id_absence, "", False)
+        _list_Uid.Add(x.ICalUid) 'Evenement traité
         'apres avoir etudier les evt en conflit on le retire pour ne pas le supprimer ulterieurement
 
     End Sub
@@ -98,11 +89,11 @@ Partial Public Class claAppSynchroAgenda
                 d_annule = m_AppRDV.Remove_Rendezvous(x.id_enreg, True)
                 sm = m_AppRDV.ErrorMsg
             Case eSchemaTable.crmd_tache
-                d_annule = m_AppTache.Remove_Tache(x.id_enreg, True)
-                sm = m_AppTache.ErrorMsg
+                d_annule = m_claApptache.Remove_Tache(x.id_enreg, True)
+                sm = m_claApptache.ErrorMsg
             Case eSchemaTable.crmd_absence
-                d_annule = m_AppConge.Remove_Absence(x.id_enreg, True)
-                sm = m_AppConge.ErrorMsg
+                d_annule = m_appAbsence.Remove_Absence(x.id_enreg, True)
+                sm = m_appAbsence.ErrorMsg
             Case eSchemaTable.crmd_annonce
                 d_annule = m_AppAnnonce.Remove_Annonce(x.id_enreg, True)
                 sm = m_AppAnnonce.ErrorMsg
@@ -112,10 +103,10 @@ Partial Public Class claAppSynchroAgenda
         End Select
 
         If d_annule Then
-            m_Journal.AjouterInfo(t.bdy("", 60852) & get_texte_evt_centralise(x) & t.bdy("", 58209))
-            Traiter_Evt_Annule(x)
-            m_uid_annules.Add(x.agenda_uid)
-            m_IdEvtModifies(x.id_table).ItemList.Add(x.id_enreg, "", False)
+            m_Journal.AjouterInfo(t.bdy("", 60852) & ObjetEtatennuiAffichageCourt(x) & t.bdy("", 58209))
+            BasculerColonneSync_Annule(x)
+            _list_Uid.Add(x.agenda_uid)
+            m_list_Messenger(x.id_table).ItemList.Add(x.id_enreg, "", False)
             trouve = True
         Else
             m_Journal.AjouterInfo(t.bdy("", 58463) & String.Format(t.bdy("", 63364), x.titre))
@@ -138,11 +129,11 @@ Partial Public Class claAppSynchroAgenda
                 d_annule = m_AppRDV.Reactivate_Rendezvous(x.id_enreg, True)
                 sm = m_AppRDV.ErrorMsg
             Case eSchemaTable.crmd_tache
-                d_annule = m_AppTache.Reactivate_Tache(x.id_enreg, True)
-                sm = m_AppTache.ErrorMsg
+                d_annule = m_claApptache.Reactivate_Tache(x.id_enreg, True)
+                sm = m_claApptache.ErrorMsg
             Case eSchemaTable.crmd_absence
-                d_annule = m_AppConge.Reactivate_Absence(x.id_enreg, True)
-                sm = m_AppConge.ErrorMsg
+                d_annule = m_appAbsence.Reactivate_Absence(x.id_enreg, True)
+                sm = m_appAbsence.ErrorMsg
             Case eSchemaTable.crmd_annonce
                 d_annule = m_AppAnnonce.Reactivate_Annonce(x.id_enreg, True)
                 sm = m_AppAnnonce.ErrorMsg
@@ -152,8 +143,8 @@ Partial Public Class claAppSynchroAgenda
         End Select
 
         If d_annule Then
-            m_Journal.AjouterInfo(t.bdy("", 62627) & get_texte_evt_centralise(x) & t.bdy("", 61872))
-            m_IdEvtModifies(x.id_table).ItemList.Add(x.id_enreg, "", False)
+            m_Journal.AjouterInfo(t.bdy("", 62627) & ObjetEtatennuiAffichageCourt(x) & t.bdy("", 61872))
+            m_list_Messenger(x.id_table).ItemList.Add(x.id_enreg, "", False)
             trouve = True
         Else
             m_Journal.AjouterInfo(t.bdy("", 62499) & String.Format(t.bdy("", 62091), x.titre))
@@ -182,8 +173,8 @@ Partial Public Class claAppSynchroAgenda
         End Select
 
         If d_fait Then
-            m_Journal.AjouterInfo(t.bdy("", 57984) & get_texte_evt_centralise(x) & String.Format(t.bdy("", 58518), x.lieu))
-            m_IdEvtModifies(x.id_table).ItemList.Add(x.id_enreg, "", False)
+            m_Journal.AjouterInfo(t.bdy("", 57984) & ObjetEtatennuiAffichageCourt(x) & String.Format(t.bdy("", 58518), x.lieu))
+            m_list_Messenger(x.id_table).ItemList.Add(x.id_enreg, "", False)
         Else
             m_Journal.AjouterInfo(t.bdy("", 58990) & String.Format(t.bdy("", 63200), x.id_enreg))
             m_Journal.AjouterInfo(sm)

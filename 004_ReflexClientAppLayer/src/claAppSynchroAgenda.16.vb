@@ -14,10 +14,6 @@ Partial Public Class claAppSynchroAgenda
 
 #Region "Partial 18"
 
-    'Déclaration des class propres à la synchro agenda outlook
-    Private m_claAppRdv As claAppRdv
-    Private m_claDAO As ReflexClient.DataLayer.claDataAgenda
-    Private m_oJournal As CalreVo.Kernel.claJournal
 
 
 #Region "Méthodes Privées"
@@ -25,7 +21,7 @@ Partial Public Class claAppSynchroAgenda
     ' Permet de mettre a jour les rdv consulté
     Private Sub MettreAJour_Rdv_Consulte(ByVal x As Integer)
 
-        m_claAppRdv.Update_Date_consultation(x)
+        m_appRdv.Update_Date_consultation(x)
 
         Dim oMsg As New ReflexClient.Common.claMessengerSelection(Nothing, -1)
 
@@ -42,21 +38,21 @@ Partial Public Class claAppSynchroAgenda
 
     Private Sub RaffraichirColonnesSync_DateDebFin(ByVal x As dsAgendaEvt2.dtEvenementRow)
 
-        m_claDAO.Colonnes_Sync_Raffraichir_Dates(x.id_enreg, x.date_debut, x.date_fin, x.journee_entiere)
+        m_dataAgenda.Colonnes_Sync_Raffraichir_Dates(x.id_enreg, x.date_debut, x.date_fin, x.journee_entiere)
 
     End Sub
 
 
     Private Sub RaffraichirColonnesSync_Titre(ByVal x As dsAgendaEvt2.dtEvenementRow, ByVal sTitre As String)
 
-        m_claDAO.Colonnes_Sync_Raffraichir_Titre(x.id_enreg, sTitre)
+        m_dataAgenda.Colonnes_Sync_Raffraichir_Titre(x.id_enreg, sTitre)
 
     End Sub
 
 
     Private Sub RaffraichirColonnesSync_Lieu(ByVal x As dsAgendaEvt2.dtEvenementRow)
 
-        m_claDAO.Colonnes_Sync_Raffraichir_Lieu(x.id_enreg, x.lieu)
+        m_dataAgenda.Colonnes_Sync_Raffraichir_Lieu(x.id_enreg, x.lieu)
 
     End Sub
 
@@ -65,11 +61,11 @@ Partial Public Class claAppSynchroAgenda
 
         If x.sync_uid_non_trouve Xor bTrouve Then
 
-            m_oJournal.AjouterInfo("Basculement de la colonne ""Non trouvé synchro outlook"", actuellement """ _
+            m_Journal.AjouterInfo("Basculement de la colonne ""Non trouvé synchro outlook"", actuellement """ _
                               & ObjetEtatennuiAffichageCourt(x) _
                               & String.Format(""", vers la valeur ""{0}"".", bTrouve))
 
-            m_claDAO.Colonnes_Sync_Basculer_Uid_non_trouve(x.id_enreg, bTrouve)
+            m_dataAgenda.Colonnes_Sync_Basculer_Uid_non_trouve(x.id_enreg, bTrouve)
 
         End If
 
@@ -78,30 +74,30 @@ Partial Public Class claAppSynchroAgenda
 
     Private Sub BasculerColonneSync_Annule(ByVal x As dsAgendaEvt2.dtEvenementRow)
 
-        m_claDAO.Colonnes_Sync_Basculer_Annule(x.id_enreg, True)
+        m_dataAgenda.Colonnes_Sync_Basculer_Annule(x.id_enreg, True)
 
     End Sub
 
 
     Private Sub BasculerColonneSync_Annule(ByVal x As dsAgendaEvt2.dtEvenement_participRow)
 
-        m_claDAO.Colonnes_Sync_Positionner_Particip_Annule(x.id_rdv_particip)
+        m_dataAgenda.Colonnes_Sync_Positionner_Particip_Annule(x.id_rdv_particip)
 
     End Sub
 
 
-    Private Sub InitialiserDAO(ByVal x As eSchemaTable)
+    Private Sub RAZ_Config_Table(ByVal x As eSchemaTable)
 
         'Initialiser la data access class 
-        m_claDAO = New ReflexClient.DataLayer.claDataAgenda _
+        m_dataAgenda = New ReflexClient.DataLayer.claDataAgenda _
                         (CByte(_Id_env),
                          _oBag.UserInfo,
-                         CType(claDataBase, ReflexClient.DataLayer.claDataBaseReflex),
+                         CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex),
                          x)
 
-        m_claDAO.RAZ_Config_Table()
+        m_dataAgenda.RAZ_Config_Table()
 
-        m_claDAO = Nothing
+        m_dataAgenda = Nothing
 
     End Sub
 

@@ -5,6 +5,7 @@ Imports ReflexClient.Common.dsFamRdv0
 Imports ReflexClient.Common.dsTypeTache0
 Imports ReflexClient.Common.dsMotifAbsence0
 Imports CalreVo.Kernel
+Imports CalreVo.Sync
 Imports ReflexClient.Common.dsUserTable0
 Imports System.ServiceModel
 Imports ReflexClient.DataLayer
@@ -16,15 +17,10 @@ Partial Public Class claAppSynchroAgenda
     Inherits claAppRoot
 
 #Region "Declarations"
-    Private _app As ClaAppLayer
-    Private _oBagSynchro As claAppConfigSynchroAgenda
-    Private _daReflexAgendaEvt As claDataAgenda
-    Private _dsAgendaEvt As dsAgendaEvt2
 
 #End Region ' Declarations
 
 #Region "Proprietes"
-    Private _oJournal As claJournal
     Private _ListeMotsCles_FAM_Debut As List(Of Tuple(Of Integer, String, Byte))
     Private _ListeMotsCles_Motif_Debut As List(Of Tuple(Of Integer, String, Byte))
     Private _ListeMotsCles_Type_Debut As List(Of Tuple(Of Integer, String, Byte))
@@ -35,7 +31,7 @@ Partial Public Class claAppSynchroAgenda
         _ListeMotsCles_Motif_Debut.Clear()
         _ListeMotsCles_Type_Debut.Clear()
 
-        Dim vRowsFam() As DataRow = _app.Cache.ds_FamRdv.crmp_fam_rdv.Select("", "")
+        Dim vRowsFam() As DataRow = m_bd.Cache.ds_FamRdv.crmp_fam_rdv.Select("", "")
 
         Dim vRowFam As dsFamRdv0.crmp_fam_rdvRow
         For i As Integer = 0 To vRowsFam.Length - 1
@@ -45,7 +41,7 @@ Partial Public Class claAppSynchroAgenda
 
         Next
 
-        Dim vRows() As DataRow = _app.Cache.ds_MotifAbsence.crmp_motif_absence.Select("", "")
+        Dim vRows() As DataRow = m_bd.Cache.ds_MotifAbsence.crmp_motif_absence.Select("", "")
         Dim vRow As dsMotifAbsence0.crmp_motif_absenceRow
         For i As Integer = 0 To vRows.Length - 1
 
@@ -54,7 +50,7 @@ Partial Public Class claAppSynchroAgenda
 
         Next
 
-        Dim vRows_TypeTache() As DataRow = _app.Cache.ds_TypeTache.crmp_type_tache.Select("", "")
+        Dim vRows_TypeTache() As DataRow = m_bd.Cache.ds_TypeTache.crmp_type_tache.Select("", "")
 
         Dim vRow_TypetACHE As dsTypeTache0.crmp_type_tacheRow
         For i As Integer = 0 To vRows_TypeTache.Length - 1
@@ -66,18 +62,18 @@ Partial Public Class claAppSynchroAgenda
 
         If _oBag.GlobalInfo.ModeTrace_Agenda = True Then
             For Each tuple As Tuple(Of Integer, String, Byte) In _ListeMotsCles_FAM_Debut
-                f_AjouterTrace(String.Format(t.bdy("", 63680), tuple.Item1, tuple.Item2, tuple.Item3))
+                AjouterInfo_Trace(String.Format(t.bdy("", 63680), tuple.Item1, tuple.Item2, tuple.Item3))
             Next
 
             For Each tuple As Tuple(Of Integer, String, Byte) In _ListeMotsCles_Motif_Debut
-                f_AjouterTrace(String.Format(t.bdy("", 57476), tuple.Item1, tuple.Item2, tuple.Item3))
+                AjouterInfo_Trace(String.Format(t.bdy("", 57476), tuple.Item1, tuple.Item2, tuple.Item3))
             Next
 
             For Each tuple As Tuple(Of Integer, String, Byte) In _ListeMotsCles_Type_Debut
-                f_AjouterTrace(String.Format(t.bdy("", 58543), tuple.Item1, tuple.Item2, tuple.Item3))
+                AjouterInfo_Trace(String.Format(t.bdy("", 58543), tuple.Item1, tuple.Item2, tuple.Item3))
             Next
 
-            _oJournal.AjouterInfo("")
+            m_Journal.AjouterInfo("")
         End If
 
     End Sub
@@ -125,17 +121,17 @@ Partial Public Class claAppSynchroAgenda
 
     Private Function f_IsOutrloook() As Boolean
 
-        If _oBagSynchro.TypeEvt.HasFlag(eTypeEvt.spv) Then
+        If m_config_synchro.TypeEvt.HasFlag(eTypeEvt.Rdv) Then
 
-            If _oBagSynchro.Synchroniser_Rdv_Rec = False Then
-                _oJournal.AjouterInfo(t.bdy("", 63369))
+            If m_config_synchro.Synchroniser_Rdv_Rec = False Then
+                m_Journal.AjouterInfo(t.bdy("", 63369))
             End If
 
             Dim returnValue As Boolean = True
-            _daReflexAgendaEvt = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, CType(_appWcf, claDataBaseReflex), eSchemaTable.Agenda_Evenement)
-            _oJournal.AjouterInfo(t.bdy("", 57758))
-            Dim vDataviewIcalToReflex As New DataView(_dsAgendaEvt.dtEvenement)
-            vDataviewIcalToReflex.RowFilter = String.Format(t.bdy("", 62668), _dsAgendaEvt.dtEvenement.id_tableColumn.ColumnName, CShort(eSchemaTable.Agenda_Evenement))
+            m_dataAgenda = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, CType(oDataBase, claDataBaseReflex), eSchemaTable.Agenda_Evenement)
+            m_Journal.AjouterInfo(t.bdy("", 57758))
+            Dim vDataviewIcalToReflex As New DataView(m_synchroEvtArray.dtEvenement)
+            vDataviewIcalToReflex.RowFilter = String.Format(t.bdy("", 62668), m_synchroEvtArray.dtEvenement.id_tableColumn.ColumnName, CShort(eSchemaTable.Agenda_Evenement))
 
             vDataviewIcalToReflex.Sort = t.bdy("", 61043)
 
@@ -145,9 +141,9 @@ Partial Public Class claAppSynchroAgenda
                 End If
             Next
 
-            _oJournal.AjouterInfo(t.bdy("", 59702))
+            m_Journal.AjouterInfo(t.bdy("", 59702))
 
-            vDataviewIcalToReflex.RowFilter = String.Format(t.bdy("", 57417), _dsAgendaEvt.dtEvenement.id_tableColumn.ColumnName, CShort(eSchemaTable.Agenda_Evenement))
+            vDataviewIcalToReflex.RowFilter = String.Format(t.bdy("", 57417), m_synchroEvtArray.dtEvenement.id_tableColumn.ColumnName, CShort(eSchemaTable.Agenda_Evenement))
             For Each dvrow As DataRowView In vDataviewIcalToReflex
 
                 If Not f_IsSynchronize(DirectCast(dvrow.Row, dtEvenementRow)) Then
@@ -155,22 +151,22 @@ Partial Public Class claAppSynchroAgenda
                 End If
             Next
 
-            _daReflexAgendaEvt = Nothing
+            m_dataAgenda = Nothing
             Return returnValue
 
         End If
-        _oJournal.AjouterInfo(t.bdy("", 57624))
+        m_Journal.AjouterInfo(t.bdy("", 57624))
         Return True
     End Function
 
     Private Function f_EDT() As Boolean
-        If _oBagSynchro.TypeEvt.HasFlag(eTypeEvt.notes) Then
+        If m_config_synchro.TypeEvt.HasFlag(eTypeEvt.Tache) Then
 
             Dim returnValue As Boolean = True
-            _daReflexAgendaEvt = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, CType(_appWcf, claDataBaseReflex), eSchemaTable.Agenda_Evenement_Travail)
-            _oJournal.AjouterInfo(t.bdy("", 59263))
-            Dim vDataviewIcalToReflex As New DataView(_dsAgendaEvt.dtEvenement)
-            vDataviewIcalToReflex.RowFilter = String.Format(t.bdy("", 63681), _dsAgendaEvt.dtEvenement.id_tableColumn.ColumnName, CShort(eSchemaTable.Agenda_Evenement_Travail))
+            m_dataAgenda = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, CType(oDataBase, claDataBaseReflex), eSchemaTable.Agenda_Evenement_Travail)
+            m_Journal.AjouterInfo(t.bdy("", 59263))
+            Dim vDataviewIcalToReflex As New DataView(m_synchroEvtArray.dtEvenement)
+            vDataviewIcalToReflex.RowFilter = String.Format(t.bdy("", 63681), m_synchroEvtArray.dtEvenement.id_tableColumn.ColumnName, CShort(eSchemaTable.Agenda_Evenement_Travail))
 
             vDataviewIcalToReflex.Sort = t.bdy("", 62204)
 
@@ -180,11 +176,11 @@ Partial Public Class claAppSynchroAgenda
                 End If
             Next
 
-            _daReflexAgendaEvt = Nothing
+            m_dataAgenda = Nothing
             Return returnValue
 
         End If
-        _oJournal.AjouterInfo(t.bdy("", 58133))
+        m_Journal.AjouterInfo(t.bdy("", 58133))
         Return True
     End Function
 #End Region '     Proprietes

@@ -6,9 +6,6 @@ Imports ReflexClient.Common.dsAgendaEvt2
 Partial Public Class claAppSynchroAgenda
 	Inherits claAppRoot
 
-	Private daRdv As claDataAgenda
-	Private nomCli As String
-	Private jnl As claJournal
 
 #Region "Private"
 	Private Function ComparerTitre(ByVal x As dtEvenementRow, ByVal evt As CalendarEvent) As Boolean
@@ -18,14 +15,14 @@ Partial Public Class claAppSynchroAgenda
 
 		If typeTable = eSchemaTable.AgendaRdv OrElse typeTable = eSchemaTable.AgendaTache OrElse typeTable = eSchemaTable.AgendaRappel Then
 
-			sujetOutlook = SujetEvt(evt)
+			sujetOutlook = NettoyerTitreEvt(evt)
 
 			If sujetOutlook <> x.titre Then
 
 				If sujetOutlook <> evt.Titre Then
 					If Not x.invitation Then
-						jnl.AjouterInfo("" & IdentificationEnreg(x) & String.Format("", nomCli))
-						AffecterTitreEnreg(evt, sujetOutlook)
+						m_Journal.AjouterInfo("" & ObjetEtatennuiAffichageCourt(x) & String.Format("", m_libelle_source))
+						ModifierTitreEvt(evt, sujetOutlook)
 					End If
 				End If
 
@@ -69,14 +66,14 @@ Partial Public Class claAppSynchroAgenda
 
 		If CType(x.id_table, eSchemaTable) = eSchemaTable.AgendaRdv Then
 
-			lieuOutlook = LieuEvt(evt)
+			lieuOutlook = NettoyerLieuEvt(evt)
 
 			If lieuOutlook <> x.lieu Then
 
 				If lieuOutlook <> evt.Lieu Then
 					If Not x.invitation Then
-						jnl.AjouterInfo("" & IdentificationEnreg(x) & String.Format("", nomCli))
-						AffecterLieuEnreg(evt, lieuOutlook)
+						m_Journal.AjouterInfo("" & ObjetEtatennuiAffichageCourt(x) & String.Format("", m_libelle_source))
+						ModifierLieuEvt(evt, lieuOutlook)
 					End If
 				End If
 
@@ -96,7 +93,7 @@ Partial Public Class claAppSynchroAgenda
 
 		If typeTable = eSchemaTable.AgendaRdv OrElse typeTable = eSchemaTable.AgendaRappel Then
 
-			If DescriptionEvt(evt).Trim(ControlChars.Lf).Trim() <> x.description.Trim(ControlChars.Lf).Trim() Then
+			If NettoyerDescriptionEvt(evt).Trim(ControlChars.Lf).Trim() <> x.description.Trim(ControlChars.Lf).Trim() Then
 				Return False
 			End If
 
@@ -135,9 +132,9 @@ Partial Public Class claAppSynchroAgenda
 		If CType(x.id_table, eSchemaTable) = eSchemaTable.AgendaTache Then
 
 			If Not evt.TouteJournee Then
-				jnl.AjouterInfo("" & IdentificationEnreg(x) & String.Format("", nomCli))
+				m_Journal.AjouterInfo("" & ObjetEtatennuiAffichageCourt(x) & String.Format("", m_libelle_source))
 				evt.ModifierDatesDebFin(evt.DateDebUtc.Date, evt.DateFinUtc.Date.AddDays(1), True)
-				MettreAJourEnregDepuisEvt(x, evt, "")
+				_ModifierEvenementDansOutlook(x, evt, "")
 			End If
 
 		End If
@@ -158,7 +155,7 @@ Partial Public Class claAppSynchroAgenda
 #Region "Comparer"
 	Private Sub CreerLiaisonParticipantAuRDV(ByVal x As dtEvenementRow)
 
-		Dim partic() As dtEvenement_participRow = x.GetChildRows(constRelEvenement_EvenementParticip)
+		Dim partic() As dtEvenement_participRow = x.GetChildRows(C_Relation_Participant)
 
 		If partic.Length = 0 Then
 			Exit Sub
@@ -167,7 +164,7 @@ Partial Public Class claAppSynchroAgenda
 		For Each part As dtEvenement_participRow In partic
 
 			If part.annule Then
-				CreerParticipDeBaseAuRDV(part)
+				BasculerColonneSync_Annule(part)
 			End If
 
 		Next
@@ -181,7 +178,7 @@ Partial Public Class claAppSynchroAgenda
 		Dim evtPart As claParticipant
 		Dim reponseEvt As eReponseRdv
 
-		Dim partic() As dtEvenement_participRow = x.GetChildRows(constRelEvenement_EvenementParticip)
+		Dim partic() As dtEvenement_participRow = x.GetChildRows(C_Relation_Participant)
 
 		If partic.Length = 0 Then
 			Return True
@@ -193,7 +190,7 @@ Partial Public Class claAppSynchroAgenda
 
 				participsLaisLocalAnveau.Add(part.email.ToLower)
 
-				evtPart = ExtraireParticipantGrpMail(evt, part.email)
+				evtPart = ReccupererParticipant(evt, part.email)
 
 				If evtPart IsNot Nothing Then
 
@@ -201,15 +198,15 @@ Partial Public Class claAppSynchroAgenda
 
 					If part.reponse <> reponseEvt Then
 
-						If ConfirmerMiseAJourReponse(part, reponseEvt) Then
-							MettreAJourParticipRdvReponse(part.id_enreg)
+						If DoSynchroToRefl_ConfirmReponse_Participant(part, reponseEvt) Then
+							MettreAJour_Rdv_Consulte(part.id_enreg)
 						End If
 
 					End If
 
 				Else
 
-					If DejaTrairtementSpecialeParticipant(part) Then
+					If _SupprimerParticipepEvt(part) Then
 						Continue For
 					End If
 
@@ -223,17 +220,17 @@ Partial Public Class claAppSynchroAgenda
 
 			If part.annule Then
 
-				evtPart = ExtraireParticipantGrpMail(evt, part.email)
+				evtPart = ReccupererParticipant(evt, part.email)
 
 				If evtPart IsNot Nothing AndAlso Not participsLaisLocalAnveau.Contains(part.email.ToLower) Then
 
-					If AnnulerParticipantenCoursRdv(part, evtPart.AdresseEmail) Then
-						daRdv.Colonnes_Sync_Positionner_Particip_Annule(part.id_rdv_particip)
+					If ImporterPartic_Evt(part, evtPart.AdresseEmail) Then
+						m_dataAgenda.Colonnes_Sync_Positionner_Particip_Annule(part.id_rdv_particip)
 					End If
 
 				Else
 
-					daRdv.Colonnes_Sync_Positionner_Particip_Annule(part.id_rdv_particip)
+					m_dataAgenda.Colonnes_Sync_Positionner_Particip_Annule(part.id_rdv_particip)
 
 				End If
 

@@ -10,30 +10,6 @@ Partial Public Class claAppSynchroAgenda
 
 #Region "Private declarations"
 
-    Private oclaAppLayer As ClaAppLayer
-
-    Private oclaAppConfigSynchroAgenda As claAppConfigSynchroAgenda
-
-    Private oISourceSyncAgenda As ISourceSyncAgenda
-
-    Private oclaAppRdv As claAppRdv
-
-    Private oLst_Evt_source As List(Of CalendarEvent)
-
-    Private dic_Lier_Entite As Dictionary(Of eSchemaTable, claMessengerSelection)
-
-    Private dt_lastsync_agenda0 As Date
-
-    Private dt_sync_agenda_source As Date
-
-    Private dt_sync_agenda_reflex As Date
-
-    Private dt_sync_agenda_desact As Date
-
-    Private NomCompletUser As String
-
-    Private oJournalSynchro As claJournal
-
 #End Region
 
 #Region "Private Methods"
@@ -53,36 +29,36 @@ Partial Public Class claAppSynchroAgenda
         Dim dr_Participants As dtEvenement_participRow()
 
         ' Ajouter les participants supplémentaire de Reflex 
-        dr_Participants = xdrEvt.GetChildRows("FK_tevent_partic_to_tevent")
+        dr_Participants = xdrEvt.GetChildRows(C_Relation_Participant)
 
         For Each evtPart1 As claParticipant In pEvtSource1.ListeParticipant
 
-            If Not estParticipantPresent(dr_Participants, evtPart1.AdresseEmail) Then
+            If Not RDVMoinsParticipant_Matcher(dr_Participants, evtPart1.AdresseEmail) Then
 
                 If dr_rdv_ajout Is Nothing Then
 
                     ' Creation de rendezvous
-                    oJournalSynchro.AjouterInfo("Création de rendez-vous pour l'évènement " & StringAppContact(xdrEvt) &
-                                         String.Format(" Agenda '{0}'", NomCompletUser))
+                    m_Journal.AjouterInfo("Création de rendez-vous pour l'évènement " & ObjetEtatennuiAffichageCourt(xdrEvt) &
+                                         String.Format(" Agenda '{0}'", m_libelle_source))
 
                     ds_rdv_create = New dsRdv0
                     ds_rdv_create.crmd_rdv.IdentifyColumns()
                     ds_rdv_create.crmd_rdv_particip.IdentifyColumns()
 
-                    If oclaAppRdv.Fill_Detail_Rendezvous(ds_rdv_create, xdrEvt.id_enreg) Then
+                    If m_appRdv.Fill_Detail_Rendezvous(ds_rdv_create, xdrEvt.id_enreg) Then
 
                         dr_rdv_ajout = ds_rdv_create.crmd_rdv(0)
 
                     Else
 
-                        oJournalSynchro.AjouterInfo("Erreur Creation de rendez-vous : " & oclaAppRdv.ErrorMsg)
+                        m_Journal.AjouterInfo("Erreur Creation de rendez-vous : " & m_appRdv.ErrorMsg)
                         Exit For
 
                     End If
 
                 End If
 
-                If Existe_Participant(evtPart1, ds_rdv_create, dr_rdv_ajout) Then
+                If AjoutderUnParticpant(evtPart1, ds_rdv_create, dr_rdv_ajout) Then
 
                     IndexParticipantAjoute += 1
 
@@ -93,18 +69,18 @@ Partial Public Class claAppSynchroAgenda
 
         If IndexParticipantAjoute > 0 Then
 
-            If oclaAppRdv.Update_Detail_Rendezvous(ds_rdv_create) Then
+            If m_appRdv.Update_Detail_Rendezvous(ds_rdv_create) Then
 
-                oJournalSynchro.AjouterInfo("Création de rendez-vous pour l'évènement " & StringAppContact(xdrEvt) &
+                m_Journal.AjouterInfo("Création de rendez-vous pour l'évènement " & ObjetEtatennuiAffichageCourt(xdrEvt) &
                                                            String.Format(" : [{0}] participants", IndexParticipantAjoute))
 
 
-                dic_Lier_Entite(eSchemaTable.CRMD_RDV).ItemList.Add(dr_rdv_ajout.id_rdv, "", False)
+                m_list_Messenger(eSchemaTable.CRMD_RDV).ItemList.Add(dr_rdv_ajout.id_rdv, "", False)
 
             Else
 
-                oJournalSynchro.AjouterInfo("Erreur Creation de rendez-vous : " & String.Format("Agenda '{0}'", pEvtSource1.Titre))
-                oJournalSynchro.AjouterInfo(oclaAppRdv.ErrorMsg)
+                m_Journal.AjouterInfo("Erreur Creation de rendez-vous : " & String.Format("Agenda '{0}'", pEvtSource1.Titre))
+                m_Journal.AjouterInfo(m_appRdv.ErrorMsg)
 
             End If
 
@@ -118,7 +94,7 @@ Partial Public Class claAppSynchroAgenda
 
         Dim OK As Boolean
 
-        If oclaAppConfigSynchroAgenda.TypeEvt.HasFlag(eTypeEvt.eTypeEvtPrincipal) AndAlso
+        If m_config_synchro.TypeEvt.HasFlag(eTypeEvt.Rdv) AndAlso
             pEvtSource1.UserSyncEstOrganisateur Then
         Else
 
@@ -131,9 +107,9 @@ Partial Public Class claAppSynchroAgenda
 
         If pEvtSource1.ListeParticipant.Count > 0 Then
 
-            If oclaAppLayer.Pref_Serveur.Agenda_MotCle_Organisateur Then
+            If m_bd.Pref_Serveur.Agenda_MotCle_Organisateur Then
 
-                AjouterTrace("" & StringEvt(pEvtSource1) & "")
+                AjouterInfo_Trace("" & ObjetEtatennuiAffichageCourt(pEvtSource1) & "")
 
                 OK = False
                 If Not OK Then
@@ -142,9 +118,9 @@ Partial Public Class claAppSynchroAgenda
 
             End If
 
-            If Not Verifier_Lien_Entite(eSchemaTable.CRMD_RDV, pEvtSource1) Then
+            If Not Evt_SansImportSansExport(eSchemaTable.CRMD_RDV, pEvtSource1) Then
 
-                oJournalSynchro.AjouterInfo("" & StringEvt(pEvtSource1) & "")
+                m_Journal.AjouterInfo("" & ObjetEtatennuiAffichageCourt(pEvtSource1) & "")
 
                 OK = True
                 If OK Then
@@ -153,7 +129,7 @@ Partial Public Class claAppSynchroAgenda
 
             End If
 
-            oJournalSynchro.AjouterInfo("" & StringEvt(pEvtSource1) & "")
+            m_Journal.AjouterInfo("" & ObjetEtatennuiAffichageCourt(pEvtSource1) & "")
 
         End If
 
@@ -169,7 +145,7 @@ Partial Public Class claAppSynchroAgenda
 
         ' Verifier si le type d'evènement doit etre synchrinisé : Evt principal ou creer par le user syncho
 
-        If oclaAppConfigSynchroAgenda.TypeEvt.HasFlag(pMotifSynchro) Then
+        If m_config_synchro.TypeEvt.HasFlag(pMotifSynchro) Then
         Else
             Return -1
 
@@ -181,7 +157,7 @@ Partial Public Class claAppSynchroAgenda
 
         End If
 
-        Retour = Traitement_Participant(pEvttSource1, pMotifSynchro, lstparticipantEx)
+        Retour = ReccupererPerimetreEvt(pEvttSource1, pMotifSynchro, lstparticipantEx)
 
         Return Retour
 
@@ -197,22 +173,9 @@ Partial Public Class claAppSynchroAgenda
 
         Dim MsgLog As String = ""
 
-        If oclaAppLayer.Config_Synchro_Agenda.Source = eAgendaSource.eAgendaSource_Aucune Then
+        If m_bd.Config_Synchro_Agenda.Source = eAgendaSource.eAgendaSource_Aucune Then
 
-            AjouterJournalTrace("")
-
-            OK = False
-            If Not OK Then
-
-                Return False
-
-            End If
-
-        End If
-
-        If oclaAppLayer.Config_Synchro_Agenda.Id_User <> _Id_user Then
-
-            AjouterJournalTrace("")
+            AjouterInfo_Journal("")
 
             OK = False
             If Not OK Then
@@ -223,26 +186,39 @@ Partial Public Class claAppSynchroAgenda
 
         End If
 
-        If Not String.IsNullOrWhiteSpace(oclaAppConfigSynchroAgenda.Id_Mailbox) Then
+        If m_bd.Config_Synchro_Agenda.Id_User <> _Id_user Then
 
-            Dim oCompteMail As New claCompteMailOutlook(oclaAppConfigSynchroAgenda.Email, oclaAppConfigSynchroAgenda.Id_Mailbox)
+            AjouterInfo_Journal("")
+
+            OK = False
+            If Not OK Then
+
+                Return False
+
+            End If
 
         End If
 
-        If Not String.IsNullOrWhiteSpace(oclaAppConfigSynchroAgenda.Id_Calend) Then
+        If Not String.IsNullOrWhiteSpace(m_config_synchro.Id_Mailbox) Then
 
-            Dim oCalend As New claCalend(oclaAppConfigSynchroAgenda.Id_Calend, oclaAppConfigSynchroAgenda.Nom_Calend, oclaAppConfigSynchroAgenda.est_Principal)
+            Dim oCompteMail As New claCompteMailOutlook(m_config_synchro.Email, m_config_synchro.Id_Mailbox)
 
         End If
 
-        If Initialiser_Source_Syncronisation_Agenda(oclaAppConfigSynchroAgenda.Source, oclaAppConfigSynchroAgenda,
-                                                       oSourceSynchro, MsgLog, dt_lastsync_agenda0, dt_sync_agenda_source, dt_sync_agenda_reflex, dt_sync_agenda_desact) Then
+        If Not String.IsNullOrWhiteSpace(m_config_synchro.Id_Calend) Then
+
+            Dim oCalend As New claCalend(m_config_synchro.Id_Calend, m_config_synchro.Nom_Calend, m_config_synchro.est_Principal)
+
+        End If
+
+        If Initialiser_Source_Syncronisation_Agenda(m_config_synchro.Source, m_config_synchro,
+                                                       oSourceSynchro, MsgLog, m_dtDebut_Synchro, m_dtFin_Synchro, m_dtDebut_Synchro_Retro_Active, m_dtFin_Synchro_Retro_Active) Then
 
 
-            oISourceSyncAgenda = oSourceSynchro
+            m_synchroAgenda = oSourceSynchro
 
         Else
-            AjouterJournalTrace(MsgLog)
+            AjouterInfo_Journal(MsgLog)
             OK = False
             If Not OK Then
                 Return False
@@ -252,16 +228,16 @@ Partial Public Class claAppSynchroAgenda
 
         End If
 
-        oISourceSyncAgenda.EnableTraceMode = _oBag.GlobalInfo.ModeTrace_Agenda
+        m_synchroAgenda.EnableTraceMode = _oBag.GlobalInfo.ModeTrace_Agenda
 
         'connecter a la source cible
         ' ================================================================================
 
-        If oISourceSyncAgenda.LiaisonEstDistante Then
+        If m_synchroAgenda.LiaisonEstDistante Then
 
             If Not SystemTools.IsNetworkAvailable() Then
 
-                AjouterJournalTrace("")
+                AjouterInfo_Journal("")
 
                 OK = False
                 If Not OK Then
@@ -276,9 +252,9 @@ Partial Public Class claAppSynchroAgenda
 
         Try
 
-            If Not oISourceSyncAgenda.SeConnecter(False) Then
+            If Not m_synchroAgenda.SeConnecter(False) Then
 
-                AjouterJournalTrace(oISourceSyncAgenda.MsgLog)
+                AjouterInfo_Journal(m_synchroAgenda.MsgLog)
                 OK = False
                 Return False
 
@@ -286,22 +262,22 @@ Partial Public Class claAppSynchroAgenda
 
         Catch ex As Exception
 
-            If String.IsNullOrEmpty(oISourceSyncAgenda.MsgLog) = False Then
+            If String.IsNullOrEmpty(m_synchroAgenda.MsgLog) = False Then
 
-                AjouterJournalTrace(ex.Message & System.Environment.NewLine & oISourceSyncAgenda.MsgLog)
+                AjouterInfo_Journal(ex.Message & System.Environment.NewLine & m_synchroAgenda.MsgLog)
             Else
-                AjouterJournalTrace(ex.Message)
+                AjouterInfo_Journal(ex.Message)
             End If
 
             OK = Nothing
             Return False
         End Try
 
-        oJournalSynchro.AjouterInfo(String.Format("Connexion réussie pour la synchronisation de l'agenda pour l'utilsateur '{0}' " _
-                                               , NomCompletUser, oclaAppConfigSynchroAgenda.Email, oclaAppConfigSynchroAgenda.Nom_Calend))
+        m_Journal.AjouterInfo(String.Format("Connexion réussie pour la synchronisation de l'agenda pour l'utilsateur '{0}' " _
+                                               , m_libelle_source, m_config_synchro.Email, m_config_synchro.Nom_Calend))
 
-        If Not String.IsNullOrWhiteSpace(oISourceSyncAgenda.MsgLog) Then
-            oJournalSynchro.AjouterInfo(oISourceSyncAgenda.MsgLog)
+        If Not String.IsNullOrWhiteSpace(m_synchroAgenda.MsgLog) Then
+            m_Journal.AjouterInfo(m_synchroAgenda.MsgLog)
         End If
 
         Return True
@@ -310,18 +286,18 @@ Partial Public Class claAppSynchroAgenda
 
     Private Function Rechercher_Evt_Source(xdrEvt As dtEvenementRow) As CalendarEvent
 
-        Dim oEvtSource As CalendarEvent = oLst_Evt_source.Find(Function(evt) evt.agenda_uid = xdrEvt.agenda_uid)
+        Dim oEvtSource As CalendarEvent = m_synchroEvtSourceList.Find(Function(evt) evt.ICalUid = xdrEvt.agenda_uid)
 
         If oEvtSource Is Nothing Then
 
             If _oBag.GlobalInfo.ModeTrace_Agenda Then
 
-                oJournalSynchro.AjouterInfo("" & StringAppContact(xdrEvt) & String.Format("", NomCompletUser, xdrEvt.agenda_uid))
+                m_Journal.AjouterInfo("" & ObjetEtatennuiAffichageCourt(xdrEvt) & String.Format("", m_libelle_source, xdrEvt.agenda_uid))
                 Return oEvtSource
 
             End If
 
-            oJournalSynchro.AjouterInfo("" & StringAppContact(xdrEvt) & String.Format("", NomCompletUser))
+            m_Journal.AjouterInfo("" & ObjetEtatennuiAffichageCourt(xdrEvt) & String.Format("", m_libelle_source))
 
         End If
 

@@ -9,10 +9,8 @@ Partial Public Class claAppSynchroAgenda
 
 #Region "Declaration des variables"
 
-    Private _oAgenda As CalreVo.Sync.ISourceSyncAgenda
     Private _lstEvtPurge As List(Of CalreVo.Sync.CalendarEvent)
     Private _lstEvtMAJ As List(Of CalreVo.Sync.CalendarEvent)
-    Private _strEvtETL As String
 #End Region
 
 
@@ -26,16 +24,16 @@ Partial Public Class claAppSynchroAgenda
 
         Dim giObjet As CalreVo.Sync.CalendarEvent
 
-        giObjet = _lstEvtPurge.Find(Function(oObjet As CalreVo.Sync.CalendarEvent) oObjet.UID_Gestionnaire.ToUpper = x.agenda_uid_orga.ToUpper)
+        giObjet = _lstEvtPurge.Find(Function(oObjet As CalreVo.Sync.CalendarEvent) oObjet.IcalUidOrganisateur.ToUpper = x.agenda_uid_orga.ToUpper)
 
         If giObjet Is Nothing Then
             If _oBag.GlobalInfo.ModeTrace_Agenda Then
-                _oJournal.AjouterInfo(t.bdy("", 59199) & MsgLogAgend(x) + String.Format(t.bdy("", 63375), _strEvtETL, x.agenda_uid_orga))
+                m_Journal.AjouterInfo(t.bdy("", 59199) & ObjetEtatennuiAffichageCourt(x) + String.Format(t.bdy("", 63375), m_libelle_source, x.agenda_uid_orga))
             Else
-                _oJournal.AjouterInfo(t.bdy("", 59199) & MsgLogAgend(x) + String.Format(t.bdy("", 62205), _strEvtETL))
+                m_Journal.AjouterInfo(t.bdy("", 59199) & ObjetEtatennuiAffichageCourt(x) + String.Format(t.bdy("", 62205), m_libelle_source))
             End If
         Else
-            _oJournal.AjouterInfo(t.bdy("", 59199) & MsgLogAgend(x) + String.Format(t.bdy("", 59495), _strEvtETL))
+            m_Journal.AjouterInfo(t.bdy("", 59199) & ObjetEtatennuiAffichageCourt(x) + String.Format(t.bdy("", 59495), m_libelle_source))
         End If
 
         Return giObjet
@@ -121,16 +119,16 @@ Partial Public Class claAppSynchroAgenda
 
             If giIndex > -1 Then
 
-                If x.EstRecurrence AndAlso (eTypeEvtSync <> eTypeEvt.STD) Then
-                    AfficherMsgERR(t.bdy("", 57638) & FormaterLogBDD(x) & String.Format(t.bdy("", 62991), eTypeEvtSync.ToString))
+                If x.EstRecurrence AndAlso (eTypeEvtSync <> eTypeEvt.Rdv) Then
+                    AjouterInfo_Journal(t.bdy("", 57638) & ObjetEtatennuiAffichageCourt(x) & String.Format(t.bdy("", 62991), eTypeEvtSync.ToString))
                     Return -1
 
                 Else
                     Dim gbNullable As Boolean = False
-                    Dim giTypeEvt = RecupererTypeEvt(eTypeEvtSync, gbNullable)
+                    Dim giTypeEvt = ObtbTypeFonction(eTypeEvtSync, gbNullable)
 
-                    If SynchronisationEvtPurge(giTypeEvt, x) Then
-                        _oJournal.AjouterInfo(t.bdy("", 57638) & FormaterLogBDD(x) & String.Format(t.bdy("", 58830), eTypeEvtSync.ToString))
+                    If Evt_SansImportSansExport(giTypeEvt, x) Then
+                        m_Journal.AjouterInfo(t.bdy("", 57638) & ObjetEtatennuiAffichageCourt(x) & String.Format(t.bdy("", 58830), eTypeEvtSync.ToString))
                         Return -1
                     End If
                 End If
@@ -158,12 +156,12 @@ Partial Public Class claAppSynchroAgenda
         oEvt = Nothing
         strAdrMailResponsable = strAdrMailResponsable.ToLower
 
-        grcListeEvts = _lstEvtPurge.FindAll(Function(oObjet As CalreVo.Sync.CalendarEvent) oObjet.DateDebut >= x.date_debut AndAlso oObjet.DateFin <= x.date_fin)
+        grcListeEvts = _lstEvtPurge.FindAll(Function(oObjet As CalreVo.Sync.CalendarEvent) oObjet.DateDebUtc >= x.date_debut AndAlso oObjet.DateFinUtc <= x.date_fin)
 
         If grcListeEvts.Count > 0 Then
             gbRet = True
             For Each goEvt As CalreVo.Sync.CalendarEvent In grcListeEvts
-                If RecupererEvtReflexParICalUid(goEvt.ICalUid) Is Nothing Then
+                If evt_Find(goEvt.ICalUid) Is Nothing Then
                     oEvt = goEvt
                     Exit For
                 End If
@@ -188,30 +186,30 @@ Partial Public Class claAppSynchroAgenda
 
         Dim gsMsgErr As String = ""
         Dim goEvt As New CalreVo.Sync.CalendarEvent
-        Dim giTypeEnvoi = eTypeEvt.STD
-        If Not x.occurrence Then giTypeEnvoi = eTypeEvt.MASTER
+        Dim giTypeEnvoi = eTypeEvt.Rdv
+        If Not x.occurrence Then giTypeEnvoi = eTypeEvt.Rdv_Recur
 
         Dim gbRet As Boolean
-        gbRet = goEvt.Initialiser(Nothing, strAdrMailRespoDeRDV, x.description, x.date_debut, x.date_fin, x.lieu, x.journee_entiere, RecupererTypeEvt(x.id_table, x.occurrence), True, gsMsgErr, Nothing, Nothing, Nothing, False)
+        gbRet = goEvt.Initialiser(Nothing, evt_txtSujet(x), x.description, DateTime.SpecifyKind(x.date_debut, DateTimeKind.Utc), DateTime.SpecifyKind(x.date_fin, DateTimeKind.Utc), x.lieu, x.journee_entiere, ObtListTypeEvt(x.id_table, x.occurrence), True, gsMsgErr, strAdrMailRespoDeRDV, Nothing, Nothing, False)
         If Not gbRet Then
             If Not gsMsgErr Is Nothing AndAlso Not String.IsNullOrWhiteSpace(gsMsgErr) Then
-                _oJournal.AjouterInfo(gsMsgErr)
+                m_Journal.AjouterInfo(gsMsgErr)
             End If
-            _oJournal.AjouterInfo(t.bdy("", 61167) & MsgLogAgend(x) & String.Format(t.bdy("", 59425), _strEvtETL))
+            m_Journal.AjouterInfo(t.bdy("", 61167) & ObjetEtatennuiAffichageCourt(x) & String.Format(t.bdy("", 59425), m_libelle_source))
             Return False
         End If
 
-        If x.id_table = 188 Then
+        If x.id_table = eSchemaTable.crmd_rdv Then
 
             Dim gList As New List(Of claParticipant)
-            If Not RecupererListeParticipantEventReflex(x, gList) Then
-                _oJournal.AjouterInfo(t.bdy("", 61167) & MsgLogAgend(x) & t.bdy("", 57428))
+            If Not evt_Copier_Participants(x, gList) Then
+                m_Journal.AjouterInfo(t.bdy("", 61167) & ObjetEtatennuiAffichageCourt(x) & t.bdy("", 57428))
                 Return False
             Else
                 If gList.Count > 0 Then
                     For Each oParticipant In gList
                         If Not goEvt.AjouterParticipant(oParticipant) Then
-                            _oJournal.AjouterInfo(t.bdy("", 61167) & MsgLogAgend(x) & String.Format(t.bdy("", 63705), oParticipant.AdresseEmail))
+                            m_Journal.AjouterInfo(t.bdy("", 61167) & ObjetEtatennuiAffichageCourt(x) & String.Format(t.bdy("", 63705), oParticipant.AdresseEmail))
                             Continue For
                         End If
                     Next
@@ -221,28 +219,28 @@ Partial Public Class claAppSynchroAgenda
         End If
 
         Try
-            If Not _oAgenda.AjouterEvt(goEvt, True) Then
-                _oJournal.AjouterInfo(t.bdy("", 61167) & MsgLogAgend(x) & t.bdy("", 61689))
-                _oJournal.AjouterInfo(_oAgenda.MsgLog)
+            If Not m_synchroAgenda.AjouterEvt(goEvt, True) Then
+                m_Journal.AjouterInfo(t.bdy("", 61167) & ObjetEtatennuiAffichageCourt(x) & t.bdy("", 61689))
+                m_Journal.AjouterInfo(m_synchroAgenda.MsgLog)
                 Return False
             End If
 
             MAJAgendaRDV(x, goEvt)
 
             Select Case giTypeEnvoi
-                Case eTypeEvt.STD
-                    _oJournal.AjouterInfo(t.bdy("", 58828) & MsgLogAgend(x) & String.Format(t.bdy("", 59361), _strEvtETL))
-                Case eTypeEvt.MASTER
+                Case eTypeEvt.Rdv
+                    m_Journal.AjouterInfo(t.bdy("", 58828) & ObjetEtatennuiAffichageCourt(x) & String.Format(t.bdy("", 59361), m_libelle_source))
+                Case eTypeEvt.Rdv_Recur
                     _lstEvtMAJ.Add(goEvt)
             End Select
 
         Catch ex As Exception
-            _oJournal.AjouterInfo(ex.Message)
-            AfficherMsgERR(t.bdy("", 61167) & String.Format(t.bdy("", 59497), x.id_enreg))
+            m_Journal.AjouterInfo(ex.Message)
+            AjouterInfo_Journal(t.bdy("", 61167) & String.Format(t.bdy("", 59497), x.id_enreg))
             Return False
         Finally
-            If Not String.IsNullOrWhiteSpace(_oAgenda.MsgLog) Then
-                _oJournal.AjouterInfo(_oAgenda.MsgLog)
+            If Not String.IsNullOrWhiteSpace(m_synchroAgenda.MsgLog) Then
+                m_Journal.AjouterInfo(m_synchroAgenda.MsgLog)
             End If
         End Try
         Return True

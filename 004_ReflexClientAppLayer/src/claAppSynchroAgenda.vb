@@ -149,7 +149,7 @@ Partial Public Class claAppSynchroAgenda
 
         Init_Debut_Synchro_Agenda(p_ModeSynchro)
 
-        If (Not Connecter_Source_Agenda()) Then
+        If (Not Initialiser_Source_Synchro()) Then
             m_retour_echec_connexion = True
             _oBag.AddTraceOut("Nom_fonction")
             Return False

@@ -6,13 +6,6 @@ Imports CalreVo.Sync.Outlook_Local
 Partial Public Class claAppSynchroAgenda
     Inherits claAppRoot
 
-#Region "Champs privés"
-
-    Private _ISourceSyncAgendaAss As ISourceSyncAgenda
-    Private _codeAccountExt As String
-
-#End Region
-
 #Region "Méthodes privés"
 
     Private Function ImporterPartic_Evt(ByVal pEvtSynchro As dsAgendaEvt2.dtEvenement_participRow, ByVal pCodeContactExt As String) As Boolean
@@ -23,15 +16,15 @@ Partial Public Class claAppSynchroAgenda
 
             Try
 
-                If _ISourceSyncAgendaAss.SupprimerParticEvt(pEvtSynchro.dtEvenementRowParent.agenda_uid, pCodeContactExt, True) Then
+                If m_synchroAgenda.SupprimerParticEvt(pEvtSynchro.dtEvenementRowParent.agenda_uid, pCodeContactExt, True) Then
 
-                    _journal.AjouterInfo(vbCrLf & "Synchro agenda " & Obt_InfoEvt(pEvtSynchro.dtEvenementRowParent) & String.Format(" Suppr. particip. {0} dans Rdv {1} ({2})", pCodeContactExt, pEvtSynchro.id_rdv_particip, _codeAccountExt))
+                    m_Journal.AjouterInfo(vbCrLf & "Synchro agenda " & ObjetEtatennuiAffichageCourt(pEvtSynchro.dtEvenementRowParent) & String.Format(" Suppr. particip. {0} dans Rdv {1} ({2})", pCodeContactExt, pEvtSynchro.id_rdv_particip, m_libelle_source))
 
                 Else
 
-                    _journal.AjouterInfo(vbCrLf & "Synchro agenda " & Obt_InfoEvt(pEvtSynchro.dtEvenementRowParent) & String.Format(" Ajout suppr. Rdv {1} avec contact {0}", pCodeContactExt, pEvtSynchro.id_rdv_particip))
+                    m_Journal.AjouterInfo(vbCrLf & "Synchro agenda " & ObjetEtatennuiAffichageCourt(pEvtSynchro.dtEvenementRowParent) & String.Format(" Ajout suppr. Rdv {1} avec contact {0}", pCodeContactExt, pEvtSynchro.id_rdv_particip))
 
-                    _journal.AjouterInfo(_ISourceSyncAgendaAss.MsgLog)
+                    m_Journal.AjouterInfo(m_synchroAgenda.MsgLog)
 
                     bRet = False
 
@@ -41,9 +34,9 @@ Partial Public Class claAppSynchroAgenda
 
             Catch ex As Exception
 
-                _journal.AjouterInfo(vbCrLf & "Synchro agenda " & Obt_InfoEvt(pEvtSynchro.dtEvenementRowParent) & String.Format(" Ajout suppr. Rdv {1} avec contact {0}", pCodeContactExt, pEvtSynchro.id_rdv_particip))
+                m_Journal.AjouterInfo(vbCrLf & "Synchro agenda " & ObjetEtatennuiAffichageCourt(pEvtSynchro.dtEvenementRowParent) & String.Format(" Ajout suppr. Rdv {1} avec contact {0}", pCodeContactExt, pEvtSynchro.id_rdv_particip))
 
-                _journal.AjouterInfo(_ISourceSyncAgendaAss.MsgLog)
+                m_Journal.AjouterInfo(m_synchroAgenda.MsgLog)
 
                 bRet = False
 
@@ -51,9 +44,9 @@ Partial Public Class claAppSynchroAgenda
 
             End Try
 
-            If String.IsNullOrWhiteSpace(_ISourceSyncAgendaAss.MsgLog) = False Then
+            If String.IsNullOrWhiteSpace(m_synchroAgenda.MsgLog) = False Then
 
-                _journal.AjouterInfo(vbCrLf & "Synchro agenda " & _ISourceSyncAgendaAss.MsgLog)
+                m_Journal.AjouterInfo(vbCrLf & "Synchro agenda " & m_synchroAgenda.MsgLog)
 
             End If
 
@@ -61,7 +54,7 @@ Partial Public Class claAppSynchroAgenda
 
         Else
 
-            _journal.AjouterInfo(vbCrLf & "Synchro agenda " & Obt_InfoEvt(pEvtSynchro.dtEvenementRowParent) & String.Format(" identification contact impossible {0}", pEvtSynchro.id_rdv_particip))
+            m_Journal.AjouterInfo(vbCrLf & "Synchro agenda " & ObjetEtatennuiAffichageCourt(pEvtSynchro.dtEvenementRowParent) & String.Format(" identification contact impossible {0}", pEvtSynchro.id_rdv_particip))
 
             bRet = False
 
@@ -79,25 +72,25 @@ Partial Public Class claAppSynchroAgenda
 
         Select Case pIDFonction
 
-            Case eSchemaTable.PERSO
+            Case eSchemaTable.crmd_rdv
 
-                Return If(pIsInitEvt, eTypeEvt.Event_Particip_perso, eTypeEvt.Event_perso)
+                Return If(pIsInitEvt, eTypeEvt.Rdv_Recur, eTypeEvt.Rdv)
 
-            Case eSchemaTable.STRUCTURE_JUR
+            Case eSchemaTable.crmd_absence
 
-                Return eTypeEvt.Event_struct_jur
+                Return eTypeEvt.Absence
 
-            Case eSchemaTable.GROUPEMENT
+            Case eSchemaTable.crmd_annonce
 
-                Return eTypeEvt.Event_groupement
+                Return eTypeEvt.Annonce
 
-            Case eSchemaTable.STRUCTURE_PHYSIK
+            Case eSchemaTable.crmd_tache
 
-                Return eTypeEvt.Event_struct_physik
+                Return eTypeEvt.Tache
 
             Case Else
 
-                Return eTypeEvt.aucun
+                Return eTypeEvt.Inconnu
 
         End Select
 
@@ -115,31 +108,31 @@ Partial Public Class claAppSynchroAgenda
 
         Select Case pTypeEvt
 
-            Case eTypeEvt.Event_perso
+            Case eTypeEvt.Rdv
 
-                typeFonc = eSchemaTable.PERSO
+                typeFonc = eSchemaTable.crmd_rdv
 
-            Case eTypeEvt.Event_Particip_perso
+            Case eTypeEvt.Rdv_Recur
 
-                typeFonc = eSchemaTable.PERSO
+                typeFonc = eSchemaTable.crmd_rdv
 
                 pIsInitEvt = True
 
-            Case eTypeEvt.Event_struct_jur
+            Case eTypeEvt.Absence
 
-                typeFonc = eSchemaTable.STRUCTURE_JUR
+                typeFonc = eSchemaTable.crmd_absence
 
-            Case eTypeEvt.Event_groupement
+            Case eTypeEvt.Annonce
 
-                typeFonc = eSchemaTable.GROUPEMENT
+                typeFonc = eSchemaTable.crmd_annonce
 
-            Case eTypeEvt.Event_struct_physik
+            Case eTypeEvt.Tache
 
-                typeFonc = eSchemaTable.STRUCTURE_PHYSIK
+                typeFonc = eSchemaTable.crmd_tache
 
             Case Else
 
-                typeFonc = CInt(eTypeEvt.aucun)
+                typeFonc = CInt(eTypeEvt.Inconnu)
 
         End Select
 
@@ -185,29 +178,29 @@ Partial Public Class claAppSynchroAgenda
 
                     End If
 
-                    Dim sourceGoogle As Google.claSourceGoogle
+                    Dim sourceGoogle As CalreVo.Sync.Google.claSourceGoogle
 
                     If String.IsNullOrWhiteSpace(p_configAgenda.Id_Calend) Then
 
-                        sourceGoogle = New Google.claSourceGoogle(p_configAgenda.Email)
+                        sourceGoogle = New CalreVo.Sync.Google.claSourceGoogle(p_configAgenda.Email)
 
                     Else
 
                         Dim clCalendGoogle = New CalreVo.Sync.claCalend(p_configAgenda.Id_Calend, p_configAgenda.Nom_Calend, p_configAgenda.est_Principal)
 
-                        sourceGoogle = New Google.claSourceGoogle(p_configAgenda.Email, clCalendGoogle)
+                        sourceGoogle = New CalreVo.Sync.Google.claSourceGoogle(p_configAgenda.Email, clCalendGoogle)
 
-                        Dim listAttribCouleurGoogle = New List(Of Google.claAttributEvtCouleurGoogle)
+                        Dim listAttribCouleurGoogle = New List(Of CalreVo.Sync.Google.claAttributEvtCouleurGoogle)
 
-                        listAttribCouleurGoogle.Add(New Google.claAttributEvtCouleurGoogle(Google.eCouleurEvtGoogle.peacock, eTypeEvt.Event_perso))
+                        listAttribCouleurGoogle.Add(New CalreVo.Sync.Google.claAttributEvtCouleurGoogle(CalreVo.Sync.Google.eCouleurEvtGoogle.peacock, eTypeEvt.Rdv))
 
-                        listAttribCouleurGoogle.Add(New Google.claAttributEvtCouleurGoogle(Google.eCouleurEvtGoogle.blueberry, eTypeEvt.Event_Particip_perso))
+                        listAttribCouleurGoogle.Add(New CalreVo.Sync.Google.claAttributEvtCouleurGoogle(CalreVo.Sync.Google.eCouleurEvtGoogle.blueberry, eTypeEvt.Rdv_Recur))
 
-                        listAttribCouleurGoogle.Add(New Google.claAttributEvtCouleurGoogle(Google.eCouleurEvtGoogle.sage, eTypeEvt.Event_struct_physik))
+                        listAttribCouleurGoogle.Add(New CalreVo.Sync.Google.claAttributEvtCouleurGoogle(CalreVo.Sync.Google.eCouleurEvtGoogle.sage, eTypeEvt.Tache))
 
-                        listAttribCouleurGoogle.Add(New Google.claAttributEvtCouleurGoogle(Google.eCouleurEvtGoogle.flamingo, eTypeEvt.Event_struct_jur))
+                        listAttribCouleurGoogle.Add(New CalreVo.Sync.Google.claAttributEvtCouleurGoogle(CalreVo.Sync.Google.eCouleurEvtGoogle.flamingo, eTypeEvt.Absence))
 
-                        listAttribCouleurGoogle.Add(New Google.claAttributEvtCouleurGoogle(Google.eCouleurEvtGoogle.banana, eTypeEvt.Event_groupement))
+                        listAttribCouleurGoogle.Add(New CalreVo.Sync.Google.claAttributEvtCouleurGoogle(CalreVo.Sync.Google.eCouleurEvtGoogle.banana, eTypeEvt.Annonce))
 
                         sourceGoogle.ListAttribCouleur = listAttribCouleurGoogle
 
@@ -250,15 +243,15 @@ Partial Public Class claAppSynchroAgenda
 
                         strPrefixCategMail = "Reflex - "
 
-                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_bleu", "Bleu", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorBlue, eTypeEvt.Event_perso))
+                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_bleu", "Bleu", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorBlue, eTypeEvt.Rdv))
 
-                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_violet", "Violet", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorPurple, eTypeEvt.Event_Particip_perso))
+                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_violet", "Violet", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorPurple, eTypeEvt.Rdv_Recur))
 
-                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_vert", "Vert", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorGreen, eTypeEvt.Event_struct_physik))
+                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_vert", "Vert", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorGreen, eTypeEvt.Tache))
 
-                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_orange", "Orange", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorRed, eTypeEvt.Event_struct_jur))
+                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_orange", "Orange", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorRed, eTypeEvt.Absence))
 
-                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_jaune", "Jaune", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorYellow, eTypeEvt.Event_groupement))
+                        listCategMail.Add(New claCategOutlookLocal(strPrefixCategMail & Loc.GetText(Asy.IdRes, "synch_catg_jaune", "Jaune", New String() {}), Microsoft.Office.Interop.Outlook.OlCategoryColor.olCategoryColorYellow, eTypeEvt.Annonce))
 
                         sourceOutlookLocal.ListeCateg = listCategMail
 

@@ -65,7 +65,7 @@ Partial Public Class claAppSynchroContact
         m_dureeSession = ""
         m_compteRendu = ""
         m_nomSource = m_oConfig.Source.ToString
-        Call aqf()
+        Call f_Raz_indicateurs()
     End Sub
 
     ' -------------------------------------------------------
@@ -184,7 +184,7 @@ Partial Public Class claAppSynchroContact
         Dim list_contact = New List(Of claContact)
         Dim nbElements As Integer = -1
         Dim nbElem As Integer = -1
-        Call aqf()
+        Call f_Raz_indicateurs()
         Call _oBag.AddTraceIn("claAppSynchroContact.Effectuer_Synchro_Contact")
         Try
             ' Vérifier ds 
@@ -277,7 +277,7 @@ Partial Public Class claAppSynchroContact
                         Return False
                     End If
 
-                    Dim sourceGoogle = New Google.claSourceGoogle(p_configContact.Email, Google.claSourceGoogle.eGoogleService.Contact)
+                    Dim sourceGoogle = New CalreVo.Sync.Google.claSourceGoogle(p_configContact.Email, CalreVo.Sync.Google.claSourceGoogle.eGoogleService.Contact)
                     sourceGoogle.NomAppCli = "Reflex Desktop"
                     sourceGoogle.IdAppCli = "<GOOGLE_CLIENT_ID>"
                     sourceGoogle.SecretAppCli = "<GOOGLE_CLIENT_SECRET>"
@@ -315,6 +315,34 @@ Partial Public Class claAppSynchroContact
 #Region "fonctions privées"
 
     ''' <summary>
+    ''' Fermer la session : durée et fin du journal
+    ''' </summary>
+    Public Sub Terminer_Synchro_Contact()
+        Dim duree As TimeSpan = Now.Subtract(m_debutSession)
+        m_oSourceSync = Nothing
+        m_dureeSession = String.Format("{0:00}:{1:00}:{2:00}", duree.Hours, duree.Minutes, duree.Seconds)
+        m_oJournal.AjouterInfo("Fin de synchronisation des contacts. Durée : " & m_dureeSession)
+        m_oJournal = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Motif d'échec remis à l'utilisateur (compte rendu) et journalisé
+    ''' </summary>
+    Private Sub AjouterInfo_Journal(p_msg As String)
+        m_compteRendu &= p_msg & Environment.NewLine
+        m_oJournal.AjouterInfo(p_msg)
+    End Sub
+
+    ''' <summary>
+    ''' Le groupe créé dans la source devient celui de la configuration
+    ''' </summary>
+    Private Sub Enregistrer_Groupe_Contact(p_groupe As claGroupeContact)
+        m_oConfig.Id_Groupe = p_groupe.Id
+        m_oConfig.Nom_Groupe = p_groupe.Nom
+        m_oConfig.Sauvegarder_Preferences_Synchro_Contact()
+    End Sub
+
+    ''' <summary>
     ''' Vérifier que la config synchro est valide
     ''' </summary>
     ''' <returns></returns>
@@ -327,24 +355,24 @@ Partial Public Class claAppSynchroContact
         Do
             ' ___ Vérif Source ___
             If m_oBaseCliente.Config_Synchro_Contacts.Source = eContactSource.BD_CLIENT Then
-                aqo("Le type de source associé à la config n'est pas actuellement géré par l'application.")
+                AjouterInfo_Journal("Le type de source associé à la config n'est pas actuellement géré par l'application.")
                 Exit Do
             End If
 
             ' ___ Vérif utilisateur ___
             If m_oBaseCliente.Config_Synchro_Contacts.Id_User <> _oBag.UserInfo.Id_User Then
-                aqo("L'utilisateur associé à la config n'est pas l'utilisateur connecté.")
+                AjouterInfo_Journal("L'utilisateur associé à la config n'est pas l'utilisateur connecté.")
                 Exit Do
             End If
 
             If String.IsNullOrEmpty(m_oBaseCliente.Config_Synchro_Contacts.Email) Then
-                aqo("L'Email associé à la config n'est pas renseigné.")
+                AjouterInfo_Journal("L'Email associé à la config n'est pas renseigné.")
                 Exit Do
             End If
 
             If m_oBaseCliente.Config_Synchro_Contacts.Source = eContactSource.OUTLOOK_LOCAL Then
                 If String.IsNullOrEmpty(m_oBaseCliente.Config_Synchro_Contacts.Id_Mailbox) Then
-                    aqo("La boîte Outlook associée à la config n'est pas renseignée.")
+                    AjouterInfo_Journal("La boîte Outlook associée à la config n'est pas renseignée.")
                     Exit Do
                 End If
             End If
@@ -353,7 +381,7 @@ Partial Public Class claAppSynchroContact
             If Initialiser_Source_Syncronisation_Contact(m_oConfig.Source, m_oConfig, x_SourceSynchro, x_ErrMsg) Then
                 m_oSourceSync = x_SourceSynchro
             Else
-                aqo(x_ErrMsg)
+                AjouterInfo_Journal(x_ErrMsg)
                 Exit Do
             End If
 
@@ -363,7 +391,7 @@ Partial Public Class claAppSynchroContact
             ' ___ Vérifier disponibilité du réseau ___
             If m_oSourceSync.LiaisonEstDistante Then
                 If Not (SystemTools.IsNetworkAvailable()) Then
-                    aqo("Erreur la connexion internet a échoué ou n'est pas disponible. Synchronisation abandonnée.")
+                    AjouterInfo_Journal("Erreur la connexion internet a échoué ou n'est pas disponible. Synchronisation abandonnée.")
                     Exit Do
                 End If
             End If
@@ -371,14 +399,14 @@ Partial Public Class claAppSynchroContact
             ' ___ Connecter ___
             Try
                 If Not m_oSourceSync.SeConnecter(False) Then
-                    aqo(m_oSourceSync.MsgLog)
+                    AjouterInfo_Journal(m_oSourceSync.MsgLog)
                     Exit Do
                 End If
             Catch ex As Exception
                 If Not String.IsNullOrEmpty(m_oSourceSync.MsgLog) Then
-                    aqo(ex.Message & System.Environment.NewLine & m_oSourceSync.MsgLog)
+                    AjouterInfo_Journal(ex.Message & System.Environment.NewLine & m_oSourceSync.MsgLog)
                 Else
-                    aqo(ex.Message)
+                    AjouterInfo_Journal(ex.Message)
                 End If
                 Exit Do
             End Try
@@ -414,7 +442,7 @@ Partial Public Class claAppSynchroContact
             ' Aucun groupe défini : le créer
             If String.IsNullOrEmpty(m_oConfig.Id_Groupe) Then
                 If CreerGroupeContact(nomGroupe, grpContDef) Then
-                    aqr(grpContDef)
+                    Enregistrer_Groupe_Contact(grpContDef)
                     result = True
                 End If
                 Exit Do
@@ -431,7 +459,7 @@ Partial Public Class claAppSynchroContact
             End If
 
             If CreerGroupeContact(nomGroupe, grpContDef) Then
-                aqr(grpContDef)
+                Enregistrer_Groupe_Contact(grpContDef)
                 result = True
             End If
         Loop Until True
@@ -539,15 +567,15 @@ Partial Public Class claAppSynchroContact
                     End If
                     result = True
                 Else
-                    If p_signalerErreur Then aqo(m_oSourceSync.MsgLog)
+                    If p_signalerErreur Then AjouterInfo_Journal(m_oSourceSync.MsgLog)
                 End If
 
             Catch ex As Exception
                 If p_signalerErreur Then
                     If Not String.IsNullOrEmpty(m_oSourceSync.MsgLog) Then
-                        aqo(ex.Message & System.Environment.NewLine & m_oSourceSync.MsgLog)
+                        AjouterInfo_Journal(ex.Message & System.Environment.NewLine & m_oSourceSync.MsgLog)
                     Else
-                        aqo(ex.Message)
+                        AjouterInfo_Journal(ex.Message)
                     End If
                 End If
             End Try
