@@ -50,12 +50,10 @@ Partial Public Class claAppSynchroAgenda
 
     End Sub
 
-    ''' <summary>Lit les événements des deux côtés et les classe : à créer dans Reflex (inconnus de Reflex),
-    ''' à comparer (des deux côtés), supprimés dans la source (connus de Reflex seulement).</summary>
+    ''' <summary>Lit les événements des deux côtés et les classe.</summary>
     Private Function Init_Snapshot() As Boolean
 
         Dim l_NbErreurs As Integer
-        Dim l_UidSource As New List(Of String)
 
         Liste_Synchro_Agenda_Lire()
 
@@ -65,23 +63,30 @@ Partial Public Class claAppSynchroAgenda
         End If
         If l_NbErreurs > 0 Then m_Journal.AjouterInfo(String.Format("{0} événement(s) de {1} illisible(s).", l_NbErreurs, m_libelle_source))
 
-        For Each x As dsAgendaEvt2.dtEvenementRow In m_synchroEvtArray.dtEvenement
-            If Not String.IsNullOrWhiteSpace(x.agenda_uid) Then m_listAllReflex.Add(x.agenda_uid)
-        Next
-
-        For Each evt As CalendarEvent In m_synchroEvtSourceList
-            l_UidSource.Add(evt.ICalUid)
-            If m_listAllReflex.Contains(evt.ICalUid) Then
-                m_listAgendaToUpdate.Add(evt.ICalUid)
-            ElseIf Not evt.EvtEstAnnule Then
-                m_listAgendaToCreate.Add(evt.ICalUid)
-            End If
-        Next
-        m_listAgendaToDelete.AddRange(m_listAllReflex.Except(l_UidSource))
-
+        Comparer_Evenements(m_synchroEvtArray.dtEvenement, m_synchroEvtSourceList, m_listAllReflex, m_listAgendaToCreate, m_listAgendaToUpdate, m_listAgendaToDelete)
         Return True
 
     End Function
+
+    ''' <summary>Classe les événements de la source face à ceux de Reflex : à créer dans Reflex (inconnus de Reflex),
+    ''' à comparer (connus des deux côtés), supprimés dans la source (connus de Reflex seulement).</summary>
+    Public Shared Sub Comparer_Evenements(ByVal p_Reflex As dsAgendaEvt2.dtEvenementDataTable, ByVal p_Source As List(Of CalendarEvent), ByVal p_Uid_Reflex As List(Of String),
+                                          ByVal p_A_Creer As List(Of String), ByVal p_A_Comparer As List(Of String), ByVal p_Supprimes As List(Of String))
+
+        For Each x As dsAgendaEvt2.dtEvenementRow In p_Reflex
+            If Not String.IsNullOrWhiteSpace(x.agenda_uid) Then p_Uid_Reflex.Add(x.agenda_uid)
+        Next
+
+        For Each evt As CalendarEvent In p_Source
+            If p_Uid_Reflex.Contains(evt.ICalUid) Then
+                p_A_Comparer.Add(evt.ICalUid)
+            ElseIf Not evt.EvtEstAnnule Then
+                p_A_Creer.Add(evt.ICalUid)
+            End If
+        Next
+        p_Supprimes.AddRange(p_Uid_Reflex.Except(p_Source.Select(Function(e) e.ICalUid)))
+
+    End Sub
 
     ''' <summary>Reflex vers la source : les événements que l'utilisateur organise dans Reflex.</summary>
     Private Function Traitement_Synchro_Rdv_Primaire_Reflex() As Boolean
@@ -220,6 +225,7 @@ Partial Public Class claAppSynchroAgenda
         Dim evt As CalendarEvent
 
         If Not m_config_synchro.TypeEvt.HasFlag(ObtListTypeEvt(x.id_table, False)) Then Return True
+        If x.occurrence AndAlso Not m_config_synchro.Synchroniser_Rdv_Rec Then Return True
         m_dataAgenda = Donnees_Agenda(x)
 
         If String.IsNullOrWhiteSpace(x.agenda_uid) Then
