@@ -89,7 +89,7 @@ Public Class CtlGrilleConfigMesures
             .MappingName = "FieldName"
             .Width = 250
             .ReadOnly = True
-            .ColumnType = eTextBoxColumnType.vsTextBox
+            .ColumnType = eTextBoxColumnType.Text
 
         End With
 
@@ -118,7 +118,7 @@ Public Class CtlGrilleConfigMesures
                 .MappingName = "Standard"
                 .Width = 60
                 .ReadOnly = True
-                .ColumnType = eTextBoxColumnType.vsCheckBox
+                .ColumnType = eTextBoxColumnType.[Boolean]
             Else
                 ' Without the option, the fourth column stays unmapped and zero width.
                 .Width = 0

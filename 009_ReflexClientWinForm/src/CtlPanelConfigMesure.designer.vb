@@ -151,7 +151,7 @@ Partial Class CtlPanelConfigMesure
         'txt_List_Width
         '
         Me.txt_List_Width.Autoscaling = True
-        Me.txt_List_Width.BoxDataType = CalreVo.Controls.eTextBoxDataType.ALPHA_NUMERIC
+        Me.txt_List_Width.BoxDataType = CalreVo.Controls.eTextBoxDataType.[String]
         Me.txt_List_Width.BoxWidth = 60
         Me.txt_List_Width.KeepRbtnSpace = False
         Me.txt_List_Width.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))

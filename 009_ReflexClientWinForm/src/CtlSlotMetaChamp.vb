@@ -428,7 +428,7 @@ Public Class CtlSlotMetaChamp
             .BoxRoBackColor = Color.LemonChiffon
             .BoxRoForeColor = Color.Black
             .LabelAlignment = StringAlignment.Near
-            .ZeroValue = eTextBoxZero.Blank
+            .ZeroValue = eTextBoxZero.ZeroYesHide
 
             .MaxLength = 200
             .Name = "txt_champ_" & p_row_Config.num_champ
@@ -452,7 +452,7 @@ Public Class CtlSlotMetaChamp
                     .ThousandsVisible = True
 
                 Case eTypeMetaChamp.Html
-                    .BoxDataType = eTextBoxDataType.Text
+                    .BoxDataType = eTextBoxDataType.[String]
                     .Multiline = True
                     .BoxWidth = _BoxWidth_Origine
                     ' The Html box is grown to the slot height. With Hauteur_Slot 24 and Me.Height
@@ -465,7 +465,7 @@ Public Class CtlSlotMetaChamp
                     _Control_Champ.Size = New Size(Me.Width, Me.Height - iNewHeight)
 
                 Case eTypeMetaChamp.CheminFichier, eTypeMetaChamp.CheminRepertoire
-                    .BoxDataType = eTextBoxDataType.Text
+                    .BoxDataType = eTextBoxDataType.[String]
                     .ToolTip = _ToolTip
                     .LbtnVisible = True
                     .RbtnVisible = True
@@ -478,7 +478,7 @@ Public Class CtlSlotMetaChamp
                     ' True.
                     _FSManager = New ClaFileSystemManager()
                 Case Else     ' Text
-                    .BoxDataType = eTextBoxDataType.Text
+                    .BoxDataType = eTextBoxDataType.[String]
                     .BoxWidth = _BoxWidth_Origine
 
             End Select
@@ -518,7 +518,7 @@ Public Class CtlSlotMetaChamp
             Select Case p_row_Config.type_champ
 
                 Case eTypeMetaChamp.DateTime
-                    .BoxDataType = eDateTimeBoxDataType.Date_Time
+                    .BoxDataType = eDateTimeBoxDataType.[DateTime]
 
                 Case Else     ' Date
                     .BoxDataType = eDateTimeBoxDataType.Date

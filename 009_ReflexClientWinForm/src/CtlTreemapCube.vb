@@ -158,7 +158,7 @@ Public Class CtlTreemapCube
         oLevel.ShowValues = Me._Flag_Afficher_Valeurs
         oLevel.ShowProportions = Me._Flag_Afficher_Pourcentages
         oLevel.ColorTable.BorderColor = Color.White
-        oLevel.ColorTable.Rule = CalreVo.Controls.VSTreemap.eTreemapColorRule.ByParentNodes
+        oLevel.ColorTable.Rule = CalreVo.Controls.VSTreemap.eTreemapColorRule.Enumeration
         Me.Levels.Add(oLevel)
     End Sub
 
@@ -172,7 +172,7 @@ Public Class CtlTreemapCube
         oLevel.ShowValues = Me._Flag_Afficher_Valeurs
         oLevel.ShowProportions = Me._Flag_Afficher_Pourcentages
         oLevel.ColorTable.BorderColor = Color.White
-        oLevel.ColorTable.Rule = CalreVo.Controls.VSTreemap.eTreemapColorRule.ByParentNodes
+        oLevel.ColorTable.Rule = CalreVo.Controls.VSTreemap.eTreemapColorRule.Enumeration
         Me.Levels.Add(oLevel)
 
         oLevel = New CalreVo.Controls.VSTreemapLevel
@@ -181,7 +181,7 @@ Public Class CtlTreemapCube
         oLevel.ShowValues = Me._Flag_Afficher_Valeurs
         oLevel.ShowProportions = Me._Flag_Afficher_Pourcentages
         oLevel.ColorTable.BorderColor = Color.White
-        oLevel.ColorTable.Rule = CalreVo.Controls.VSTreemap.eTreemapColorRule.ByParentLevel
+        oLevel.ColorTable.Rule = CalreVo.Controls.VSTreemap.eTreemapColorRule.Parent
         Me.Levels.Add(oLevel)
     End Sub
 

@@ -257,7 +257,7 @@ Partial Public Class frmDetailSociete
 
 		' Item(e.Row, 0) is the hidden favori column; favourite companies get blue text unless the
 		' row state is Unselect.
-		If gri_ListeSocietesGroupe.Item(e.Row, 0) = True And e.RowState <> eDataGridRowState.Unselect Then
+		If gri_ListeSocietesGroupe.Item(e.Row, 0) = True And e.RowState <> eDataGridRowState.Normal Then
 			e.ForeBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Blue)
 		End If
 	End Sub
@@ -317,9 +317,9 @@ Partial Public Class frmDetailSociete
 		With cols(1)
 			.HeaderText = "%"
 			.MappingName = "probabilite"
-			.ColumnType = eTextBoxColumnType.Numeric
+			.ColumnType = eTextBoxColumnType.[Integer]
 			.TextAlignment = System.Drawing.StringAlignment.Far
-			.ZeroValue = eTextBoxZero.Text
+			.ZeroValue = eTextBoxZero.ZeroYes
 			.RightUnit = "%"
 			.Width = 35
 		End With
@@ -361,7 +361,7 @@ Partial Public Class frmDetailSociete
 		With cols(7)
 			.HeaderText = _oLocal.GetText(Asy.IdRes, "_#0165", "Montant")
 			.MappingName = "montant"
-			.ColumnType = eTextBoxColumnType.Numeric
+			.ColumnType = eTextBoxColumnType.[Integer]
 			.TextAlignment = System.Drawing.StringAlignment.Far
 			.RightUnit = _oBaseCliente.Pref_Serveur.Symb_Devise
 			.ThousandsVisible = True
@@ -371,7 +371,7 @@ Partial Public Class frmDetailSociete
 		With cols(8)
 			.HeaderText = _oLocal.GetText(Asy.IdRes, "_#0131", "Mt pondéré")
 			.MappingName = "montant_pondere"
-			.ColumnType = eTextBoxColumnType.Numeric
+			.ColumnType = eTextBoxColumnType.[Integer]
 			.TextAlignment = System.Drawing.StringAlignment.Far
 			.RightUnit = _oBaseCliente.Pref_Serveur.Symb_Devise
 			.ThousandsVisible = True
@@ -395,7 +395,7 @@ Partial Public Class frmDetailSociete
 		With cols(11)
 			.HeaderText = _oLocal.GetText(Asy.IdRes, "_#0133", "Signature")
 			.MappingName = "date_sign_prevue"
-			.ColumnType = eTextBoxColumnType.JulianDate
+			.ColumnType = eTextBoxColumnType.[Date]
 			.Width = 70
 		End With
 
@@ -439,16 +439,16 @@ Partial Public Class frmDetailSociete
 		' Position 9 is the hidden id_etat_opport column. Any value above 0 greys the row, and
 		' this overrides the lateness colours below.
 		If (gri_ListeOpport.Item(e.Row, 9) > 0) Then
-			e.ForeBrush = CType(IIf((e.RowState = eDataGridRowState.Unselect), New System.Drawing.SolidBrush(System.Drawing.Color.LightGray), New System.Drawing.SolidBrush(System.Drawing.Color.Gray)), System.Drawing.Brush)
+			e.ForeBrush = CType(IIf((e.RowState = eDataGridRowState.Normal), New System.Drawing.SolidBrush(System.Drawing.Color.LightGray), New System.Drawing.SolidBrush(System.Drawing.Color.Gray)), System.Drawing.Brush)
 		Else
 			' Position 12 is the hidden retard column. 1 gives orange and 2 gives red when the row
 			' is not Unselect, light pink otherwise. Other values keep the brushes from
 			' SetRowBrushes.
 			Select Case gri_ListeOpport.Item(e.Row, 12)
 				Case 1
-					e.ForeBrush = CType(IIf((e.RowState = eDataGridRowState.Unselect), New System.Drawing.SolidBrush(System.Drawing.Color.LightPink), New System.Drawing.SolidBrush(System.Drawing.Color.Orange)), System.Drawing.Brush)
+					e.ForeBrush = CType(IIf((e.RowState = eDataGridRowState.Normal), New System.Drawing.SolidBrush(System.Drawing.Color.LightPink), New System.Drawing.SolidBrush(System.Drawing.Color.Orange)), System.Drawing.Brush)
 				Case 2
-					e.ForeBrush = CType(IIf((e.RowState = eDataGridRowState.Unselect), New System.Drawing.SolidBrush(System.Drawing.Color.LightPink), New System.Drawing.SolidBrush(System.Drawing.Color.Red)), System.Drawing.Brush)
+					e.ForeBrush = CType(IIf((e.RowState = eDataGridRowState.Normal), New System.Drawing.SolidBrush(System.Drawing.Color.LightPink), New System.Drawing.SolidBrush(System.Drawing.Color.Red)), System.Drawing.Brush)
 			End Select
 		End If
 

@@ -185,7 +185,7 @@ Public Class claWinMemo
          .Width = 70
          .ReadOnly = True
          .Format = "d"
-         .ColumnType = eTextBoxColumnType.FormatShortDateTime
+         .ColumnType = eTextBoxColumnType.[DateTime]
          .LineAlignment = StringAlignment.Near
       End With
 
@@ -203,7 +203,7 @@ Public Class claWinMemo
          .Width = 0
          .ReadOnly = True
          .Format = "d"
-         .ColumnType = eTextBoxColumnType.FormatShortDateTime
+         .ColumnType = eTextBoxColumnType.[DateTime]
          .LineAlignment = StringAlignment.Near
       End With
 

@@ -850,19 +850,19 @@ Public Class frmAdminMeta
     ' id, actif, type_champ and cod_couleur by column index.
     With l_ColStyle(_iCol_id_meta_champ)
       .MappingName = "id_meta_champ"
-      .ColumnType = eTextBoxColumnType.HiddenText
+      .ColumnType = eTextBoxColumnType.Text
       .Width = 0
     End With
 
     With l_ColStyle(_iCol_actif)
       .MappingName = "actif"
-      .ColumnType = eTextBoxColumnType.CheckBox
+      .ColumnType = eTextBoxColumnType.[Boolean]
       .Width = 0
     End With
 
     With l_ColStyle(_iCol_type_champ)
       .MappingName = "type_champ"
-      .ColumnType = eTextBoxColumnType.HiddenText
+      .ColumnType = eTextBoxColumnType.Text
       .Width = 0
     End With
 
@@ -982,7 +982,7 @@ Public Class frmAdminMeta
     End If
 
     '-- Cadrage de la ligne
-    If e.RowState = eDataGridRowState.Focused Then
+    If e.RowState = eDataGridRowState.Current Then
       e.ShowBorder = True
       e.BorderPen = Me._Pen_Bordure
     End If

@@ -118,7 +118,7 @@ Partial Class frmAdminMetaSaisie
         'txt_nb_decimale
         '
         Me.txt_nb_decimale.Autoscaling = True
-        Me.txt_nb_decimale.BoxDataType = CalreVo.Controls.eTextBoxDataType.eNumericDataType
+        Me.txt_nb_decimale.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_nb_decimale.BoxWidth = 84
         Me.txt_nb_decimale.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_nb_decimale.LabelText = "Nombre de décimales"
@@ -128,7 +128,7 @@ Partial Class frmAdminMetaSaisie
         Me.txt_nb_decimale.Name = "txt_nb_decimale"
         Me.txt_nb_decimale.Size = New System.Drawing.Size(227, 20)
         Me.txt_nb_decimale.TabIndex = 10
-        Me.txt_nb_decimale.ZeroValue = CalreVo.Controls.eTextBoxZero.eFillZero
+        Me.txt_nb_decimale.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'chk_Actif
         '
@@ -188,7 +188,7 @@ Partial Class frmAdminMetaSaisie
         'txt_num_champ
         '
         Me.txt_num_champ.Autoscaling = True
-        Me.txt_num_champ.BoxDataType = CalreVo.Controls.eTextBoxDataType.eNumericDataType
+        Me.txt_num_champ.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_num_champ.BoxWidth = 164
         Me.txt_num_champ.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_num_champ.LabelText = "Numéro du  champ"
@@ -221,7 +221,7 @@ Partial Class frmAdminMetaSaisie
         'txt_ecran_num_colonne
         '
         Me.txt_ecran_num_colonne.Autoscaling = True
-        Me.txt_ecran_num_colonne.BoxDataType = CalreVo.Controls.eTextBoxDataType.eNumericDataType
+        Me.txt_ecran_num_colonne.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_ecran_num_colonne.BoxWidth = 84
         Me.txt_ecran_num_colonne.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_ecran_num_colonne.LabelText = "Colonne à l'écran"
@@ -237,7 +237,7 @@ Partial Class frmAdminMetaSaisie
         'txt_ecran_num_ligne
         '
         Me.txt_ecran_num_ligne.Autoscaling = True
-        Me.txt_ecran_num_ligne.BoxDataType = CalreVo.Controls.eTextBoxDataType.eNumericDataType
+        Me.txt_ecran_num_ligne.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_ecran_num_ligne.BoxWidth = 84
         Me.txt_ecran_num_ligne.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_ecran_num_ligne.LabelText = "Ligne à l'écran"

@@ -846,7 +846,7 @@ Partial Public Class frmAdminParam
                     .HeaderText = Formulaire_Get_Lib_Colonne(dtc_ColData.ColumnName, False)
                     .MappingName = dtc_ColData.ColumnName
                     .DataColumnType = dtc_ColData.DataType
-                    .ZeroValue = eTextBoxZero.eAff0
+                    .ZeroValue = eTextBoxZero.ZeroYes
                     If dtc_ColData.ColumnName.StartsWith("lib_") _
                       OrElse dtc_ColData.ColumnName.StartsWith("objet") Then
                         .Width = 132
@@ -1611,23 +1611,23 @@ Partial Public Class frmAdminParam
         With lst_colGrille(0)
             .HeaderText = g_Local.GetText(Asy.IdRes, "_#0862", "Session")
             .MappingName = "id_session"
-            .ColumnType = eTextBoxColumnType.eNumeric
+            .ColumnType = eTextBoxColumnType.[Decimal]
             .TextAlignment = StringAlignment.Far
-            .ZeroValue = eTextBoxZero.eAff0
+            .ZeroValue = eTextBoxZero.ZeroYes
             .ReadOnly = True
             .Width = 50
         End With
         With lst_colGrille(1)
             .HeaderText = g_Local.GetText(Asy.IdRes, "_#0863", "Code traitement")
             .MappingName = "code_traitement"
-            .ColumnType = eTextBoxColumnType.eString
+            .ColumnType = eTextBoxColumnType.[String]
             .ReadOnly = True
             .Width = 180
         End With
         With lst_colGrille(2)
             .HeaderText = g_Local.GetText(Asy.IdRes, "_#0868", "Requête SQL")
             .MappingName = "requete_sql"
-            .ColumnType = eTextBoxColumnType.eString
+            .ColumnType = eTextBoxColumnType.[String]
             .ReadOnly = True
             .Autosize = True
 

@@ -339,7 +339,7 @@ Public Class frmAdminParamERP
         With _Columns(2)
             .MappingName = _ColumnName_Id
             .HeaderText = g_Local.GetText(IdRes, "_#0499", "Identifiant")
-            .ColumnType = eTextBoxColumnType.Int32
+            .ColumnType = eTextBoxColumnType.[Integer]
             .Width = 60
         End With
 

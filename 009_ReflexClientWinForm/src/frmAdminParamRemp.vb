@@ -116,9 +116,9 @@ Public Class frmAdminParamRemp
                     .HeaderText = g_Local.GetText(Asy.IdRes, "_#0499", "Identifiant")
                     ' The id must be the first column; btn_OK_Click reads dr(0) as the id.
                     .MappingName = ds_ListeParam.Tables(0).Columns(0).ColumnName
-                    .ColumnType = eTextBoxColumnType.Numeric_Int
+                    .ColumnType = eTextBoxColumnType.[Integer]
                     .TextAlignment = StringAlignment.Far
-                    .ZeroValue = eTextBoxZero.Values
+                    .ZeroValue = eTextBoxZero.ZeroYes
                     .ReadOnly = True
                     .Width = 60
                 End With
@@ -126,7 +126,7 @@ Public Class frmAdminParamRemp
                 With csCol(1)
                     .HeaderText = g_Local.GetText(Asy.IdRes, "_#0092", "Libellé")
                     .MappingName = Me._ColumnName_Libelle
-                    .ColumnType = eTextBoxColumnType.Standard
+                    .ColumnType = eTextBoxColumnType.Text
                     .ReadOnly = True
                     .Autosize = True
                 End With

@@ -379,21 +379,21 @@ Public Class frmAdminParamSaisie
         ElseIf p_ds_Col.DataType Is Type.GetType("System.Boolean") Then
             Formulaire_Generer_CheckBox(p_ds_Table, p_ds_Col)
         ElseIf p_ds_Col.DataType Is Type.GetType("System.Byte") Then
-            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.DT_NUMERIC)
+            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.[Decimal])
         ElseIf p_ds_Col.DataType Is Type.GetType("System.Int16") Then
-            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.DT_NUMERIC)
+            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.[Decimal])
         ElseIf p_ds_Col.DataType Is Type.GetType("System.Int32") Then
-            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.DT_NUMERIC)
+            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.[Decimal])
         ElseIf p_ds_Col.DataType Is Type.GetType("System.Int64") Then
-            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.DT_NUMERIC)
+            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.[Decimal])
         ElseIf p_ds_Col.DataType Is Type.GetType("System.Decimal") Then
-            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.DT_NUMERIC)
+            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.[Decimal])
         ElseIf p_ds_Col.DataType Is Type.GetType("System.Double") Then
-            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.DT_NUMERIC)
+            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.[Decimal])
         ElseIf p_ds_Col.DataType Is Type.GetType("System.DateTime") Then
-            Formulaire_Generer_DateTimeBox(p_ds_Table, p_ds_Col, eDateTimeBoxDataType.DT_DATE)
+            Formulaire_Generer_DateTimeBox(p_ds_Table, p_ds_Col, eDateTimeBoxDataType.[Date])
         Else
-            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.DT_STRING)
+            Formulaire_Generer_TextBox(p_ds_Table, p_ds_Col, eTextBoxDataType.[String])
         End If
 
     End Sub
@@ -432,12 +432,12 @@ Public Class frmAdminParamSaisie
         ctl.BoxDataType = p_DataType
         ctl.TextAlign = HorizontalAlignment.Left
         ctl.DecimalDigits = 2       'v5.2, force 2 décimales au lieu de 0
-        ctl.ZeroValue = eTextBoxZero.SHOW_ZERO  'v5.2 Affiche les valeurs à 0.
+        ctl.ZeroValue = eTextBoxZero.ZeroYes  'v5.2 Affiche les valeurs à 0.
         ctl.Location = New Point(8, 8 + 24 * _idx_Control)
 
         ctl.BindData(ds_ListeParam, p_ds_Table.TableName & "." & p_ds_Col.ColumnName)
 
-        If p_DataType = eTextBoxDataType.DT_STRING Then
+        If p_DataType = eTextBoxDataType.[String] Then
             ' The control limit is lowered only when the column defines a smaller positive limit.
             If p_ds_Col.MaxLength > 0 And p_ds_Col.MaxLength < ctl.MaxLength Then
                 ctl.MaxLength = p_ds_Col.MaxLength

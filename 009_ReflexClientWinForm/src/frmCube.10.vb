@@ -18,7 +18,7 @@ Partial Public Class frmCube
             flag_found = True
             With _tab_txt_Filtre(p_Index)
                 .Tag = p_FieldName
-                .ColumnType = eFilterTextBoxColumnType.Libelle
+                .ColumnType = eFilterTextBoxColumnType.[String]
                 .LabelText = _App_Cube.Get_Libelle_Categorie_Condense(p_FieldName)
                 .BoxText = ""
                 .SQLDateFormat = ""
@@ -29,11 +29,11 @@ Partial Public Class frmCube
                 ' filtered as numeric ids. These same two tests choose the picker content in
                 ' Selection_Ouvrir_Picker_Valeur_Filtre_Categorie.
                 If dr_cat.ColumnType = 1 Then
-                    .ColumnType = eFilterTextBoxColumnType.Booleen
+                    .ColumnType = eFilterTextBoxColumnType.[Boolean]
                 ElseIf dr_cat.FieldName.StartsWith("id") Then
-                    .ColumnType = eFilterTextBoxColumnType.getid
+                    .ColumnType = eFilterTextBoxColumnType.[Integer]
                 Else
-                    .ColumnType = eFilterTextBoxColumnType.Libelle
+                    .ColumnType = eFilterTextBoxColumnType.[String]
                 End If
                 ' RAppel : (20200130)si par exemple : colonne boolean ==> il y a certes un table dans la config mais elle ne doit pas aller... BoolReglement, c'est un mapping en dur... 
                 .RbtnVisible = (Not String.IsNullOrEmpty(dr_cat.DisplayTable) OrElse dr_cat.ColumnType = 1)
@@ -88,7 +88,7 @@ Partial Public Class frmCube
         End If
 
         If New_Filter_Valeur.Trim.Length > 0 Then
-            If tb.ColumnType = eFilterTextBoxColumnType.Booleen Then
+            If tb.ColumnType = eFilterTextBoxColumnType.[Boolean] Then
                 ' Only "0" and "1" are mapped to the localized words; other boolean text is kept
                 ' as is.
                 If New_Filter_Valeur = "0" Then
@@ -96,7 +96,7 @@ Partial Public Class frmCube
                 ElseIf New_Filter_Valeur = "1" Then
                     New_Filter_Valeur = _oLocal.GetText(Asy.IdRes, "_#0819", "OUI")
                 End If
-            ElseIf tb.ColumnType = eFilterTextBoxColumnType.getid Then
+            ElseIf tb.ColumnType = eFilterTextBoxColumnType.[Integer] Then
                 ' On est en Fixed Width (2 valeurs possibles), il faut une value forcément donc on nettoie
                 If New_Filter_Valeur.Contains(";") Then
                     New_Filter_Split = New_Filter_Valeur.Split(";"c)
@@ -119,7 +119,7 @@ Partial Public Class frmCube
         ' value.
         If Flag_Exclure Then
             If tb.BoxText.Length > 0 Then
-                If tb.ColumnType = eFilterTextBoxColumnType.Booleen Then
+                If tb.ColumnType = eFilterTextBoxColumnType.[Boolean] Then
                     tb.BoxText = "<>" & New_Filter_Valeur
                 Else
                     tb.BoxText &= ";"

@@ -521,7 +521,7 @@ Partial Class frmCube
         Me.VsLine2.ForeColor = System.Drawing.Color.White
         resources.ApplyResources(Me.VsLine2, "VsLine2")
         Me.VsLine2.Name = "VsLine2"
-        Me.VsLine2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.HORIZONTAL
+        Me.VsLine2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine2.TabStop = False
         '
         'lbl_MoisFin
@@ -792,7 +792,7 @@ Partial Class frmCube
         Me.VsLine1.ForeColor = System.Drawing.Color.White
         resources.ApplyResources(Me.VsLine1, "VsLine1")
         Me.VsLine1.Name = "VsLine1"
-        Me.VsLine1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.HORIZONTAL
+        Me.VsLine1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.VsLine1.TabStop = False
         '
         'rad_AnneeRef_Encours
@@ -1113,8 +1113,8 @@ Partial Class frmCube
         Me.txt_Filtre9.Autoscaling = True
         Me.txt_Filtre9.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Filtre9.BoxWidth = 200
-        Me.txt_Filtre9.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.EQUALS_
-        Me.txt_Filtre9.Engine = CalreVo.Controls.eFilterTextBoxEngine.WTB
+        Me.txt_Filtre9.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Equal
+        Me.txt_Filtre9.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
         Me.txt_Filtre9.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Filtre9.LbtnImage = CType(resources.GetObject("txt_Filtre9.LbtnImage"), System.Drawing.Image)
         Me.txt_Filtre9.LbtnVisible = True
@@ -1133,8 +1133,8 @@ Partial Class frmCube
         Me.txt_Filtre8.Autoscaling = True
         Me.txt_Filtre8.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Filtre8.BoxWidth = 200
-        Me.txt_Filtre8.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.EQUALS_
-        Me.txt_Filtre8.Engine = CalreVo.Controls.eFilterTextBoxEngine.WTB
+        Me.txt_Filtre8.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Equal
+        Me.txt_Filtre8.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
         Me.txt_Filtre8.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Filtre8.LbtnImage = CType(resources.GetObject("txt_Filtre8.LbtnImage"), System.Drawing.Image)
         Me.txt_Filtre8.LbtnVisible = True
@@ -1153,8 +1153,8 @@ Partial Class frmCube
         Me.txt_Filtre7.Autoscaling = True
         Me.txt_Filtre7.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Filtre7.BoxWidth = 200
-        Me.txt_Filtre7.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.EQUALS_
-        Me.txt_Filtre7.Engine = CalreVo.Controls.eFilterTextBoxEngine.WTB
+        Me.txt_Filtre7.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Equal
+        Me.txt_Filtre7.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
         Me.txt_Filtre7.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Filtre7.LbtnImage = CType(resources.GetObject("txt_Filtre7.LbtnImage"), System.Drawing.Image)
         Me.txt_Filtre7.LbtnVisible = True
@@ -1173,8 +1173,8 @@ Partial Class frmCube
         Me.txt_Filtre6.Autoscaling = True
         Me.txt_Filtre6.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Filtre6.BoxWidth = 200
-        Me.txt_Filtre6.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.EQUALS_
-        Me.txt_Filtre6.Engine = CalreVo.Controls.eFilterTextBoxEngine.WTB
+        Me.txt_Filtre6.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Equal
+        Me.txt_Filtre6.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
         Me.txt_Filtre6.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Filtre6.LbtnImage = CType(resources.GetObject("txt_Filtre6.LbtnImage"), System.Drawing.Image)
         Me.txt_Filtre6.LbtnVisible = True
@@ -1193,8 +1193,8 @@ Partial Class frmCube
         Me.txt_Filtre5.Autoscaling = True
         Me.txt_Filtre5.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Filtre5.BoxWidth = 200
-        Me.txt_Filtre5.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.EQUALS_
-        Me.txt_Filtre5.Engine = CalreVo.Controls.eFilterTextBoxEngine.WTB
+        Me.txt_Filtre5.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Equal
+        Me.txt_Filtre5.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
         Me.txt_Filtre5.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Filtre5.LbtnImage = CType(resources.GetObject("txt_Filtre5.LbtnImage"), System.Drawing.Image)
         Me.txt_Filtre5.LbtnVisible = True
@@ -1213,8 +1213,8 @@ Partial Class frmCube
         Me.txt_Filtre4.Autoscaling = True
         Me.txt_Filtre4.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Filtre4.BoxWidth = 200
-        Me.txt_Filtre4.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.EQUALS_
-        Me.txt_Filtre4.Engine = CalreVo.Controls.eFilterTextBoxEngine.WTB
+        Me.txt_Filtre4.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Equal
+        Me.txt_Filtre4.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
         Me.txt_Filtre4.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Filtre4.LbtnImage = CType(resources.GetObject("txt_Filtre4.LbtnImage"), System.Drawing.Image)
         Me.txt_Filtre4.LbtnVisible = True
@@ -1233,8 +1233,8 @@ Partial Class frmCube
         Me.txt_Filtre3.Autoscaling = True
         Me.txt_Filtre3.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Filtre3.BoxWidth = 200
-        Me.txt_Filtre3.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.EQUALS_
-        Me.txt_Filtre3.Engine = CalreVo.Controls.eFilterTextBoxEngine.WTB
+        Me.txt_Filtre3.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Equal
+        Me.txt_Filtre3.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
         Me.txt_Filtre3.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Filtre3.LbtnImage = CType(resources.GetObject("txt_Filtre3.LbtnImage"), System.Drawing.Image)
         Me.txt_Filtre3.LbtnVisible = True
@@ -1253,8 +1253,8 @@ Partial Class frmCube
         Me.txt_Filtre2.Autoscaling = True
         Me.txt_Filtre2.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Filtre2.BoxWidth = 200
-        Me.txt_Filtre2.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.EQUALS_
-        Me.txt_Filtre2.Engine = CalreVo.Controls.eFilterTextBoxEngine.WTB
+        Me.txt_Filtre2.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Equal
+        Me.txt_Filtre2.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
         Me.txt_Filtre2.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Filtre2.LbtnImage = CType(resources.GetObject("txt_Filtre2.LbtnImage"), System.Drawing.Image)
         Me.txt_Filtre2.LbtnVisible = True
@@ -1273,8 +1273,8 @@ Partial Class frmCube
         Me.txt_Filtre1.Autoscaling = True
         Me.txt_Filtre1.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Filtre1.BoxWidth = 200
-        Me.txt_Filtre1.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.EQUALS_
-        Me.txt_Filtre1.Engine = CalreVo.Controls.eFilterTextBoxEngine.WTB
+        Me.txt_Filtre1.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Equal
+        Me.txt_Filtre1.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
         Me.txt_Filtre1.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Filtre1.LbtnImage = CType(resources.GetObject("txt_Filtre1.LbtnImage"), System.Drawing.Image)
         Me.txt_Filtre1.LbtnVisible = True
@@ -1293,8 +1293,8 @@ Partial Class frmCube
         Me.txt_Filtre0.Autoscaling = True
         Me.txt_Filtre0.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Filtre0.BoxWidth = 200
-        Me.txt_Filtre0.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.EQUALS_
-        Me.txt_Filtre0.Engine = CalreVo.Controls.eFilterTextBoxEngine.WTB
+        Me.txt_Filtre0.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Equal
+        Me.txt_Filtre0.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
         Me.txt_Filtre0.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Filtre0.LbtnImage = CType(resources.GetObject("txt_Filtre0.LbtnImage"), System.Drawing.Image)
         Me.txt_Filtre0.LbtnVisible = True
@@ -1557,8 +1557,8 @@ Partial Class frmCube
         Me.txt_Graph_Selection.BoxLeft = 125
         Me.txt_Graph_Selection.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Graph_Selection.BoxWidth = 325
-        Me.txt_Graph_Selection.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.EQUALS_
-        Me.txt_Graph_Selection.Engine = CalreVo.Controls.eFilterTextBoxEngine.WTB
+        Me.txt_Graph_Selection.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Equal
+        Me.txt_Graph_Selection.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
         Me.txt_Graph_Selection.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_Graph_Selection, "txt_Graph_Selection")
         Me.txt_Graph_Selection.MaxLength = 256
@@ -1629,7 +1629,7 @@ Partial Class frmCube
         Me.lin_Graph_Mesure.ForeColor = System.Drawing.Color.White
         resources.ApplyResources(Me.lin_Graph_Mesure, "lin_Graph_Mesure")
         Me.lin_Graph_Mesure.Name = "lin_Graph_Mesure"
-        Me.lin_Graph_Mesure.Style = CalreVo.Controls.VSLine.VSLine_STYLE.HORIZONTAL
+        Me.lin_Graph_Mesure.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.lin_Graph_Mesure.TabStop = False
         '
         'lbl_Graph_Mesure

@@ -222,7 +222,7 @@ Partial Class frmCubeConfig
         'txt_Limite_NbLignes_2
         '
         Me.txt_Limite_NbLignes_2.Autoscaling = True
-        Me.txt_Limite_NbLignes_2.BoxDataType = CalreVo.Controls.eTextBoxDataType.Entier_objet
+        Me.txt_Limite_NbLignes_2.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Limite_NbLignes_2.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Limite_NbLignes_2.BoxText = "10"
         Me.txt_Limite_NbLignes_2.BoxWidth = 50
@@ -237,7 +237,7 @@ Partial Class frmCubeConfig
         Me.txt_Limite_NbLignes_2.Size = New System.Drawing.Size(50, 20)
         Me.txt_Limite_NbLignes_2.TabIndex = 9
         Me.txt_Limite_NbLignes_2.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.txt_Limite_NbLignes_2.ZeroValue = CalreVo.Controls.eTextBoxZero.Zero_Parfois
+        Me.txt_Limite_NbLignes_2.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYesHide
         '
         'chk_LimiterLignes_1
         '
@@ -261,7 +261,7 @@ Partial Class frmCubeConfig
         'txt_Limite_NbLignes_1
         '
         Me.txt_Limite_NbLignes_1.Autoscaling = True
-        Me.txt_Limite_NbLignes_1.BoxDataType = CalreVo.Controls.eTextBoxDataType.Entier_objet
+        Me.txt_Limite_NbLignes_1.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Limite_NbLignes_1.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Limite_NbLignes_1.BoxText = "10"
         Me.txt_Limite_NbLignes_1.BoxWidth = 50
@@ -276,7 +276,7 @@ Partial Class frmCubeConfig
         Me.txt_Limite_NbLignes_1.Size = New System.Drawing.Size(50, 20)
         Me.txt_Limite_NbLignes_1.TabIndex = 5
         Me.txt_Limite_NbLignes_1.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.txt_Limite_NbLignes_1.ZeroValue = CalreVo.Controls.eTextBoxZero.Zero_Parfois
+        Me.txt_Limite_NbLignes_1.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYesHide
         '
         'chk_LimiterLignes_0
         '
@@ -298,7 +298,7 @@ Partial Class frmCubeConfig
         'txt_Limite_NbLignes_0
         '
         Me.txt_Limite_NbLignes_0.Autoscaling = True
-        Me.txt_Limite_NbLignes_0.BoxDataType = CalreVo.Controls.eTextBoxDataType.Entier_objet
+        Me.txt_Limite_NbLignes_0.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Limite_NbLignes_0.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Limite_NbLignes_0.BoxText = "10"
         Me.txt_Limite_NbLignes_0.BoxWidth = 50
@@ -313,7 +313,7 @@ Partial Class frmCubeConfig
         Me.txt_Limite_NbLignes_0.Size = New System.Drawing.Size(50, 20)
         Me.txt_Limite_NbLignes_0.TabIndex = 1
         Me.txt_Limite_NbLignes_0.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.txt_Limite_NbLignes_0.ZeroValue = CalreVo.Controls.eTextBoxZero.Zero_Parfois
+        Me.txt_Limite_NbLignes_0.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYesHide
         '
         'grp_OptionsConst
         '
@@ -386,7 +386,7 @@ Partial Class frmCubeConfig
         '
         Me.txt_LargeurColonnes.Autoscaling = True
         Me.txt_LargeurColonnes.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.txt_LargeurColonnes.BoxDataType = CalreVo.Controls.eTextBoxDataType.Entier_objet
+        Me.txt_LargeurColonnes.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_LargeurColonnes.BoxRoBackColor = System.Drawing.SystemColors.ControlLight
         Me.txt_LargeurColonnes.BoxRoForeColor = System.Drawing.SystemColors.WindowText
         Me.txt_LargeurColonnes.BoxText = "10"
@@ -658,7 +658,7 @@ Partial Class frmCubeConfig
         'txt_Score4
         '
         Me.txt_Score4.Autoscaling = True
-        Me.txt_Score4.BoxDataType = CalreVo.Controls.eTextBoxDataType.Entier_objet
+        Me.txt_Score4.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Score4.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Score4.BoxWidth = 39
         Me.txt_Score4.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -671,12 +671,12 @@ Partial Class frmCubeConfig
         Me.txt_Score4.TabIndex = 1
         Me.txt_Score4.TabStop = False
         Me.txt_Score4.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.txt_Score4.ZeroValue = CalreVo.Controls.eTextBoxZero.Zero_Toujours
+        Me.txt_Score4.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_Score3
         '
         Me.txt_Score3.Autoscaling = True
-        Me.txt_Score3.BoxDataType = CalreVo.Controls.eTextBoxDataType.Entier_objet
+        Me.txt_Score3.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Score3.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Score3.BoxWidth = 39
         Me.txt_Score3.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -689,12 +689,12 @@ Partial Class frmCubeConfig
         Me.txt_Score3.TabIndex = 3
         Me.txt_Score3.TabStop = False
         Me.txt_Score3.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.txt_Score3.ZeroValue = CalreVo.Controls.eTextBoxZero.Zero_Toujours
+        Me.txt_Score3.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_Score5
         '
         Me.txt_Score5.Autoscaling = True
-        Me.txt_Score5.BoxDataType = CalreVo.Controls.eTextBoxDataType.Entier_objet
+        Me.txt_Score5.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Score5.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Score5.BoxWidth = 39
         Me.txt_Score5.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -707,12 +707,12 @@ Partial Class frmCubeConfig
         Me.txt_Score5.TabIndex = 0
         Me.txt_Score5.TabStop = False
         Me.txt_Score5.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.txt_Score5.ZeroValue = CalreVo.Controls.eTextBoxZero.Zero_Toujours
+        Me.txt_Score5.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_Score2
         '
         Me.txt_Score2.Autoscaling = True
-        Me.txt_Score2.BoxDataType = CalreVo.Controls.eTextBoxDataType.Entier_objet
+        Me.txt_Score2.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Score2.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Score2.BoxWidth = 39
         Me.txt_Score2.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -725,7 +725,7 @@ Partial Class frmCubeConfig
         Me.txt_Score2.TabIndex = 2
         Me.txt_Score2.TabStop = False
         Me.txt_Score2.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.txt_Score2.ZeroValue = CalreVo.Controls.eTextBoxZero.Zero_Toujours
+        Me.txt_Score2.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'Label19
         '

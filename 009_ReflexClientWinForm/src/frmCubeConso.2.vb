@@ -307,7 +307,7 @@ Partial Public Class frmCubeConso
         '
         Me.txt_NbBlocsTotal.Autoscaling = True
         Me.txt_NbBlocsTotal.BoxBackColor = System.Drawing.Color.LemonChiffon
-        Me.txt_NbBlocsTotal.BoxDataType = CalreVo.Controls.eTextBoxDataType.VSNumericType
+        Me.txt_NbBlocsTotal.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_NbBlocsTotal.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_NbBlocsTotal.BoxText = "0"
         Me.txt_NbBlocsTotal.BoxWidth = 70
@@ -321,7 +321,7 @@ Partial Public Class frmCubeConso
         '
         Me.txt_NumBlocCourant.Autoscaling = True
         Me.txt_NumBlocCourant.BoxBackColor = System.Drawing.Color.LemonChiffon
-        Me.txt_NumBlocCourant.BoxDataType = CalreVo.Controls.eTextBoxDataType.VSNumericType
+        Me.txt_NumBlocCourant.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_NumBlocCourant.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_NumBlocCourant.BoxText = "0"
         Me.txt_NumBlocCourant.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -444,7 +444,7 @@ Partial Public Class frmCubeConso
         'txt_AnneeMini
         '
         Me.txt_AnneeMini.Autoscaling = True
-        Me.txt_AnneeMini.BoxDataType = CalreVo.Controls.eTextBoxDataType.VSNumericType
+        Me.txt_AnneeMini.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_AnneeMini.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_AnneeMini.BoxWidth = 60
         Me.txt_AnneeMini.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -501,7 +501,7 @@ Partial Public Class frmCubeConso
         Me.Line_Restriction.ForeColor = System.Drawing.Color.Blue
         resources.ApplyResources(Me.Line_Restriction, "Line_Restriction")
         Me.Line_Restriction.Name = "Line_Restriction"
-        Me.Line_Restriction.Style = CalreVo.Controls.VSLine.VSLine_STYLE.VSLine_DOTTED
+        Me.Line_Restriction.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.Line_Restriction.TabStop = False
         '
         'btn_TesterConnexion
@@ -545,7 +545,7 @@ Partial Public Class frmCubeConso
         'txt_Id_Env_Source_Distant
         '
         Me.txt_Id_Env_Source_Distant.Autoscaling = True
-        Me.txt_Id_Env_Source_Distant.BoxDataType = CalreVo.Controls.eTextBoxDataType.VSNumericType
+        Me.txt_Id_Env_Source_Distant.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Id_Env_Source_Distant.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Id_Env_Source_Distant.BoxWidth = 30
         Me.txt_Id_Env_Source_Distant.CharacterCasing = System.Windows.Forms.CharacterCasing.Upper
@@ -560,7 +560,7 @@ Partial Public Class frmCubeConso
         Me.Line_Configuration.ForeColor = System.Drawing.Color.Blue
         resources.ApplyResources(Me.Line_Configuration, "Line_Configuration")
         Me.Line_Configuration.Name = "Line_Configuration"
-        Me.Line_Configuration.Style = CalreVo.Controls.VSLine.VSLine_STYLE.VSLine_DOTTED
+        Me.Line_Configuration.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.Line_Configuration.TabStop = False
         '
         'cbo_Env_Source

@@ -2624,7 +2624,7 @@ Public Class frmCubeMajAvance
             .MappingName = "FieldName"
             .Width = 250
             .ReadOnly = True
-            .ColumnType = eTextBoxColumnType.StringColumn
+            .ColumnType = eTextBoxColumnType.[String]
         End With
 
         With col(1)

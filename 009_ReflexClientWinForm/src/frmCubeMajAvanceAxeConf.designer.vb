@@ -76,7 +76,7 @@ Partial Class frmCubeMajAvanceAxeConf
 		'txt_Code
 		'
 		Me.txt_Code.Autoscaling = True
-		Me.txt_Code.BoxDataType = CalreVo.Controls.eTextBoxDataType.NumericPositif
+		Me.txt_Code.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
 		Me.txt_Code.BoxWidth = 80
 		Me.txt_Code.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
 		Me.txt_Code.LabelText = "xxx"
@@ -89,7 +89,7 @@ Partial Class frmCubeMajAvanceAxeConf
 		Me.txt_Code.Size = New System.Drawing.Size(286, 20)
 		Me.txt_Code.TabIndex = 0
 		Me.txt_Code.ThousandsVisible = True
-		Me.txt_Code.ZeroValue = CalreVo.Controls.eTextBoxZero.Toujours
+		Me.txt_Code.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
 		'
 		'chk_Confidentiel
 		'

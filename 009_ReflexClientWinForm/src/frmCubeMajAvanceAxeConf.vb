@@ -182,13 +182,13 @@ Public Class frmCubeMajAvanceAxeConf
            _ModeSaisie = eModeSaisie.Creation_FromModele Then
             ' In creation modes the code box takes the axis number from 1 to 10, shown after the
             ' fixed prefix label. Other modes show the existing field name as read-only text.
-            txt_Code.BoxDataType = eTextBoxDataType.NumericPositif
+            txt_Code.BoxDataType = eTextBoxDataType.[Integer]
             txt_Code.TextAlign = HorizontalAlignment.Right
             txt_Code.MinValue = 1
             txt_Code.MaxValue = 10
             txt_Code.BoxText = _NumAxe
         Else
-            txt_Code.BoxDataType = eTextBoxDataType.Texte
+            txt_Code.BoxDataType = eTextBoxDataType.[String]
             txt_Code.TextAlign = HorizontalAlignment.Left
             txt_Code.BoxText = _FieldName
         End If

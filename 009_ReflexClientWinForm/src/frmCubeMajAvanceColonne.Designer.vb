@@ -116,7 +116,7 @@ Partial Class frmCubeMajAvanceColonne
         'txt_IndexCol
         '
         Me.txt_IndexCol.Autoscaling = True
-        Me.txt_IndexCol.BoxDataType = CalreVo.Controls.eTextBoxDataType.Numeric
+        Me.txt_IndexCol.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_IndexCol.BoxWidth = 75
         Me.txt_IndexCol.KeepRbtnSpace = False
         Me.txt_IndexCol.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -130,7 +130,7 @@ Partial Class frmCubeMajAvanceColonne
         Me.txt_IndexCol.Size = New System.Drawing.Size(214, 20)
         Me.txt_IndexCol.TabIndex = 0
         Me.txt_IndexCol.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.txt_IndexCol.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroIgnore
+        Me.txt_IndexCol.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_LongName
         '

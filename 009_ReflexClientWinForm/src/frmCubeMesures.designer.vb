@@ -443,7 +443,7 @@ Partial Class frmCubeMesures
         'txt_DateRef_An
         '
         Me.txt_DateRef_An.Autoscaling = True
-        Me.txt_DateRef_An.BoxDataType = CalreVo.Controls.eTextBoxDataType.gcInt
+        Me.txt_DateRef_An.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_DateRef_An.BoxText = "10"
         Me.txt_DateRef_An.BoxWidth = 50
         Me.txt_DateRef_An.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -457,7 +457,7 @@ Partial Class frmCubeMesures
         Me.txt_DateRef_An.Size = New System.Drawing.Size(50, 20)
         Me.txt_DateRef_An.TabIndex = 6
         Me.txt_DateRef_An.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.txt_DateRef_An.ZeroValue = CalreVo.Controls.eTextBoxZero.gcZeroPermis
+        Me.txt_DateRef_An.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'lbl_DateRef_An
         '
@@ -480,7 +480,7 @@ Partial Class frmCubeMesures
         'txt_DateRef_Mois
         '
         Me.txt_DateRef_Mois.Autoscaling = True
-        Me.txt_DateRef_Mois.BoxDataType = CalreVo.Controls.eTextBoxDataType.gcInt
+        Me.txt_DateRef_Mois.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_DateRef_Mois.BoxText = "10"
         Me.txt_DateRef_Mois.BoxWidth = 50
         Me.txt_DateRef_Mois.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -494,7 +494,7 @@ Partial Class frmCubeMesures
         Me.txt_DateRef_Mois.Size = New System.Drawing.Size(50, 20)
         Me.txt_DateRef_Mois.TabIndex = 3
         Me.txt_DateRef_Mois.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.txt_DateRef_Mois.ZeroValue = CalreVo.Controls.eTextBoxZero.gcZeroPermis
+        Me.txt_DateRef_Mois.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'rad_DateRef_An
         '

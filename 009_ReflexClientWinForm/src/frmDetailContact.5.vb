@@ -58,10 +58,10 @@ Partial Public Class frmDetailContact
         With oCs(1)
             .HeaderText = "%"
             .MappingName = "probabilite"
-            .ColumnType = eTextBoxColumnType.Numeric
+            .ColumnType = eTextBoxColumnType.[Integer]
             .TextAlignment = StringAlignment.Far
             ' A zero probability is shown as an empty cell instead of 0 %.
-            .ZeroValue = eTextBoxZero.Show_Nothing
+            .ZeroValue = eTextBoxZero.ZeroYesHide
             .RightUnit = "%"
             .Width = 35
         End With
@@ -103,7 +103,7 @@ Partial Public Class frmDetailContact
         With oCs(7)
             .HeaderText = _oLocal.GetText(Asy.IdRes, "_#0165", "Montant")
             .MappingName = "montant"
-            .ColumnType = eTextBoxColumnType.Numeric
+            .ColumnType = eTextBoxColumnType.[Integer]
             .TextAlignment = StringAlignment.Far
             .RightUnit = _oBaseCliente.Pref_Serveur.Symb_Devise
             .ThousandsVisible = True
@@ -113,7 +113,7 @@ Partial Public Class frmDetailContact
         With oCs(8)
             .HeaderText = _oLocal.GetText(Asy.IdRes, "_#0131", "Mt pondéré")
             .MappingName = "montant_pondere"
-            .ColumnType = eTextBoxColumnType.Numeric
+            .ColumnType = eTextBoxColumnType.[Integer]
             .TextAlignment = StringAlignment.Far
             .RightUnit = _oBaseCliente.Pref_Serveur.Symb_Devise
             .ThousandsVisible = True

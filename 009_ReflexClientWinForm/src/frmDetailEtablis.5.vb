@@ -363,7 +363,7 @@ Partial Public Class frmDetailEtablis
         For i = 6 To 9
             ' Columns 6 to 9 are booleans (principal, principal_etablis, decideur, signataire)
             ' shown as check boxes.
-            txtbox(i).ColumnType = eTextBoxColumnType.CheckBox
+            txtbox(i).ColumnType = eTextBoxColumnType.[Boolean]
         Next
 
         lbl_ts_Contact_Titre.Text = _oLocal.GetText(Asy.IdRes, "_#0099", "Liste des contacts de l'établissement")
@@ -503,7 +503,7 @@ Partial Public Class frmDetailEtablis
         ' Grid column 0 is the hidden "favori" column (txtbox(1), width 0), so this reads the
         ' favourite flag. Favourites are drawn in blue, except on the singly selected row, which
         ' keeps its selection colours.
-        If CBool(gri_ListeContact.Item(e.Row, 0) = True And e.RowState <> eDataGridRowState.SinglySelected) Then
+        If CBool(gri_ListeContact.Item(e.Row, 0) = True And e.RowState <> eDataGridRowState.Selected) Then
             e.ForeBrush = New SolidBrush(Color.Blue)
         End If
     End Sub
@@ -593,9 +593,9 @@ Partial Public Class frmDetailEtablis
         With txtbox(1)
             .HeaderText = "%"
             .MappingName = "probabilite"
-            .ColumnType = eTextBoxColumnType.Numeric
+            .ColumnType = eTextBoxColumnType.[Integer]
             .TextAlignment = StringAlignment.Far
-            .ZeroValue = eTextBoxZero.Null
+            .ZeroValue = eTextBoxZero.ZeroYesHide
             .RightUnit = "%"
             .Width = 35 ' Dimension fixe
         End With
@@ -627,7 +627,7 @@ Partial Public Class frmDetailEtablis
         With txtbox(6)
             .HeaderText = _oLocal.GetText(Asy.IdRes, "_#0165", "Montant")
             .MappingName = "montant"
-            .ColumnType = eTextBoxColumnType.Numeric
+            .ColumnType = eTextBoxColumnType.[Integer]
             .TextAlignment = StringAlignment.Far
             ' The currency symbol comes from the server preferences.
             .RightUnit = g_AppLayer.Pref_Serveur.Symb_Devise
@@ -638,7 +638,7 @@ Partial Public Class frmDetailEtablis
         With txtbox(7)
             .HeaderText = _oLocal.GetText(Asy.IdRes, "_#0131", "Mt pondéré")
             .MappingName = "montant_pondere"
-            .ColumnType = eTextBoxColumnType.Numeric
+            .ColumnType = eTextBoxColumnType.[Integer]
             .TextAlignment = StringAlignment.Far
             .RightUnit = g_AppLayer.Pref_Serveur.Symb_Devise
             .ThousandsVisible = True
@@ -704,7 +704,7 @@ Partial Public Class frmDetailEtablis
         ' Grid column 8 is the hidden id_etat_opport column. Any non-zero state draws the row in
         ' gray, a lighter gray when the row is selected.
         If gri_ListeOpport.Item(e.Row, 8) > 0 Then
-            e.ForeBrush = IIf(e.RowState = eDataGridRowState.SinglySelected, _
+            e.ForeBrush = IIf(e.RowState = eDataGridRowState.Selected, _
                     New System.Drawing.SolidBrush(Color.LightGray), _
                     New System.Drawing.SolidBrush(Color.Gray))
         End If

@@ -496,7 +496,7 @@ Partial Class frmDetailEtablis
         '
         Me.txt_Effectif.Autoscaling = True
         Me.txt_Effectif.BackColor = System.Drawing.Color.Transparent
-        Me.txt_Effectif.BoxDataType = CalreVo.Controls.eTextBoxDataType.Numeric
+        Me.txt_Effectif.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Effectif.BoxWidth = 160
         Me.txt_Effectif.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_Effectif, "txt_Effectif")
@@ -526,7 +526,7 @@ Partial Class frmDetailEtablis
         Me.lin_General_2.ForeColor = System.Drawing.SystemColors.Window
         resources.ApplyResources(Me.lin_General_2, "lin_General_2")
         Me.lin_General_2.Name = "lin_General_2"
-        Me.lin_General_2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.Normal
+        Me.lin_General_2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.lin_General_2.TabStop = False
         '
         'lin_General_1
@@ -536,7 +536,7 @@ Partial Class frmDetailEtablis
         Me.lin_General_1.ForeColor = System.Drawing.SystemColors.Window
         resources.ApplyResources(Me.lin_General_1, "lin_General_1")
         Me.lin_General_1.Name = "lin_General_1"
-        Me.lin_General_1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.Normal
+        Me.lin_General_1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.lin_General_1.TabStop = False
         '
         'cbo_Sect_geo

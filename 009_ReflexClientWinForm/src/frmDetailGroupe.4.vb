@@ -667,7 +667,7 @@ Partial Public Class frmDetailGroupe
             AddHandler TextCol(i).CellFormat, AddressOf Contact_Formatter_Cellules
         Next
 
-        TextCol(7).ColumnType = CalreVo.Controls.eTextBoxColumnType.eCheckBox
+        TextCol(7).ColumnType = CalreVo.Controls.eTextBoxColumnType.[Boolean]
 
         lbl_ts_Contact_Titre.Text = _oLocal.GetText(Asy.IdRes, "_#0096", "Liste des contacts dans le groupe")
 

@@ -310,7 +310,7 @@ Partial Public Class frmDetailGroupe
 
 		' Column 0 is the hidden favori column. Favourite rows are drawn in blue, but empty rows
 		' never are.
-		If CBool(gri_ListeSociete.Item(e.Row, 0) = True And e.RowState <> eDataGridRowState.REmpty) Then
+		If CBool(gri_ListeSociete.Item(e.Row, 0) = True And e.RowState <> eDataGridRowState.Normal) Then
 			e.ForeBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Blue)
 		End If
 	End Sub
@@ -556,10 +556,10 @@ Partial Public Class frmDetailGroupe
 		With vColStyle(1)
 			.HeaderText = "%"
 			.MappingName = "probabilite"
-			.ColumnType = eTextBoxColumnType.Numeric
+			.ColumnType = eTextBoxColumnType.[Integer]
 			.TextAlignment = StringAlignment.Far
 			' A zero probability is shown as a blank cell.
-			.ZeroValue = eTextBoxZero.Blank
+			.ZeroValue = eTextBoxZero.ZeroYesHide
 			.RightUnit = "%"
 			.Width = 7 * 5
 		End With
@@ -594,7 +594,7 @@ Partial Public Class frmDetailGroupe
 		With vColStyle(6)
 			.HeaderText = _oLocal.GetText(Asy.IdRes, "_#0165", "Montant")
 			.MappingName = "montant"
-			.ColumnType = eTextBoxColumnType.Numeric
+			.ColumnType = eTextBoxColumnType.[Integer]
 			.TextAlignment = StringAlignment.Far
 			' Amounts are shown with the currency symbol from the server preferences.
 			.RightUnit = Pref_Serveur.Symb_Devise
@@ -605,7 +605,7 @@ Partial Public Class frmDetailGroupe
 		With vColStyle(7)
 			.HeaderText = _oLocal.GetText(Asy.IdRes, "_#0131", "Mt pondéré")
 			.MappingName = "montant_pondere"
-			.ColumnType = eTextBoxColumnType.Numeric
+			.ColumnType = eTextBoxColumnType.[Integer]
 			.TextAlignment = StringAlignment.Far
 			.RightUnit = Pref_Serveur.Symb_Devise
 			.ThousandsVisible = True

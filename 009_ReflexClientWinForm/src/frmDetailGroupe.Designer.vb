@@ -450,7 +450,7 @@ Partial Class frmDetailGroupe
         '
         Me.txt_nb_Sites.Autoscaling = True
         Me.txt_nb_Sites.BackColor = System.Drawing.Color.Transparent
-        Me.txt_nb_Sites.BoxDataType = CalreVo.Controls.eTextBoxDataType.EEntier
+        Me.txt_nb_Sites.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_nb_Sites.BoxWidth = 160
         Me.txt_nb_Sites.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_nb_Sites, "txt_nb_Sites")
@@ -475,7 +475,7 @@ Partial Class frmDetailGroupe
         '
         Me.txt_nb_Salaries.Autoscaling = True
         Me.txt_nb_Salaries.BackColor = System.Drawing.Color.Transparent
-        Me.txt_nb_Salaries.BoxDataType = CalreVo.Controls.eTextBoxDataType.EEntier
+        Me.txt_nb_Salaries.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_nb_Salaries.BoxWidth = 160
         Me.txt_nb_Salaries.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         resources.ApplyResources(Me.txt_nb_Salaries, "txt_nb_Salaries")

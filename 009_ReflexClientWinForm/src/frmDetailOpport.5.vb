@@ -496,7 +496,7 @@ Partial Public Class frmDetailOpport
 			.ColumnType = CalreVo.Controls.eTextBoxColumnType.Decimal
 			.RightUnit = "%"
 			' A zero probability is shown as an empty cell.
-			.ZeroValue = CalreVo.Controls.eTextBoxZero.Empty
+			.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYesHide
 			.Width = 40
 		End With
 		With DirectCast(aCol(eTableOpportEtape.MontantPondere), CalreVo.Controls.VSDataGridTextBoxColumn)

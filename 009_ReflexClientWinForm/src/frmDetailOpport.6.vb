@@ -490,7 +490,7 @@ Partial Public Class frmDetailOpport
 
         ' Columns 6 to 9 hold boolean flags and are shown as check boxes.
         For I = 6 To 9
-            cols(I).ColumnType = eTextBoxColumnType.CheckBox
+            cols(I).ColumnType = eTextBoxColumnType.[Boolean]
         Next
 
         lbl_ts_Contact_Titre.Text = _oLocal.GetText(Asy.IdRes, "_#0095", "Liste des contacts dans la société")
@@ -619,7 +619,7 @@ Partial Public Class frmDetailOpport
         ' Column 0 of the grid is the hidden favori column, so favourite contacts are drawn in
         ' blue. Selected rows keep the brushes set by SetRowBrushes.
         If (gri_ListeContact(e.Row, 0) = True) _
-            And (e.RowState <> eDataGridRowState.eRowIsSelected) Then
+            And (e.RowState <> eDataGridRowState.Selected) Then
 
             e.ForeBrush = New SolidBrush(Color.Blue)
         End If
@@ -725,21 +725,21 @@ Partial Public Class frmDetailOpport
         With cols(3)
             .HeaderText = _oLocal.GetText(Asy.IdRes, "_#0164", "Début")
             .MappingName = "date_debut"
-            .ColumnType = eTextBoxColumnType.CustomDateTime
+            .ColumnType = eTextBoxColumnType.[DateTime]
             .Width = 70
         End With
 
         With cols(4)
             .HeaderText = _oLocal.GetText(Asy.IdRes, "_#1846", "Fin")
             .MappingName = "date_fin"
-            .ColumnType = eTextBoxColumnType.CustomDateTime
+            .ColumnType = eTextBoxColumnType.[DateTime]
             .Width = 70
         End With
 
         With cols(5)
             .HeaderText = _oLocal.GetText(Asy.IdRes, "_#2111", "Validé")
             .MappingName = "confirme"
-            .ColumnType = eTextBoxColumnType.CheckBox
+            .ColumnType = eTextBoxColumnType.[Boolean]
             .Width = 50
         End With
 

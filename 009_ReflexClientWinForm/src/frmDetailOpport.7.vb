@@ -355,7 +355,7 @@ Partial Public Class frmDetailOpport
             With colTextBoxConstructor(4)
                 .HeaderText = _oLocal.GetText(Asy.IdRes, "_#2117", "Planifié le")
                 .MappingName = "date_planif"
-                .ColumnType = eTextBoxColumnType.Ebx_DateTime
+                .ColumnType = eTextBoxColumnType.[DateTime]
                 .MinDate = New Date(1900, 1, 1)
                 .Width = 70
             End With
@@ -363,7 +363,7 @@ Partial Public Class frmDetailOpport
             With colTextBoxConstructor(5)
                 .HeaderText = _oLocal.GetText(Asy.IdRes, "_#0362", "Echéance")
                 .MappingName = "date_echeance"
-                .ColumnType = eTextBoxColumnType.Ebx_DateTime
+                .ColumnType = eTextBoxColumnType.[DateTime]
                 .MinDate = New Date(1900, 1, 1)
                 .Width = 70
             End With

@@ -70,9 +70,9 @@ Partial Public Class frmDetailOpport
         With l_ColStyle(4)
             .HeaderText = _oLocal.GetText(Asy.IdRes, "_#0174", "Montant estimé", New String(-1) {})
             .MappingName = "montant_eval"
-            .ColumnType = CalreVo.Controls.eTextBoxColumnType.MontantSimple
+            .ColumnType = CalreVo.Controls.eTextBoxColumnType.[Decimal]
             .ThousandsVisible = True
-            .ZeroValue = CalreVo.Controls.eTextBoxZero.ZERO_NULL_ESPACE
+            .ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYesHide
             .TextAlignment = StringAlignment.Far
             ' The currency symbol comes from the server preferences, so amounts follow the
             ' server setting rather than the workstation.

@@ -228,7 +228,7 @@ Partial Class frmDetailSociete
         Me.lin_General_1.ForeColor = System.Drawing.SystemColors.Window
         resources.ApplyResources(Me.lin_General_1, "lin_General_1")
         Me.lin_General_1.Name = "lin_General_1"
-        Me.lin_General_1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.Decorative1
+        Me.lin_General_1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.Color3D
         Me.lin_General_1.TabStop = False
         Me.ong_Detail.BackColor = System.Drawing.Color.Transparent
         Me.ong_Detail.Controls.Add(Me.cbo_Echeance)
@@ -288,7 +288,7 @@ Partial Class frmDetailSociete
         Me.cbo_Mode_Reglement.SelectedKey = Nothing
         Me.txt_Montant_Encours.Autoscaling = True
         Me.txt_Montant_Encours.BackColor = System.Drawing.Color.Transparent
-        Me.txt_Montant_Encours.BoxDataType = CalreVo.Controls.eTextBoxDataType.Numeric
+        Me.txt_Montant_Encours.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Montant_Encours.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Montant_Encours.BoxWidth = 160
         Me.txt_Montant_Encours.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -299,10 +299,10 @@ Partial Class frmDetailSociete
         Me.txt_Montant_Encours.ReadOnly = True
         Me.txt_Montant_Encours.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Montant_Encours.ThousandsVisible = True
-        Me.txt_Montant_Encours.ZeroValue = CalreVo.Controls.eTextBoxZero.NoEffect
+        Me.txt_Montant_Encours.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         Me.txt_Plafond_Autorise.Autoscaling = True
         Me.txt_Plafond_Autorise.BackColor = System.Drawing.Color.Transparent
-        Me.txt_Plafond_Autorise.BoxDataType = CalreVo.Controls.eTextBoxDataType.Numeric
+        Me.txt_Plafond_Autorise.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Plafond_Autorise.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Plafond_Autorise.BoxWidth = 160
         Me.txt_Plafond_Autorise.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -313,10 +313,10 @@ Partial Class frmDetailSociete
         Me.txt_Plafond_Autorise.ReadOnly = True
         Me.txt_Plafond_Autorise.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Plafond_Autorise.ThousandsVisible = True
-        Me.txt_Plafond_Autorise.ZeroValue = CalreVo.Controls.eTextBoxZero.NoEffect
+        Me.txt_Plafond_Autorise.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         Me.txt_Effectif.Autoscaling = True
         Me.txt_Effectif.BackColor = System.Drawing.Color.Transparent
-        Me.txt_Effectif.BoxDataType = CalreVo.Controls.eTextBoxDataType.Numeric
+        Me.txt_Effectif.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Effectif.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Effectif.BoxWidth = 159
         Me.txt_Effectif.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -344,7 +344,7 @@ Partial Class frmDetailSociete
         Me.VsLine2.ForeColor = System.Drawing.SystemColors.Window
         resources.ApplyResources(Me.VsLine2, "VsLine2")
         Me.VsLine2.Name = "VsLine2"
-        Me.VsLine2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.Decorative1
+        Me.VsLine2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.Color3D
         Me.VsLine2.TabStop = False
         Me.txt_Cod_fin_siret.Autoscaling = True
         Me.txt_Cod_fin_siret.BackColor = System.Drawing.Color.Transparent
@@ -380,7 +380,7 @@ Partial Class frmDetailSociete
         Me.VsLine1.ForeColor = System.Drawing.SystemColors.Window
         resources.ApplyResources(Me.VsLine1, "VsLine1")
         Me.VsLine1.Name = "VsLine1"
-        Me.VsLine1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.Decorative1
+        Me.VsLine1.Style = CalreVo.Controls.VSLine.VSLine_STYLE.Color3D
         Me.VsLine1.TabStop = False
         Me.txt_Memo_Origin_contact.Autoscaling = True
         Me.txt_Memo_Origin_contact.BackColor = System.Drawing.Color.Transparent
@@ -441,7 +441,7 @@ Partial Class frmDetailSociete
         Me.cbo_Score.SelectedKey = Nothing
         Me.txt_Annee_score.Autoscaling = True
         Me.txt_Annee_score.BackColor = System.Drawing.Color.Transparent
-        Me.txt_Annee_score.BoxDataType = CalreVo.Controls.eTextBoxDataType.Numeric
+        Me.txt_Annee_score.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Annee_score.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Annee_score.BoxWidth = 50
         Me.txt_Annee_score.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -453,7 +453,7 @@ Partial Class frmDetailSociete
         Me.txt_Annee_score.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
         Me.txt_Annee_dern_res.Autoscaling = True
         Me.txt_Annee_dern_res.BackColor = System.Drawing.Color.Transparent
-        Me.txt_Annee_dern_res.BoxDataType = CalreVo.Controls.eTextBoxDataType.Numeric
+        Me.txt_Annee_dern_res.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Annee_dern_res.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Annee_dern_res.BoxWidth = 50
         Me.txt_Annee_dern_res.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -465,7 +465,7 @@ Partial Class frmDetailSociete
         Me.txt_Annee_dern_res.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
         Me.txt_dern_res.Autoscaling = True
         Me.txt_dern_res.BackColor = System.Drawing.Color.Transparent
-        Me.txt_dern_res.BoxDataType = CalreVo.Controls.eTextBoxDataType.Numeric
+        Me.txt_dern_res.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_dern_res.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_dern_res.BoxWidth = 160
         Me.txt_dern_res.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -477,7 +477,7 @@ Partial Class frmDetailSociete
         Me.txt_dern_res.ThousandsVisible = True
         Me.txt_Annee_dern_CA.Autoscaling = True
         Me.txt_Annee_dern_CA.BackColor = System.Drawing.Color.Transparent
-        Me.txt_Annee_dern_CA.BoxDataType = CalreVo.Controls.eTextBoxDataType.Numeric
+        Me.txt_Annee_dern_CA.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Annee_dern_CA.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Annee_dern_CA.BoxWidth = 50
         Me.txt_Annee_dern_CA.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -489,7 +489,7 @@ Partial Class frmDetailSociete
         Me.txt_Annee_dern_CA.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
         Me.txt_Dern_CA_connu.Autoscaling = True
         Me.txt_Dern_CA_connu.BackColor = System.Drawing.Color.Transparent
-        Me.txt_Dern_CA_connu.BoxDataType = CalreVo.Controls.eTextBoxDataType.Numeric
+        Me.txt_Dern_CA_connu.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Dern_CA_connu.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Dern_CA_connu.BoxWidth = 160
         Me.txt_Dern_CA_connu.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))

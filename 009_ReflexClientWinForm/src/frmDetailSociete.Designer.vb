@@ -867,7 +867,7 @@ Partial Class frmDetailSociete
         Me.lin_General_2.ForeColor = System.Drawing.SystemColors.Window
         resources.ApplyResources(Me.lin_General_2, "lin_General_2")
         Me.lin_General_2.Name = "lin_General_2"
-        Me.lin_General_2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.VSLine_EPAIS
+        Me.lin_General_2.Style = CalreVo.Controls.VSLine.VSLine_STYLE.ColorFlat
         Me.lin_General_2.TabStop = False
         '
         'cbo_Dern_Etat

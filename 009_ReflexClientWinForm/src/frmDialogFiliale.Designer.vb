@@ -131,7 +131,7 @@ Partial Class frmDialogFiliale
         'txt_Pourcentage_Filiale
         '
         Me.txt_Pourcentage_Filiale.Autoscaling = True
-        Me.txt_Pourcentage_Filiale.BoxDataType = CalreVo.Controls.eTextBoxDataType.Number
+        Me.txt_Pourcentage_Filiale.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Pourcentage_Filiale.BoxWidth = 46
         Me.txt_Pourcentage_Filiale.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Pourcentage_Filiale.LabelUnderLine = False
@@ -154,7 +154,7 @@ Partial Class frmDialogFiliale
         'txt_Pourcentage_Mere
         '
         Me.txt_Pourcentage_Mere.Autoscaling = True
-        Me.txt_Pourcentage_Mere.BoxDataType = CalreVo.Controls.eTextBoxDataType.Number
+        Me.txt_Pourcentage_Mere.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Pourcentage_Mere.BoxWidth = 46
         Me.txt_Pourcentage_Mere.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Pourcentage_Mere.LabelUnderLine = False

@@ -78,7 +78,7 @@ Partial Class frmDialogMemo
         '
         'dat_Date_creation
         '
-        Me.dat_Date_creation.BoxDataType = CalreVo.Controls.eDateTimeBoxDataType.TimeWithoutSeconds
+        Me.dat_Date_creation.BoxDataType = CalreVo.Controls.eDateTimeBoxDataType.Time
         Me.dat_Date_creation.BoxTime = New Date(CType(0, Long))
         Me.dat_Date_creation.BoxWidth = 65
         Me.dat_Date_creation.Controle_Reference = Nothing
@@ -353,7 +353,7 @@ Partial Class frmDialogMemo
         '
         'dat_Date_Modif
         '
-        Me.dat_Date_Modif.BoxDataType = CalreVo.Controls.eDateTimeBoxDataType.TimeWithoutSeconds
+        Me.dat_Date_Modif.BoxDataType = CalreVo.Controls.eDateTimeBoxDataType.Time
         Me.dat_Date_Modif.BoxTime = New Date(CType(0, Long))
         Me.dat_Date_Modif.BoxWidth = 65
         Me.dat_Date_Modif.Controle_Reference = Nothing

@@ -730,8 +730,8 @@ Public Class frmDialogMemo
         With oColStyle
             .HeaderText = g_Local.GetText(Asy.IdRes, "_#1174", "Taille (Ko)")
             .MappingName = "taille_ori_ko"
-            .ColumnType = eTextBoxColumnType.Int
-            .ZeroValue = eTextBoxZero.Hide
+            .ColumnType = eTextBoxColumnType.[Integer]
+            .ZeroValue = eTextBoxZero.ZeroYesHide
             .TextAlignment = StringAlignment.Far
             .Width = 60
         End With

@@ -138,7 +138,7 @@ Partial Class frmDialogOpportConc
         'txt_Montant_eval
         '
         Me.txt_Montant_eval.Autoscaling = True
-        Me.txt_Montant_eval.BoxDataType = CalreVo.Controls.eTextBoxDataType.Numeric
+        Me.txt_Montant_eval.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Montant_eval.BoxWidth = 160
         Me.txt_Montant_eval.LabelFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txt_Montant_eval.LabelText = "Montant estimé"
@@ -150,7 +150,7 @@ Partial Class frmDialogOpportConc
         Me.txt_Montant_eval.TabIndex = 4
         Me.txt_Montant_eval.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Montant_eval.ThousandsVisible = True
-        Me.txt_Montant_eval.ZeroValue = CalreVo.Controls.eTextBoxZero.Enabled
+        Me.txt_Montant_eval.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'btn_Annuler
         '

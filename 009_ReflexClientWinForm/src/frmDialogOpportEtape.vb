@@ -219,11 +219,11 @@ Public Class frmDialogOpportEtape
 
         ' With no decimals the boxes switch to integer entry.
         If Decimal_Digits = 0 Then
-            txt_Indicateur.BoxDataType = eTextBoxDataType.Number
-            txt_Indicateur_Pondere.BoxDataType = eTextBoxDataType.Number
+            txt_Indicateur.BoxDataType = eTextBoxDataType.[Integer]
+            txt_Indicateur_Pondere.BoxDataType = eTextBoxDataType.[Integer]
         Else
-            txt_Indicateur.BoxDataType = eTextBoxDataType.Double
-            txt_Indicateur_Pondere.BoxDataType = eTextBoxDataType.Double
+            txt_Indicateur.BoxDataType = eTextBoxDataType.[Decimal]
+            txt_Indicateur_Pondere.BoxDataType = eTextBoxDataType.[Decimal]
         End If
 
         txt_Indicateur.DecimalDigits = Decimal_Digits

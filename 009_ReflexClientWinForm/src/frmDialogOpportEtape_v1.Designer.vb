@@ -131,7 +131,7 @@ Partial Class frmDialogOpportEtape
         'txt_Montant
         '
         Me.txt_Montant.Autoscaling = True
-        Me.txt_Montant.BoxDataType = CalreVo.Controls.eTextBoxDataType.Number
+        Me.txt_Montant.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Montant.BoxLeft = 150
         Me.txt_Montant.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Montant.BoxWidth = 120
@@ -144,7 +144,7 @@ Partial Class frmDialogOpportEtape
         Me.txt_Montant.TabIndex = 0
         Me.txt_Montant.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Montant.ThousandsVisible = True
-        Me.txt_Montant.ZeroValue = CalreVo.Controls.eTextBoxZero.Allow
+        Me.txt_Montant.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'dat_date_sign_prevue
         '
@@ -241,7 +241,7 @@ Partial Class frmDialogOpportEtape
         'txt_Montant_Pondere
         '
         Me.txt_Montant_Pondere.Autoscaling = True
-        Me.txt_Montant_Pondere.BoxDataType = CalreVo.Controls.eTextBoxDataType.Number
+        Me.txt_Montant_Pondere.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Montant_Pondere.BoxLeft = 150
         Me.txt_Montant_Pondere.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Montant_Pondere.BoxWidth = 120
@@ -256,7 +256,7 @@ Partial Class frmDialogOpportEtape
         Me.txt_Montant_Pondere.TabIndex = 1
         Me.txt_Montant_Pondere.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Montant_Pondere.ThousandsVisible = True
-        Me.txt_Montant_Pondere.ZeroValue = CalreVo.Controls.eTextBoxZero.Allow
+        Me.txt_Montant_Pondere.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'dat_Date_echean_etape
         '
@@ -288,7 +288,7 @@ Partial Class frmDialogOpportEtape
         'txt_Indicateur
         '
         Me.txt_Indicateur.Autoscaling = True
-        Me.txt_Indicateur.BoxDataType = CalreVo.Controls.eTextBoxDataType.Double
+        Me.txt_Indicateur.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Decimal]
         Me.txt_Indicateur.BoxLeft = 150
         Me.txt_Indicateur.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Indicateur.BoxWidth = 120
@@ -302,12 +302,12 @@ Partial Class frmDialogOpportEtape
         Me.txt_Indicateur.TabIndex = 0
         Me.txt_Indicateur.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Indicateur.ThousandsVisible = True
-        Me.txt_Indicateur.ZeroValue = CalreVo.Controls.eTextBoxZero.Allow
+        Me.txt_Indicateur.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_Indicateur_Pondere
         '
         Me.txt_Indicateur_Pondere.Autoscaling = True
-        Me.txt_Indicateur_Pondere.BoxDataType = CalreVo.Controls.eTextBoxDataType.Double
+        Me.txt_Indicateur_Pondere.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Decimal]
         Me.txt_Indicateur_Pondere.BoxLeft = 150
         Me.txt_Indicateur_Pondere.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Indicateur_Pondere.BoxWidth = 120
@@ -323,12 +323,12 @@ Partial Class frmDialogOpportEtape
         Me.txt_Indicateur_Pondere.TabIndex = 1
         Me.txt_Indicateur_Pondere.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Indicateur_Pondere.ThousandsVisible = True
-        Me.txt_Indicateur_Pondere.ZeroValue = CalreVo.Controls.eTextBoxZero.Allow
+        Me.txt_Indicateur_Pondere.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_Indicateur_Calcule
         '
         Me.txt_Indicateur_Calcule.Autoscaling = True
-        Me.txt_Indicateur_Calcule.BoxDataType = CalreVo.Controls.eTextBoxDataType.Number
+        Me.txt_Indicateur_Calcule.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Indicateur_Calcule.BoxLeft = 150
         Me.txt_Indicateur_Calcule.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Indicateur_Calcule.BoxWidth = 120
@@ -344,12 +344,12 @@ Partial Class frmDialogOpportEtape
         Me.txt_Indicateur_Calcule.TabIndex = 0
         Me.txt_Indicateur_Calcule.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Indicateur_Calcule.ThousandsVisible = True
-        Me.txt_Indicateur_Calcule.ZeroValue = CalreVo.Controls.eTextBoxZero.Allow
+        Me.txt_Indicateur_Calcule.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_Prix_Mille
         '
         Me.txt_Prix_Mille.Autoscaling = True
-        Me.txt_Prix_Mille.BoxDataType = CalreVo.Controls.eTextBoxDataType.Number
+        Me.txt_Prix_Mille.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Prix_Mille.BoxLeft = 150
         Me.txt_Prix_Mille.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Prix_Mille.BoxWidth = 120
@@ -363,12 +363,12 @@ Partial Class frmDialogOpportEtape
         Me.txt_Prix_Mille.TabIndex = 0
         Me.txt_Prix_Mille.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Prix_Mille.ThousandsVisible = True
-        Me.txt_Prix_Mille.ZeroValue = CalreVo.Controls.eTextBoxZero.Allow
+        Me.txt_Prix_Mille.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_Marge_Pondere
         '
         Me.txt_Marge_Pondere.Autoscaling = True
-        Me.txt_Marge_Pondere.BoxDataType = CalreVo.Controls.eTextBoxDataType.Number
+        Me.txt_Marge_Pondere.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Marge_Pondere.BoxLeft = 150
         Me.txt_Marge_Pondere.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Marge_Pondere.BoxWidth = 120
@@ -384,12 +384,12 @@ Partial Class frmDialogOpportEtape
         Me.txt_Marge_Pondere.TabIndex = 1
         Me.txt_Marge_Pondere.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Marge_Pondere.ThousandsVisible = True
-        Me.txt_Marge_Pondere.ZeroValue = CalreVo.Controls.eTextBoxZero.Allow
+        Me.txt_Marge_Pondere.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_Marge
         '
         Me.txt_Marge.Autoscaling = True
-        Me.txt_Marge.BoxDataType = CalreVo.Controls.eTextBoxDataType.Number
+        Me.txt_Marge.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Marge.BoxLeft = 150
         Me.txt_Marge.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Marge.BoxWidth = 120
@@ -403,12 +403,12 @@ Partial Class frmDialogOpportEtape
         Me.txt_Marge.TabIndex = 0
         Me.txt_Marge.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Marge.ThousandsVisible = True
-        Me.txt_Marge.ZeroValue = CalreVo.Controls.eTextBoxZero.Allow
+        Me.txt_Marge.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'txt_Indicateur_Marge
         '
         Me.txt_Indicateur_Marge.Autoscaling = True
-        Me.txt_Indicateur_Marge.BoxDataType = CalreVo.Controls.eTextBoxDataType.Number
+        Me.txt_Indicateur_Marge.BoxDataType = CalreVo.Controls.eTextBoxDataType.[Integer]
         Me.txt_Indicateur_Marge.BoxLeft = 150
         Me.txt_Indicateur_Marge.BoxRoBackColor = System.Drawing.Color.FromArgb(CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(248, Byte), Integer))
         Me.txt_Indicateur_Marge.BoxWidth = 120
@@ -424,7 +424,7 @@ Partial Class frmDialogOpportEtape
         Me.txt_Indicateur_Marge.TabIndex = 0
         Me.txt_Indicateur_Marge.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.txt_Indicateur_Marge.ThousandsVisible = True
-        Me.txt_Indicateur_Marge.ZeroValue = CalreVo.Controls.eTextBoxZero.Allow
+        Me.txt_Indicateur_Marge.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
         '
         'FlowLayoutPanel1
         '

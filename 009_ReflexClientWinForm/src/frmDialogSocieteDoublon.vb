@@ -215,7 +215,7 @@ Public Class frmDialogSocieteDoublon
         End Select
         ' Grid column 1 is "favori". Favourites are drawn in blue except on the selected row, so
         ' the selection colours stay readable.
-        If (Me.gri_ListeSociete.Item(e.Row, 1) = True) And (e.RowState <> CalreVo.Controls.eDataGridRowState.eSelectedRow) Then e.ForeBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Blue)
+        If (Me.gri_ListeSociete.Item(e.Row, 1) = True) And (e.RowState <> CalreVo.Controls.eDataGridRowState.Selected) Then e.ForeBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Blue)
     End Sub
 
     Private Sub Societe_Charger_Liste()

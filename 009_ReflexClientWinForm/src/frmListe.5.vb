@@ -553,23 +553,23 @@ Partial Public Class frmListe
                     ' Fields named with an id_ prefix, in any case, get a different zero display
                     ' from other numbers.
                     If p_Row.FieldName.ToLower.StartsWith("id_") Then
-                        .ZeroValue = eTextBoxZero.EditorMasksZero
+                        .ZeroValue = eTextBoxZero.ZeroYesHide
                     Else
-                        .ZeroValue = eTextBoxZero.TextBoxZero
+                        .ZeroValue = eTextBoxZero.ZeroYes
                     End If
 
                 Case eSchemaStyleChampListe.Pourcentage
                     .TextAlignment = StringAlignment.Far
                     .DecimalDigits = p_Row.DecimalDigits
                     .ThousandsVisible = True
-                    .ZeroValue = eTextBoxZero.TextBoxZero
+                    .ZeroValue = eTextBoxZero.ZeroYes
 
                 Case eSchemaStyleChampListe.Amount
                     .TextAlignment = StringAlignment.Far
                     .RightUnit = Switch_Get_Devise()
                     .DecimalDigits = p_Row.DecimalDigits
                     .ThousandsVisible = True
-                    .ZeroValue = eTextBoxZero.TextBoxZero
+                    .ZeroValue = eTextBoxZero.ZeroYes
 
                 Case eSchemaStyleChampListe.Money
                     .TextAlignment = StringAlignment.Far
@@ -577,42 +577,42 @@ Partial Public Class frmListe
                     ' Money always shows 2 decimals and ignores the field's DecimalDigits.
                     .DecimalDigits = 2
                     .ThousandsVisible = True
-                    .ZeroValue = eTextBoxZero.TextBoxZero
+                    .ZeroValue = eTextBoxZero.ZeroYes
 
                 Case eSchemaStyleChampListe.weight_t
                     .TextAlignment = StringAlignment.Far
                     .RightUnit = "T"
                     .DecimalDigits = p_Row.DecimalDigits
                     .ThousandsVisible = True
-                    .ZeroValue = eTextBoxZero.TextBoxZero
+                    .ZeroValue = eTextBoxZero.ZeroYes
 
                 Case eSchemaStyleChampListe.weight_kg
                     .TextAlignment = StringAlignment.Far
                     .RightUnit = "kg"
                     .DecimalDigits = p_Row.DecimalDigits
                     .ThousandsVisible = True
-                    .ZeroValue = eTextBoxZero.TextBoxZero
+                    .ZeroValue = eTextBoxZero.ZeroYes
 
                 Case eSchemaStyleChampListe.surface_m2
                     .TextAlignment = StringAlignment.Far
                     .RightUnit = "m²"
                     .DecimalDigits = p_Row.DecimalDigits
                     .ThousandsVisible = True
-                    .ZeroValue = eTextBoxZero.TextBoxZero
+                    .ZeroValue = eTextBoxZero.ZeroYes
 
 
                 Case eSchemaStyleChampListe.Percent
                     .TextAlignment = StringAlignment.Far
                     .RightUnit = "%"
                     .DecimalDigits = p_Row.DecimalDigits
-                    .ZeroValue = eTextBoxZero.TextBoxZero
+                    .ZeroValue = eTextBoxZero.ZeroYes
 
                 ' VB Case blocks do not fall through, so Texte gets no formatting and does not
                 ' pick up Logical's settings.
                 Case eSchemaStyleChampListe.Texte
                 Case eSchemaStyleChampListe.Logical
                     .TextAlignment = StringAlignment.Far
-                    .ZeroValue = eTextBoxZero.TextBoxZero
+                    .ZeroValue = eTextBoxZero.ZeroYes
 
                 Case eSchemaStyleChampListe.Time
                     .TextAlignment = StringAlignment.Far
@@ -621,7 +621,7 @@ Partial Public Class frmListe
                     .ExportRightUnit = .RightUnit
                     .DecimalDigits = p_Row.DecimalDigits
                     .ThousandsVisible = True
-                    .ZeroValue = eTextBoxZero.TextBoxZero
+                    .ZeroValue = eTextBoxZero.ZeroYes
 
                 Case eSchemaStyleChampListe.Duration
                     .TextAlignment = StringAlignment.Far
@@ -630,7 +630,7 @@ Partial Public Class frmListe
                     .ExportRightUnit = .RightUnit
                     .DecimalDigits = p_Row.DecimalDigits
                     .ThousandsVisible = True
-                    .ZeroValue = eTextBoxZero.TextBoxZero
+                    .ZeroValue = eTextBoxZero.ZeroYes
 
                 Case Else
 

@@ -581,12 +581,12 @@ Partial Public Class frmListe
 
             .ColumnCast = oRowChamp.ColumnCast
             .LabelText = oRowChamp.LongName
-            .Engine = eFilterTextBoxEngine.SouEngine
+            .Engine = eFilterTextBoxEngine.SQLServer
             ' The full Integer range and zero are accepted, so the box itself places no limit on
             ' numeric values.
             .MinValue = Integer.MinValue
             .MaxValue = Integer.MaxValue
-            .ZeroValue = eTextBoxZero.AcceptedValue
+            .ZeroValue = eTextBoxZero.ZeroYes
             .SQL_True = oRowChamp.SQLTrue    ' - SQL de la valeur converti
             .SQL_False = oRowChamp.SQLFalse  ' - SQL de la valeur converti
 

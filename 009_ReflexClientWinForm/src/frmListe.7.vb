@@ -182,19 +182,19 @@ Partial Public Class frmListe
             , eSchemaStyleChampListe.Bouton_Radio _
             , eSchemaStyleChampListe.Etiquette _
             , eSchemaStyleChampListe.BoutonRadio_Etendu
-                Return eTextBoxColumnType.Combo                 ' (Non Saisissable)
+                Return eTextBoxColumnType.[String]                 ' (Non Saisissable)
             Case eSchemaStyleChampListe.Montant
-                Return eTextBoxColumnType.Montant                  ' (VSTextbox)
+                Return eTextBoxColumnType.[Decimal]                  ' (VSTextbox)
             Case eSchemaStyleChampListe.Quantite
-                Return eTextBoxColumnType.Quantite                 ' (VSTextBox)
+                Return eTextBoxColumnType.[Decimal]                 ' (VSTextBox)
             Case eSchemaStyleChampListe.Palette
-                Return eTextBoxColumnType.Palette                  ' (Non Saisissable)  
+                Return eTextBoxColumnType.[String]                  ' (Non Saisissable)  
             Case eSchemaStyleChampListe.Case_a_cocher
-                Return eTextBoxColumnType.Coche                    ' 2 états: cochée ou pas
+                Return eTextBoxColumnType.[Boolean]                    ' 2 états: cochée ou pas
             Case eSchemaStyleChampListe.Date_Heure
                 Return eTextBoxColumnType.Date
             Case Else                                              ' Pour tous les autres cas dans lesquels on ne peut pas mettre 
-                Return eTextBoxColumnType.Interdit                                 ' de TextBox 
+                Return eTextBoxColumnType.[String]                                 ' de TextBox 
 
         End Select
 
@@ -214,26 +214,26 @@ Partial Public Class frmListe
                 Return eFilterTextBoxColumnType.Date                   ' (Non Saisissable)
             Case eSchemaStyleChampListe.Combo_Texte _
             , eSchemaStyleChampListe.Combo_Libelle
-                Return eFilterTextBoxColumnType.Combo                 ' (Non Saisissable)
+                Return eFilterTextBoxColumnType.[String]                 ' (Non Saisissable)
             Case eSchemaStyleChampListe.Montant
-                Return eFilterTextBoxColumnType.Montant                  ' (VSTextbox)
+                Return eFilterTextBoxColumnType.[Decimal]                  ' (VSTextbox)
             Case eSchemaStyleChampListe.Quantite
-                Return eFilterTextBoxColumnType.Combo
+                Return eFilterTextBoxColumnType.[String]
             Case eSchemaStyleChampListe.Palette
                 Return eFilterTextBoxColumnType.Date
             Case eSchemaStyleChampListe.Case_a_cocher
-                Return eFilterTextBoxColumnType.Coche                    ' (Case à cocher)
+                Return eFilterTextBoxColumnType.[Boolean]                    ' (Case à cocher)
             Case eSchemaStyleChampListe.Combo_Etendu _
             , eSchemaStyleChampListe.Combo_Standard _
             , eSchemaStyleChampListe.Bouton_Radio _
             , eSchemaStyleChampListe.BoutonRadio_Etendu
-                Return eFilterTextBoxColumnType.Combo
+                Return eFilterTextBoxColumnType.[String]
             Case eSchemaStyleChampListe.Etiquette
-                Return eFilterTextBoxColumnType.Combo
+                Return eFilterTextBoxColumnType.[String]
             Case eSchemaStyleChampListe.Date_Heure
                 Return eFilterTextBoxColumnType.Date
             Case Else                                              ' Pour tous les autres cas dans lesquels on ne peut pas mettre 
-                Return eFilterTextBoxColumnType.Interdit                                  ' de TextBox 
+                Return eFilterTextBoxColumnType.[String]                                  ' de TextBox 
 
 
         End Select

@@ -17,7 +17,7 @@ Partial Public Class frmListe
                 '__Contient le nom de colonne de la source de données
                 .Tag = p_FieldName
                 '__Format
-                .ColumnType = CalreVo.Controls.eFilterTextBoxColumnType.None
+                .ColumnType = CalreVo.Controls.eFilterTextBoxColumnType.[String]
                 ' Every property is reset before the row's values are applied, so a box reused for
                 ' another field keeps nothing from it.
                 .LabelText = "" '__Libellé associé à la colonne
@@ -25,10 +25,10 @@ Partial Public Class frmListe
                 .SQLDateFormat = "" '__Conversion SQL de la saisie de type Date
                 .LbtnVisible = True '__Lien pour l'ouverture d'un formulaire externe
                 .RbtnVisible = False '__Lien de retour consolidé
-                .Engine = CalreVo.Controls.eFilterTextBoxEngine.Server
+                .Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer
                 .MinValue = Integer.MinValue
                 .MaxValue = Integer.MaxValue
-                .ZeroValue = CalreVo.Controls.eTextBoxZero.Blank
+                .ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYesHide
                 .SQL_True = oRow.SQLTrue
                 .SQL_False = oRow.SQLFalse
 
@@ -64,7 +64,7 @@ Partial Public Class frmListe
 
     Private Sub Filtres_Remplir_FilterTextBox_Valeur(ByVal p_Index As Integer, ByVal p_New_Filter As String)
         With _tab_txt_Filtre(p_Index)
-            If .ColumnType = CalreVo.Controls.eFilterTextBoxColumnType.Numeric Then
+            If .ColumnType = CalreVo.Controls.eFilterTextBoxColumnType.[Integer] Then
                 ' Numeric filters drop every "#" before display.
                 .BoxText = p_New_Filter.Replace("#", "")
             ElseIf .ColumnType = CalreVo.Controls.eFilterTextBoxColumnType.boolean Then
@@ -210,7 +210,7 @@ Partial Public Class frmListe
                 oPicker._Titre_Colonne_Code = _oLocal.GetText(Asy.IdRes, "_#0499", "Identifiant")
             End If
             If p_ChampRef.FieldName.StartsWith("id") Then
-                oPicker._Type_Colonne_Code = CalreVo.Controls.eTextBoxColumnType.Numeric
+                oPicker._Type_Colonne_Code = CalreVo.Controls.eTextBoxColumnType.[Integer]
             End If
 
             '__Etape 2: ouverture du composant de sélection
@@ -376,8 +376,8 @@ Partial Public Class frmListe
         p_FilterTextBox.ColumnType = Convert_IdStyle_to_FilterColumnType(p_ChampRef.id_Style)
         ' Fields with an operator are always filtered on the client, into _Filtre_ColCalculees,
         ' and never reach the database clause.
-        p_FilterTextBox.Engine = CalreVo.Controls.eFilterTextBoxEngine.Client
-        p_FilterTextBox.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Simple_DefaultLike
+        p_FilterTextBox.Engine = CalreVo.Controls.eFilterTextBoxEngine.DataSet
+        p_FilterTextBox.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.StartsWith
         If p_FilterTextBox.BuildFilter Then
             SqlTools.addAnd(_Filtre_ColCalculees, p_FilterTextBox.Filter)
         Else
@@ -398,7 +398,7 @@ Partial Public Class frmListe
 
         p_FilterTextBox.ColumnType = Convert_IdStyle_to_FilterColumnType(p_ChampRef.id_Style)
 
-        p_FilterTextBox.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.Simple_DefaultLike
+        p_FilterTextBox.DefaultOperator = CalreVo.Controls.eFilterTextBoxOperator.StartsWith
 
         ' The keyword "n_a", in any case, bypasses BuildFilter and becomes IS NULL. "<>n_a" with
         ' any spacing, such as "< > N_A", becomes IS NOT NULL.
@@ -442,7 +442,7 @@ Partial Public Class frmListe
 
         ' Engine decides the target. Server clauses go to the database query, and client clauses
         ' go to the loaded dataset.
-        If p_FilterTextBox.Engine = CalreVo.Controls.eFilterTextBoxEngine.Server Then
+        If p_FilterTextBox.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer Then
             'Critère BASE
             Call Switch_Add_Filter_DataBase(cnd)
         Else
@@ -524,7 +524,7 @@ Partial Public Class frmListe
 
         ' Only the server engine gets a table alias. A client-side filter keeps the empty alias
         ' set at the top of this method.
-        If p_FilterTextBox.Engine = CalreVo.Controls.eFilterTextBoxEngine.Server Then
+        If p_FilterTextBox.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer Then
             If Not String.IsNullOrEmpty(p_ChampRef.TableAlias) Then
                 p_FilterTextBox.TableAlias = p_ChampRef.TableAlias
             Else

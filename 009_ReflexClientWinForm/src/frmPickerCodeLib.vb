@@ -22,7 +22,7 @@ Public Class frmPickerCodeLib
     Public _SelectionLibelle As Boolean = False
     Public _Titre_Colonne_Code As String = ""
     Public _Titre_Colonne_Libelle As String = ""
-    Public _Type_Colonne_Code As eTextBoxColumnType = eTextBoxColumnType.Texte
+    Public _Type_Colonne_Code As eTextBoxColumnType = eTextBoxColumnType.Text
 
     Public _Code_Choisi() As String
     Public _Libelle_Choisi() As String
@@ -173,7 +173,7 @@ Public Class frmPickerCodeLib
                     .MappingName = "select"
                     .ReadOnly = True
                     .Width = 40
-                    .ColumnType = eTextBoxColumnType.CheckBox
+                    .ColumnType = eTextBoxColumnType.[Boolean]
                     .FilterVisible = False
                 End With
                 With tx___Codes_Avion(1)
@@ -187,7 +187,7 @@ Public Class frmPickerCodeLib
                     'la longueur est 0 alors que le type a été déterminé Nombre entier, il y a une exception de
                     'transformation qui intervient quelque part.
                     .ColumnType = _Type_Colonne_Code
-                    .ZeroValue = eTextBoxZero.Null
+                    .ZeroValue = eTextBoxZero.ZeroYesHide
                     .Width = 30
                     .MinWidth = 30
                     ' Integer division: with the designer width of 472 this caps the column at
@@ -200,7 +200,7 @@ Public Class frmPickerCodeLib
                     .MappingName = "libelle"
                     .ReadOnly = True
                     .Autosize = True
-                    .DefaultOperator = eFilterTextBoxOperator.Like
+                    .DefaultOperator = eFilterTextBoxOperator.StartsWith
                 End With
             End With
         End With

@@ -905,7 +905,7 @@ Public Class frmPickerStandard
         ' what the reset button relies on.
         If Me.txt_Rechercher.BoxText.Length > 0 Then
             txt_Rechercher.ColumnName = "lib_projet"
-            txt_Rechercher.ColumnType = eFilterTextBoxColumnType.eString
+            txt_Rechercher.ColumnType = eFilterTextBoxColumnType.[String]
             txt_Rechercher.BuildFilter()
             SqlTools.addAnd(dv_Liste.RowFilter, txt_Rechercher.Filter)
         End If
