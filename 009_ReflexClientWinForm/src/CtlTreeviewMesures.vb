@@ -734,7 +734,7 @@ Public Class CtlTreeviewMesures : Inherits CalreVo.Controls.VSTreeView
         l_node_Gp = Me.Nodes.Find(p_row_Mesure.GroupName, True)
 
         If l_node_Gp.Length > 0 Then
-            l_node_Mes = l_node_Gp(0).Nodes.Add(p_row_Mesure.FieldName, p_row_Mesure.CondensedLongName)
+            l_node_Mes = l_node_Gp(0).Nodes.Add(p_row_Mesure.FieldName, p_row_Mesure.LongName)
             ' The Tag here comes from Position, while loaded measures use PositionDispo.
             l_node_Mes.Tag = p_row_Mesure.Position
             If p_row_Mesure.Generic Then

@@ -563,6 +563,18 @@ Partial Public Class VSDataGrid
         End Get
     End Property
 
+    <Browsable(False)> _
+     Public ReadOnly Property AllColumnsWidth() As Integer
+        Get
+            ' Needs at least one table style: the row header plus every column style's width.
+            Dim l_Width As Integer = Me.RowHeaderWidth
+            For Each l_Style As DataGridColumnStyle In TableStyles(0).GridColumnStyles
+                l_Width += l_Style.Width
+            Next
+            Return l_Width
+        End Get
+    End Property
+
 
 #End Region
 

@@ -63,6 +63,24 @@ Partial Public Class VSPhoneTextBox
         End Set
     End Property
 #End Region
+    ''' <summary>
+    ''' Reads the country table (code, name, callingCode, phoneFormat, nationalLen, callingCodeLen) from
+    ''' an XML file, keyed on "code" as SetDefaultLangageInfos looks it up. Nothing when the file is
+    ''' missing or unreadable, which leaves the country checks off.
+    ''' </summary>
+    Public Shared Function LoadCountryTable(ByVal p_Path As String) As DataTable
+        If Not IO.File.Exists(p_Path) Then Return Nothing
+        Try
+            Dim ds As New DataSet()
+            ds.ReadXml(p_Path)
+            If ds.Tables.Count = 0 OrElse Not ds.Tables(0).Columns.Contains("code") Then Return Nothing
+            Dim dt As DataTable = ds.Tables(0)
+            dt.PrimaryKey = New DataColumn() {dt.Columns("code")}
+            Return dt
+        Catch
+            Return Nothing
+        End Try
+    End Function
     Private Sub ShowCountriesList()
         If _CheckLengthAndCountry = True Then
             Dim tmpDataView As New DataView(_CountryTable)
