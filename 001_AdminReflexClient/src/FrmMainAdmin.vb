@@ -140,8 +140,8 @@ Partial Public Class frmMainAdmin
     Private Sub frmMainAdmin_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         txt_CliHost.BoxText = My.Computer.Name & g_AppLayer.SQLServer_Instance
         txt_Serveur_Host.BoxText = txt_CliHost.BoxText
-        For Each oTypeCube As eTypeCube In claAppCubeProvider.Liste_Cube_Licence
-            chklis_Serveur_Cubes.Items.Add("cube " & claAppCubeProvider.dt_CubeInfoLicence.FindByTypeCube(oTypeCube).NomCube, False)
+        For Each oTypeCube As eTypeCube In ReflexCube.claAppCubeProvider.Liste_Cube_Licence
+            chklis_Serveur_Cubes.Items.Add("cube " & ReflexCube.claAppCubeProvider.dt_CubeInfoLicence.FindByTypeCube(oTypeCube).NomCube, False)
         Next
         ActualiserListeBases(eConnexion.eAdministrateur)
         _FormulaireCharge = True
@@ -202,7 +202,7 @@ Partial Public Class frmMainAdmin
         chklis_Client_Cubes.Items.Clear()
         chklis_Client_Cubes.Sorted = False
         For Each oTypeCube As eTypeCube In g_AppLayer.Liste_Cube_Serveur
-            chklis_Client_Cubes.Items.Add("cube " & claAppCubeProvider.dt_CubeInfoLicence.FindByTypeCube(oTypeCube).NomCube, True)
+            chklis_Client_Cubes.Items.Add("cube " & ReflexCube.claAppCubeProvider.dt_CubeInfoLicence.FindByTypeCube(oTypeCube).NomCube, True)
         Next
     End Sub
 

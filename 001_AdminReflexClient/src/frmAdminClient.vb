@@ -147,10 +147,10 @@ Public Class frmAdminClient
       Me.chk_VerificationBaseCliente.Visible = False
       Me.btn_ReparationBaseCliente.Visible = False
       Me.lbl_ReparationBaseCliente.Visible = False
-      Me.btn_VerificationBaseCliente.Text = Global.g_Local.GetText(Asy.IdRes, "_#0153", "Reconstruction de la base ERP", {})
+      Me.btn_VerificationBaseCliente.Text = g_Local.GetText(Asy.IdRes, "_#0153", "Reconstruction de la base ERP", {})
     End If
 
-    Me.Text = Global.g_Local.GetText(Asy.IdRes, "_#0002", "Administration de la base cliente %1", {Me._oBaseCliente.Nom_BaseClient})
+    Me.Text = g_Local.GetText(Asy.IdRes, "_#0002", "Administration de la base cliente %1", {Me._oBaseCliente.Nom_BaseClient})
 
     Return True
   End Function
@@ -173,12 +173,12 @@ Public Class frmAdminClient
   ''' </summary>
   Private Sub Formulaire_afficher_statut()
     If Ongr_AdminClient.SelectedTab Is ong_Modif Then
-      Me.bar_Statut.Text = Global.g_Local.GetText(Asy.IdRes, "_#0003", "%1 enregistrements", {CStr(ds_ListeModif.crms_modif_e.Rows.Count)})
+      Me.bar_Statut.Text = g_Local.GetText(Asy.IdRes, "_#0003", "%1 enregistrements", {CStr(ds_ListeModif.crms_modif_e.Rows.Count)})
       If ds_ListeModif.crms_modif_e.Rows.Count >= 100 Then
-        Me.bar_Statut.Text &= "  (" & Global.g_Local.GetText(Asy.IdRes, "_#0004", "Lecture limitée à %1 enregistrements !", {CStr(ds_ListeModif.crms_modif_e.Rows.Count)}) + ")"
+        Me.bar_Statut.Text &= "  (" & g_Local.GetText(Asy.IdRes, "_#0004", "Lecture limitée à %1 enregistrements !", {CStr(ds_ListeModif.crms_modif_e.Rows.Count)}) + ")"
       End If
     ElseIf Ongr_AdminClient.SelectedTab Is ong_ReferenceERP Then
-      Me.bar_Statut.Text = Global.g_Local.GetText(Asy.IdRes, "_#0003", "%1 enregistrements", {CStr(ds_ListeReferenceERP.crms_reference_erp.Rows.Count)})
+      Me.bar_Statut.Text = g_Local.GetText(Asy.IdRes, "_#0003", "%1 enregistrements", {CStr(ds_ListeReferenceERP.crms_reference_erp.Rows.Count)})
     Else
       Me.bar_Statut.Text = ""
     End If
@@ -188,16 +188,16 @@ Public Class frmAdminClient
     ' Cleared first so the details of a previous lock do not remain once the lock is gone.
     Me.lbl_Com_Lock_CRM.Text = ""
     If Not Me._App_Lock.Read_Lock_Acces_CRM_Local() Then
-      Me.lbl_Lock_CRM.Text = Global.g_Local.GetText(Asy.IdRes, "_#0184", "Pas de verrou d'accès à la CRM", {})
+      Me.lbl_Lock_CRM.Text = g_Local.GetText(Asy.IdRes, "_#0184", "Pas de verrou d'accès à la CRM", {})
       Me.lbl_Lock_CRM.BackColor = Color.PaleGreen
       Me.lbl_Lock_CRM.ForeColor = Color.Black
       Return
     End If
 
-    Me.lbl_Lock_CRM.Text = Global.g_Local.GetText(Asy.IdRes, "_#0185", "Verrou d'accès CRM posé", {})
+    Me.lbl_Lock_CRM.Text = g_Local.GetText(Asy.IdRes, "_#0185", "Verrou d'accès CRM posé", {})
     Me.lbl_Lock_CRM.BackColor = Color.Red
     Me.lbl_Lock_CRM.ForeColor = Color.White
-    Me.lbl_Com_Lock_CRM.Text = Global.g_Local.GetText(Asy.IdRes, "_#0186", "Un utilisateur CRM a démarré ReflexClient.", {})
+    Me.lbl_Com_Lock_CRM.Text = g_Local.GetText(Asy.IdRes, "_#0186", "Un utilisateur CRM a démarré ReflexClient.", {})
     Me.lbl_Com_Lock_CRM.Text &= vbCrLf & Me._App_Lock.Get_Info_Lock_Acces_CRM_Local
 
   End Sub
@@ -358,7 +358,7 @@ Public Class frmAdminClient
 
     Me._App_Env.Fill_Liste_Env(Me.ds_ListeEnv, False)
     If ds_ListeEnv.crmp_env.Rows.Count > 1 Then
-      cbo_Env_Unique.AddKey(Global.g_Local.GetText(Asy.IdRes, "_#0289", "Environnement non défini", {}), 0)
+      cbo_Env_Unique.AddKey(g_Local.GetText(Asy.IdRes, "_#0289", "Environnement non défini", {}), 0)
     End If
 
     Dim dr As dsEnv0.crmp_envRow
@@ -446,25 +446,25 @@ Public Class frmAdminClient
       .AlternatingBackColor = System.Drawing.Color.Cyan
 
       With myGridColumn_DetailModif(0)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0007", "Table")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0007", "Table")
         .MappingName = "lib_table"
         .Width = 120
-        .ColumnType = eTextBoxColumnType.TextContent
+        .ColumnType = eTextBoxColumnType.String
       End With
 
       With myGridColumn_DetailModif(1)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0008", "Id Clé Table")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0008", "Id Clé Table")
         .MappingName = "id_cle_table"
         .Width = 80
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
       End With
 
       With myGridColumn_DetailModif(2)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0009", "Nb de champs modifiés")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0009", "Nb de champs modifiés")
         .MappingName = "nb_champs"
         .Width = 80
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
       End With
 
@@ -482,22 +482,22 @@ Public Class frmAdminClient
       .AlternatingBackColor = System.Drawing.Color.DarkCyan
 
       With myGridColumn_ParentModif(0)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0010", "Id Modif")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0010", "Id Modif")
         .MappingName = "id_modif"
         .Width = 60
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
       End With
 
       With myGridColumn_ParentModif(1)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0011", "Colonne")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0011", "Colonne")
         .MappingName = "lib_colonne"
         .Width = 120
-        .ColumnType = eTextBoxColumnType.TextContent
+        .ColumnType = eTextBoxColumnType.String
       End With
 
       With myGridColumn_ParentModif(2)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0012", "Valeur avant modif")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0012", "Valeur avant modif")
         .MappingName = "val_avant"
         .Width = 80
         .Autosize = True
@@ -506,7 +506,7 @@ Public Class frmAdminClient
 
 
       With myGridColumn_ParentModif(3)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0013", "date modif")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0013", "date modif")
         .MappingName = "date_modif"
         .Width = 120
         .ColumnType = eTextBoxColumnType.DateTime
@@ -542,9 +542,9 @@ Public Class frmAdminClient
 
   Private Sub gri_ListeModif_Navigate(ByVal sender As System.Object, ByVal ne As System.Windows.Forms.NavigateEventArgs) Handles gri_ListeModif.Navigate
     If Me.gri_ListeModif.GetCurrentTableName = Me.gri_ListeModif.TableStyles(0).MappingName Then
-      Me.gri_ListeModif.CaptionText = Global.g_Local.GetText(Asy.IdRes, "_#0014", "Enregistrements modifiés depuis la dernière synchronisation")
+      Me.gri_ListeModif.CaptionText = g_Local.GetText(Asy.IdRes, "_#0014", "Enregistrements modifiés depuis la dernière synchronisation")
     Else
-      Me.gri_ListeModif.CaptionText = Global.g_Local.GetText(Asy.IdRes, "_#0015", "Détail des champs modifiés sur un enregistrement")
+      Me.gri_ListeModif.CaptionText = g_Local.GetText(Asy.IdRes, "_#0015", "Détail des champs modifiés sur un enregistrement")
     End If
   End Sub
 
@@ -562,11 +562,11 @@ Public Class frmAdminClient
 
 
     'la grille prend la nouvelle datasource
-    Me.ds_ListeModif.crms_modif_e.TableName = Global.g_Local.GetText(Asy.IdRes, "_#0016", "Enregistrement modifié") & "  "
+    Me.ds_ListeModif.crms_modif_e.TableName = g_Local.GetText(Asy.IdRes, "_#0016", "Enregistrement modifié") & "  "
     ' The record table is renamed to a localized caption with two trailing spaces, and the
     ' relation gets a localized label. Both style MappingNames must be set again after every
     ' reload, because each reload creates a new dataset carrying that name.
-    Me.ds_ListeModif.Relations(0).RelationName = Global.g_Local.GetText(Asy.IdRes, "_#0017", "Détail des champs modifiés")
+    Me.ds_ListeModif.Relations(0).RelationName = g_Local.GetText(Asy.IdRes, "_#0017", "Détail des champs modifiés")
     With Me.gri_ListeModif
       .DataSource = Me.ds_ListeModif
       .DataMember = Me.ds_ListeModif.crms_modif_e.TableName
@@ -672,7 +672,7 @@ Public Class frmAdminClient
 
     'Options du datagrid
     With Me.gri_ListeReferenceERP
-      .CaptionText = Global.g_Local.GetText(Asy.IdRes, "_#0018", "Réference ERP")
+      .CaptionText = g_Local.GetText(Asy.IdRes, "_#0018", "Réference ERP")
       .TableStyles.Add(oTableStyle)
     End With
 
@@ -690,43 +690,43 @@ Public Class frmAdminClient
       .MappingName = "crms_reference_erp"
 
       With myGridColumn(0)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0007", "Table")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0007", "Table")
         .MappingName = "lib_table"
         .Width = 120
-        .ColumnType = eTextBoxColumnType.TextContent
+        .ColumnType = eTextBoxColumnType.String
         .Autosize = True
       End With
 
       With myGridColumn(1)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0008", "Id Clé Table")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0008", "Id Clé Table")
         .MappingName = "id_cle_table"
         .Width = 80
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
       End With
 
       With myGridColumn(2)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0011", "Colonne")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0011", "Colonne")
         .MappingName = "lib_colonne"
         .Width = 120
-        .ColumnType = eTextBoxColumnType.TextContent
+        .ColumnType = eTextBoxColumnType.String
         .Autosize = True
       End With
 
 
       With myGridColumn(3)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0019", "Id Session")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0019", "Id Session")
         .MappingName = "id_session"
         .Width = 60
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
       End With
 
       With myGridColumn(4)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0010", "Id Modif")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0010", "Id Modif")
         .MappingName = "id_modif"
         .Width = 60
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
       End With
 
@@ -798,7 +798,7 @@ Public Class frmAdminClient
 
     'Options du datagrid
     With Me.gri_ListeFichiers
-      .CaptionText = Global.g_Local.GetText(Asy.IdRes, "_#0020", "Fichiers physiques")
+      .CaptionText = g_Local.GetText(Asy.IdRes, "_#0020", "Fichiers physiques")
       .TableStyles.Add(oTableStyle)
     End With
 
@@ -816,48 +816,48 @@ Public Class frmAdminClient
       .AlternatingBackColor = System.Drawing.Color.Cyan
 
       With myGridColumn(0)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0021", "Nom Fichier")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0021", "Nom Fichier")
         .MappingName = "name"
         .Width = 150
         .Autosize = True
       End With
 
       With myGridColumn(1)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0022", "Type")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0022", "Type")
         .MappingName = "type"
         .Width = 60
       End With
 
       With myGridColumn(2)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0023", "Taille fichier (Ko)")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0023", "Taille fichier (Ko)")
         .MappingName = "size_base"
         .Width = 90
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
-        .ZeroValue = eTextBoxZero.ShowValue
+        .ZeroValue = eTextBoxZero.ZeroYes
         .ThousandsVisible = True
         .Autosize = True
       End With
 
 
       With myGridColumn(3)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0024", "Taille maxi (Ko)")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0024", "Taille maxi (Ko)")
         .MappingName = "size_max"
         .Width = 90
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
         ' A maximum size of 0 is shown blank, while 0 is shown for size and increment.
-        .ZeroValue = eTextBoxZero.HideValue
+        .ZeroValue = eTextBoxZero.ZeroYesHide
         .ThousandsVisible = True
       End With
 
       With myGridColumn(4)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0025", "Incrément (Ko)")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0025", "Incrément (Ko)")
         .MappingName = "increment"
         .Width = 90
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
-        .ZeroValue = eTextBoxZero.ShowValue
+        .ZeroValue = eTextBoxZero.ZeroYes
         .ThousandsVisible = True
       End With
 
@@ -952,7 +952,7 @@ Public Class frmAdminClient
 
     'Options du datagrid
     With Me.gri_ListeTables
-      .CaptionText = Global.g_Local.GetText(Asy.IdRes, "_#0026", "Tables")
+      .CaptionText = g_Local.GetText(Asy.IdRes, "_#0026", "Tables")
       .TableStyles.Add(oTableStyle)
     End With
 
@@ -970,60 +970,60 @@ Public Class frmAdminClient
       .AlternatingBackColor = System.Drawing.Color.Cyan
 
       With myGridColumn(0)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0027", "Nom table")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0027", "Nom table")
         .MappingName = "name"
         .Width = 140
         .Autosize = True
       End With
 
       With myGridColumn(1)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0028", "Nombre enregistrements")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0028", "Nombre enregistrements")
         .MappingName = "rows"
         .Width = 140
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
-        .ZeroValue = eTextBoxZero.ShowValue
+        .ZeroValue = eTextBoxZero.ZeroYes
         .Autosize = True
       End With
 
       With myGridColumn(2)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0029", "Espace alloué (Ko)")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0029", "Espace alloué (Ko)")
         .MappingName = "reserved"
         .Width = 120
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
-        .ZeroValue = eTextBoxZero.ShowValue
+        .ZeroValue = eTextBoxZero.ZeroYes
         .ThousandsVisible = True
       End With
 
 
       With myGridColumn(3)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0030", "Taille données (Ko)")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0030", "Taille données (Ko)")
         .MappingName = "size_data"
         .Width = 120
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
-        .ZeroValue = eTextBoxZero.ShowValue
+        .ZeroValue = eTextBoxZero.ZeroYes
         .ThousandsVisible = True
       End With
 
       With myGridColumn(4)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0031", "Taille index (Ko)")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0031", "Taille index (Ko)")
         .MappingName = "size_index"
         .Width = 120
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
-        .ZeroValue = eTextBoxZero.ShowValue
+        .ZeroValue = eTextBoxZero.ZeroYes
         .ThousandsVisible = True
       End With
 
       With myGridColumn(5)
-        .HeaderText = Global.g_Local.GetText(Asy.IdRes, "_#0032", "Espace inutilisé (Ko)")
+        .HeaderText = g_Local.GetText(Asy.IdRes, "_#0032", "Espace inutilisé (Ko)")
         .MappingName = "unused"
         .Width = 120
-        .ColumnType = eTextBoxColumnType.NumericContent
+        .ColumnType = eTextBoxColumnType.Integer
         .TextAlignment = StringAlignment.Far
-        .ZeroValue = eTextBoxZero.ShowValue
+        .ZeroValue = eTextBoxZero.ZeroYes
         .ThousandsVisible = True
       End With
 
@@ -1143,18 +1143,18 @@ Public Class frmAdminClient
   Private Sub RemoveLock_CRM_Lancement()
 
     If _
-        MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0216", "ATTENTION ! Etes-vous certain de vouloir supprimer le verrou d'accès CRM ?!", {}), MsgBoxStyle.YesNo, "") = MsgBoxResult.No Then
+        MsgBox(g_Local.GetText(Asy.IdRes, "_#0216", "ATTENTION ! Etes-vous certain de vouloir supprimer le verrou d'accès CRM ?!", {}), MsgBoxStyle.YesNo, "") = MsgBoxResult.No Then
       Return
     End If
 
     If Not Me._App_Lock.Read_Lock_Acces_CRM_Local() Then
-      MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0256", "Il n'y a aucun verrou de positionné.", {}), MsgBoxStyle.Information, "")
+      MsgBox(g_Local.GetText(Asy.IdRes, "_#0256", "Il n'y a aucun verrou de positionné.", {}), MsgBoxStyle.Information, "")
       Return
     End If
 
     If Me._App_Lock.Supprimer_Lock_Acces_CRM_Local Then
       If Not Me._App_Lock.Lock_Local_Acces_CRM_Pose Then
-        MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0257", "Le verrou a été supprimé avec succès.", {}), MsgBoxStyle.Information, "")
+        MsgBox(g_Local.GetText(Asy.IdRes, "_#0257", "Le verrou a été supprimé avec succès.", {}), MsgBoxStyle.Information, "")
       End If
     End If
 
@@ -1179,17 +1179,17 @@ Public Class frmAdminClient
       Try
         IO.Directory.CreateDirectory(DossierTemporaire)
       Catch ex As Exception
-        msgAvertissement = Global.g_Local.GetText(Asy.IdRes, "_#0163", "Echec de la création du dossier temporaire") & " :" & Environment.NewLine & ex.Message
+        msgAvertissement = g_Local.GetText(Asy.IdRes, "_#0163", "Echec de la création du dossier temporaire") & " :" & Environment.NewLine & ex.Message
         MsgBox(msgAvertissement, MsgBoxStyle.Exclamation, "")
         Return
       End Try
     End If
 
     'Prévenir l'utilisate des risques encourus
-    msgAvertissement = Global.g_Local.GetText(Asy.IdRes, "_#0164", "Ce traitement va comparer les données de cette base locale avec celles de la base serveur")
-    msgAvertissement &= Environment.NewLine & Global.g_Local.GetText(Asy.IdRes, "_#0165", "Aucune mise à jour ne sera effectuée")
+    msgAvertissement = g_Local.GetText(Asy.IdRes, "_#0164", "Ce traitement va comparer les données de cette base locale avec celles de la base serveur")
+    msgAvertissement &= Environment.NewLine & g_Local.GetText(Asy.IdRes, "_#0165", "Aucune mise à jour ne sera effectuée")
     If _
-        MsgBox(msgAvertissement, MsgBoxStyle.OkCancel, Global.g_Local.GetText(Asy.IdRes, "_#0167", "Vérification des données")) = MsgBoxResult.Cancel Then
+        MsgBox(msgAvertissement, MsgBoxStyle.OkCancel, g_Local.GetText(Asy.IdRes, "_#0167", "Vérification des données")) = MsgBoxResult.Cancel Then
       Return
     End If
 
@@ -1241,14 +1241,14 @@ Public Class frmAdminClient
     End If
 
     If bResult Then
-      MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0168", "La vérification de la base cliente s'est terminée avec succès."), MsgBoxStyle.Information, "")
+      MsgBox(g_Local.GetText(Asy.IdRes, "_#0168", "La vérification de la base cliente s'est terminée avec succès."), MsgBoxStyle.Information, "")
     Else
       ' Flag_Verrou_Serveur_deja_pose separates "cannot be performed" from "ended in error". The
       ' session report is appended in both cases.
       If Me._AppSynchro.Flag_Verrou_Serveur_deja_pose Then
-        msgAvertissement = Global.g_Local.GetText(Asy.IdRes, "_#0169", "La vérification de la base cliente ne peut pas être effectuée.")
+        msgAvertissement = g_Local.GetText(Asy.IdRes, "_#0169", "La vérification de la base cliente ne peut pas être effectuée.")
       Else
-        msgAvertissement = Global.g_Local.GetText(Asy.IdRes, "_#0170", "La vérification de la base cliente s'est terminée en erreur !")
+        msgAvertissement = g_Local.GetText(Asy.IdRes, "_#0170", "La vérification de la base cliente s'est terminée en erreur !")
       End If
       msgAvertissement &= (Environment.NewLine & Me._AppSynchro.CompteRendu_Session)
       MsgBox(msgAvertissement, MsgBoxStyle.Exclamation, "")
@@ -1272,13 +1272,13 @@ Public Class frmAdminClient
     DossierTemporaire = IO.Path.Combine(System.IO.Path.GetTempPath, "ReflexClient")
 
     'Prévenir l'utilisateur des risques encourus
-    msgAvertissement = Global.g_Local.GetText(Asy.IdRes, "_#0171", "Ce traitement va réparer les données de cette base locale avec celles de la base serveur")
-    msgAvertissement &= Environment.NewLine & Environment.NewLine & Global.g_Local.GetText(Asy.IdRes, "_#0172", "Les données différentes seront modifiées mais les enregistrements manquants ne seront pas ajoutés.")
-    msgAvertissement &= Environment.NewLine & Global.g_Local.GetText(Asy.IdRes, "_#0287", "Il est indispensable d'avoir auparavant effectué une synchronisation de la base cliente %1 avec le serveur.", {Me._oBaseCliente.Nom_BaseClient})
-    msgAvertissement &= Environment.NewLine & Environment.NewLine & Global.g_Local.GetText(Asy.IdRes, "_#0288", "ATTENTION ! Etes-vous certain de vouloir mettre à jour la base cliente %1 ?", {Me._oBaseCliente.Nom_BaseClient})
+    msgAvertissement = g_Local.GetText(Asy.IdRes, "_#0171", "Ce traitement va réparer les données de cette base locale avec celles de la base serveur")
+    msgAvertissement &= Environment.NewLine & Environment.NewLine & g_Local.GetText(Asy.IdRes, "_#0172", "Les données différentes seront modifiées mais les enregistrements manquants ne seront pas ajoutés.")
+    msgAvertissement &= Environment.NewLine & g_Local.GetText(Asy.IdRes, "_#0287", "Il est indispensable d'avoir auparavant effectué une synchronisation de la base cliente %1 avec le serveur.", {Me._oBaseCliente.Nom_BaseClient})
+    msgAvertissement &= Environment.NewLine & Environment.NewLine & g_Local.GetText(Asy.IdRes, "_#0288", "ATTENTION ! Etes-vous certain de vouloir mettre à jour la base cliente %1 ?", {Me._oBaseCliente.Nom_BaseClient})
 
     If _
-        MsgBox(msgAvertissement, MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, Global.g_Local.GetText(Asy.IdRes, "_#0173", "Réparation des données")) = MsgBoxResult.Cancel Then
+        MsgBox(msgAvertissement, MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, g_Local.GetText(Asy.IdRes, "_#0173", "Réparation des données")) = MsgBoxResult.Cancel Then
       Return
     End If
 
@@ -1322,12 +1322,12 @@ Public Class frmAdminClient
 
 
     If bResult Then
-      MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0174", "La réparation de la base cliente s'est terminée avec succès."), MsgBoxStyle.Information, "")
+      MsgBox(g_Local.GetText(Asy.IdRes, "_#0174", "La réparation de la base cliente s'est terminée avec succès."), MsgBoxStyle.Information, "")
     Else
       If Me._AppSynchro.Flag_Verrou_Serveur_deja_pose Then
-        msgAvertissement = Global.g_Local.GetText(Asy.IdRes, "_#0175", "La réparation de la base cliente ne peut pas être effectuée.")
+        msgAvertissement = g_Local.GetText(Asy.IdRes, "_#0175", "La réparation de la base cliente ne peut pas être effectuée.")
       Else
-        msgAvertissement = Global.g_Local.GetText(Asy.IdRes, "_#0200", "La réparation de la base cliente s'est terminée en erreur !")
+        msgAvertissement = g_Local.GetText(Asy.IdRes, "_#0200", "La réparation de la base cliente s'est terminée en erreur !")
       End If
       msgAvertissement &= (Environment.NewLine & Me._AppSynchro.CompteRendu_Session)
       MsgBox(msgAvertissement, MsgBoxStyle.Exclamation, "")
@@ -1343,7 +1343,7 @@ Public Class frmAdminClient
     Me.Cursor = Cursors.WaitCursor
     If _
         Me._oBaseCliente.ShrinkBase_and_Reorganize_Or_rebuild_All_Indexes(Me._oBaseCliente.Nom_BaseClient) Then
-      MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0210", "La compression et réorganisation de la base %1 s'est terminée avec succès.", {Me._oBaseCliente.Nom_BaseClient}), MsgBoxStyle.Information, "")
+      MsgBox(g_Local.GetText(Asy.IdRes, "_#0210", "La compression et réorganisation de la base %1 s'est terminée avec succès.", {Me._oBaseCliente.Nom_BaseClient}), MsgBoxStyle.Information, "")
     Else
       MsgBox(Me._oBaseCliente.ErrorMsg, MsgBoxStyle.Exclamation, "")
     End If
@@ -1377,17 +1377,17 @@ Public Class frmAdminClient
   Private Sub btn_Sauvegarder_Click(ByVal sender As System.Object, _
                                     ByVal e As System.EventArgs) Handles btn_Sauvegarder.Click
     If Me.txt_Owner.BoxText.Length = 0 Then
-      MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0033", "Veuillez renseigner le nom de l'utilisateur de cette base."), MsgBoxStyle.Information, "")
+      MsgBox(g_Local.GetText(Asy.IdRes, "_#0033", "Veuillez renseigner le nom de l'utilisateur de cette base."), MsgBoxStyle.Information, "")
       Return
     End If
 
     If Me.txt_BaseDescription.BoxText.Length = 0 Then
-      MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0215", "Veuillez renseigner la description de cette base."), MsgBoxStyle.Information, "")
+      MsgBox(g_Local.GetText(Asy.IdRes, "_#0215", "Veuillez renseigner la description de cette base."), MsgBoxStyle.Information, "")
       Return
     End If
 
     If CInt(Me.cbo_Env_Unique.SelectedKey) = 0 Then
-      MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0000", "Veuillez sélectionner un environnement pour cette base."), MsgBoxStyle.Information, "")
+      MsgBox(g_Local.GetText(Asy.IdRes, "_#0000", "Veuillez sélectionner un environnement pour cette base."), MsgBoxStyle.Information, "")
       Return
     End If
 
@@ -1401,7 +1401,7 @@ Public Class frmAdminClient
       Me.cbo_Env_Unique.ForeColor = Me.txt_Owner.ForeColor
     End If
 
-    MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0100", "La mise à jour de la base a été réalisée avec succès."), MsgBoxStyle.Information, "ReflexClient-Administration")
+    MsgBox(g_Local.GetText(Asy.IdRes, "_#0100", "La mise à jour de la base a été réalisée avec succès."), MsgBoxStyle.Information, "ReflexClient-Administration")
     Return
 
   End Sub

@@ -487,7 +487,7 @@ Partial Public Class frmAdminServeur
             .HeaderText = g_Local.GetText(Asy.IdRes, "_#0041", "Id Base")
             .MappingName = "id_base"
             .Width = 40
-            .ColumnType = eTextBoxColumnType.LongNumber
+            .ColumnType = eTextBoxColumnType.Integer
             .TextAlignment = StringAlignment.Far
         End With
         With ts_Col(1)
@@ -526,33 +526,33 @@ Partial Public Class frmAdminServeur
             .HeaderText = g_Local.GetText(Asy.IdRes, "_#0045", "Active")
             .MappingName = "actif"
             .Width = 40
-            .ColumnType = eTextBoxColumnType.Booleen
+            .ColumnType = eTextBoxColumnType.Boolean
         End With
         With ts_Col(8)
             .HeaderText = g_Local.GetText(Asy.IdRes, "_#0046", "Sync")
             .MappingName = "sync_a_distance"
             .Width = 40
-            .ColumnType = eTextBoxColumnType.Booleen
+            .ColumnType = eTextBoxColumnType.Boolean
         End With
         With ts_Col(9)
             .HeaderText = g_Local.GetText(Asy.IdRes, "_#0047", "Id dern.session")
             .MappingName = "id_session_sync"
             .Width = 60
-            .ColumnType = eTextBoxColumnType.LongNumber
+            .ColumnType = eTextBoxColumnType.Integer
             .TextAlignment = StringAlignment.Far
         End With
         With ts_Col(10)
             .HeaderText = g_Local.GetText(Asy.IdRes, "_#0048", "Date dern.session")
             .MappingName = "date_session_sync"
             .Width = 80
-            .ColumnType = eTextBoxColumnType.Date_Heure
+            .ColumnType = eTextBoxColumnType.DateTime
         End With
         With ts_Col(11)
             .HeaderText = g_Local.GetText(Asy.IdRes, "_#0267", "Date sync.Cube")
             .MappingName = "date_dern_sync_cube"
             .Width = 80
-            .ColumnType = eTextBoxColumnType.Date_Heure
-            .MinDate = ReflexClient.Constantes.ctDATE_MIN
+            .ColumnType = eTextBoxColumnType.DateTime
+            .MinDate = Constantes.ctDATE_MIN
 
         End With
         With ts_Col(12)

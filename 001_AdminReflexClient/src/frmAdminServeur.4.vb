@@ -310,7 +310,7 @@ Partial Public Class frmAdminServeur
             .TextAlignment = StringAlignment.Far
             ' An empty base id is shown blank rather than as 0, while the duration in column 12
             ' keeps its zero.
-            .ZeroValue = eTextBoxZero.ZeroAsBlank
+            .ZeroValue = eTextBoxZero.ZeroYesHide
         End With
 
         With tx(2)
@@ -354,7 +354,7 @@ Partial Public Class frmAdminServeur
             ' "Terminée"
             .MappingName = "session_terminee"
             .Width = 50
-            .ColumnType = eTextBoxColumnType.Logical
+            .ColumnType = eTextBoxColumnType.Boolean
         End With
 
         With tx(8)
@@ -400,7 +400,7 @@ Partial Public Class frmAdminServeur
             .Width = 40
             .ColumnType = eTextBoxColumnType.Integer
             .TextAlignment = StringAlignment.Far
-            .ZeroValue = eTextBoxZero.ZeroAsZero
+            .ZeroValue = eTextBoxZero.ZeroYes
             .RightUnit = "s"
         End With
 

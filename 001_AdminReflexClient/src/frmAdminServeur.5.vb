@@ -52,7 +52,7 @@ Partial Public Class frmAdminServeur
                     .HeaderText = g_Local.GetText(IdRes, "_#0019", "Id Session")
                     .MappingName = "id_session"
                     .Width = 60
-                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                     .TextAlignment = StringAlignment.Far
                 End With
 
@@ -60,7 +60,7 @@ Partial Public Class frmAdminServeur
                     .HeaderText = g_Local.GetText(IdRes, "_#0041", "Id Base")
                     .MappingName = "id_base"
                     .Width = 60
-                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                     .TextAlignment = StringAlignment.Far
                 End With
 
@@ -68,14 +68,14 @@ Partial Public Class frmAdminServeur
                     .HeaderText = g_Local.GetText(IdRes, "_#0007", "Table")
                     .MappingName = "lib_table"
                     .Width = 120
-                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.Alpha
+                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.String
                 End With
 
                 With col_Modif_Histo_e(3)
                     .HeaderText = g_Local.GetText(IdRes, "_#0008", "Id Clé Table")
                     .MappingName = "id_cle_table"
                     .Width = 80
-                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                     .TextAlignment = StringAlignment.Far
                 End With
 
@@ -83,7 +83,7 @@ Partial Public Class frmAdminServeur
                     .HeaderText = g_Local.GetText(IdRes, "_#0009", "Nb de champs modifiés")
                     .MappingName = "nb_champs"
                     .Width = 80
-                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                     .TextAlignment = StringAlignment.Far
                 End With
             End With
@@ -102,7 +102,7 @@ Partial Public Class frmAdminServeur
                     .HeaderText = g_Local.GetText(IdRes, "_#0110", "Id Modif Histo")
                     .MappingName = "id_modif_histo"
                     .Width = 60
-                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                     .TextAlignment = StringAlignment.Far
                 End With
 
@@ -110,7 +110,7 @@ Partial Public Class frmAdminServeur
                     .HeaderText = g_Local.GetText(IdRes, "_#0060", "Numéro Modif")
                     .MappingName = "num_modif_session"
                     .Width = 60
-                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                     .TextAlignment = StringAlignment.Far
                 End With
 
@@ -118,7 +118,7 @@ Partial Public Class frmAdminServeur
                     .HeaderText = g_Local.GetText(IdRes, "_#0011", "Colonne")
                     .MappingName = "lib_colonne"
                     .Width = 120
-                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.Alpha
+                    .ColumnType = CalreVo.Controls.eTextBoxColumnType.String
                 End With
 
                 With col_Modif_Histo_d(3)
@@ -384,9 +384,9 @@ Partial Public Class frmAdminServeur
                 .HeaderText = g_Local.GetText(IdRes, "_#0023", "Taille fichier (Ko)")
                 .MappingName = "size_base"
                 .Width = 90
-                .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                 .TextAlignment = StringAlignment.Far
-                .ZeroValue = CalreVo.Controls.eTextBoxZero.Display
+                .ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
                 .ThousandsVisible = True
             End With
 
@@ -394,9 +394,9 @@ Partial Public Class frmAdminServeur
                 .HeaderText = g_Local.GetText(IdRes, "_#0024", "Taille maxi (Ko)")
                 .MappingName = "size_max"
                 .Width = 90
-                .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                 .TextAlignment = StringAlignment.Far
-                .ZeroValue = CalreVo.Controls.eTextBoxZero.DisplayInitial
+                .ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYesHide
                 .ThousandsVisible = True
             End With
 
@@ -531,9 +531,9 @@ Partial Public Class frmAdminServeur
                 .HeaderText = g_Local.GetText(IdRes, "_#0028", "Nombre enregistrements")
                 .MappingName = "rows"
                 .Width = 140
-                .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                 .TextAlignment = StringAlignment.Far
-                .ZeroValue = CalreVo.Controls.eTextBoxZero.Display
+                .ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
                 .Autosize = True
             End With
 
@@ -541,9 +541,9 @@ Partial Public Class frmAdminServeur
                 .HeaderText = g_Local.GetText(IdRes, "_#0029", "Espace alloué (Ko)")
                 .MappingName = "reserved"
                 .Width = 120
-                .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                 .TextAlignment = StringAlignment.Far
-                .ZeroValue = CalreVo.Controls.eTextBoxZero.Display
+                .ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
                 .ThousandsVisible = True
             End With
 
@@ -551,9 +551,9 @@ Partial Public Class frmAdminServeur
                 .HeaderText = g_Local.GetText(IdRes, "_#0030", "Taille données (Ko)")
                 .MappingName = "size_data"
                 .Width = 120
-                .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                 .TextAlignment = StringAlignment.Far
-                .ZeroValue = CalreVo.Controls.eTextBoxZero.Display
+                .ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
                 .ThousandsVisible = True
             End With
 
@@ -561,9 +561,9 @@ Partial Public Class frmAdminServeur
                 .HeaderText = g_Local.GetText(IdRes, "_#0031", "Taille index (Ko)")
                 .MappingName = "size_index"
                 .Width = 120
-                .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                 .TextAlignment = StringAlignment.Far
-                .ZeroValue = CalreVo.Controls.eTextBoxZero.Display
+                .ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
                 .ThousandsVisible = True
             End With
 
@@ -571,9 +571,9 @@ Partial Public Class frmAdminServeur
                 .HeaderText = g_Local.GetText(IdRes, "_#0032", "Espace inutilisé (Ko)")
                 .MappingName = "unused"
                 .Width = 120
-                .ColumnType = CalreVo.Controls.eTextBoxColumnType.NumericPositive
+                .ColumnType = CalreVo.Controls.eTextBoxColumnType.Integer
                 .TextAlignment = StringAlignment.Far
-                .ZeroValue = CalreVo.Controls.eTextBoxZero.Display
+                .ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYes
                 .ThousandsVisible = True
             End With
 

@@ -165,7 +165,7 @@ Partial Public Class frmAdminServeur
             ' stays empty.
             .MappingName = "id_Session"
             .Width = 60
-            .ColumnType = eTextBoxColumnType.Numeric_Int_Positif
+            .ColumnType = eTextBoxColumnType.Integer
             .TextAlignment = StringAlignment.Far
         End With
 

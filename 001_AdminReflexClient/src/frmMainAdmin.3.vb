@@ -281,7 +281,8 @@ Partial Public Class frmMainAdmin
                 End If
 
                 ' The base's settings file is removed only after the drop has succeeded.
-                g_AppLayer.UserBaseSettings.Kill_File_Of_Base(sNomBase)
+                g_AppLayer.UserBaseSettings.Load_File_Of_Base(sNomBase)
+                g_AppLayer.UserBaseSettings.Kill_File_Of_Base()
 
                 ActualiserListeBases(eConnexion.Admin)
 

@@ -636,7 +636,7 @@ Partial Public Class frmMainAdmin
             .Pref_Synchronisation_CUBE_Auto_Start_Disabled = True
             ' The day date is read from the registry key "autosync_date_jour_base". If the key is
             ' absent, ctDATE_MIN in ISO form is used.
-            .Set_Date_jour_base(g_AppLayer.Registre_Lire_Cle("autosync_date_jour_base", DateTimeToISO(ctDATE_MIN)))
+            .Set_Date_jour_base(g_AppLayer.Registre_Lire_Cle("autosync_date_jour_base", DateTimeToISO(Constantes.ctDATE_MIN)))
 
             .Save_Preferences()
         End With

@@ -65,7 +65,7 @@ Partial Public Class frmMainAdmin
 
 
         'Il faut vérifier s'il a les droits de faire de l'admin
-        If claUserPrivilege.GetFromRole(_oBag.UserInfo.Privilege.Roles, eUserPrivilege.SuperUser_Flag) = False Then
+        If claUserPrivilege.GetFromRole(_oBag.UserInfo.Privilege.Roles, ePrivilege.SuperUser) = False Then
             Dim sTitre As String = g_Local.GetText(IDRES, "_#0147", "Accès refusé")
             MsgBox(g_Local.GetText(IDRES, "_#0148", "Vous devez avoir le privilège 'super-utilisateur' pour effectuer cette opération."), MsgBoxStyle.Critical, sTitre)
             Return False
