@@ -192,5 +192,52 @@ namespace ReflexClient.DataLayer
             return true;
         }
 
+
+        /// <summary>Détache l'enregistrement de son événement d'agenda (identifiant de synchronisation effacé).</summary>
+        public void RAZ_Agenda_Uid (int p_id_enreg)
+        {
+            f_Raz_Result ();
+            if (!fa_Executer (MethodInfo.GetCurrentMethod ().Name, p_id_enreg.ToString (),
+                    string.Format ("UPDATE {0} SET COLLEC_Agenda_Uid=NULL WHERE {1}=@id_enreg", _oSchemaTable.Nom_Table, _oSchemaTable.Col_Cle),
+                    ("@id_enreg", eDataType.Integer, p_id_enreg)))
+                throw new Exception (_ErrorMsg);
+        }
+
+        public void Update_Agenda_Uid_Orga (int p_id_enreg, string p_Agenda_Uid_Orga)
+        {
+            f_Raz_Result ();
+            if (!fa_Executer (MethodInfo.GetCurrentMethod ().Name, p_id_enreg.ToString (),
+                    string.Format ("UPDATE {0} SET COLLEC_Agenda_UidOrga=@agenda_uid_orga WHERE {1}=@id_enreg", _oSchemaTable.Nom_Table, _oSchemaTable.Col_Cle),
+                    ("@agenda_uid_orga", eDataType.String, p_Agenda_Uid_Orga), ("@id_enreg", eDataType.Integer, p_id_enreg)))
+                throw new Exception (_ErrorMsg);
+        }
+
+        public void Colonnes_Sync_Raffraichir_Lieu (int p_id_enreg, string p_lieu)
+        {
+            f_Raz_Result ();
+            if (!fa_Executer (MethodInfo.GetCurrentMethod ().Name, p_id_enreg.ToString (),
+                    string.Format ("UPDATE {0}ColSync SET COLLEC_r_db2_lieu=@lieu WHERE {1}=@id_enreg", _oSchemaTable.Nom_Table, _oSchemaTable.Col_Cle),
+                    ("@lieu", eDataType.String, p_lieu), ("@id_enreg", eDataType.Integer, p_id_enreg)))
+                throw new Exception (_ErrorMsg);
+        }
+
+        /// <summary>La participation n'est plus dans l'événement de l'agenda : elle est marquée annulée par la synchronisation.</summary>
+        public void Colonnes_Sync_Positionner_Particip_Annule (int p_id_rdv_particip)
+        {
+            f_Raz_Result ();
+            if (!fa_Executer (MethodInfo.GetCurrentMethod ().Name, p_id_rdv_particip.ToString (),
+                    "UPDATE crmd_rdv_particip SET sync_annule=1 WHERE id_rdv_particip=@id_rdv_particip",
+                    ("@id_rdv_particip", eDataType.Integer, p_id_rdv_particip)))
+                throw new Exception (_ErrorMsg);
+        }
+
+        /// <summary>Vrai si l'utilisateur connecté est membre du groupe d'utilisateurs de l'annonce.</summary>
+        public bool Existe_Groupe_User_Annonce (int p_id_annonce)
+        {
+            return fa_Compter (MethodInfo.GetCurrentMethod ().Name, p_id_annonce.ToString (),
+                "SELECT COUNT(*) FROM crmd_annonce a INNER JOIN crmp_groupe_user_det d ON d.id_groupe_user = a.id_groupe_user"
+                + " WHERE a.id_annonce = @id_annonce AND d.id_user = @id_user",
+                ("@id_annonce", eDataType.Integer, p_id_annonce), ("@id_user", eDataType.Smallint, _Id_User)) && _Result_Count > 0;
+        }
     }
 }
