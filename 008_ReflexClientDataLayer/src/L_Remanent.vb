@@ -28,6 +28,7 @@ Friend NotInheritable Class L_Remanent
     Public Const Requete_Detail_Conso_parLibelle As String = Select_Conso & "id_table = @id_table AND lib_consolidation = @lib_consolidation"
     Public Const Requete_Liste_Conso_parEnv As String = Select_Conso & "id_env_source = @id_env_source"
     Public Const Requete_Liste_Conso_parTable As String = Select_Conso & "id_table = @id_table"
+    Public Const Requete_Liste_Conso_parCodeConso As String = Select_Conso & "id_table = @id_table AND cod_consolidation = @cod_consolidation"
 
     ' Codes sources d'une table (avec leur consolidation et le code de l'environnement source)
     Public Const Requete_Liste_Codes As String = "SELECT c.cod_consolidation, c.lib_consolidation, c.id_env_source, e.cod_env_consolidation,"

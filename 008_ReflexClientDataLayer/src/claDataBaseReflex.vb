@@ -526,6 +526,27 @@ Public Class claDataBaseReflex
 
   End Function
 
+  ''' <summary>Date de la dernière modification enregistrée dans une table (ctDATE_MIN si elle est vide).</summary>
+  Public Function Get_Max_Date_modif(ByVal p_nom_table As String) As Date
+
+    Raz_Result()
+
+    With _oDataObjectProvider.NewDataCommand
+
+      .CommandText = "SELECT MAX(date_modif) FROM [" & p_nom_table.Replace("]", "]]") & "]"
+
+      If Not .ExecuteScalar Then
+        f_Throw_Error(.ErrorMsg, .CommandText, "Get_Max_Date_modif", p_nom_table)
+        Return Constantes.ctDATE_MIN
+      End If
+
+      If .NotFound OrElse IsDBNull(.Result) Then Return Constantes.ctDATE_MIN
+      Return CDate(.Result)
+
+    End With
+
+  End Function
+
   Public Sub Init_Adapter_Generique_CRM(ByVal ds As DataSet, ByVal p_nom_table As String)
 
     Dim bKey As Boolean

@@ -33,7 +33,7 @@ Partial Public Class claDataBaseServeur
 
             .SelectText &= " ORDER BY debut_session DESC"
 
-            .AddTableMappings("f_session")
+            .AddTableMappings("crmx_session")
 
             If Not .Fill(ds) Then
                 f_Throw_Error(.ErrorMsg, .SelectText, "", "")

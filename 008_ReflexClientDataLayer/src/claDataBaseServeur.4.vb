@@ -56,6 +56,21 @@ Partial Public Class claDataBaseServeur
         Return True
     End Function
 
+    ''' <summary>Les bases clientes actives synchronisées à distance avec l'ERP.</summary>
+    Public Function Fill_Liste_Base_ERP_sync_a_distance(ByVal ds As dsBase0) As Boolean
+        Dim cmd As claDataAdapter = _oDataObjectProvider.NewDataAdapter()
+
+        cmd.SelectText = "SELECT * FROM crmx_base WHERE sync_a_distance = 1 AND actif = 1 ORDER BY nom_base"
+        cmd.AddTableMappings(gcst_table_LISTE_BASES_CLIENTES_ERP)
+
+        If Not (cmd.Fill(ds)) Then
+            f_Throw_Error(cmd.ErrorMsg, cmd.SelectText, "Fill_Liste_Base_ERP_sync_a_distance", "")
+            Return False
+        End If
+
+        Return True
+    End Function
+
 #End Region
 
     Public Function Get_Session_la_plus_vielle_parmis_les_Bases() As Boolean

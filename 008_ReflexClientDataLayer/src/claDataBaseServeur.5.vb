@@ -55,4 +55,26 @@ Partial Public Class claDataBaseServeur
 
     End Function
 
+    ''' <summary>Supprime l'historique des modifications antérieur à une date (Result_Count : lignes supprimées).</summary>
+    Public Function Purge_Modif_Histo(ByVal p_date_purge As Date) As Boolean
+
+        ConfigureSession()
+
+        With _oDataObjectProvider.NewDataCommand
+            .CommandText = "DELETE FROM crmx_modif_histo WHERE date_modif < @date_purge"
+            .AddParameter("@date_purge", "date_modif", eDataType.Date, False)
+            .Parameters("@date_purge") = p_date_purge
+
+            If Not .ExecuteNonQuery Then
+                f_Catch_Error(.ErrorMsg, .CommandText, "Purge_Modif_Histo", p_date_purge.ToString())
+                Return False
+            End If
+
+            _Result_Count = .RowCount
+        End With
+
+        Return True
+
+    End Function
+
 End Class

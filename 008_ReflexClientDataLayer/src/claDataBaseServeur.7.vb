@@ -253,4 +253,48 @@ Partial Public Class claDataBaseServeur
 
 #End Region
 
+    ''' <summary>La référence d'une colonne d'une fiche (table, fiche, colonne).</summary>
+    Public Function Fill_Detail_Reference(ByVal ds As dsReference0, ByVal p_id_table As Short, ByVal p_id_cle_table As Integer, ByVal p_id_colonne As Short) As Boolean
+
+        With _oDataObjectProvider.NewFillAdapter
+            .AddTableMappings("crmx_reference")
+            .SelectText = "SELECT * FROM crmx_reference WHERE id_table = @id_table AND id_cle_table = @id_cle_table AND id_colonne = @id_colonne"
+            .AddSelectParameter("@id_table", "id_table", eDataType.Smallint, False)
+            .AddSelectParameter("@id_cle_table", "id_cle_table", eDataType.Integer, False)
+            .AddSelectParameter("@id_colonne", "id_colonne", eDataType.Smallint, False)
+            .SelectParameters("@id_table") = p_id_table
+            .SelectParameters("@id_cle_table") = p_id_cle_table
+            .SelectParameters("@id_colonne") = p_id_colonne
+
+            If Not .Fill(ds) Then
+                f_Catch_Error(.ErrorMsg, .SelectText, "Fill_Detail_Reference", p_id_cle_table.ToString())
+                Return False
+            End If
+        End With
+
+        Return True
+
+    End Function
+
+    ''' <summary>Les traitements enregistrés après une session, jusqu'à une autre (incluse).</summary>
+    Public Function Fill_Liste_Traitement_entre_2_Sessions(ByVal ds As dsTraitement0, ByVal p_id_session_debut As Integer, ByVal p_id_session_fin As Integer) As Boolean
+
+        With _oDataObjectProvider.NewFillAdapter
+            .AddTableMappings("crmx_traitement")
+            .SelectText = "SELECT * FROM crmx_traitement WHERE id_session > @id_session_debut AND id_session <= @id_session_fin ORDER BY id_session, code_traitement"
+            .AddSelectParameter("@id_session_debut", "id_session", eDataType.Integer, False)
+            .AddSelectParameter("@id_session_fin", "id_session", eDataType.Integer, False)
+            .SelectParameters("@id_session_debut") = p_id_session_debut
+            .SelectParameters("@id_session_fin") = p_id_session_fin
+
+            If Not .Fill(ds) Then
+                f_Throw_Error(.ErrorMsg, .SelectText, "Fill_Liste_Traitement_entre_2_Sessions", "")
+                Return False
+            End If
+        End With
+
+        Return True
+
+    End Function
+
 End Class

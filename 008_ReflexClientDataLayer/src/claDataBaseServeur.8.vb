@@ -312,4 +312,30 @@ Partial Public Class claDataBaseServeur
     End Function
 #End Region
 
+    ''' <summary>
+    ''' Les sauvegardes planifiées d'une base (travaux SQL Server nommés par Get_JobName) : nom, résultat et date
+    ''' de leur dernière exécution, et les colonnes Etat et "Nom du travaux" que l'appelant remplit.
+    ''' </summary>
+    Public Sub Fill_Liste_Jobs(ByRef p_ds As DataSet, ByVal p_NomBase As String)
+
+        Dim l_Prefixe As String = Get_JobName(p_NomBase, DayOfWeek.Sunday)
+        l_Prefixe = l_Prefixe.Substring(0, l_Prefixe.Length - DayOfWeek.Sunday.ToString().Length)
+
+        With _oDataObjectProvider.NewFillAdapter
+            .AddTableMappings("sysjobs")
+            .SelectText = "SELECT j.name, s.last_run_outcome," _
+                & " CASE WHEN s.last_run_date > 0 THEN msdb.dbo.agent_datetime(s.last_run_date, s.last_run_time) END AS last_run_date," _
+                & " CAST('' AS nvarchar(100)) AS [Etat], CAST('' AS nvarchar(100)) AS [Nom du travaux]" _
+                & " FROM msdb.dbo.sysjobs j LEFT OUTER JOIN msdb.dbo.sysjobservers s ON s.job_id = j.job_id" _
+                & " WHERE LEFT(j.name, LEN(@prefixe)) = @prefixe ORDER BY j.name"
+            .AddSelectParameter("@prefixe", "name", eDataType.String, False)
+            .SelectParameters("@prefixe") = l_Prefixe
+
+            If Not .Fill(p_ds) Then
+                f_Throw_Error(.ErrorMsg, .SelectText, "Fill_Liste_Jobs", p_NomBase)
+            End If
+        End With
+
+    End Sub
+
 End Class

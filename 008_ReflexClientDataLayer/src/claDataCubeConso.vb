@@ -13,6 +13,7 @@ Public Class claDataCubeConso
 
     Private omFill_Liste_Conso_parEnv As claDataAdapter
     Private omFill_Liste_Conso_parTable As claDataAdapter
+    Private omFill_Liste_Conso_parCodeConso As claDataAdapter
     Private omFill_Detail_Conso As claDataAdapter
     Private omFill_Liste_Codes_Table As claDataAdapter
 
@@ -113,6 +114,14 @@ Public Class claDataCubeConso
         With omFill_Liste_Conso_parTable
             .AddSelectParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Bigint, False)
             .SelectText = L_Remanent.Requete_Liste_Conso_parTable
+        End With
+
+        omFill_Liste_Conso_parCodeConso = omObject.NewFillAdapter
+        omFill_Liste_Conso_parCodeConso.AddTableMappings(L_Remanent.Table_Consolidation)
+        With omFill_Liste_Conso_parCodeConso
+            .AddSelectParameter(L_Remanent.Champ_Conso, L_Remanent.Champ_Conso_TYP, eDataType.Bigint, False)
+            .AddSelectParameter(L_Remanent.Champ_Code, L_Remanent.Champ_Code_TYP, eDataType.String, False)
+            .SelectText = L_Remanent.Requete_Liste_Conso_parCodeConso
         End With
 
     End Sub
@@ -261,6 +270,24 @@ Public Class claDataCubeConso
             fOK_Fill = .Fill(ds)
             If Not fOK_Fill Then
                 RaiseError(.ErrorMsg, "Fill_Liste_Conso_parTable")
+            End If
+        End With
+
+        Return fOK_Fill
+
+    End Function
+
+    ''' <summary>Les codes sources d'une table rattachés à un code de consolidation.</summary>
+    Public Function Fill_Liste_Conso_parCodeConso(ByRef ds As dsConsolidation0, ByVal p_Id_Table As eSchemaTable, ByVal p_Cod_Consolidation As String) As Boolean
+
+        Dim fOK_Fill As Boolean
+
+        With omFill_Liste_Conso_parCodeConso
+            .SelectParameters(L_Remanent.Champ_Conso) = p_Id_Table
+            .SelectParameters(L_Remanent.Champ_Code) = p_Cod_Consolidation
+            fOK_Fill = .Fill(ds)
+            If Not fOK_Fill Then
+                RaiseError(.ErrorMsg, "Fill_Liste_Conso_parCodeConso")
             End If
         End With
 

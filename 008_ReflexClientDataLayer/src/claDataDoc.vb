@@ -406,4 +406,122 @@ Partial Public Class claDataDoc
 
     End Function
 
+    ''' <summary>Les pièces jointes d'une fiche de la table du document (hors pièces des mémos).</summary>
+    Public Function Fill_Liste_Doc_Header_Entite_ByCleTable(ByVal ds As dsDocHeader1, ByVal p_id_cle_table As Integer) As Boolean
+        Init_Result()
+
+        With _oProvider.NewFillAdapter
+            .AddTableMappings(PRM_CAI_DOC)
+            .SelectText = "SELECT h.id_doc, h.id_memo, h.nom_fichier, h.extension_doc, h.date_creation, h.id_user_creation," &
+                " u.prenom + ' ' + u.nom AS lib_user_creation, h.taille_ori / 1024 AS taille_ori_ko, ISNULL(b.taille_zip, 0) AS taille_zip_body" &
+                " FROM " & TBL_CAI_DOC & " h LEFT JOIN crmp_user u ON u.id_user = h.id_user_creation" &
+                " LEFT JOIN " & TBL_CAI_BODY & " b ON b.id_doc = h.id_doc" &
+                " WHERE h.id_table = @id_table AND h.id_cle_table = @id_cle_table AND ISNULL(h.id_memo, 0) = 0"
+            .AddSelectParameter("@id_table", "id_table", eDataType.Smallint, False)
+            .AddSelectParameter("@id_cle_table", "id_cle_table", eDataType.Integer, False)
+            .SelectParameters("@id_table") = CShort(_Id_Table)
+            .SelectParameters("@id_cle_table") = p_id_cle_table
+
+            If Not .Fill(ds) Then
+                Call RaiseError(.ErrorMsg, "Fill_Liste_Doc_Header_Entite_ByCleTable")
+                Return False
+            End If
+        End With
+
+        Return True
+    End Function
+
+    ''' <summary>Les pièces jointes des mémos d'une fiche de la table du document.</summary>
+    Public Function Fill_Liste_Doc_Header_Memo_ByCleTable(ByVal ds As dsMemo1, ByVal p_id_cle_table As Integer) As Boolean
+        Init_Result()
+
+        With _oProvider.NewFillAdapter
+            .AddTableMappings(PRM_CAI_DOC)
+            .SelectText = "SELECT h.id_doc, h.id_memo, h.nom_fichier, ISNULL(b.taille_zip, 0) AS taille_zip_body" &
+                " FROM " & TBL_CAI_DOC & " h INNER JOIN crmd_memo m ON m.id_memo = h.id_memo" &
+                " LEFT JOIN " & TBL_CAI_BODY & " b ON b.id_doc = h.id_doc" &
+                " WHERE m.id_table = @id_table AND m.id_cle_table = @id_cle_table"
+            .AddSelectParameter("@id_table", "id_table", eDataType.Smallint, False)
+            .AddSelectParameter("@id_cle_table", "id_cle_table", eDataType.Integer, False)
+            .SelectParameters("@id_table") = CShort(_Id_Table)
+            .SelectParameters("@id_cle_table") = p_id_cle_table
+
+            If Not .Fill(ds) Then
+                Call RaiseError(.ErrorMsg, "Fill_Liste_Doc_Header_Memo_ByCleTable")
+                Return False
+            End If
+        End With
+
+        Return True
+    End Function
+
+    Public Function Delete_Doc_Body(ByVal p_id_Doc As Integer) As Boolean
+        Init_Result()
+
+        With _oProvider.NewDataCommand
+            .CommandText = "DELETE FROM " & TBL_CAI_BODY & " WHERE " & PRM_ID_DOC & " = @" & PRM_ID_DOC
+            .AddParameter("@" & PRM_ID_DOC, PRM_ID_DOC, eDataType.Integer, False)
+            .Parameters("@" & PRM_ID_DOC) = p_id_Doc
+
+            If Not .ExecuteNonQuery() Then
+                Call RaiseError(.ErrorMsg, "Delete_Doc_Body")
+                Return False
+            End If
+        End With
+
+        Return True
+    End Function
+
+    ''' <summary>Supprime les corps de document dont l'en-tête n'existe plus.</summary>
+    Public Function Delete_Doc_Bodys_Annules() As Boolean
+        Init_Result()
+
+        With _oProvider.NewDataCommand
+            .CommandText = "DELETE FROM " & TBL_CAI_BODY & " WHERE NOT EXISTS (SELECT 1 FROM " & TBL_CAI_DOC & " h WHERE h." & PRM_ID_DOC & " = " & TBL_CAI_BODY & "." & PRM_ID_DOC & ")"
+
+            If Not .ExecuteNonQuery() Then
+                Call RaiseError(.ErrorMsg, "Delete_Doc_Bodys_Annules")
+                Return False
+            End If
+        End With
+
+        Return True
+    End Function
+
+    ''' <summary>Les documents dont le corps manque dans la base (id_doc).</summary>
+    Public Function Fill_Liste_Id_Body_Manquant_Serveur(ByVal ds As DataSet) As Boolean
+        Init_Result()
+
+        With _oProvider.NewFillAdapter
+            .AddTableMappings(PRM_CAI_DOC)
+            .SelectText = "SELECT h.id_doc FROM " & TBL_CAI_DOC & " h WHERE NOT EXISTS (SELECT 1 FROM " & TBL_CAI_BODY & " b WHERE b.id_doc = h.id_doc) ORDER BY h.id_doc"
+
+            If Not .Fill(ds) Then
+                Call RaiseError(.ErrorMsg, "Fill_Liste_Id_Body_Manquant_Serveur")
+                Return False
+            End If
+        End With
+
+        Return True
+    End Function
+
+    ''' <summary>Les documents qui ont encore leur corps, avec sa taille compressée, les moins récemment consultés d'abord.</summary>
+    Public Function Fill_Liste_Id_Body_Taille(ByVal ds As DataSet) As Boolean
+        Init_Result()
+
+        With _oProvider.NewFillAdapter
+            .AddTableMappings(PRM_CAI_BODY)
+            .SelectText = "SELECT h.id_doc, b.taille_zip FROM " & TBL_CAI_DOC & " h INNER JOIN " & TBL_CAI_BODY & " b ON b.id_doc = h.id_doc" &
+                " ORDER BY h.date_consultation, h.date_creation, h.id_doc"
+
+            If Not .Fill(ds) Then
+                Call RaiseError(.ErrorMsg, "Fill_Liste_Id_Body_Taille")
+                Return False
+            End If
+        End With
+
+        Return True
+    End Function
+
+
 End Class

@@ -373,4 +373,35 @@ Partial Public Class claDataMetaConfig
        End Function
 #End Region
 
+       ''' <summary>
+       ''' Requêtes à rejouer sur chaque base : dans les données des champs liés à la liste p_id_meta_list, l'élément
+       ''' annulé est remplacé par son remplaçant.
+       ''' </summary>
+       Public Function Get_Requetes_RAZ_Meta_Elt(ByVal p_id_meta_list As Integer _
+                                               , ByVal p_id_annule As Integer _
+                                               , ByVal p_id_remplacement As Integer) As List(Of String)
+           Dim l_Requetes As New List(Of String)
+           Dim ds As New ReflexClient.Common.dsMetaChamp0
+           Dim l_Colonne As String
+
+           With MyBase._oDataObjectProvider.NewFillAdapter
+               .SelectText = "SELECT id_table, num_champ FROM crmp_meta_champ WHERE id_meta_list = @id_meta_list"
+               .AddSelectParameter("@id_meta_list", "id_meta_list", CalreVo.Data.eDataType.Integer, False)
+               .SelectParameters("@id_meta_list") = p_id_meta_list
+               .AddTableMappings("crmp_meta_champ")
+               If Not .Fill(ds) Then
+                   f_Throw_Error(.ErrorMsg, .SelectText, "claDataMetaConfig.Get_Requetes_RAZ_Meta_Elt", p_id_meta_list.ToString)
+               End If
+           End With
+
+           For Each l_Row As ReflexClient.Common.dsMetaChamp0.crmp_meta_champRow In ds.crmp_meta_champ.Rows
+               l_Colonne = l_Row.Get_ColumnName_Champ()
+               l_Requetes.Add("UPDATE $REFLEX_BASE$.$REFLEX_OWNER$.crmd_meta_data SET " & l_Colonne & " = '" & CStr(p_id_remplacement) & "'" _
+                              & " WHERE id_table = " & l_Row.id_table & " AND num_bloc_centaine = " & l_Row.Get_Num_Bloc() _
+                              & " AND " & l_Colonne & " = '" & CStr(p_id_annule) & "'")
+           Next
+
+           Return l_Requetes
+       End Function
+
    End Class

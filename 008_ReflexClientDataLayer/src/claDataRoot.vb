@@ -4,6 +4,9 @@ Public MustInherit Class claDataRoot
 
 #Region "Déclarations"
 
+  ''' <summary>Schéma des tables de la base d'environnement, à placer devant leur nom dans les requêtes.</summary>
+  Public Const glsch_dbo_env_base As String = "dbo."
+
   Protected _ErrorMsg As String
   Protected _LastRequest As String
 

@@ -152,6 +152,10 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_session);
                 this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_table);
+                this.PrimaryKey = new global::System.Data.DataColumn[] {
+                        this.columnid_table,
+                        this.columnid_cle_table,
+                        this.columnid_colonne};
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
