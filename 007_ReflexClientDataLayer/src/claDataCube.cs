@@ -655,5 +655,201 @@ namespace ReflexClient.DataLayer
 
 
 
+
+        /// <summary>Suffixe du nom de la table jumelle d'une table de cube.</summary>
+        public const string c_Suffixe_Table_Jumelle = "_J";
+
+        /// <summary>
+        /// Supprimer les enregistrements de l'environnement d'une table (et de sa table jumelle si demandé).
+        /// </summary>
+        /// <remarks>Nombre d'enregistrements supprimés dans _Result_Count.</remarks>
+        public bool Delete_Table(string p_nom_table, bool p_Delete_Aussi_Table_Jumelle = false)
+        {
+            f_Raz_Result();
+            foreach (string l_Table in p_Delete_Aussi_Table_Jumelle ? new[] { p_nom_table, p_nom_table + c_Suffixe_Table_Jumelle } : new[] { p_nom_table })
+            {
+                claDataCommand l_Cmd = fa_Commande("Delete From [" + l_Table.Replace("]", "]]") + "] Where Id_env=@id_env", ("@id_env", eDataType.Tinyint, _Id_env));
+                if (!l_Cmd.ExecuteNonQuery())
+                {
+                    f_Catch_Error(l_Cmd.ErrorMsg, l_Cmd.CommandText, "Supprimer les enr. d'une table.", l_Table);
+                    return false;
+                }
+                if (l_Table == p_nom_table) _Result_Count = l_Cmd.RowCount;
+            }
+            return true;
+        }
+
+        /// <summary>Les blocs de données de la table du cube avec leur nombre d'enregistrements (num_bloc_data, nb_enr).</summary>
+        public bool Fill_Liste_Bloc_TableCube(DataSet ds)
+        {
+            f_Raz_Result();
+            return fa_Remplir_Detail(ds, "Lire la liste des blocs de la table cube.", "",
+                "Select NumLigneBlocDonnee As num_bloc_data, Count(*) As nb_enr From " + _NomTableBase + " with (nolock) Where Id_env=@id_env"
+                + " Group By NumLigneBlocDonnee Order By NumLigneBlocDonnee", "listebloc", ("@id_env", eDataType.Tinyint, _Id_env));
+        }
+
+        /// <summary>
+        /// Ecrire les enregistrements de l'environnement d'une table dans un fichier xml avec son schéma (relu par
+        /// InitDataTableCube_viaXML) ; une table vide est une erreur.
+        /// </summary>
+        public bool ExportDataTableCube_versXML(string p_nom_table, string p_nom_fichier_xml)
+        {
+            DataSet ds = new DataSet();
+
+            f_Raz_Result();
+            fa_Remplir(ds, "Exporter les données d'une table vers le fichier xml.",
+                "Select * From [" + p_nom_table.Replace("]", "]]") + "] Where Id_env=@id_env", p_nom_table, ("@id_env", eDataType.Tinyint, _Id_env));
+            if (ds.Tables.Count == 0 || ds.Tables[0].Rows.Count == 0)
+                f_Throw_Error("pas de donnees pour la table " + p_nom_table, "", "Exporter les données d'une table vers le fichier xml.", p_nom_table);
+
+            ds.WriteXml(p_nom_fichier_xml, XmlWriteMode.WriteSchema);
+            return true;
+        }
+
+        /// <summary>
+        /// Supprime un enreg par rapport a son code.
+        /// Pour les tables d'axes : passer le code clé de filtre en paramètre 1 ;
+        /// pour les tables faits : le code clé de base en paramètre 1 et de filtre en paramètre 2.
+        /// </summary>
+        public bool Delete_Record_Table(claSchemaTable p_SchemaTable, string p_Code1, string p_Code2)
+        {
+            string _Table = p_SchemaTable.Nom_Table.Substring(5);
+            string _TableParent = p_SchemaTable.Col_Cle_Parent;
+            claDataCommand CmdDelete;
+
+            p_Code1 = p_Code1.Replace("", "");
+            p_Code2 = p_Code2.Replace("", "");
+            f_Raz_Result();
+
+            CmdDelete = _oDataObjectProvider.NewDataCommand();
+            CmdDelete.CommandText = "delete from " + p_SchemaTable.Nom_Table + " where Id_env=" + _Id_env;
+
+            if (!string.IsNullOrEmpty(_TableParent))
+                CmdDelete.CommandText += " and exists (select * from " + _TableParent + "" + p_Code1 + "" + _Table + "" + p_Code2 + "";
+            else
+                CmdDelete.CommandText += "" + _Table + "" + p_Code1 + "";
+
+            if (!CmdDelete.ExecuteNonQuery())
+            {
+                f_Catch_Error(CmdDelete.ErrorMsg, CmdDelete.CommandText, "Suppression d'un enregistrement de la table", p_SchemaTable.Nom_Table);
+                return false;
+            }
+            _Result_Count = CmdDelete.RowCount;
+            return true;
+        }
+
+        /// <summary>Chargement du bloc de données d'un cube dans un dataset.</summary>
+        public bool Fill_Bloc(DataSet ds, dsCubeSchema.dtCubeInfoRow p_CubeInfo, string p_num_bloc_data, DateTime p_DateMin, string p_ListeColonnesSelect, bool p_TableJumelleAGerer)
+        {
+            claDataAdapter a_Fill = _oDataObjectProvider.NewDataAdapter();
+            f_Raz_Result();
+
+            a_Fill.SelectText = "select " + p_ListeColonnesSelect + " from " + p_CubeInfo.NomTableCube + "";
+
+            if (p_TableJumelleAGerer)
+                a_Fill.SelectText += " and exists (select 1 from " + p_CubeInfo.NomTableCube + " t where " + ClauseWhere_Cle_TableCube() + ")";
+            a_Fill.SelectText += " and Id_env=" + _Id_env;
+
+            a_Fill.SelectText += " and l.NumLigneBlocDonnee='" + (p_num_bloc_data ?? "").Replace("'", "''") + "'";
+
+            if (p_DateMin > default(DateTime))
+                a_Fill.SelectText += " and l.MesureERP_DateTime >=" + _oDataObjectProvider.SQLvalue_DateTime(p_DateMin);
+
+            a_Fill.AddTableMappings("RPTTABLE");
+            _LastRequest = a_Fill.SelectText;
+
+            if (!a_Fill.Fill(ds))
+            {
+                f_Catch_Error(a_Fill.ErrorMsg, a_Fill.SelectText, "Remplissage du dataset spécifique", "");
+                return false;
+            }
+            return true;
+        }
+
+        private string ClauseWhere_Cle_TableCube()
+        {
+            string Res = "";
+
+            if (_drCubeInfo.PrimaryKeyTableCube.Length == 0) return "";
+
+            foreach (string p_code in _drCubeInfo.PrimaryKeyTableCube.Split(';'))
+            {
+                if (Res.Length > 0) Res += " And ";
+                Res += "" + p_code + "=" + p_code;
+            }
+            return Res;
+        }
+
+        /// <summary>Retourne la plus grande date d'un bloc (dans Result_Date).</summary>
+        public bool Max_Date_Bloc_TableCube(string p_num_bloc_data)
+        {
+            claDataCommand CmdRead;
+            f_Raz_Result();
+
+            CmdRead = _oDataObjectProvider.NewDataCommand();
+            CmdRead.CommandText = "select MAX(MesureERP_DateTime) from " + _NomTableBase + " where Id_env=" + _Id_env + " and NumLigneBlocDonnee='" + (p_num_bloc_data ?? "").Replace("'", "''") + "'";
+
+            if (!CmdRead.ExecuteScalar())
+            {
+                f_Catch_Error(CmdRead.ErrorMsg, CmdRead.CommandText, "Determination de la date minimum pour le bloc de données du cube", "");
+                return false;
+            }
+            _Result_Date = CmdRead.NotFound || Convert.IsDBNull(CmdRead.Result) ? DateTime.MinValue : (DateTime)CmdRead.Result;
+            return true;
+        }
+
+        /// <summary>Retourne la liste des colonnes de la table du cube avec pivotement des mesures.</summary>
+        public string Get_Liste_Colonnes_TableCube_Synchro(int p_id_env_local, bool p_Remplacer_env, bool p_Contexte_Passerelle_Consolidation, string p_SuffixeMesureERP_DansRegistre)
+        {
+            string Result = "";
+            int _Max_OrderMultiMesure = 0;
+            ArrayList _list_col = new ArrayList();
+
+            if (!p_Contexte_Passerelle_Consolidation && !p_Remplacer_env && string.IsNullOrWhiteSpace(p_SuffixeMesureERP_DansRegistre))
+                return "DArsflexfin_BI_UNI.dbo.dm_env.Id_Env";
+
+            _oCnx.FillColumnList(_NomTableBase, ref _list_col, eDataLetterCase.ToLower);
+
+            if (!string.IsNullOrWhiteSpace(p_SuffixeMesureERP_DansRegistre))
+            {
+                if (p_Contexte_Passerelle_Consolidation)
+                    _Max_OrderMultiMesure = Get_Nb_Bloc_Mesures_Env(1, p_SuffixeMesureERP_DansRegistre);
+                else
+                    _Max_OrderMultiMesure = Get_Nb_Bloc_Mesures_Env(_Id_env, p_SuffixeMesureERP_DansRegistre);
+            }
+
+            foreach (string _col in _list_col)
+            {
+                if (_col.StartsWith("mesureerp") || _col.StartsWith("mesuresco")) continue;
+                if (_col == "mesureerp_libevt" && !p_Contexte_Passerelle_Consolidation) continue;
+
+                if (_col == "mesureerp_Id_env")
+                    Result += ", " + p_id_env_local + "";
+                else
+                    Result += ", " + _col;
+            }
+
+            for (int _Verrou_Rupture_Compteur = 1; _Verrou_Rupture_Compteur <= _Max_OrderMultiMesure; _Verrou_Rupture_Compteur++)
+                Result += "," + _Verrou_Rupture_Compteur.ToString("");
+
+            return Result.TrimStart(' ', ',');
+        }
+
+        /// <summary>Retourne le nombre de blocs de colonnes de pivotement des mesures d'un environnement.</summary>
+        private int Get_Nb_Bloc_Mesures_Env(int p_Id_env, string p_SuffixeMesureERP_DansRegistre)
+        {
+            claDataCommand CmdRead;
+            f_Raz_Result();
+
+            if (string.IsNullOrWhiteSpace(p_SuffixeMesureERP_DansRegistre)) return 0;
+
+            CmdRead = _oDataObjectProvider.NewDataCommand();
+            CmdRead.CommandText = "" + p_Id_env.ToString().Trim() + "" + p_SuffixeMesureERP_DansRegistre + "";
+
+            if (!CmdRead.ExecuteScalar())
+                f_Throw_Error(CmdRead.ErrorMsg, CmdRead.CommandText, "", "");
+
+            return CmdRead.NotFound || Convert.IsDBNull(CmdRead.Result) ? 0 : Convert.ToInt32(CmdRead.Result);
+        }
     }
 }
