@@ -329,6 +329,99 @@ Partial Public Class claAppAbsence
 
     End Function
 
+    Public Function Add_Detail_Absence(ByVal ds As dsAbsence0) As Boolean
+
+        Dim dr As dsAbsence0.crmd_absenceRow = ds.crmd_absence(0)
+
+        f_Raz_indicateurs()
+
+        f_Set_tracabilite_datarow_ADD(dr)
+
+        If Session_Date_Is_Ok(dr) = False Then Return False
+
+        If Can_EditChange(dr) = False Then Return False
+
+        oDataBase.BeginTransaction()
+
+        dr.id_absence = CInt(oDataBase.GetNextId(eSchemaTable.crmd_absence))
+        If dr.id_absence = 0 Then
+            _ErrorMsg = oDataBase.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If m_oAppModif.Trace_Add(eSchemaTable.crmd_absence, dr.id_absence) = False Then
+            _ErrorMsg = m_oAppModif.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If m_oDataAbsence.Update_Detail_absence(ds) = False Then
+            _ErrorMsg = m_oDataAbsence.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If oDataBase.Commit = False Then
+            _ErrorMsg = oDataBase.ErrorMsg
+            Return False
+        End If
+
+        Return True
+
+    End Function
+
+    Public Function Reactivate_Absence(ByVal p_id_absence As Integer, Optional ByVal p_par_synchro_agenda As Boolean = False) As Boolean
+
+        f_Raz_indicateurs()
+
+        Dim ds As New dsAbsence0
+        ds.crmd_absence.IdentifyColumns()
+        If f_Fill_Detail_Absence(ds, p_id_absence) = False Then Return False
+
+        Dim dr As dsAbsence0.crmd_absenceRow = ds.crmd_absence.FindByid_absence(p_id_absence)
+        If dr Is Nothing Then
+            _ErrorMsg = "Erreur technique : la situation à rétablir est absente..."
+            Return False
+        End If
+
+        If dr.annule = False Then
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "Cette situation n'est pas annulée.", "")
+            Return False
+        End If
+
+        If p_par_synchro_agenda = False Then
+            If Can_EditChange(dr) = False Then Return False
+        End If
+
+        dr.annule = False
+        dr.agenda_annule = False
+
+        f_Set_tracabilite_datarow_UPDATE(dr)
+
+        oDataBase.BeginTransaction()
+
+        If f_Update_DataSet_AVEC_tracabilite(ds, p_id_absence) = False Then
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        m_oDataAgenda.Colonnes_Sync_Basculer_Annule(p_id_absence, False)
+
+        ' Annulée par l'agenda externe : l'absence y sera renvoyée.
+        If p_par_synchro_agenda = False AndAlso dr.sync_annule Then
+            m_oDataAgenda.RAZ_Agenda_Uid(p_id_absence)
+        End If
+
+        If oDataBase.Commit = False Then
+            _ErrorMsg = oDataBase.ErrorMsg
+            Return False
+        End If
+
+        Return True
+
+    End Function
+
     Private Function f_Fill_Detail_Absence(ByVal ds As dsAbsence0, ByVal p_id_absence As Integer) As Boolean
 
         ds.Clear()

@@ -399,8 +399,8 @@ Error_transaction:
       Return (False)
     End If
 
-    ' Suppression interdite s'il n'est pas annulé 
-    If Not x.annule Then
+    ' Suppression interdite si elle est déjà annulée
+    If x.annule Then
       _ErrorMsg = Loc.GetText(Asy.IdRes, "Error_Supress1", "Suppression_Reglement")
       Return (False)
     End If
@@ -431,8 +431,8 @@ Error_transaction:
       Return (False)
     End If
 
-    ' Suppression interdite s'il n'est pas annulé 
-    If Not dt.annule Then
+    ' Suppression interdite si elle est déjà annulée
+    If dt.annule Then
       _ErrorMsg = Loc.GetText(Asy.IdRes, "Error_Supress1", "Suppression_Annonce")
       Return (False)
     End If
@@ -473,6 +473,61 @@ Error_transaction:
     Return (True)
 
 Error_transaction:
+
+  End Function
+
+  Public Function Reactivate_Annonce(ByVal p_id_annonce As Integer, Optional ByVal p_par_synchro_agenda As Boolean = False) As Boolean
+    Dim ds As New dsAnnonce0
+    Dim dt As dsAnnonce0.crmd_annonceRow
+
+    ' Initialisation des indicateurs avant traitement
+    f_Raz_indicateurs()
+
+    ds.crmd_annonce.IdentifyColumns()
+
+    ' Chargement
+    If Not Charger_Detail_Annonce(ds, p_id_annonce) Then
+      Return (False)
+    End If
+
+    dt = ds.crmd_annonce.FindByid_annonce(p_id_annonce)
+    If dt Is Nothing Then
+      _ErrorMsg = "Nothing_found"
+      Return (False)
+    End If
+
+    ' Seule une annonce annulée se rétablit
+    If Not dt.annule Then
+      _ErrorMsg = Loc.GetText(Asy.IdRes, "Error_Reactivate", "Reactivation_Annonce")
+      Return (False)
+    End If
+
+    If Not p_par_synchro_agenda Then
+      If Not Ctrl_Dependances(dt) Then
+        Return (False)
+      End If
+    End If
+
+    dt.annule = False
+    dt.agenda_annule = False
+
+    f_Set_tracabilite_datarow_UPDATE(dt)
+
+    ' Transaction Begin
+    oDataBase.BeginTransaction()
+
+    If Not MAJ_Date_Synchro(ds, p_id_annonce) Then
+      oDataBase.Rollback()
+      Return (False)
+    End If
+
+    ' COMMIT
+    If Not oDataBase.Commit() Then
+      _ErrorMsg = oDataBase.ErrorMsg
+      Return (False)
+    End If
+
+    Return (True)
 
   End Function
 

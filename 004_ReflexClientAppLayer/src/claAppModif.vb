@@ -1,6 +1,7 @@
 Option Explicit On
 
 Imports CalreVo.Kernel
+Imports ReflexClient.Common
 
 Partial Public Class claAppModif
 

@@ -737,6 +737,103 @@ Exit_Function:
 
     End Function
 
+    ''' <summary>
+    ''' Rétablit un rendez-vous annulé (et ses participants) ; hors synchronisation d'agenda, un rendez-vous dont
+    ''' l'agenda externe avait constaté l'annulation perd son identifiant d'agenda pour y être renvoyé.
+    ''' </summary>
+    Public Function Reactivate_Rendezvous(p_id_rdv As Integer, Optional p_par_synchro_agenda As Boolean = False) As Boolean
+        Dim lo_ds_Rdv As New dsRdv0
+        Dim lo_Row_Rdv As dsRdv0.crmd_rdvRow
+
+        Me.f_Raz_indicateurs()
+
+        lo_ds_Rdv.crmd_rdv.IdentifyColumns()
+        lo_ds_Rdv.crmd_rdv_particip.IdentifyColumns()
+
+        If Not Me.f_Selection_Row_Rdv(lo_ds_Rdv, p_id_rdv) Then Return False
+
+        lo_Row_Rdv = lo_ds_Rdv.crmd_rdv.FindByid_rdv(p_id_rdv)
+        If lo_Row_Rdv Is Nothing Then
+            Me._ErrorMsg = "Problème dans Reactivate_Rendezvous : row Rdv non trouvé"
+            Return False
+        End If
+
+        If Not lo_Row_Rdv.annule Then
+            Me._ErrorMsg = Loc.GetText(Asy.IdRes, "L'élément n'est pas supprimé", "")
+            Return False
+        End If
+
+        lo_Row_Rdv.annule = False
+        lo_Row_Rdv.agenda_annule = False
+        Me.f_Set_tracabilite_datarow_UPDATE(lo_Row_Rdv)
+
+        oDataBase.BeginTransaction()
+
+        If Not Me.f_MaJ_Rdv_et_Participants(lo_Row_Rdv, lo_ds_Rdv) Then
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        Me.fo_DataAccess_Agenda.Colonnes_Sync_Basculer_Annule(p_id_rdv, False)
+
+        If Not p_par_synchro_agenda AndAlso lo_Row_Rdv.sync_annule Then
+            Me.fo_DataAccess_Agenda.RAZ_Agenda_Uid(p_id_rdv)
+        End If
+
+        If Not oDataBase.Commit Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
+            Return False
+        End If
+
+        Return True
+    End Function
+
+    ''' <summary>Réponse de l'utilisateur à l'invitation d'un rendez-vous (lue sur son agenda externe).</summary>
+    Public Function Update_Reponse_Invitation(p_id_rdv As Integer, p_Reponse As eReponseRdv) As Boolean
+        Return f_Update_Colonne_Rendezvous(p_id_rdv, Sub(r) r.reponse = CByte(p_Reponse))
+    End Function
+
+    ''' <summary>Description d'un rendez-vous (lue sur l'agenda externe).</summary>
+    Public Function Update_Description_Rendezvous(p_id_rdv As Integer, p_description As String) As Boolean
+        Return f_Update_Colonne_Rendezvous(p_id_rdv, Sub(r) r.description = p_description)
+    End Function
+
+    ''' <summary>Charge un rendez-vous, change une colonne, trace et enregistre le rendez-vous et ses participants.</summary>
+    Private Function f_Update_Colonne_Rendezvous(p_id_rdv As Integer, p_Changer As Action(Of dsRdv0.crmd_rdvRow)) As Boolean
+        Dim lo_ds_Rdv As New dsRdv0
+        Dim lo_Row_Rdv As dsRdv0.crmd_rdvRow
+
+        Me.f_Raz_indicateurs()
+
+        lo_ds_Rdv.crmd_rdv.IdentifyColumns()
+        lo_ds_Rdv.crmd_rdv_particip.IdentifyColumns()
+
+        If Not Me.f_Selection_Row_Rdv(lo_ds_Rdv, p_id_rdv) Then Return False
+
+        lo_Row_Rdv = lo_ds_Rdv.crmd_rdv.FindByid_rdv(p_id_rdv)
+        If lo_Row_Rdv Is Nothing Then
+            Me._ErrorMsg = "Problème dans la mise à jour du rendez-vous : row Rdv non trouvé"
+            Return False
+        End If
+
+        p_Changer(lo_Row_Rdv)
+        Me.f_Set_tracabilite_datarow_UPDATE(lo_Row_Rdv)
+
+        oDataBase.BeginTransaction()
+
+        If Not Me.f_MaJ_Rdv_et_Participants(lo_Row_Rdv, lo_ds_Rdv) Then
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not oDataBase.Commit Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
+            Return False
+        End If
+
+        Return True
+    End Function
+
     Public Function Count_Rdv_Recurrent(p_liste_id As List(Of Integer)) As Tuple(Of Integer, Integer)
         Return fo_DataAccess_Rdv.Count_Rdv_Recurrent_Occurence(p_liste_id)
     End Function

@@ -139,6 +139,15 @@ Partial Public Class claAppTache
         Next
     End Sub
 
+    Public Sub New_Detail_Tache(ByVal ds As dsTache0)
+
+        ds.Clear()
+
+        ds.crmd_tache.AddNewRow(-1, CByte(_Id_env))
+        ds.complement.AddNewRow()
+
+    End Sub
+
     Public Function Fill_Detail_Tache(ByVal ds As dsTache0, ByVal p_id_tache As Integer) As Boolean
 
         Dim rowTache As dsTache0.crmd_tacheRow
