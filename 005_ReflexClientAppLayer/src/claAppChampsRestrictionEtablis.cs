@@ -20,6 +20,11 @@ public class claAppChampsRestrictionEtablis : claAppListeParamRoot
         base.Initialiser();
     }
 
+    public override claXMLListeParamRoot Get_New_ListeParam()
+    {
+        return New_ListeParam_Champs_Coches<claXMLListeParamRoot>();
+    }
+
     public override dtListeGroupeDataTable Get_table_Groupes()
     {
         dtListeGroupeDataTable dtListeGroupeDataTable = new dtListeGroupeDataTable();

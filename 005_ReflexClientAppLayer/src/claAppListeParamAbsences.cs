@@ -15,6 +15,11 @@ namespace ReflexClient.AppLayer
 			base.Initialiser();
 		}
 
+		public override claXMLListeParamRoot Get_New_ListeParam()
+		{
+			return New_ListeParam_Champs_Coches<claXMLListeParamAbsences>();
+		}
+
 		public override dsListeConfig.dtListeGroupeDataTable Get_table_Groupes()
 		{
 			var dt_Groupes = new dsListeConfig.dtListeGroupeDataTable();

@@ -90,6 +90,13 @@ public class claAppListeParamContacts : claAppListeParamRoot
         return dtListeGroupeDataTable;
     }
 
+    protected override void Completer_Table_Categories()
+    {
+        f_Completer_table_Champs_Dates_Users(_dsListeConfig.dtListeChamp, false);
+        _oMetaConfig_Emp.ListeParam_Get_table_Champs(_dsListeConfig.dtListeChamp, "FUS_LstFrmBase_" + eSchemaTable.eTY_EMP);
+        _oMetaConfig_Com.ListeParam_Get_table_Champs(_dsListeConfig.dtListeChamp, "FUS_LstContacts");
+    }
+
     protected override void Fill_DataTable_Primaire(dtListeChampDataTable dt_Champs, eDemandeRequeteSQL p_Demande_Requete)
     {
     }

@@ -11,6 +11,11 @@ public class claAppListeParamGroupes : claAppListeParamRoot
         _Nom_Fichier = "LISTEPARAM_GROUPES";
     }
 
+    public override claXMLListeParamRoot Get_New_ListeParam()
+    {
+        return New_ListeParam_Champs_Coches<claXMLListeParamGroupes>();
+    }
+
     public override dtListeGroupeDataTable Get_table_Groupes()
     {
         dtListeGroupeDataTable dtListeGroupeDataTable = new dtListeGroupeDataTable();
@@ -26,7 +31,7 @@ public class claAppListeParamGroupes : claAppListeParamRoot
 
     protected override void Completer_Table_Categories()
     {
-        f_Completer_table_Champs_Dates_Users(_dsListeConfig.dtListeChamp, p_Avec_Securite: false);
+        f_Completer_table_Champs_Dates_Users(_dsListeConfig.dtListeChamp, p_feminin: false);
     }
 
     protected override void Fill_DataTable_Primaire(dtListeChampDataTable dt_Champs, eDemandeRequeteSQL p_Demande_Requete)

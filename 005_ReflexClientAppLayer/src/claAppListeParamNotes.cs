@@ -52,7 +52,7 @@ public class claAppListeParamNotes : claAppListeParamRoot
 
     protected override void Completer_Table_Categories()
     {
-        f_Completer_table_Champs_Dates_Users(_dsListeConfig.dtListeChamp, p_Avec_Securite: true);
+        f_Completer_table_Champs_Dates_Users(_dsListeConfig.dtListeChamp, p_feminin: true);
     }
 
     protected override void Fill_DataTable_Primaire(dtListeChampDataTable dt_Champs, eDemandeRequeteSQL p_Demande_Requete)

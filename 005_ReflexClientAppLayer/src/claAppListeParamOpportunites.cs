@@ -177,6 +177,35 @@ namespace ReflexClient.AppLayer
             }
         }
 
+        /// <summary>
+        /// Libellés et unités des indicateurs d'opportunité choisis dans les préférences du serveur
+        /// (champs laissés tels quels quand la préférence n'a pas de libellé).
+        /// </summary>
+        private void p_Completer_Champs_Specifiques()
+        {
+            claAppPrefServeur oPref = _oBaseCliente.Pref_Serveur;
+            if (oPref == null) return;
+
+            if (oPref.Opport_Indic_Lib.Length > 0)
+            {
+                p_Update_Champ_New_Listeparam("INDICATEUR", oPref.Opport_Indic_Lib, (Int16)oPref.Opport_Indic_Unite);
+                p_Update_Champ_New_Listeparam("INDICATEUR_PONDERE", _oLocal.GetText(Asy.IdRes, "_#1361", "%1 pondéré", oPref.Opport_Indic_Lib), (Int16)oPref.Opport_Indic_Unite);
+            }
+            if (oPref.Opport_Indic_Calcule_Lib.Length > 0)
+            {
+                p_Update_Champ_New_Listeparam("INDICATEUR_CALCULE", oPref.Opport_Indic_Calcule_Lib, 7);
+            }
+            if (oPref.Opport_Marge_Lib.Length > 0)
+            {
+                p_Update_Champ_New_Listeparam("MARGE", oPref.Opport_Marge_Lib, -1);
+                p_Update_Champ_New_Listeparam("MARGE_PONDERE", _oLocal.GetText(Asy.IdRes, "_#1361", "%1 pondéré", oPref.Opport_Marge_Lib), -1);
+            }
+            if (oPref.Opport_Prix_Mille_Lib.Length > 0)
+            {
+                p_Update_Champ_New_Listeparam("PRIX_MILLE", oPref.Opport_Prix_Mille_Lib, -1);
+            }
+        }
+
         protected override void Fill_DataTable_Primaire(dtListeChampDataTable dt_Champs, eDemandeRequeteSQL p_Demande_Requete)
         {
 

@@ -1,7 +1,6 @@
 using ReflexClient.Common;
 using System.Diagnostics.CodeAnalysis;
 using System.Windows.Forms;
-using ReflexClient.Forms;
 
 
 namespace ReflexClient.AppLayer
@@ -35,6 +34,11 @@ namespace ReflexClient.AppLayer
 
             //Chargement des schemas
             f_Schema_Lire_Fichier_XML_Entite(eSchemaTable.Rdv);
+        }
+
+        public override claXMLListeParamRoot Get_New_ListeParam()
+        {
+            return New_ListeParam_Champs_Coches<claXMLListeParamRdv>();
         }
 
         public override dsListeConfig.dtListeGroupeDataTable Get_table_Groupes()

@@ -178,6 +178,30 @@ namespace ReflexClient.AppLayer
 			}
 		}
 
+		//-- Tri d'une nouvelle liste sur un champ de la configuration (rang et sens)
+		protected void Ajouter_Tri_New_ListeParam(Common.claXMLListeParamRoot p_ListeParam, string p_FieldName, int p_Ordre, bool p_Ascendant)
+		{
+			if (_dsListeConfig.dtListeChamp.FindByFieldName(p_FieldName) == null) return;
+
+			p_ListeParam.Tableau_Tri.Add(new Common.claXMLListeParamTri { FieldName = p_FieldName, Ordre = p_Ordre, Ascendant = p_Ascendant });
+		}
+
+		//-- Nouvelle liste : les champs cochés de la configuration, dans leur ordre
+		protected T New_ListeParam_Champs_Coches<T>() where T : Common.claXMLListeParamRoot, new()
+		{
+			T oListeParam = new T();
+
+			foreach (Common.dsListeConfig.dtListeChampRow oDataRow in (from Common.dsListeConfig.dtListeChampRow dtRow in _dsListeConfig.dtListeChamp
+																	   where dtRow.Order > -1 && dtRow.Checked == true
+																	   orderby dtRow.Order
+																	   select dtRow))
+			{
+				Ajouter_Champ_New_ListeParam(oListeParam, oDataRow.FieldName);
+			}
+
+			return oListeParam;
+		}
+
 		#region Schema
 		//------------
 

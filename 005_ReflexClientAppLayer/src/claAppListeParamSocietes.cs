@@ -1,6 +1,5 @@
 using ReflexClient.Common;
 using static ReflexClient.Common.dsListeConfig;
-using eSchemaTable = ReflexClient.Common.dsSchemaFichiersXML.eSchemaTable;
 
 namespace ReflexClient.AppLayer
 {
@@ -34,6 +33,23 @@ namespace ReflexClient.AppLayer
             return oListeParam;
         }
 
+
+        public override dtListeGroupeDataTable Get_table_Groupes()
+        {
+            Common.dsListeConfig.dtListeGroupeRow drNew = null;
+            Common.dsListeConfig.dtListeGroupeDataTable dtTableGroupes = new Common.dsListeConfig.dtListeGroupeDataTable();
+
+            drNew = dtTableGroupes.NewdtListeGroupeRow();
+            drNew.GroupName = @"Societe";
+            drNew.LongName = _oLocal.GetText(Asy.IdRes, "Societe", "dtListeGroupeDataTable");
+            drNew.ParentName = string.Empty;
+            drNew.Position = 1;
+            dtTableGroupes.Rows.Add(drNew);
+
+            _oAppMeta_Config.ListeParam_Get_table_Groupes(ref dtTableGroupes, string.Empty, "Bag_Liste_Groupes_Societe");
+
+            return dtTableGroupes;
+        }
 
         public dtListeGroupeDataTable Get_table_Groupes_Restrictions()
         {

@@ -4,7 +4,6 @@ using ReflexClient.AppLayer;
 using ReflexClient.Common;
 using static ReflexClient.Common.dsListeConfig;
 
-using eSchemaTable = ReflexClient.Common.dsSchemaFichiersXML.eSchemaTable;
 
 
 namespace ReflexClient.AppLayer
