@@ -150,6 +150,61 @@ Rollback:
 
 #End Region
 
+#Region "New / Update"
+
+    Public Sub New_Detail_Filiale(ByVal ds As dsFiliale0)
+        Dim dr As dsFiliale0.crmd_filialeRow
+
+        ds.Clear()
+        dr = ds.crmd_filiale.Newcrmd_filialeRow()
+        dr.id_filiale = 0
+        dr.id_env = CByte(mv_id_env)
+        dr.id_societe_mere = 0
+        dr.id_societe_filiale = 0
+        dr.id_relation = 0
+        dr.pourcentage = 0
+        ds.crmd_filiale.Addcrmd_filialeRow(dr)
+    End Sub
+
+    ''' <summary>
+    ''' Nouveau pourcentage de capital d'une relation : la capitalisation de la filiale, l'ancien pourcentage
+    ''' retiré, ne dépasse pas 100 %.
+    ''' </summary>
+    Public Function Update_Pourcentage(ByVal p_id_Filiale As Int32, ByVal p_id_societe_filiale As Int32, ByVal p_Ancien_Pourcentage As Int32, ByVal p_Nouveau_Pourcentage As Byte) As Boolean
+        Dim l_dt As New dsFiliale0.crmd_filialeDataTable
+
+        InitializeData()
+
+        oDataBase.BeginTransaction()
+
+        If ValiderPourcentage(p_id_societe_filiale, CInt(p_Nouveau_Pourcentage) - p_Ancien_Pourcentage) = False Then
+            GoTo Rollback
+        End If
+
+        l_dt.IdentifyColumns()
+        If Not mv_appModif.Trace_Update(eSchemaTable.tfilial, mv_appModif.ColumnName_2_IdColumn(l_dt, l_dt.pourcentageColumn.ColumnName), p_id_Filiale, CInt(p_Nouveau_Pourcentage)) Then
+            mv_libelle = mv_appModif.ErrorMsg
+            GoTo Rollback
+        End If
+
+        If Not mv_dlData.Update_Pourcentage(p_id_Filiale, p_Nouveau_Pourcentage) Then
+            mv_libelle = mv_dlData.ErrorMsg
+            GoTo Rollback
+        End If
+
+        If oDataBase.Commit = False Then
+            mv_libelle = oDataBase.ErrorMsg
+            Return False
+        End If
+        Return True
+
+Rollback:
+        oDataBase.Rollback()
+        Return False
+    End Function
+
+#End Region
+
 #Region "Delete"
 
     Public Function Remove_Filiale(ByVal p_id_Filiale As Int32) As Boolean

@@ -216,6 +216,55 @@ Partial Public Class claAppMemo
         Return True
 
     End Function
+    ''' <summary>Nouvelle note rattachée à l'enregistrement p_Id_Cle de la table de la classe.</summary>
+    Public Sub New_Detail_Memo(ds As dsMemo0, p_Id_Cle As Integer)
+
+        Dim dr As dsMemo0.crmd_memoRow
+
+        ds.Clear()
+        dr = ds.crmd_memo.Newcrmd_memoRow()
+        dr.id_memo = 0
+        dr.id_env = CByte(_Id_env)
+        dr.id_table = CShort(_Id_Table)
+        dr.id_cle_table = p_Id_Cle
+        dr.id_categorie_memo = 0
+        dr.titre = ""
+        dr.memo = ""
+        dr.code_couleur = ""
+        dr.annule = False
+        dr.id_user_creation = CShort(_Id_user)
+        dr.id_user_modif = CShort(_Id_user)
+        ds.crmd_memo.Addcrmd_memoRow(dr)
+
+    End Sub
+
+    ''' <summary>Enregistre les changements d'une note (contrôles, traçabilité).</summary>
+    Public Function Update_Detail_Memo(ds As dsMemo0) As Boolean
+
+        Dim dr As dsMemo0.crmd_memoRow = CType(ds.crmd_memo.Rows(0), dsMemo0.crmd_memoRow)
+
+        Call f_Raz_indicateurs()
+
+        Call f_Set_tracabilite_datarow_UPDATE(dr)
+
+        If f_Controle_Saisie_Memo(dr) = False Then Return False
+
+        oDataBase.BeginTransaction()
+
+        If f_Enregistrer_Modification_Memo(ds, dr.id_memo) = False Then
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If oDataBase.Commit() = False Then
+            _ErrorMsg = oDataBase.ErrorMsg
+            Return False
+        End If
+
+        Return True
+
+    End Function
+
     Public Function Add_Detail_Memo(ds As dsMemo0) As Boolean
 
         Dim dr As dsMemo0.crmd_memoRow

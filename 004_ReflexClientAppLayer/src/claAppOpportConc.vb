@@ -145,6 +145,72 @@ Public Class claAppOpportConc
     End Function
 
     ''' <summary>
+    ''' Nouveau concurrent d'une opportunité
+    ''' </summary>
+    Public Sub New_Detail_opport_conc(ByVal ds As dsOpportConc0, ByVal p_id_opport As Integer)
+
+        Dim ldr As dsOpportConc0.crmd_opport_concRow
+
+        ds.Clear()
+        ldr = ds.crmd_opport_conc.Newcrmd_opport_concRow()
+        ldr.id_opport_conc = 0
+        ldr.id_env = CByte(_Id_env)
+        ldr.id_opport = p_id_opport
+        ldr.id_societe = 0
+        ldr.id_contact = 0
+        ldr.id_niv_concur = 0
+        ldr.montant_eval = 0
+        ldr.objet_conc = ""
+        ldr.memo_conc = ""
+        ldr.annule = False
+        ds.crmd_opport_conc.Addcrmd_opport_concRow(ldr)
+
+    End Sub
+
+    ''' <summary>
+    ''' Enregistre les changements d'un concurrent sur l'opportunité (contrôles, traçabilité)
+    ''' </summary>
+    Public Function Update_Detail_opport_conc(ByVal ds As dsOpportConc0) As Boolean
+
+        Dim ldr As dsOpportConc0.crmd_opport_concRow = CType(ds.crmd_opport_conc.Rows(0), dsOpportConc0.crmd_opport_concRow)
+
+        Me.f_Raz_indicateurs()
+
+        oDataBase.BeginTransaction()
+
+        If Not Verify_Detail_Opport_Conc(ldr) Then
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not moAppModif.Extract_Changes(ds, eSchemaTable.crmd_opport_conc, ldr.id_opport_conc, ds.crmd_opport_conc.TableName, "") Then
+            _ErrorMsg = moAppModif.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not moDataOpportConc.Update_Detail_Opport_Conc(ds) Then
+            _ErrorMsg = moDataOpportConc.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not moAppOpport.Tracer_Modification_Opport(ldr.id_opport) Then
+            _ErrorMsg = moAppOpport.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not oDataBase.Commit() Then
+            _ErrorMsg = oDataBase.ErrorMsg
+            Return False
+        End If
+
+        Return True
+
+    End Function
+
+    ''' <summary>
     ''' Suppression d'un concurrent
     ''' </summary>
     ''' <param name="p_id_opport_conc">Id du Concurrent</param>

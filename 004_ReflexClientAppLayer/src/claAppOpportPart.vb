@@ -49,6 +49,23 @@ Public Class claAppOpportPart
 
     End Function
 
+    ''' <summary>Nouveau partenaire d'une opportunité.</summary>
+    Public Sub New_Detail_Opport_Part(ds As dsOpportPart0, p_id_opport As Integer)
+        Dim vl_rec As dsOpportPart0.crmd_opport_partRow
+
+        ds.Clear()
+        vl_rec = ds.crmd_opport_part.Newcrmd_opport_partRow()
+        vl_rec.id_opport_part = 0
+        vl_rec.id_env = CByte(_Id_env)
+        vl_rec.id_opport = p_id_opport
+        vl_rec.id_societe = 0
+        vl_rec.id_contact = 0
+        vl_rec.objet_part = ""
+        vl_rec.memo_part = ""
+        vl_rec.annule = False
+        ds.crmd_opport_part.Addcrmd_opport_partRow(vl_rec)
+    End Sub
+
     Public Function Add_Detail_Opport_Part(ds As dsOpportPart0) As Boolean
         Add_Detail_Opport_Part = False
         Dim vl_rec As dsOpportPart0.crmd_opport_partRow

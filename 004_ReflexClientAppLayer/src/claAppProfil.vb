@@ -351,6 +351,42 @@ Public Class claAppProfil
         Return True
     End Function
 
+    ''' <summary>
+    ''' Retourne la liste des tables dont un profil peut masquer des champs
+    ''' </summary>
+    Public Function Charger_DataTable_Table_Profil(ByRef p_ds As dsProfil1) As Boolean
+        p_ds.data_Table.Clear()
+        Ajouter_Table_Profil(p_ds, eProfilTable.societe, Loc.GetText(Asy.IdRes, "lib_table_societe", "Société"))
+        Ajouter_Table_Profil(p_ds, eProfilTable.etablissement, Loc.GetText(Asy.IdRes, "lib_table_etablissement", "Etablissement"))
+        Ajouter_Table_Profil(p_ds, eProfilTable.meta_societe, Loc.GetText(Asy.IdRes, "lib_table_meta_societe", "Champs personnalisés société"))
+        Return True
+    End Function
+
+    Private Sub Ajouter_Table_Profil(ByRef p_ds As dsProfil1, ByVal p_Table As eProfilTable, ByVal p_Libelle As String)
+        Dim _drRow As dsProfil1.data_TableRow = p_ds.data_Table.Newdata_TableRow()
+        _drRow.id_table = CShort(p_Table)
+        _drRow("lib_table") = p_Libelle
+        p_ds.data_Table.Adddata_TableRow(_drRow)
+    End Sub
+
+    ''' <summary>
+    ''' Le champ (table, type de relation, numéro) n'est pas déjà réglé par une autre ligne du profil
+    ''' </summary>
+    Public Function Controle_Unicite_Champ_Profil(ByRef p_Row As dsProfil1.crmp_profil_champRow,
+                                                  p_id_table As Integer,
+                                                  p_id_type_relation As Integer,
+                                                  p_num_champ As Integer,
+                                                  p_id_profil As Integer) As Boolean
+        For Each _Row As dsProfil1.crmp_profil_champRow In p_Row.Table.Rows
+            If _Row Is p_Row OrElse _Row.RowState = DataRowState.Deleted Then Continue For
+            If _Row.id_profil = p_id_profil AndAlso _Row.id_table = p_id_table AndAlso
+               _Row.id_type_relation = p_id_type_relation AndAlso _Row.num_champ = p_num_champ Then
+                Return False
+            End If
+        Next
+        Return True
+    End Function
+
     Public Function Controle_Valeur_Enregistrements(ByRef p_ds As dsProfil1) As Boolean
 
         Dim _RowProfil As dsProfil1.crmp_profilRow
