@@ -78,6 +78,10 @@ namespace ReflexClient.Common {
             base.Tables.Add(this.tabledtEvenement_particip);
             this.tabledtEvtSynchronise = new dtEvtSynchroniseDataTable();
             base.Tables.Add(this.tabledtEvtSynchronise);
+            // A participant belongs to the event of the same table and record.
+            this.Relations.Add(new global::System.Data.DataRelation("dtEvenement_dtEvenement_particip",
+                new global::System.Data.DataColumn[] { this.tabledtEvenement.id_tableColumn, this.tabledtEvenement.id_enregColumn },
+                new global::System.Data.DataColumn[] { this.tabledtEvenement_particip.id_tableColumn, this.tabledtEvenement_particip.id_enregColumn }, false));
         }
         
         public delegate void dtEvenementRowChangeEventHandler(object sender, dtEvenementRowChangeEvent e);
@@ -1126,7 +1130,7 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnannule;
             
-            private global::System.Data.DataColumn columndtEvenementRowParent;
+            private global::System.Data.DataColumn columnid_table;
             
             private global::System.Data.DataColumn columnemail;
             
@@ -1145,9 +1149,9 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public global::System.Data.DataColumn dtEvenementRowParentColumn {
+            public global::System.Data.DataColumn id_tableColumn {
                 get {
-                    return this.columndtEvenementRowParent;
+                    return this.columnid_table;
                 }
             }
             
@@ -1196,7 +1200,7 @@ namespace ReflexClient.Common {
             
             internal void InitVars() {
                 this.columnannule = base.Columns["annule"];
-                this.columndtEvenementRowParent = base.Columns["dtEvenementRowParent"];
+                this.columnid_table = base.Columns["id_table"];
                 this.columnemail = base.Columns["email"];
                 this.columnid_rdv_particip = base.Columns["id_rdv_particip"];
                 this.columnid_enreg = base.Columns["id_enreg"];
@@ -1206,8 +1210,8 @@ namespace ReflexClient.Common {
             private void InitClass() {
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
-                this.columndtEvenementRowParent = new global::System.Data.DataColumn("dtEvenementRowParent", typeof(string), null, global::System.Data.MappingType.Element);
-                base.Columns.Add(this.columndtEvenementRowParent);
+                this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_table);
                 this.columnemail = new global::System.Data.DataColumn("email", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnemail);
                 this.columnid_rdv_particip = new global::System.Data.DataColumn("id_rdv_particip", typeof(int), null, global::System.Data.MappingType.Element);
@@ -1282,17 +1286,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string dtEvenementRowParent {
+            /// <summary>The event of the same table and record.</summary>
+            public dtEvenementRow dtEvenementRowParent {
                 get {
-                    try {
-                        return ((string)(this[this.tabledtEvenement_particip.dtEvenementRowParentColumn]));
-                    }
-                    catch (global::System.InvalidCastException e) {
-                        throw new global::System.Data.StrongTypingException("The value for column \'dtEvenementRowParent\' in table \'dtEvenement_particip\' is DBNull.", e);
-                    }
-                }
-                set {
-                    this[this.tabledtEvenement_particip.dtEvenementRowParentColumn] = value;
+                    return ((dtEvenementRow)(this.GetParentRow("dtEvenement_dtEvenement_particip")));
                 }
             }
             
