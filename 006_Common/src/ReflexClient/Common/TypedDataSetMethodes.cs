@@ -67,6 +67,7 @@ namespace ReflexClient.Common
     {
         public partial class crmd_tacheDataTable
         {
+            public crmd_tacheRow AddNewRow(int p_Id, byte p_Id_env) => TypedDataTableTools.Nouvel_Enregistrement(this, p_Id, p_Id_env);
             public void Initialiser_Colonnes_Synchro_agenda() => TypedDataTableTools.Initialiser_Colonnes_Synchro(this);
         }
 
@@ -612,6 +613,22 @@ namespace ReflexClient.Common
             {
                 dtCubeChampRow l_Row = this.FindByFieldName(p_FieldName);
                 return l_Row == null || l_Row.IsNull("LongName") ? p_FieldName : l_Row.LongName;
+            }
+
+            /// <summary>The category field (Cube_Axis 1) of that name (case ignored), or null.</summary>
+            public dtCubeChampRow FindAxis_ByFieldName(string p_FieldName) => f_Categorie("FieldName", p_FieldName);
+
+            /// <summary>The category field (Cube_Axis 1) shown under that name (Cube_DisplayFieldName, case ignored), or null.</summary>
+            public dtCubeChampRow FindAxis_ByDisplayFieldName(string p_DisplayFieldName) => f_Categorie("Cube_DisplayFieldName", p_DisplayFieldName);
+
+            private dtCubeChampRow f_Categorie(string p_Colonne, string p_Valeur)
+            {
+                foreach (dtCubeChampRow l_Row in this.Rows)
+                {
+                    if (l_Row.RowState == DataRowState.Deleted || l_Row.IsNull("Cube_Axis") || l_Row.Cube_Axis != 1 || l_Row.IsNull(p_Colonne)) continue;
+                    if (string.Equals((string)l_Row[p_Colonne], p_Valeur, StringComparison.OrdinalIgnoreCase)) return l_Row;
+                }
+                return null;
             }
         }
 

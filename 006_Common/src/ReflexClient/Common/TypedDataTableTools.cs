@@ -57,11 +57,18 @@ namespace ReflexClient.Common
             return l_Row;
         }
 
-        /// <summary>A new record of a CRM table: its id column (the first one) and id_env set.</summary>
+        /// <summary>
+        /// A new record of a CRM table: its id column and id_env set. The id column is the table's key, else
+        /// id_ and the table's name without crmd_ (crmd_tache: id_tache), else id_ and that name's first word
+        /// (crmd_doc_header: id_doc).
+        /// </summary>
         internal static TRow Nouvel_Enregistrement<TRow>(TypedTableBase<TRow> p_Table, int p_Id, byte p_Id_env) where TRow : DataRow
         {
             TRow l_Row = Nouvelle_Ligne(p_Table);
-            if (p_Table.Columns.Count > 0) l_Row[0] = Convert.ChangeType(p_Id, p_Table.Columns[0].DataType);
+            string l_Nom = p_Table.TableName.StartsWith("crmd_") ? p_Table.TableName.Substring(5) : p_Table.TableName;
+            DataColumn l_Cle = p_Table.PrimaryKey.Length > 0 ? p_Table.PrimaryKey[0]
+                : p_Table.Columns["id_" + l_Nom] ?? p_Table.Columns["id_" + l_Nom.Split('_')[0]];
+            if (l_Cle != null) l_Row[l_Cle] = Convert.ChangeType(p_Id, l_Cle.DataType);
             if (p_Table.Columns.Contains("id_env")) l_Row["id_env"] = p_Id_env;
             p_Table.Rows.Add(l_Row);
             return l_Row;

@@ -54,6 +54,12 @@ namespace ReflexClient.Common
     /// <summary>Saved settings of the annonces list.</summary>
     public class claXMLListeParamAnnonces : claXMLListeParamRoot
     {
+        // Champs d'une nouvelle liste des annonces (colonnes de crmd_annonce) : numéro, groupe destinataire, auteur, titre.
+        public const string c_Col_Numannonce = "id_annonce";
+        public const string c_Col_NumAgence = "id_groupe_user";
+        public const string c_Col_RefCollegue = "id_user_creation";
+        public const string c_Col_NumDevise = "titre";
+
         public claXMLListeParamAnnoncesSelection Selection { get; set; } = new claXMLListeParamAnnoncesSelection();
         public claXMLListeParamAnnoncesInitialisation Initialisation { get; set; } = new claXMLListeParamAnnoncesInitialisation();
     }

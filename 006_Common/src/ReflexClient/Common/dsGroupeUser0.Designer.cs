@@ -336,6 +336,48 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmp_groupe_user_detRow : global::System.Data.DataRow {
+
+            public int id_groupe_user_det {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_groupe_user_det.id_groupe_user_detColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_groupe_user_det\' in table \'crmp_groupe_user_det\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_groupe_user_det.id_groupe_user_detColumn] = value;
+                }
+            }
+
+            public int id_groupe_user {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_groupe_user_det.id_groupe_userColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_groupe_user\' in table \'crmp_groupe_user_det\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_groupe_user_det.id_groupe_userColumn] = value;
+                }
+            }
+
+            public short id_user {
+                get {
+                    try {
+                        return ((short)(this[this.tablecrmp_groupe_user_det.id_userColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_user\' in table \'crmp_groupe_user_det\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_groupe_user_det.id_userColumn] = value;
+                }
+            }
             
             private crmp_groupe_user_detDataTable tablecrmp_groupe_user_det;
             

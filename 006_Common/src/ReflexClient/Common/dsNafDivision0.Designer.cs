@@ -54,6 +54,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmp_naf_divisionDataTable : global::System.Data.TypedTableBase<crmp_naf_divisionRow> {
+
+            private global::System.Data.DataColumn columncod_naf_division;
+
+            public global::System.Data.DataColumn cod_naf_divisionColumn {
+                get {
+                    return this.columncod_naf_division;
+                }
+            }
+
+            private global::System.Data.DataColumn columnlib_naf_division;
+
+            public global::System.Data.DataColumn lib_naf_divisionColumn {
+                get {
+                    return this.columnlib_naf_division;
+                }
+            }
             
             public crmp_naf_divisionDataTable() {
                 this.TableName = "crmp_naf_division";
@@ -94,9 +110,15 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columncod_naf_division = base.Columns["cod_naf_division"];
+                this.columnlib_naf_division = base.Columns["lib_naf_division"];
             }
             
             private void InitClass() {
+                this.columncod_naf_division = new global::System.Data.DataColumn("cod_naf_division", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columncod_naf_division);
+                this.columnlib_naf_division = new global::System.Data.DataColumn("lib_naf_division", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_naf_division);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -113,6 +135,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmp_naf_divisionRow : global::System.Data.DataRow {
+
+            public string cod_naf_division {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_naf_division.cod_naf_divisionColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'cod_naf_division\' in table \'crmp_naf_division\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_naf_division.cod_naf_divisionColumn] = value;
+                }
+            }
+
+            public string lib_naf_division {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_naf_division.lib_naf_divisionColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_naf_division\' in table \'crmp_naf_division\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_naf_division.lib_naf_divisionColumn] = value;
+                }
+            }
             
             private crmp_naf_divisionDataTable tablecrmp_naf_division;
             

@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_opport_prodDataTable : global::System.Data.TypedTableBase<crmd_opport_prodRow> {
+
+            private global::System.Data.DataColumn columnlib_produit_serv;
+
+            public global::System.Data.DataColumn lib_produit_servColumn {
+                get {
+                    return this.columnlib_produit_serv;
+                }
+            }
             
             private global::System.Data.DataColumn columnid_opport_prod;
             
@@ -121,6 +129,7 @@ namespace ReflexClient.Common {
                 this.columnid_opport_prod = base.Columns["id_opport_prod"];
                 this.columnmemo_prod = base.Columns["memo_prod"];
                 this.columnordre_interet = base.Columns["ordre_interet"];
+                this.columnlib_produit_serv = base.Columns["lib_produit_serv"];
             }
             
             private void InitClass() {
@@ -130,6 +139,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnmemo_prod);
                 this.columnordre_interet = new global::System.Data.DataColumn("ordre_interet", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnordre_interet);
+                this.columnlib_produit_serv = new global::System.Data.DataColumn("lib_produit_serv", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_produit_serv);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -146,6 +157,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_opport_prodRow : global::System.Data.DataRow {
+
+            public string lib_produit_serv {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_opport_prod.lib_produit_servColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_produit_serv\' in table \'crmd_opport_prod\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_prod.lib_produit_servColumn] = value;
+                }
+            }
             
             private crmd_opport_prodDataTable tablecrmd_opport_prod;
             

@@ -1036,6 +1036,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class data_TableDataTable : global::System.Data.TypedTableBase<data_TableRow> {
+
+            private global::System.Data.DataColumn columnlib_table;
+
+            public global::System.Data.DataColumn lib_tableColumn {
+                get {
+                    return this.columnlib_table;
+                }
+            }
             
             private global::System.Data.DataColumn columnid_table;
             
@@ -1085,11 +1093,14 @@ namespace ReflexClient.Common {
             
             internal void InitVars() {
                 this.columnid_table = base.Columns["id_table"];
+                this.columnlib_table = base.Columns["lib_table"];
             }
             
             private void InitClass() {
                 this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_table);
+                this.columnlib_table = new global::System.Data.DataColumn("lib_table", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_table);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -1106,6 +1117,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class data_TableRow : global::System.Data.DataRow {
+
+            public string lib_table {
+                get {
+                    try {
+                        return ((string)(this[this.tabledata_Table.lib_tableColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_table\' in table \'data_Table\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledata_Table.lib_tableColumn] = value;
+                }
+            }
             
             private data_TableDataTable tabledata_Table;
             

@@ -54,6 +54,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmp_restrictionDataTable : global::System.Data.TypedTableBase<crmp_restrictionRow> {
+
+            private global::System.Data.DataColumn columnid_env;
+
+            public global::System.Data.DataColumn id_envColumn {
+                get {
+                    return this.columnid_env;
+                }
+            }
+
+            private global::System.Data.DataColumn columnid_enreg_structure;
+
+            public global::System.Data.DataColumn id_enreg_structureColumn {
+                get {
+                    return this.columnid_enreg_structure;
+                }
+            }
             
             private global::System.Data.DataColumn columnactif;
             
@@ -144,6 +160,8 @@ namespace ReflexClient.Common {
                 this.columnlib_restriction = base.Columns["lib_restriction"];
                 this.columnrequete_sql = base.Columns["requete_sql"];
                 this.columnserial = base.Columns["serial"];
+                this.columnid_env = base.Columns["id_env"];
+                this.columnid_enreg_structure = base.Columns["id_enreg_structure"];
             }
             
             private void InitClass() {
@@ -160,6 +178,10 @@ namespace ReflexClient.Common {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_restriction}, true));
                 this.columnid_restriction.AllowDBNull = false;
+                this.columnid_env = new global::System.Data.DataColumn("id_env", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_env);
+                this.columnid_enreg_structure = new global::System.Data.DataColumn("id_enreg_structure", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_enreg_structure);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -176,6 +198,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmp_restrictionRow : global::System.Data.DataRow {
+
+            public byte id_env {
+                get {
+                    try {
+                        return ((byte)(this[this.tablecrmp_restriction.id_envColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_env\' in table \'crmp_restriction\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_restriction.id_envColumn] = value;
+                }
+            }
+
+            public int id_enreg_structure {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_restriction.id_enreg_structureColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_enreg_structure\' in table \'crmp_restriction\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_restriction.id_enreg_structureColumn] = value;
+                }
+            }
             
             private crmp_restrictionDataTable tablecrmp_restriction;
             

@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmp_userDataTable : global::System.Data.TypedTableBase<crmp_userRow> {
+
+            private global::System.Data.DataColumn columnemail;
+
+            public global::System.Data.DataColumn emailColumn {
+                get {
+                    return this.columnemail;
+                }
+            }
             
             private global::System.Data.DataColumn columnid_user;
             
@@ -117,6 +125,7 @@ namespace ReflexClient.Common {
             internal void InitVars() {
                 this.columnid_user = base.Columns["id_user"];
                 this.columnnom_prenom_user = base.Columns["nom_prenom_user"];
+                this.columnemail = base.Columns["email"];
             }
             
             private void InitClass() {
@@ -127,6 +136,8 @@ namespace ReflexClient.Common {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_user}, true));
                 this.columnid_user.AllowDBNull = false;
+                this.columnemail = new global::System.Data.DataColumn("email", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnemail);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -143,6 +154,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmp_userRow : global::System.Data.DataRow {
+
+            public string email {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_user.emailColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'email\' in table \'crmp_user\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_user.emailColumn] = value;
+                }
+            }
             
             private crmp_userDataTable tablecrmp_user;
             
