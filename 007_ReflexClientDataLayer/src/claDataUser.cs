@@ -135,6 +135,19 @@ namespace ReflexClient.DataLayer
             _daUser.AddWriteParameter("date_modif", eDataType.Date, false);
             _daUser.AddWhereParameter("id_user", eDataType.Smallint, false);
             _daUser.BuildWriteCommands();
+
+            // Partages de l'utilisateur (crmp_user_part) : lus et enregistrés avec lui, une ligne ajoutée ou supprimée à la fois.
+            _daUser_GROUPE_LIEN = _oDataObjectProvider.NewDataAdapter();
+            _daUser_GROUPE_LIEN.AddTableMappings("crmp_user_part");
+            _daUser_GROUPE_LIEN.SelectText = "SELECT * FROM crmp_user_part WHERE id_user = @" + c.ng("", 61775);
+            _daUser_GROUPE_LIEN.AddSelectParameter(c.ng("", 61775), "id_user", eDataType.Smallint, false);
+            foreach (var colonne in new (string Nom, eDataType Type)[] { ("id_user", eDataType.Smallint), ("id_module", eDataType.Tinyint), ("id_table", eDataType.Smallint), ("id_enreg", eDataType.Integer) })
+            {
+                _daUser_GROUPE_LIEN.AddInsertParameter(colonne.Nom, colonne.Type, false);
+                _daUser_GROUPE_LIEN.AddWhereParameter("@w_" + colonne.Nom, colonne.Nom, colonne.Type, true);
+            }
+            _daUser_GROUPE_LIEN.BuildWriteCommands();
+            _daUser_GROUPE_LIEN.BuildDeleteCommand();
         }
         #endregion Méthodes privées Fill Update
         #region Methodes Publiques : Public Functions
@@ -791,6 +804,26 @@ namespace ReflexClient.DataLayer
             fa_Remplir(ds, "Fill_Liste_CodeLibelle",
                 "SELECT id_user, nom + ' ' + ISNULL(prenom, '') AS nom_prenom_user FROM crmp_user WHERE id_env = @id_env ORDER BY nom, prenom",
                 "crmp_user", ("@id_env", eDataType.Tinyint, p_Id_env));
+        }
+
+        /// <summary>
+        /// Les utilisateurs d'un environnement (-1 : tous), actifs seulement ou aussi les désactivés, avec ou sans le
+        /// compte admin.
+        /// </summary>
+        public void Fill_Liste_User_ByIdEnv(dsUser1 ds, int p_Id_Env, bool p_Avec_Annules, bool p_Avec_Admin)
+        {
+            f_Raz_Result();
+            fa_Remplir(ds, "Fill_Liste_User_ByIdEnv",
+                "SELECT id_user, nom + ' ' + ISNULL(prenom, '') AS nom_prenom_user, email FROM crmp_user WHERE (@id_env = -1 OR id_env = @id_env)"
+                + (p_Avec_Annules ? "" : " AND actif = 1") + (p_Avec_Admin ? "" : " AND LOWER(login) <> 'admin'") + " ORDER BY nom, prenom",
+                "crmp_user", ("@id_env", eDataType.Integer, p_Id_Env));
+        }
+
+        /// <summary>Les commerciaux (tous les environnements).</summary>
+        public void Fill_Liste_Commercial(dsCommercial0 ds)
+        {
+            f_Raz_Result();
+            fa_Remplir(ds, "Fill_Liste_Commercial", "SELECT * FROM crmp_commercial", "crmp_commercial");
         }
     }
 }

@@ -753,9 +753,9 @@ Partial Public Class claDataERPAbstract
         l_list_TypeCube = [Enum].GetNames(GetType(eTypeCube))
         For I = 0 To l_list_TypeCube.Length - 1
             l_CubeType = l_list_TypeCube(I)
-            l_PositionCube = CShort([Enum].Format(GetType(eTypeCube), _
-                                         [Enum].Parse(GetType(eTypeCube), l_CubeType), TextLookup.hd("", 62897)))
-            If l_PositionCube > 0 Then
+            ' Valeur numérique du type de cube ; plusieurs noms de eTypeCube partagent une valeur : chaque cube une fois.
+            l_PositionCube = CShort([Enum].Parse(GetType(eTypeCube), l_CubeType))
+            If l_PositionCube > 0 AndAlso Not _versionErp.ContainsKey(CType(l_PositionCube, eTypeCube)) Then
                 If l_PositionCube < 999 Then
                     _versionErp.Add(CType(l_PositionCube, eTypeCube), "")
                     _versionMinimaleErp.Add(CType(l_PositionCube, eTypeCube), "")

@@ -74,4 +74,16 @@ Public Class ClaCryptographie
         End Using
     End Sub
 
+    ''' <summary>Replaces, in the document, each element encrypted by EncrypteXMLElement with the same keys by its plain form.</summary>
+    Public Sub DecrypteXMLElement(ByVal p_Document As XmlDocument)
+        Dim l_Xml As New EncryptedXml(p_Document)
+        Using l_Aes As Aes = f_Aes()
+            For Each l_Element As XmlElement In p_Document.GetElementsByTagName("EncryptedData", EncryptedXml.XmlEncNamespaceUrl).Cast(Of XmlElement).ToList()
+                Dim l_Donnees As New EncryptedData()
+                l_Donnees.LoadXml(l_Element)
+                l_Xml.ReplaceData(l_Element, l_Xml.DecryptData(l_Donnees, l_Aes))
+            Next
+        End Using
+    End Sub
+
 End Class

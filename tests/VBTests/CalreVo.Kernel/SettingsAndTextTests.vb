@@ -50,6 +50,21 @@ Public Class SettingsAndTextTests
     End Sub
 
     <Fact>
+    Public Sub EncryptedXmlElementsComeBackWithTheSameKeys()
+        Dim doc As New Xml.XmlDocument()
+        doc.LoadXml("<Magasin><Entete v=""3""/><Donnees><Ligne a=""1"">Lyon</Ligne></Donnees><Donnees>Paris</Donnees></Magasin>")
+        Dim clair As String = doc.OuterXml
+
+        Dim crypto As New ClaCryptographie("Vis_Envir_Tion", "cyphre1234")
+        crypto.EncrypteXMLElement(doc, "Donnees")
+        Assert.DoesNotContain("Lyon", doc.OuterXml)
+        Assert.Contains("<Entete v=""3"" />", doc.OuterXml)
+
+        Call New ClaCryptographie("Vis_Envir_Tion", "cyphre1234").DecrypteXMLElement(doc)
+        Assert.Equal(clair, doc.OuterXml)
+    End Sub
+
+    <Fact>
     Public Sub VersionsCompareNumberByNumber()
         Assert.Equal(CSByte(1), StringTools.Comparer_Versions("4.1.131.1", "4.1.56.1", 0))
         Assert.Equal(CSByte(-1), StringTools.Comparer_Versions("4.1", "4.1.0.1", 0))
