@@ -6,27 +6,25 @@ Imports CalreVo.Kernel
 
 Partial Public Class claAppSynchroAgenda
     Inherits claAppRoot
-    Private m_oModif As claAppModif
-    Private m_oData As claDataAgenda
     Private m_lId_Ref As Integer
 
     Private Function X_Modif_Evenement_Organisateur(x As dsAgendaEvt2.dtEvenementRow, sTitre As String) As Boolean
-        If x.id_table = m_oData.Id_SchemaTable Then
+        If x.id_table = m_dataAgenda.Id_SchemaTable Then
             If x.agenda_uid.Length > 2000 Then
                 m_journal.AjouterInfo("AppSynchroAgenda Evt " & String.Format("(Id {0}) : ", x.id_enreg))
                 m_journal.AjouterInfo(String.Format("Agenda_Uid ({0} carac max), actuellement {1} caractères.", 2000, x.agenda_uid.Length))
                 Return False
             End If
             Rattacher_ElementMail(x.agenda_uid)
-            m_oData.Update_Agenda_Uid(x.id_enreg, x.agenda_uid, sTitre, x.lieu)
-            aoh(x)
+            m_dataAgenda.Update_Agenda_Uid(x.id_enreg, x.agenda_uid, sTitre, x.lieu)
+            RaffraichirColonnesSync_DateDebFin(x)
             'Renseigner les champs de synchro
             x.sync_date_debut = x.date_debut
             x.sync_date_fin = x.date_fin
             x.sync_journee_entiere = x.journee_entiere
             x.sync_titre = sTitre
             x.sync_lieu = x.lieu
-            m_journal.AjouterInfo("Evénement " & aoo(x) & " modifié par l'organisateur.")
+            m_journal.AjouterInfo("Evénement " & ObjetEtatennuiAffichageCourt(x) & " modifié par l'organisateur.")
             Return True
         Else
             m_journal.AjouterInfo("AppSynchroAgenda Evénement non traité : table différente de celle de la synchro.")
@@ -43,13 +41,13 @@ Partial Public Class claAppSynchroAgenda
                 Return False
             End If
             Rattacher_ElementMail_from_User_Agenda(x.agenda_uid_orga)
-            If m_oModif.Trace_Update(CType(x.id_table, eSchemaTable), m_lId_Ref, x.id_enreg, sTitre) Then
+            If m_appModif.Trace_Update(CType(x.id_table, eSchemaTable), m_lId_Ref, x.id_enreg, sTitre) Then
                 'Mise à jour du Agenda_Uid_Orga dans la ligne
-                m_oData.Update_Agenda_Uid_Orga(x.id_enreg, x.agenda_uid_orga)
+                m_dataAgenda.Update_Agenda_Uid_Orga(x.id_enreg, x.agenda_uid_orga)
                 Return True
             Else
                 m_journal.AjouterInfo("AppSynchroAgenda Email participant " & String.Format("(Id {0}) : ", x.id_enreg))
-                m_journal.AjouterInfo(m_oModif.ErrorMsg)
+                m_journal.AjouterInfo(m_appModif.ErrorMsg)
                 Return False
             End If
         Else
@@ -126,7 +124,7 @@ Partial Public Class claAppSynchroAgenda
 
     Private Sub x_MajAgendaUidOrga(ByVal oData As claDataAgenda, ByVal lId As Integer, ByVal sUid As String)
         If oData.Id_SchemaTable = eSchemaTable.tGEN_Agenda Then
-            If m_oModif.Trace_Update(eSchemaTable.tGEN_Agenda, m_lId_Ref, lId, sUid) Then
+            If m_appModif.Trace_Update(eSchemaTable.tGEN_Agenda, m_lId_Ref, lId, sUid) Then
                 'OK. Travail effectué dans la procédure appelante
             Else
                 'Pas de modif, on lance la maj manuelle
