@@ -16,7 +16,6 @@ Partial Public Class claAppSynchroAgenda
 
         m_retour_echec_connexion = False
         m_compte_rendu = ""
-        m_dtDebut_session = Now
         m_Journal = New claJournal("Base " & m_bd.Nom_BaseClient & " - ", True)
         m_Journal.PurgerJournal(5000)
         m_Journal.AjouterInfo(New String("-"c, 80))
