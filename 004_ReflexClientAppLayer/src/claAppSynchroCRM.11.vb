@@ -58,7 +58,7 @@ Partial Public Class claAppSynchroCRM
                 Return False
             End If
 
-            If ComparerDataSet(dsPurgeFromCRM, dsPurgeFromSchema) = False Then
+            If MAJ_TableCRM(dsPurgeFromCRM, dsPurgeFromSchema) = False Then
                 _ErrorMsg = "Impossible de synchroniser " & lstTablePimsClient & " en raison : " & _ErrorMsg
                 Return False
             End If
@@ -101,7 +101,7 @@ Partial Public Class claAppSynchroCRM
                     Return False
                 End If
 
-                If ComparerDataSet(dsPurgeFromSchema, dsPurgeFromCRM) = False Then
+                If MAJ_TableCRM(dsPurgeFromSchema, dsPurgeFromCRM) = False Then
                     _ErrorMsg = "Impossible de synchroniser " & lstTablePimsClient & " en raison : " & _ErrorMsg
                     Return False
                 End If

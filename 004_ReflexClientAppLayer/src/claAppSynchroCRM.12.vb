@@ -40,8 +40,8 @@ Partial Public Class claAppSynchroCRM
 
         End If
 
-        If arx Then
-            If Not bbh(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, p_oRow.id_session, CInt(p_oRow.id_modif)) Then
+        If m_Flag_Base_Cliente_est_Base_ERP Then
+            If Not Pas_Effectue_Synchro(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, p_oRow.id_session, CInt(p_oRow.id_modif)) Then
                 Return False
             End If
         End If
@@ -57,7 +57,7 @@ Partial Public Class claAppSynchroCRM
         Dim sMsg As String
         If Not asd Then
             sMsg = "Item of table " & p_oRow.id_table & " with primary key " & p_oRow.id_cle_table & " and id_colonne = " & p_oRow.id_colonne & " not in __mc_modif table"
-            bbz(sMsg)
+            AddMsg(sMsg)
             Return True
 
         End If
@@ -78,8 +78,8 @@ Partial Public Class claAppSynchroCRM
             Return False
         End If
 
-        If arx Then
-            If Not bbh(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, p_oRow.id_session, CInt(p_oRow.id_modif)) Then
+        If m_Flag_Base_Cliente_est_Base_ERP Then
+            If Not Pas_Effectue_Synchro(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, p_oRow.id_session, CInt(p_oRow.id_modif)) Then
                 Return False
             End If
         End If
@@ -127,7 +127,7 @@ Partial Public Class claAppSynchroCRM
         End If
         If ase Then
             sMsg = "" & String.Format("Header not found for table with id_table ={0} and id_key ={1} with Id_modif ={2}|", p_oSchema.Nom_Table, p_oRow.id_cle_table, p_oRow.id_modif)
-            sMsg = sMsg & Environment.NewLine & baz(p_oRow)
+            sMsg = sMsg & Environment.NewLine & Test_Create_Liste_Field_For_Attributes(p_oRow)
             Dim flag = azd(sMsg, flagAddNotItem(3))
 
             If flag Then
@@ -139,12 +139,12 @@ Partial Public Class claAppSynchroCRM
         End If
         If p_oRow.id_table = 1 Then
 
-            If Not azj("") Then
+            If Not ControleEtGenereCodeSociete("") Then
                 Return False
             End If
         End If
 
-        If Not azi(p_oRow.id_table) Then
+        If Not Load_Meta_Table(p_oRow.id_table) Then
             sMsg = "" & p_oRow.id_modif & " but update_register don't exist in database"
             Dim flag = azd(sMsg, flagAddNotItem(4))
 
@@ -156,7 +156,7 @@ Partial Public Class claAppSynchroCRM
             End If
         End If
         If ase Then
-            If Not azk(p_oRow.id_table, p_oRow.id_cle_table, CInt(p_oRow.id_modif)) Then
+            If Not SynchroniseSelonType(p_oRow.id_table, p_oRow.id_cle_table, CInt(p_oRow.id_modif)) Then
                 Return False
             End If
         Else
@@ -167,11 +167,11 @@ Partial Public Class claAppSynchroCRM
         End If
 
         If asa Then
-            If Not baq(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, m_oReflexDbServeur.Id_Session, CInt(p_oRow.id_modif)) Then
+            If Not bSynchronize_One_Document_Reference_SensGCV_CRM(p_oRow.id_table, p_oRow.id_cle_table, p_oRow.id_colonne, m_oReflexDbServeur.Id_Session, CInt(p_oRow.id_modif)) Then
                 Return False
             End If
 
-            bba(p_oRow)
+            Write_Change_For_Attributes(p_oRow)
         End If
 
         p_oRow.Delete()

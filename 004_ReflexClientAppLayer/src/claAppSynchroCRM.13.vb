@@ -38,20 +38,20 @@ Partial Public Class claAppSynchroCRM
             modif.id_colonne = 253
 
             If modif.id_table = 1 Then
-                If Not azj("") Then Return False
+                If Not ControleEtGenereCodeSociete("") Then Return False
             End If
 
-            If Not azi(modif.id_table) Then
+            If Not Load_Meta_Table(modif.id_table) Then
                 _ErrorMsg = "La table de la modif " & modif.id_modif & " n'est pas prise en charge par cette synchronisation. Modif ignorée."
                 Return False
             End If
 
             If ase Then
-                If Not azk(modif.id_table, modif.id_cle_table, CInt(modif.id_modif)) Then Return False
+                If Not SynchroniseSelonType(modif.id_table, modif.id_cle_table, CInt(modif.id_modif)) Then Return False
             Else
                 If Not azn(modif.id_table) Then Return False
-                If Not baq(modif.id_table, modif.id_cle_table, modif.id_colonne, m_oReflexDbServeur.Id_Session, CInt(modif.id_modif)) Then Return False
-                If Not bbc(modif.id_table, modif.id_cle_table, CInt(modif.id_modif)) Then Return False
+                If Not bSynchronize_One_Document_Reference_SensGCV_CRM(modif.id_table, modif.id_cle_table, modif.id_colonne, m_oReflexDbServeur.Id_Session, CInt(modif.id_modif)) Then Return False
+                If Not Write_Change_Modif(modif.id_table, modif.id_cle_table, CInt(modif.id_modif)) Then Return False
                 asc = True
             End If
 
@@ -60,17 +60,17 @@ Partial Public Class claAppSynchroCRM
 
         If modif.id_table = 1 AndAlso modif.id_colonne = 1 Then
             If modif.Isval_textNull Then
-                If Not azj("") Then Return False
+                If Not ControleEtGenereCodeSociete("") Then Return False
             Else
-                If Not azj(modif.val_text) Then Return False
+                If Not ControleEtGenereCodeSociete(modif.val_text) Then Return False
             End If
         End If
 
         If Not azt(modif.id_table, modif.id_cle_table, modif.id_colonne, True) Then Return False
 
         If asf Then
-            If Not baq(modif.id_table, modif.id_cle_table, modif.id_colonne, m_oReflexDbServeur.Id_Session, CInt(modif.id_modif)) Then Return False
-            bba(modif)
+            If Not bSynchronize_One_Document_Reference_SensGCV_CRM(modif.id_table, modif.id_cle_table, modif.id_colonne, m_oReflexDbServeur.Id_Session, CInt(modif.id_modif)) Then Return False
+            Write_Change_For_Attributes(modif)
             ars.Add(modif.id_modif)
         Else
             modif.Delete()
@@ -80,62 +80,6 @@ Partial Public Class claAppSynchroCRM
 
     End Function
 
-
-    ' La synchronisation du contact local est simplement gérée par une comparaison des champs
-    Private Function azc(ByVal dsEntree As DataSet, ByVal dsSortie As DataSet) As Boolean
-
-        If dsEntree Is Nothing Then _ErrorMsg = "ds_synchro_entree doit exister.. (fonction : azc)" : Return False
-        Dim tableEntree As DataTable
-        Dim ligneEntree As DataRow
-        Dim tableSortie As DataTable
-        Dim ligneSortie As DataRow
-
-        If dsSortie Is Nothing Then _ErrorMsg = "Erreur sur ds_synchro_sortie : 1" : Return False
-
-        If dsEntree.Tables.Count = 0 Then _ErrorMsg = "ds_synchro_entree mal formé : vide." : Return False
-        tableEntree = dsEntree.Tables(0)
-
-        If dsSortie.Tables.Count = 0 Then _ErrorMsg = "Erreur sur ds_synchro_sortie : 2" : Return False
-        tableSortie = dsSortie.Tables(0)
-
-        For Each ligneEntree In tableEntree.Rows
-
-            ligneSortie = tableSortie.Rows.Find(ligneEntree.Item(0))
-
-            If ligneSortie Is Nothing Then
-                ligneSortie = tableSortie.NewRow
-                For Each colonne As DataColumn In tableEntree.Columns
-                    ligneSortie.Item(colonne.ColumnName) = ligneEntree.Item(colonne.ColumnName)
-                Next
-                tableSortie.Rows.Add(ligneSortie)
-            Else
-                Dim modifiee As Boolean
-                For Each colonne As DataColumn In tableEntree.Columns
-                    modifiee = False
-                    If Not IsDBNull(ligneSortie.Item(colonne.ColumnName)) Then
-                        If IsDBNull(ligneEntree.Item(colonne.ColumnName)) Then modifiee = True : GoTo ColonneSuivante
-                    Else
-                        If Not IsDBNull(ligneEntree.Item(colonne.ColumnName)) Then modifiee = True
-                        GoTo ColonneSuivante
-                    End If
-                    If ligneSortie.Item(colonne.ColumnName).ToString <> ligneEntree.Item(colonne.ColumnName).ToString Then modifiee = True
-ColonneSuivante:        If modifiee Then ligneSortie.Item(colonne.ColumnName) = ligneEntree.Item(colonne.ColumnName)
-                Next
-            End If
-
-        Next
-
-        ' On cherche s'il y a des fiches à supprimer
-        If tableSortie.Rows.Count <> tableEntree.Rows.Count Then
-            For Each ligneSortie In tableSortie.Rows
-                ligneEntree = tableEntree.Rows.Find(ligneSortie.Item(0))
-                If ligneEntree Is Nothing Then ligneSortie.Delete()
-            Next
-        End If
-
-        Return True
-
-    End Function
 
     ' Sauvegarde d'une remarque de synchronisation
     ' enregistrerSansQuestion : paramètre indiquant si la réponse doit être enregistrée de manière inconditionnelle.
@@ -151,7 +95,7 @@ ColonneSuivante:        If modifiee Then ligneSortie.Item(colonne.ColumnName) = 
         End If
 
         If enregistrerSansQuestion Then
-            bbz(remarque)
+            AddMsg(remarque)
             _ErrorMsg = ""
             Return True
         End If
@@ -162,13 +106,13 @@ ColonneSuivante:        If modifiee Then ligneSortie.Item(colonne.ColumnName) = 
         Select Case reponse
             Case CalreVo.Kernel.eMsgBoxResult.Cancel
                 question &= vbCrLf & vbCrLf & "(SuperUser seulement) choisissez 'Non' pour 'forcer' la mise en table."
-                bbz(question)
+                AddMsg(question)
                 _ErrorMsg = ""
                 Return True
 
             Case CalreVo.Kernel.eMsgBoxResult.Abort
                 question &= vbCrLf & vbCrLf & "(SuperUser seulement) choisissez 'Non' pour 'forcer' la mise en table."
-                bbz(question)
+                AddMsg(question)
                 _ErrorMsg = ""
                 enregistrerSansQuestion = True
                 Return True

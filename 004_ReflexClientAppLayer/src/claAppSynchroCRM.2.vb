@@ -16,12 +16,11 @@ Imports ReflexClient.Common.dsSynchroCRM
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
-    Private atl As String
 
 
     Public Function Tester_Connexion_Serveur(ByVal p_Tester_Disponibilite As Boolean, ByVal p_Charger_Environnements As Boolean) As Boolean 'RRR
 
-        agRAZ()
+        InitIndicateursSession()
 
         While True
 
@@ -31,9 +30,9 @@ Partial Public Class claAppSynchroCRM
             Dim vMessage As String = Loc.GetText(Asy.IdRes, "", "La tentative de connexion au serveur SQL contenant la base de données CRM a échouée. Impossible de synchroniser avec ce serveur.", New String() {})
 
             'Test connexion au serveur
-            If agTester_Connexion_Serveur_SQL() = False Then
-                atl = Loc.GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & _ErrorMsg & vbLf
-                _oBag.AddTrace(String.Format("Erreur : {0}", _ErrorMsg), eTraceMode.TraceError)
+            If Init_ConnexionBase_Serveur() = False Then
+                m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & _ErrorMsg & vbLf
+                _oBag.AddTrace(String.Format("Erreur : {0}", _ErrorMsg), 0)
                 _oBag.AddTraceOut(HstrClsMembrName)
                 Tester_Connexion_Serveur = False
                 If Tester_Connexion_Serveur = False Then Exit Function
@@ -44,8 +43,8 @@ Partial Public Class claAppSynchroCRM
                 'Test connexion au serveur
                 If CalreVo.Kernel.SystemTools.IsNetworkAvailable() = False Then
 
-                    atl = Loc.GetText(Asy.IdRes, "", "Le réseau n'est pas accessible depuis votre poste, votre connexion au serveur SQL contenant la base de données CRM a échouée. Impossible de synchroniser avec ce serveur.", New String() {})
-                    _oBag.AddTrace(String.Format("Erreur : {0}", "Pas de réseau"), eTraceMode.TraceError)
+                    m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "Le réseau n'est pas accessible depuis votre poste, votre connexion au serveur SQL contenant la base de données CRM a échouée. Impossible de synchroniser avec ce serveur.", New String() {})
+                    _oBag.AddTrace(String.Format("Erreur : {0}", "Pas de réseau"), 0)
                     _oBag.AddTraceOut(HstrClsMembrName)
                     Tester_Connexion_Serveur = False
                     If Tester_Connexion_Serveur = False Then Exit Function
@@ -55,8 +54,8 @@ Partial Public Class claAppSynchroCRM
             End If
 
             'Test connexion au Serveur => OK
-            If agTester_Connexion_Serveur() = False Then
-                atl = Loc.GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & Loc.GetText(Asy.IdRes, "", "La tentative de connexion au serveur {0} a échouée. Impossible de synchroniser avec ce serveur.", New String() {m_oReflexDbServeur.Srv_Machine})
+            If Connecter_Serveur() = False Then
+                m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & Loc.GetText(Asy.IdRes, "", "La tentative de connexion au serveur {0} a échouée. Impossible de synchroniser avec ce serveur.", New String() {m_oReflexDbServeur.Srv_Machine})
                 _oBag.AddTraceOut(HstrClsMembrName)
                 Tester_Connexion_Serveur = False
                 If Tester_Connexion_Serveur = False Then Exit Function
@@ -64,31 +63,31 @@ Partial Public Class claAppSynchroCRM
 
             'Connexion à la base distante
             If m_oReflexDbServeur.DetermineBaseServeurInitialisee() = False Then
-                atl = Loc.GetText(Asy.IdRes, "", "La tentative de connexion à la base SQL a échouée. Impossible de synchroniser avec cette base.", New String() {})
-                agDeconnecter_Serveur()
-                _oBag.AddTrace(String.Format("Erreur : {0}", "Echec connexion" & m_oReflexDbServeur.ErrorMsg), eTraceMode.TraceError)
+                m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "La tentative de connexion à la base SQL a échouée. Impossible de synchroniser avec cette base.", New String() {})
+                Terminate_SynchroCRM()
+                _oBag.AddTrace(String.Format("Erreur : {0}", "Echec connexion" & m_oReflexDbServeur.ErrorMsg), 0)
                 _oBag.AddTraceOut(HstrClsMembrName)
                 Tester_Connexion_Serveur = False
                 If Tester_Connexion_Serveur = False Then Exit Function
             End If
 
             If p_Tester_Disponibilite AndAlso m_oReflexDbServeur.Srv_Enabled = False Then
-                atl = Loc.GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & Loc.GetText(Asy.IdRes, "", "Cette base SQL en cours de synchronisation a été rendue non disponible par son administrateur, veuillez contacter votre administrateur informatique.", New String() {})
-                agDeconnecter_Serveur()
-                _oBag.AddTrace(String.Format("Erreur : {0}", "Datase non disponible"), eTraceMode.TraceError)
+                m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "Accès à la base d'échange", New String() {}) & vbLf & Loc.GetText(Asy.IdRes, "", "Cette base SQL en cours de synchronisation a été rendue non disponible par son administrateur, veuillez contacter votre administrateur informatique.", New String() {})
+                Terminate_SynchroCRM()
+                _oBag.AddTrace(String.Format("Erreur : {0}", "Datase non disponible"), 0)
                 _oBag.AddTraceOut(HstrClsMembrName)
                 Tester_Connexion_Serveur = False
                 If Tester_Connexion_Serveur = False Then Exit Function
             End If
 
             'Contrôle des versions SQL
-            agControler_Versions()
-            agInitialiser_Serveur()
+            Verifier_Version_SQLServer()
+            Init_ListeTypeCubeAExporter()
 
-            If p_Charger_Environnements Then agCharger_Environnements()
+            If p_Charger_Environnements Then ChargerListeEnv()
 
             'Déconnexion de la base
-            agDeconnecter_Serveur()
+            Terminate_SynchroCRM()
 
             Exit While
         End While
@@ -102,30 +101,30 @@ Partial Public Class claAppSynchroCRM
 
     Public Function Controler_Version_Serveur() As Boolean
 
-        agRAZ()
+        InitIndicateursSession()
 
         While True
 
-            If agControler_Version_Serveur() = False Then
+            If Verifier_Version_Base() = False Then
                 _ErrorMsg = Loc.GetText(Asy.IdRes, "", "La base SQL sur le serveur", New String() {}) & vbLf & _ErrorMsg
                 Controler_Version_Serveur = False
                 If Controler_Version_Serveur = False Then Exit Function
             End If
 
-            If agControler_Version_Client() = False Then
+            If Verifier_Cohérence_Base_En_Cours() = False Then
                 _ErrorMsg = Loc.GetText(Asy.IdRes, "", "ReflexMSC PocketPC ou une librairie système externe", New String() {}) & vbLf & _ErrorMsg
                 Controler_Version_Serveur = False
                 If Controler_Version_Serveur = False Then Exit Function
             End If
 
-            If agMettre_A_Jour_Version_SQL() = False Then
+            If Verifier_Version_SQLServer() = False Then
                 If m_oReflexDbServeur.Srv_Machine.ToLower <> Environment.MachineName.ToLower Then
                     _ErrorMsg = Loc.GetText(Asy.IdRes, "", "Cette base {0} est sur un serveur {1} dont la version est plus récente que la votre, et que vous avez déclarée accessible.", New String() {m_oReflexDbServeur.Srv_DataBaseName, m_oReflexDbServeur.Srv_Machine})
                 Else
                     _ErrorMsg = Loc.GetText(Asy.IdRes, "", "La base de données SQL {0} est sur ce poste local, et la version détectée est plus récente que la votre, et que vous avez déclarée accessible", New String() {m_oReflexDbServeur.Srv_DataBaseName})
                 End If
                 _ErrorMsg &= Environment.NewLine & Loc.GetText(Asy.IdRes, "", "Pour mettre à jour il faut changer la déclaration d'accessibilité de vos bases SQL sur les postes des autres utilisateurs.", New String() {})
-                agDeconnecter_Serveur()
+                Terminate_SynchroCRM()
                 Controler_Version_Serveur = False
                 If Controler_Version_Serveur = False Then Exit Function
             End If
@@ -134,7 +133,7 @@ Partial Public Class claAppSynchroCRM
         End While
 
         'Quitte scans fichiers
-        agDeconnecter_Serveur()
+        Terminate_SynchroCRM()
 
         'Test retour critère bon fonctionnement
         Return True
@@ -150,7 +149,7 @@ Partial Public Class claAppSynchroCRM
         Call m_oReflexDbServeur.Fill_Liste_Base(ldst_base0)
 
         For Each l_row_base As dsBase0.crmx_baseRow In ldst_base0.crmx_base.Rows
-            If l_row_base.type_client <> cst_base_client And l_row_base.actif Then
+            If l_row_base.type_client <> cst_type_client_standard And l_row_base.actif Then
                 Existe_Base_ERP = True
                 Exit For
             End If
@@ -158,5 +157,29 @@ Partial Public Class claAppSynchroCRM
 
     End Function
 
+    ' Type client des bases ordinaires : les autres types sont des bases ERP
+    Private Const cst_type_client_standard As String = "standard"
+
+    ' Nom de la méthode appelante, pour les traces d'entrée et de sortie
+    Private ReadOnly Property HstrClsMembrName() As String
+        Get
+            Return Me.GetType.Name & "." & New StackFrame(1).GetMethod.Name
+        End Get
+    End Property
+
+    ' La version SQL Server du serveur ne doit pas être plus récente que celle du poste
+    Private Function Verifier_Version_SQLServer() As Boolean
+        m_oReflexDbServeur.Lire_Version_SQLServer()
+        m_oReflexDbClientLocale.Lire_Version_SQLServer()
+        Return CalreVo.Kernel.StringTools.Comparer_Versions(m_oReflexDbServeur.SQLServer_Version, m_oReflexDbClientLocale.SQLServer_Version, 0) <= 0
+    End Function
+
+    ' La base serveur doit être dans la version de l'application
+    Private Function Verifier_Version_Base() As Boolean
+        If Verifier_Cohérence_Version() Then Return True
+        m_Flag_Version_Serveur_Differente = True
+        _ErrorMsg = Loc.GetText(Asy.IdRes, "", "La version {0} de la base serveur diffère de celle de l'application ({1}).", m_oReflexDbServeur.Version_Base, claDataBaseScripts.VersionBaseActuelle)
+        Return False
+    End Function
 
 End Class

@@ -10,7 +10,6 @@ Imports j.aao
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
-    Private arv As Integer
 
     'Début de module
     Public Function Debute_DeclarationBaseCliente() As Boolean
@@ -18,18 +17,18 @@ Partial Public Class claAppSynchroCRM
         Dim l_has_error As Boolean
         l_top_all_ok = False
         'On initialise les variables de synchro.
-        Call axo()
-        l_has_error = Not axv()
+        Call InitIndicateursSession()
+        l_has_error = Not Init_ConnexionBase_Serveur()
         If l_has_error Then
-            atl = Loc.GetText(Asy.IdRes,
+            m_CompteRendu_Session = Loc.GetText(Asy.IdRes,
                           "Erreur",
                           "Erreur d'accès à Reflex.",
                           {}) + "   " + _ErrorMsg + "   "
         Else
             'On teste la connexion au serveur requis par la synchro CRM.
-            l_has_error = Not axr()
+            l_has_error = Not Connecter_Serveur()
             If l_has_error Then
-                atl = Loc.GetText(Asy.IdRes,
+                m_CompteRendu_Session = Loc.GetText(Asy.IdRes,
                              "Erreur",
                              "Erreur d'accès à Reflex.",
                              {}) + "   " +
@@ -41,7 +40,7 @@ Partial Public Class claAppSynchroCRM
                 'On vérifie qu'il existe bien côté serveur une base d'entreprise.
                 l_has_error = Not m_oReflexDbServeur.Srv_Enabled
                 If l_has_error Then
-                    atl = Loc.GetText(Asy.IdRes,
+                    m_CompteRendu_Session = Loc.GetText(Asy.IdRes,
                                 "Erreur",
                                 "Erreur d'accès à Reflex.",
                                 {}) + "   " +
@@ -49,12 +48,12 @@ Partial Public Class claAppSynchroCRM
                                 "",
                                 "Aucune base entreprise avec le code utilisateur Windows choisi n'est définie côté Serveur.",
                                 {})
-                    Call axs()
+                    Call Terminate_SynchroCRM()
                 Else
                     'On vérifie qu'il n'y a pas de synchro Web en cours.
-                    l_has_error = Not ayc()
+                    l_has_error = Not Get_Sessions_Précédentes()
                     If l_has_error Then
-                        atl = Loc.GetText(Asy.IdRes,
+                        m_CompteRendu_Session = Loc.GetText(Asy.IdRes,
                                 "Erreur",
                                 "Erreur d'accès à Reflex.",
                                 {}) + "   " +
@@ -62,20 +61,20 @@ Partial Public Class claAppSynchroCRM
                                 "",
                                 "Une synchronisation Web {0} est en cours. Aucune autre synchronisation n'est autorisée.",
                                 {m_oReflexDbServeur.Srv_DataBaseName, m_oReflexDbServeur.Srv_Machine})
-                        Call axs()
+                        Call Terminate_SynchroCRM()
                     Else
                         'on priorise les droits et la dimension avant la synchro
-                        Call axw()
+                        Call Init_VerifierLockSynchronisation()
                         'On met à jour la connexion SQL.
-                        Call axx()
+                        Call Init_ListeTypeCubeAExporter()
                         'On pose le lock de synchronisation.
                         l_has_error = Not Poser_Lock_Synchronisation()
                         If l_has_error Then
-                            atl = Loc.GetText(Asy.IdRes,
+                            m_CompteRendu_Session = Loc.GetText(Asy.IdRes,
                                 "Erreur",
                                 "Erreur d'accès à Reflex.",
-                                {}) + "   " + atl
-                            Call axs()
+                                {}) + "   " + m_CompteRendu_Session
+                            Call Terminate_SynchroCRM()
                             l_top_all_ok = False
                         End If
                     End If
@@ -97,16 +96,16 @@ Partial Public Class claAppSynchroCRM
         Dim l_has_error As Boolean
         l_top_all_ok = False
         'Exécution de la phase de déclaration de la base cliente
-        l_has_error = Not bbf(p_nom_base, p_nom_machine, p_nom_proprietaire)
+        l_has_error = Not Set_New_Id_Base(p_nom_base, p_nom_machine, p_nom_proprietaire)
         If l_has_error Then
-            atl = Loc.GetText(Asy.IdRes,
+            m_CompteRendu_Session = Loc.GetText(Asy.IdRes,
                           "Déclaration",
                           "Problème avec la déclaration de la base cliente.",
                           {})
-            atl = atl + Environment.NewLine + _ErrorMsg
+            m_CompteRendu_Session = m_CompteRendu_Session + Environment.NewLine + _ErrorMsg
         End If
         If Not l_has_error Then
-            atl = Loc.GetText(Asy.IdRes, "", "", {})
+            m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", {})
             l_top_all_ok = True
         End If
         'On retourne le top du résultat
@@ -122,17 +121,17 @@ Partial Public Class claAppSynchroCRM
         Dim l_has_error As Boolean
         l_top_all_ok = False
         'Exécution de la phase de déclaration de la base cliente
-        l_has_error = Not bbg(p_nom_base, p_nom_machine, p_datasourcename, p_nom_erp)
+        l_has_error = Not Pas_Effectue_Config(p_nom_base, p_nom_machine, p_datasourcename, p_nom_erp)
         If l_has_error Then
-            atl = Loc.GetText(Asy.IdRes,
+            m_CompteRendu_Session = Loc.GetText(Asy.IdRes,
                           "Déclaration",
                           "Problème avec la déclaration de la base cliente.",
                           {})
-            atl = atl + Environment.NewLine + _ErrorMsg
+            m_CompteRendu_Session = m_CompteRendu_Session + Environment.NewLine + _ErrorMsg
         Else
-            Call m_oReflexDbServeur.WriteBaseRegistry(arv, "Synchro ERP", True)
-            Call m_oReflexDbServeur.WriteBaseRegistry(arv, "", True)
-            atl = Loc.GetText(Asy.IdRes, "", "", {})
+            Call m_oReflexDbServeur.WriteBaseRegistry(m_ID_Base_Attribue, "Synchro ERP", True)
+            Call m_oReflexDbServeur.WriteBaseRegistry(m_ID_Base_Attribue, "", True)
+            m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", {})
             l_top_all_ok = True
         End If
         'On retourne le top du résultat
@@ -143,7 +142,7 @@ Partial Public Class claAppSynchroCRM
     Public Sub Termine_DeclarationBaseCliente()
         'On supprime le lock de synchronisation.
         Call Supprimer_Lock_Synchronisation()
-        Call axs()
+        Call Terminate_SynchroCRM()
     End Sub
 
     'Script de modification de la base serveur
@@ -151,34 +150,34 @@ Partial Public Class claAppSynchroCRM
         Dim l_top_all_ok As Boolean
         Dim l_has_error As Boolean
         l_top_all_ok = False
-        l_has_error = Not ayb()
+        l_has_error = Not Verifier_Cohérence_Version()
         If l_has_error Then
-            atf += 1
-            atl = _ErrorMsg
+            Nb_Erreurs += 1
+            m_CompteRendu_Session = _ErrorMsg
             l_top_all_ok = False
         Else
-            l_has_error = Not ayf()
+            l_has_error = Not Verifier_Connexion_Serveur()
             If l_has_error Then
-                atf += 1
-                atl = _ErrorMsg
+                Nb_Erreurs += 1
+                m_CompteRendu_Session = _ErrorMsg
                 l_top_all_ok = False
             Else
-                Call bcc(5, Loc.GetText(Asy.IdRes, "Déclaration de la base", "", {}))
-                ath = ""
-                l_has_error = Not ayg()
+                Call riseProgress(5, Loc.GetText(Asy.IdRes, "Déclaration de la base", "", {}))
+                m_Message_Erreur = ""
+                l_has_error = Not f_Ouvrir_session()
                 If l_has_error Then
-                    atf += 1
-                    atl = Loc.GetText(Asy.IdRes, "", "", {})
-                    atl = atl + Environment.NewLine + _ErrorMsg
+                    Nb_Erreurs += 1
+                    m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", {})
+                    m_CompteRendu_Session = m_CompteRendu_Session + Environment.NewLine + _ErrorMsg
                     l_top_all_ok = False
                 Else
-                    l_has_error = Not ayj(2)
+                    l_has_error = Not Reconstruction_Recuperation_Tables_Base(2)
                     If l_has_error Then
-                        atf += 1
-                        atl = Loc.GetText(Asy.IdRes, "", "", {})
-                        atl = atl + Environment.NewLine + _ErrorMsg
-                        ath = ""
-                        Call ayh()
+                        Nb_Erreurs += 1
+                        m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", {})
+                        m_CompteRendu_Session = m_CompteRendu_Session + Environment.NewLine + _ErrorMsg
+                        m_Message_Erreur = ""
+                        Call f_Fermer_session()
                         l_top_all_ok = False
                     Else
                         l_top_all_ok = True

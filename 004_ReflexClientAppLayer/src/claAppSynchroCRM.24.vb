@@ -29,26 +29,26 @@ Partial Public Class claAppSynchroCRM
 
 		For i As Integer = 0 To x.GetUpperBound(0)
 
-			If ayt(x(i)) <> True Then
+			If MettrePIMSmodifBASE_MERE2SCHEMA(x(i)) <> True Then
 
-				atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 62995), t.bdy("ObjectNotFound", 60888))
+				m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 62995), t.bdy("ObjectNotFound", 60888))
 
-				atl &= Environment.NewLine & _ErrorMsg
+				m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
 
-				ath = t.bdy("NoData", 59287)
+				m_Message_Erreur = t.bdy("NoData", 59287)
 
-				atf += 1
+				Nb_Erreurs += 1
 
-				ayh()
+				f_Fermer_session()
 				Exit Sub
 
 			End If
 
 		Next i
 
-		ath = t.bdy("0012426", 61627)
+		m_Message_Erreur = t.bdy("0012426", 61627)
 
-		ayh()
+		f_Fermer_session()
 
 	End Sub
 
@@ -56,43 +56,43 @@ Partial Public Class claAppSynchroCRM
 
 		If x = True Then
 
-			If ayk() <> True Then
+			If Envoyer_Tables_Client_Vers_Serveur() <> True Then
 
-				atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 58182), t.bdy("NoConnectionDatabase", 62669))
+				m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 58182), t.bdy("NoConnectionDatabase", 62669))
 
-				atl &= Environment.NewLine & _ErrorMsg
+				m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
 
-				ath = t.bdy("NoData", 57541)
+				m_Message_Erreur = t.bdy("NoData", 57541)
 
-				atf += 1
+				Nb_Erreurs += 1
 
-				ayh()
+				f_Fermer_session()
 				Exit Sub
 
 			End If
 
 		End If
 
-		If bav() = True Then
+		If ExecuteTraitementBC_RJ() = True Then
 
-			ath = t.bdy("0012426", 58582)
+			m_Message_Erreur = t.bdy("0012426", 58582)
 
 		Else
 
-			atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 60117), t.bdy("ObjectNotFound", 58773))
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 60117), t.bdy("ObjectNotFound", 58773))
 
-			atl &= Environment.NewLine & _ErrorMsg
+			m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
 
-			ath = t.bdy("NoData", 58832)
+			m_Message_Erreur = t.bdy("NoData", 58832)
 
-			atf += 1
+			Nb_Erreurs += 1
 
-			ayh()
+			f_Fermer_session()
 			Exit Sub
 
 		End If
 
-		ayh()
+		f_Fermer_session()
 
 	End Sub
 
@@ -108,76 +108,76 @@ Partial Public Class claAppSynchroCRM
 
 		For i As Integer = 0 To x.GetUpperBound(0)
 
-			If ayt(x(i)) <> True Then
+			If MettrePIMSmodifBASE_MERE2SCHEMA(x(i)) <> True Then
 
-				atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 62796), t.bdy("ObjectNotFound", 62806))
+				m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 62796), t.bdy("ObjectNotFound", 62806))
 
-				atl &= Environment.NewLine & _ErrorMsg
+				m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
 
-				ath = t.bdy("NoData", 59955)
+				m_Message_Erreur = t.bdy("NoData", 59955)
 
-				atf += 1
+				Nb_Erreurs += 1
 
-				ayh()
+				f_Fermer_session()
 				Exit Sub
 
 			End If
 
 		Next i
 
-		ath = t.bdy("0012426", 60120)
+		m_Message_Erreur = t.bdy("0012426", 60120)
 
-		ayh()
+		f_Fermer_session()
 
 	End Sub
 
 	Private Sub bag()
 
-		If ayt(t.bdy("Data", 61788)) = True Then
+		If MettrePIMSmodifBASE_MERE2SCHEMA(t.bdy("Data", 61788)) = True Then
 
-			ath = t.bdy("0012426", 61979)
+			m_Message_Erreur = t.bdy("0012426", 61979)
 
 		Else
 
-			atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 61144), t.bdy("ObjectNotFound", 59404))
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 61144), t.bdy("ObjectNotFound", 59404))
 
-			atl &= Environment.NewLine & _ErrorMsg
+			m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
 
-			ath = t.bdy("NoData", 60985)
+			m_Message_Erreur = t.bdy("NoData", 60985)
 
-			atf += 1
+			Nb_Erreurs += 1
 
-			ayh()
+			f_Fermer_session()
 			Exit Sub
 
 		End If
 
-		ayh()
+		f_Fermer_session()
 
 	End Sub
 
 	Private Sub bah()
 
-		If ayt(t.bdy("UsersGroup", 61465)) = True Then
+		If MettrePIMSmodifBASE_MERE2SCHEMA(t.bdy("UsersGroup", 61465)) = True Then
 
-			ath = t.bdy("0012426", 63650)
+			m_Message_Erreur = t.bdy("0012426", 63650)
 
 		Else
 
-			atl = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 61671), t.bdy("ObjectNotFound", 60738))
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("WelcomeName", 61671), t.bdy("ObjectNotFound", 60738))
 
-			atl &= Environment.NewLine & _ErrorMsg
+			m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
 
-			ath = t.bdy("NoData", 59538)
+			m_Message_Erreur = t.bdy("NoData", 59538)
 
-			atf += 1
+			Nb_Erreurs += 1
 
-			ayh()
+			f_Fermer_session()
 			Exit Sub
 
 		End If
 
-		ayh()
+		f_Fermer_session()
 
 	End Sub
 

@@ -1,7 +1,6 @@
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 #Region "Attributes"
-    Private asz As Long
     Private avx As DataLayer.claDataDoc
     Private avy As DataLayer.claDataDoc
 #End Region
@@ -16,13 +15,13 @@ Partial Public Class claAppSynchroCRM
         Dim solIncrementProgessCurrent As Integer
         Dim solIncrementTransfert As Integer
 
-        Call Init_Session()
+        Call InitIndicateursSession()
 
-        Call _OnProgress(10, "")
+        Call riseProgress(10, "")
 
-        If Init_PJ() = False Then atf += 1 : atl = _ErrorMsg : solRetour = False : Return solRetour
+        If Init_PJ() = False Then Nb_Erreurs += 1 : m_CompteRendu_Session = _ErrorMsg : solRetour = False : Return solRetour
 
-        If Effectue_Connection() = False Then atf += 1 : atl = _ErrorMsg : solRetour = False : Return solRetour
+        If Verifier_Connexion_Serveur() = False Then Nb_Erreurs += 1 : m_CompteRendu_Session = _ErrorMsg : solRetour = False : Return solRetour
 
         avx = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
 
@@ -39,7 +38,7 @@ Partial Public Class claAppSynchroCRM
 
         For Each i_IdDoc As Integer In p_Tab_Id_Doc
 
-            solOk = Effectue_Transfert_Document(i_IdDoc, solIncrementProgessCurrent, solIncrementTransfert)
+            solOk = Synchronize_One_Document_With_Its_ActionDo(i_IdDoc, solIncrementProgessCurrent, solIncrementTransfert)
 
             If solOk = False Then Exit For
 
@@ -48,7 +47,7 @@ Partial Public Class claAppSynchroCRM
 
         Next
 
-        atl = _ErrorMsg
+        m_CompteRendu_Session = _ErrorMsg
 
         m_oReflexDbClientLocale.UseBaseCRM()
 
@@ -62,20 +61,20 @@ Partial Public Class claAppSynchroCRM
     Public Function Effectue_Session_Synchro_Documents(p_Niveau As Short) As Boolean
         Dim solRetour As Boolean
 
-        Call Init_Session()
+        Call InitIndicateursSession()
 
-        If Init_PJ() = False Then atf += 1 : atl = _ErrorMsg : solRetour = False : Return solRetour
+        If Init_PJ() = False Then Nb_Erreurs += 1 : m_CompteRendu_Session = _ErrorMsg : solRetour = False : Return solRetour
 
-        If Effectue_Connection() = False Then atf += 1 : atl = _ErrorMsg : solRetour = False : Return solRetour
+        If Verifier_Connexion_Serveur() = False Then Nb_Erreurs += 1 : m_CompteRendu_Session = _ErrorMsg : solRetour = False : Return solRetour
 
-        Call _OnProgress(5, Loc.GetText(Asy.IdRes, Global.t.bdy("", 61764), Global.t.bdy("", 61081), New String() {}))
+        Call riseProgress(5, Loc.GetText(Asy.IdRes, t.bdy("", 61764), t.bdy("", 61081), New String() {}))
 
-        ath = Global.t.bdy("", 57385)
+        m_Message_Erreur = t.bdy("", 57385)
 
-        If Effectue_Collecte_PJ() = False Then
-            atf += 1
-            atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 57989), Global.t.bdy("", 57478), New String() {})
-            atl &= Environment.NewLine & _ErrorMsg
+        If Synchro_Doc_Body() = False Then
+            Nb_Erreurs += 1
+            m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("", 57989), t.bdy("", 57478), New String() {})
+            m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
             solRetour = False : Return solRetour
         End If
 
@@ -83,57 +82,57 @@ Partial Public Class claAppSynchroCRM
 
         avy = New DataLayer.claDataDoc(0, 0, m_oReflexDbServeur)
 
-        If asv OrElse asw Then
-            If Effectue_Maj_Serveur() = False Then
-                atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 62710), Global.t.bdy("", 63621), New String() {})
-                atl &= Environment.NewLine & _ErrorMsg
-                ath = Global.t.bdy("", 57379)
-                atf += 1
+        If m_Flag_DocHeader_Annulation_Client OrElse m_Flag_DocHeader_Annulation_Serveur Then
+            If Epurer_Doc_Bodys_Annules() = False Then
+                m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("", 62710), t.bdy("", 63621), New String() {})
+                m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
+                m_Message_Erreur = t.bdy("", 57379)
+                Nb_Erreurs += 1
                 m_oReflexDbClientLocale.UseBaseCRM()
                 m_oReflexDbServeur.UseBaseCRM()
-                Call Termine_Session()
+                Call SynchronizeActionDOFresh_SensClinetCRM_PurgeCRM()
                 solRetour = False : Return solRetour
             End If
         End If
 
-        If asu Then
+        If m_Flag_DocHeader_Creation_Serveur Then
             If Effectue_Maj_Client() = False Then
-                atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 63163), Global.t.bdy("", 57432), New String() {})
-                atl &= Environment.NewLine & _ErrorMsg
-                If ath.Length = 0 Then ath = Global.t.bdy("", 60771)
-                atf += 1
+                m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("", 63163), t.bdy("", 57432), New String() {})
+                m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
+                If m_Message_Erreur.Length = 0 Then m_Message_Erreur = t.bdy("", 60771)
+                Nb_Erreurs += 1
                 m_oReflexDbClientLocale.UseBaseCRM()
                 m_oReflexDbServeur.UseBaseCRM()
-                Call Termine_Session()
+                Call SynchronizeActionDOFresh_SensClinetCRM_PurgeCRM()
                 solRetour = False : Return solRetour
             End If
         End If
 
-        If ast Then
+        If m_Flag_DocHeader_Creation_Client Then
 
-            Call Effectue_Maj_Synchro_CRM()
+            Call SynchronizeActionDOFresh_SensCliinetCRM_NormalCRM()
 
-            If Effectue_Maj_CRM(p_Niveau) = False Then
-                atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 63290), Global.t.bdy("", 61731), New String() {})
-                atl &= Environment.NewLine & _ErrorMsg
-                ath = Global.t.bdy("", 57886)
-                atf += 1
+            If Synchro_Doc_Body_Client(p_Niveau) = False Then
+                m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("", 63290), t.bdy("", 61731), New String() {})
+                m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
+                m_Message_Erreur = t.bdy("", 57886)
+                Nb_Erreurs += 1
                 m_oReflexDbClientLocale.UseBaseCRM()
                 m_oReflexDbServeur.UseBaseCRM()
-                Call Termine_Session()
+                Call SynchronizeActionDOFresh_SensClinetCRM_PurgeCRM()
                 solRetour = False : Return solRetour
             End If
 
-            If atc > 0 Then Call Effectue_Maj_Synchro_CRM()
+            If m_Nb_Enr_In > 0 Then Call SynchronizeActionDOFresh_SensCliinetCRM_NormalCRM()
 
         End If
 
         m_oReflexDbClientLocale.UseBaseCRM()
         m_oReflexDbServeur.UseBaseCRM()
 
-        ath = Global.t.bdy("", 62530)
+        m_Message_Erreur = t.bdy("", 62530)
 
-        Call Termine_Session()
+        Call SynchronizeActionDOFresh_SensClinetCRM_PurgeCRM()
 
         solRetour = True
 
@@ -143,30 +142,30 @@ Partial Public Class claAppSynchroCRM
     Public Function Effectue_AutoEpuration_Client() As Boolean
         Dim solRetour As Boolean
 
-        Call Init_Session()
+        Call InitIndicateursSession()
 
         avx = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
 
         m_oReflexDbClientLocale.UseBaseDoc()
 
-        Call _OnProgress(30, Loc.GetText(Asy.IdRes, Global.t.bdy("", 58971), Global.t.bdy("", 59167), New String() {}))
+        Call riseProgress(30, Loc.GetText(Asy.IdRes, t.bdy("", 58971), t.bdy("", 59167), New String() {}))
 
         If avx.Delete_Doc_Bodys_Annules() = False Then
-            atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 62964), Global.t.bdy("", 59623), New String() {})
-            atl &= Environment.NewLine & _ErrorMsg
+            m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("", 62964), t.bdy("", 59623), New String() {})
+            m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
             m_oReflexDbClientLocale.UseBaseCRM()
             solRetour = False : Return solRetour
         End If
 
-        If Verifie_Epuration_PJ() Then
+        If Update_GCV_Data_Size() Then
 
-            Call _OnProgress(60, Loc.GetText(Asy.IdRes, Global.t.bdy("", 57466), Global.t.bdy("", 58042), New String() {}))
+            Call riseProgress(60, Loc.GetText(Asy.IdRes, t.bdy("", 57466), t.bdy("", 58042), New String() {}))
 
             m_oAppPJ = New claAppPJ(Me._oBag, 0)
 
-            If m_oAppPJ.AutoEpuration_PJ(asz) = False Then
-                atl = Loc.GetText(Asy.IdRes, Global.t.bdy("", 61231), Global.t.bdy("", 61523), New String() {})
-                atl &= Environment.NewLine & _ErrorMsg
+            If m_oAppPJ.AutoEpuration_PJ(_iSynchro_Base_Taille) = False Then
+                m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("", 61231), t.bdy("", 61523), New String() {})
+                m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
                 m_oReflexDbClientLocale.UseBaseCRM()
                 solRetour = False : Return solRetour
             End If
@@ -178,4 +177,21 @@ Partial Public Class claAppSynchroCRM
         Return solRetour
     End Function
 #End Region
+
+#Region "méthodes privées"
+    ' Les pièces jointes et les documents du poste et du serveur
+    Private Function Init_PJ() As Boolean
+        m_oAppPJ = New claAppPJ(_oBag, eSchemaTable.Defaut)
+        avx = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
+        avy = New DataLayer.claDataDoc(0, 0, m_oReflexDbServeur)
+        Return True
+    End Function
+
+    ' Les en-têtes des documents créés sur le serveur sont repris sur le poste : leurs corps
+    ' manquants sont ensuite rapatriés selon le niveau choisi
+    Private Function Effectue_Maj_Client() As Boolean
+        Return Copy_DataTableFromCRM_ToClient(New Common.dsDocHeader0.crmd_doc_headerDataTable().TableName)
+    End Function
+#End Region
+
 End Class

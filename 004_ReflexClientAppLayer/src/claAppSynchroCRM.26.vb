@@ -5,12 +5,10 @@ Partial Public Class claAppSynchroCRM
 
 
     Private _lngTailleBase_Synch_avant_co As Long
-    Private _tbRowsToDelete As Integer
+    Private _tbRowsToDelete As Integer = 5 ' corps rapatriés entre deux contrôles de la taille de la base documents
     Private _tbRowsToInsert As Integer
     Private _tbRowsInserted As Integer
     Private _ChaineErreur As String
-    Private _oDad1 As DataLayer.claDataDoc
-    Private _oDad2 As DataLayer.claDataDoc
 
     Private Function Synchro_Doc_Body() As Boolean
 
@@ -31,12 +29,12 @@ Partial Public Class claAppSynchroCRM
         ' 1- Connexion à la BD CRM pour récupérer la liste des id_body manquant
         ' ------------------------------------------------------------------
         If _oBag.GlobalInfo.ModeBatch Then
-            _oBag.Batch.Journal.AjouterInfo(Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_VERIF_INTEGRITE", "Vérification de l'intégrité des exports des documents..."))
+            _oBag.Batch.Journal.AjouterInfo(Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_VERIF_INTEGRITE", "Vérification de l'intégrité des exports des documents..."))
         End If
-        BatchAfficherCompteurMessageSimple(20, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_VERIF_INTEGRITE", "Vérification de l'intégrité des exports des documents..."))
+        riseProgress(20, Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_VERIF_INTEGRITE", "Vérification de l'intégrité des exports des documents..."))
         m_oReflexDbServeur.UseBaseCRM()
-        If Not _oDad2.Fill_Liste_Id_Body_Manquant_Serveur(odsIdBodyManquants) Then
-            _ErrorMsg = _oDad2.ErrorMsg
+        If Not avy.Fill_Liste_Id_Body_Manquant_Serveur(odsIdBodyManquants) Then
+            _ErrorMsg = avy.ErrorMsg
             Return False
         End If
 
@@ -60,8 +58,8 @@ Partial Public Class claAppSynchroCRM
             iRowCount = 0
             For Each dr In odsIdBodyManquants.Tables(0).Rows
                 dsBody = New dsDocBody0
-                If Not _oDad1.Fill_Detail_Doc_Body(dsBody, dr("id_doc")) Then
-                    _ErrorMsg = _oDad1.ErrorMsg
+                If Not avx.Fill_Detail_Doc_Body(dsBody, dr("id_doc")) Then
+                    _ErrorMsg = avx.ErrorMsg
                     Return False
                 Else
 
@@ -73,7 +71,7 @@ Partial Public Class claAppSynchroCRM
                         ' Si la base finale est trop grosse alors abandon !
                         ' -------------------------------------------------------------------------------------
                         iRowCount += 1
-                        BatchAfficherCompteur(iRowCount, nbIdBodyManquant)
+                        f_SetProgress(iRowCount, nbIdBodyManquant)
 
                         If m_oReflexDbServeur.SQLServer_IsExpress Then
                             If iRowCount = 1 OrElse iRowCount Mod intNbMaxLignesBodySynchroAvantCommit = 0 Then
@@ -81,15 +79,15 @@ Partial Public Class claAppSynchroCRM
                                 If _lngTailleBase_Synch_avant_co > lngMaxSpaceBaseClientDOC Then
                                     _ChaineErreur = "Espace insuffisant dans la base client"
                                     If iRowCount = 1 Then
-                                        _ErrorMsg = Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PLEINE", "La base client est pleine, aucun document ne peut être synchronisé")
+                                        _ErrorMsg = Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_BASE_PLEINE", "La base client est pleine, aucun document ne peut être synchronisé")
                                     Else
-                                        _ErrorMsg = Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PLEINE_INTERROMPUE", "La base client est pleine, la synchronisation des documents a été interrompue")
+                                        _ErrorMsg = Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_BASE_PLEINE_INTERROMPUE", "La base client est pleine, la synchronisation des documents a été interrompue")
                                     End If
                                     Return False
                                 End If
                                 If _lngTailleBase_Synch_avant_co > lngMaxSpaceBaseClientCRM Then
                                     If Not bolAlreadyWarning Then
-                                        BatchAfficherWarning(Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BASE_PRESQUE_PLEINE", "La base client atteint %1 Mo sur %2 Mo autorisés", CStr(_lngTailleBase_Synch_avant_co \ 1024), CStr(m_oReflexDbServeur.CapaciteMax_Mo)))
+                                        ChangeActionCodeProgress(Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_BASE_PRESQUE_PLEINE", "La base client atteint %1 Mo sur %2 Mo autorisés", CStr(_lngTailleBase_Synch_avant_co \ 1024), CStr(m_oReflexDbServeur.CapaciteMax_Mo)))
                                         bolAlreadyWarning = True
                                     End If
                                     intNbMaxLignesBodySynchroAvantCommit = CInt(Math.Max((lngMaxSpaceBaseClientDOC - _lngTailleBase_Synch_avant_co) \ bytMaxTailleDoc_Mo, 5L))
@@ -104,13 +102,13 @@ Partial Public Class claAppSynchroCRM
                         '      et fin de la synchro pour CE document
                         ' ------------------------------------------------------------------------------------
                         drBody.SetAdded()
-                        If Not _oDad2.Update_Detail_Doc_Body(dsBody) Then
-                            _ErrorMsg = _oDad2.ErrorMsg
+                        If Not avy.Update_Detail_Doc_Body(dsBody) Then
+                            _ErrorMsg = avy.ErrorMsg
                             Return False
                         Else
                             m_oReflexDbServeur.UseBaseCRM()
                             ' Mise à jour systématique pour créer l'enregistement (bug NewRow/GetChanges IDataAdapter)
-                            IDataAdapter_Update(drBody)
+                            Write_Document_Body(drBody)
                             m_oReflexDbServeur.UseBaseDoc()
                             _tbRowsToInsert += 1
                         End If
@@ -129,42 +127,42 @@ Partial Public Class claAppSynchroCRM
 
         ' Synchronisation des documents table par table
         ' ---------------------------------------------
-        BatchAfficherCompteurMessageSimple(25, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Contacts"))
+        riseProgress(25, Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Contacts"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.contact, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(30, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Entreprises"))
+        riseProgress(30, Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Entreprises"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.entreprise, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(40, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Actions"))
+        riseProgress(40, Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Actions"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.action, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(50, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Adresses"))
+        riseProgress(50, Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Adresses"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.adresse, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(60, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Appartenances"))
+        riseProgress(60, Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Appartenances"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.appartenance, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(70, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Affaires"))
+        riseProgress(70, Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Affaires"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.affaire, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(75, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Projets"))
+        riseProgress(75, Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Projets"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.projet, iFiltre) Then
             Return False
         End If
 
-        BatchAfficherCompteurMessageSimple(75, Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Tickets"))
+        riseProgress(75, Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_TABLE", "Synchronisation des documents : %1", "Tickets"))
         If Not Synchro_Doc_Body_Manquant_Client(eSchemaTable.ticket, iFiltre) Then
             Return False
         End If
@@ -186,8 +184,8 @@ Partial Public Class claAppSynchroCRM
         ' ------------------------------------------------------
         m_oReflexDbClientLocale.UseBaseCRM()
         m_oAppPJ = New claAppPJ(_oBag, x)
-        If Not _oDad1.Fill_Liste_Id_Body_Manquant_Client(x, dsHeader) Then
-            _ErrorMsg = _oDad1.ErrorMsg
+        If Not avx.Fill_Liste_Id_Body_Manquant_Client(x, dsHeader) Then
+            _ErrorMsg = avx.ErrorMsg
             Return False
         End If
 
@@ -221,24 +219,24 @@ Partial Public Class claAppSynchroCRM
         For Each drHeader As dsDocHeader2.crmd_doc_headerRow In dsHeader.Tables(0).Rows
             dsBody = New dsDocBody0
             iRowCount += 1
-            BatchAfficherCompteur(iRowCount, iNbLignes)
+            f_SetProgress(iRowCount, iNbLignes)
             If _tbRowsInserted Mod _tbRowsToDelete = 0 Then
-                Valider_Synchro_Partielle()
+                SynchronizeActionDOFresh_SensCliinetCRM_NormalCRM()
                 m_oReflexDbClientLocale.UseBaseDoc()
             End If
-            If Not _oDad2.Fill_Detail_Doc_Body(dsBody, drHeader.id_doc) Then
-                _ErrorMsg = _oDad2.ErrorMsg
+            If Not avy.Fill_Detail_Doc_Body(dsBody, drHeader.id_doc) Then
+                _ErrorMsg = avy.ErrorMsg
                 Return False
             End If
             If dsBody.crmd_doc_body.Rows.Count = 1 Then
                 CType(dsBody.crmd_doc_body.Rows(0), dsDocBody0.crmd_doc_bodyRow).SetAdded()
-                If Not _oDad1.Update_Detail_Doc_Body(dsBody) Then
-                    _ErrorMsg = _oDad1.ErrorMsg
+                If Not avx.Update_Detail_Doc_Body(dsBody) Then
+                    _ErrorMsg = avx.ErrorMsg
                     Return False
                 End If
                 _tbRowsInserted += 1
             ElseIf Not bolAlreadyWarning Then
-                BatchAfficherWarning(Loc.GetText(clsRessources.IdRes, "SYNCHRO_DOC_BODY_INTROUVABLE", "Le document %1 est introuvable sur le serveur", CStr(drHeader.id_doc)))
+                ChangeActionCodeProgress(Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_BODY_INTROUVABLE", "Le document %1 est introuvable sur le serveur", CStr(drHeader.id_doc)))
                 bolAlreadyWarning = True
             End If
         Next

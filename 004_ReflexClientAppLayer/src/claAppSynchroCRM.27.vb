@@ -7,14 +7,10 @@ Partial Public Class claAppSynchroCRM
 
     Private _sRapportSynchroUserview As String
 
-    Private _bErase_GCV As Boolean
-    Private _bEpurerPJ As Boolean
 
     Private _iSynchro_Base_Taille As Long ' En Ko
     Private _iSynchro_Base_New_Doc_Size As Integer
 
-    Private _obj_DBAppli_Doc_Source As DataLayer.claDataDoc
-    Private _obj_DBAppli_Doc_Destination As DataLayer.claDataDoc
 
     Private Function Synchronize_One_Document_With_Its_ActionDo(ByVal p_iId_Ligne As Integer, ByVal p_iId_Action As Integer, ByVal p_iIncrement_Action As Integer) As Boolean
 
@@ -30,20 +26,20 @@ Partial Public Class claAppSynchroCRM
         oDS_Doc = New dsDocBody0
 
         iId_action = p_iId_Action
-        Afficher_Progression(iId_action, "")
+        riseProgress(iId_action, "")
 
-        If Not _obj_DBAppli_Doc_Source.Fill_Detail_Doc_Body(oDS_Doc, p_iId_Ligne) Then
-            _ErrorMsg = _obj_DBAppli_Doc_Source.ErrorMsg
+        If Not avx.Fill_Detail_Doc_Body(oDS_Doc, p_iId_Ligne) Then
+            _ErrorMsg = avx.ErrorMsg
             Return False
         End If
 
         If oDS_Doc.crmd_doc_body.Rows.Count = 1 Then Return True
 
         iId_action += p_iIncrement_Action
-        Afficher_Progression(iId_action, "")
+        riseProgress(iId_action, "")
 
-        If Not _obj_DBAppli_Doc_Destination.Fill_Detail_Doc_Body(oDS_Doc, p_iId_Ligne) Then
-            _ErrorMsg = _obj_DBAppli_Doc_Destination.ErrorMsg
+        If Not avy.Fill_Detail_Doc_Body(oDS_Doc, p_iId_Ligne) Then
+            _ErrorMsg = avy.ErrorMsg
             Return False
         End If
 
@@ -55,15 +51,15 @@ Partial Public Class claAppSynchroCRM
         oDS_Doc.crmd_doc_body.Rows(0).SetAdded()
 
         iId_action += p_iIncrement_Action
-        Afficher_Progression(iId_action, "")
+        riseProgress(iId_action, "")
 
-        If Not _obj_DBAppli_Doc_Source.Update_Detail_Doc_Body(oDS_Doc) Then
-            _ErrorMsg = _obj_DBAppli_Doc_Source.ErrorMsg
+        If Not avx.Update_Detail_Doc_Body(oDS_Doc) Then
+            _ErrorMsg = avx.ErrorMsg
             Return False
         End If
 
         iId_action += p_iIncrement_Action
-        Afficher_Progression(iId_action, "")
+        riseProgress(iId_action, "")
 
         Return True
 
@@ -74,18 +70,18 @@ Partial Public Class claAppSynchroCRM
         m_oReflexDbClientLocale.UseBaseDoc()
         m_oReflexDbServeur.UseBaseDoc()
 
-        If _bErase_GCV Then
-            Afficher_Progression(10, Loc.GetText(Asy.IdRes, "", "", New String() {}))
-            If Not _obj_DBAppli_Doc_Source.Delete_Doc_Bodys_Annules() Then
-                _ErrorMsg = _obj_DBAppli_Doc_Source.ErrorMsg
+        If m_Flag_DocHeader_Annulation_Client Then
+            riseProgress(10, Loc.GetText(Asy.IdRes, "", "", New String() {}))
+            If Not avx.Delete_Doc_Bodys_Annules() Then
+                _ErrorMsg = avx.ErrorMsg
                 Return False
             End If
         End If
 
-        If _bEpurerPJ Then
-            Afficher_Progression(15, Loc.GetText(Asy.IdRes, "", "", New String() {}))
-            If Not _obj_DBAppli_Doc_Destination.Delete_Doc_Bodys_Annules() Then
-                _ErrorMsg = _obj_DBAppli_Doc_Destination.ErrorMsg
+        If m_Flag_DocHeader_Annulation_Serveur Then
+            riseProgress(15, Loc.GetText(Asy.IdRes, "", "", New String() {}))
+            If Not avy.Delete_Doc_Bodys_Annules() Then
+                _ErrorMsg = avy.ErrorMsg
                 Return False
             End If
         End If
@@ -124,7 +120,7 @@ Partial Public Class claAppSynchroCRM
         If _oBag.GlobalInfo.ModeBatch Then
             _oBag.Batch.Journal.AjouterInfo(Loc.GetText(Asy.IdRes, "", "", New String() {}))
         End If
-        Afficher_Progression(80, Loc.GetText(Asy.IdRes, "", "", New String() {}))
+        riseProgress(80, Loc.GetText(Asy.IdRes, "", "", New String() {}))
 
         m_oAppPJ = New claAppPJ(_oBag, eSchemaTable.Defaut)
 
@@ -145,7 +141,7 @@ Partial Public Class claAppSynchroCRM
             _oBag.Batch.Journal.AjouterInfo(Loc.GetText(Asy.IdRes, "", "", New String() {}))
         End If
 
-        Afficher_Message("" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & "..." & vbCrLf)
+        ChangeActionCodeProgress("" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & "..." & vbCrLf)
 
         If Not m_oAppPJ.AutoEpuration_PJ(_iSynchro_Base_Taille) Then
             If _oBag.GlobalInfo.ModeBatch Then
@@ -153,7 +149,7 @@ Partial Public Class claAppSynchroCRM
             End If
         End If
 
-        Afficher_Message(_sRapportSynchroUserview)
+        ChangeActionCodeProgress(_sRapportSynchroUserview)
 
     End Sub
 

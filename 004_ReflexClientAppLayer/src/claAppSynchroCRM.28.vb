@@ -3,6 +3,57 @@ Imports ReflexClient.DataLayer
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
+    ' Noms des tables impactées (cs_stt_) et des colonnes de paramètre (cs_p_) que la suppression
+    ' d'un paramètre met à jour : absents du dépôt, comme les textes cachés ; vides ici.
+    Private Const cs_stt_1 As String = ""
+    Private Const cs_stt_2 As String = ""
+    Private Const cs_stt_4 As String = ""
+    Private Const cs_stt_6 As String = ""
+    Private Const cs_stt_7 As String = ""
+    Private Const cs_stt_8 As String = ""
+    Private Const cs_stt_9 As String = ""
+    Private Const cs_stt_12 As String = ""
+    Private Const cs_stt_13 As String = ""
+    Private Const cs_stt_14 As String = ""
+    Private Const cs_stt_23 As String = ""
+    Private Const cs_stt_24 As String = ""
+    Private Const cs_stt_25 As String = ""
+    Private Const cs_stt_26 As String = ""
+    Private Const cs_stt_27 As String = ""
+    Private Const cs_p_1 As String = ""
+    Private Const cs_p_3 As String = ""
+    Private Const cs_p_4 As String = ""
+    Private Const cs_p_5 As String = ""
+    Private Const cs_p_6 As String = ""
+    Private Const cs_p_7 As String = ""
+    Private Const cs_p_8 As String = ""
+    Private Const cs_p_9 As String = ""
+    Private Const cs_p_10 As String = ""
+    Private Const cs_p_11 As String = ""
+    Private Const cs_p_12 As String = ""
+    Private Const cs_p_13 As String = ""
+    Private Const cs_p_14 As String = ""
+    Private Const cs_p_15 As String = ""
+    Private Const cs_p_16 As String = ""
+    Private Const cs_p_17 As String = ""
+    Private Const cs_p_18 As String = ""
+    Private Const cs_p_21 As String = ""
+    Private Const cs_p_22 As String = ""
+    Private Const cs_p_23 As String = ""
+    Private Const cs_p_24 As String = ""
+    Private Const cs_p_25 As String = ""
+    Private Const cs_p_26 As String = ""
+    Private Const cs_p_27 As String = ""
+    Private Const cs_p_28 As String = ""
+    Private Const cs_p_29 As String = ""
+    Private Const cs_p_31 As String = ""
+    Private Const cs_p_32 As String = ""
+    Private Const cs_p_40 As String = ""
+    Private Const cs_p_49 As String = ""
+    Private Const cs_p_101 As String = ""
+    Private Const cs_p_114 As String = ""
+    Private Const cs_p_193 As String = ""
+
     Public Function Traitement_Annuler_Parametre(ByVal p_id_table As String, ByVal p_id_filtre As Integer, ByVal p_id_annule As Integer, ByVal p_id_remplacement As Integer) As Boolean
 
         Select Case p_id_table
@@ -129,7 +180,7 @@ Partial Public Class claAppSynchroCRM
 
         'Intégration du traitement de suppression d'une référence
         Dim l_requete_update As String = m_oReflexDbServeur.Get_Requete_Traitement_Supprime_Reference_Parametre(pRequete, p_code_table, p_id_annule, p_id_remplacement)
-        If Not f_Execute_Requete(l_code_traitement, l_requete_update) Then Return False
+        If Not Traitement_Ajouter(l_code_traitement, l_requete_update) Then Return False
 
         Return True
 
@@ -153,7 +204,7 @@ Partial Public Class claAppSynchroCRM
 
             l_code_traitement = f_Traitement_Get_Code_Traitement(cs_stt_27)
 
-            If Not f_Execute_Requete(l_code_traitement, l_requete) Then
+            If Not Traitement_Ajouter(l_code_traitement, l_requete) Then
                 Return False
             End If
 

@@ -15,7 +15,7 @@ Partial Public Class claAppSynchroCRM
     End Function
     Public Function f_Traitement_Get_Code_Traitement(p_nom_table_reference As String) As String
         _compteur_traitement_nomme += 1
-        Return "DOC_" & CStr(ocrm.Id_Session) & "_" & _compteur_traitement_nomme.ToString.PadLeft(3, "0"c) & "_" & p_nom_table_reference
+        Return "DOC_" & CStr(m_oReflexDbServeur.Id_Session) & "_" & _compteur_traitement_nomme.ToString.PadLeft(3, "0"c) & "_" & p_nom_table_reference
     End Function
     Public Function Traitement_Modifier_Manuel(p_code_traitement As String, p_requete_sql As String) As Boolean
         Dim l_BC_manuel As Boolean
@@ -42,9 +42,9 @@ Partial Public Class claAppSynchroCRM
             Return False
         End If
 
-        If ocrm.Delete_Traitement(p_code_traitement) Then
+        If m_oReflexDbServeur.Delete_Traitement(p_code_traitement) Then
         Else
-            _ErrorMsg = ocrm.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Return False
         End If
 
@@ -57,14 +57,19 @@ Partial Public Class claAppSynchroCRM
 
         Return Traitement_Ajouter(l_code_traitement, "")
     End Function
+    ' Traitement saisi par l'administrateur : code BC_, seul modifiable ensuite (Traitement_Modifier_Manuel)
+    Public Function Traitement_Ajouter_Manuel(p_requete_sql As String) As Boolean
+        _compteur_traitement_nomme += 1
+        Return Traitement_Ajouter("BC_" & CStr(m_oReflexDbServeur.Id_Session) & "_" & _compteur_traitement_nomme.ToString.PadLeft(3, "0"c), p_requete_sql)
+    End Function
     Private Function Traitement_Ajouter(p_code_traitement As String, p_requete_sql As String) As Boolean
 
         Dim l_nouveau As Boolean
         Dim l_dsTraitement As New dsTraitement0
 
-        If ocrm.Fill_Detail_Traitement(l_dsTraitement, p_code_traitement) Then
+        If m_oReflexDbServeur.Fill_Detail_Traitement(l_dsTraitement, p_code_traitement) Then
         Else
-            _ErrorMsg = ocrm.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Return False
         End If
         If l_dsTraitement.crmx_traitement.Rows.Count = 0 Then
@@ -77,18 +82,18 @@ Partial Public Class claAppSynchroCRM
         If l_nouveau Then
             Row = l_dsTraitement.crmx_traitement.Newcrmx_traitementRow
             Row.code_traitement = p_code_traitement
-            Row.id_session = ocrm.Id_Session
+            Row.id_session = m_oReflexDbServeur.Id_Session
             Row.requete_sql = p_requete_sql
             l_dsTraitement.crmx_traitement.Addcrmx_traitementRow(Row)
         Else
             Row = CType(l_dsTraitement.crmx_traitement.Rows(0), dsTraitement0.crmx_traitementRow)
-            Row.id_session = ocrm.Id_Session
+            Row.id_session = m_oReflexDbServeur.Id_Session
             Row.requete_sql = p_requete_sql
         End If
 
-        If ocrm.Update_Detail_Traitement(l_dsTraitement) Then
+        If m_oReflexDbServeur.Update_Detail_Traitement(l_dsTraitement) Then
         Else
-            _ErrorMsg = ocrm.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Return False
         End If
 
@@ -96,9 +101,9 @@ Partial Public Class claAppSynchroCRM
     End Function
     Private Function ExecuteTraitementBC_RJ() As Boolean
         Dim l_dsTraitement As New dsTraitement0
-        If ocrm.Fill_Liste_Traitement_1_Session(l_dsTraitement, ocrm.Id_Session) Then
+        If m_oReflexDbServeur.Fill_Liste_Traitement_1_Session(l_dsTraitement, m_oReflexDbServeur.Id_Session) Then
         Else
-            _ErrorMsg = ocrm.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Return False
         End If
 
@@ -111,9 +116,9 @@ Partial Public Class claAppSynchroCRM
                 End If
             Else
                 Try
-                    ocrm.Executer_Commande(Row.requete_sql)
+                    m_oReflexDbServeur.Executer_Commande(Row.requete_sql)
                 Catch ex As Exception
-                    _ErrorMsg = ocrm.ErrorMsg
+                    _ErrorMsg = m_oReflexDbServeur.ErrorMsg
                     Return False
                 End Try
                 Try
@@ -127,12 +132,12 @@ Partial Public Class claAppSynchroCRM
         Return True
     End Function
     Private Function ExecuteTraitementBC_RJ_DEBUG() As Boolean
-        DebugMsg_Add(49, Loc.GetText(Asy.IdRes, "Rejeu_en_cours", "Re-jeu en cours", New String() {}))
+        riseProgress(49, Loc.GetText(Asy.IdRes, "Rejeu_en_cours", "Re-jeu en cours", New String() {}))
 
         Dim l_dsTraitement As New dsTraitement0
-        If ocrm.Fill_Liste_Traitement_entre_2_Sessions(l_dsTraitement, ocrm.Id_Session_Precedente, ocrm.Id_Session) Then
+        If m_oReflexDbServeur.Fill_Liste_Traitement_entre_2_Sessions(l_dsTraitement, m_oReflexDbServeur.Id_Session_Precedente, m_oReflexDbServeur.Id_Session) Then
         Else
-            _ErrorMsg = ocrm.ErrorMsg
+            _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Return False
         End If
 
@@ -148,7 +153,7 @@ Partial Public Class claAppSynchroCRM
                     m_oReflexDbClientLocale.Executer_Commande(Row.requete_sql)
                 Catch ex As Exception
                     If _dbg_synchro_procedente Then
-                        DebugMsg_Erreur(m_oReflexDbClientLocale.ErrorMsg)
+                        AddMsgError(m_oReflexDbClientLocale.ErrorMsg)
                     Else
                         _ErrorMsg = m_oReflexDbClientLocale.ErrorMsg
                         Return False
@@ -187,7 +192,7 @@ Partial Public Class claAppSynchroCRM
 
         x_code_reference = "DOC_" & CStr(x_id_session) & "_"
 
-        Dim requete_sql As String = ocrm.Get_Requete_Traitement_Supprime_Reference_Registre(x_code_reference)
+        Dim requete_sql As String = m_oReflexDbServeur.Get_Requete_Traitement_Supprime_Reference_Registre(x_code_reference)
 
         Try
             m_oReflexDbClientLocale.Executer_Commande(requete_sql)

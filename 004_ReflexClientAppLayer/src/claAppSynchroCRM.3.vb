@@ -11,7 +11,6 @@ Partial Public Class claAppSynchroCRM
     Private bVerifier_Version As Boolean
 
     Private Nb_Erreurs As Integer
-    Private Str_Message As String
     Private Str_Complement_Message As String
 
 
@@ -22,15 +21,15 @@ Partial Public Class claAppSynchroCRM
             strMessage = Loc.GetText(Asy.IdRes, "Msg_6358", "Connexion_en_cours")
         End If
 
-        Afficher_Progression(3, strMessage)
+        riseProgress(3, strMessage)
 
         'Init connection base client 
-        If Not Me.Init_Connexion_Client() Then
+        If Not Me.Init_ConnexionBase_Serveur() Then
             Nb_Erreurs += 1
-            Afficher_Progression(-1, "")
-            Str_Message = Loc.GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & _ErrorMsg & "."
+            riseProgress(-1, "")
+            m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & _ErrorMsg & "."
             If Not _oBag.GlobalInfo.ModeBatch Then
-                Str_Message &= Str_Complement_Message
+                m_CompteRendu_Session &= Str_Complement_Message
             End If
             Return False
         End If
@@ -38,10 +37,10 @@ Partial Public Class claAppSynchroCRM
         'Init connection base CRM
         If Not Me.Connecter_Serveur() Then
             Nb_Erreurs += 1
-            Afficher_Progression(-1, "")
-            Str_Message = Loc.GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & Loc.GetText(Asy.IdRes, "Msg_Connexion_Serveur_Impossible", "Connexion au serveur {0} impossible", m_oReflexDbServeur.Srv_Machine)
+            riseProgress(-1, "")
+            m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "Msg_Erreur_Initialisation", "Erreur lors de l'initialisation") & " : " & Loc.GetText(Asy.IdRes, "Msg_Connexion_Serveur_Impossible", "Connexion au serveur {0} impossible", m_oReflexDbServeur.Srv_Machine)
             If Not _oBag.GlobalInfo.ModeBatch Then
-                Str_Message &= Str_Complement_Message
+                m_CompteRendu_Session &= Str_Complement_Message
             End If
             Return False
         End If
@@ -62,10 +61,10 @@ Partial Public Class claAppSynchroCRM
     Private Sub Fin_Process(ByVal strMessage As String)
 
         If strMessage.Length > 0 Then
-            Afficher_Progression(100, strMessage)
+            riseProgress(100, strMessage)
         End If
         Me.Terminate_SynchroCRM()
-        Afficher_Progression(-1, "")
+        riseProgress(-1, "")
 
     End Sub
 
@@ -106,6 +105,14 @@ Partial Public Class claAppSynchroCRM
         _oBag.AddTrace("Connexion au serveur SQL établie", 1)
         Return True
     End Function
+
+    ' Options du serveur lues dans son registre une fois la connexion établie (mêmes clés cachées
+    ' que celles sous lesquelles ClaAppLayer les garde côté client)
+    Private Sub Init_Session_Serveur()
+        m_Registry_Srv_Option_CRM = String.Equals(m_oReflexDbServeur.Registre.ReadKey(t.bdy("", 63071), "False"), "True", StringComparison.OrdinalIgnoreCase)
+        m_Registry_Srv_Option_Consolidation = String.Equals(m_oReflexDbServeur.Registre.ReadKey(t.bdy("", 61102), "False"), "True", StringComparison.OrdinalIgnoreCase)
+        Init_VerifierLockSynchronisation()
+    End Sub
 
     Private Sub Terminate_SynchroCRM()
         Me.m_oReflexDbServeur.Terminate()

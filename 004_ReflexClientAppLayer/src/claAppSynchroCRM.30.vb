@@ -281,7 +281,7 @@ Partial Public Class claAppSynchroCRM
             _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             Exit Function
         End If
-        arv = m_oReflexDbServeur.ID_Base_Attribue
+        m_ID_Base_Attribue = m_oReflexDbServeur.ID_Base_Attribue
         Set_New_Id_Base = True
 
     End Function

@@ -11,11 +11,6 @@ Partial Public Class claAppSynchroCRM
 
 
 
-	Private _Id_Base_Attribue_Remote As Int32
-	Private _Nb_Tentative_Avant_Echec As Int32
-	Private _Phase_En_Cours As String
-	Private _Message_Erreur As String
-	Private _ListeTable_Sync As List(Of eSchemaTable)
 
 #End Region
 
@@ -73,7 +68,7 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		_Id_Base_Attribue_Remote = m_oReflexDbServeur.ID_Base_Attribue
+		m_ID_Base_Attribue = m_oReflexDbServeur.ID_Base_Attribue
 
 
 		Return True
@@ -86,7 +81,7 @@ Partial Public Class claAppSynchroCRM
 		Dim bPresente As Boolean
 		Dim bRempli As Boolean
 
-		bPresente = _ListeTable_Sync.Contains(CType(iID_Table, eSchemaTable))
+		bPresente = m_ListeTables.Contains(CType(iID_Table, eSchemaTable))
 
 		If bPresente = False Then
 
@@ -176,27 +171,11 @@ Partial Public Class claAppSynchroCRM
 
 		Dim b As Boolean
 
-		If ayb() = False Then
+		If Verifier_Cohérence_Version() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = _ErrorMsg
-
-			b = False
-
-			If b = False Then
-
-				Return False
-
-			End If
-
-		End If
-
-		If ayf() = False Then
-
-			_Nb_Tentative_Avant_Echec += 1
-
-			_Message_Erreur = _ErrorMsg
+			m_CompteRendu_Session = _ErrorMsg
 
 			b = False
 
@@ -208,17 +187,11 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		bcc(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
+		If Verifier_Connexion_Serveur() = False Then
 
-		_Phase_En_Cours = ""
+			Nb_Erreurs += 1
 
-		If ayg() = False Then
-
-			_Nb_Tentative_Avant_Echec += 1
-
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
-
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+			m_CompteRendu_Session = _ErrorMsg
 
 			b = False
 
@@ -230,39 +203,17 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		If bbr() = False Then
+		riseProgress(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
 
-			_Nb_Tentative_Avant_Echec += 1
+		m_Message_Erreur = ""
 
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
+		If f_Ouvrir_session() = False Then
 
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+			Nb_Erreurs += 1
 
-			_Phase_En_Cours = ""
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
-			ayh()
-
-			b = False
-
-			If b = False Then
-
-				Return False
-
-			End If
-
-		End If
-
-		If bbt() = False Then
-
-			_Nb_Tentative_Avant_Echec += 1
-
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
-
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
-
-			_Phase_En_Cours = ""
-
-			ayh()
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
 
 			b = False
 
@@ -274,9 +225,53 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		_Phase_En_Cours = ""
+		If Purge_Srv_Table_CRM() = False Then
 
-		ayh()
+			Nb_Erreurs += 1
+
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
+
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
+
+			m_Message_Erreur = ""
+
+			f_Fermer_session()
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		If Copy_TableFromClient_ToCRM() = False Then
+
+			Nb_Erreurs += 1
+
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
+
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
+
+			m_Message_Erreur = ""
+
+			f_Fermer_session()
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		m_Message_Erreur = ""
+
+		f_Fermer_session()
 
 		Return True
 
@@ -286,27 +281,11 @@ Partial Public Class claAppSynchroCRM
 
 		Dim b As Boolean
 
-		If ayb() = False Then
+		If Verifier_Cohérence_Version() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = _ErrorMsg
-
-			b = False
-
-			If b = False Then
-
-				Return False
-
-			End If
-
-		End If
-
-		If ayf() = False Then
-
-			_Nb_Tentative_Avant_Echec += 1
-
-			_Message_Erreur = _ErrorMsg
+			m_CompteRendu_Session = _ErrorMsg
 
 			b = False
 
@@ -318,17 +297,11 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		bcc(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
+		If Verifier_Connexion_Serveur() = False Then
 
-		_Phase_En_Cours = ""
+			Nb_Erreurs += 1
 
-		If ayg() = False Then
-
-			_Nb_Tentative_Avant_Echec += 1
-
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
-
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+			m_CompteRendu_Session = _ErrorMsg
 
 			b = False
 
@@ -340,39 +313,17 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		If bbs() = False Then
+		riseProgress(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
 
-			_Nb_Tentative_Avant_Echec += 1
+		m_Message_Erreur = ""
 
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
+		If f_Ouvrir_session() = False Then
 
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+			Nb_Erreurs += 1
 
-			_Phase_En_Cours = ""
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
-			ayh()
-
-			b = False
-
-			If b = False Then
-
-				Return False
-
-			End If
-
-		End If
-
-		If bbu() = False Then
-
-			_Nb_Tentative_Avant_Echec += 1
-
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
-
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
-
-			_Phase_En_Cours = ""
-
-			ayh()
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
 
 			b = False
 
@@ -384,17 +335,61 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		ayp()
+		If Purge_Srv_Table_Client() = False Then
 
-		ayq()
+			Nb_Erreurs += 1
+
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
+
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
+
+			m_Message_Erreur = ""
+
+			f_Fermer_session()
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		If Copy_TableFromCRM_ToClient() = False Then
+
+			Nb_Erreurs += 1
+
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
+
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
+
+			m_Message_Erreur = ""
+
+			f_Fermer_session()
+
+			b = False
+
+			If b = False Then
+
+				Return False
+
+			End If
+
+		End If
+
+		pMiseAJourRegistre()
+
+		pMiseAJourReflexParamSystem()
 
 		Mettre_A_Jour_Visibilite_Reconstruction()
 
 		Enregistrer_Version_Produit()
 
-		_Phase_En_Cours = ""
+		m_Message_Erreur = ""
 
-		ayh()
+		f_Fermer_session()
 
 		Return True
 

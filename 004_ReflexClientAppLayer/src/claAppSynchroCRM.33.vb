@@ -13,10 +13,9 @@ Partial Public Class claAppSynchroCRM
     Private m_currentActionMessageProgress As String
     Private m_connexionMultiCountries As Boolean
     Private m_machineKPIServer As String
-    Private m_errorContent As String
-    Private m_messageContactLinkedToSVS As String
-    Private m_suppressContent As String
-    Private m_progress As ProcessingStepEventHandler
+    Private m_errorContent As String = ""
+    Private m_messageContactLinkedToSVS As String = ""
+    Private m_suppressContent As String = ""
 #End Region
 #Region "fonctions privees"
     Private Function Fct_MergeRelation(ByVal dtRelationTemp As DataSet, ByVal relationTotal As DataSet) As Boolean
@@ -110,15 +109,14 @@ Partial Public Class claAppSynchroCRM
         m_currentStepIndexProgress = i
         m_currentActionCodeProgress = txt
         m_currentActionMessageProgress = ""
-        If m_progress IsNot Nothing Then
-            m_progress.Invoke(Me, New ProcessingStepEventArgs(m_currentStepIndexProgress, m_currentActionCodeProgress, m_currentActionMessageProgress))
-        End If
+        m_PourcentageProgression = i
+        m_EtatProgression = txt
+        RaiseEvent ev_RafraichirFenetreProgression(Me, New ProcessingStepEventArgs(m_currentStepIndexProgress, m_currentActionCodeProgress, m_currentActionMessageProgress))
     End Sub
     Private Sub ChangeActionCodeProgress(ByVal txt As String)
         m_currentActionCodeProgress = txt
-        If m_progress IsNot Nothing Then
-            m_progress.Invoke(Me, New ProcessingStepEventArgs(m_currentStepIndexProgress, m_currentActionCodeProgress, m_currentActionMessageProgress))
-        End If
+        m_EtatProgression = txt
+        RaiseEvent ev_RafraichirFenetreProgression(Me, New ProcessingStepEventArgs(m_currentStepIndexProgress, m_currentActionCodeProgress, m_currentActionMessageProgress))
     End Sub
     ''' <summary>
     ''' notifie de la progression
@@ -138,9 +136,7 @@ Partial Public Class claAppSynchroCRM
         End If
         If p_i Mod thrs = 0 Then
             m_currentActionMessageProgress = p_i & "" & p_tot
-            If m_progress IsNot Nothing Then
-                m_progress.Invoke(Me, New ProcessingStepEventArgs(m_currentStepIndexProgress, m_currentActionCodeProgress, m_currentActionMessageProgress))
-            End If
+            RaiseEvent ev_RafraichirFenetreProgression(Me, New ProcessingStepEventArgs(m_currentStepIndexProgress, m_currentActionCodeProgress, m_currentActionMessageProgress))
         End If
     End Sub
 #End Region

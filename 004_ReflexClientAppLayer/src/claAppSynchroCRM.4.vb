@@ -9,19 +9,49 @@ Partial Public Class claAppSynchroCRM
 
     Private _Verifier_Lock_Synchronisation As Boolean
     Private _Exclusivite_Zone_RefX_To_CRM As Boolean
-    Private _Lock_Synchronisation_Existant As Boolean
     Private _Bases_Differentes As Boolean
 
     Private _Nombre_De_Lock_Synchronisation As Integer
-    Private _Type_Session As String
-    Private _Erreur_Synchronisation As String
     Private _Verification_Lock_Synchronisation As String
 
     Private _ListeSchTblCreationPossible As List(Of eSchemaTable)
-    Private _ListeTypeCubeAExporter As List(Of eTypeCube)
-    Private _ListeTypeCubeImport As List(Of eTypeCube)
 
-    Private _dsEnv0 As dsEnv0
+    ' Clés de registre : celles de la connexion au serveur sont les clés cachées sous lesquelles
+    ' ClaAppLayer.SauvegarderInfoBase les écrit ; les autres portent le nom que donnent les
+    ' commentaires ci-dessous ; leurs valeurs par défaut ne sont pas dans le dépôt.
+    Private Shared ReadOnly c_key_CRM_Server_Host As String = t.bdy("", 63388)
+    Private Shared ReadOnly c_key_CRM_Server_DataBaseName As String = t.bdy("", 63575)
+    Private Const c_key_CRM_Verifier_Lock_Synchronisation As String = "Verifier_Lock_Synchronisation"
+    Private Const c_SVR_CRM_Verifier_Lock_Synchronisation As String = "False"
+    Private Const c_key_CRM_Exclusivite_Zone_A_Sync As String = "Exclusivite_Zone_A_Sync"
+    Private Const c_SVR_CRM_Exclusivite_Zone_A_Sync As String = "False"
+    Private Const c_SVR_CRM_TypeCube_A_Exporter As String = "False"
+    Private Const c_key_creation_possible_ent_imp As String = "CREATION_POSSIBLE_ENTREPRISE_IMPORTEE"
+    Private Const c_key_creation_possible_ent_refx As String = "CREATION_POSSIBLE_ENTREPRISE_REFX"
+    Private Const c_key_creation_possible_contact As String = "CREATION_POSSIBLE_CONTACT"
+    Private Const c_key_creation_possible_contact_imp As String = "CREATION_POSSIBLE_CONTACT_IMPORTE"
+    Private Const c_SVR_CRM_Creation_Possible_Entreprise As String = "False"
+    Private Const c_key_CRM_Type_Base_Connectee As String = "Type_Base_Connectee"
+    Private Const c_SVR_CRM_Type_Base_Connectee As String = ""
+    Private Const c_key_Version_Base As String = "DB_Version"
+    Private Const c_SVR_Version_Base As String = ""
+    ' Compte SQL d'intégration : absent du dépôt, Connecter_Serveur passe alors à ses comptes de secours
+    Private Const c_Login_Integration_Server As String = ""
+    Private Const c_Password_Integration_Server As String = ""
+    ' Type de session, comme claDataMigration.f_Creation_Session_Administration_Serveur le note
+    Private Const c_Type_Session_Administration As String = "Administration_Serveur"
+    Private Const c_idres_ConnexionBd As String = "ConnexionBd"
+    Private Const c_idres_ReflexClient As String = "La base de données connectée [{0}] diffère de la base de données cible [{1}]"
+    Private Const c_idres_synchro_crm As String = "synchro_crm"
+    Private Const c_idres_Synchronisation_Impossible As String = "Synchronisation impossible"
+
+    ' Clé de registre serveur d'un type de cube à exporter
+    Private NotInheritable Class eTypeCubeExt
+        Public Shared Function CRM_To_REFX_Key_TypeCube(ByVal p_TypeCube As eTypeCube) As String
+            Return "TypeCube_A_Exporter_" & p_TypeCube.ToString()
+        End Function
+    End Class
+
 
     Private Function Init_ConnexionBase_Serveur() As Boolean
 
@@ -84,15 +114,15 @@ Partial Public Class claAppSynchroCRM
 
     Private Sub Init_ListeTypeCubeAExporter()
 
-        _ListeTypeCubeAExporter = New List(Of eTypeCube)
+        m_Liste_Cube_Serveur = New List(Of eTypeCube)
 
-        For Each eTypeCube_CRM_To_REFX In _ListeTypeCubeImport
+        For Each eTypeCube_CRM_To_REFX In m_Liste_Cube_Licence
 
             Dim keyName As String = eTypeCubeExt.CRM_To_REFX_Key_TypeCube(eTypeCube_CRM_To_REFX)
 
             If m_oReflexDbServeur.Registre.ReadKey(keyName, c_SVR_CRM_TypeCube_A_Exporter) Then
 
-                _ListeTypeCubeAExporter.Add(eTypeCube_CRM_To_REFX)
+                m_Liste_Cube_Serveur.Add(eTypeCube_CRM_To_REFX)
 
             End If
 
@@ -151,11 +181,11 @@ Partial Public Class claAppSynchroCRM
 
     Private Sub ChargerListeEnv()
 
-        _dsEnv0 = New dsEnv0
+        m_ds_Env = New dsEnv0
 
         Dim oDataEnv As New claDataEnv(m_oReflexDbServeur)
 
-        oDataEnv.Fill_Liste_Env(_dsEnv0, True, True)
+        oDataEnv.Fill_Liste_Env(m_ds_Env, True, True)
 
     End Sub
 
@@ -256,19 +286,21 @@ Partial Public Class claAppSynchroCRM
         m_oLockServeur = New claAppLockServeur(_oBag, m_oReflexDbServeur)
 
 
-        Poser_Lock_Synchronisation = m_oLockServeur.Poser_Lock_Synchronisation_Serveur(_Type_Session, m_oReflexDbClientLocale.Id_Base)
+        Poser_Lock_Synchronisation = m_oLockServeur.Poser_Lock_Synchronisation_Serveur(m_Origine_Session, m_oReflexDbClientLocale.Id_Base)
 
         If Not Poser_Lock_Synchronisation Then
 
-            _Lock_Synchronisation_Existant = True
+            m_Flag_Verrou_Serveur_deja_pose = True
 
             Me._Nombre_De_Lock_Synchronisation += 1
 
-            _Erreur_Synchronisation = m_oLockServeur.ErrorMsg + vbCrLf + "Fermé par"
+            _ErrorMsg = m_oLockServeur.ErrorMsg
+
+            m_CompteRendu_Session = m_oLockServeur.ErrorMsg + vbCrLf + "Fermé par"
 
             If Not _oBag.GlobalInfo.ModeBatch Then
 
-                _Erreur_Synchronisation += _Verification_Lock_Synchronisation
+                m_CompteRendu_Session += _Verification_Lock_Synchronisation
 
             End If
 
@@ -294,9 +326,9 @@ Partial Public Class claAppSynchroCRM
         Dim oRowSession As dsSession0.crmx_sessionRow
 
 
-        Initialiser_Synchro()
+        InitIndicateursSession()
 
-        Me._Type_Session = c_Type_Session_Administration
+        Me.m_Origine_Session = c_Type_Session_Administration
 
 
         If String.IsNullOrWhiteSpace(p_Message) Then
@@ -312,7 +344,7 @@ Partial Public Class claAppSynchroCRM
             _ErrorMsg = m_oReflexDbServeur.ErrorMsg
             'Init_Sessions: Erreur récupération du prochain id. d'export.
 
-            _Erreur_Synchronisation = _ErrorMsg
+            m_CompteRendu_Session = _ErrorMsg
 
             Return False
 
@@ -341,7 +373,7 @@ Partial Public Class claAppSynchroCRM
             '--- Paramétrage de session -------
             '---------------------------------------------------------------------
 
-            .type_session = _Type_Session
+            .type_session = m_Origine_Session
 
             .session_terminee = True
 
@@ -375,7 +407,7 @@ Partial Public Class claAppSynchroCRM
 
             _ErrorMsg = m_oReflexDbServeur.ErrorMsg
 
-            _Erreur_Synchronisation = _ErrorMsg
+            m_CompteRendu_Session = _ErrorMsg
 
             Return False
 

@@ -9,27 +9,14 @@ Partial Public Class claAppSynchroCRM
 
 
 
-    Private arm As String
-    Private arn As String
-    Private arx As Boolean
-    Private asg As Boolean
-    Private atb As Integer
-    Private atc As Integer
-    Private atd As Integer
-    Private atf As Integer
-    Private atg As String
-    Private ath As String
-    Private ati As String
-    Private atj As String
-    Private atm As String
 
     Private Function f_Ouvrir_session() As Boolean
         Dim oSession As dsSession0.crmx_sessionRow
 
-        Select Case atg
+        Select Case m_Origine_Session
             Case "", "", "", "", "", "", "", "", ""
             Case Else
-                _ErrorMsg = "" & atg
+                _ErrorMsg = "" & m_Origine_Session
                 Return False
         End Select
 
@@ -43,13 +30,13 @@ Partial Public Class claAppSynchroCRM
         oSession.id_session = m_oReflexDbServeur.Id_Session
         oSession.id_base = CShort(m_oReflexDbClientLocale.Id_Base)
         oSession.id_user = _oBag.UserInfo.Id_User
-        oSession.type_session = atg
+        oSession.type_session = m_Origine_Session
         oSession.session_terminee = False
         oSession.date_debut = m_oReflexDbServeur.Get_Date_Actuelle_Base()
         oSession.user_windows = Environment.UserName
         oSession.nb_modifs_in = 0
         oSession.nb_modifs_out = 0
-        oSession.message = ath
+        oSession.message = m_Message_Erreur
         oSession.nb_erreurs = 0
         oSession.message_erreur = ""
         m_ds_Session.crmx_session.Addcrmx_sessionRow(oSession)
@@ -59,7 +46,7 @@ Partial Public Class claAppSynchroCRM
             Return False
         End If
 
-        asg = True
+        m_Flag_SessionCreee = True
         Return True
     End Function
 
@@ -69,12 +56,12 @@ Partial Public Class claAppSynchroCRM
         Dim sLibelle As String
         Dim sMessageErreur As String = String.Empty
 
-        sLibelle = CStr(IIf(atg = "", "" & arm, arm))
+        sLibelle = CStr(IIf(m_Origine_Session = "", "" & m_Id_Session, m_Id_Session))
 
         If Not m_oReflexDbServeur.Base_est_connectee Then
-            atl = arn & "" & Loc.GetText(Asy.IdRes, "", "", New String() {sLibelle}) & Environment.NewLine & atl
-            atl &= Environment.NewLine & "" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & ""
-            atf += 1
+            m_CompteRendu_Session = m_PhaseProgression & "" & Loc.GetText(Asy.IdRes, "", "", New String() {sLibelle}) & Environment.NewLine & m_CompteRendu_Session
+            m_CompteRendu_Session &= Environment.NewLine & "" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & ""
+            Nb_Erreurs += 1
             Return
         End If
 
@@ -83,24 +70,24 @@ Partial Public Class claAppSynchroCRM
         oSession.date_fin = m_oReflexDbServeur.Get_Date_Actuelle_Base()
         tsDuree = oSession.date_fin.Subtract(oSession.date_debut)
         oSession.duree = CInt(tsDuree.TotalSeconds)
-        atm = String.Format("", tsDuree.Hours, tsDuree.Minutes, tsDuree.Seconds)
-        oSession.nb_modifs_in = atc
-        oSession.nb_modifs_out = atb
-        oSession.nb_erreurs = atf
-        oSession.message = ath
+        m_Duree_Session = String.Format("", tsDuree.Hours, tsDuree.Minutes, tsDuree.Seconds)
+        oSession.nb_modifs_in = m_Nb_Enr_In
+        oSession.nb_modifs_out = m_Nb_Enr_OUT
+        oSession.nb_erreurs = Nb_Erreurs
+        oSession.message = m_Message_Erreur
 
         sMessageErreur = _ErrorMsg
-        If ati.Length > 0 Then
+        If m_Message_Avertissement.Length > 0 Then
             If sMessageErreur.Length > 0 Then
                 sMessageErreur &= ""
             End If
-            sMessageErreur = sMessageErreur & "" & ati.Replace("", "")
+            sMessageErreur = sMessageErreur & "" & m_Message_Avertissement.Replace("", "")
         End If
-        If atj.Length > 0 Then
+        If m_Message_Info.Length > 0 Then
             If sMessageErreur.Length > 0 Then
                 sMessageErreur &= ""
             End If
-            sMessageErreur = sMessageErreur & "" & atj.Replace("", "")
+            sMessageErreur = sMessageErreur & "" & m_Message_Info.Replace("", "")
         End If
         If m_ds_Session.crmx_session.message_erreurColumn.MaxLength > -1 AndAlso sMessageErreur.Length > m_ds_Session.crmx_session.message_erreurColumn.MaxLength Then
             sMessageErreur = sMessageErreur.Substring(0, m_ds_Session.crmx_session.message_erreurColumn.MaxLength - 8) & ""
@@ -108,38 +95,45 @@ Partial Public Class claAppSynchroCRM
         oSession.message_erreur = sMessageErreur
 
         If Not m_oReflexDbServeur.Update_Detail_Session(m_ds_Session) Then
-            atl = arn & "" & Loc.GetText(Asy.IdRes, "", "", New String() {sLibelle}) & Environment.NewLine & atl
-            atl &= Environment.NewLine & "" & Environment.NewLine & m_oReflexDbServeur.ErrorMsg
-            atf += 1
+            m_CompteRendu_Session = m_PhaseProgression & "" & Loc.GetText(Asy.IdRes, "", "", New String() {sLibelle}) & Environment.NewLine & m_CompteRendu_Session
+            m_CompteRendu_Session &= Environment.NewLine & "" & Environment.NewLine & m_oReflexDbServeur.ErrorMsg
+            Nb_Erreurs += 1
             Return
         End If
 
-        If atg = "" OrElse atg = "" OrElse atg = "" Then
-            ayi(oSession)
-            If Not arx Then
+        If m_Origine_Session = "" OrElse m_Origine_Session = "" OrElse m_Origine_Session = "" Then
+            Journaliser_Session(oSession)
+            If Not m_Flag_Base_Cliente_est_Base_ERP Then
                 m_oReflexDbClientLocale.Update_Date_dern_synchro_User(CInt(_oBag.UserInfo.Id_User), oSession.date_fin)
                 m_oReflexDbServeur.Update_Date_dern_synchro_User(CInt(_oBag.UserInfo.Id_User), oSession.date_fin)
             End If
             m_oReflexDbClientLocale.Registre.WriteKey("", CalreVo.Kernel.DateTimeTools.DateTimeToISO(oSession.date_fin))
         End If
 
-        If atg <> "" Then
-            If atf > 0 Then
-                atl = arn & "" & Loc.GetText(Asy.IdRes, "", "", New String() {sLibelle}) & Environment.NewLine & atl
+        If m_Origine_Session <> "" Then
+            If Nb_Erreurs > 0 Then
+                m_CompteRendu_Session = m_PhaseProgression & "" & Loc.GetText(Asy.IdRes, "", "", New String() {sLibelle}) & Environment.NewLine & m_CompteRendu_Session
                 Return
             End If
 
-            atl = arn & "" & Loc.GetText(Asy.IdRes, "", "", New String() {sLibelle}) & Environment.NewLine
-            atl &= "" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & "" & CStr(atb) & Environment.NewLine
-            atl &= "" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & "" & CStr(atc)
-            If atd > 0 Then
-                atl &= Environment.NewLine & "" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & "" & CStr(atd)
+            m_CompteRendu_Session = m_PhaseProgression & "" & Loc.GetText(Asy.IdRes, "", "", New String() {sLibelle}) & Environment.NewLine
+            m_CompteRendu_Session &= "" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & "" & CStr(m_Nb_Enr_OUT) & Environment.NewLine
+            m_CompteRendu_Session &= "" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & "" & CStr(m_Nb_Enr_In)
+            If m_Nb_Enr_Error > 0 Then
+                m_CompteRendu_Session &= Environment.NewLine & "" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & "" & CStr(m_Nb_Enr_Error)
             End If
-            If atf = 0 AndAlso ati.Length > 0 Then
-                atl &= Environment.NewLine & "" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & "" & Environment.NewLine & ati
+            If Nb_Erreurs = 0 AndAlso m_Message_Avertissement.Length > 0 Then
+                m_CompteRendu_Session &= Environment.NewLine & "" & Loc.GetText(Asy.IdRes, "", "", New String() {}) & "" & Environment.NewLine & m_Message_Avertissement
             End If
         End If
     End Sub
 
+    ' Compte rendu d'une session de synchronisation pour le journal de l'application (MessageJournal_session)
+    Private Sub Journaliser_Session(ByVal p_Session As dsSession0.crmx_sessionRow)
+        m_MessageJournal_session = m_Entete_Journal & Environment.NewLine &
+            String.Format("Session {0} : {1:G} - {2:G}", p_Session.id_session, p_Session.date_debut, p_Session.date_fin) & Environment.NewLine &
+            String.Format("Modifications envoyées : {0}, reçues : {1}, erreurs : {2}", p_Session.nb_modifs_out, p_Session.nb_modifs_in, p_Session.nb_erreurs)
+        If p_Session.message_erreur.Length > 0 Then m_MessageJournal_session &= Environment.NewLine & p_Session.message_erreur
+    End Sub
 
 End Class

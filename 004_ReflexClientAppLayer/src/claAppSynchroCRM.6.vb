@@ -8,10 +8,7 @@ Partial Public Class claAppSynchroCRM
 
 #Region "Attributes"
 
-    Private _strLibelleSynchro As String
     Private _bolServeurSiege As Boolean
-    Private _bolFinSynchroPrematuree As Boolean
-    Private _strMessage As String
 
 #End Region
 
@@ -27,37 +24,37 @@ Partial Public Class claAppSynchroCRM
         bag.AddTraceIn(TraceSection)
         Dim bolok As Boolean
 
-        Initialiser_Synchro()
+        InitIndicateursSession()
 
         If Not Srv_Host.ToLower().StartsWith(My.Computer.Name.ToLower()) AndAlso Not SystemTools.IsNetworkAvailable() Then
 
-            Me._strMessage = Loc.GetText(Asy.IdRes, "981f234a-48a4-4fac-a4c0-aee05dff11a6", "La connexion Internet ne semble pas disponible, vérifiez vos paramètres réseau et internet", New String() {})
+            Me.m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "981f234a-48a4-4fac-a4c0-aee05dff11a6", "La connexion Internet ne semble pas disponible, vérifiez vos paramètres réseau et internet", New String() {})
             bag.AddTrace(String.Format("", ""), 1)
             bag.AddTraceOut("f901ba2b-9c86-46e1-946a-d02d0725732a") '"Effectue_Session_Synchro_Flash")
             Effectue_Session_Synchro_Flash = False
             Exit Function
         End If
 
-        If Not Verifier_Acces_Serveur("") Then
+        If Not Pb_init("") Then
 
             bag.AddTraceOut("f901ba2b-9c86-46e1-946a-d02d0725732a") '"Effectue_Session_Synchro_Flash")
             Effectue_Session_Synchro_Flash = False
             Exit Function
         End If
 
-        If Not Ouvrir_Connexion_Serveur() Then
+        If Not Is_Connexion_SynchroCRM_Enabled() Then
 
             bag.AddTraceOut("f901ba2b-9c86-46e1-946a-d02d0725732a") '"Effectue_Session_Synchro_Flash")
-            Fermer_Connexion_Serveur()
+            Fin_Process("")
             Effectue_Session_Synchro_Flash = False
             Exit Function
         End If
 
-        If Not ChargerParametres() Then
+        If Not Get_Sessions_Précédentes() Then
 
-            Me._strMessage = _ErrorMsg
+            Me.m_CompteRendu_Session = _ErrorMsg
             bag.AddTraceOut("f901ba2b-9c86-46e1-946a-d02d0725732a") '"Effectue_Session_Synchro_Flash")
-            Fermer_Connexion_Serveur()
+            Fin_Process("")
             Effectue_Session_Synchro_Flash = False
             Exit Function
         End If
@@ -70,9 +67,9 @@ Partial Public Class claAppSynchroCRM
                Me.m_oLockServeur.Lock_Serveur_Type_Session = "" OrElse
                Me.m_oLockServeur.Lock_Serveur_Type_Session = "" Then
 
-                Me._strMessage = Loc.GetText(Asy.IdRes, "", "", New String() {})
+                Me.m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
                 bag.AddTraceOut("f901ba2b-9c86-46e1-946a-d02d0725732a") '"Effectue_Session_Synchro_Flash")
-                Fermer_Connexion_Serveur()
+                Fin_Process("")
                 Effectue_Session_Synchro_Flash = True
                 Exit Function
             End If
@@ -80,8 +77,8 @@ Partial Public Class claAppSynchroCRM
         End If
 
         'Synchronise une table ou toutes les tables
-        bolok = Effectue_Synchronisation_Client_Serveur()
-        Fermer_Connexion_Serveur()
+        bolok = Effectue_Session_Synchro_Client_Serveur()
+        Fin_Process("")
         Me.m_oLockServeur = Nothing
         bag.AddTraceOut("f901ba2b-9c86-46e1-946a-d02d0725732a") '"Effectue_Session_Synchro_Flash")
         Effectue_Session_Synchro_Flash = bolok
@@ -97,19 +94,19 @@ Partial Public Class claAppSynchroCRM
 
         Dim bolok As Boolean
 
-        Definir_Type_Session(p_Type_Session)
+        InitSession(p_Type_Session)
 
         If Me._bolServeurSiege Then
 
-            Me._strLibelleSynchro = ""
+            Me.m_Id_Session = ""
 
         Else
 
-            Me._strLibelleSynchro = Loc.GetText(Asy.IdRes, "05fc4a0b-80ee-406a-8513-5d1b81a01a05", "Synchronisation", New String() {})
+            Me.m_Id_Session = Loc.GetText(Asy.IdRes, "05fc4a0b-80ee-406a-8513-5d1b81a01a05", "Synchronisation", New String() {})
 
         End If
 
-        If Not Verifier_Acces_Serveur("") Then
+        If Not Pb_init("") Then
 
             bag.AddTraceOut("ec5c20bb-c20e-40f8-80d9-67e3b3ac278c") '"Debute_Synchro_Client_Serveur")
             Debute_Synchro_Client_Serveur = False
@@ -117,7 +114,7 @@ Partial Public Class claAppSynchroCRM
 
         End If
 
-        If Not Ouvrir_Connexion_Serveur() Then
+        If Not Is_Connexion_SynchroCRM_Enabled() Then
 
             bag.AddTraceOut("ec5c20bb-c20e-40f8-80d9-67e3b3ac278c") '"Debute_Synchro_Client_Serveur")
             Debute_Synchro_Client_Serveur = False
@@ -125,9 +122,9 @@ Partial Public Class claAppSynchroCRM
 
         End If
 
-        If Not ChargerParametres() Then
+        If Not Get_Sessions_Précédentes() Then
 
-            Me._strMessage = _ErrorMsg
+            Me.m_CompteRendu_Session = _ErrorMsg
             bag.AddTraceOut("")
             Debute_Synchro_Client_Serveur = False
             Exit Function
@@ -136,7 +133,7 @@ Partial Public Class claAppSynchroCRM
 
         If Not Verifier_Version_Base() Then
 
-            Me._strMessage = _ErrorMsg
+            Me.m_CompteRendu_Session = _ErrorMsg
             bag.AddTraceOut("ec5c20bb-c20e-40f8-80d9-67e3b3ac278c") '"Debute_Synchro_Client_Serveur")
             Debute_Synchro_Client_Serveur = False
             Exit Function
@@ -146,10 +143,10 @@ Partial Public Class claAppSynchroCRM
         ' Vérifier si une synchro n'est pas déjà en cours
         If p_verifier_maj_en_attente Then
 
-            If VerifierMaj_DrapeauMaj() = False Then
+            If Verifier_Modifications_Non_Récupérées() = False Then
 
-                Me._bolFinSynchroPrematuree = True
-                Me._strMessage = Loc.GetText(Asy.IdRes, "6b6462c1-c803-4629-a291-630e2faa35ed", "Vous avez déjà une synchronisation en cours. Si vous pensez qu'il n'y a pas de synchronisation en cours, vous pouvez sélectionner dans le menu Gestion >> Synchronisation >> Annuler Synchronisation en cours", New String() {})
+                Me.m_Flag_Aucune_Maj_enAttente = True
+                Me.m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "6b6462c1-c803-4629-a291-630e2faa35ed", "Vous avez déjà une synchronisation en cours. Si vous pensez qu'il n'y a pas de synchronisation en cours, vous pouvez sélectionner dans le menu Gestion >> Synchronisation >> Annuler Synchronisation en cours", New String() {})
                 bag.AddTraceOut("ec5c20bb-c20e-40f8-80d9-67e3b3ac278c") '"Debute_Synchro_Client_Serveur")
                 Debute_Synchro_Client_Serveur = False
                 Exit Function

@@ -211,7 +211,7 @@ Partial Public Class claAppSynchroCRM
 
     ' Constructeur
     Public Sub New(ByVal p_oBag As claBag, Optional ByVal p_SynchroAvecCRM As Boolean = True)
-        Me.New(p_oBag, oAppClient, New DataLayer.claDataBaseServeur, p_SynchroAvecCRM)
+        Me.New(p_oBag, oDataBase, New DataLayer.claDataBaseServeur, p_SynchroAvecCRM)
     End Sub
 
     ' Constructeur
@@ -220,7 +220,7 @@ Partial Public Class claAppSynchroCRM
     End Sub
 
     Friend Sub New(ByVal p_oBag As claBag, ByVal oDb_Serveur As DataLayer.claDataBaseServeur)
-        Me.New(p_oBag, oAppClient, oDb_Serveur, True)
+        Me.New(p_oBag, oDataBase, oDb_Serveur, True)
     End Sub
 
     ' Constructeur
