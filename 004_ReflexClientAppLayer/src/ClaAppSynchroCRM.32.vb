@@ -379,6 +379,7 @@ ColonneSuivante:        If modifiee Then ligneSortie.Item(colonne.ColumnName) = 
                 If Not bSynchronize_One_Document_Reference_SensGCV_CRM(l_Table.Id_Table, l_Cle, 252, m_oReflexDbServeur.Id_Session, 0) Then Return False
                 m_Nb_Enr_OUT += 1
             Next
+            If l_Table.Id_SchemaTable = eSchemaTable.crmd_doc_header Then m_Flag_DocHeader_Creation_Client = True
 
             For Each l_Modif As DataRow In l_Modifs.crms_modif.Select()
                 l_Modif.Delete()

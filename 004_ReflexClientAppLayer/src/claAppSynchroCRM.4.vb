@@ -35,9 +35,6 @@ Partial Public Class claAppSynchroCRM
     Private Const c_SVR_CRM_Type_Base_Connectee As String = ""
     Private Const c_key_Version_Base As String = "DB_Version"
     Private Const c_SVR_Version_Base As String = ""
-    ' Compte SQL d'intégration : absent du dépôt, Connecter_Serveur passe alors à ses comptes de secours
-    Private Const c_Login_Integration_Server As String = ""
-    Private Const c_Password_Integration_Server As String = ""
     ' Type de session, comme claDataMigration.f_Creation_Session_Administration_Serveur le note
     Private Const c_Type_Session_Administration As String = "Administration_Serveur"
     Private Const c_idres_ConnexionBd As String = "ConnexionBd"
@@ -84,9 +81,9 @@ Partial Public Class claAppSynchroCRM
             End If
 
 
-            .Srv_Login = c_Login_Integration_Server
+            .Srv_Login = g_ksDBL_ServeurReflex_Login
 
-            .Srv_Password = c_Password_Integration_Server
+            .Srv_Password = g_ksDBL_ServeurReflex_Password
 
 
             .Srv_Connection_TimeOut = _oBag.GlobalInfo.SQLServer_TimeOut_Server
@@ -326,7 +323,7 @@ Partial Public Class claAppSynchroCRM
         Dim oRowSession As dsSession0.crmx_sessionRow
 
 
-        InitIndicateursSession()
+        InitSession("")
 
         Me.m_Origine_Session = c_Type_Session_Administration
 

@@ -24,7 +24,7 @@ Partial Public Class claAppSynchroCRM
         bag.AddTraceIn(TraceSection)
         Dim bolok As Boolean
 
-        InitIndicateursSession()
+        InitSession("")
 
         If Not Srv_Host.ToLower().StartsWith(My.Computer.Name.ToLower()) AndAlso Not SystemTools.IsNetworkAvailable() Then
 
