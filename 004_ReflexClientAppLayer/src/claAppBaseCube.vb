@@ -361,8 +361,17 @@ Partial Public MustInherit Class claAppBaseCube
     End Function
 
 
+    ''' <summary>En mode batch, la connexion est journalisée dans le journal du batch.</summary>
+    Private Function f_Connexion_Base_Batch() As Boolean
+        _oBag.Batch.Journal.AjouterInfo(Loc.GetText(Asy.IdRes, "ConnexionERP", "Connexion à la base [{0}] de l'ERP", _BaseInfo.Libelle_Base))
+        Dim b_Result As Boolean = f_Initialiser_Cube()
+        If Not b_Result Then _oBag.Batch.Journal.AjouterInfo(_ErrorMsg)
+        Return b_Result
+    End Function
+
     '----------------------------------------------------------------------------------------------------
     'Description        :   Méthode de lecture de la version de l'ERP : permet de savoir 
+
     '                       si la version de l'ERP est configurée dans la base de données
     'Alimente           :   
     'Dépend de          :   

@@ -12,8 +12,8 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         oViewChamp = New DataView(_dsCubeSchema.dtCubeChamp)
         With oViewChamp
-            .RowFilter = ReflexIlots.csCube.Axis & "=" & 3
-            .Sort = ReflexIlots.csCube.Position
+            .RowFilter = _dsCubeSchema.dtCubeChamp.Cube_AxisColumn.ColumnName & "=" & 3
+            .Sort = _dsCubeSchema.dtCubeChamp.PositionColumn.ColumnName
             For Each oRowView As DataRowView In oViewChamp
                 oRowChamp = oRowView.Row
                 oRowNew = oTableAxeTempo.NewRow
@@ -39,7 +39,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         If bIsFirstParent Then
             p_Chemin = oRowGroupe.LongName
         Else
-            p_Chemin = oRowGroupe.LongName & ReflexIlots.csGlobalSeparatorSpaced & p_Chemin
+            p_Chemin = oRowGroupe.LongName & cst_Separateur_Chemin_Groupe & p_Chemin
         End If
 
         If String.IsNullOrEmpty(oRowGroupe.ParentName) Then
@@ -57,7 +57,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         xPosition = oTableGroupe.Rows.Count
 
         If xPosition <> 0 Then
-            xPosition = oTableGroupe.Compute(ReflexIlots.csPosition & "+1", "")
+            xPosition = oTableGroupe.Compute("Max(" & oTableGroupe.PositionColumn.ColumnName & ")+1", "")
         End If
 
 
@@ -115,8 +115,8 @@ Partial Public MustInherit Class claAppCubeAbstract
         Dim oField As ArrayList = Get_Liste_Colonnes_TableCube()
 
         oView = New DataView(_dsCubeSchema.dtCubeChamp)
-        oView.RowFilter = ReflexIlots.csCube.isExtern & "=0"
-        oView.Sort = ReflexIlots.csCube.champ
+        oView.RowFilter = _dsCubeSchema.dtCubeChamp.ExternalColumn.ColumnName & " = False"
+        oView.Sort = _dsCubeSchema.dtCubeChamp.FieldNameColumn.ColumnName
         For Each oRowView As DataRowView In oView
             oRowChamp = oRowView.Row
 
@@ -169,10 +169,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         End If
 
         For Each xField In oDs.Tables(0).Columns
-            sCmd = ReflexIlots.csCube.csRegistre_CheminContexte _
-            & _CodeCube _
-            & ReflexIlots.csGlobalSeparator _
-            & xField.ColumnName
+            sCmd = gc_Racine_Cube_Vide & _CodeCube & "_" & xField.ColumnName
             If oRead.IsNull(xField) OrElse oRead.Item(xField) = 0 Then
                 Registre_WriteKey_Env(sCmd, True, False)
             Else
@@ -239,8 +236,8 @@ Partial Public MustInherit Class claAppCubeAbstract
         Dim oRowChamp As Common.dsCubeSchema.dtCubeChampRow
 
         With oViewChamp
-            .RowFilter = Common.dsCubeSchema.dtCubeChamp._Cube_MemberStyle & "=3"
-            .Sort = Common.dsCubeSchema.dtCubeChamp._Position
+            .RowFilter = _dsCubeSchema.dtCubeChamp.Cube_AxisColumn.ColumnName & "=" & eCubeChampAxis.Mesures
+            .Sort = _dsCubeSchema.dtCubeChamp.PositionColumn.ColumnName
         End With
         For Each oRowView As DataRowView In oViewChamp
             oRowChamp = oRowView.Row

@@ -103,7 +103,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
 #End Region
 #Region " Context "
-    Private mg As Date
+
 #End Region
 
 #Region " CubeSchema "
@@ -169,15 +169,35 @@ Partial Public MustInherit Class claAppCubeAbstract
         End While
         Return p_Nom
     End Function
+    ''' <summary>
+    ''' Remplacer dans le nom un mot clé de période relatif à la date de référence : {A}, {M}, {S} (année, mois, semaine),
+    ''' suivis d'un décalage ({A-1}, {S+2}...). Un mot clé inconnu reste tel quel.
+    ''' </summary>
+    Private Sub Mesure_Remplacer_MotCle(ByRef p_Nom As String, ByVal p_MotCle As String)
+        Dim w_Cle As String = p_MotCle.Trim("{"c, "}"c).Replace(" ", "").ToUpper
+        If w_Cle.Length = 0 Then Exit Sub
+        Dim w_Decalage As Integer = 0
+        If w_Cle.Length > 1 AndAlso Not Integer.TryParse(w_Cle.Substring(1), w_Decalage) Then Exit Sub
+        Dim w_Valeur As String
+        Select Case w_Cle.Substring(0, 1)
+            Case "A" : w_Valeur = _Date_Reference.AddYears(w_Decalage).Year.ToString
+            Case "M" : w_Valeur = _Date_Reference.AddMonths(w_Decalage).Month.ToString("00")
+            Case "S" : w_Valeur = Mesure_Get_MotCle_Semaine(w_Decalage).ToString("00")
+            Case Else : Exit Sub
+        End Select
+        p_Nom = p_Nom.Replace(p_MotCle, w_Valeur)
+    End Sub
+
     Public Function Mesure_Get_MotCle_Semaine(w_Nb_Semaines As Integer) As Integer
+
 
         Dim w_Calendar As New GregorianCalendar
         Dim w_Date As Date
 
         If w_Nb_Semaines = 0 Then
-            w_Date = mg
+            w_Date = _Date_Reference
         Else
-            w_Date = mg.AddDays(7 * w_Nb_Semaines)
+            w_Date = _Date_Reference.AddDays(7 * w_Nb_Semaines)
         End If
 
         Return w_Calendar.GetWeekOfYear(w_Date, CalendarWeekRule.FirstFourDayWeek, DayOfWeek.Monday)

@@ -104,7 +104,18 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
 
 #End Region
 
+    ''' <summary>Recharger les groupes du schéma (standard, puis ceux du registre) après leur enregistrement.</summary>
+    Private Sub Refresh_Groupes()
+        Dim ds_registre As New dsRegistre0
+        CType(oDataBase, claDataBaseReflex).Registre.Fill_Liste_Registre(ds_registre, cst_REGISTRE_CONFIG_Cube_All & _Id_env.ToString.Trim & ";")
+        _dsCubeSchema.dtCubeGroupe.Clear()
+        LoadListeGroupes()
+        Charge_RegistreGroupes(ds_registre, True)
+        Charge_RegistreGroupes(ds_registre, False)
+    End Sub
+
 #Region " REMPLISSAGE DES LISTE DE CHOIX POUR LES FILTRES "
+
 
     Public Function Fill_Liste_CodeLibelle(ByRef ds As DataSet, ByVal p_FieldName As String, ByVal p_Nom_Table As String, ByVal p_Filtre As String) As Boolean
 

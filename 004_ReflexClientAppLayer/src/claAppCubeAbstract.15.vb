@@ -71,7 +71,7 @@ TestFin:
 #Region "Manage Datasets and filters"
     Private _NomMesureDefaut As String
     Private _ExpressionTestMesure As String
-    Private _ListeCat As List(Of String)
+    Private _ListeCat As New List(Of String)
     Private _dt_MesureSelectFull As dsCubeConfig.dtCubeMesureSelectDataTable
 
     Private _flag_Calcul_Fusionner_Magasin_Externe As Boolean
@@ -80,12 +80,98 @@ TestFin:
     '*      Propriétés
     '****************************************************************
     'Filtres par groupe
-    Public list_Filtre_Selection As List(Of claElement)
+    Public list_Filtre_Selection As New List(Of claElement)
     Protected Filtre_Specifique As String
     'Filtres par critère
-    Dim _criteresDate As claStrCriteresDate
-    Private _Date_Reference As Date
+    Dim _criteresDate As New claStrCriteresDate
+    Private _Date_Reference As Date = Today
     Private _Exercice_Mois As Integer
+
+    Public Property ListeCat As List(Of String)
+        Get
+            Return _ListeCat
+        End Get
+        Set(value As List(Of String))
+            _ListeCat = value
+        End Set
+    End Property
+
+    Public Property dt_MesureSelectFull As dsCubeConfig.dtCubeMesureSelectDataTable
+        Get
+            Return _dt_MesureSelectFull
+        End Get
+        Set(value As dsCubeConfig.dtCubeMesureSelectDataTable)
+            _dt_MesureSelectFull = value
+        End Set
+    End Property
+
+    Public Property NomMesureDefaut As String
+        Get
+            Return _NomMesureDefaut
+        End Get
+        Set(value As String)
+            _NomMesureDefaut = value
+        End Set
+    End Property
+
+    Public Property ExpressionTestMesure As String
+        Get
+            Return _ExpressionTestMesure
+        End Get
+        Set(value As String)
+            _ExpressionTestMesure = value
+        End Set
+    End Property
+
+    Public Property Criteres_Date As claStrCriteresDate
+        Get
+            Return _criteresDate
+        End Get
+        Set(value As claStrCriteresDate)
+            _criteresDate = value
+        End Set
+    End Property
+
+    Public Property Exercice_Mois As Integer
+        Get
+            Return _Exercice_Mois
+        End Get
+        Set(value As Integer)
+            _Exercice_Mois = value
+        End Set
+    End Property
+
+    Public ReadOnly Property Date_Reference As Date
+        Get
+            Return _Date_Reference
+        End Get
+    End Property
+
+    Public Property Doc As claCubeDoc
+        Get
+            Return _oDoc
+        End Get
+        Set(value As claCubeDoc)
+            _oDoc = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Le document du cube et sa date de référence : la date du jour de la base, reculée de n mois (choix 1) ou
+    ''' de n années (choix 2), ou la date fixée (choix 3).
+    ''' </summary>
+    Public Sub Set_Date_Reference(ByVal p_Doc As claCubeDoc, ByVal p_Date_Jour As Date)
+        _oDoc = p_Doc
+        _oXMLCubeConfigTableau = p_Doc.ConfigTableau
+        With p_Doc.ConfigTableau
+            Select Case .DateRef_Choix
+                Case 1 : _Date_Reference = p_Date_Jour.AddMonths(-.DateRef_Nombre)
+                Case 2 : _Date_Reference = p_Date_Jour.AddYears(-.DateRef_Nombre)
+                Case 3 : _Date_Reference = .DateRef_Date
+                Case Else : _Date_Reference = p_Date_Jour
+            End Select
+        End With
+    End Sub
 
 #End Region 'Manage Datasets and filters
 
@@ -146,7 +232,8 @@ TestMois:
         If _criteresDate.Filtre_SemaineDeb <= 0 AndAlso _criteresDate.Filtre_SemaineFin <= 0 Then GoTo TestJour
         If _criteresDate.Filtre_JourSemDeb > 0 OrElse _criteresDate.Filtre_JourSemFin > 0 Then
             '..............................................................
-            Restreindre_ds_Temporel_a_Periode_Semaine_Jour(ds)
+            FiltrerParJour(ds)
+
             Exit Sub
         End If
         '..............................................................

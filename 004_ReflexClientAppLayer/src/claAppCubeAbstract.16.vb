@@ -6,7 +6,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
     Public ListParam_Filtre_Database As String
 
-    Dim mf As claStrCriteresDate
+
 
     Private Sub FiltrerParJour(ByVal p_ds As DataSet)
         Dim _row As DataRow
@@ -17,13 +17,13 @@ Partial Public MustInherit Class claAppCubeAbstract
         Dim i, j As Integer
         Dim z, k As Integer
 
-        i = mf.Filtre_SemaineDeb
-        j = mf.Filtre_SemaineFin
+        i = _criteresDate.Filtre_SemaineDeb
+        j = _criteresDate.Filtre_SemaineFin
         If (j = 0) Then
             j = 99
         End If
-        z = mf.Filtre_JourSemDeb
-        If mf.Filtre_JourSemFin = 0 Then k = 99 Else k = mf.Filtre_JourSemFin
+        z = _criteresDate.Filtre_JourSemDeb
+        If _criteresDate.Filtre_JourSemFin = 0 Then k = 99 Else k = _criteresDate.Filtre_JourSemFin
 
         Dim _dt() As DataRow = p_ds.Tables(0).Select()
         Dim Index As Integer
@@ -108,7 +108,7 @@ next_column:
             End If
             If level = False Then
                 If ListColRow.DisplayTableId > 0 Then
-                    new_Champ.JoinTable = CType(oDB, claDataBaseReflex).Schema.Get_NomTable(ListColRow.DisplayTableId)
+                    new_Champ.JoinTable = CType(oDataBase, claDataBaseReflex).Schema.Get_NomTable(ListColRow.DisplayTableId)
                 Else
                     new_Champ.JoinTable = ""
                 End If
@@ -119,11 +119,11 @@ next_column:
                 new_Champ.IsCubeTableField = False
             Else
                 If ListColRow.DisplayTableId > 0 Then
-                    new_Champ.JoinTable = CType(oDB, claDataBaseReflex).Schema.Get_NomTable(ListColRow.DisplayTableId)
+                    new_Champ.JoinTable = CType(oDataBase, claDataBaseReflex).Schema.Get_NomTable(ListColRow.DisplayTableId)
                     new_Champ.TableAlias = ListColRow.JoinAlias
                 Else
                     If ListColRow.JoinTableId > 0 Then
-                        new_Champ.JoinTable = CType(oDB, claDataBaseReflex).Schema.Get_NomTable(ListColRow.JoinTableId)
+                        new_Champ.JoinTable = CType(oDataBase, claDataBaseReflex).Schema.Get_NomTable(ListColRow.JoinTableId)
                         new_Champ.TableAlias = ListColRow.JoinAlias
                     Else
                         new_Champ.TableAlias = ListColRow.JoinAlias
@@ -238,10 +238,10 @@ next_column:
 
     Public Overridable Sub ListeParam_Fill_Liste(ds_Liste As DataSet, dt_Champs As dsListeConfig.dtListeChampDataTable, p_Demande_Requete As eDemandeRequeteSQL)
 
-        ListeParam_Set_Champs_Avant_Requete(dt_Champs)
+        Verifier_FROM_Champs(dt_Champs)
         ListeCat_initFromTable(dt_Champs)
         _oDataExtractor.ListParam_Fill_Cube(ds_Liste, dt_Champs, p_Demande_Requete)
-        Update_Liste_Personnalisation(ds_Liste, dt_Champs)
+        Ajouter_Table_manquante(ds_Liste, dt_Champs)
 
     End Sub
     Private Sub ListeCat_initFromTable(p_dt_Champs As dsListeConfig.dtListeChampDataTable)
@@ -260,7 +260,7 @@ next_column:
 
         _oDataExtractor.Filtre_Selection = ListParam_Filtre_Database
         _oDataExtractor.Filtre_Specifique = Filtre_Specifique
-        _oDataExtractor.DateFactory.Criteres = mf
+        _oDataExtractor.DateFactory.Criteres = _criteresDate
 
         _oDataExtractor.Text_Aucun = "[" & Loc.GetText(Asy.IdRes, "[Aucun]", "", New String() {}) & "]"
         _oDataExtractor.Text_Inconnu = "[" & Loc.GetText(Asy.IdRes, "[Inconnu]", "", New String() {}) & "]"

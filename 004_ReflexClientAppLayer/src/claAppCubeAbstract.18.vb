@@ -197,7 +197,7 @@ Partial Public MustInherit Class claAppCubeAbstract
     End Sub
 
     Public Function Registre_ReadKey_Env(ByVal p_Key As String, _
-                                   ByVal p_ValeurDefaut As String, _
+                                   Optional ByVal p_ValeurDefaut As String = "", _
                                    Optional ByVal p_Decrypte As Boolean = False) As String
 
         Dim p_KeyLocal As String
@@ -427,7 +427,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
                 oldesttype = p_ChaineSQL.Substring(indderniervirgule, lol - indderniervirgule + 1)
 
-                soldecode = Me._oDataExtractor.Debug_SQL_ExecuteScalar("select " & oldesttype, Me.mg).ToString()
+                soldecode = Me._oDataExtractor.Debug_SQL_ExecuteScalar("select " & oldesttype, Me._Date_Reference).ToString()
 
                 If soldecode.Length > 0 Then
 

@@ -110,7 +110,14 @@ Partial Public MustInherit Class claAppCubeAbstract
         Return sRet
     End Function
 
+    ''' <summary>Une ligne de test : la requête et son résultat à la date donnée (rien pour une requête vide).</summary>
+    Private Function Debug_SQL_Show(ByVal p_SQL As String, ByVal p_Date As Date) As String
+        If String.IsNullOrEmpty(p_SQL) Then Return ""
+        Return p_SQL & " => " & Convert.ToString(_oDataExtractor.Debug_SQL_ExecuteScalar(p_SQL, p_Date)) & vbCrLf
+    End Function
+
     '----------------------------------------------------------------------------------------------------------[ErrorMsg]
+
     Protected Sub f_Set_ErrorMsg(p_msg As String)
         _ErrorMsg = p_msg
         _oBag.AddTrace(p_msg, 1)

@@ -36,8 +36,8 @@ Partial Public MustInherit Class claAppCubeAbstract
                 Exit While
             End If
             ' Démarrage de la transaction
-            If modGlobal.oDataCube.BeginTransaction = False Then
-                f_Set_ErrorMsg("Impossible de démarrer la transaction : " & modGlobal.oDataCube.ErrorMsg)
+            If oDataBase.BeginTransaction = False Then
+                f_Set_ErrorMsg("Impossible de démarrer la transaction : " & oDataBase.ErrorMsg)
                 r = False
                 Exit While
             End If
@@ -46,9 +46,9 @@ Partial Public MustInherit Class claAppCubeAbstract
             ds_source.Tables(0).TableName = p_nom_table
 
             ' si l'insert ramene false
-            If modGlobal.oDataCube.BulkCopy_DataTable(ds_source, p_nom_table, 180, 1000) = False Then
-                f_Set_ErrorMsg("Impossible de démarrer la transaction : " & modGlobal.oDataCube.ErrorMsg)
-                modGlobal.oDataCube.Rollback()
+            If oDataBase.BulkCopy_DataTable(ds_source, p_nom_table, 180, 1000) = False Then
+                f_Set_ErrorMsg("Impossible de démarrer la transaction : " & oDataBase.ErrorMsg)
+                oDataBase.Rollback()
                 r = False
                 Exit While
             End If
@@ -81,25 +81,25 @@ Partial Public MustInherit Class claAppCubeAbstract
 
                 'Insertion des lignes standard s'il n'y en a pas dans la source. Si le champ n'existe pas, on ne vérifie pas
                 If Enregistrer_Dataset_Ajouter_ligne_Std_si_Absente(ds_source, dsJumelle) = False Then
-                    modGlobal.oDataCube.Rollback()
+                    oDataBase.Rollback()
                     r = False
                     Exit While
                 End If
 
-                If modGlobal.oDataCube.BulkCopy_DataTable(dsJumelle, dsJumelle.Tables(0).TableName, 180, 1000) = False Then
-                    f_Set_ErrorMsg("Impossible de démarrer la transaction : " & modGlobal.oDataCube.ErrorMsg)
-                    modGlobal.oDataCube.Rollback()
+                If oDataBase.BulkCopy_DataTable(dsJumelle, dsJumelle.Tables(0).TableName, 180, 1000) = False Then
+                    f_Set_ErrorMsg("Impossible de démarrer la transaction : " & oDataBase.ErrorMsg)
+                    oDataBase.Rollback()
                     r = False
                     Exit While
                 End If
             End If
 
-            If modGlobal.oDataCube.Commit = True Then
+            If oDataBase.Commit = True Then
                 r = True
                 Exit While
             End If
 
-            f_Set_ErrorMsg("Impossible de démarrer la transaction : " & modGlobal.oDataCube.ErrorMsg)
+            f_Set_ErrorMsg("Impossible de démarrer la transaction : " & oDataBase.ErrorMsg)
             r = False
             Exit While
         End While

@@ -204,7 +204,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         End Try
 
 
-        DirectCast(Reflex_Std, claDataBaseReflex).Registre.WriteKey(Gcl_Registre_Reshape, DateTimeToISO(Now))
+        DirectCast(oDataBase, claDataBaseReflex).Registre.WriteKey(Gcl_Registre_Reshape, DateTimeToISO(Now))
         Return True
     End Function
 #End Region

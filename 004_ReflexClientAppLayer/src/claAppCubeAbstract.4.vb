@@ -290,9 +290,9 @@ Partial Public MustInherit Class claAppCubeAbstract
             return_Categorie.Rows.Add(clCubeCategorieCourante)
         Next drv_tablesColonnes
 
-        Get_table_Categorie_Axe(return_Categorie)
+        f_Schema_Ajouter_Categories_Base(return_Categorie)
 
-        Get_table_Categorie_Mesure(return_Categorie)
+        f_Schema_Ajouter_Categories_Cv(return_Categorie)
         return_Categorie.AcceptChanges()
         Return return_Categorie
 

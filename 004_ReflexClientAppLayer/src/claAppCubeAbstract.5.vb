@@ -8,7 +8,81 @@ Imports ReflexClient.Common
 Partial Public MustInherit Class claAppCubeAbstract
     Inherits claAppRoot
 
-    Public Parametre_Code_Stat() As sParametrePrileza
+    Public Parametre_Code_Stat(9) As sParametrePrileza
+
+#Region "Paramètres et filtres du cube"
+    ' Paramètres ERP (libellé et activation) dont dépendent des colonnes : codes statistiques, champs libres
+    ' client (zpar) et ligne de commande, en-têtes de commande / livraison / achat, devis (znum), dépendances
+    ' de production.
+    Public Parametre_Devise As String = ""
+    Public Parametre_Client_zpar(2) As sParametrePrileza
+    Public Parametre_Ligne_Commande(2) As sParametrePrileza
+    Public Parametre_Devis_znum(2) As sParametrePrileza
+    Public Parametre_Dependance_Prod(29) As sParametrePrileza
+    Public Parametre_Entete_Commande As sParametrePrileza
+    Public Parametre_Entete_Livraison As sParametrePrileza
+    Public Parametre_Entete_Commande_Ach As sParametrePrileza
+
+    ' Filtres choisis par l'utilisateur avant le remplissage
+    Public FiltreInclureAnnules As Boolean
+    Public Filtre_Granularite As Integer
+    Public FiltreSpecif_Cde_Commerciale As Boolean = True
+    Public FiltreSpecif_Cde_Production As Boolean = True
+    Public FiltreSpecif_Cde_Autre As Boolean = True
+    Public FiltreSpecif_Dev_Acceptes As Boolean
+    Public FiltreSpecif_Dev_Renouvellement As Boolean
+    Public FiltreSpecif_Dev_Representatifs As Boolean
+    Public FiltreSpecif_Aff_Definitif As Boolean = True
+    Public FiltreSpecif_Opport_Etat As String = ""
+    Public FiltreSpecif_Opport_Etape As String = ""
+    Public FiltreSpecif_Opport_Probabilite As String = ""
+
+    Protected Sub f_Raz_Parametres_Configuration()
+        Parametre_Devise = ""
+        Filtre_Commerciaux_ou_Acheteurs = ""
+        Parametre_Code_Stat = New sParametrePrileza(9) {}
+        Parametre_Code_Stat_PF = New sParametrePrileza(9) {}
+        Parametre_Code_Stat_Affret = New sParametrePrileza(1) {}
+        Parametre_Client_zpar = New sParametrePrileza(2) {}
+        Parametre_Ligne_Commande = New sParametrePrileza(2) {}
+        Parametre_Devis_znum = New sParametrePrileza(2) {}
+        Parametre_Dependance_Prod = New sParametrePrileza(29) {}
+        Parametre_Entete_Commande = New sParametrePrileza
+        Parametre_Entete_Livraison = New sParametrePrileza
+        Parametre_Entete_Commande_Ach = New sParametrePrileza
+    End Sub
+
+    ''' <summary>Lire dans le registre d'environnement l'activation et le libellé des paramètres (racine & numéro).</summary>
+    Private Sub f_Lire_Parametres(ByVal p_Parametres() As sParametrePrileza, ByVal p_Racine As String)
+        For i As Integer = 1 To p_Parametres.Length
+            p_Parametres(i - 1).Actif = CBool(Registre_ReadKey_Env(p_Racine & i.ToString & "_Actif", "False", False))
+            p_Parametres(i - 1).Libelle = Registre_ReadKey_Env(p_Racine & i.ToString & "_Libelle", "", False)
+        Next
+    End Sub
+
+    Protected Sub f_MiseAJour_Actualiser_Parametres_Code_Stat()
+        f_Lire_Parametres(Parametre_Code_Stat, "Parametre_Code_Stat_")
+    End Sub
+
+    Protected Sub f_MiseAJour_Actualiser_Parametres_Code_Stat_PF()
+        f_Lire_Parametres(Parametre_Code_Stat_PF, "Parametre_Code_Stat_PF_")
+    End Sub
+
+    Protected Sub f_MiseAJour_Actualiser_Parametres_Code_Stat_Affret()
+        f_Lire_Parametres(Parametre_Code_Stat_Affret, "Parametre_Code_Stat_Affret_")
+    End Sub
+
+    Protected Sub f_MiseAJour_Actualiser_Parametres_Client()
+        f_Lire_Parametres(Parametre_Client_zpar, "Parametre_Client_")
+    End Sub
+
+    Protected Sub f_MiseAJour_Actualiser_Parametres_Commande()
+        f_Lire_Parametres(Parametre_Ligne_Commande, "Parametre_Ligne_Commande_")
+        Parametre_Entete_Commande.Actif = CBool(Registre_ReadKey_Env("Parametre_Entete_Commande_Actif", "False", False))
+        Parametre_Entete_Commande.Libelle = Registre_ReadKey_Env("Parametre_Entete_Commande_Libelle", "", False)
+    End Sub
+#End Region
+
 
 #Region "Get_table_config_Consolidation"
     Public Function Get_table_config_Consolidation() As dsCubeConfig.dtCubeConsolidationDataTable
@@ -49,7 +123,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         End If
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.AnaCache, "Anályse de cache")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "AnaCache", "Anályse de cache")
         cRow.IsFilterable = True
         cRow.IsZoomable = True
         cRow.GroupName = "Caractérisations"
@@ -59,7 +133,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE_LITE"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictCacheMax, "Restriction d'accès par caches (au moins)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "RestrictCacheMax", "Restriction d'accès par caches (au moins)")
         cRow.RowAxis = False
         cRow.GroupName = "Caractérisations"
         cPosition += 1
@@ -68,7 +142,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE_FULL"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictCacheMin, "Restriction d'accès par caches (diffusable)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "RestrictCacheMin", "Restriction d'accès par caches (diffusable)")
         cRow.RowAxis = False
         cRow.GroupName = "Caractérisations"
         cPosition += 1
@@ -77,7 +151,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE_GESTION"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictCacheGestionMin, "Restriction d'accès par caches  (Gestion)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "RestrictCacheGestionMin", "Restriction d'accès par caches  (Gestion)")
         cRow.RowAxis = False
         cRow.GroupName = "Caractérisations"
         cPosition += 1
@@ -86,7 +160,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE_ENQUETE"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictCacheEnqueteMin, "Restriction d'accès par caches  (Enquête)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "RestrictCacheEnqueteMin", "Restriction d'accès par caches  (Enquête)")
         cRow.RowAxis = False
         cRow.GroupName = "Caractérisations"
         cPosition += 1
@@ -95,7 +169,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "CACHE_SUPER_ADMIN"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictCacheSuperAdminMin, "Restriction d'accès par caches  (Admin)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "RestrictCacheSuperAdminMin", "Restriction d'accès par caches  (Admin)")
         cRow.RowAxis = False
         cRow.GroupName = "Caractérisations"
         cPosition += 1
@@ -113,7 +187,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.AnaRevision, "Anályse de clefs de révision")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "AnaRevision", "Anályse de clefs de révision")
         cRow.GroupName = "Caractérisations"
         cRow.IsFilterable = True
         cRow.IsZoomable = True
@@ -123,7 +197,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_LITE"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevMax, "Restriction d'accès par clefs de révision (au moins)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "RestrictKeyRevMax", "Restriction d'accès par clefs de révision (au moins)")
         cRow.GroupName = "Caractérisations"
         cRow.IsFilterable = True
         cRow.IsZoomable = True
@@ -133,7 +207,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_FULL"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevMin, "Restriction d'accès par clefs de révision (diffusable)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "RestrictKeyRevMin", "Restriction d'accès par clefs de révision (diffusable)")
         cRow.GroupName = "Caractérisations"
         cPosition += 1
         cRow.IsFilterable = True
@@ -143,7 +217,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_GESTION"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevGestionMin, "Restriction d'accès par clefs de révision  (Gestion)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "RestrictKeyRevGestionMin", "Restriction d'accès par clefs de révision  (Gestion)")
         cRow.GroupName = "Caractérisations"
         cPosition += 1
         cRow.IsFilterable = True
@@ -153,7 +227,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_INIT"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevInit, "Restriction d'accès par clefs de révision  (Init)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "RestrictKeyRevInit", "Restriction d'accès par clefs de révision  (Init)")
         cRow.GroupName = "Caractérisations"
         cPosition += 1
         cRow.IsFilterable = True
@@ -163,7 +237,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_ENQUETE"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevEnquete, "Restriction d'accès par clefs de révision  (Enquete)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "RestrictKeyRevEnquete", "Restriction d'accès par clefs de révision  (Enquete)")
         cRow.GroupName = "Caractérisations"
         cPosition += 1
         cRow.IsFilterable = True
@@ -173,7 +247,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "SYS_CREV_SUPER_ADMIN"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.RestrictKeyRevSuperAdmin, "Restriction d'accès par clefs de révision  (Admin)")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "RestrictKeyRevSuperAdmin", "Restriction d'accès par clefs de révision  (Admin)")
         cRow.GroupName = "Caractérisations"
         cPosition += 1
         cRow.IsFilterable = True
@@ -191,7 +265,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         End If
         cRow = CType(p_dtCubeCategorie.NewRow, dsCubeConfig.dtCubeCategorieRow)
         cRow.FieldName = "_DOCUMENT_"
-        cRow.LongName = Loc.GetText(Asy.IdRes, Idres.Object_Document, "Document")
+        cRow.LongName = Loc.GetText(Asy.IdRes, "Object_Document", "Document")
         cRow.GroupName = "Caractérisations"
         cRow.IsZoomable = True
         cPosition += 1

@@ -9,8 +9,8 @@ Imports ReflexClient.Common.dsCubeDetailEnCours
 Partial Public MustInherit Class claAppCubeAbstract
    Inherits claAppRoot
 
-   Public Parametre_Code_Stat_PF() As sParametrePrileza
-   Public Parametre_Code_Stat_Affret() As sParametrePrileza
+   Public Parametre_Code_Stat_PF(9) As sParametrePrileza
+   Public Parametre_Code_Stat_Affret(1) As sParametrePrileza
    Private mj As Integer
    Private mn As dicCubeCategorieDate
 
@@ -47,7 +47,30 @@ Partial Public MustInherit Class claAppCubeAbstract
       Next
    End Sub
 
+   ''' <summary>
+   ''' Ajouter au schéma les deux catégories (code, puis libellé) du paramètre de code statistique n° p_i s'il est actif.
+   ''' </summary>
+   Private Sub f_Schema_Ajouter_Categories_Code_Stat_xxx_i(ByVal p_i As Integer, ByVal p_Position As Integer, _
+      ByVal p_nom_param As String, ByVal p_Parametre() As sParametrePrileza, ByVal p_nom_groupe As String)
+      If p_Parametre Is Nothing OrElse p_i > p_Parametre.Length OrElse Not p_Parametre(p_i - 1).Actif Then Exit Sub
+      Dim l_Code As String = p_nom_param & "_" & p_i.ToString
+      Dim r_Code As dtCubeChampRow = _dsCubeSchema.dtCubeChamp.AddNewRow(l_Code, p_Position)
+      If r_Code Is Nothing Then Exit Sub
+      Dim r_Libelle As dtCubeChampRow = _dsCubeSchema.dtCubeChamp.AddNewRow(l_Code & "_Libelle", p_Position + 1)
+      For Each r As dtCubeChampRow In New dtCubeChampRow() {r_Code, r_Libelle}
+         If r Is Nothing Then Continue For
+         r.GroupName = p_nom_groupe
+         r.Cube_Axis = eCubeChampAxis.Categories
+         r.List_Field = True
+         r.List_GridEnabled = True
+         r.List_FilterEnabled = True
+      Next
+      r_Code.Cube_DisplayFieldName = l_Code & "_Libelle"
+      f_Activer_ou_Desactiver_Colonne(l_Code, p_Parametre(p_i - 1).Libelle, True)
+   End Sub
+
    Public Function Get_Libelle_Categorie(ByVal p_code As String) As String
+
       Return Get_Libelle_Categorie(p_code, False, False)
    End Function
    Public Function Get_Libelle_Categorie_Condense(ByVal p_code As String) As String

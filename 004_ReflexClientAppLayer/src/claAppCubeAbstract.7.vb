@@ -83,12 +83,12 @@ Partial Public MustInherit Class claAppCubeAbstract
         vlDv.RowFilter = _dsCubeSchema.dtCubeChamp.GroupTypeColumn.ColumnName & " = 0 or " & _dsCubeSchema.dtCubeChamp.GroupTypeColumn.ColumnName & " = " & CStr(enumTypeGroupeCube.Table)
 
         If p_Externe Then
-            vlDv.RowFilter = vlDv.RowFilter & cSt & "AND " & _dsCubeSchema.dtCubeChamp.External_NameColumn.ColumnName & "=" & True
+            vlDv.RowFilter = vlDv.RowFilter & " AND " & _dsCubeSchema.dtCubeChamp.External_NameColumn.ColumnName & "=" & True
         Else
-            vlDv.RowFilter = vlDv.RowFilter & cSt & "AND " & _dsCubeSchema.dtCubeChamp.External_NameColumn.ColumnName & "=" & False
+            vlDv.RowFilter = vlDv.RowFilter & " AND " & _dsCubeSchema.dtCubeChamp.External_NameColumn.ColumnName & "=" & False
         End If
 
-        vlDv.RowFilter = vlDv.RowFilter & cSt & "AND " & _dsCubeSchema.dtCubeChamp.DeactiveColumn.ColumnName & "=" & False
+        vlDv.RowFilter = vlDv.RowFilter & " AND " & _dsCubeSchema.dtCubeChamp.DeactiveColumn.ColumnName & "=" & False
 
         vlDv.Sort = _dsCubeSchema.dtCubeChamp.PositionColumn.ColumnName
 

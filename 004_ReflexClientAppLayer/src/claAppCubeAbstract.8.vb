@@ -21,27 +21,59 @@ Partial Public MustInherit Class claAppCubeAbstract
         Dim Fkey_Cube As String
 
         Fkey_Cube = cst_REGISTRE_CONFIG_Cube_All & _Id_env.ToString.Trim & ";"
-        CType(vmdl, claDataBaseReflex).Registre.Fill_Liste_Registre(ds_registre, Fkey_Cube)
+        CType(oDataBase, claDataBaseReflex).Registre.Fill_Liste_Registre(ds_registre, Fkey_Cube)
 
         Charge_RegistreCube()
         Charge_RegistreGroupes(ds_registre, True)
         Charge_RegistreGroupes(ds_registre, False)
 
         Fkey_Cube = cst_REGISTRE_CONFIG_Cube_All & _Id_env.ToString.Trim & ""
-        CType(vmdl, claDataBaseReflex).Registre.Fill_Liste_Registre(ds_registre, Fkey_Cube)
+        CType(oDataBase, claDataBaseReflex).Registre.Fill_Liste_Registre(ds_registre, Fkey_Cube)
 
-        Charge_RegistreHierarchieGroupes()
-        Charge_RegistreHierarchieGroupesColonnes(ds_registre, True, False)
-        Charge_RegistreHierarchieGroupesColonnes(ds_registre, False, False)
-        Charge_RegistreHierarchieGroupesColonnes(ds_registre, False, True)
-        Charge_RegistreChamps(ds_registre, True)
-        Charge_RegistreChamps(ds_registre, False)
+        LoadListeGroupes()
+        CreateNewChampSchema(ds_registre, True, False)
+        CreateNewChampSchema(ds_registre, False, False)
+        CreateNewChampSchema(ds_registre, False, True)
+        Response_CreateDataStrucureGroup(ds_registre, True)
+        Response_CreateDataStrucureGroup(ds_registre, False)
 
         If _Config_MesuresERP Then
-            Charge_RegistreHierarchieGroupesFacteurs(ds_registre)
+            Response_CreateDataStrucureField(ds_registre)
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' La ligne d'information du cube (dtCubeInfo), tirée de sa configuration : type, table, clé, abréviations.
+    ''' </summary>
+    Private Sub Charge_RegistreCube()
+        _rowCubeInfo = _dsCubeSchema.dtCubeInfo.NewdtCubeInfoRow
+        With _rowCubeInfo
+            .TypeCube = CShort(_TypeCube)
+            .TypeCubeParent = CShort(_TypeCubeParent)
+            .IdTableCube = CShort(_IdTableCube)
+            .NomTableCube = _NomTableCube
+            .PrimaryKeyTableCube = _PrimaryKeyTableCube
+            .Abreviation = _Abreviation
+            .AbreviationTableCube = If(String.IsNullOrEmpty(_AbreviationTableCube), _Abreviation, _AbreviationTableCube)
+            .NomCube = _TypeCube.ToString
+            .NomCourtCube = _Abreviation
+            .TitreCube = .NomCube
+            .TitreReport = .NomCube
+            .DepuisTablesCRM = _Config_DepuisTablesCRM
+            .SuffixeMesureERP = If(SuffixeMesureERP_DansRegistre, "")
+            .Def_Measure_FieldName = ""
+            .Def_Time_FieldName = ""
+            .List_Sort_FieldName1 = ""
+            .List_Sort_FieldName2 = ""
+            .List_Sort_FieldName3 = ""
+            .List_Break_FieldName = ""
+            .ValuesArray = ""
+
+        End With
+        _dsCubeSchema.dtCubeInfo.AdddtCubeInfoRow(_rowCubeInfo)
+    End Sub
+
 
     Private Sub Charge_RegistreGroupes(ByRef x As dsRegistre0, ByVal bFilter As Boolean)
         Dim cFkey As String, KeyGrp As String

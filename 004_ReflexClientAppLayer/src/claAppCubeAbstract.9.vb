@@ -62,9 +62,9 @@ Partial Public MustInherit Class claAppCubeAbstract
             ' 20130110 : Inversion du paramètre
             FullPath = path & nChamp & CrmsEnvironnementCubeAxis
             If CBool(Registre_ReadKey_Env(FullPath, CrmsEnvironnementMeasureValChamp0, False)) Then
-                NewRow.Cube_Axis = CType(eMarketField.Row_mf, Short)
+                NewRow.Cube_Axis = CType(eCubeAxis.Rows, Short)
             Else
-                NewRow.Cube_Axis = CType(eMarketField.Col_mf, Short)
+                NewRow.Cube_Axis = CType(eCubeAxis.Columns, Short)
             End If
 
             FullPath = path & nChamp & CrmsEnvironnementListField
@@ -165,9 +165,9 @@ Partial Public MustInherit Class claAppCubeAbstract
                 ' 20130110 : Inversion du paramètre
                 FieldName = FullPath & CrmsEnvironnementCubeAxis
                 If CBool(dsRegistre0.ReadKey(FieldName, CrmsEnvironnementMeasureValChamp0)) Then
-                    row.Cube_Axis = CType(eMarketField.Row_mf, Short)
+                    row.Cube_Axis = CType(eCubeAxis.Rows, Short)
                 Else
-                    row.Cube_Axis = CType(eMarketField.Col_mf, Short)
+                    row.Cube_Axis = CType(eCubeAxis.Columns, Short)
                 End If
 
                 FieldName = FullPath & CrmsEnvironnementCubeSelect_Requete_SQL

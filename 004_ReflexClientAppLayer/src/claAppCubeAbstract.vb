@@ -48,6 +48,10 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
     Protected _Config_FiltreOpport As Boolean
     Protected _Config_FiltrePrixRevient As Boolean
     Protected _Config_FiltreAffretement As Boolean
+    Protected _AbreviationTableCube As String = ""
+    ''' <summary>Suffixe des mesures ERP de ce cube dans le registre (vide : pas de mesures ERP, pas de table jumelle).</summary>
+    Protected _SuffixeMesureERP_DansRegistre As String = ""
+    Protected _IsReady As Boolean
 
     ''' <summary>Le cube est ouvert par la synchronisation.</summary>
     Protected _DepuisSynchro As Boolean
@@ -71,14 +75,119 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
 
     ''' <summary>
     ''' Créer le schéma du cube et les accès aux données de sa table, une fois la configuration du cube renseignée
-    ''' (type, table, abréviation).
+    ''' (type, table, abréviation). Le cube allégé (licences) n'a que sa ligne d'information ; le cube complet lit
+    ''' ses groupes et champs dans le registre de la base client, ses paramètres, puis complète ses catégories.
     ''' </summary>
     Protected Sub Initialiser_Cube()
         _dsCubeSchema = New dsCubeSchema
         _CodeCube = _Abreviation
-        _oDataCube = New claDataCube(CByte(_Id_env), oDataBase, _dsCubeSchema, _NomTableCube)
-        _oDataExtractor = New claDataCubeExtractor(CByte(_Id_env), oDataBase, _dsCubeSchema, _NomTableCube)
+        If _Lite Then
+            Charge_RegistreCube()
+        Else
+            Charge_dsCubeSchema()
+            MiseAJour_Actualiser_Parametres_Configuration()
+            Completer_Table_Categories()
+            _oDataCube = New claDataCube(CByte(_Id_env), oDataBase, _dsCubeSchema, _NomTableCube)
+            _oDataExtractor = New claDataCubeExtractor(CByte(_Id_env), oDataBase, _dsCubeSchema, _NomTableCube)
+            _oAppExternal = New claAppCubeExternal(_oBag, _Id_env, Me)
+        End If
+        _IsReady = True
     End Sub
+
+#End Region
+
+#Region "Propriétés publiques"
+
+    Public ReadOnly Property IsReady As Boolean
+        Get
+            Return _IsReady
+        End Get
+    End Property
+
+    Public ReadOnly Property Info As dsCubeSchema.dtCubeInfoRow
+        Get
+            Return _rowCubeInfo
+        End Get
+    End Property
+
+    Public ReadOnly Property dsCubeSchema As dsCubeSchema
+        Get
+            Return _dsCubeSchema
+        End Get
+    End Property
+
+    Public ReadOnly Property TypeCube As eTypeCube
+        Get
+            Return _TypeCube
+        End Get
+    End Property
+
+    Public ReadOnly Property CodeCube As String
+        Get
+            Return _CodeCube
+        End Get
+    End Property
+
+    Public ReadOnly Property NomTableCube As String
+        Get
+            Return _NomTableCube
+        End Get
+    End Property
+
+    Public ReadOnly Property NomTableRestriction As String
+        Get
+            Return _NomTableRestriction
+        End Get
+    End Property
+
+    Public ReadOnly Property SuffixeMesureERP_DansRegistre As String
+        Get
+            Return _SuffixeMesureERP_DansRegistre
+        End Get
+    End Property
+
+    Public ReadOnly Property ExisteTableJumelle As Boolean
+        Get
+            Return Not String.IsNullOrWhiteSpace(_SuffixeMesureERP_DansRegistre)
+        End Get
+    End Property
+
+    Public ReadOnly Property LastExtractorRequest As String
+        Get
+            Return _oDataExtractor.LastRequest
+        End Get
+    End Property
+
+    ''' <summary>Dossier des modèles de cube de l'utilisateur, et celui de ce cube.</summary>
+    Public ReadOnly Property RepertoireSauvegardeCube As String
+        Get
+            Return System.IO.Path.Combine(CalreVo.Kernel.claXmlIniManager.Get_UserAppData_Path, "Cubes")
+        End Get
+    End Property
+
+    Public ReadOnly Property RepertoireSauvegardeCube_TypeCube As String
+        Get
+            Return System.IO.Path.Combine(RepertoireSauvegardeCube, _Abreviation)
+        End Get
+    End Property
+
+#End Region
+
+#Region "Paramètres de configuration (lus par chaque cube)"
+
+    ''' <summary>Relire dans le registre les paramètres dont dépendent les colonnes du cube.</summary>
+    Public Overridable Sub MiseAJour_Actualiser_Parametres_Configuration()
+    End Sub
+
+    ''' <summary>Activer, renommer ou désactiver les colonnes du schéma selon les paramètres.</summary>
+    Public Overridable Sub Completer_Table_Categories()
+    End Sub
+
+    ''' <summary>Supprimer une ligne de la table du cube.</summary>
+    Public Overridable Function Delete_Record_TableCube(ByVal p_datarow As DataRow, Optional ByVal p_Delete_Aussi_Table_Jumelle As Boolean = False) As Boolean
+        Return False
+    End Function
+
 
 #End Region
 
@@ -211,14 +320,14 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
                 dtb_source = ds_source.Clone()
                 dtb_source.Tables(0).TableName = p_nom_table
                 _oDataCube.Init_Adapter_Insert_Bloc(dtb_source, p_nom_table)
-                If dupliquer_structure_dtb_sans_colonnes_containings(ds_source, dtb_source) = False Then
+                If Enregistrer_Dataset_V44_Copier_Dr_Source_Dans_dr_Destination__Old(ds_source, dtb_source) = False Then
                     oDataBase.Rollback()
                     Return False
                 End If
 
                 If _oDataCube.Update_Liste_Generique(dtb_source) = False Then
 
-                    Journaliser_Erreur_Dataset(dtb_source, p_nom_table, _oDataCube.ErrorMsg)
+                    f_Tracer_Ligne_Annexe(dtb_source, p_nom_table, _oDataCube.ErrorMsg)
                     oDataBase.Rollback()
                     Return False
                 End If
@@ -257,7 +366,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
                     _oDataCube.Init_Adapter_Insert_Bloc(dtb_source_TableJumelle,
                                              dtb_source_TableJumelle.Tables(0).TableName)
 
-                    If dupliquer_structure_dtb_table_jumelle(ds_source, dtb_source_TableJumelle) Then
+                    If Enregistrer_Dataset_Ajouter_ligne_Std_si_Absente(ds_source, dtb_source_TableJumelle) Then
 
                     Else
                         oDataBase.Rollback()
@@ -267,7 +376,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
                     If _oDataCube.Update_Liste_Generique(dtb_source_TableJumelle) Then
 
                     Else
-                        Journaliser_Erreur_Dataset(dtb_source_TableJumelle, dtb_source_TableJumelle.Tables(0).TableName, _oDataCube.ErrorMsg)
+                        f_Tracer_Ligne_Annexe(dtb_source_TableJumelle, dtb_source_TableJumelle.Tables(0).TableName, _oDataCube.ErrorMsg)
                         oDataBase.Rollback()
                         Return False
                     End If
@@ -275,7 +384,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
 
                 If oDataBase.Commit() = False Then
 
-                    Journaliser_Erreur_Dataset(ds_source, p_nom_table, oDataBase.ErrorMsg)
+                    f_Tracer_Ligne_Annexe(ds_source, p_nom_table, oDataBase.ErrorMsg)
                     retour = False
                 End If
         End Select

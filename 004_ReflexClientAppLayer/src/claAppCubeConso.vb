@@ -12,7 +12,7 @@ Partial Public Class claAppCubeConso
         '-- Récupération du Bag
         ov = p_oBag
         '-- Déclaration des classes d'acces données
-        ow = New ReflexClient.DataLayer.claDataCubeConso(Cap)
+        ow = New ReflexClient.DataLayer.claDataCubeConso(oDataBase)
     End Sub
 
     ''' <summary>
@@ -32,7 +32,7 @@ Partial Public Class claAppCubeConso
     ''' <remarks></remarks>
     Private Sub p_DefinirFecha()
         Dim l_Now As Date = Now
-        Cap.Registre.WriteKey("vg_DateDernierImportXMLDonneesTableConsolidee", CalreVo.Kernel.DateTimeTools.DateTimeToISO(l_Now))
+        oDataBase.Registre.WriteKey("vg_DateDernierImportXMLDonneesTableConsolidee", CalreVo.Kernel.DateTimeTools.DateTimeToISO(l_Now))
     End Sub
 
     ''' <summary>
@@ -92,25 +92,25 @@ Partial Public Class claAppCubeConso
         Dim lrow_select As ReflexClient.Common.dsConsolidation1.crmks_consolidationRow
         Dim l_Id_Table_Parent As eSchemaTable
         '-- Cherche si la consolidation etait associee a une autre table, si c'est le cas, il faut supprimer le lien
-        l_Id_Table_Parent = Cap.Schema.Get_Id_Table_Enfant(p_SchemaTable.Id_Table)
+        l_Id_Table_Parent = oDataBase.Schema.Get_Id_Table_Enfant(p_SchemaTable.Id_Table)
         If p_SchemaTable.Id_Table_Parent > 0 Then
             If Not p_Verif_Conso_Parent(p_ds_Liste, p_SchemaTable, p_Cod_Parent_Consolidation, p_Cod_Consolidation, p_Lib_Consolidation) Then
-                Cap.Rollback()
+                oDataBase.Rollback()
                 Return False
             End If
         Else
             '-- Verification du libelle
             If Not p_Verif_Lib_Conso_Unique(p_ds_Liste, p_SchemaTable.Id_Table, p_Cod_Consolidation, p_Lib_Consolidation) Then
-                Cap.Rollback()
+                oDataBase.Rollback()
                 Return False
             End If
         End If
-        Cap.BeginTransaction()
+        oDataBase.BeginTransaction()
         For Each lrow_select In p_ds_Liste.crmks_consolidation.Rows
             If l_Id_Table_Parent > 0 Then
                 If lrow_select.cod_consolidation <> p_Cod_Consolidation Then
                     If Not ow.RAZ_Consolidation_Enfant(CShort(l_Id_Table_Parent), CShort(lrow_select.id_env_source), lrow_select.cod_source) Then
-                        Cap.Rollback()
+                        oDataBase.Rollback()
                         Return False
                     End If
                 End If
@@ -119,14 +119,14 @@ Partial Public Class claAppCubeConso
             lrow_select.cod_consolidation = p_Cod_Consolidation
             lrow_select.lib_consolidation = p_Lib_Consolidation
             If Not ow.Update_Consolidation(p_SchemaTable.Id_Table, lrow_select) Then
-                Cap.Rollback()
+                oDataBase.Rollback()
                 Return False
             End If
         Next
         '-- Mise a jour correcte
         '-- Si on est la, alors c'est que tout a marche. Enregistrement de la date de l'import
         p_DefinirFecha()
-        Cap.Commit()
+        oDataBase.Commit()
         Return True
     End Function
 
@@ -191,7 +191,7 @@ Partial Public Class claAppCubeConso
         Dim l_Id_Table_Enfant As eSchemaTable
         '-- Debut de la fonction
         ox = ""
-        l_Id_Table_Enfant = Cap.Schema.Get_Id_Table_Enfant(p_Id_Table)
+        l_Id_Table_Enfant = oDataBase.Schema.Get_Id_Table_Enfant(p_Id_Table)
         If l_Id_Table_Enfant > 0 Then
             If Not ow.RAZ_TableConso_1_Table(l_Id_Table_Enfant) Then
                 ox = ow.ErrorMsg
@@ -207,8 +207,20 @@ Partial Public Class claAppCubeConso
     End Function
 
     ''' <summary>
+    ''' Pour une table de niveau inférieur : le code parent est requis, et le libellé unique pour le code.
+    ''' </summary>
+    Private Function p_Verif_Conso_Parent(ByVal p_ds_Liste As ReflexClient.Common.dsConsolidation1, ByVal p_SchemaTable As ReflexClient.Common.claSchemaTable, ByVal p_Cod_Parent_Consolidation As String, ByVal p_Cod_Consolidation As String, ByVal p_Lib_Consolidation As String) As Boolean
+        If String.IsNullOrWhiteSpace(p_Cod_Parent_Consolidation) Then
+            ox = Loc.GetText(Asy.IdRes, "ConsoParentAbsent", "Le code de consolidation parent est obligatoire.")
+            Return False
+        End If
+        Return p_Verif_Lib_Conso_Unique(p_ds_Liste, p_SchemaTable.Id_SchemaTable, p_Cod_Consolidation, p_Lib_Consolidation)
+    End Function
+
+    ''' <summary>
     ''' verifie que l'ensemble des lib conso sont unique pour chaque code conso
     ''' </summary>
+
     Private Function p_Verif_Lib_Conso_Unique(ByVal p_ds_Liste As ReflexClient.Common.dsConsolidation1, ByVal p_Id_Table As eSchemaTable, ByVal p_Cod_Consolidation As String, ByVal p_Lib_Consolidation As String) As Boolean
         '-- Variables de fonction
         Dim lb_Res As Boolean

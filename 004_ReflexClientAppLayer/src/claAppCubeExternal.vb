@@ -129,13 +129,42 @@ Partial Public Class claAppCubeExternal
         _ConfigTableau = p_oDoc.ConfigTableau
         _Datamart_XML_isLoaded = False
         _DatamartXML = New claXMLCubeExternaldata
-        pp()
+        f_Deserialiser_Magasin(p_oDoc.Serial_Data)
         If f_Version_Datamart_Valide() Then
             _Datamart_XML_isLoaded = True
         Else 'Erreur
             Throw New Exception(Me._ErrorMsg)
         End If
     End Sub 'Charger_Magasin
+
+    Public Sub Charger_Magasin(ByVal p_oDoc As claCubeDoc_v4)
+        _oDoc = Nothing
+        _oDoc_v4 = p_oDoc
+        _ConfigTableau = p_oDoc.ConfigTableau
+        _Datamart_XML_isLoaded = False
+        _DatamartXML = New claXMLCubeExternaldata
+        f_Deserialiser_Magasin(p_oDoc.Serial_Data)
+        If f_Version_Datamart_Valide() Then
+            _Datamart_XML_isLoaded = True
+        Else 'Erreur
+            Throw New Exception(Me._ErrorMsg)
+        End If
+    End Sub 'Charger_Magasin
+
+    'Objet : Décrypter et lire le datamart sauvegardé dans le doc (inverse de f_Serialiser_Magasin) ; un doc sans
+    'données garde le datamart vide
+    Private Sub f_Deserialiser_Magasin(ByVal p_Serial_Data As String)
+        If String.IsNullOrWhiteSpace(p_Serial_Data) Then Exit Sub
+        Dim xmlStreamMagasin As New claXmlStream
+        Dim oXmlDoc As New XmlDocument()
+        oXmlDoc.LoadXml(p_Serial_Data)
+        Dim CrK As New ClaCryptographie(t.bdy("", 63055), t.bdy("", 61346))
+        CrK.DecrypteXMLElement(oXmlDoc)
+        Dim oObj As Object = _DatamartXML
+        xmlStreamMagasin.Deserialiser(oXmlDoc.OuterXml, oObj)
+        _DatamartXML = CType(oObj, claXMLCubeExternaldata)
+    End Sub
+
 
     'Objet : Contrôle de la version du datamart chargé
     Private Function f_Version_Datamart_Valide() As Boolean

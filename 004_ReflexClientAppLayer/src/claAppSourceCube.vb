@@ -70,6 +70,8 @@ Public Class claAppSourceCube
 
         _AppBaseFichier = p_AppBaseFichier
         _dt_CubeInfoConfigures = New dtCubeInfoDataTable
+        ' Les tables gardent leur structure (lue une fois dans la base client) d'un fichier à l'autre
+        _ds_Source = New DataSet
 
         _FileSeparator = ""
         _NomFichier = ""
@@ -162,7 +164,7 @@ Public Class claAppSourceCube
 
             Case 8
                 For i = 1 To 100
-                    dr.Item("" & i.ToString("")) = DBNull.Value
+                    dr.Item("VAL" & i.ToString(cst_Format_2chifres)) = DBNull.Value
                 Next
 
         End Select
@@ -212,7 +214,7 @@ Public Class claAppSourceCube
         Dim Cols As DataColumn()
         Cols = _dt_Source.PrimaryKey
         For Each col In Cols
-            If Not col.ColumnName.ToLower() = "" Then
+            If Not col.ColumnName.ToLower() = gc_Col_Cle_Cube_DBOrigine Then
                 If _dic_columns.ContainsValue(col.ColumnName.ToLower()) Then
                     'ok
                 Else

@@ -35,7 +35,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
     Public Overrides Function Importer_Fichier_Source(p_filepath As String) As Boolean
         f_Raz_indicateurs()
         _NomFichier = System.IO.Path.GetFileName(p_filepath)
-        _ds_Source = New DataSet
+        _ds_Source.Clear()
         Try
             sz = New CalreVo.Kernel.claCsvStreamReader(p_filepath, If(String.IsNullOrEmpty(_FileSeparator), ";"c, _FileSeparator(0)))
             Charger_oModule(p_filepath)

@@ -46,7 +46,7 @@ Partial Public Class claAppSourceCubeXLSX
 	Public Overrides Function Importer_Fichier_Source(p_filepath As String) As Boolean
 		f_Raz_indicateurs()
 		_NomFichier = System.IO.Path.GetFileName(p_filepath)
-		_ds_Source = New DataSet
+		_ds_Source.Clear()
 		_Tables_Source = ""
 		Try
 			wb = New XLWorkbook(p_filepath)

@@ -26,7 +26,21 @@ Partial Public Class ClaAppCubeCommande
     End Sub
 #End Region
 
+    Private Sub Initialiser_Variables()
+        _TypeCube = eTypeCube.cubecommande
+        _NomTableCube = "CubeCmdGL"
+        _Abreviation = "CMD"
+        _AbreviationTableCube = "CMD"
+        _PrimaryKeyTableCube = "ID_CMDGL"
+        _Cle_Registre_RestrictionCodesERP = "Restrict\Commande"
+        _ExternalPushKey = "Commande"
+        _Config_FiltreCommerciaux = True
+        _Config_FiltreCommandes = True
+        _Config_frmListe_Options = True
+    End Sub
+
 #Region " Méthodes Overrides"
+
     ''' <summary>
     ''' Supprimer la ligne du Cube et de la table de base
     ''' </summary>

@@ -16,7 +16,34 @@ Partial Public Class ClaAppCubeFacture
 
     End Sub
 
+    ' Colonnes de la table du cube des factures
+    Private Const cAppCube_NomTableCubeAbs As String = "NUM_FACTURE"
+    Private Const cAppCube_NomTableCube As String = "NUM_LIGNE"
+    Private Const cAppCube_Libelle_Acheteurs_ou_Commerciaux As String = "COMMERCIAL"
+    Private Const cAppCube_CodeStatLibre As String = "CODE_STAT_LIBRE_"
+    Private Const cAppCube_CodeInstanceLibre As String = "INSTANCE_LIBRE_"
+    Private Const cAppCube_CodeCmdeClient As String = "NUM_CMDE_CLIENT"
+    Private Const cAppCube_Acheteur As String = "ACHETEUR"
+    Private Const cAppCube_Code_CommClient1 As String = "CODE_COMM_CLIENT_1"
+    Private Const cAppCube_Facturee As String = "COMMERCIAL_FACTURE"
+    Private Const cAppCube_Commandee As String = "COMMERCIAL_COMMANDE"
+    Private Const _Params_Devise As String = "Devise"
+
+    Private Sub Cube_Facture_Personnalisation()
+        _TypeCube = eTypeCube.cubeFacture
+        _NomTableCube = "CubeFacture"
+        _Abreviation = "FAC"
+        _AbreviationTableCube = "FAC"
+        _IdTableCube = eSchemaTable.T_FACTURE_DETAIL_FAC
+        _PrimaryKeyTableCube = cAppCube_NomTableCubeAbs
+        _Cle_Registre_RestrictionCodesERP = "Restrict\Facture"
+        _ExternalPushKey = "Facture"
+        _Config_FiltreCommerciaux = True
+        _Config_frmListe_Options = True
+    End Sub
+
     Public Overrides Function Delete_Record_TableCube(p_datarow As DataRow, Optional p_Delete_Aussi_Table_Jumelle As Boolean = False) As Boolean
+
 
         Dim _Lib As String = "Suppression table Cube " & p_datarow(cAppCube_NomTableCubeAbs) & " / " & p_datarow(cAppCube_NomTableCube)
 

@@ -32,6 +32,33 @@ Partial Public Class ClaAppCubeOpport
     End Sub
 
 
+    Private Const cst_SQL_update_XXX_set_Supprime As String = "Id_XCUBE_Opport = "
+    Private Const cst_SQL_where_XOpport_Etat As String = " AND XCUBE_Opport_Etat IN ("
+    Private Const cst_sql_degroupecote_def As String = "0"
+    Private Const cst_sFiltre_prefixeValeurLY As String = "LY_"
+    Private Const cst_sLY As String = "Année précédente"
+
+    ''' <summary>Morceaux SQL et libellés du cube des opportunités.</summary>
+    Private NotInheritable Class Consts
+        Public Const cSep As String = ","
+        Public Const cLEnd As String = ")"
+        Public Const cFiltreInclureAnnuleOpportunite As String = "XCUBE_Opport_Annule = 0"
+        Public Const cXCUBE_Opport_Etat_LongName As String = "XCUBE_Opport_Etat_LongName"
+        Public Const cXCUBE_Opport_IDLabel As String = "Opportunité"
+    End Class
+
+    Private Sub InitCube()
+        _TypeCube = eTypeCube.cubeOpport
+        _NomTableCube = "XCUBE_Opport"
+        _Abreviation = "OPP"
+        _AbreviationTableCube = "OPP"
+        _PrimaryKeyTableCube = "Id_XCUBE_Opport"
+        _Config_DepuisTablesCRM = True
+        _Config_FiltreOpport = True
+        _Config_FiltreCommerciaux = True
+        _Config_frmListe_Options = True
+    End Sub
+
     Public Overrides Function Delete_Record_TableCube(ByVal p_datarow As System.Data.DataRow,
                                                       Optional ByVal p_Delete_Aussi_Table_Jumelle As Boolean = False) As Boolean
 

@@ -17,7 +17,7 @@ Public Class ClaAppCubePrixrevient
     Private Sub Ident_Type_Cube()
         'Any Change Here In Property : TypeCube => Must Concord With ReflexCubeServeur.ClaParamInitCube : Sub Ident_Type_Cube
         With Me
-            ._TypeCube = eTypeCube.EtatStockStatistique
+            ._TypeCube = eTypeCube.cubeMarge
             ._NomTableCube = "rfx_cube_prix_revient"
             ._Config_MesuresERP = True
             ._PrimaryKeyTableCube = "ubeprixrevientid"

@@ -34,11 +34,11 @@ Public Class ClaAppCubeProduction : Inherits claAppCubeAbstract
 
         _IdTableCube = eSchemaTable.tLignesProdHeure
 
-        _NomTableCube = sys.tLignesProdHeure.ToString
+        _NomTableCube = "tLignesProdHeure"
 
         _Abreviation = "PH"
 
-        _PrimaryKeyTableCube = sys.tProductionSchedule_ID.ToString
+        _PrimaryKeyTableCube = "tProductionSchedule_ID"
 
         _AbreviationTableCube = "PH"
 
@@ -55,20 +55,20 @@ Public Class ClaAppCubeProduction : Inherits claAppCubeAbstract
     Public Overrides Sub MiseAJour_Actualiser_Parametres_Configuration()
         MyBase.f_Raz_Parametres_Configuration()
 
-        Parametre_Devise = Registre_ReadKey_Env(sys.sDevise.ToString, Tables_Liaisons.sDevise.ToString, False)
+        Parametre_Devise = Registre_ReadKey_Env("sDevise", "", False)
 
         Me.f_MiseAJour_Actualiser_Parametres_Code_Stat()
 
         Filtre_Commerciaux_ou_Acheteurs = Registre_ReadKey_Env(_Cle_Registre_RestrictionCodesERP, "", False)
 
-        Parametre_Entete_Commande.Libelle = Registre_ReadKey_Env(sys.CommandeEnteteCube_Libelle.ToString, Tables_Liaisons.CommandeEnteteCube_Libelle.ToString, False)
-        Parametre_Entete_Commande.Actif = Registre_ReadKey_Env(sys.CommandeEnteteCube_Actif.ToString, Tables_Liaisons.CommandeEnteteCube_Actif.ToString, False)
+        Parametre_Entete_Commande.Libelle = Registre_ReadKey_Env("CommandeEnteteCube_Libelle", "", False)
+        Parametre_Entete_Commande.Actif = Registre_ReadKey_Env("CommandeEnteteCube_Actif", "False", False)
 
         'Dépendances
         Dim i As Int32
         For i = 1 To 30
-            Parametre_Dependance_Prod(i - 1).Actif = Registre_ReadKey_Env(String.Format(sys.CommandeEnteteCube_DepProdXActif.ToString, i), Tables_Liaisons.CommandeEnteteCube_Actif.ToString, False)
-            Parametre_Dependance_Prod(i - 1).Libelle = Registre_ReadKey_Env(String.Format(sys.Cable_DepProdXLibelle.ToString, i), String.Format(sys.CommandeEnteteCube_DepProd1Libelle.ToString, i), False)
+            Parametre_Dependance_Prod(i - 1).Actif = Registre_ReadKey_Env(String.Format("CommandeEnteteCube_DepProd{0}Actif", i), "False", False)
+            Parametre_Dependance_Prod(i - 1).Libelle = Registre_ReadKey_Env(String.Format("CommandeEnteteCube_DepProd{0}Libelle", i), String.Format("Dépendance {0}", i), False)
         Next
 
     End Sub
@@ -83,7 +83,7 @@ Public Class ClaAppCubeProduction : Inherits claAppCubeAbstract
         Dim ColActif As Boolean = Parametre_Entete_Commande.Actif AndAlso f_Accepter_Colonne(ColName)
 
         Me.f_Activer_ou_Desactiver_Colonne(ColName, Parametre_Entete_Commande.Libelle, ColActif)
-        f_Schema_Ajouter_Categories_Code_Stat(sys.tClient.ToString)
+        f_Schema_Ajouter_Categories_Code_Stat("tClient")
 
 
         'Dépendances
@@ -96,7 +96,7 @@ Public Class ClaAppCubeProduction : Inherits claAppCubeAbstract
 
     Private Sub Add_Dependance_Prod(ByVal indice As Int32)
 
-        Dim ColName As String = String.Format("", indice)
+        Dim ColName As String = String.Format("DepProd{0}", indice)
         Dim ColLibelle As String = Parametre_Dependance_Prod(indice - 1).Libelle
         Dim ColActif As Boolean = Parametre_Dependance_Prod(indice - 1).Actif
 
@@ -111,7 +111,7 @@ Public Class ClaAppCubeProduction : Inherits claAppCubeAbstract
         If _dsCubeSchema.dtCubeChamp.Rows.Count = 0 Then
             newId = 0
         Else
-            newId = _dsCubeSchema.dtCubeChamp.Compute("MAX(Cube_Id)", "")
+            newId = _dsCubeSchema.dtCubeChamp.Compute("MAX(Position)", "")
         End If
 
         newId += 1
@@ -140,7 +140,7 @@ Public Class ClaAppCubeProduction : Inherits claAppCubeAbstract
         If FiltreInclureAnnules = False Then Filtre_Specifique = ""
 
         If String.IsNullOrEmpty(Filtre_Commerciaux_ou_Acheteurs) = False Then
-            Filtre_Specifique &= f_Construire_SQL_Where_Commerciaux_ou_Acheteurs(sys.CommandeHeure_IdUserEnt.ToString)
+            Filtre_Specifique &= f_Construire_SQL_Where_Commerciaux_ou_Acheteurs("CommandeHeure_IdUserEnt")
         End If
 
         MyBase.Fill_Cube(ds, p_demande_requete)
@@ -152,7 +152,7 @@ Public Class ClaAppCubeProduction : Inherits claAppCubeAbstract
         If FiltreInclureAnnules = False Then Filtre_Specifique = ""
 
         If String.IsNullOrEmpty(Filtre_Commerciaux_ou_Acheteurs) = False Then
-            Filtre_Specifique &= f_Construire_SQL_Where_Commerciaux_ou_Acheteurs(sys.CommandeHeure_IdUserEnt.ToString)
+            Filtre_Specifique &= f_Construire_SQL_Where_Commerciaux_ou_Acheteurs("CommandeHeure_IdUserEnt")
         End If
 
         MyBase.ListeParam_Fill_Liste(ds_Liste, dt_Champs, p_Demande_Requete)

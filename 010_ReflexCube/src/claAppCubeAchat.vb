@@ -10,9 +10,9 @@ Public Class claAppCubeAchat
 #Region "Config"
     Private Sub f_Run_Initialise_Config()
         With Me
-            ._TypeCube = CRM.ACHAT.Common.claEnumCube.eTypeCube.Achat
+            ._TypeCube = eTypeCube.Achat
             ._PrimaryKeyTableCube = "Id_entete_commande_ach"
-            ._IdTableCube = CRM.ACHAT.Common.claEnumSchema.eSchemaTable.Entete_Commande_Ach
+            ._IdTableCube = eSchemaTable.Entete_Commande_Ach
             ._NomTableCube = "Entete_Commande_Ach"
             ._AbreviationTableCube = "ENCA"
             ._Abreviation = "ENCA"
@@ -107,7 +107,7 @@ Public Class claAppCubeAchat
 
 #Region "Requêtage"
 
-    Public Overrides Sub Fill_Cube(ds As System.Data.DataSet, p_demande_requete As ReflexClient.Common.eDemandeRequeteSQL)
+    Public Overrides Sub Fill_Cube(ds As System.Data.DataSet, p_demande_requete As eDemandeRequeteSQL)
 
         Filtre_Specifique = ""
         If Not FiltreInclureAnnules Then
@@ -121,7 +121,7 @@ Public Class claAppCubeAchat
     End Sub
 
     'Surcharge : Requêtage table Liste (selon l'attribut Event_Renseigner_Parametres_Requete_SQL déclaré dans le schéma)
-    Public Overrides Sub ListeParam_Fill_Liste(ds_Liste As DataSet, dt_Champs As ReflexClient.Common.dsListeConfig.dtListeChampDataTable, p_Demande_Requete As ReflexClient.Common.eDemandeRequeteSQL)
+    Public Overrides Sub ListeParam_Fill_Liste(ds_Liste As DataSet, dt_Champs As ReflexClient.Common.dsListeConfig.dtListeChampDataTable, p_Demande_Requete As eDemandeRequeteSQL)
         Filtre_Specifique = ""
 
         If Not FiltreInclureAnnules Then

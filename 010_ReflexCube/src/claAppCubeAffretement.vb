@@ -10,7 +10,21 @@ Partial Public Class claAppCubeAffretement : Inherits claAppCubeAbstract
         MyBase.Initialiser_Cube()
     End Sub
 
+    Private Sub Preparer_Instance()
+        _TypeCube = eTypeCube.cubeAffretement
+        _NomTableCube = "CubeAffretement"
+        _Abreviation = "AFF"
+        _AbreviationTableCube = "AFF"
+        _PrimaryKeyTableCube = "IDCODESTAT"
+        _Cle_Registre_RestrictionCodesERP = "Restrict\Affretement"
+        _ExternalPushKey = "Affretement"
+        _Config_FiltreCommerciaux = True
+        _Config_FiltreAffretement = True
+        _Config_frmListe_Options = True
+    End Sub
+
     Public Overrides Function Delete_Record_TableCube(p_datarow As DataRow, Optional p_Delete_Aussi_Table_Jumelle As Boolean = False) As Boolean
+
         Dim w_Sql_Delete_Affret_Affectes As String
 
         w_Sql_Delete_Affret_Affectes = "DELETE FROM CODESTAT where idcodestat = " & p_datarow("IDCODESTAT")

@@ -14,6 +14,28 @@ Partial Public Class claAppCubeLivraison
         MyBase.Initialiser_Cube()
     End Sub
 
+    Private Const _Nombre_Champ_Libre_Client As Integer = 3
+    Private Const _Nombre_Champ_Libre_LigneCommande As Integer = 3
+    ' Filtres SQL : livraisons non annulées, et restriction sur le vendeur (cube puis liste)
+    Private Const str1 As String = "X_ANNULE = 0"
+    Private Const str2 As String = "X_CODE_VENDEUR"
+    Private Const str3 As String = str1
+    Private Const str4 As String = str2
+    Private Const msg002 As String = "Erreur lors de la préparation des colonnes du cube des livraisons."
+    Private Const msg004 As String = "Erreur lors de la lecture des paramètres du cube des livraisons."
+
+    Private Sub InitialiserInstance()
+        _TypeCube = eTypeCube.cubeLivraison
+        _NomTableCube = "CubeLivraison"
+        _Abreviation = "LIV"
+        _AbreviationTableCube = "LIV"
+        _PrimaryKeyTableCube = "X_PK_HIST"
+        _Cle_Registre_RestrictionCodesERP = "Restrict\Livraison"
+        _ExternalPushKey = "Livraison"
+        _Config_FiltreCommerciaux = True
+        _Config_frmListe_Options = True
+    End Sub
+
     Public Overrides Function Delete_Record_TableCube(ByVal p_datarow As System.Data.DataRow, _
                                                       Optional ByVal p_Delete_Aussi_Table_Jumelle As Boolean = False) As Boolean
 
@@ -97,14 +119,14 @@ Partial Public Class claAppCubeLivraison
         With Parametre_Client_zpar
             For i = 1 To _Nombre_Champ_Libre_Client
                 wNom_Champ = "X_CHAMP_LIBRE_" & i.ToString
-                wDesactive = ((.Item(i - 1).Actif = False AndAlso MyBase.f_Accepter_Colonne(wNom_Champ) = True))
-                MyBase.f_Activer_ou_Desactiver_Colonne(wNom_Champ, (CType(Parametre_Client_zpar.Item(i - 1), claCategorie)).Libelle, wDesactive)
+                wDesactive = ((Parametre_Client_zpar(i - 1).Actif = False AndAlso MyBase.f_Accepter_Colonne(wNom_Champ) = True))
+                MyBase.f_Activer_ou_Desactiver_Colonne(wNom_Champ, Parametre_Client_zpar(i - 1).Libelle, wDesactive)
             Next
 
             For i = 1 To _Nombre_Champ_Libre_LigneCommande
                 wNom_Champ = "X_CMDE_CLI_EXTERNE_L" & i.ToString
-                wDesactive = ((Parametre_Ligne_Commande.Item(i - 1).Actif = False AndAlso MyBase.f_Accepter_Colonne(wNom_Champ) = True))
-                MyBase.f_Activer_ou_Desactiver_Colonne(wNom_Champ, (CType(Parametre_Ligne_Commande.Item(i - 1), claCategorie)).Libelle, wDesactive)
+                wDesactive = ((Parametre_Ligne_Commande(i - 1).Actif = False AndAlso MyBase.f_Accepter_Colonne(wNom_Champ) = True))
+                MyBase.f_Activer_ou_Desactiver_Colonne(wNom_Champ, Parametre_Ligne_Commande(i - 1).Libelle, wDesactive)
             Next
 
             wNom_Champ = "X_CODE_VENDEUR"

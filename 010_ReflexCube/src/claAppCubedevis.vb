@@ -19,6 +19,20 @@ Public Class claAppCubedevis
         bl()
         MyBase.Initialiser_Cube()
     End Sub
+    Private Sub bl()
+        _TypeCube = eTypeCube.cubeDevis
+        _NomTableCube = "CubeDevis"
+        _Abreviation = "DEV"
+        _AbreviationTableCube = "DEV"
+        _IdTableCube = eSchemaTable.tabDevis
+        _PrimaryKeyTableCube = "dev_id"
+        _Cle_Registre_RestrictionCodesERP = "Restrict\Devis"
+        _ExternalPushKey = "Devis"
+        _Config_FiltreCommerciaux = True
+        _Config_FiltreDevis = True
+        _Config_frmListe_Options = True
+    End Sub
+
     Public Overrides Function Delete_Record_TableCube(ByVal p_datarow As DataRow,
                                                        Optional ByVal p_Delete_Aussi_Table_Jumelle As Boolean = False) As Boolean
 
