@@ -127,7 +127,7 @@ Partial Public MustInherit Class claAppCubeAbstract
     End Sub
 
     '----------------------------------------------------------------------------------------------------------[Execution Events]
-    Private ms As String          'message temporaire de la session
+    Private ms As String = ""          'message temporaire de la session
 
     Public Structure sParametrePrileza
         Public Actif As Boolean

@@ -11,7 +11,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
     Protected _Contexte_Consolidation As Boolean
     Protected _Confidentiel_Autorise As Boolean
-    Private mc As List(Of String)
+    Private mc As New List(Of String)
 
     Protected _dsCubeSchema As dsCubeSchema
 

@@ -36,6 +36,8 @@ Partial Public MustInherit Class claAppCubeAbstract
     Public FiltreSpecif_Opport_Etat As String = ""
     Public FiltreSpecif_Opport_Etape As String = ""
     Public FiltreSpecif_Opport_Probabilite As String = ""
+    Public FiltreSpecif_Prv_Dossier_Histo As Boolean
+    Public FiltreSpecif_Prv_Dossier_Clos As Boolean
 
     Protected Sub f_Raz_Parametres_Configuration()
         Parametre_Devise = ""

@@ -158,6 +158,131 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
         End Get
     End Property
 
+    Public ReadOnly Property LastDataRequest As String
+        Get
+            Return _oDataCube.LastRequest
+        End Get
+    End Property
+
+    Public ReadOnly Property Cle_Registre_RestrictionCodesERP As String
+        Get
+            Return _Cle_Registre_RestrictionCodesERP
+        End Get
+    End Property
+
+    ' Configuration du cube lue par les écrans (filtres proposés, options de la liste)
+    Public ReadOnly Property Config_DepuisTablesCRM As Boolean
+        Get
+            Return _Config_DepuisTablesCRM
+        End Get
+    End Property
+    Public ReadOnly Property Config_frmListe_Options As Boolean
+        Get
+            Return _Config_frmListe_Options
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreCommerciaux As Boolean
+        Get
+            Return _Config_FiltreCommerciaux
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreAcheteurs As Boolean
+        Get
+            Return _Config_FiltreAcheteurs
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreCommandes As Boolean
+        Get
+            Return _Config_FiltreCommandes
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreDevis As Boolean
+        Get
+            Return _Config_FiltreDevis
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreOpport As Boolean
+        Get
+            Return _Config_FiltreOpport
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltrePrixRevient As Boolean
+        Get
+            Return _Config_FiltrePrixRevient
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreAffretement As Boolean
+        Get
+            Return _Config_FiltreAffretement
+        End Get
+    End Property
+    Public ReadOnly Property Config_MesuresERP As Boolean
+        Get
+            Return _Config_MesuresERP
+        End Get
+    End Property
+
+    ''' <summary>Colonnes confidentielles retirées du cube (utilisateur sans droit).</summary>
+    Public Property ListeMesuresConfidentielles As List(Of String)
+        Get
+            Return mc
+        End Get
+        Set(value As List(Of String))
+            mc = value
+        End Set
+    End Property
+
+    ''' <summary>Messages notés pendant la session (repli d'enregistrement, erreurs).</summary>
+    Public ReadOnly Property MessageJournal_session As String
+        Get
+            Return ms
+        End Get
+    End Property
+
+    ''' <summary>Dernière actualisation des codes consolidés (lue par Detecter_Modification_Codes_Consolides).</summary>
+    Public ReadOnly Property Date_Derniere_Maj_Codes_Consolides As DateTime
+        Get
+            Return mh
+        End Get
+    End Property
+
+    ''' <summary>Dossier d'export XML des données du cube, et configuration d'environnement exportée / importée.</summary>
+    Public Property RepertoireXML As String
+        Get
+            Return lw
+        End Get
+        Set(value As String)
+            lw = value
+        End Set
+    End Property
+
+    Public Property ds_Export_Config As DataSet
+        Get
+            Return mm
+        End Get
+        Set(value As DataSet)
+            mm = value
+        End Set
+    End Property
+
+    Public Function Count_NbEnr_Table(ByVal p_nom_table As String) As Integer
+        Return If(_oDataCube.Count_NbEnr_Table(p_nom_table), _oDataCube.Result_Count, 0)
+    End Function
+
+    Public Function Get_Min_Date_Table(ByVal p_nom_table As String) As Date
+        Return If(_oDataCube.Get_Min_Date_Table(p_nom_table), _oDataCube.Result_Date, Date.MinValue)
+    End Function
+
+    Public Function Get_Max_Date_Table(ByVal p_nom_table As String) As Date
+        Return If(_oDataCube.Get_Max_Date_Table(p_nom_table), _oDataCube.Result_Date, Date.MinValue)
+    End Function
+
+    ''' <summary>Libérer la table temporaire des données externes et fermer le journal du magasin.</summary>
+    Public Sub Detruire_Cube()
+        If _oDataExtractor IsNot Nothing Then _oDataExtractor.Detruire_Table_Temporaire()
+        If _oAppExternal IsNot Nothing Then _oAppExternal.Fermer_Magasin()
+    End Sub
+
     ''' <summary>Dossier des modèles de cube de l'utilisateur, et celui de ce cube.</summary>
     Public ReadOnly Property RepertoireSauvegardeCube As String
         Get
