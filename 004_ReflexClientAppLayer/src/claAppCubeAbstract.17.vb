@@ -5,7 +5,7 @@ Imports ReflexClient.DataLayer
 Partial Public MustInherit Class claAppCubeAbstract
 	Inherits claAppRoot
 
-	Private lt As claAppSchemaBase
+	Private lt As New claAppSchemaBase
 
 #Region "Properties"
 

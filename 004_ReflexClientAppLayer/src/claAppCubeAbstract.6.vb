@@ -11,7 +11,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
    Public Parametre_Code_Stat_PF(9) As sParametrePrileza
    Public Parametre_Code_Stat_Affret(1) As sParametrePrileza
-   Private mj As Integer
+
    Private mn As dicCubeCategorieDate
 
    Protected Sub f_Schema_Ajouter_Categories_Code_Stat_PF(ByVal p_after_fieldname As String)
@@ -85,7 +85,7 @@ Partial Public MustInherit Class claAppCubeAbstract
    Private Function Get_Libelle_Categorie(ByVal p_code As String, ByVal p_court As Boolean, ByVal p_plur As Boolean) As String
       Dim r As dtCubeChampRow
       If mn.ContainsKey(p_code) Then
-         Return mn.Get_Libelle(p_code, p_court, p_plur, mj = 0)
+         Return mn.Get_Libelle(p_code, p_court, p_plur, _Exercice_Mois = 0)
       End If
       Dim key As String = p_code.ToUpper
       Select Case key

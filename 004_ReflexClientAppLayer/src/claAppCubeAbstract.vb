@@ -71,6 +71,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
         _DepuisSynchro = p_DepuisSynchro
         _DepuisFicheSociete = p_DepuisFicheSociete
         _Lite = p_Lite
+        mn = New dicCubeCategorieDate(p_oBag)
     End Sub
 
     ''' <summary>
