@@ -163,8 +163,8 @@ Partial Public Class frmMainAdmin
     ''' </summary>
     Private Sub ActualiserListeBases(ByVal p_Connexion As eConnexion)
         f_Remplir_Listes_Bases()
-        If lst_BasesLocales.Items.Contains(_BaseJustCreated) Then lst_BasesLocales.SelectedItem = _BaseJustCreated Else AfficherInfoBase()
-        If lst_Serveur_BasesLocales.Items.Contains(_BaseJustCreated) Then lst_Serveur_BasesLocales.SelectedItem = _BaseJustCreated Else AfficherInfoBase_Serveur()
+        If _BaseJustCreated <> "" AndAlso lst_BasesLocales.Items.Contains(_BaseJustCreated) Then lst_BasesLocales.SelectedItem = _BaseJustCreated Else AfficherInfoBase()
+        If _BaseJustCreated <> "" AndAlso lst_Serveur_BasesLocales.Items.Contains(_BaseJustCreated) Then lst_Serveur_BasesLocales.SelectedItem = _BaseJustCreated Else AfficherInfoBase_Serveur()
     End Sub
 
     ''' <summary>

@@ -19,11 +19,13 @@ Public Class claWin2Print
 
 	Public Sub New(ByVal p_PrintDocument As PrintDocument)
 		_PrintDocument = p_PrintDocument
-		' Margins are in hundredths of an inch: left 50, right 50, top 75, bottom 100.
-		_PageSettings.Margins = New Drawing.Printing.Margins(50, 50, 75, 100)
+		' Margins are in hundredths of an inch: left 50, right 50, top 75, bottom 100. The cursor is
+		' placed from them, not read back from the page settings (Mono asks for a printer there).
+		Dim oMarges As New Drawing.Printing.Margins(50, 50, 75, 100)
+		_PageSettings.Margins = oMarges
 
-		_X = _PageSettings.Margins.Left
-		_Y = _PageSettings.Margins.Top
+		_X = oMarges.Left
+		_Y = oMarges.Top
 
 		_StringFormat.Trimming = StringTrimming.Character
 	End Sub

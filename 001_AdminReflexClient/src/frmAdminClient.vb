@@ -425,6 +425,11 @@ Public Class frmAdminClient
       AddHandler myGridColumn_ParentModif(i).CellFormat, AddressOf Me.Modif_FormatterCellules
     Next i
 
+    ' Two styles of one grid may not share a name under Mono, even an empty one: each starts on its
+    ' table's own name until Modif_Charger_liste names them again.
+    oTableStyle_Parent_Modif.MappingName = "crms_modif_e"
+    oTableStyle_Detail_Modif.MappingName = "crms_modif_d"
+
     'Options du datagrid
     With Me.gri_ListeModif
       .TableStyles.Add(oTableStyle_Parent_Modif)

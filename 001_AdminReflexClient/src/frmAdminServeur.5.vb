@@ -26,6 +26,11 @@ Partial Public Class frmAdminServeur
             AddHandler col_Modif_Histo_d(i).CellFormat, AddressOf ModifHisto_FormatterCellules
         Next
 
+        ' Two styles of one grid may not share a name under Mono, even an empty one: each starts on
+        ' its table's own name until ModifHisto_Charger_liste names them again.
+        ts_Modif_Histo_e.MappingName = "crmx_modif_histo_e"
+        ts_Modif_Histo_d.MappingName = "crmx_modif_histo_d"
+
         With gri_ListeModifHisto
             .TableStyles.Add(ts_Modif_Histo_e)
             .TableStyles.Add(ts_Modif_Histo_d)
