@@ -166,7 +166,7 @@ TraitementVerificationDataSourceExists:
         End If
 
 TraitementParametres:
-        m_RowBase.type_moteur = t.bdy("SQLServer", 62984)
+        m_RowBase.type_moteur = ct.ENGINE_TYPE_CLIENT
         m_RowBase.datasourcename = m_SQLServer_Instance
         m_RowBase.databasename = p_Nom_Base
         m_RowBase.login = t.bdy("sa", 57881)
