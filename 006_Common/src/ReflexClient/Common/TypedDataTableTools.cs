@@ -7,7 +7,7 @@ namespace ReflexClient.Common
     public static class DmColonne
     {
         /// <summary>Extended property of a DataColumn holding its id (1 for the first column...).</summary>
-        public const string I_PROP_IDCOLONNE = "id_colonne";
+        public const string I_PROP_IDCOLONNE = "IdColonne";
         public const string I_FLD_ID_TABLE = "id_table";
         public const string S_FLD_LIB_TABLE = "lib_table";
         public const string I_FLD_ID_COLONNE = "id_colonne";
