@@ -141,23 +141,9 @@ Partial Public Class claAppTache
 
     Public Sub New_Detail_Tache(ByVal ds As dsTache0)
 
-        Dim row As dsTache0.crmd_tacheRow = ds.crmd_tache.Newcrmd_tacheRow()
-
         ds.Clear()
 
-        ' Valeur vide de chaque colonne (les dates restent nulles), puis la clé et l'environnement.
-        For Each col As DataColumn In ds.crmd_tache.Columns
-            If col.DataType Is GetType(String) Then
-                row(col) = ""
-            ElseIf col.DataType Is GetType(Boolean) Then
-                row(col) = False
-            ElseIf col.DataType.IsPrimitive Then
-                row(col) = Convert.ChangeType(0, col.DataType)
-            End If
-        Next
-        row.id_tache = -1
-        row.id_env = CByte(_Id_env)
-        ds.crmd_tache.Addcrmd_tacheRow(row)
+        ds.crmd_tache.AddNewRow(-1, CByte(_Id_env))
         ds.complement.AddNewRow()
 
     End Sub

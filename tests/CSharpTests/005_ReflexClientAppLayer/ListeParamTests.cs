@@ -67,6 +67,28 @@ namespace ReflexClient.Tests
         }
 
         [Fact]
+        public void ANewListOfItsOwnDefaultsKeepsOnlyFieldsOfTheConfigurationAndSortsOnThem()
+        {
+            claAppListeParamAnnonces l_Liste = new claAppListeParamAnnonces(_Bag, null);
+            l_Liste.dsListeConfig = Config((claXMLListeParamAnnonces.c_Col_NumDevise, false, -1, "Info_bulle"),
+                                           (claXMLListeParamAnnonces.c_Col_NumAgence, false, -1, "Info_bulle"));
+
+            claXMLListeParamRoot l_Nouvelle = l_Liste.Get_New_ListeParam();
+
+            Assert.IsType<claXMLListeParamAnnonces>(l_Nouvelle);
+            Assert.Equal(new[] { claXMLListeParamAnnonces.c_Col_NumAgence, claXMLListeParamAnnonces.c_Col_NumDevise },
+                         l_Nouvelle.Tableau_Champs.Select(c => c.FieldName));
+            claXMLListeParamTri l_Tri = Assert.Single(l_Nouvelle.Tableau_Tri);
+            Assert.Equal(claXMLListeParamAnnonces.c_Col_NumAgence, l_Tri.FieldName);
+            Assert.Equal(0, l_Tri.Ordre);
+            Assert.True(l_Tri.Ascendant);
+
+            // A sort on a field the configuration lacks is not kept.
+            l_Liste.dsListeConfig = Config((claXMLListeParamAnnonces.c_Col_NumDevise, false, -1, "Info_bulle"));
+            Assert.Empty(l_Liste.Get_New_ListeParam().Tableau_Tri);
+        }
+
+        [Fact]
         public void ReadingTheConfigurationAddsTheCreationFieldsAndOnlyFieldsOfTheListsGroupsStayFilterable()
         {
             Directory.CreateDirectory(_Config);
