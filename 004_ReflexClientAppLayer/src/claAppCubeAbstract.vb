@@ -48,6 +48,10 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
     Protected _Config_FiltreOpport As Boolean
     Protected _Config_FiltrePrixRevient As Boolean
     Protected _Config_FiltreAffretement As Boolean
+    Protected _AbreviationTableCube As String = ""
+    ''' <summary>Suffixe des mesures ERP de ce cube dans le registre (vide : pas de mesures ERP, pas de table jumelle).</summary>
+    Protected _SuffixeMesureERP_DansRegistre As String = ""
+    Protected _IsReady As Boolean
 
     ''' <summary>Le cube est ouvert par la synchronisation.</summary>
     Protected _DepuisSynchro As Boolean
@@ -67,18 +71,249 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
         _DepuisSynchro = p_DepuisSynchro
         _DepuisFicheSociete = p_DepuisFicheSociete
         _Lite = p_Lite
+        mn = New dicCubeCategorieDate(p_oBag)
     End Sub
 
     ''' <summary>
     ''' Créer le schéma du cube et les accès aux données de sa table, une fois la configuration du cube renseignée
-    ''' (type, table, abréviation).
+    ''' (type, table, abréviation). Le cube allégé (licences) n'a que sa ligne d'information ; le cube complet lit
+    ''' ses groupes et champs dans le registre de la base client, ses paramètres, puis complète ses catégories.
     ''' </summary>
     Protected Sub Initialiser_Cube()
         _dsCubeSchema = New dsCubeSchema
         _CodeCube = _Abreviation
-        _oDataCube = New claDataCube(CByte(_Id_env), oDataBase, _dsCubeSchema, _NomTableCube)
-        _oDataExtractor = New claDataCubeExtractor(CByte(_Id_env), oDataBase, _dsCubeSchema, _NomTableCube)
+        If _Lite Then
+            Charge_RegistreCube()
+        Else
+            Charge_dsCubeSchema()
+            MiseAJour_Actualiser_Parametres_Configuration()
+            Completer_Table_Categories()
+            _oDataCube = New claDataCube(CByte(_Id_env), oDataBase, _dsCubeSchema, _NomTableCube)
+            _oDataExtractor = New claDataCubeExtractor(CByte(_Id_env), oDataBase, _dsCubeSchema, _NomTableCube)
+            _oAppExternal = New claAppCubeExternal(_oBag, _Id_env, Me)
+        End If
+        _IsReady = True
     End Sub
+
+#End Region
+
+#Region "Propriétés publiques"
+
+    Public ReadOnly Property IsReady As Boolean
+        Get
+            Return _IsReady
+        End Get
+    End Property
+
+    Public ReadOnly Property Info As dsCubeSchema.dtCubeInfoRow
+        Get
+            Return _rowCubeInfo
+        End Get
+    End Property
+
+    Public ReadOnly Property dsCubeSchema As dsCubeSchema
+        Get
+            Return _dsCubeSchema
+        End Get
+    End Property
+
+    Public ReadOnly Property TypeCube As eTypeCube
+        Get
+            Return _TypeCube
+        End Get
+    End Property
+
+    Public ReadOnly Property CodeCube As String
+        Get
+            Return _CodeCube
+        End Get
+    End Property
+
+    Public ReadOnly Property NomTableCube As String
+        Get
+            Return _NomTableCube
+        End Get
+    End Property
+
+    Public ReadOnly Property NomTableRestriction As String
+        Get
+            Return _NomTableRestriction
+        End Get
+    End Property
+
+    Public ReadOnly Property SuffixeMesureERP_DansRegistre As String
+        Get
+            Return _SuffixeMesureERP_DansRegistre
+        End Get
+    End Property
+
+    Public ReadOnly Property ExisteTableJumelle As Boolean
+        Get
+            Return Not String.IsNullOrWhiteSpace(_SuffixeMesureERP_DansRegistre)
+        End Get
+    End Property
+
+    Public ReadOnly Property LastExtractorRequest As String
+        Get
+            Return _oDataExtractor.LastRequest
+        End Get
+    End Property
+
+    Public ReadOnly Property LastDataRequest As String
+        Get
+            Return _oDataCube.LastRequest
+        End Get
+    End Property
+
+    Public ReadOnly Property Cle_Registre_RestrictionCodesERP As String
+        Get
+            Return _Cle_Registre_RestrictionCodesERP
+        End Get
+    End Property
+
+    ' Configuration du cube lue par les écrans (filtres proposés, options de la liste)
+    Public ReadOnly Property Config_DepuisTablesCRM As Boolean
+        Get
+            Return _Config_DepuisTablesCRM
+        End Get
+    End Property
+    Public ReadOnly Property Config_frmListe_Options As Boolean
+        Get
+            Return _Config_frmListe_Options
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreCommerciaux As Boolean
+        Get
+            Return _Config_FiltreCommerciaux
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreAcheteurs As Boolean
+        Get
+            Return _Config_FiltreAcheteurs
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreCommandes As Boolean
+        Get
+            Return _Config_FiltreCommandes
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreDevis As Boolean
+        Get
+            Return _Config_FiltreDevis
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreOpport As Boolean
+        Get
+            Return _Config_FiltreOpport
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltrePrixRevient As Boolean
+        Get
+            Return _Config_FiltrePrixRevient
+        End Get
+    End Property
+    Public ReadOnly Property Config_FiltreAffretement As Boolean
+        Get
+            Return _Config_FiltreAffretement
+        End Get
+    End Property
+    Public ReadOnly Property Config_MesuresERP As Boolean
+        Get
+            Return _Config_MesuresERP
+        End Get
+    End Property
+
+    ''' <summary>Colonnes confidentielles retirées du cube (utilisateur sans droit).</summary>
+    Public Property ListeMesuresConfidentielles As List(Of String)
+        Get
+            Return mc
+        End Get
+        Set(value As List(Of String))
+            mc = value
+        End Set
+    End Property
+
+    ''' <summary>Messages notés pendant la session (repli d'enregistrement, erreurs).</summary>
+    Public ReadOnly Property MessageJournal_session As String
+        Get
+            Return ms
+        End Get
+    End Property
+
+    ''' <summary>Dernière actualisation des codes consolidés (lue par Detecter_Modification_Codes_Consolides).</summary>
+    Public ReadOnly Property Date_Derniere_Maj_Codes_Consolides As DateTime
+        Get
+            Return mh
+        End Get
+    End Property
+
+    ''' <summary>Dossier d'export XML des données du cube, et configuration d'environnement exportée / importée.</summary>
+    Public Property RepertoireXML As String
+        Get
+            Return lw
+        End Get
+        Set(value As String)
+            lw = value
+        End Set
+    End Property
+
+    Public Property ds_Export_Config As DataSet
+        Get
+            Return mm
+        End Get
+        Set(value As DataSet)
+            mm = value
+        End Set
+    End Property
+
+    Public Function Count_NbEnr_Table(ByVal p_nom_table As String) As Integer
+        Return If(_oDataCube.Count_NbEnr_Table(p_nom_table), _oDataCube.Result_Count, 0)
+    End Function
+
+    Public Function Get_Min_Date_Table(ByVal p_nom_table As String) As Date
+        Return If(_oDataCube.Get_Min_Date_Table(p_nom_table), _oDataCube.Result_Date, Date.MinValue)
+    End Function
+
+    Public Function Get_Max_Date_Table(ByVal p_nom_table As String) As Date
+        Return If(_oDataCube.Get_Max_Date_Table(p_nom_table), _oDataCube.Result_Date, Date.MinValue)
+    End Function
+
+    ''' <summary>Libérer la table temporaire des données externes et fermer le journal du magasin.</summary>
+    Public Sub Detruire_Cube()
+        If _oDataExtractor IsNot Nothing Then _oDataExtractor.Detruire_Table_Temporaire()
+        If _oAppExternal IsNot Nothing Then _oAppExternal.Fermer_Magasin()
+    End Sub
+
+    ''' <summary>Dossier des modèles de cube de l'utilisateur, et celui de ce cube.</summary>
+    Public ReadOnly Property RepertoireSauvegardeCube As String
+        Get
+            Return System.IO.Path.Combine(CalreVo.Kernel.claXmlIniManager.Get_UserAppData_Path, "Cubes")
+        End Get
+    End Property
+
+    Public ReadOnly Property RepertoireSauvegardeCube_TypeCube As String
+        Get
+            Return System.IO.Path.Combine(RepertoireSauvegardeCube, _Abreviation)
+        End Get
+    End Property
+
+#End Region
+
+#Region "Paramètres de configuration (lus par chaque cube)"
+
+    ''' <summary>Relire dans le registre les paramètres dont dépendent les colonnes du cube.</summary>
+    Public Overridable Sub MiseAJour_Actualiser_Parametres_Configuration()
+    End Sub
+
+    ''' <summary>Activer, renommer ou désactiver les colonnes du schéma selon les paramètres.</summary>
+    Public Overridable Sub Completer_Table_Categories()
+    End Sub
+
+    ''' <summary>Supprimer une ligne de la table du cube.</summary>
+    Public Overridable Function Delete_Record_TableCube(ByVal p_datarow As DataRow, Optional ByVal p_Delete_Aussi_Table_Jumelle As Boolean = False) As Boolean
+        Return False
+    End Function
+
 
 #End Region
 
@@ -211,14 +446,14 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
                 dtb_source = ds_source.Clone()
                 dtb_source.Tables(0).TableName = p_nom_table
                 _oDataCube.Init_Adapter_Insert_Bloc(dtb_source, p_nom_table)
-                If dupliquer_structure_dtb_sans_colonnes_containings(ds_source, dtb_source) = False Then
+                If Enregistrer_Dataset_V44_Copier_Dr_Source_Dans_dr_Destination__Old(ds_source, dtb_source) = False Then
                     oDataBase.Rollback()
                     Return False
                 End If
 
                 If _oDataCube.Update_Liste_Generique(dtb_source) = False Then
 
-                    Journaliser_Erreur_Dataset(dtb_source, p_nom_table, _oDataCube.ErrorMsg)
+                    f_Tracer_Ligne_Annexe(dtb_source, p_nom_table, _oDataCube.ErrorMsg)
                     oDataBase.Rollback()
                     Return False
                 End If
@@ -257,7 +492,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
                     _oDataCube.Init_Adapter_Insert_Bloc(dtb_source_TableJumelle,
                                              dtb_source_TableJumelle.Tables(0).TableName)
 
-                    If dupliquer_structure_dtb_table_jumelle(ds_source, dtb_source_TableJumelle) Then
+                    If Enregistrer_Dataset_Ajouter_ligne_Std_si_Absente(ds_source, dtb_source_TableJumelle) Then
 
                     Else
                         oDataBase.Rollback()
@@ -267,7 +502,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
                     If _oDataCube.Update_Liste_Generique(dtb_source_TableJumelle) Then
 
                     Else
-                        Journaliser_Erreur_Dataset(dtb_source_TableJumelle, dtb_source_TableJumelle.Tables(0).TableName, _oDataCube.ErrorMsg)
+                        f_Tracer_Ligne_Annexe(dtb_source_TableJumelle, dtb_source_TableJumelle.Tables(0).TableName, _oDataCube.ErrorMsg)
                         oDataBase.Rollback()
                         Return False
                     End If
@@ -275,7 +510,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
 
                 If oDataBase.Commit() = False Then
 
-                    Journaliser_Erreur_Dataset(ds_source, p_nom_table, oDataBase.ErrorMsg)
+                    f_Tracer_Ligne_Annexe(ds_source, p_nom_table, oDataBase.ErrorMsg)
                     retour = False
                 End If
         End Select
