@@ -11,11 +11,6 @@ Partial Public Class claAppSynchroCRM
 
 
 
-	Private _Id_Base_Attribue_Remote As Int32
-	Private _Nb_Tentative_Avant_Echec As Int32
-	Private _Phase_En_Cours As String
-	Private _Message_Erreur As String
-	Private _ListeTable_Sync As List(Of eSchemaTable)
 
 #End Region
 
@@ -73,7 +68,7 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		_Id_Base_Attribue_Remote = m_oReflexDbServeur.ID_Base_Attribue
+		m_ID_Base_Attribue = m_oReflexDbServeur.ID_Base_Attribue
 
 
 		Return True
@@ -86,7 +81,7 @@ Partial Public Class claAppSynchroCRM
 		Dim bPresente As Boolean
 		Dim bRempli As Boolean
 
-		bPresente = _ListeTable_Sync.Contains(CType(iID_Table, eSchemaTable))
+		bPresente = m_ListeTables.Contains(CType(iID_Table, eSchemaTable))
 
 		If bPresente = False Then
 
@@ -176,11 +171,11 @@ Partial Public Class claAppSynchroCRM
 
 		Dim b As Boolean
 
-		If ayb() = False Then
+		If Verifier_Cohérence_Version() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = _ErrorMsg
+			m_CompteRendu_Session = _ErrorMsg
 
 			b = False
 
@@ -192,11 +187,11 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		If ayf() = False Then
+		If Verifier_Connexion_Serveur() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = _ErrorMsg
+			m_CompteRendu_Session = _ErrorMsg
 
 			b = False
 
@@ -210,15 +205,15 @@ Partial Public Class claAppSynchroCRM
 
 		riseProgress(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
 
-		_Phase_En_Cours = ""
+		m_Message_Erreur = ""
 
 		If f_Ouvrir_session() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
 
 			b = False
 
@@ -230,15 +225,15 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		If bbr() = False Then
+		If Purge_Srv_Table_CRM() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
 
-			_Phase_En_Cours = ""
+			m_Message_Erreur = ""
 
 			f_Fermer_session()
 
@@ -252,15 +247,15 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		If bbt() = False Then
+		If Copy_TableFromClient_ToCRM() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
 
-			_Phase_En_Cours = ""
+			m_Message_Erreur = ""
 
 			f_Fermer_session()
 
@@ -274,7 +269,7 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		_Phase_En_Cours = ""
+		m_Message_Erreur = ""
 
 		f_Fermer_session()
 
@@ -286,11 +281,11 @@ Partial Public Class claAppSynchroCRM
 
 		Dim b As Boolean
 
-		If ayb() = False Then
+		If Verifier_Cohérence_Version() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = _ErrorMsg
+			m_CompteRendu_Session = _ErrorMsg
 
 			b = False
 
@@ -302,11 +297,11 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		If ayf() = False Then
+		If Verifier_Connexion_Serveur() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = _ErrorMsg
+			m_CompteRendu_Session = _ErrorMsg
 
 			b = False
 
@@ -320,15 +315,15 @@ Partial Public Class claAppSynchroCRM
 
 		riseProgress(5, Loc.GetText(Asy.IdRes, "", "", New String() {}))
 
-		_Phase_En_Cours = ""
+		m_Message_Erreur = ""
 
 		If f_Ouvrir_session() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
 
 			b = False
 
@@ -340,15 +335,15 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		If bbs() = False Then
+		If Purge_Srv_Table_Client() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
 
-			_Phase_En_Cours = ""
+			m_Message_Erreur = ""
 
 			f_Fermer_session()
 
@@ -362,15 +357,15 @@ Partial Public Class claAppSynchroCRM
 
 		End If
 
-		If bbu() = False Then
+		If Copy_TableFromCRM_ToClient() = False Then
 
-			_Nb_Tentative_Avant_Echec += 1
+			Nb_Erreurs += 1
 
-			_Message_Erreur = Loc.GetText(Asy.IdRes, "", "", New String() {})
+			m_CompteRendu_Session = Loc.GetText(Asy.IdRes, "", "", New String() {})
 
-			_Message_Erreur &= System.Environment.NewLine & _ErrorMsg
+			m_CompteRendu_Session &= System.Environment.NewLine & _ErrorMsg
 
-			_Phase_En_Cours = ""
+			m_Message_Erreur = ""
 
 			f_Fermer_session()
 
@@ -392,7 +387,7 @@ Partial Public Class claAppSynchroCRM
 
 		Enregistrer_Version_Produit()
 
-		_Phase_En_Cours = ""
+		m_Message_Erreur = ""
 
 		f_Fermer_session()
 
