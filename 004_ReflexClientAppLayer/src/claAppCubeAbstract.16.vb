@@ -220,6 +220,12 @@ next_column:
         Return Fields
     End Function
 
+    ''' <summary>Les champs de la liste par défaut du cube, dans leur ordre d'affichage.</summary>
+    Public Function ListeParam_Get_SelectFieldName() As String()
+        Dim vw As New DataView(_dsCubeSchema.dtListColumns) With {.Sort = "Display_Order"}
+        Return (From rowView As DataRowView In vw Select CStr(rowView("FieldName"))).ToArray()
+    End Function
+
     Public Function ListeParam_Get_BreakFieldName() As String
         If String.IsNullOrEmpty(_rowCubeInfo.List_Break_FieldName) = False Then
             Return _rowCubeInfo.List_Break_FieldName

@@ -158,6 +158,19 @@ Partial Public MustInherit Class claAppCubeAbstract
 	End Function
 
 
+	''' <summary>
+	''' Charger dans les tables du cube leurs fichiers XML, cherchés dans le dossier donné puis dans les deux dossiers
+	''' parents (spécifique, générique).
+	''' </summary>
+	Public Function ImportXML_Donnees(ByVal p_Repertoire As String, ByVal p_Repertoire_Parent1 As String, ByVal p_Repertoire_Parent2 As String) As Boolean
+		f_Raz_indicateurs()
+		lt.Init_TablesCube()
+		For Each _table As String In lt.Tables.Values
+			If Not InitDataTableCube_viaXMLen_Env_avecPrefixe(_table, p_Repertoire, p_Repertoire_Parent2, p_Repertoire_Parent1) Then Return False
+		Next
+		Return True
+	End Function
+
 	Public Function ExportXML_Donnees_Table(ByVal p_nom_table As String, _
 	                                        ByVal p_nom_fichier As String) As Boolean
 		f_Raz_indicateurs()

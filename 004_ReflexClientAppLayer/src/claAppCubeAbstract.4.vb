@@ -243,7 +243,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         Dim clCubeChamp As dsCubeSchema.dtCubeChampRow
 
         dv_tablesColonnes = New DataView(_dsCubeSchema.dtCubeChamp)
-        dv_tablesColonnes.RowFilter = _dsCubeSchema.dtCubeChamp.FieldNameColumn.ColumnName & "=" & c_CubeStyle_Tables_des_Colonnes
+        dv_tablesColonnes.RowFilter = _dsCubeSchema.dtCubeChamp.Cube_AxisColumn.ColumnName & "=" & c_CubeStyle_Tables_des_Colonnes
         If _Contexte_Consolidation Then
             dv_tablesColonnes.RowFilter &= "" & CByte(0)
         End If

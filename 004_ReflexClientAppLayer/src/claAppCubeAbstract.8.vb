@@ -47,6 +47,7 @@ Partial Public MustInherit Class claAppCubeAbstract
     ''' La ligne d'information du cube (dtCubeInfo), tirée de sa configuration : type, table, clé, abréviations.
     ''' </summary>
     Private Sub Charge_RegistreCube()
+        If _rowCubeInfo IsNot Nothing Then Exit Sub
         _rowCubeInfo = _dsCubeSchema.dtCubeInfo.NewdtCubeInfoRow
         With _rowCubeInfo
             .TypeCube = CShort(_TypeCube)
@@ -240,6 +241,38 @@ Partial Public MustInherit Class claAppCubeAbstract
 
     End Sub
 
+
+    ''' <summary>
+    ''' Relire dans le registre les groupes et champs du cube (après une modification des mesures ou des catégories
+    ''' configurables) ; la ligne d'information et les accès aux données restent.
+    ''' </summary>
+    Private Sub Recharger_dsCubeSchema()
+        _dsCubeSchema.dtCubeChamp.Clear()
+        _dsCubeSchema.dtCubeGroupe.Clear()
+        Charge_dsCubeSchema()
+        MiseAJour_Actualiser_Parametres_Configuration()
+        Completer_Table_Categories()
+    End Sub
+
+    Public Sub Refresh_Mesures_Simples_Specifiques()
+        Recharger_dsCubeSchema()
+    End Sub
+
+    Public Sub Refresh_Mesures_Calculees_Specifiques()
+        Recharger_dsCubeSchema()
+    End Sub
+
+    Public Sub Refresh_Mesures_Agregees_Specifiques()
+        Recharger_dsCubeSchema()
+    End Sub
+
+    Public Sub Refresh_Mesures_ERP()
+        Recharger_dsCubeSchema()
+    End Sub
+
+    Public Sub Refresh_Categories_Configurables()
+        Recharger_dsCubeSchema()
+    End Sub
 
 #End Region
 #End Region

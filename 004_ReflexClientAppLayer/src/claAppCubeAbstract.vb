@@ -165,6 +165,18 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
         End Get
     End Property
 
+    ''' <summary>Date de la dernière consolidation du cube (notée par l'écran de consolidation).</summary>
+    Public ReadOnly Property Date_Derniere_Conso As String
+        Get
+            Return Registre_ReadKey_Env(_CodeCube & "DateMajConso", "", False)
+        End Get
+    End Property
+
+    ''' <summary>Le cube est ouvert pour une consolidation : les catégories non consolidables ne sont pas proposées.</summary>
+    Public Sub Initialiser_Contexte_Consolidation()
+        _Contexte_Consolidation = True
+    End Sub
+
     Public ReadOnly Property Cle_Registre_RestrictionCodesERP As String
         Get
             Return _Cle_Registre_RestrictionCodesERP
