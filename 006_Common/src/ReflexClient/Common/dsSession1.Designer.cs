@@ -55,6 +55,14 @@ namespace ReflexClient.Common {
         ///</summary>
         public partial class crmx_sessionDataTable : global::System.Data.TypedTableBase<crmx_sessionRow> {
 
+            private global::System.Data.DataColumn columnid_session;
+
+            public global::System.Data.DataColumn id_sessionColumn {
+                get {
+                    return this.columnid_session;
+                }
+            }
+
             private global::System.Data.DataColumn columnid_base;
 
             public global::System.Data.DataColumn id_baseColumn {
@@ -134,6 +142,7 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_session = base.Columns["id_session"];
                 this.columnid_base = base.Columns["id_base"];
                 this.columnnom_base = base.Columns["nom_base"];
                 this.columnnom_machine = base.Columns["nom_machine"];
@@ -142,6 +151,8 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnid_session = new global::System.Data.DataColumn("id_session", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_session);
                 this.columnid_base = new global::System.Data.DataColumn("id_base", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_base);
                 this.columnnom_base = new global::System.Data.DataColumn("nom_base", typeof(string), null, global::System.Data.MappingType.Element);
@@ -152,6 +163,17 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columntype_session);
                 this.columnlib_type_session = new global::System.Data.DataColumn("lib_type_session", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlib_type_session);
+                // The other columns of a session (as dsSession0), which the session screens show.
+                base.Columns.Add("user_windows", typeof(string));
+                base.Columns.Add("message", typeof(string));
+                base.Columns.Add("message_erreur", typeof(string));
+                base.Columns.Add("nb_erreurs", typeof(int));
+                base.Columns.Add("nb_modifs_in", typeof(int));
+                base.Columns.Add("nb_modifs_out", typeof(int));
+                base.Columns.Add("date_debut", typeof(global::System.DateTime));
+                base.Columns.Add("date_fin", typeof(global::System.DateTime));
+                base.Columns.Add("duree", typeof(int));
+                base.Columns.Add("session_terminee", typeof(string));
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -168,6 +190,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmx_sessionRow : global::System.Data.DataRow {
+
+            public int id_session {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmx_session.id_sessionColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_session\' in table \'crmx_session\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmx_session.id_sessionColumn] = value;
+                }
+            }
 
             public int id_base {
                 get {
