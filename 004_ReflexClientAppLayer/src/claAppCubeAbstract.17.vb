@@ -159,13 +159,26 @@ Partial Public MustInherit Class claAppCubeAbstract
 
 
 	''' <summary>
+	''' Progression de l'import des tables du cube : pourcentage et table en cours, annoncés aux fenêtres de
+	''' progression par RafraichirFenetreProgression.
+	''' </summary>
+	Public Event RafraichirFenetreProgression As RafraichirFenetreProgressionEventHandler
+	Public ReadOnly Property PourcentageProgression As Integer
+	Public ReadOnly Property EtatProgression As String = ""
+
+	''' <summary>
 	''' Charger dans les tables du cube leurs fichiers XML, cherchés dans le dossier donné puis dans les deux dossiers
 	''' parents (spécifique, générique).
 	''' </summary>
 	Public Function ImportXML_Donnees(ByVal p_Repertoire As String, ByVal p_Repertoire_Parent1 As String, ByVal p_Repertoire_Parent2 As String) As Boolean
+		Dim i As Integer = 0
 		f_Raz_indicateurs()
 		lt.Init_TablesCube()
 		For Each _table As String In lt.Tables.Values
+			_PourcentageProgression = i * 100 \ lt.Tables.Count
+			_EtatProgression = _table
+			RaiseEvent RafraichirFenetreProgression()
+			i += 1
 			If Not InitDataTableCube_viaXMLen_Env_avecPrefixe(_table, p_Repertoire, p_Repertoire_Parent2, p_Repertoire_Parent1) Then Return False
 		Next
 		Return True
