@@ -549,6 +549,21 @@ Purge_Modif_Histo_Continue01:
     End Sub
 
     ''' <summary>
+    ''' Lecture des options de tracabilite d'une base cliente : la liste des tables, chacune cochée comme
+    ''' Update_Table_Tracabilite_ERP l'a enregistrée
+    ''' </summary>
+    ''' <param name="p_id_base">identifiant d'une base client</param>
+    Public Sub Fill_Table_Tracabilite_ERP(ByVal p_id_base As Integer)
+        Init_Table_Tracabilite_ERP()
+        With Me.mo_DB
+            Me.Tracabilite_ERP_Table(0).Checked = CBool(.ReadBaseRegistry(p_id_base, g_ksCle_Trace_Table_Traitement, "False"))
+            Me.Tracabilite_ERP_Table(1).Checked = CBool(.ReadBaseRegistry(p_id_base, g_ksCle_Trace_Table_Contact, "False"))
+            Me.Tracabilite_ERP_Table(2).Checked = CBool(.ReadBaseRegistry(p_id_base, g_ksCle_Trace_Table_Utilisateurs, "False"))
+            Me.Tracabilite_ERP_Table(3).Checked = CBool(.ReadBaseRegistry(p_id_base, g_ksCle_Trace_Table_Adresses, "False"))
+        End With
+    End Sub
+
+    ''' <summary>
     ''' Enregistrement des options de tracabilite d'une base cliente
     ''' </summary>
     ''' <param name="p_id_base">identifiant d'une base client</param>
