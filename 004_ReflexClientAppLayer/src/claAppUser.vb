@@ -18,6 +18,19 @@ Partial Public Class claAppUser
         _oData = New claDataUser(oDataBase)
     End Sub
 
+    ''' <summary>Les utilisateurs de la base serveur que p_oBaseServeur a ouverte.</summary>
+    Public Sub New(ByVal p_oBag As claBag, ByVal p_oBaseServeur As claAppBaseServeur)
+        MyBase.New(p_oBag)
+        _oData = New claDataUser(p_oBaseServeur.DB)
+    End Sub
+
+    ''' <summary>Les utilisateurs de la base serveur de la synchronisation p_oSynchro ; sans synchronisation,
+    ''' ceux de la base ouverte (comme New(p_oBag)).</summary>
+    Public Sub New(ByVal p_oBag As claBag, ByVal p_oSynchro As claAppSynchroCRM)
+        MyBase.New(p_oBag)
+        _oData = New claDataUser(If(p_oSynchro Is Nothing, oDataBase, p_oSynchro.DatabaseServeur))
+    End Sub
+
 #Region "Connexion"
 
     ''' <summary>Charge l'utilisateur de ce login dans le bag si le mot de passe est le sien.</summary>
