@@ -5,7 +5,7 @@ using System.ComponentModel;
 using System.Windows;
 using System.Windows.Controls;
 
-using eContactSource = ReflexClient.AppLayer.eContactSource;
+using eContactSource = global::eContactSource;
 using ISourceSyncContact = CalreVo.Sync.ISourceSyncContact;
 
 namespace ReflexClient.Fenetres

@@ -21,6 +21,28 @@ namespace ReflexClient.Fenetres {
             _ds_groupes_users = new dsGroupeUser2();
             _appUser.Fill_Liste_Groupe_ET_User(_ds_groupes_users, _oBag.UserInfo.Id_Env, false, true);
         }
+        /// <summary>
+        /// Le partage actuel du document (ou des documents) dans la fenêtre. Sans droit de modification,
+        /// la fenêtre ne fait que montrer le partage.
+        /// </summary>
+        public void Charger(int p_id_user_prop, eNiveauPartageDoc p_niveau_part, List<Tuple<Int16, Int32>> p_list_users_partage, bool p_Modification_est_autorisee, bool p_Plusieurs_Documents) {
+            id_user_prop = p_id_user_prop;
+            niveau_part = p_niveau_part;
+            list_users_partage = p_list_users_partage;
+            AllowUpdate = p_Modification_est_autorisee;
+
+            lbl_description.Content = p_Plusieurs_Documents
+                ? _oLocal.GetText(Asy.IdRes, "Partage:Documents", "Partage des documents sélectionnés")
+                : _oLocal.GetText(Asy.IdRes, "Partage:Document", "Partage du document");
+            rad_prive.IsChecked = p_niveau_part == eNiveauPartageDoc.Prive;
+            rad_partage.IsChecked = p_niveau_part == eNiveauPartageDoc.Partage;
+            rad_reference.IsChecked = p_niveau_part == eNiveauPartageDoc.Reference;
+            rad_prive.IsEnabled = rad_partage.IsEnabled = rad_reference.IsEnabled = p_Modification_est_autorisee;
+
+            lst_slots.Initialiser(_oBag, p_Modification_est_autorisee, _ds_groupes_users);
+            lst_slots.Charger((short)p_id_user_prop, p_list_users_partage);
+        }
+
         void RefreshData() {
             if (AllowUpdate) {
                 if (rad_partage.IsChecked == true) {

@@ -462,6 +462,29 @@ namespace ReflexClient.Models
          public void AcceptChanges()
          { _OriginalValues = GetActualValues(); }
 
+         /// <summary>
+         /// The current value of each property; a collection is copied into a list of its items,
+         /// so later changes to it stay visible to HasChanges.
+         /// </summary>
+         public Dictionary<string, object> GetActualValues()
+         {
+             var values = new Dictionary<string, object>();
+             foreach (System.Reflection.PropertyInfo property in this.GetType().GetProperties())
+             {
+                 if (!property.CanRead || property.GetIndexParameters().Length > 0 || values.ContainsKey(property.Name))
+                 { continue; }
+                 object value = property.GetValue(this, null);
+                 if (value is System.Collections.IEnumerable items && !(value is string))
+                 {
+                     var list = new List<object>();
+                     foreach (object item in items) { list.Add(item); }
+                     value = list;
+                 }
+                 values[property.Name] = value;
+             }
+             return values;
+         }
+
 
         public bool HasChanges(string p_PropertyName)
         { return HasChanges(this._OriginalValues, p_PropertyName); }

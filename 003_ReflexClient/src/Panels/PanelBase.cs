@@ -7,7 +7,6 @@ using ReflexClient.AppLayer;
 using CalreVo.Kernel;
 using ReflexClient.Fenetres;
 using ReflexClient.Controles;
-using CalreVo.Kernel.Traduction;
 using Control = System.Windows.Controls.UserControl;
 using Cursors = System.Windows.Input.Cursors;
 using ReflexClient.ViewModels;

@@ -9,7 +9,6 @@ using ReflexClient.Common;
 using ReflexClient.AppLayer;
 using ReflexClient.Models;
 
-using VSWpf17;
 
 namespace ReflexClient.ViewModels
 {

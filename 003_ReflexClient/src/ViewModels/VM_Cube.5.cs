@@ -1,4 +1,4 @@
-using System;using System.Collections.Generic;using System.Linq;using System.Data;using System.Text;using System.Windows.Media;using System.ComponentModel;using System.Collections.ObjectModel;using Microsoft.VisualBasic.CompilerServices;using ReflexClient.Controles.Cube;using SGBD.BdGlobale;using ReflexClient.Fenetres;using ReflexClient.Common;using System.Windows.Controls;
+using System;using System.Collections.Generic;using System.Linq;using System.Data;using System.Text;using System.Windows.Media;using System.ComponentModel;using System.Collections.ObjectModel;using Microsoft.VisualBasic.CompilerServices;using ReflexClient.Controles.Cube;using ReflexClient.Fenetres;using ReflexClient.Common;using System.Windows.Controls;
 namespace ReflexClient.ViewModels
 {
     public partial class VM_Cube : ViewModelBase

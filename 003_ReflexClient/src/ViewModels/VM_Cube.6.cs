@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using ReflexClient.AppLayer;
 using ReflexClient.Common;
 using ReflexClient.Controles.Cube;
-using ReflexClient.DataAccess;
 using ReflexClient.Models;
 
 namespace ReflexClient.ViewModels

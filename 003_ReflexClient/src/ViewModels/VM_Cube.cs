@@ -1,5 +1,4 @@
 using LiveCharts;
-using LiveCharts.Defaults;
 using ReflexClient.Common;
 using static ReflexClient.Common.dsCubeConfig;
 using static ReflexClient.Common.dsCubeSchema;

@@ -10,14 +10,14 @@ namespace ReflexClient.ViewModels
         public modelListeContacts Model
         {
             get => (modelListeContacts)_Model;
-            set => base.SetProperty<modelListeBase>(ref _Model, value, () => Model);
+            set => base.SetProperty<modelListeBase>(ref _Model, value);
         }
         public override bool Configuration_est_Modifiee => Model.Config.HasChanges();
 
         #region Héritage
 
         private claXMLListeParamContacts _ListeParam;
-        public VM_ListeContactsConfig SubVM_Config { get => _SubVM_Config; set => SetProperty(ref _SubVM_Config, value, () => SubVM_Config); }
+        public VM_ListeContactsConfig SubVM_Config { get => _SubVM_Config; set => SetProperty(ref _SubVM_Config, value); }
         private VM_ListeContactsConfig _SubVM_Config;
         public VM_ListeContacts(claBag p_oBag, ClaAppLayer p_oBaseCliente) : base(p_oBag, p_oBaseCliente, ePage.ListeContacts, eSchemaTable.insight_Contacts)
         {

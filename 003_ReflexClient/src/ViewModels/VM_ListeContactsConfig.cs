@@ -1,7 +1,6 @@
 using System;
 using ReflexClient.Common;
 using ReflexClient.AppLayer;
-using MahApps.Metro.Controls.Dialogs;
 using ReflexClient.Models;
 using System.Windows;
 using CalreVo.Kernel;
@@ -25,12 +24,12 @@ namespace ReflexClient.ViewModels
             String l_filtre_souple = "";
             String l_filtre = "";
             modelListeContactsConfig l_Model = (modelListeContactsConfig)this.Model;
-            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_suspects, "", (int)sqlSocieteLibelleTypeRelation.Suspect);                    // 1 suspect
-            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_prospects, "", (int)sqlSocieteLibelleTypeRelation.Prospect);                    // 2 prospects
-            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_clients, "", (int)sqlSocieteLibelleTypeRelation.Client);                    // 3 clients
-            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_fournisseurs, "", (int)sqlSocieteLibelleTypeRelation.Fournisseur);                    // 4 fournisseurs
-            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_partenaires, "", (int)sqlSocieteLibelleTypeRelation.PARTENAIRE);                    // 5 partenaires
-            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_concurrents, "", (int)sqlSocieteLibelleTypeRelation.Concurrent);                    // 6 concurrent
+            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_suspects, "", (int)eSchemaTypeRelation.Suspect);                    // 1 suspect
+            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_prospects, "", (int)eSchemaTypeRelation.Prospect);                    // 2 prospects
+            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_clients, "", (int)eSchemaTypeRelation.Client);                    // 3 clients
+            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_fournisseurs, "", (int)eSchemaTypeRelation.Fournisseur);                    // 4 fournisseurs
+            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_partenaires, "", (int)eSchemaTypeRelation.Partenaire);                    // 5 partenaires
+            SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_concurrents, "", (int)eSchemaTypeRelation.Concurrent);                    // 6 concurrent
             SqlTools.addCheckedFilter(ref l_filtre, ref l_filtre_souple, l_Model.chk_sans_societe, "", 0);         // sans societes 0
 
             SqlTools.addAnd(ref p_filtre, l_filtre);

@@ -1,12 +1,10 @@
 using MahApps.Metro.Controls;
-using MahApps.Metro.Controls.Dialogs;
 using System;
 using System.Data;
 using System.Linq;
 using System.Windows;
 using System.Windows.Input;
 using CalreVo.Wpf;
-using Constantes = ReflexClient.Common.StaticValues;
 using ReflexClient.Common;
 using ReflexClient.Fenetres;
 using ReflexClient.AppLayer;
@@ -237,6 +235,30 @@ namespace ReflexClient.ViewModels
         #region Actions.
 
         public virtual ConvXmldocRoot Get_New_Convertisseur_XmlDoc() { return null; }
+
+        public virtual void Action_Nouveau_Document() { }
+
+        public virtual void Action_Ouvrir_Document(int p_Id_Document) { }
+
+        public virtual void Action_Dupliquer_Document() { }
+
+        public virtual void Action_Supprimer_Document() { }
+
+        /// <summary>Relire la liste des documents de la page.</summary>
+        public virtual void Action_Charger_Liste_Documents() { }
+
+        public void Action_Recharger_Liste()
+        {
+            Action_Charger_Liste_Documents();
+        }
+
+        /// <summary>Première activation : la liste des documents, puis le signal à la page.</summary>
+        protected void Initialiser_VM()
+        {
+            Action_Charger_Liste_Documents();
+            _ViewModel_est_Initialise = true;
+            Raise_ViewModel_Initialise(EventArgs.Empty);
+        }
 
         #endregion
 

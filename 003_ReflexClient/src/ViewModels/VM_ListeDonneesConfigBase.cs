@@ -4,6 +4,8 @@ namespace ReflexClient.ViewModels
     using ReflexClient.Common;
     using ReflexClient.Models;
     using System;
+    using System.Collections.Generic;
+    using System.Collections.ObjectModel;
     using System.Data;
     using System.Linq;
     using System.Runtime.CompilerServices;
@@ -176,6 +178,17 @@ namespace ReflexClient.ViewModels
 
         public virtual void Model_Charger()
         {
+        }
+
+        /// <summary>Les filtres saisis dans la vue reviennent dans le modèle.</summary>
+        public virtual void Model_Decharger()
+        {
+            RequestEventArgs e = new RequestEventArgs();
+            this.OnDemande_Liste_Filtres(e);
+            if (e.Completed && e.Result is List<claXMLListeFiltre> filtres)
+            {
+                this._back_Model.list_filtres = new ObservableCollection<claXMLListeFiltre>(filtres);
+            }
         }
 
         public VM_ListeDonneesBase VM_Document

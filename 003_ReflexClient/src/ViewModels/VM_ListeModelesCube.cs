@@ -606,12 +606,30 @@ namespace ReflexClient.ViewModels
         /// Est-ce que le document en cours de sélection dans la source de données detail est modifiable
         /// par l'utilisateur actif?
         /// </summary>
+        public override void Action_Charger_Liste_Documents()
+        {
+            Action_Charger_Liste_Modeles((int)Contexte_TypeCube);
+        }
+
+        /// <summary>Demande un nouveau libellé pour le document en cours (vide ou abandon : false).</summary>
+        private bool Saisir_Nouveau_Libelle(string p_Titre)
+        {
+            object v_Reponse;
+            if (!InputBox_Show(p_Titre, p_Titre, "", row_DetailDoc.lib_xmldoc, out v_Reponse))
+                return false;
+            string v_Libelle = Convert.ToString(v_Reponse).Trim();
+            if (v_Libelle.Length == 0)
+                return false;
+            row_DetailDoc.lib_xmldoc = v_Libelle;
+            return true;
+        }
+
         public bool Peut_modifier_document()
         {
             if (row_DetailDoc == null)
                 return false;
 
-            if (!_oAppLayerXmlDoc.Peut_modifier_document(row_DetailDoc.id_user_prop, row_DetailDoc.niveau_part_enum))
+            if (!_oAppLayerXmlDoc.Peut_modifier_document(row_DetailDoc.id_user_prop, (eNiveauPartageDoc)row_DetailDoc.niveau_part_enum))
                 return false;
 
             // Lors que l'on est dans l'écran de gestion des cubes, celui-ci est
@@ -639,7 +657,7 @@ namespace ReflexClient.ViewModels
                 if (CrmRow != null)
                 {
                     if (_oAppLayerXmlDoc.Peut_modifier_document(CrmRow.id_user_prop,
-                        CrmRow.niveau_part_enum) == false)
+                        (eNiveauPartageDoc)CrmRow.niveau_part_enum) == false)
                     {
                         return false;
                     }

@@ -57,10 +57,7 @@ namespace ReflexClient.ViewModels
                 _ViewModel_est_Initialise = true;
                 Raise_ViewModel_Initialise(EventArgs.Empty);
                 _App_ListeParam = new claAppListeParamOpportunites(_oBag, _oBaseCliente);
-                if (!_App_ListeParam.Initialiser())
-                {
-                    return;
-                }
+                _App_ListeParam.Initialiser();
 
                 // -- recuperation table des groupes --
                 _dt_Groupe = _App_ListeParam.Get_table_Groupes();

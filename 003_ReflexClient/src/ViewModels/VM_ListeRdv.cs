@@ -183,6 +183,36 @@ namespace ReflexClient.ViewModels
 			this.Model.AcceptChanges();
 		}
 
+		/// <summary>
+		/// Le modèle vers le document de paramètres, l'inverse de Model_Heritage_Charger
+		/// </summary>
+		protected override void Model_Heritage_Decharger()
+		{
+			Raise_Demande_Liste_Colonnes(new EventArgs());
+			this.SubVM_Config.Model_Decharger();
+			this._oListeParam.Header.Version = 4;
+
+			this._oListeParam.Initialisation.chk_nouveaux = this.Model.Config.chk_init_nouveaux;
+			this._oListeParam.Initialisation.chk_recents = this.Model.Config.chk_init_recents;
+			this._oListeParam.Initialisation.chk_mes = this.Model.Config.chk_init_filtre1;
+			this._oListeParam.Initialisation.chk_mes_societes = this.Model.Config.chk_init_filtre2;
+			this._oListeParam.Selection.id_fam_rdv = this.Model.Config.id_fam_rdv;
+			this._oListeParam.Selection.id_user_agenda = (short)this.Model.Config.id_user_agenda;
+			this._oListeParam.Selection.horizon_passe = this.Model.Config.sld_horizon_passe;
+			this._oListeParam.Selection.horizon_futur = this.Model.Config.sld_horizon_futur;
+			this._oListeParam.Selection.chk_previsionnel = this.Model.Config.chk_previsionnel;
+			this._oListeParam.Selection.chk_annules = this.Model.Config.chk_annules;
+			this._oListeParam.Selection.activerfiltreavance = this.Model.Config.activer_filtre_avance;
+			this._oListeParam.Selection.filtreavance = this.Model.Config.filtre_avance;
+
+			this._Colonnes_sont_Modifiees = this._App_ListeParam.Liste_Recuperer_Champs(this.dt_ChampRef, this._oListeParam.Tableau_Champs);
+			Model_Decharger_elements_commun(this.Model.Config, this._oListeParam);
+
+			this.row_DetailDoc.serial = new claXmlStream().Serialiser_brut(this._oListeParam);
+			this.row_DetailDoc.version = 4;
+			this._App_Doc.Update_Datatable_Detail_Partage(this._ds_DetailDoc, this.Model.list_users_partage);
+		}
+
 		protected override bool Model_Controler_version()
 		{
 			return true;

@@ -24,7 +24,7 @@ namespace ReflexClient.ViewModels
         public VM_ListeRdvConfig(claBag p_oBag, ReflexClient.AppLayer.ClaAppLayer p_oBaseCliente, VM_ListeRdv p_VM_Liste)
             : base(p_oBag, p_oBaseCliente, p_VM_Liste)
         {
-            var lRdv = _oBaseCliente.Cache.ds_FamRdv.crmp_fam_rdv.Copy();
+            var lRdv = (dsFamRdv0.crmp_fam_rdvDataTable)_oBaseCliente.Cache.ds_FamRdv.crmp_fam_rdv.Copy();
 
             dv_User = new DataView(_oBaseCliente.Cache.ds_Personne.dtPersonne);
 

@@ -2,7 +2,6 @@ using System;
 using System.Data;
 using System.Windows;
 using System.Windows.Controls;
-using ToastNotifications.Messages;
 using CalreVo.Kernel;
 
 using ReflexClient.Common;

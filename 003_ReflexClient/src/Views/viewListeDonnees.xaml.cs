@@ -75,13 +75,13 @@ namespace ReflexClient.Views {
 
             DialogService_Abonner(_oVM_Document); 
 
-            _oVM_Document.Model_Charge += new EventHandler(e); 
+            _oVM_Document.Model_Charge += new EventHandler(ev_Model_Charge); 
             _oVM_Document.Model_ReAffiche += new EventHandler(ev_Model_ReAffiche); 
 
             _oVM_Document.Demande_Liste_Colonnes += new EventHandler(ev_Demande_Liste_Colonnes); 
-            _oVM_Document.ListeDonnees_Actualisation += new EventHandler(h); 
+            _oVM_Document.ListeDonnees_Actualisation += new EventHandler(ev_ListeDonnees_Actualisation); 
             _oVM_Document.ListeDonnees_Actualisee += new EventHandler(ev_ListeDonnees_Actualisee); 
-            _oVM_Document.ListeDonnees_Raffraichie += new EventHandler(j); 
+            _oVM_Document.ListeDonnees_Raffraichie += new EventHandler(ev_ListeDonnees_Raffraichie); 
 
             this._sb_Ouvrir_Config = this.Resources[global::ar.a("", 63687)] as Storyboard;
             this._sb_Fermer_Config = this.Resources[global::ar.a("", 62890)] as Storyboard;
@@ -118,12 +118,12 @@ namespace ReflexClient.Views {
             try {
                 DialogService_Desabonner(_oVM_Document);
 
-                _oVM_Document.Model_Charge -= new EventHandler(e);
+                _oVM_Document.Model_Charge -= new EventHandler(ev_Model_Charge);
                 _oVM_Document.Model_ReAffiche -= new EventHandler(ev_Model_ReAffiche);
                 _oVM_Document.Demande_Liste_Colonnes -= new EventHandler(ev_Demande_Liste_Colonnes);
-                _oVM_Document.ListeDonnees_Actualisation -= new EventHandler(h);
+                _oVM_Document.ListeDonnees_Actualisation -= new EventHandler(ev_ListeDonnees_Actualisation);
                 _oVM_Document.ListeDonnees_Actualisee -= new EventHandler(ev_ListeDonnees_Actualisee);
-                _oVM_Document.ListeDonnees_Raffraichie -= new EventHandler(j);
+                _oVM_Document.ListeDonnees_Raffraichie -= new EventHandler(ev_ListeDonnees_Raffraichie);
             } catch  {
             }
 
@@ -260,6 +260,51 @@ namespace ReflexClient.Views {
                 Controle_Basculer_Switch_Config();
             }
             return;
+        }
+
+        /// <summary>
+        /// Evènement : modèle chargé, la barre et les filtres reprennent le document
+        /// </summary>
+        private void ev_Model_Charge(object sender, System.EventArgs args)
+        {
+            if ((!this.Dispatcher.CheckAccess()))
+            {
+                this.Dispatcher.Invoke(new System.Action(() => ev_Model_Charge(sender, args)));
+                return;
+            }
+
+            Controle_Fermer_Saisie_Nom_Liste();
+            txt_Rechercher.Text = _oVM_Document.Model.txt_rechercher;
+            chk_filtre1.IsChecked = _oVM_Document.Model.chk_filtre1;
+            chk_filtre2.IsChecked = _oVM_Document.Model.chk_filtre2;
+        }
+
+        /// <summary>
+        /// Evènement : la liste va être relue, la grille lâche ses données
+        /// </summary>
+        private void ev_ListeDonnees_Actualisation(object sender, System.EventArgs args)
+        {
+            if ((!this.Dispatcher.CheckAccess()))
+            {
+                this.Dispatcher.Invoke(new System.Action(() => ev_ListeDonnees_Actualisation(sender, args)));
+                return;
+            }
+
+            ((ItemsControl)_Grid).ItemsSource = null;
+        }
+
+        /// <summary>
+        /// Evènement : la liste déjà lue est réaffichée
+        /// </summary>
+        private void ev_ListeDonnees_Raffraichie(object sender, System.EventArgs args)
+        {
+            if ((!this.Dispatcher.CheckAccess()))
+            {
+                this.Dispatcher.Invoke(new System.Action(() => ev_ListeDonnees_Raffraichie(sender, args)));
+                return;
+            }
+
+            Filtrer_Liste();
         }
 
         /// <summary>
@@ -507,7 +552,7 @@ namespace ReflexClient.Views {
         private void ev_ListeStandard_Selection_Changed(object sender, EventArgs args)
         {
             if (_View_est_Initialisee)
-                v();
+                Afficher_Statut_Liste();
         }
 
 
@@ -591,6 +636,33 @@ namespace ReflexClient.Views {
 
 
         /// <summary>
+        /// Filtre de la zone de recherche (soundex de la liste) ; un texte cherché classe les lignes par rang
+        /// </summary>
+        private string Construire_Filtre_Recherche()
+        {
+            string xTexte = (txt_Rechercher.Text ?? "").Trim();
+            _oVM_Document.Model.txt_rechercher = xTexte;
+            _oVM_Document.Model.chk_filtre1 = chk_filtre1.IsChecked == true;
+            _oVM_Document.Model.chk_filtre2 = chk_filtre2.IsChecked == true;
+            _flag_Afficher_rang = false;
+            if (xTexte.Length == 0 || string.IsNullOrEmpty(_oVM_Document.Nom_colonne_Soundex)) {
+                return "";
+            }
+            _oSoundex.InitSearchRank(xTexte);
+            _flag_Afficher_rang = !xTexte.StartsWith("#");
+            return _oVM_Document.App_ListeParam.Construire_Filtre_soundex(_oSoundex, xTexte, _oVM_Document.Nom_colonne_Soundex);
+        }
+
+        /// <summary>
+        /// Barre d'état : nombre de lignes de la liste et statistiques de la sélection
+        /// </summary>
+        private void Afficher_Statut_Liste()
+        {
+            var xCompStat = _oVM_Document.Construire_Message_Statut(pan_ListeStandard.Get_Liste_Datarow_Selectionnes());
+            MAJ_Barre_Statut(_oLocal.GetText(Asy.IdRes, global::ar.a("", 60480), global::ar.a("", 58440), _oVM_Document.dv_Liste.Count.ToString(global::ar.a("", 58503))), xCompStat);
+        }
+
+        /// <summary>
         /// Filtre la liste, recherche les points dans les colonnes string pour classer les resultats et met a jour le statut
         /// </summary>
         private void Filtrer_Liste() {
@@ -608,7 +680,7 @@ namespace ReflexClient.Views {
 
             //Filtre 1
             if (xFiltre_Valide) {
-                CalreVo.Kernel.SqlTools.addAnd(ref xFilter, t());
+                CalreVo.Kernel.SqlTools.addAnd(ref xFilter, Construire_Filtre_Recherche());
             }
 
             if (xFiltre_Valide) {

@@ -470,7 +470,7 @@ public partial class viewListeModelesCube : viewBase
         var o_partage = new WinDialogXmldocPartage(_oBag, _oBaseCliente);
 
         o_partage.Owner = Window.GetWindow(this);
-        o_partage.Charger(_ViewModel.row_DetailDoc.id_user_prop, _ViewModel.row_DetailDoc.niveau_part_enum, _ViewModel.ds_DetailDoc.crmd_xmldoc_part.ToList_active_users(), true, false);
+        o_partage.Charger(_ViewModel.row_DetailDoc.id_user_prop, (eNiveauPartageDoc)_ViewModel.row_DetailDoc.niveau_part_enum, _ViewModel.ds_DetailDoc.crmd_xmldoc_part.ToList_active_users(), true, false);
 
         var retour2 = o_partage.ShowDialog();
 
@@ -538,7 +538,7 @@ public partial class viewListeModelesCube : viewBase
         var o_partage = new WinDialogXmldocPartage(_oBag, _oBaseCliente);
 
         o_partage.Owner = Window.GetWindow(this);
-        o_partage.Charger(_ViewModel.ds_ListDetailDoc.crmd_xmldoc[0].id_user_prop, _ViewModel.ds_ListDetailDoc.crmd_xmldoc[0].niveau_part_enum, new List<Tuple<Int16, Int32>>(), true, true);
+        o_partage.Charger(_ViewModel.ds_ListDetailDoc.crmd_xmldoc[0].id_user_prop, (eNiveauPartageDoc)_ViewModel.ds_ListDetailDoc.crmd_xmldoc[0].niveau_part_enum, new List<Tuple<Int16, Int32>>(), true, true);
 
         var retour2 = o_partage.ShowDialog();
 

@@ -6,7 +6,6 @@ using System.Xml.Serialization;
 using System.Windows.Controls;
 using System.Windows.Markup;
 using System.Collections.Generic;
-using ReflexClient.Tools;
 using System.Collections;
 
 

@@ -158,7 +158,7 @@ namespace ReflexClient.Common {
             private void InitClass() {
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
-                this.columncode_couleur = new global::System.Data.DataColumn("code_couleur", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columncode_couleur = new global::System.Data.DataColumn("code_couleur", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columncode_couleur);
                 this.columnid_categorie_memo = new global::System.Data.DataColumn("id_categorie_memo", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_categorie_memo);
@@ -209,10 +209,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string code_couleur {
+            public int code_couleur {
                 get {
                     try {
-                        return ((string)(this[this.tablecrmp_categorie_mem.code_couleurColumn]));
+                        return ((int)(this[this.tablecrmp_categorie_mem.code_couleurColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'code_couleur\' in table \'crmp_categorie_mem\' is DBNull.", e);
