@@ -125,6 +125,7 @@ namespace ReflexClient
                     string _cStr = t.Name;
                     if (_cStr == "Red") _ActualAccent = ThemeManager.GetAccent("Base Red");
                     else if (_cStr == "Green") _ActualAccent = ThemeManager.GetAccent("Base Green");
+                    if (_ActualAccent == null) _ActualAccent = t;
 
                     ThemeManager.ChangeAppStyle(Application.Current, _ActualAccent, _ActualTheme);
                 }

@@ -67,9 +67,15 @@ namespace ReflexClient.Classes
             mykLicenceManager.SLN_DAC = 6;
             if (mykBags.GlobalInfo.ModeBatch)
             {
-                // Mode batch : option consolidation automatique
+                // Mode batch : la licence est contrôlée comme en mode interactif (sans fenêtre),
+                // puis option consolidation automatique
+                if (!mykLicenceManager.VL("q"))
+                {
+                    mykBags.AddTraceOut("Lecture licence");
+                    return false;
+                }
                 Appliquer_Options_Batch();
-                return true;
+                _Reponse = true;
             }
             else
             {

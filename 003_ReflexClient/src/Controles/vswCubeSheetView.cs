@@ -116,6 +116,19 @@ namespace ReflexClient.Controles
             }
         }
 
+        /// <summary>
+        /// Afficher le cube construit par le modèle de vue : ses axes, son coin et ses cellules
+        /// </summary>
+        public void Build(VM_Cube p_ViewModel)
+        {
+            m_ViewModel = p_ViewModel;
+            m_Cube = p_ViewModel.Cube;
+            m_Renderer = new vswCubeRenderer(m_Cube);
+            Deselect_Cells();
+            Draw_Cube();
+            MoveOffset(m_HorizontalOffset, m_VerticalOffset);
+        }
+
         public void Click_At(System.Windows.Point p_point)
         {
             Highlight_Cell(p_point);

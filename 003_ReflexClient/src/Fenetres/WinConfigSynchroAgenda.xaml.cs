@@ -109,11 +109,11 @@ namespace ReflexClient.Fenetres
 			}
 
 			var typeevt = this._oBaseCliente.Config_Synchro_Agenda.TypeEvt;
-			if (typeevt == eTypeEvt.Aucun)
-				typeevt = eTypeEvt.RDV | eTypeEvt.Taches | eTypeEvt.Absence;
+			if (typeevt == eTypeEvt.Inconnu)
+				typeevt = eTypeEvt.Rdv | eTypeEvt.Tache | eTypeEvt.Absence;
 
 			chk_Rdv.IsChecked = true;
-			chk_Taches.IsChecked = typeevt.HasFlag(eTypeEvt.Taches);
+			chk_Taches.IsChecked = typeevt.HasFlag(eTypeEvt.Tache);
 			chk_Absences.IsChecked = true;
 			chk_Annonces.IsChecked = typeevt.HasFlag(eTypeEvt.Annonce);
 			chk_Rdv_Rec.IsChecked = this._oBaseCliente.Config_Synchro_Agenda.Synchroniser_Rdv_Rec;
@@ -149,12 +149,12 @@ namespace ReflexClient.Fenetres
 
 			if (base.DialogResult == true && Source_est_configuree)
 			{
-				eTypeEvt typeevt = eTypeEvt.Aucun;
+				eTypeEvt typeevt = eTypeEvt.Inconnu;
 				if (chk_Rdv.IsChecked == true)
-					typeevt |= eTypeEvt.RDV;
+					typeevt |= eTypeEvt.Rdv;
 
 				if (chk_Taches.IsChecked == true)
-					typeevt |= eTypeEvt.Taches;
+					typeevt |= eTypeEvt.Tache;
 
 				if (chk_Absences.IsChecked == true)
 					typeevt |= eTypeEvt.Absence;

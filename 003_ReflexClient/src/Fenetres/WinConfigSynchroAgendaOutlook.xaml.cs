@@ -109,7 +109,7 @@ namespace ReflexClient.Fenetres
                 }
 
                 // Récupération des boites mail
-                bool bComptesRecuperes = _Source.RecupererListCompteMailOutlook(ref _lstComptes);
+                bool bComptesRecuperes = _Source.RecupererListCompteMailOutlook(out _lstComptes);
 
                 if (!string.IsNullOrEmpty(_Source.DossiersRacineOutlookNonCompteEmail))
                 {

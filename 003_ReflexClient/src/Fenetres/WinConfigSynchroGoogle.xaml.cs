@@ -35,7 +35,7 @@ namespace ReflexClient.Fenetres
 
 		#region Private fields
 		private claAppSynchroAgenda _oAppCourante;
-		private ISourceSync _oSource = null;
+		private ISourceSyncAgenda _oSource = null;
 		List<claCalend> _lstCalend;
 		List<claCalend> _lstCalend2;
 		claCalend _oCalendSelect;
@@ -132,7 +132,7 @@ namespace ReflexClient.Fenetres
 				if (claAppSynchroAgenda.Initialiser_Source_Syncronisation_Agenda(eAgendaSource.GoogleCalendar, oAgendaConfig, out oSource, out sMsg))
 				{
 					//Création de la source de synchro
-					_oSource = oSource;
+					_oSource = (ISourceSyncAgenda)oSource;
 					bRet = _oSource.SeConnecter(true);
 
 					var sMsg2 = "";

@@ -106,7 +106,7 @@ namespace ReflexClient.Fenetres
                     return false;
                 }
                 // Recupérer les comptes mail Outlook
-                bool bretour = _oSourceOutlook.RecupererListCompteMailOutlook(ref _oListeComptesMailOutlook);
+                bool bretour = _oSourceOutlook.RecupererListCompteMailOutlook(out _oListeComptesMailOutlook);
 
                 // récupération de l'état synchro
                 if (!string.IsNullOrEmpty(_oSourceOutlook.DossiersRacineOutlookNonCompteEmail))

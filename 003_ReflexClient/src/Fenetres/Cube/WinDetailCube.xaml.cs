@@ -123,6 +123,8 @@ namespace ReflexClient.Fenetres.Cube
             _oCube = _oVM.Cube;
 
             _Tableau.Build(_oVM);
+
+            Construire_Graphique();
         }
 
         //-------------------
