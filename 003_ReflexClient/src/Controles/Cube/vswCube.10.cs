@@ -64,7 +64,7 @@ namespace ReflexClient.Controles.Cube
                 {
                     if (!_MeasureList[i].IsCalc)
                     {
-                        values = bo(cbh_Header, highlight_group, i);
+                        values = ComputeMeasureHighlightValues(cbh_Header, highlight_group, i);
                         //[0] NegativeMax, [1] NegativeMin, [2] PositiveMin, [3] PositiveMax
                         cbh_Header.Highlight_NegativeMax.Add(_MeasureList[i].CubeName, values[0]);
                         cbh_Header.Highlight_NegativeMin.Add(_MeasureList[i].CubeName, values[1]);
@@ -81,22 +81,22 @@ namespace ReflexClient.Controles.Cube
                     dim3_operator = cbh_Header.Calc.Operat;
                     if (dim3_operator == "/" || dim3_operator == "%")
                     {
-                        values = bp(cbh_Header);
+                        values = ComputeOperandHighlightValues(cbh_Header);
                     }
                     else
                     {
-                        values = bn(cbh_Header, highlight_group);
+                        values = ComputeHeaderHighlightValues(cbh_Header, highlight_group);
                     }
                 }
                 else
                 {
-                    values = bn(cbh_Header, highlight_group);
+                    values = ComputeHeaderHighlightValues(cbh_Header, highlight_group);
                 }
 
-                cbh_Header.Highlight_NegativeMax.Add(Cubes.Measures.DIM3.CubeName, values[0]);
-                cbh_Header.Highlight_NegativeMin.Add(Cubes.Measures.DIM3.CubeName, values[1]);
-                cbh_Header.Highlight_PositiveMin.Add(Cubes.Measures.DIM3.CubeName, values[2]);
-                cbh_Header.Highlight_PositiveMax.Add(Cubes.Measures.DIM3.CubeName, values[3]);
+                cbh_Header.Highlight_NegativeMax.Add("1Row", values[0]);
+                cbh_Header.Highlight_NegativeMin.Add("1Row", values[1]);
+                cbh_Header.Highlight_PositiveMin.Add("1Row", values[2]);
+                cbh_Header.Highlight_PositiveMax.Add("1Row", values[3]);
             }
 
             return true;
@@ -225,6 +225,91 @@ namespace ReflexClient.Controles.Cube
                     _AxisColumn[i].Highlight_IsEqualized = true;
                 }
             }
+        }
+
+        /// <summary>Les calculs d'un groupe de mise en évidence partagent les mêmes bornes.</summary>
+        private void EqualizeGroupHighlight(string highlight_group)
+        {
+            Hashtable ht_NegMax = new Hashtable(), ht_NegMin = new Hashtable(), ht_PosMin = new Hashtable(), ht_PosMax = new Hashtable();
+            bool itsFirst = true;
+            int j;
+
+            for (j = 0; j < _AxisColumn.Count; j++)
+            {
+                if (!_AxisColumn[j].IsCalc || _AxisColumn[j].Calc.HighlightGroup != highlight_group)
+                    continue;
+                if (itsFirst)
+                {
+                    ht_NegMax = (Hashtable)_AxisColumn[j].Highlight_NegativeMax.Clone();
+                    ht_NegMin = (Hashtable)_AxisColumn[j].Highlight_NegativeMin.Clone();
+                    ht_PosMin = (Hashtable)_AxisColumn[j].Highlight_PositiveMin.Clone();
+                    ht_PosMax = (Hashtable)_AxisColumn[j].Highlight_PositiveMax.Clone();
+                    itsFirst = false;
+                }
+                else
+                {
+                    MergeRowHighlightTables(ref ht_NegMax, ref ht_NegMin, ref ht_PosMin, ref ht_PosMax, j);
+                }
+            }
+
+            for (j = 0; j < _AxisColumn.Count; j++)
+            {
+                if (!_AxisColumn[j].IsCalc || _AxisColumn[j].Calc.HighlightGroup != highlight_group)
+                    continue;
+                _AxisColumn[j].Highlight_NegativeMax = (Hashtable)ht_NegMax.Clone();
+                _AxisColumn[j].Highlight_NegativeMin = (Hashtable)ht_NegMin.Clone();
+                _AxisColumn[j].Highlight_PositiveMin = (Hashtable)ht_PosMin.Clone();
+                _AxisColumn[j].Highlight_PositiveMax = (Hashtable)ht_PosMax.Clone();
+                _AxisColumn[j].Highlight_IsEqualized = true;
+            }
+        }
+
+        /// <summary>Bornes d'une colonne : [0] plus grand négatif, [1] plus petit négatif, [2] plus petit positif, [3] plus grand positif.</summary>
+        private float[] ComputeHeaderHighlightValues(vswCubeHeader header, string filter)
+        {
+            return ComputeHighlightValues(header, "", filter);
+        }
+
+        /// <summary>Bornes d'une colonne pour une mesure.</summary>
+        private float[] ComputeMeasureHighlightValues(vswCubeHeader header, string filter, int measureIndex)
+        {
+            return ComputeHighlightValues(header, "[CubeName] = " + ca(_MeasureList[measureIndex].CubeName) + " AND ", filter);
+        }
+
+        private float[] ComputeHighlightValues(vswCubeHeader header, string prefix, string filter)
+        {
+            float[] values = new float[4];
+            string column = "[" + header.GetDataColumnKey_ForExpression() + "]";
+            string[] expressions = { "MIN(" + column + ")", "MAX(" + column + ")", "MIN(" + column + ")", "MAX(" + column + ")" };
+            string[] filters = { prefix + column + " < 0", prefix + column + " < 0", prefix + column + " > 0", prefix + column + " > 0" };
+
+            for (int index = 0; index <= 3; index++)
+            {
+                if (filter.Length > 0)
+                    filters[index] += " AND " + filter;
+                object result = _ReportTable.Compute(expressions[index], filters[index]);
+                values[index] = Convert.IsDBNull(result) ? 0f : Convert.ToSingle(result);
+            }
+            return values;
+        }
+
+        /// <summary>Bornes d'un calcul de part (%) : 0 à la part de son premier opérande (100 sans opérateur).</summary>
+        private float[] ComputeOperandHighlightValues(vswCubeHeader header)
+        {
+            float[] values = new float[4];
+            if (header.Calc.Operat != "")
+            {
+                if (header.Calc.OperandA.ExtraCode.Length > 0)
+                {
+                    object result = _ReportTable.Compute("PercentOf(" + CalreVo.Kernel.DatasetTools.PrepareColumnName(header.Calc.OperandA.ExtraCode) + ")", "");
+                    values[3] = Convert.IsDBNull(result) ? 0f : Convert.ToSingle(result);
+                }
+            }
+            else
+            {
+                values[3] = 100f;
+            }
+            return values;
         }
 
         private void MergeRowHighlightTables(ref Hashtable ht_NegMax, ref Hashtable ht_NegMin, ref Hashtable ht_PosMin, ref Hashtable ht_PosMax, int j)

@@ -1,4 +1,5 @@
 using System;
+using ReflexCube;
 using System.Data;
 using System.Windows.Media;
 using ReflexClient.Common;
@@ -25,7 +26,7 @@ namespace ReflexClient.Controles.Cube
             if (header.Style == null) return;
 
             p_Cell.Colorization = header.Style.Colorization;
-            p_Cell.Format = header.Style.Format.Clone();
+            p_Cell.Format = (VSCubeFormat)header.Style.Format.Clone();
         }
 
 

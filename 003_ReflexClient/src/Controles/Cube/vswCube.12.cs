@@ -143,7 +143,7 @@ namespace ReflexClient.Controles.Cube
                 this._ColLevels[i].Style.Typeface = p_Typeface;
                 this._ColLevels[i].Style.FontSize = p_FontSize;
             }
-            this._CellHeight = this.GetTextHeight(1, this._Typeface, this._FontSize);
+            this._CellHeight = GetTextHeight(1, this._Typeface, this._FontSize);
             this._CellHeight += 6;
         }
         /// <summary>
@@ -169,7 +169,7 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.d())
+            if (!this.ValidateAxisLevels())
             {
                 return false;
             }
@@ -224,7 +224,7 @@ namespace ReflexClient.Controles.Cube
                 return false;
             }
             this.HideZeroHeaders();
-            if (!this.p())
+            if (!this.ProcessAxis())
             {
                 return false;
             }
@@ -312,7 +312,7 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.an())
+            if (!this.ImportLookupRows())
             {
                 return false;
             }

@@ -28,7 +28,7 @@ namespace ReflexClient.Controles.Cube
             rInfos += Environment.NewLine + new string('=', 50) + Environment.NewLine + Environment.NewLine + "HEADERS X :" + Environment.NewLine + Environment.NewLine;
             for (int wIndex = (3 - this._AxisColumn.NbLevels); wIndex <= 2; wIndex++)
             {
-                rInfos += this._AxisColumn.Level[wIndex].GetDebugInfos();
+                rInfos += this._AxisColumn.Level[wIndex].Serialize();
             }
 
             foreach (vswCubeHeader wHeader in this._AxisColumn.Headers)
@@ -39,7 +39,7 @@ namespace ReflexClient.Controles.Cube
             rInfos += Environment.NewLine + new string('=', 50) + Environment.NewLine + Environment.NewLine + "HEADERS Y :" + Environment.NewLine + Environment.NewLine;
             for (int wIndex = (3 - this._AxisRow.NbLevels); wIndex <= 2; wIndex++)
             {
-                rInfos += this._AxisRow.Level[wIndex].GetDebugInfos();
+                rInfos += this._AxisRow.Level[wIndex].Serialize();
             }
 
             int wCount = 0;

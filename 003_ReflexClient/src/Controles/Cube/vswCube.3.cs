@@ -42,8 +42,8 @@ namespace ReflexClient.Controles.Cube
         {
             string part = "";
 
-            calc.z = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.WantedCode0, ref part);
-            calc.aa = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.WantedCode1, ref part);
+            calc.AttributeName0 = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.WantedCode0, ref part);
+            calc.AttributeName1 = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.WantedCode1, ref part);
             calc.OperandA.OperandCode0 = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.OperandA.WantedCode0, ref part);
             calc.OperandA.OperandCode1 = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.OperandA.WantedCode1, ref part);
             calc.OperandA.OperandCode2 = _CubeDate.Extract_DatePart(_CubeDate.BaseYearDate, calc.OperandA.WantedCode2, ref part);
@@ -123,7 +123,7 @@ namespace ReflexClient.Controles.Cube
 
                 ae(2);
 
-                if (!build_engine(ref _AxisColumn, _ColLevels, false))
+                if (!build_engineOneLevel(ref _AxisColumn, _ColLevels, false))
                     return false;
             }
             else if (_ColLevels[0].FieldName.Length == 0)
@@ -135,7 +135,7 @@ namespace ReflexClient.Controles.Cube
 
                 ae(1);
 
-                if (!build_engineWithoutCalcs(ref _AxisColumn, _ColLevels, false))
+                if (!build_engine(ref _AxisColumn, _ColLevels, false))
                     return false;
             }
             else
@@ -147,7 +147,7 @@ namespace ReflexClient.Controles.Cube
                 _AxisColumn.Complete_CubeTable();
                 ae(0);
 
-                if (!_limit_control(ref _AxisColumn, _ColLevels, false))
+                if (!build_engineWithoutCalcs(ref _AxisColumn, _ColLevels, false))
                     return false;
             }
 
@@ -182,7 +182,7 @@ namespace ReflexClient.Controles.Cube
                 _AxisRow.NbLevels = 1;
                 _AxisRow.Complete_CubeTable();
 
-                if (!build_engine(ref _AxisRow, _RowLevels, false))
+                if (!build_engineOneLevel(ref _AxisRow, _RowLevels, false))
                     return false;
             }
             else if (_RowLevels[0].FieldName.Length == 0)
@@ -191,7 +191,7 @@ namespace ReflexClient.Controles.Cube
                 _AxisRow.NbLevels = 2;
                 _AxisRow.Complete_CubeTable();
 
-                if (!build_engineWithoutCalcs(ref _AxisRow, _RowLevels, false))
+                if (!build_engine(ref _AxisRow, _RowLevels, false))
                     return false;
             }
             else
@@ -200,7 +200,7 @@ namespace ReflexClient.Controles.Cube
                 _AxisRow.NbLevels = 3;
                 _AxisRow.Complete_CubeTable();
 
-                if (!_limit_control(ref _AxisRow, _RowLevels, false))
+                if (!build_engineWithoutCalcs(ref _AxisRow, _RowLevels, false))
                     return false;
             }
 
@@ -224,7 +224,7 @@ namespace ReflexClient.Controles.Cube
         }
         private bool BuildXAxis()
         {
-            _Text3 = "StatutCourant = " + Convert.ToInt32(eCubeHeaderStatus.HighlightAndEnabled).ToString();
+            _Text3 = ar.a("", 59737);
 
             #region axe des X
             _Text4 = "";
@@ -235,7 +235,7 @@ namespace ReflexClient.Controles.Cube
             {
                 _AxisRow.NbLevels = 1;
                 ah();
-                if (!build_engine(ref _AxisRow, _RowLevels, true))
+                if (!build_engineOneLevel(ref _AxisRow, _RowLevels, true))
                     return false;
             }
             else if (_RowLevels[0].FieldName.Length == 0)
@@ -243,16 +243,16 @@ namespace ReflexClient.Controles.Cube
                 _AxisRow.NbLevels = 2;
                 ag();
                 ah();
-                if (!build_engineWithoutCalcs(ref _AxisRow, _RowLevels, true))
+                if (!build_engine(ref _AxisRow, _RowLevels, true))
                     return false;
             }
             else
             {
                 _AxisRow.NbLevels = 3;
-                af();
+                RefreshTopLevelFilter();
                 ag();
                 ah();
-                if (!_limit_control(ref _AxisRow, _RowLevels, true))
+                if (!build_engineWithoutCalcs(ref _AxisRow, _RowLevels, true))
                     return false;
             }
 

@@ -232,8 +232,8 @@ namespace ReflexClient.Controles.Cube
                     }
                     else
                     {
-                        Engines[0].Last_TextValue = this.GetDisplayTextFromRow(row, oLevels[0]);
-                        Engines[1].Last_TextValue = this.GetDisplayTextFromRow(row, oLevels[1]);
+                        Engines[0].Last_TextValue = GetDisplayTextFromRow(row, oLevels[0]);
+                        Engines[1].Last_TextValue = GetDisplayTextFromRow(row, oLevels[1]);
                     }
 
                     bFirst = false;
@@ -290,7 +290,7 @@ namespace ReflexClient.Controles.Cube
                     init_header[iLevel].Key.Code = System.Convert.ToString(r[fLevels[iLevel].FieldName]).TrimEnd();
                 if ((fLevels[iLevel].IsMeasure == false))
                 {
-                    init_header[iLevel].Key.Text = this.GetDisplayTextFromRow(r, fLevels[iLevel]);
+                    init_header[iLevel].Key.Text = GetDisplayTextFromRow(r, fLevels[iLevel]);
                     init_header[iLevel].ToolTipText = fLevels[iLevel].LongName + CstColor.CarReturn + init_header[iLevel].Key.GetLabel(ReflexClient.Common.eCubeTitleDisplay.Code, false, CstColor.defaultColorCodeStyleWinPicker);
                 }
             }
@@ -423,6 +423,167 @@ namespace ReflexClient.Controles.Cube
                 else
                     oHeadCalc.Group[1].ToolTipText = oAxis.Level[1].LongName + CstColor.CarReturn + oHeadCalc[1].Key.GetLabel(ReflexClient.Common.eCubeTitleDisplay.Code, false, CstColor.defaultColorCodeStyleWinPicker);
             }
+        }
+    
+        /// <summary>
+        /// Entête d'un calcul du total du rapport (sur tout l'axe), sans parent
+        /// </summary>
+        private void rupture_add_total(ref vswCubeAxis oAxis, VSCubeEngineController[] Engines, vswCubeCalc Calc)
+        {
+            vswCubeHeader oHeadCalc = new vswCubeHeader(oAxis);
+            vswCubeKey Level1Value = new vswCubeKey(CstCube.CubeOpPlusText, "");
+            vswCubeKey Level2Value = new vswCubeKey(CstCube.CubeOpPlusText, "");
+            string[] aCalcNames = new string[2];
+            string[] aSegments;
+            string Operat;
+
+            oHeadCalc.Group[0].Key.Code = Calc.CalcCode;
+            oHeadCalc.Group[1].Key.Code = Level1Value.Code;
+            oHeadCalc.Group[2].Key.Code = Level2Value.Code;
+            oHeadCalc.Set_CalcProperties_DuplicatingColumns(Calc, 0);
+            Operat = Calc.Operat;
+            if ((Operat == CstCube.cstCalcOperatEgal) || (Operat == CstCube.cstCalcOperatEgalInvisible))
+                oHeadCalc.Calc.Style.BackColor = (System.Windows.Media.Color)System.Windows.Media.ColorConverter.ConvertFromString(CstColor.defaultColorTotals);
+
+            if ((oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3) && (this._ColLevels[2].IsMeasure))
+            {
+                aSegments = Calc.Get_CalcName_2Segments();
+                aCalcNames[0] = "";
+                aCalcNames[1] = "";
+                oHeadCalc.Group[0].Key.BuildText("", "", Calc, aSegments[0], aCalcNames);
+                oHeadCalc.Group[1].Key.Text = "";
+                oHeadCalc.Group[2].Key.BuildText("", "", Calc, aSegments[1], aCalcNames);
+                if (!oHeadCalc.Calc.Visible)
+                {
+                    oAxis.AddHeader(oHeadCalc, true);
+                    return;
+                }
+                if (Engines[0].Last_Index == -1 || System.Convert.ToString(Engines[0].Last_CodeValue) != oHeadCalc.Group[0].Key.Text)
+                {
+                    Engines[0].Last_Index = oAxis.AddMeasure2(oHeadCalc, -1);
+                    Engines[0].Last_CodeValue = oHeadCalc.Group[0].Key.Text;
+                    return;
+                }
+                oAxis.AddMeasure2(oHeadCalc, Engines[0].Last_Index);
+                return;
+            }
+
+            oAxis.AddHeader(oHeadCalc, true);
+            aCalcNames[0] = Level1Value.Text;
+            aCalcNames[1] = Level2Value.Text;
+            oHeadCalc.Group[0].Key.BuildText("", "", Calc, Calc.CalcName, aCalcNames);
+            oHeadCalc.Group[1].Key.Text = "";
+            oHeadCalc.Group[2].Key.Text = "";
+            oHeadCalc.Group[0].ToolTipText = oHeadCalc.Group[0].Key.GetLabel(ReflexClient.Common.eCubeTitleDisplay.Code, false, CstColor.defaultColorCodeStyleWinPicker);
+        }
+
+        /// <summary>
+        /// Lignes des calculs du total du rapport, après la dernière rupture : un entête par calcul de
+        /// l'axe (dupliqué sous chaque entête du premier groupe s'il le demande)
+        /// </summary>
+        private int rupture_add_last(ref vswCubeAxis oAxis, VSCubeEngineController[] Engines, bool bDeleteTopRows)
+        {
+            int RowCount = 0;
+            Engines[0].Last_Index = -1;
+            Engines[1].Last_Index = -1;
+
+            foreach (vswCubeCalc Calc in this._CalcList)
+            {
+                if (Calc.UpFieldName.ToUpper() != oAxis.ReportFieldName)
+                    continue;
+                if (Calc.IsRanking)
+                    continue;
+                if ((Calc.Operat == "Sum" || Calc.Operat == "Calc") && bDeleteTopRows && !Engines[0].CanAddOtherRow())
+                    continue;
+
+                if (Calc.MustBeDuplicated)
+                {
+                    foreach (int iHeader in oAxis.Get_HeaderIndexList_ToDuplicate(0))
+                        rupture_add_measure(ref oAxis, Engines, Calc, oAxis[iHeader]);
+                }
+                else
+                {
+                    rupture_add_total(ref oAxis, Engines, Calc);
+                }
+                RowCount += 1;
+            }
+
+            return RowCount;
+        }
+
+        /// <summary>
+        /// Lignes des calculs sur la rupture du niveau 0 qui vient de se terminer
+        /// </summary>
+        private int get_rupture_main_rows_count(ref vswCubeAxis oAxis, string FieldName, VSCubeEngineController[] Engines, bool bDeleteTopRows)
+        {
+            int RowCount = 0;
+            string OldValue;
+            Engines[0].Last_Index = -1;
+            Engines[1].Last_Index = -1;
+            FieldName = FieldName.ToUpper();
+            OldValue = Engines[0].Last_CodeValue_ToString();
+
+            foreach (vswCubeCalc Calc in this._CalcList)
+            {
+                if (Calc.UpFieldName.ToUpper() != FieldName)
+                    continue;
+                if (Calc.AttributeName0.Length != 0 && Calc.AttributeName0 != OldValue)
+                    continue;
+                if (Calc.IsRanking)
+                    continue;
+                if ((Calc.Operat == "Sum" || Calc.Operat == "Calc") && bDeleteTopRows && !Engines[1].CanAddOtherRow())
+                    continue;
+
+                if (Calc.MustBeDuplicated)
+                {
+                    foreach (int iHeader in oAxis.Get_HeaderIndexList_ToDuplicate(1))
+                        ac(ref oAxis, FieldName, Engines, Calc, oAxis[iHeader]);
+                }
+                else
+                {
+                    rupture_add_calc(ref oAxis, FieldName, Engines, Calc);
+                }
+                RowCount += 1;
+            }
+
+            return RowCount;
+        }
+
+        /// <summary>
+        /// Lignes des calculs sur la rupture du niveau 1 qui vient de se terminer (aucune quand le
+        /// niveau 2 n'a pas d'entête visible)
+        /// </summary>
+        private int get_rupture_rows_count(ref vswCubeAxis oAxis, string FieldName, VSCubeEngineController[] Engines, bool bDeleteTopRows)
+        {
+            int RowCount = 0;
+            string Value1;
+            string Value2;
+
+            if (Engines[2].HeaderCount == 0)
+                return 0;
+
+            FieldName = FieldName.ToUpper();
+            Value1 = Engines[0].Last_CodeValue_ToString();
+            Value2 = Engines[1].Last_CodeValue_ToString();
+
+            foreach (vswCubeCalc Calc in this._CalcList)
+            {
+                if (Calc.UpFieldName.ToUpper() != FieldName)
+                    continue;
+                if (Calc.AttributeName0.Length != 0 && Calc.AttributeName0 != Value1)
+                    continue;
+                if (Calc.AttributeName1.Length != 0 && Calc.AttributeName1 != Value2)
+                    continue;
+                if (Calc.IsRanking)
+                    continue;
+                if ((Calc.Operat == "Sum" || Calc.Operat == "Calc") && bDeleteTopRows && !Engines[2].CanAddOtherRow())
+                    continue;
+
+                ad(ref oAxis, FieldName, Engines, Calc);
+                RowCount += 1;
+            }
+
+            return RowCount;
         }
     }
 }

@@ -115,7 +115,7 @@ namespace ReflexClient.Controles.Cube
 
                     DataColumn oxi = _ReportTable.Columns[_AxisColumn.Headers[i].GetDataColumnKey()];
 
-                    Expr = EcrireCalcul(_AxisColumn.Headers[i]);
+                    Expr = GetCalcExpression(_AxisColumn.Headers[i]);
 
                     try
                     {
@@ -246,7 +246,7 @@ namespace ReflexClient.Controles.Cube
                     {
                         _expression = "";
 
-                        if (_pivotMode == eCubeDimension.Entier)
+                        if (_MeasureDimension == eCubeDimension.Entier)
                             measureName = _MeasureList[0].CubeName;
                         else
                             measureName = "";

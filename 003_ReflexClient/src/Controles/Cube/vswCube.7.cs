@@ -242,12 +242,12 @@ namespace ReflexClient.Controles.Cube
                     string op = _AxisRow[lin].Calc.Operat;
                     if (op == claDataColumnExpression.AvgMove)
                     {
-                        if (bd(_AxisRow[lin]) == false)
+                        if (FillCalculatedColumns(_AxisRow[lin]) == false)
                             return false;
                     }
                     else if (op == claDataColumnExpression.AvgYear)
                     {
-                        if (be(_AxisRow[lin]) == false)
+                        if (FillCalculatedRows(_AxisRow[lin]) == false)
                             return false;
                     }
                 }
@@ -260,12 +260,12 @@ namespace ReflexClient.Controles.Cube
                     string op = _AxisColumn[col].Calc.Operat;
                     if (op == claDataColumnExpression.SumAbsolute)
                     {
-                        if (bb(_AxisColumn[col], false) == false)
+                        if (FillMeasureColumns(_AxisColumn[col], false) == false)
                             return false;
                     }
                     else if (op == claDataColumnExpression.SumRelative)
                     {
-                        if (bb(_AxisColumn[col], true) == false)
+                        if (FillMeasureColumns(_AxisColumn[col], true) == false)
                             return false;
                     }
                 }

@@ -388,7 +388,7 @@ namespace ReflexClient.Controles.Cube
             {
                 if (this._AxisColumn[k].IsCalc && this._AxisColumn[k].Calc.HighlightVisible && !this._AxisColumn[k].Highlight_IsEqualized)
                 {
-                    this.br(this._AxisColumn[k].Calc.HighlightGroup);
+                    this.EqualizeGroupHighlight(this._AxisColumn[k].Calc.HighlightGroup);
                 }
             }
             return true;

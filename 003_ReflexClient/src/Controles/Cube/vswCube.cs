@@ -106,6 +106,8 @@ namespace ReflexClient.Controles.Cube
 		private Color _SumForeColor;
 		private Color _SumBackColor;
 		private Color[] _PaletteCalcFontColor = new Color[11];
+		private Color[] _NegativeColors = new Color[11];
+		private Color[] _PositiveColors = new Color[11];
 		private Color[] _PaletteCalcBackColor = new Color[11];
 		#endregion Styles.
 		#region Aspect.
@@ -245,6 +247,8 @@ namespace ReflexClient.Controles.Cube
 		[DefaultValue("")]
 		[Description("Largeur d'une cellule.")]
 		public int CellWidth { get { return _CellWidth; } set { _CellWidth = value; } }
+		/// <summary>Marge ajoutée à la largeur d'un texte dans un niveau d'axe.</summary>
+		public int LevelMargin { get { return _LevelMargin; } }
 		/// <summary>
 		/// Hauteur d'une cellule.
 		/// </summary>

@@ -277,6 +277,58 @@ namespace ReflexClient.Controles.Cube
             
         }
         // ----------------------------------------
+        /// <summary>
+        /// Vrai si les entêtes visibles (hors calculs, sauf la ligne « autres ») portent plusieurs clés
+        /// sur un des niveaux jusqu'à p_Level
+        /// </summary>
+        public bool Exists_Several_Keys_OnLevel(int p_Level)
+        // ----------------------------------------
+        {
+            if (p_Level < FirstLevelndex || p_Level > 2)
+                return false;
+
+            for (int l = FirstLevelndex; l <= p_Level; l++)
+            {
+                vswCubeKey vKey = null;
+                for (int h = 0; h < m_Headers.Count; h++)
+                {
+                    if (!m_Headers[h].Visible || (m_Headers[h].IsCalc && h != m_OtherRowIndex))
+                        continue;
+                    if (vKey == null)
+                        vKey = m_Headers[h].Group[l].Key;
+                    else if (m_Headers[h].Group[l].Key.Code != vKey.Code)
+                        return true;
+                }
+            }
+            return false;
+        }
+        // ----------------------------------------
+        /// <summary>
+        /// Index des entêtes visibles (hors classement) du premier groupe de clés du niveau, que les
+        /// calculs à dupliquer reproduisent
+        /// </summary>
+        internal List<int> Get_HeaderIndexList_ToDuplicate(int p_Level)
+        // ----------------------------------------
+        {
+            string vGroupCode = "";
+            List<int> vList = new List<int>();
+
+            for (int h = 0; h < m_Headers.Count; h++)
+            {
+                if (!m_Headers[h].Visible || m_Headers[h].IsRanking)
+                    continue;
+                vswCubeKey vKey = m_Headers[h].Group[p_Level].Key;
+                if (vKey.Code == "")
+                    continue;
+                if (vGroupCode.Length == 0)
+                    vGroupCode = vKey.Code;
+                if (vKey.Code != vGroupCode)
+                    break;
+                vList.Add(h);
+            }
+            return vList;
+        }
+        // ----------------------------------------
         public VSCubeItemList GetLabelList_Mesures_Isolees(int p_LastLevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres)
         // ----------------------------------------
         {
@@ -902,6 +954,103 @@ namespace ReflexClient.Controles.Cube
         }
 
         // ----------------------------------------
+        /// <summary>
+        /// Tailles de l'axe (largeurs des niveaux et hauteurs des lignes, ou l'inverse), position de
+        /// chaque entête, puis leurs boîtes ; la dernière boîte d'une colonne reçoit une marge basse.
+        /// </summary>
+        internal void ComputeLayout()
+        // ----------------------------------------
+        {
+            if (m_Dimension == eCubeDimension.Row)
+            {
+                for (int l = 0; l <= 2; l++)
+                    m_Width += m_Level[l].Width;
+                m_Height = 0;
+                foreach (vswCubeHeader vHeader in m_Headers)
+                {
+                    vHeader.Initilize_Bounds();
+                    m_Height += vHeader.Height;
+                }
+            }
+            else
+            {
+                for (int l = 0; l <= 2; l++)
+                    m_Height += m_Level[l].Height;
+                m_Height += 10;
+                m_Width = 0;
+                foreach (vswCubeHeader vHeader in m_Headers)
+                {
+                    vHeader.Initilize_Bounds();
+                    m_Width += vHeader.Width;
+                }
+            }
+
+            foreach (vswCubeHeader vHeader in m_Headers)
+                vHeader.Set_BoxesToFit();
+
+            if (m_Dimension == eCubeDimension.Column)
+            {
+                foreach (vswCubeHeader vHeader in m_Headers)
+                {
+                    if (!vHeader.Visible)
+                        continue;
+                    vHeader.LastBox.Padding_Bottom = 10;
+                    vHeader.LastBox.Height += 10;
+                }
+            }
+        }
+
+        // ----------------------------------------
+        /// <summary>
+        /// Entêtes visibles du niveau pour les mesures données (pour le graphique) ; la ligne « autres »
+        /// est reprise sauf si on l'ignore.
+        /// </summary>
+        public List<vswCubeHeader> GetHeaderList(int p_LevelIndex, List<string> p_MeasureList, bool p_IgnorerAutres)
+        // ----------------------------------------
+        {
+            List<vswCubeHeader> vList = new List<vswCubeHeader>();
+
+            if (p_LevelIndex < FirstLevelndex || p_LevelIndex > m_Level.GetUpperBound(0))
+            {
+                System.Windows.MessageBox.Show("Error: p_LevelIndex " + p_LevelIndex.ToString());
+                return vList;
+            }
+
+            int vOtherIndex = p_IgnorerAutres ? -1 : m_OtherRowIndex;
+            Dictionary<string, string> vKeys = GetNumerateurs(p_LevelIndex, p_MeasureList);
+            bool vTotalOnly = p_LevelIndex == 2 && m_NbLevels > 1 && m_Level[2].IsMeasure && Exists_Several_Keys_OnLevel(1);
+
+            for (int h = 0; h < m_Headers.Count; h++)
+            {
+                vswCubeHeader vHeader = m_Headers[h];
+                if (!vHeader.Visible || (vHeader.IsCalc && !vHeader.Calc.IsVisibleInGraph))
+                    continue;
+
+                foreach (KeyValuePair<string, string> vKey in vKeys)
+                {
+                    if (vTotalOnly)
+                    {
+                        if (vHeader.IsLevelCalc && vHeader.Calc.IsReportTotal && vHeader.MeasureCubeName == vKey.Key)
+                            vList.Add(vHeader);
+                    }
+                    else if (vKey.Value.Length == 0)
+                    {
+                        if ((!vHeader.IsLevelCalc || h == vOtherIndex)
+                            && (m_Cube.MeasureDimension != m_Dimension || vHeader.MeasureCubeName == vKey.Key))
+                            vList.Add(vHeader);
+                    }
+                    else if ((vHeader.Group[p_LevelIndex + 1].Key.Code == vKey.Value || h == vOtherIndex)
+                        && (m_Cube.MeasureDimension != m_Dimension || vHeader.MeasureCubeName == vKey.Key))
+                    {
+                        vList.Add(vHeader);
+                    }
+                }
+            }
+
+            return vList;
+        }
+
+        // ----------------------------------------
         internal void ReCalc_Span()
         // ----------------------------------------
         {
@@ -1164,6 +1313,71 @@ namespace ReflexClient.Controles.Cube
                     }
                 }
             }
+        }
+
+        // ----------------------------------------
+        /// <summary>
+        /// Vrai si deux entêtes visibles du sous-niveau donné portent le même segment sous les mêmes
+        /// libellés parents : le sous-niveau peut être découpé
+        /// </summary>
+        private bool CanSplitSubLevel(int p_SubLevel)
+        // ----------------------------------------
+        {
+            int vLevel = 2;
+            string[] vLabels = new string[] { "", "" };
+            string[] vPreviousLabels = new string[] { "", "" };
+            string vPreviousSegment = "";
+            string[] vTextSegments;
+            vswCubeHeaderGroup vGroup;
+            vswCubeHeaderGroup vSubGroup;
+            int vSpliter;
+            int vSegmentIndex;
+            bool vMultiLine;
+
+            for (int h = 0; h <= (m_Headers.Count - 1); h++)
+            {
+                if (!m_Headers[h].Visible)
+                    continue;
+
+                vMultiLine = !m_Headers[h].IsCalc && m_Level[vLevel].DisplayFieldName.Length > 0;
+                vLabels[0] = m_NbLevels == 3 ? m_Headers[h].Group[0].Key.GetLabel(m_Level[0].TitleDisplay, vMultiLine, "") : "";
+                vLabels[1] = m_NbLevels >= 2 ? m_Headers[h].Group[1].Key.GetLabel(m_Level[1].TitleDisplay, vMultiLine, "") : "";
+
+                vGroup = m_Headers[h].Group[vLevel];
+                vSubGroup = vGroup.SubGroup[p_SubLevel];
+
+                if (vSubGroup.Span != 1)
+                {
+                    vPreviousLabels = (string[])vLabels.Clone();
+                    vPreviousSegment = "";
+                    continue;
+                }
+
+                vSpliter = vSubGroup.SplitLevelIndex > -1 ? vSubGroup.SplitLevelIndex : p_SubLevel;
+                vTextSegments = vGroup.SubGroup[vSpliter].Key.GetLabelSegmentTab(m_Level[vSpliter].TitleDisplay, false);
+                vSegmentIndex = p_SubLevel - vSpliter;
+
+                if (vTextSegments.Length < 2 || vSegmentIndex > vTextSegments.Length - 1)
+                {
+                    vPreviousLabels = (string[])vLabels.Clone();
+                    vPreviousSegment = "";
+                    continue;
+                }
+
+                if (vPreviousLabels[0] != vLabels[0] || vPreviousLabels[1] != vLabels[1]
+                    || vPreviousSegment != vTextSegments[vSegmentIndex]
+                    || (p_SubLevel > 0 && vGroup.SubGroup[p_SubLevel - 1].Span > 0))
+                {
+                    vPreviousLabels = (string[])vLabels.Clone();
+                    vPreviousSegment = vTextSegments[vSegmentIndex];
+                }
+                else
+                {
+                    return true;
+                }
+            }
+
+            return false;
         }
 
         // ----------------------------------------
@@ -1623,6 +1837,47 @@ namespace ReflexClient.Controles.Cube
             vRow[""] = Convert.ToInt32(m_Dimension);
             m_Cube.CubeTable.Rows.Add(vRow);
         }
+        // ----------------------------------------
+        /// <summary>Une ligne par clé obligatoire du niveau 2, sous les clés des niveaux 0 et 1</summary>
+        private void AddRows_RequiredLevel2(vswCubeKey p_Key0, vswCubeKey p_Key1)
+        // ----------------------------------------
+        {
+            for (int i = 0; i < m_Level[2].RequiredKeys.Count; i++)
+                AddCubeRow(p_Key0, p_Key1, (vswCubeKey)m_Level[2].RequiredKeys[i].Clone());
+        }
+
+        // ----------------------------------------
+        /// <summary>Couples distincts de clés de deux niveaux dans la table du cube</summary>
+        private ArrayList GetDistinctKeyPairs(int p_Level1, int p_Level2)
+        // ----------------------------------------
+        {
+            ArrayList vList = new ArrayList();
+            HashSet<string> vSeen = new HashSet<string>();
+            int[] vLevels = new int[] { p_Level1, p_Level2 };
+            vswCubeKey[] vPair;
+            string vFieldName;
+            string vDisplayFieldName;
+
+            foreach (DataRow vRow in m_Cube.CubeTable.Select("", "[" + m_Level[p_Level1].FieldName + "], [" + m_Level[p_Level2].FieldName + "]"))
+            {
+                vPair = new vswCubeKey[2];
+                for (int i = 0; i <= 1; i++)
+                {
+                    vPair[i] = new vswCubeKey();
+                    vFieldName = m_Level[vLevels[i]].FieldName;
+                    vDisplayFieldName = m_Level[vLevels[i]].DisplayFieldName;
+                    if (!Convert.IsDBNull(vRow[vFieldName]))
+                        vPair[i].Code = Convert.ToString(vRow[vFieldName]).TrimEnd();
+                    if (vDisplayFieldName.Length > 0 && !Convert.IsDBNull(vRow[vDisplayFieldName]))
+                        vPair[i].Text = Convert.ToString(vRow[vDisplayFieldName]).TrimEnd();
+                }
+                if (vSeen.Add(vPair[0].Code + "\0" + vPair[1].Code))
+                    vList.Add(vPair);
+            }
+
+            return vList;
+        }
+
         // ----------------------------------------
         private ArrayList GetDistinctKeys(int p_Level)
         // ----------------------------------------

@@ -39,7 +39,7 @@ namespace ReflexClient.Controles.Cube
             style.FontSize = cube.FontSize;
             style.Typeface = cube.Typeface;
             ResetSort();
-            c();
+            Reset();
         }
 
         public int NbLines
@@ -205,6 +205,27 @@ namespace ReflexClient.Controles.Cube
             RequiredKeys = new List<vswCubeKey>();
         }
 
+
+        /// <summary>Découpe le niveau en p_NbSubLevels sous-niveaux (libellés sur plusieurs lignes).</summary>
+        internal void SetLevelMode(int p_NbSubLevels)
+        {
+            subLevels = new List<VSCubeAxisSubLevel>();
+            for (int i = 0; i < p_NbSubLevels; i++)
+                subLevels.Add(new VSCubeAxisSubLevel(i));
+        }
+
+        /// <summary>Remet à zéro les tailles du niveau et de ses sous-niveaux.</summary>
+        internal void Reset()
+        {
+            width = 0;
+            height = 0;
+            nbLines = 0;
+            foreach (VSCubeAxisSubLevel subLevel in subLevels)
+            {
+                subLevel.Height = 0;
+                subLevel.NbLines = 0;
+            }
+        }
 
         internal void ComputeHeight()
         {

@@ -91,12 +91,21 @@ namespace ReflexClient.Controles.Cube
         public bool IsPriorityFormat{ get { return p_IsPriorityFormat; } set { p_IsPriorityFormat = value; } }
         public int CellWidth { get { return p_CellWidth; } set { p_CellWidth = value; } }
         public bool IsTotal { get { return p_IsTotal; } set { p_IsTotal = value; } }
-        public bool IsReportTotal {get{ if (p_IsTotal) if (p_UpFieldName == "" || p_UpFieldName == ControlConstants.TOTAL_GRAND) return true; return false; } }
+        public bool IsReportTotal {get{ if (p_IsTotal) if (p_UpFieldName == "") return true; return false; } }
         public bool IsRanking{ get { return (p_Operat == "RANK"); } }
         public bool MustBeDuplicated { get { return p_MustBeDuplicated; } set { p_MustBeDuplicated = value; } }
         public bool StyleMustBeDuplicated{ get { return p_StyleMustBeDuplicated; } set { p_StyleMustBeDuplicated = value; } }
         public bool OperandCumExists{ get { return p_OperandCumExists; } set { p_OperandCumExists = value; } }
         public bool IsVisibleInGraph { get { return p_IsVisibleInGraph; } set { p_IsVisibleInGraph = value; } }
+
+        public string GetDebugInfos()
+        {
+            string result = "\t<Calc>" + p_CalcCode + " " + p_CalcName + "\r";
+            result += "\tUpFieldName=" + p_UpFieldName + ", Level=" + p_Level + ", Operat=" + p_Operat + ", Expression=" + p_Expression + "\r";
+            result += "\tOperandA=" + string.Join(";", p_OperandA.WantedCode) + ", OperandB=" + string.Join(";", p_OperandB.WantedCode) + "\r";
+            result += "\tMeasureCubeName=" + p_MeasureCubeName + ", Visible=" + p_Visible + ", IsTotal=" + p_IsTotal + "\r";
+            return result;
+        }
 
         public virtual void Copy(vswCubeCalc p_Source)
         {

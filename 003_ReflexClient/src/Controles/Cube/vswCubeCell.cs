@@ -326,6 +326,15 @@ namespace ReflexClient.Controles.Cube
 
 		}
 
+		/// <summary>Contenu de la cellule (sa boîte est tracée avant) : carré, barre, image de gauche, puis texte.</summary>
+		public void Draw(System.Windows.Media.DrawingContext p_g)
+		{
+			DrawSquareCell(p_g);
+			DrawBarCell(p_g);
+			DrawLeftCell(p_g);
+			DrawCell(p_g);
+		}
+
 		private void DrawCell(System.Windows.Media.DrawingContext p_g)
 		{
 			Rect textArea = default(Rect);
@@ -356,7 +365,7 @@ namespace ReflexClient.Controles.Cube
 		{
 			string retS = default(string);
 			this.vTextBrush = this.vForeBrush;
-			if (NumericHelper.IsNumeric(p_Text))
+			if (Microsoft.VisualBasic.Information.IsNumeric(p_Text))
 			{
 				decimal dText = decimal.Parse(p_Text);
 

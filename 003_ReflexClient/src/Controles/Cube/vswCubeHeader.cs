@@ -927,6 +927,86 @@ namespace ReflexClient.Controles.Cube
 		}
 
 
+		/// <summary>
+		/// Largeur d'un entête calculé qui s'étend sur plusieurs niveaux : son libellé doit tenir dans
+		/// la somme des largeurs des niveaux couverts ; sinon le dernier niveau couvert s'élargit.
+		/// </summary>
+		internal void UpdateCalcLevelWidth(ref vswCubeAxisLevel[] p_Levels, int p_LevelIndex)
+		{
+			int t_LastLevelIndex = Math.Min(2, p_LevelIndex + Math.Max(1, m_Groups[p_LevelIndex].Span_AcrossLevels) - 1);
+			string t_Label = m_Groups[p_LevelIndex].Key.GetLabel(p_Levels[p_LevelIndex].TitleDisplay, false, "");
+			int t_Width = vswCube.GetTextWidth(t_Label, p_Levels[p_LevelIndex].Style.Typeface, p_Levels[p_LevelIndex].Style.FontSize) + m_Axis.Cube.LevelMargin;
+			int t_Available = 0;
+			for (int i = p_LevelIndex; i <= t_LastLevelIndex; i++)
+				t_Available += p_Levels[i].Width;
+			if (t_Width > t_Available)
+				p_Levels[t_LastLevelIndex].Width += t_Width - t_Available;
+		}
+
+		/// <summary>Place la boîte d'un sous-groupe : celle du niveau, décalée des sous-niveaux qui la précèdent.</summary>
+		public void SetBoxBounds_SubLevel(vswCubeBox p_Box, int p_LevelIndex, int p_BoxIndex, int p_SubLevelIndex)
+		{
+			SetBoxBounds(p_Box, p_LevelIndex, p_BoxIndex);
+			for (int i = 0; i < p_SubLevelIndex; i++)
+				p_Box.Y += m_Axis.Level[p_LevelIndex].SubLevel[i].Height;
+		}
+
+		/// <summary>
+		/// La boîte d'un groupe (ou sous-groupe), à la taille des niveaux et des entêtes qu'il couvre,
+		/// avec ses couleurs, sa police et son texte.
+		/// </summary>
+		private void Resize_Group(vswCubeHeaderGroup p_Group)
+		{
+			vswCubeHeaderBox t_Box = new vswCubeHeaderBox(p_Group);
+			vswCubeHeader t_Header;
+			vswCubeAxisLevel t_Level = m_Axis.Level[p_Group.LevelIndex];
+			t_Box.AcrossLevels_Span = p_Group.Span_AcrossLevels;
+			if (m_Axis.Dimension == eCubeDimension.Row)
+			{
+				t_Box.AlignmentX = AlignmentX.Left;
+				t_Box.AlignmentY = AlignmentY.Top;
+				t_Box.Width = t_Level.Width;
+				if (p_Group.Span_AcrossLevels > 1)
+				{
+					for (int i = p_Group.Index + 1; i <= 2; i++)
+						t_Box.Width += m_Axis.Level[i].Width;
+				}
+				t_Box.Height = m_Height;
+				for (int i = 2; i <= p_Group.Span; i++)
+				{
+					t_Header = m_Axis.GetHeaderFromVisibleIndex(m_VisibleIndex + i - 1);
+					if (t_Header != null)
+						t_Box.Height += t_Header.Height;
+				}
+			}
+			else
+			{
+				t_Box.AlignmentX = AlignmentX.Center;
+				t_Box.AlignmentY = AlignmentY.Center;
+				t_Box.Height = p_Group.IsSubGroup ? t_Level.SubLevel[p_Group.Index].Height : t_Level.Height;
+				for (int i = p_Group.Index + 1; i <= p_Group.Index + p_Group.Span_AcrossLevels - 1; i++)
+					t_Box.Height += p_Group.IsSubGroup ? t_Level.SubLevel[i].Height : m_Axis.Level[i].Height;
+				t_Box.Width = m_Width;
+				for (int i = 2; i <= p_Group.Span; i++)
+				{
+					t_Header = m_Axis.GetHeaderFromVisibleIndex(m_VisibleIndex + i - 1);
+					if (t_Header != null)
+						t_Box.Width += t_Header.Width;
+				}
+			}
+			if (m_SourceIndex > -1)
+				m_Axis[m_SourceIndex].Set_Color_Box(ref t_Box, ref p_Group);
+			else
+				Set_Color_Box(ref t_Box, ref p_Group);
+			t_Box.Typeface = t_Level.Style.Typeface;
+			t_Box.FontSize = t_Level.Style.FontSize;
+			t_Box.Text = p_Group.Text;
+			p_Group.Box = t_Box;
+			m_LastBox = t_Box;
+			if (p_Group.IsSubGroup)
+				p_Group.GroupParent.LastSubGroupBox = t_Box;
+		}
+
 		internal void Fit_Headers(ref vswCubeAxisLevel p_Level)
 		{
 			int t_Width = 0;

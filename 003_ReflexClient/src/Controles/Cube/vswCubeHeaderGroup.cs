@@ -263,6 +263,52 @@ namespace ReflexClient.Controles.Cube
 			}
 		}
 
+		/// <summary>
+		/// Nombre de lignes du texte ; sur l'axe des colonnes, un texte trop large pour ses colonnes
+		/// est coupé aux espaces sur plusieurs lignes.
+		/// </summary>
+		public void Calculate_NbLines()
+		{
+			string text = this.l;
+			if (this.akg.Axis.Dimension == ReflexClient.Common.eCubeDimension.Column
+				&& this.WrapText(ref text, this.akg.CellWidth * System.Math.Max(1, this.h)))
+			{
+				this.l = text;
+			}
+			this.n = text.Split(new string[] { System.Environment.NewLine, "\n" }, System.StringSplitOptions.None).Length;
+		}
+
+		/// <summary>Nombre de lignes du sous-niveau auquel appartient ce sous-groupe.</summary>
+		public void Calculate_NbLines_Level_SubGroup()
+		{
+			vswCubeAxisLevel level = this.akg.Axis.Level[this.d];
+			if (!(this.c == level.NbSubLevels - 1 || (this.c < level.NbSubLevels - 1 && this.b.SubGroup[this.c + 1].Span > 0)))
+			{
+				return;
+			}
+			if (this.h > 0)
+			{
+				if (this.n > level.SubLevel[this.c].NbLines)
+				{
+					level.SubLevel[this.c].NbLines = this.n;
+				}
+				return;
+			}
+			int accumulated = 0;
+			for (int index = this.c - 1; index >= 0; index--)
+			{
+				accumulated += this.b.SubGroup[index].NbLines - level.SubLevel[index].NbLines;
+				if (this.akg.Group[this.d].SubGroup[index].Span_AcrossLevels > 0)
+				{
+					if (accumulated > level.SubLevel[this.c].NbLines)
+					{
+						level.SubLevel[this.c].NbLines = accumulated;
+					}
+					return;
+				}
+			}
+		}
+
 		public void Calculate_NbLines_Level_Group()
 		{
 			vswCubeAxisLevel level = this.akg.Axis.Level[this.d];
@@ -372,7 +418,7 @@ namespace ReflexClient.Controles.Cube
 				for (int spaceIndex = splitIndex; spaceIndex > -1 && tailWidth > p_MaxWidth; spaceIndex = text.IndexOf(' ', spaceIndex + 1))
 				{
 					tailWidth = vswCube.GetTextWidth(text.Substring(spaceIndex + 1), this.akg.Axis.Level[this.d].Style.Typeface, this.akg.Axis.Level[this.d].Style.FontSize);
-					tailWidth += this.akg.Axis.Cube.d_;
+					tailWidth += this.akg.Axis.Cube.LevelMargin;
 					splitIndex = spaceIndex;
 				}
 
@@ -380,7 +426,7 @@ namespace ReflexClient.Controles.Cube
 				result = text + System.Environment.NewLine + result.Substring(splitIndex + 1);
 				wrapped = true;
 				width = vswCube.GetTextWidth(text, this.akg.Axis.Level[this.d].Style.Typeface, this.akg.Axis.Level[this.d].Style.FontSize);
-				width += this.akg.Axis.Cube.d_;
+				width += this.akg.Axis.Cube.LevelMargin;
 				splitIndex = text.IndexOf(' ');
 			}
 

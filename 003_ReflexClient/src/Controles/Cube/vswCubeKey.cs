@@ -65,6 +65,14 @@ namespace ReflexClient.Controles.Cube
       m_Code = p_Code;
     }
 
+    public virtual void Copy(vswCubeKey p_Source)
+    {
+      m_Group = p_Source.Group;
+      m_Code = p_Source.Code;
+      m_Text = p_Source.Text;
+      m_GenericText = p_Source.m_GenericText;
+    }
+
     public virtual object Clone()
     {
       vswCubeKey l_Cle = new vswCubeKey();
@@ -126,6 +134,19 @@ namespace ReflexClient.Controles.Cube
     /// <param name="p_TitleDisplay">Mode d'affichage du titre, forcé à "vide" pour un
     /// niveau calculé. Si "les deux", affichage du code et du libellé de la clé.</param>
     public string GetLabel(eCubeTitleDisplay p_TitleDisplay, bool p_Flag_DisplayFieldName, string p_Caractere_Saut_Ligne) => this.m_GetLabel(p_TitleDisplay, p_Flag_DisplayFieldName).Replace("ç", p_Caractere_Saut_Ligne).Replace("\t", p_Caractere_Saut_Ligne);
+    /// <summary>Libellé avec les sauts de ligne par défaut.</summary>
+    public string GetLabel(eCubeTitleDisplay p_TitleDisplay, bool p_Flag_DisplayFieldName) => this.GetLabel(p_TitleDisplay, p_Flag_DisplayFieldName, "\n");
+    /// <summary>
+    /// Segment p_Index du libellé ; pour le dernier niveau découpé (p_IsLast), ce segment et les
+    /// suivants, séparés par p_Caractere_Saut_Ligne.
+    /// </summary>
+    public string GetLabelSegment(eCubeTitleDisplay p_TitleDisplay, bool p_Flag_DisplayFieldName, string p_Caractere_Saut_Ligne, int p_Index, bool p_IsLast)
+    {
+      string[] l_Segments = this.GetLabelSegmentTab(p_TitleDisplay, p_Flag_DisplayFieldName);
+      if (p_Index < 0 || p_Index > l_Segments.GetUpperBound(0)) return "";
+      if (!p_IsLast) return l_Segments[p_Index].Replace("\t", p_Caractere_Saut_Ligne);
+      return string.Join(p_Caractere_Saut_Ligne, l_Segments, p_Index, l_Segments.Length - p_Index).Replace("\t", p_Caractere_Saut_Ligne);
+    }
     /// <summary>
     /// Méthode retournant un tableau résultat des branches d'un même libelé d'une clé
     /// </summary>

@@ -89,6 +89,18 @@ namespace ReflexClient.Controles.Cube {
             set { _IsCalc = value; }
         }
 
+        public string GetDebugInfos() {
+            string result = System.Environment.NewLine + new string('-', 30) + System.Environment.NewLine;
+            result += "<Measure>" + _Key.Code + System.Environment.NewLine;
+            result += "<TextMeasure>" + _Key.Text + System.Environment.NewLine;
+            result += "<Visible>" + _Visible.ToString();
+            if (_IsCalc) {
+                result += "<Formula>" + _Calc.Operat + " " + _Calc.OperandA.WantedCode0 + " " + _Calc.OperandA.WantedCode1 + " " + _Calc.OperandA.WantedCode2
+                        + " " + _Calc.OperandB.WantedCode0 + " " + _Calc.OperandB.WantedCode1 + " " + _Calc.OperandB.WantedCode2;
+            }
+            return result;
+        }
+
         /// <summary>
         /// Shows the condensed name rather than the full or long name.
         /// </summary>
