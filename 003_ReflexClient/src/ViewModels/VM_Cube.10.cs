@@ -62,7 +62,7 @@ namespace ReflexClient.ViewModels
                 return true;
 
             //Filtre de dates portant sur une seule année
-            if (el.Criteres_Date.Filtre_Est_Sur_Annee_Unique())
+            if (_App_Cube.Criteres_Date.Filtre_Est_Sur_Annee_Unique())
                 return true;
 
             return false;

@@ -72,7 +72,7 @@ namespace ReflexClient.ViewModels
             {
                 w = _oLocal.GetText(Asy.IdRes, ar.a("", 59811), ar.a("", 62721), new string[] { })
                 + System.Environment.NewLine + _oLocal.GetText(Asy.IdRes, ar.a("", 61626), ar.a("", 61580), new string[] { row_DetailDoc.version.ToString() });
-                MessageBox_Show(w, el.Info.TitreCube, MessageBoxImage.Error, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+                MessageBox_Show(w, _App_Cube.Info.TitreCube, MessageBoxImage.Error, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
                 return false;
             }
             return true;

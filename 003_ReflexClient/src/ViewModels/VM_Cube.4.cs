@@ -53,13 +53,13 @@ namespace ReflexClient.ViewModels
             if (!_Model.Doc.Tableau.chk_Opport_Ouvert || !_Model.Doc.Tableau.chk_Opport_Gagne || !_Model.Doc.Tableau.chk_Opport_Perdu || !_Model.Doc.Tableau.chk_Opport_Abandon)
             {
                 text = "";
-                if (_Model.Doc.Tableau.chk_Opport_Ouvert) { el.FiltreSpecif_Opport_Etat = ar.a("", 62209); text = ar.a("", 61378) + _oLocal.GetText(Asy.IdRes, ar.a("", 57604), ar.a("", 62353)); }
-                if (_Model.Doc.Tableau.chk_Opport_Gagne) { el.FiltreSpecif_Opport_Etat += ar.a("", 59489); text = text + ar.a("", 61378) + _oLocal.GetText(Asy.IdRes, ar.a("", 60931), ar.a("", 60818)); }
-                if (_Model.Doc.Tableau.chk_Opport_Perdu) { el.FiltreSpecif_Opport_Etat += ar.a("", 61575); text = text + ar.a("", 61378) + _oLocal.GetText(Asy.IdRes, ar.a("", 63368), ar.a("", 62869)); }
-                if (_Model.Doc.Tableau.chk_Opport_Abandon) { el.FiltreSpecif_Opport_Etat += ar.a("", 58900); text = text + ar.a("", 61378) + _oLocal.GetText(Asy.IdRes, ar.a("", 63224), ar.a("", 62778)); }
+                if (_Model.Doc.Tableau.chk_Opport_Ouvert) { _App_Cube.FiltreSpecif_Opport_Etat = ar.a("", 62209); text = ar.a("", 61378) + _oLocal.GetText(Asy.IdRes, ar.a("", 57604), ar.a("", 62353)); }
+                if (_Model.Doc.Tableau.chk_Opport_Gagne) { _App_Cube.FiltreSpecif_Opport_Etat += ar.a("", 59489); text = text + ar.a("", 61378) + _oLocal.GetText(Asy.IdRes, ar.a("", 60931), ar.a("", 60818)); }
+                if (_Model.Doc.Tableau.chk_Opport_Perdu) { _App_Cube.FiltreSpecif_Opport_Etat += ar.a("", 61575); text = text + ar.a("", 61378) + _oLocal.GetText(Asy.IdRes, ar.a("", 63368), ar.a("", 62869)); }
+                if (_Model.Doc.Tableau.chk_Opport_Abandon) { _App_Cube.FiltreSpecif_Opport_Etat += ar.a("", 58900); text = text + ar.a("", 61378) + _oLocal.GetText(Asy.IdRes, ar.a("", 63224), ar.a("", 62778)); }
                 if (text.Length > 0)
                 {
-                    el.FiltreSpecif_Opport_Etat = el.FiltreSpecif_Opport_Etat.Substring(1);
+                    _App_Cube.FiltreSpecif_Opport_Etat = _App_Cube.FiltreSpecif_Opport_Etat.Substring(1);
                     AppendStatusLine(_oLocal.GetText(Asy.IdRes, ar.a("", 59504), ar.a("", 58414)) + ar.a("", 58172) + text.Substring(1));
                 }
             }
@@ -68,17 +68,17 @@ namespace ReflexClient.ViewModels
             if (!int.TryParse(_Model.Doc.Tableau.cbo_Opport_Etape, out step)) step = 0;
             if (step > 1)
             {
-                el.FiltreSpecif_Opport_Etape = ar.a("", 60050) + step.ToString();
+                _App_Cube.FiltreSpecif_Opport_Etape = ar.a("", 60050) + step.ToString();
                 string stepLabel = _oBaseCliente.Cache.Get_Lib_EtapeVente_ByNumOrdre(step);
                 AppendStatusLine(_oLocal.GetText(Asy.IdRes, ar.a("", 58484), ar.a("", 60308), stepLabel));
-                if (!el.ListeCat.Contains(ar.a("", 60612))) el.ListeCat.Add(ar.a("", 60612));
+                if (!_App_Cube.ListeCat.Contains(ar.a("", 60612))) _App_Cube.ListeCat.Add(ar.a("", 60612));
             }
 
             if (_Model.Doc.Tableau.trk_Opport_Probabilite > 0)
             {
                 int probability = _Model.Doc.Tableau.trk_Opport_Probabilite / 5 * 5;
                 text = probability.ToString();
-                el.FiltreSpecif_Opport_Probabilite = ar.a("", 60125) + text;
+                _App_Cube.FiltreSpecif_Opport_Probabilite = ar.a("", 60125) + text;
                 AppendStatusLine(_oLocal.GetText(Asy.IdRes, ar.a("", 61058), ar.a("", 62308)) + ar.a("", 62466) + text);
             }
         }
@@ -105,22 +105,22 @@ namespace ReflexClient.ViewModels
 
         private void AppendStatusDetail(string part1, string part2, string part3, string part4)
         {
-            if (fl.Length > 0)
-                fl += Environment.NewLine;
+            if (_Texte_Statut.Length > 0)
+                _Texte_Statut += Environment.NewLine;
             else
-                fl = _oLocal.GetText(Asy.IdRes, ar.a("", 60958), ar.a("", 58000)) + ar.a("", 62773);
+                _Texte_Statut = _oLocal.GetText(Asy.IdRes, ar.a("", 60958), ar.a("", 58000)) + ar.a("", 62773);
 
-            fl = fl + part1.TrimEnd() + ar.a("", 61529) + part2 + ar.a("", 61529) + part3.TrimEnd() + ar.a("", 61529) + part4;
+            _Texte_Statut = _Texte_Statut + part1.TrimEnd() + ar.a("", 61529) + part2 + ar.a("", 61529) + part3.TrimEnd() + ar.a("", 61529) + part4;
         }
 
         private void AppendStatusLine(string line)
         {
-            if (fl.Length > 0)
-                fl += Environment.NewLine;
+            if (_Texte_Statut.Length > 0)
+                _Texte_Statut += Environment.NewLine;
             else
-                fl = _oLocal.GetText(Asy.IdRes, ar.a("", 61650), ar.a("", 58907)) + ar.a("", 61615);
+                _Texte_Statut = _oLocal.GetText(Asy.IdRes, ar.a("", 61650), ar.a("", 58907)) + ar.a("", 61615);
 
-            fl += line;
+            _Texte_Statut += line;
         }
 
         private string FormatValueList(string values)

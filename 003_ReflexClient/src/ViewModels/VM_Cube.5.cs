@@ -8,68 +8,68 @@ namespace ReflexClient.ViewModels
         {
             bool colAxisHasGap = false;
             bool rowAxisHasGap = false;
-            fi = -1;
+            _LevelIndex_MesuresCalculees_Report = -1;
 
-            ei.Clear();
-            ei.CubeTable = ds_Cube.Tables["Table_Cube"];
-            ei.DateFieldName = "C_Date";
+            _oCube.Clear();
+            _oCube.CubeTable = ds_Cube.Tables["Table_Cube"];
+            _oCube.DateFieldName = "C_Date";
 
             // LANGUE
-            ei.EmptyCubeText.Text = _oLocal.GetText(Asy.IdRes, "13", "Aucune_donnée_disponible.");
-            ei.AxisTitle.Label1 = _oLocal.GetText(Asy.IdRes, "17", "Sans titre");
-            ei.AxisTitle.Label2 = _oLocal.GetText(Asy.IdRes, "16", "Total");
-            ei.CubeDate.DateTimeInfo = _oLocal.DateTimeInfo;
-            ei.CubeDate.YearLongText = _oLocal.GetText(Asy.IdRes, "12", "an");
-            ei.CubeDate.QuarterShortText = _oLocal.GetText(Asy.IdRes, "10", "T");
-            ei.CubeDate.QuarterLongText = _oLocal.GetText(Asy.IdRes, "10", "trimestre");
-            ei.CubeDate.MonthLongText = _oLocal.GetText(Asy.IdRes, "10", "mois");
-            ei.CubeDate.WeekLongText = _oLocal.GetText(Asy.IdRes, "10", "semaine");
-            ei.CubeDate.WeekShortText = _oLocal.GetText(Asy.IdRes, "10", "S");
-            ei.CubeDate.DayLongText = _oLocal.GetText(Asy.IdRes, "10", "jour");
-            ei.CubeDate.DateLongText = _oLocal.GetText(Asy.IdRes, "15", "Date");
+            _oCube.EmptyCubeText.Text = _oLocal.GetText(Asy.IdRes, "13", "Aucune_donnée_disponible.");
+            _oCube.AxisTitle.Label1 = _oLocal.GetText(Asy.IdRes, "17", "Sans titre");
+            _oCube.AxisTitle.Label2 = _oLocal.GetText(Asy.IdRes, "16", "Total");
+            _oCube.CubeDate.DateTimeInfo = _oLocal.DateTimeInfo;
+            _oCube.CubeDate.YearLongText = _oLocal.GetText(Asy.IdRes, "12", "an");
+            _oCube.CubeDate.QuarterShortText = _oLocal.GetText(Asy.IdRes, "10", "T");
+            _oCube.CubeDate.QuarterLongText = _oLocal.GetText(Asy.IdRes, "10", "trimestre");
+            _oCube.CubeDate.MonthLongText = _oLocal.GetText(Asy.IdRes, "10", "mois");
+            _oCube.CubeDate.WeekLongText = _oLocal.GetText(Asy.IdRes, "10", "semaine");
+            _oCube.CubeDate.WeekShortText = _oLocal.GetText(Asy.IdRes, "10", "S");
+            _oCube.CubeDate.DayLongText = _oLocal.GetText(Asy.IdRes, "10", "jour");
+            _oCube.CubeDate.DateLongText = _oLocal.GetText(Asy.IdRes, "15", "Date");
 
             // Messages affichés pendant la construction du cube
-            ei.InitStepMessage = _oLocal.GetText(Asy.IdRes, "10", "Initialisation...");
-            ei.AxesStepMessage = _oLocal.GetText(Asy.IdRes, "10", "Initialisation des axes...");
-            ei.CubeStepMessage = _oLocal.GetText(Asy.IdRes, "10", "Remplissage des données...");
-            ei.CalcStepMessage = _oLocal.GetText(Asy.IdRes, "10", "Calcul des totaux...");
-            ei.SortStepMessage = _oLocal.GetText(Asy.IdRes, "10", "Tri des données...");
+            _oCube.InitStepMessage = _oLocal.GetText(Asy.IdRes, "10", "Initialisation...");
+            _oCube.AxesStepMessage = _oLocal.GetText(Asy.IdRes, "10", "Initialisation des axes...");
+            _oCube.CubeStepMessage = _oLocal.GetText(Asy.IdRes, "10", "Remplissage des données...");
+            _oCube.CalcStepMessage = _oLocal.GetText(Asy.IdRes, "10", "Calcul des totaux...");
+            _oCube.SortStepMessage = _oLocal.GetText(Asy.IdRes, "10", "Tri des données...");
 
             // Couleur des barres fonction de :
-            ei.ColorOrderDimension = eCubeDimension.Column;
+            _oCube.ColorOrderDimension = eCubeDimension.Column;
 
-            ei.HighlightType = _Model.Doc.ConfigTableau.ColorisationBarres ? eCubeHighlightType.Color : eCubeHighlightType.Textbox;
+            _oCube.HighlightType = _Model.Doc.ConfigTableau.ColorisationBarres ? eCubeHighlightType.Color : eCubeHighlightType.Textbox;
 
             // Config Date
-            ei.CubeDate.MonthLag = _Model.Doc.ConfigTableau.Exercice_Mois;
+            _oCube.CubeDate.MonthLag = _Model.Doc.ConfigTableau.Exercice_Mois;
             switch (_Model.Doc.ConfigTableau.Numerotation_Jours)
             {
                 case 0: // Date
-                    ei.CubeDate.DayNumbering = eCubeDayNumbering.Date;
+                    _oCube.CubeDate.DayNumbering = eCubeDayNumbering.Date;
                     if (br())
                     {
-                        ei.CubeDate.DisplayDayAndMonth = true;
+                        _oCube.CubeDate.DisplayDayAndMonth = true;
                     }
                     break;
                 case 1: // Semaine - Jour (s'il existe)
                     if (_Model.Doc.Existe_Categories_Semaine_Jour())
                     {
-                        ei.CubeDate.DayNumbering = eCubeDayNumbering.WeekDay;
+                        _oCube.CubeDate.DayNumbering = eCubeDayNumbering.WeekDay;
                         if (br())
                         {
-                            ei.CubeDate.DisplayDayAndMonth = true;
+                            _oCube.CubeDate.DisplayDayAndMonth = true;
                         }
                     }
                     else
                     {
-                        ei.CubeDate.DayNumbering = eCubeDayNumbering.Cumulative;
+                        _oCube.CubeDate.DayNumbering = eCubeDayNumbering.Cumulative;
                     }
                     break;
                 default:
-                    ei.CubeDate.DayNumbering = eCubeDayNumbering.DayOfYear;
+                    _oCube.CubeDate.DayNumbering = eCubeDayNumbering.DayOfYear;
                     if (_Model.Doc.Existe_Categories_Semaine_Jour() && br())
                     {
-                        ei.CubeDate.DisplayDayAndMonth = true;
+                        _oCube.CubeDate.DisplayDayAndMonth = true;
                     }
                     break;
             }
@@ -77,12 +77,12 @@ namespace ReflexClient.ViewModels
             // Paramètres
             if (_Model.Doc.ConfigTableau.AnneeRef_Forcee && _Model.Doc.ConfigTableau.AnneeRef > 0)
             {
-                ei.CubeDate.BaseYearDate = new DateTime(_Model.Doc.ConfigTableau.AnneeRef, 1, 1);
-                ei.CubeDate.BaseYearDate = ei.CubeDate.BaseYearDate.AddMonths(_Model.Doc.ConfigTableau.Exercice_Mois);
+                _oCube.CubeDate.BaseYearDate = new DateTime(_Model.Doc.ConfigTableau.AnneeRef, 1, 1);
+                _oCube.CubeDate.BaseYearDate = _oCube.CubeDate.BaseYearDate.AddMonths(_Model.Doc.ConfigTableau.Exercice_Mois);
             }
             else
             {
-                ei.CubeDate.BaseYearDate = _oBaseCliente.UserBaseSettings.Date_jour_base;
+                _oCube.CubeDate.BaseYearDate = _oBaseCliente.UserBaseSettings.Date_jour_base;
             }
 
             // Columns
@@ -112,7 +112,7 @@ namespace ReflexClient.ViewModels
             // Vérifier si mesure ou premier niveau category (Sum- Cum- Repart)
             if (_Model.Doc.AxeCol.Cat[0].FieldName == "M")
             {
-                bd(ei.ColumnAxis.ReportFieldName, 0);
+                bd(_oCube.ColumnAxis.ReportFieldName, 0);
             }
             colAxisHasGap = _Model.Doc.AxeCol.Cat[1].FieldName == "G" || _Model.Doc.AxeCol.Cat[2].FieldName == "G";
             rowAxisHasGap = _Model.Doc.AxeRow.Cat[1].FieldName == "G" || _Model.Doc.AxeRow.Cat[2].FieldName == "G";
@@ -122,7 +122,7 @@ namespace ReflexClient.ViewModels
             {
                 if (colAxisHasGap)
                 {
-                    ao("C_R", fi);
+                    ao("C_R", _LevelIndex_MesuresCalculees_Report);
                 }
                 else
                 {
@@ -136,7 +136,7 @@ namespace ReflexClient.ViewModels
                 {
                     if (colAxisHasGap)
                     {
-                        aq("C_R", fi);
+                        aq("C_R", _LevelIndex_MesuresCalculees_Report);
                     }
                     else
                     {
@@ -150,7 +150,7 @@ namespace ReflexClient.ViewModels
             {
                 if (colAxisHasGap)
                 {
-                    bb("C_R", fi);
+                    bb("C_R", _LevelIndex_MesuresCalculees_Report);
                 }
                 else
                 {
@@ -206,7 +206,7 @@ namespace ReflexClient.ViewModels
             // Filtres Cat
             ad();
 
-            return ei.Build();
+            return _oCube.Build();
         }
 
         private void Build_Column_Axis()
@@ -216,16 +216,16 @@ namespace ReflexClient.ViewModels
             // Tous les totaux sur axe des colonnes
             if (_Model.Doc.AxeCol.Cat[1].IsFilled && !_Model.Doc.AxeCol.Cat[2].IsFilled)
             {
-                Init_Axis_Level(ei.ColumnLevel1, _Model.Doc.AxeCol.Cat[0].FieldName);
-                Init_Axis_Level(ei.ColumnLevel2, _Model.Doc.AxeCol.Cat[1].FieldName);
+                Init_Axis_Level(_oCube.ColumnLevel1, _Model.Doc.AxeCol.Cat[0].FieldName);
+                Init_Axis_Level(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[1].FieldName);
 
                 if (_Model.Doc.AxeCol.Cat[0].IsMeasureField || _Model.Doc.AxeCol.Cat[1].IsMeasureField)
                 {
-                    fi = 1;
+                    _LevelIndex_MesuresCalculees_Report = 1;
                 }
 
                 // COLUMN2
-                bg(ei.ColumnLevel2, _Model.Doc.AxeCol.Cat[0].FieldName);
+                bg(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[0].FieldName);
                 if (_Model.Doc.AxeCol.Cat[1].IsGapField)
                 {
                     bd(_Model.Doc.AxeCol.Cat[0].FieldName, 1);
@@ -246,26 +246,26 @@ namespace ReflexClient.ViewModels
             }
             else if (_Model.Doc.AxeCol.Cat[1].IsFilled)
             {
-                Init_Axis_Level(ei.ColumnLevel0, _Model.Doc.AxeCol.Cat[0].FieldName);
+                Init_Axis_Level(_oCube.ColumnLevel0, _Model.Doc.AxeCol.Cat[0].FieldName);
 
                 // 2eme niveau
-                Init_Axis_Level(ei.ColumnLevel1, _Model.Doc.AxeCol.Cat[1].FieldName);
+                Init_Axis_Level(_oCube.ColumnLevel1, _Model.Doc.AxeCol.Cat[1].FieldName);
 
                 // 3eme niveau
-                Init_Axis_Level(ei.ColumnLevel2, _Model.Doc.AxeCol.Cat[2].FieldName);
+                Init_Axis_Level(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[2].FieldName);
 
                 // FI
                 if (_Model.Doc.AxeCol.Existe_Categorie_Mesure())
                 {
-                    fi = 0;
+                    _LevelIndex_MesuresCalculees_Report = 0;
                 }
 
                 // COLUMN1
-                bg(ei.ColumnLevel1, _Model.Doc.AxeCol.Cat[0].FieldName);
+                bg(_oCube.ColumnLevel1, _Model.Doc.AxeCol.Cat[0].FieldName);
 
                 // COLUMN2
-                bg(ei.ColumnLevel2, _Model.Doc.AxeCol.Cat[0].FieldName);
-                bg(ei.ColumnLevel2, _Model.Doc.AxeCol.Cat[1].FieldName);
+                bg(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[0].FieldName);
+                bg(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[1].FieldName);
 
                 level = 1;
                 while (level <= 2)
@@ -317,11 +317,11 @@ namespace ReflexClient.ViewModels
             }
             else // only 1 category in Columns axe, no Labels or Total
             {
-                Init_Axis_Level(ei.ColumnLevel2, _Model.Doc.AxeCol.Cat[0].FieldName);
+                Init_Axis_Level(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[0].FieldName);
 
                 if (_Model.Doc.AxeCol.Cat[0].FieldName == "Mesure")
                 {
-                    fi = 2;
+                    _LevelIndex_MesuresCalculees_Report = 2;
                 }
             }
         }
@@ -331,15 +331,15 @@ namespace ReflexClient.ViewModels
             // 1 col category on axe row
             if (!_Model.Doc.AxeRow.Cat[1].IsFilled)
             {
-                Init_Axis_Level(ei.RowLevel2, _Model.Doc.AxeRow.Cat[0].FieldName);
+                Init_Axis_Level(_oCube.RowLevel2, _Model.Doc.AxeRow.Cat[0].FieldName);
             }
             else if (_Model.Doc.AxeRow.Cat[2].IsFilled == false)
             {
-                Init_Axis_Level(ei.RowLevel1, _Model.Doc.AxeRow.Cat[0].FieldName);
-                Init_Axis_Level(ei.RowLevel2, _Model.Doc.AxeRow.Cat[1].FieldName);
+                Init_Axis_Level(_oCube.RowLevel1, _Model.Doc.AxeRow.Cat[0].FieldName);
+                Init_Axis_Level(_oCube.RowLevel2, _Model.Doc.AxeRow.Cat[1].FieldName);
 
                 // limiter les lignes
-                if (ei.RowLevel2.TopRows > 0)
+                if (_oCube.RowLevel2.TopRows > 0)
                 {
                     if (_Model.Doc.AxeRow.Cat[1].IsMeasureField)
                     {
@@ -378,12 +378,12 @@ namespace ReflexClient.ViewModels
             }
             else // 3 level category on axe row
             {
-                Init_Axis_Level(ei.RowLevel0, _Model.Doc.AxeRow.Cat[0].FieldName);
-                Init_Axis_Level(ei.RowLevel1, _Model.Doc.AxeRow.Cat[1].FieldName);
-                Init_Axis_Level(ei.RowLevel2, _Model.Doc.AxeRow.Cat[2].FieldName);
+                Init_Axis_Level(_oCube.RowLevel0, _Model.Doc.AxeRow.Cat[0].FieldName);
+                Init_Axis_Level(_oCube.RowLevel1, _Model.Doc.AxeRow.Cat[1].FieldName);
+                Init_Axis_Level(_oCube.RowLevel2, _Model.Doc.AxeRow.Cat[2].FieldName);
 
                 // limiter les lignes
-                if (ei.RowLevel1.TopRows > 0)
+                if (_oCube.RowLevel1.TopRows > 0)
                 {
                     if (_Model.Doc.AxeRow.Cat[1].FieldName == "J" || _Model.Doc.AxeRow.Cat[2].FieldName == "J")
                     {
@@ -394,7 +394,7 @@ namespace ReflexClient.ViewModels
                         bm(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_1);
                     }
                 }
-                if (ei.RowLevel2.TopRows > 0)
+                if (_oCube.RowLevel2.TopRows > 0)
                 {
                     if (_Model.Doc.AxeRow.Cat[2].FieldName == "J")
                     {
@@ -463,12 +463,12 @@ namespace ReflexClient.ViewModels
             catRow = (Common.dsCubeConfig.dtCubeCategorieRow)_dt_CatRef.Rows.Find(fieldName);
             level.FieldName = fieldName;
             level.DisplayFieldName = catRow.DisplayName;
-            level.LongName = el.Get_Libelle_Categorie_Singulier(fieldName);
+            level.LongName = _App_Cube.Get_Libelle_Categorie_Singulier(fieldName);
             level.IsFilterable = catRow.IsFilterable;
 
             // filtre appliqué dans le cube
             level.IsFiltered = false;
-            foreach (string filterCat in el.Get_Liste_Categories_Filtrage(catRow.FieldName))
+            foreach (string filterCat in _App_Cube.Get_Liste_Categories_Filtrage(catRow.FieldName))
             {
                 if (((Common.dsCubeConfig.dtCubeCategorieRow)_dt_CatRef.Rows.Find(filterCat)).IsFiltered)
                 {

@@ -13,57 +13,57 @@ namespace ReflexClient.ViewModels
         #region Cube
         private void m_CubeConfigSort()
         {
-            ei.ClearSort();
+            _oCube.ClearSort();
 
             if (this._Model.Doc.AxeRow.Cat[1].FieldName.Length == 0)
             {
                 //'only one row axe
-                var vxa = ei.RowLevel2;
+                var vxa = _oCube.RowLevel2;
 
                 var cbo_SortName = _Model.Doc.AxeRow.Cat[0].cbo_SortName.Split(new char[] { ';' });
 
                 vxa.SortValue = cbo_SortName;
-                ei.RowLevel2.DescendingSort = _Model.Doc.AxeRow.Cat[0].cbo_SortOrder == 1;
+                _oCube.RowLevel2.DescendingSort = _Model.Doc.AxeRow.Cat[0].cbo_SortOrder == 1;
             }
             else if (_Model.Doc.AxeRow.Cat[2].FieldName.Length == 0)
             {
                 //'only two row axes
-                ei.RowLevel1.SortValue = _Model.Doc.AxeRow.Cat[0].cbo_SortName.Split(new char[] { ';' });
-                ei.RowLevel2.SortValue = _Model.Doc.AxeRow.Cat[1].cbo_SortName.Split(new char[] { ';' });
-                ei.RowLevel1.DescendingSort = _Model.Doc.AxeRow.Cat[0].cbo_SortOrder == 1;
-                ei.RowLevel2.DescendingSort = _Model.Doc.AxeRow.Cat[1].cbo_SortOrder == 1;
+                _oCube.RowLevel1.SortValue = _Model.Doc.AxeRow.Cat[0].cbo_SortName.Split(new char[] { ';' });
+                _oCube.RowLevel2.SortValue = _Model.Doc.AxeRow.Cat[1].cbo_SortName.Split(new char[] { ';' });
+                _oCube.RowLevel1.DescendingSort = _Model.Doc.AxeRow.Cat[0].cbo_SortOrder == 1;
+                _oCube.RowLevel2.DescendingSort = _Model.Doc.AxeRow.Cat[1].cbo_SortOrder == 1;
             }
             else
             {
                 //'now do my three row axe sorting
-                ei.RowLevel0.SortValue = _Model.Doc.AxeRow.Cat[0].cbo_SortName.Split(new char[] { ';' });
-                ei.RowLevel1.SortValue = _Model.Doc.AxeRow.Cat[1].cbo_SortName.Split(new char[] { ';' });
-                ei.RowLevel2.SortValue = _Model.Doc.AxeRow.Cat[2].cbo_SortName.Split(new char[] { ';' });
+                _oCube.RowLevel0.SortValue = _Model.Doc.AxeRow.Cat[0].cbo_SortName.Split(new char[] { ';' });
+                _oCube.RowLevel1.SortValue = _Model.Doc.AxeRow.Cat[1].cbo_SortName.Split(new char[] { ';' });
+                _oCube.RowLevel2.SortValue = _Model.Doc.AxeRow.Cat[2].cbo_SortName.Split(new char[] { ';' });
 
-                ei.RowLevel0.DescendingSort = _Model.Doc.AxeRow.Cat[0].cbo_SortOrder == 1;
-                ei.RowLevel1.DescendingSort = _Model.Doc.AxeRow.Cat[1].cbo_SortOrder == 1;
-                ei.RowLevel2.DescendingSort = _Model.Doc.AxeRow.Cat[2].cbo_SortOrder == 1;
+                _oCube.RowLevel0.DescendingSort = _Model.Doc.AxeRow.Cat[0].cbo_SortOrder == 1;
+                _oCube.RowLevel1.DescendingSort = _Model.Doc.AxeRow.Cat[1].cbo_SortOrder == 1;
+                _oCube.RowLevel2.DescendingSort = _Model.Doc.AxeRow.Cat[2].cbo_SortOrder == 1;
             }
 
             if (this._Model.Doc.AxeCol.Cat[1].FieldName.Length == 0)
             {
                 //'only one column axe
-                ei.ColumnLevel2.DescendingSort = _Model.Doc.AxeCol.Cat[0].cbo_SortOrder == 1;
+                _oCube.ColumnLevel2.DescendingSort = _Model.Doc.AxeCol.Cat[0].cbo_SortOrder == 1;
                 return;
             }
 
             if (_Model.Doc.AxeCol.Cat[2].FieldName.Length == 0)
             {
                 //'only two column axes
-                ei.ColumnLevel1.DescendingSort = _Model.Doc.AxeCol.Cat[0].cbo_SortOrder == 1;
-                ei.ColumnLevel2.DescendingSort = _Model.Doc.AxeCol.Cat[1].cbo_SortOrder == 1;
+                _oCube.ColumnLevel1.DescendingSort = _Model.Doc.AxeCol.Cat[0].cbo_SortOrder == 1;
+                _oCube.ColumnLevel2.DescendingSort = _Model.Doc.AxeCol.Cat[1].cbo_SortOrder == 1;
                 return;
             }
 
             //'three column axes
-            ei.ColumnLevel0.DescendingSort = _Model.Doc.AxeCol.Cat[0].cbo_SortOrder == 1;
-            ei.ColumnLevel1.DescendingSort = _Model.Doc.AxeCol.Cat[1].cbo_SortOrder == 1;
-            ei.ColumnLevel2.DescendingSort = _Model.Doc.AxeCol.Cat[2].cbo_SortOrder == 1;
+            _oCube.ColumnLevel0.DescendingSort = _Model.Doc.AxeCol.Cat[0].cbo_SortOrder == 1;
+            _oCube.ColumnLevel1.DescendingSort = _Model.Doc.AxeCol.Cat[1].cbo_SortOrder == 1;
+            _oCube.ColumnLevel2.DescendingSort = _Model.Doc.AxeCol.Cat[2].cbo_SortOrder == 1;
         }
 
 
@@ -71,11 +71,11 @@ namespace ReflexClient.ViewModels
         {
             if (_Model.Doc.ConfigTableau.CellWidth == -1)
             {
-                ei.CellWidth = 80;
+                _oCube.CellWidth = 80;
             }
             else
             {
-                ei.CellWidth = _Model.Doc.ConfigTableau.CellWidth;
+                _oCube.CellWidth = _Model.Doc.ConfigTableau.CellWidth;
             }
         }
 
@@ -88,31 +88,31 @@ namespace ReflexClient.ViewModels
                     //'3 axes
                     if (_Model.Doc.ConfigTableau.LimiterLignes)
                     {
-                        ei.RowLevel0.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes;
+                        _oCube.RowLevel0.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes;
                     }
                     else
                     {
-                        ei.RowLevel0.TopRows = 0;
+                        _oCube.RowLevel0.TopRows = 0;
                     }
 
 
                     if (_Model.Doc.ConfigTableau.LimiterLignes_1)
                     {
-                        ei.RowLevel1.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes_1;
+                        _oCube.RowLevel1.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes_1;
                     }
 
                     else
                     {
-                        ei.RowLevel1.TopRows = 0;
+                        _oCube.RowLevel1.TopRows = 0;
                     }
 
                     if (_Model.Doc.ConfigTableau.LimiterLignes_2)
                     {
-                        ei.RowLevel2.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes_2;
+                        _oCube.RowLevel2.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes_2;
                     }
                     else
                     {
-                        ei.RowLevel2.TopRows = 0;
+                        _oCube.RowLevel2.TopRows = 0;
                     }
                     return;
                 }
@@ -122,21 +122,21 @@ namespace ReflexClient.ViewModels
                 if (_Model.Doc.ConfigTableau.LimiterLignes)
                 {
                     //'2 axes
-                    ei.RowLevel1.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes;
+                    _oCube.RowLevel1.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes;
                 }
 
                 else
                 {
-                    ei.RowLevel1.TopRows = 0;
+                    _oCube.RowLevel1.TopRows = 0;
                 }
 
                 if (_Model.Doc.ConfigTableau.LimiterLignes_1)
                 {
-                    ei.RowLevel2.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes_1;
+                    _oCube.RowLevel2.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes_1;
                 }
                 else
                 {
-                    ei.RowLevel2.TopRows = 0;
+                    _oCube.RowLevel2.TopRows = 0;
                 }
 
 
@@ -147,83 +147,83 @@ namespace ReflexClient.ViewModels
             //'1 axe
             if (_Model.Doc.ConfigTableau.LimiterLignes)
             {
-                ei.RowLevel2.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes;
+                _oCube.RowLevel2.TopRows = _Model.Doc.ConfigTableau.Limite_NbLignes;
             }
             else
             {
-                ei.RowLevel2.TopRows = 0;
+                _oCube.RowLevel2.TopRows = 0;
             }
         }
 
 
         private void m_Set_Formats_Mesures()
         {
-            this.fj = new Dictionary<eCubeStyleMesure, VSCubeFormat>();
+            this._dic_StyleMesure = new Dictionary<eCubeStyleMesure, VSCubeFormat>();
 
             foreach (eCubeStyleMesure mtyp in Enum.GetValues(typeof(eCubeStyleMesure)))
             {
-                this.fj.Add(mtyp, new VSCubeFormat(mtyp));
+                this._dic_StyleMesure.Add(mtyp, new VSCubeFormat(mtyp));
             }
 
             //'taille
-            this.fj[eCubeStyleMesure.cmPoids].DecimalDigits = 2;
-            this.fj[eCubeStyleMesure.cmPoids].Sign = eCubeSign.cmToutesNegatives;
-            this.fj[eCubeStyleMesure.cmPoids].Zero = eCubeZero.cmToujours;
-            this.fj[eCubeStyleMesure.cmPoids].RightUnit = " kg.";
+            this._dic_StyleMesure[eCubeStyleMesure.cmPoids].DecimalDigits = 2;
+            this._dic_StyleMesure[eCubeStyleMesure.cmPoids].Sign = eCubeSign.cmToutesNegatives;
+            this._dic_StyleMesure[eCubeStyleMesure.cmPoids].Zero = eCubeZero.cmToujours;
+            this._dic_StyleMesure[eCubeStyleMesure.cmPoids].RightUnit = " kg.";
 
             //'monetaire
-            this.fj[eCubeStyleMesure.cmMonetaire].DecimalDigits = 0;
-            this.fj[eCubeStyleMesure.cmMonetaire].Sign = eCubeSign.cmToutesNegatives;
-            this.fj[eCubeStyleMesure.cmMonetaire].Zero = eCubeZero.cmToujours;
-            if (!_Model.Doc.ConfigTableau.CacherDevises) { fj[eCubeStyleMesure.cmMonetaire].RightUnit = el.Parametre_Devise; }
+            this._dic_StyleMesure[eCubeStyleMesure.cmMonetaire].DecimalDigits = 0;
+            this._dic_StyleMesure[eCubeStyleMesure.cmMonetaire].Sign = eCubeSign.cmToutesNegatives;
+            this._dic_StyleMesure[eCubeStyleMesure.cmMonetaire].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherDevises) { _dic_StyleMesure[eCubeStyleMesure.cmMonetaire].RightUnit = _App_Cube.Parametre_Devise; }
 
             //'distance
-            this.fj[eCubeStyleMesure.cmNautDistance].DecimalDigits = 3;
-            this.fj[eCubeStyleMesure.cmNautDistance].Sign = eCubeSign.cmToutesNegatives;
-            this.fj[eCubeStyleMesure.cmNautDistance].Zero = eCubeZero.cmToujours;
-            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmNautDistance].RightUnit = " m."; }
+            this._dic_StyleMesure[eCubeStyleMesure.cmNautDistance].DecimalDigits = 3;
+            this._dic_StyleMesure[eCubeStyleMesure.cmNautDistance].Sign = eCubeSign.cmToutesNegatives;
+            this._dic_StyleMesure[eCubeStyleMesure.cmNautDistance].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this._dic_StyleMesure[eCubeStyleMesure.cmNautDistance].RightUnit = " m."; }
 
             //'poids (mini)
-            this.fj[eCubeStyleMesure.cmPoidsMin].DecimalDigits = 0;
-            this.fj[eCubeStyleMesure.cmPoidsMin].Sign = eCubeSign.cmToutesNegatives;
-            this.fj[eCubeStyleMesure.cmPoidsMin].Zero = eCubeZero.cmToujours;
-            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmPoidsMin].RightUnit = " mn kg"; }
+            this._dic_StyleMesure[eCubeStyleMesure.cmPoidsMin].DecimalDigits = 0;
+            this._dic_StyleMesure[eCubeStyleMesure.cmPoidsMin].Sign = eCubeSign.cmToutesNegatives;
+            this._dic_StyleMesure[eCubeStyleMesure.cmPoidsMin].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this._dic_StyleMesure[eCubeStyleMesure.cmPoidsMin].RightUnit = " mn kg"; }
 
             //'poids (max)
-            this.fj[eCubeStyleMesure.cmPoidsMax].DecimalDigits = 0;
-            this.fj[eCubeStyleMesure.cmPoidsMax].Sign = eCubeSign.cmToutesNegatives;
-            this.fj[eCubeStyleMesure.cmPoidsMax].Zero = eCubeZero.cmToujours;
-            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmPoidsMax].RightUnit = " mx kg"; }
+            this._dic_StyleMesure[eCubeStyleMesure.cmPoidsMax].DecimalDigits = 0;
+            this._dic_StyleMesure[eCubeStyleMesure.cmPoidsMax].Sign = eCubeSign.cmToutesNegatives;
+            this._dic_StyleMesure[eCubeStyleMesure.cmPoidsMax].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this._dic_StyleMesure[eCubeStyleMesure.cmPoidsMax].RightUnit = " mx kg"; }
 
             //'entier
-            this.fj[eCubeStyleMesure.cmEntier].DecimalDigits = 0;
-            this.fj[eCubeStyleMesure.cmEntier].Sign = eCubeSign.cmToutesNegatives;
-            this.fj[eCubeStyleMesure.cmEntier].Zero = eCubeZero.cmToujours;
+            this._dic_StyleMesure[eCubeStyleMesure.cmEntier].DecimalDigits = 0;
+            this._dic_StyleMesure[eCubeStyleMesure.cmEntier].Sign = eCubeSign.cmToutesNegatives;
+            this._dic_StyleMesure[eCubeStyleMesure.cmEntier].Zero = eCubeZero.cmToujours;
 
             //'temps - minutes
-            this.fj[eCubeStyleMesure.cmTimeMinutes].DecimalDigits = 0;
-            this.fj[eCubeStyleMesure.cmTimeMinutes].Sign = eCubeSign.cmToutesNegatives;
-            this.fj[eCubeStyleMesure.cmTimeMinutes].Zero = eCubeZero.cmToujours;
-            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmTimeMinutes].RightUnit = " mn"; }
+            this._dic_StyleMesure[eCubeStyleMesure.cmTimeMinutes].DecimalDigits = 0;
+            this._dic_StyleMesure[eCubeStyleMesure.cmTimeMinutes].Sign = eCubeSign.cmToutesNegatives;
+            this._dic_StyleMesure[eCubeStyleMesure.cmTimeMinutes].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this._dic_StyleMesure[eCubeStyleMesure.cmTimeMinutes].RightUnit = " mn"; }
 
             //' distance - nm
-            this.fj[eCubeStyleMesure.cmDistanceNM].DecimalDigits = 2;
-            this.fj[eCubeStyleMesure.cmDistanceNM].Sign = eCubeSign.cmToutesNegatives;
-            this.fj[eCubeStyleMesure.cmDistanceNM].Zero = eCubeZero.cmToujours;
-            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmDistanceNM].RightUnit = " nm"; }
+            this._dic_StyleMesure[eCubeStyleMesure.cmDistanceNM].DecimalDigits = 2;
+            this._dic_StyleMesure[eCubeStyleMesure.cmDistanceNM].Sign = eCubeSign.cmToutesNegatives;
+            this._dic_StyleMesure[eCubeStyleMesure.cmDistanceNM].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this._dic_StyleMesure[eCubeStyleMesure.cmDistanceNM].RightUnit = " nm"; }
 
             //'temps - heures
-            this.fj[eCubeStyleMesure.cmTimeHeures].DecimalDigits = 0;
-            this.fj[eCubeStyleMesure.cmTimeHeures].Sign = eCubeSign.cmToutesNegatives;
-            this.fj[eCubeStyleMesure.cmTimeHeures].Zero = eCubeZero.cmToujours;
-            if (!_Model.Doc.ConfigTableau.CacherUnites) { this.fj[eCubeStyleMesure.cmTimeHeures].RightUnit = _oLocal.GetText(Asy.IdRes, "", " hr"); }
+            this._dic_StyleMesure[eCubeStyleMesure.cmTimeHeures].DecimalDigits = 0;
+            this._dic_StyleMesure[eCubeStyleMesure.cmTimeHeures].Sign = eCubeSign.cmToutesNegatives;
+            this._dic_StyleMesure[eCubeStyleMesure.cmTimeHeures].Zero = eCubeZero.cmToujours;
+            if (!_Model.Doc.ConfigTableau.CacherUnites) { this._dic_StyleMesure[eCubeStyleMesure.cmTimeHeures].RightUnit = _oLocal.GetText(Asy.IdRes, "", " hr"); }
 
             //'pourcentage
-            this.fj[eCubeStyleMesure.cmPourcentage].DecimalDigits = 0;
-            this.fj[eCubeStyleMesure.cmPourcentage].Sign = eCubeSign.cmToutesNegatives;
-            this.fj[eCubeStyleMesure.cmPourcentage].Zero = eCubeZero.cmToujours;
+            this._dic_StyleMesure[eCubeStyleMesure.cmPourcentage].DecimalDigits = 0;
+            this._dic_StyleMesure[eCubeStyleMesure.cmPourcentage].Sign = eCubeSign.cmToutesNegatives;
+            this._dic_StyleMesure[eCubeStyleMesure.cmPourcentage].Zero = eCubeZero.cmToujours;
 
-            foreach (VSCubeFormat fmt in this.fj.Values)
+            foreach (VSCubeFormat fmt in this._dic_StyleMesure.Values)
             {
                 fmt.Set_ExcelFormatString(_ExcelFormatCulture, _ExcelFormatCurrencySymbol);
             }
@@ -244,7 +244,7 @@ namespace ReflexClient.ViewModels
 
                 val_cubeMesure.LongName = DirRow.CondensedLongName;
 
-                val_cubeMesure.Style.Format = this.fj[(eCubeStyleMesure)DirRow.id_Style].Clone();
+                val_cubeMesure.Style.Format = this._dic_StyleMesure[(eCubeStyleMesure)DirRow.id_Style].Clone();
 
                 if (DirRow.DecimalDigits > -1)
                 {
@@ -259,9 +259,9 @@ namespace ReflexClient.ViewModels
 
             this.m_SetScoreWidth(val_cubeMesure.Score);
 
-            this.ei.AddMeasure(val_cubeMesure);
+            this._oCube.AddMeasure(val_cubeMesure);
 
-            mstrTableauMesureEnCours = el.Get_Libelle_Mesure(_Model.Doc.ConfigTableau.DefaultMeasure);
+            mstrTableauMesureEnCours = _App_Cube.Get_Libelle_Mesure(_Model.Doc.ConfigTableau.DefaultMeasure);
         }
 
         private void m_CubeConfigMeasure()
@@ -288,7 +288,7 @@ namespace ReflexClient.ViewModels
             }
 
             //'main
-            if (!blnSameTyp) { this.mstrTableauMesureEnCours = el.Get_Libelle_Mesure(strMainName); }
+            if (!blnSameTyp) { this.mstrTableauMesureEnCours = _App_Cube.Get_Libelle_Mesure(strMainName); }
         }
 
         /// <summary>
@@ -322,13 +322,13 @@ namespace ReflexClient.ViewModels
                 if (DirMesure.FieldName.StartsWith("Rec") && !DirMesure.SQLSelect.Contains("avg"))//'sql might be something random, have to inspect actual name
                 {
                     DirMeasure.id_Style = (short)eCubeStyleMesure.cmEntier;
-                    Val_cubeMesure.Style.Format = this.fj[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
+                    Val_cubeMesure.Style.Format = this._dic_StyleMesure[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
                     intDecimalDigits = -1;
                 }
                 else
                 {
                     DirMeasure.id_Style = DirCst.id_Style;
-                    Val_cubeMesure.Style.Format = this.fj[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
+                    Val_cubeMesure.Style.Format = this._dic_StyleMesure[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
                     intDecimalDigits = DirCst.DecimalDigits;
                     Val_cubeMesure.Style.Colorization = DirCst.Colorization;
                 }
@@ -336,7 +336,7 @@ namespace ReflexClient.ViewModels
             else
             {
                 DirMeasure.id_Style = DirMesure.id_Style;
-                Val_cubeMesure.Style.Format = this.fj[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
+                Val_cubeMesure.Style.Format = this._dic_StyleMesure[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
                 intDecimalDigits = DirMesure.DecimalDigits;
                 Val_cubeMesure.Style.Colorization = DirMesure.Colorization;
             }
@@ -351,10 +351,10 @@ namespace ReflexClient.ViewModels
             if (DirMeasure.CubeName == _Model.Doc.ConfigTableau.ScoreMeasure)
             {
                 this.m_SetScoreWidth(Val_cubeMesure.Score);
-                ei.PrimaryMeasureCubeName = DirMeasure.CubeName;
+                _oCube.PrimaryMeasureCubeName = DirMeasure.CubeName;
             }
 
-            this.ei.AddMeasure(Val_cubeMesure);
+            this._oCube.AddMeasure(Val_cubeMesure);
         }
         #endregion
     }

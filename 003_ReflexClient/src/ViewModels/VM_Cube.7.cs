@@ -54,7 +54,7 @@ namespace ReflexClient.ViewModels
                 }
             }
 
-            Calc.Style.Format = fj[result].Clone();
+            Calc.Style.Format = _dic_StyleMesure[result].Clone();
 
             string operat = rowDTRef.Operat;
 
@@ -96,7 +96,7 @@ namespace ReflexClient.ViewModels
         {
             eCubeStyleMesure result = (eCubeStyleMesure)rowDTRef.id_Style;
 
-            Calc.Style.Format = fj[result].Clone();
+            Calc.Style.Format = _dic_StyleMesure[result].Clone();
 
             if (rowDTRef.DecimalDigits > -1)
             {
@@ -218,7 +218,7 @@ namespace ReflexClient.ViewModels
 
             calc.Visible = Visible && rowDT.Visible;
 
-            ei.AddCalc(calc);
+            _oCube.AddCalc(calc);
         }
 
         /// <summary>
@@ -334,7 +334,7 @@ namespace ReflexClient.ViewModels
 
             calc.Visible = Visible && rowDT.Visible;
 
-            ei.AddCalc(calc);
+            _oCube.AddCalc(calc);
         }
 
         private void Cube_Ajout_Indicateur(string indicateur)
@@ -392,12 +392,12 @@ namespace ReflexClient.ViewModels
                 calc.CalcName = _oLocal.GetText(Asy.IdRes, "%L_Total_%", "Total");
                 if (withLibelle)
                 {
-                    calc.CalcName += " " + el.Get_Libelle_Categorie(indicateur);
+                    calc.CalcName += " " + _App_Cube.Get_Libelle_Categorie(indicateur);
                 }
                 calc.CalcCode = "{C2}";
             }
 
-            calc.Style.Format = fj[(eCubeStyleMesure)(byte)rowDT.id_Style].Clone();
+            calc.Style.Format = _dic_StyleMesure[(eCubeStyleMesure)(byte)rowDT.id_Style].Clone();
 
             if (rowDT.DecimalDigits > -1)
             {
@@ -411,7 +411,7 @@ namespace ReflexClient.ViewModels
             calc.HighlightVisible = highlightVisible;
             calc.Visible = Visible;
 
-            ei.AddCalc(calc);
+            _oCube.AddCalc(calc);
         }
     }
 }

@@ -28,7 +28,7 @@ namespace ReflexClient.ViewModels
                 if (mesure.id_Style != 0)
                 {
                     string codeTotal;
-                    if (!ei.ExistsCalc(codeTotal = Cube_Parametrer_Code_Total_Mesure(selection.CubeName)))
+                    if (!_oCube.ExistsCalc(codeTotal = Cube_Parametrer_Code_Total_Mesure(selection.CubeName)))
                     {
                         var calc = new vswCubeCalc
                         {
@@ -72,7 +72,7 @@ namespace ReflexClient.ViewModels
                         calc.HighlightVisible = true;
                         calc.Visible = selection.Visible;
                         calc.HighlightGroup = calc.Operat;
-                        ei.AddCalc(calc);
+                        _oCube.AddCalc(calc);
                     }
                 }
                 index++;
@@ -87,7 +87,7 @@ namespace ReflexClient.ViewModels
             }
             vswCubeCalc vswCubeCalc = new vswCubeCalc();
             vswCubeCalc.UpFieldName = fieldName;
-            vswCubeCalc.CalcName = _oLocal.GetText(Asy.IdRes, "CUBE1", "CUBECOL1", "Total général des " + el.Get_Libelle_Categorie(fieldName));
+            vswCubeCalc.CalcName = _oLocal.GetText(Asy.IdRes, "CUBE1", "CUBECOL1", "Total général des " + _App_Cube.Get_Libelle_Categorie(fieldName));
             if (fieldName == "CT0")
             {
                 vswCubeCalc.CalcCode = vswCubeCalc._CONSTANTCALC;
@@ -112,7 +112,7 @@ namespace ReflexClient.ViewModels
                 vswCubeCalc.OperandA.WantedCode1 = vswCubeCalc._UNDEFINED;
                 vswCubeCalc.OperandA.WantedCode2 = vswCubeCalc._UNDEFINED;
             }
-            vswCubeCalc.Style.Format = fj[(eCubeStyleMesure)mesure.id_Style].Clone();
+            vswCubeCalc.Style.Format = _dic_StyleMesure[(eCubeStyleMesure)mesure.id_Style].Clone();
             vswCubeCalc.Style.Format.DecimalDigits = mesure.DecimalDigits;
             if (mesure.DecimalDigits > -1)
             {
@@ -123,7 +123,7 @@ namespace ReflexClient.ViewModels
             vswCubeCalc.HighlightVisible = true;
             vswCubeCalc.Visible = true;
             vswCubeCalc.HighlightGroup = vswCubeCalc.Operat;
-            ei.AddCalc(vswCubeCalc);
+            _oCube.AddCalc(vswCubeCalc);
         }
         private void Cube_Ajouter_Ecarts(string fieldName, int categorie)
         {
@@ -158,7 +158,7 @@ namespace ReflexClient.ViewModels
                 vswCubeCalc.CalcCode = "ECARTPCT";
                 vswCubeCalc.Operat = "%";
                 vswCubeCalc.StyleMustBeDuplicated = false;
-                vswCubeCalc.Style.Format = fj[eCubeStyleMesure.Pourcentage].Clone();
+                vswCubeCalc.Style.Format = _dic_StyleMesure[eCubeStyleMesure.Pourcentage].Clone();
                 vswCubeCalc.Style.Format.Sign = eCubeSign.Toujours;
                 vswCubeCalc.Style.Colorization = dtCubeMesureRow.Colorization;
                 vswCubeCalc.IsPriorityFormat = true;
@@ -197,41 +197,41 @@ namespace ReflexClient.ViewModels
             vswCubeCalc.HighlightVisible = true;
             vswCubeCalc.Visible = true;
             vswCubeCalc.HighlightGroup = vswCubeCalc.CalcCode;
-            ei.AddCalc(vswCubeCalc);
+            _oCube.AddCalc(vswCubeCalc);
         }
         private void Cube_Parametrer_Score()
         {
             if (bp() && (_Model.Doc.AxeRow.Cat[0].chk_Score || _Model.Doc.AxeRow.Cat[1].chk_Score || _Model.Doc.AxeRow.Cat[2].chk_Score || _Model.Doc.Tableau.chk_Score_R_Report))
             {
-                ei.ScoreDimension = eCubeDimension.Column;
+                _oCube.ScoreDimension = eCubeDimension.Column;
                 if (_Model.Doc.AxeRow.Cat[1].IsFilled)
                 {
-                    ei.ScoreVisible = _Model.Doc.AxeRow.Cat[0].chk_Score;
+                    _oCube.ScoreVisible = _Model.Doc.AxeRow.Cat[0].chk_Score;
                 }
                 else if (_Model.Doc.AxeRow.Cat[2].IsFilled)
                 {
-                    ei.ScoreVisible = _Model.Doc.AxeRow.Cat[1].chk_Score;
+                    _oCube.ScoreVisible = _Model.Doc.AxeRow.Cat[1].chk_Score;
                 }
                 else
                 {
-                    ei.ScoreVisible = _Model.Doc.AxeRow.Cat[2].chk_Score;
+                    _oCube.ScoreVisible = _Model.Doc.AxeRow.Cat[2].chk_Score;
                 }
                 if (_Model.Doc.AxeRow.Cat[0].FieldName == "CT0" || _Model.Doc.AxeRow.Cat[1].FieldName == "CT0" || _Model.Doc.AxeRow.Cat[2].FieldName == "CT0")
                 {
-                    Cube_Parametrer_Plages_Score(ei.Score);
+                    Cube_Parametrer_Plages_Score(_oCube.Score);
                 }
             }
             if (_Model.Doc.AxeRow.Cat[1].IsFilled)
             {
-                ei.Highlight = _Model.Doc.AxeRow.Cat[0].chk_Highlight;
+                _oCube.Highlight = _Model.Doc.AxeRow.Cat[0].chk_Highlight;
             }
             else if (_Model.Doc.AxeRow.Cat[2].IsFilled)
             {
-                ei.Highlight = _Model.Doc.AxeRow.Cat[1].chk_Highlight;
+                _oCube.Highlight = _Model.Doc.AxeRow.Cat[1].chk_Highlight;
             }
             else
             {
-                ei.Highlight = _Model.Doc.AxeRow.Cat[2].chk_Highlight;
+                _oCube.Highlight = _Model.Doc.AxeRow.Cat[2].chk_Highlight;
             }
         }
         private void Cube_Parametrer_Groupe_Score(vswCubeAxisLevel niveau, string regroupement)

@@ -29,7 +29,7 @@ namespace ReflexClient.ViewModels
                 calc.Operat = R.C1;
             }
 
-            calc.Style.Format = fj[vsclient.eCubeStyleMesure.TotLig_Value].Clone();
+            calc.Style.Format = _dic_StyleMesure[vsclient.eCubeStyleMesure.TotLig_Value].Clone();
             calc.IsPriorityFormat = true;
             calc.ScoreVisible = false;
             calc.HighlightVisible = true;
@@ -52,7 +52,7 @@ namespace ReflexClient.ViewModels
                 calc.OperandA.WantedCode2 = R.M315;
             }
 
-            ei.AddCalc(calc);
+            _oCube.AddCalc(calc);
         }
 
         public string Cube_Parametrer_Code_Total_Mesure(string p_CubeName) =>
@@ -106,18 +106,18 @@ namespace ReflexClient.ViewModels
             calc.IsPriorityFormat = true;
             calc.CellWidth = 70;
 
-            ei.AddCalc(calc);
+            _oCube.AddCalc(calc);
         }
 
         private void AddRowTotalCalcs()
         {
             int topRows;
             if (_Model.Doc.AxeRow.Cat[1].FieldName.Length == 0)
-                topRows = this.ei.RowLevel2.TopRows;
+                topRows = this._oCube.RowLevel2.TopRows;
             else if (_Model.Doc.AxeRow.Cat[2].FieldName.Length == 0)
-                topRows = this.ei.RowLevel1.TopRows;
+                topRows = this._oCube.RowLevel1.TopRows;
             else
-                topRows = this.ei.RowLevel0.TopRows;
+                topRows = this._oCube.RowLevel0.TopRows;
 
             if (topRows == 0)
                 return;
@@ -142,7 +142,7 @@ namespace ReflexClient.ViewModels
                 calc1.Style.Format.DecimalDigits = 0;
                 calc1.Style.Format.Sign = vsclient.eCubeSign.ForceNegative;
                 calc1.Style.Format.Zero = vsclient.eCubeZero.Blank;
-                ei.AddCalc(calc1);
+                _oCube.AddCalc(calc1);
             }
             vswCubeCalc calc2 = new vswCubeCalc();
             calc2.UpFieldName = fieldName;
@@ -152,7 +152,7 @@ namespace ReflexClient.ViewModels
             calc2.Style.Format.DecimalDigits = 0;
             calc2.Style.Format.Sign = vsclient.eCubeSign.ForceNegative;
             calc2.Style.Format.Zero = vsclient.eCubeZero.Blank;
-            ei.AddCalc(calc2);
+            _oCube.AddCalc(calc2);
         }
 
         private void AddMeasureTotalCalcs(string fieldName, int lineLimit)
@@ -175,14 +175,14 @@ namespace ReflexClient.ViewModels
                     calc1.CalcCode = fieldName == R.Products ? R.M6 + row.CubeName : R.M8 + row.CubeName;
                     calc1.Operat = R.C12;
                     calc1.MeasureCubeName = row.CubeName;
-                    calc1.Style.Format = fj[(vsclient.eCubeStyleMesure)dr1.id_Style].Clone();
+                    calc1.Style.Format = _dic_StyleMesure[(vsclient.eCubeStyleMesure)dr1.id_Style].Clone();
                     if (dr1.DecimalDigits > -1)
                     {
                         calc1.Style.Format.DecimalDigits = dr1.DecimalDigits;
                         calc1.Style.Format.Set_ExcelFormatString(ep, eo);
                     }
                     calc1.Style.Colorization = dr1.Colorization;
-                    ei.AddCalc(calc1);
+                    _oCube.AddCalc(calc1);
                 }
             }
 
@@ -198,14 +198,14 @@ namespace ReflexClient.ViewModels
                 calc2.CalcCode = fieldName == R.Products ? R.M414 + row1.CubeName : R.M409 + row1.CubeName;
                 calc2.Operat = R.M422;
                 calc2.MeasureCubeName = row1.CubeName;
-                calc2.Style.Format = fj[(vsclient.eCubeStyleMesure)dr1.id_Style].Clone();
+                calc2.Style.Format = _dic_StyleMesure[(vsclient.eCubeStyleMesure)dr1.id_Style].Clone();
                 if (dr1.DecimalDigits > -1)
                 {
                     calc2.Style.Format.DecimalDigits = dr1.DecimalDigits;
                     calc2.Style.Format.Set_ExcelFormatString(ep, eo);
                 }
                 calc2.Style.Colorization = dr1.Colorization;
-                ei.AddCalc(calc2);
+                _oCube.AddCalc(calc2);
             }
         }
     }

@@ -50,17 +50,17 @@ namespace ReflexClient.ViewModels
                 _Model.Doc.ConfigGraphique.Mesure1 = "";
         }
         public void Mesure_Remplacer_MotsCles_Tables() {
-            el.Set_Date_Reference(_Model.Doc, _oBaseCliente.UserBaseSettings.Date_jour_base);
-            _dt_MesureRef = el.Get_table_Mesure(true);
-            el.Mesure_Remplacer_MotsCles_Table(ref _dt_MesureRef);
-            _dt_CatGroupe = el.Get_table_Groupe();
-            el.Mesure_Remplacer_MotsCles_Table(ref _dt_CatGroupe);
+            _App_Cube.Set_Date_Reference(_Model.Doc, _oBaseCliente.UserBaseSettings.Date_jour_base);
+            _dt_MesureRef = _App_Cube.Get_table_Mesure(true);
+            _App_Cube.Mesure_Remplacer_MotsCles_Table(ref _dt_MesureRef);
+            _dt_CatGroupe = _App_Cube.Get_table_Groupe();
+            _App_Cube.Mesure_Remplacer_MotsCles_Table(ref _dt_CatGroupe);
         }
         #region FUNCTIONS
         #region UTILES
         public void Mesure_Preparer_Liste() {
             _flag_Calcul_Existe_Categorie_Mesures = _Model.Doc.Existe_Categorie_Mesure();
-            fk = false;
+            _flag_Calcul_Existe_Mesure_Externe = false;
             if (!_flag_Calcul_Existe_Categorie_Mesures || _dt_MesureSelect.Count == 0) {
                 _dt_MesureSelectFull = new dtCubeMesureSelectDataTable();
                 return;
@@ -85,14 +85,14 @@ namespace ReflexClient.ViewModels
                 p_row_mesure_select.CubeName_OperandB = Mesure_Preparer_OperandeUI(ref p_row_mesure_select, mesure2.OperandB);
             }
             if (mesure1.External) {
-                fk = true;
+                _flag_Calcul_Existe_Mesure_Externe = true;
                 p_row_mesure_select.External = true;
                 p_row_mesure_select.ExternalDatamart = string.IsNullOrWhiteSpace(mesure1.SQLSelect);
                 return;
             }
             else {
                 if (mesure2 != null && mesure2.External) {
-                    fk = true;
+                    _flag_Calcul_Existe_Mesure_Externe = true;
                     p_row_mesure_select.External = true;
                     p_row_mesure_select.ExternalDatamart = string.IsNullOrWhiteSpace(mesure2.SQLSelect);
                     return;

@@ -90,6 +90,14 @@ namespace ReflexClient.ViewModels
     public Boolean                                _flag_Calcul_Forcer_Sum_R0 = false;
     public Boolean                                _flag_Calcul_Forcer_Sum_R1 = false;
     public Boolean                                _flag_Calcul_Forcer_Sum_R_Report = false;
+    // Niveau des mesures calculées de la colonne de total du rapport (-1 : aucun)
+    private int                                   _LevelIndex_MesuresCalculees_Report = -1;
+    // Une mesure sélectionnée vient d'un magasin externe
+    private Boolean                               _flag_Calcul_Existe_Mesure_Externe = false;
+    // Les mesures externes sont fusionnées au cube
+    private Boolean                               _flag_Calcul_Fusionner_Magasin_Externe = false;
+    // Détail des filtres du cube, affiché dans la barre d'état
+    private string                                _Texte_Statut = "";
 
     //
     protected claAppXmldoc                        _App_Doc         ;
