@@ -1,3 +1,15 @@
+/// <summary>Kinds of the tooltips the client shows.</summary>
+internal enum eTypeToolTip {
+    RDV,
+    Opportunity,
+    Contact,
+    Professionnel,
+    Session,
+    Info_Agenda,
+    Date,
+    Personne
+}
+
 /// <summary>
 /// Plain mutable holder: each property passes straight through to its field without validation, so
 /// any int, including zero or negative ids, is stored as given.

@@ -19,7 +19,9 @@ namespace ReflexClient.Fenetres
             InitializeComponent();
 
             DefInstance = this;
-            DataContext = _oVM = new VM_DetailRdv(p_oBag, p_oBaseCliente, p_id_user_agenda);
+            _oVM = new VM_DetailRdv(p_oBag, p_oBaseCliente, p_id_user_agenda);
+            _oVM.Initialiser();
+            DataContext = _oVM;
             DialogService_Abonner(_oVM);
             Closed += (sender, args) => { if (DefInstance == this) DefInstance = null; };
         }

@@ -27,6 +27,16 @@ namespace ReflexClient.Panels
         protected bool _Panel_est_Initialise = false;
         private WindowBase _ParentFenetreBase;
         protected string _ErrorMsg = string.Empty;
+
+        // Clés des textes des bulles d'information ; leur texte n'est pas dans les sources, la clé en
+        // tient lieu. L'écran de la police des bulles ne donne pas de texte.
+        protected const string CST_ID_SCREEN__POLICE_POPUP = "";
+        protected const string CST_ID_RES__CREE_PAR = "CST_ID_RES__CREE_PAR";
+        protected const string CST_ID_RES__MODIF_PAR = "CST_ID_RES__MODIF_PAR";
+        protected const string CST_ID_RES__SITE_RATTACHE_SINGULIER = "CST_ID_RES__SITE_RATTACHE_SINGULIER";
+        protected const string CST_ID_RES__SITE_RATTACHE_PLURIEL = "CST_ID_RES__SITE_RATTACHE_PLURIEL";
+        protected const string CST_ID_RES__SALARIE_RATTACHE_SINGULIER = "CST_ID_RES__SALARIE_RATTACHE_SINGULIER";
+        protected const string CST_ID_RES__SALARIE_RATTACHE_PLURIEL = "CST_ID_RES__SALARIE_RATTACHE_PLURIEL";
         #endregion
 
         public PanelBase()

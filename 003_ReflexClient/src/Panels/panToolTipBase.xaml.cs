@@ -17,7 +17,7 @@ namespace ReflexClient.Panels
 {
     public partial class panToolTipOpport : PanelBase
     {
-        private ReflexClient.ViewModels.VM_ToolTipOpport m_oVM;
+        private global::ViewModelPopupInfoOpport m_oVM;
 
         public panToolTipOpport(WindowBase p_parentWindow, ClaAppLayer p_baseCliente, ToolTipRequestEventArgs p_args)
         {
@@ -37,11 +37,11 @@ namespace ReflexClient.Panels
 
         private void InitOpport(ClaAppLayer p_oBag, ToolTipRequestEventArgs p_args)
         {
-            m_oVM = new ReflexClient.ViewModels.VM_ToolTipOpport(_oBag, p_oBag);
-            m_oVM.PostChargement();
-            ((ReflexClient.ViewModels.VM_ToolTipOpport)m_oVM).Charger(((ActionRequestEventArgs)p_args).Id_Selected);
+            m_oVM = new global::ViewModelPopupInfoOpport(_oBag, p_oBag);
+            m_oVM.Init_DataSet();
+            m_oVM.Fill_Opport(((ActionRequestEventArgs)p_args).Id_Selected);
 
-            OpportEstFavoris = ((ReflexClient.ViewModels.VM_ToolTipOpport)m_oVM).Model.est_favoris;
+            OpportEstFavoris = ((global::ViewModelPopupInfoOpport)m_oVM).Model.est_favoris;
 
             MemoEtapeEstVisible = false;
             DataContext = m_oVM;

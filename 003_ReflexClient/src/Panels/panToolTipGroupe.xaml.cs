@@ -12,7 +12,7 @@ namespace ReflexClient.Panels
     /// </summary>
     public partial class panToolTipGroupe : PanelBase
     {
-        private VM_BasePopGroupe _vm;
+        private ViewModelPopupInfoGroupe _vm;
 
         public panToolTipGroupe(WindowBase p_parentWindow, ClaAppLayer p_baseCliente, ToolTipRequestEventArgs p_args)
         {
@@ -44,7 +44,14 @@ namespace ReflexClient.Panels
 
         private void Initialiser(ClaAppLayer p_baseCliente, ToolTipRequestEventArgs p_args)
         {
-            _vm = new VM_BasePopGroupe(_oBag, p_baseCliente);
+            _vm = new ViewModelPopupInfoGroupe(_oBag, p_baseCliente);
+
+            //
+            // "activer" le panel : lire le groupe avant d'afficher ses textes
+            _vm.Init_DataSet();
+            _vm.Fill_Contact(p_args.Id_Selected);
+
+            GroupeEstFavoris = _vm.Model.est_favoris;
 
             //
             // init binding source
@@ -54,14 +61,6 @@ namespace ReflexClient.Panels
             // iniitaliser wpf
             Charger();
             Localiser();
-
-            //
-            // "activer" le panel
-            _vm.Activer(p_args.Id_Selected);
-
-            GroupeEstFavoris = _vm.Model.est_favoris;
-
-            _vm.Rafraichir();
         }
 
 

@@ -16,7 +16,7 @@ namespace ReflexClient.Panels
     /// </summary>
     public partial class panToolTipMemo : PanelBase
     {
-        private VM_BasePopMemo _vm;
+        private ViewModelPopupInfoMemo _vm;
 
         public panToolTipMemo(WindowBase p_parentWindow, ClaAppLayer p_baseCliente, ToolTipRequestEventArgs p_args)
         {
@@ -38,6 +38,18 @@ namespace ReflexClient.Panels
             Initialiser(p_baseCliente, p_args);
         }
 
+
+        private void Initialiser(ClaAppLayer p_baseCliente, ToolTipRequestEventArgs p_args)
+        {
+            _vm = new ViewModelPopupInfoMemo(_oBag, p_baseCliente);
+            _vm.Init_DataSet();
+            _vm.Fill_Memo(p_args.Id_Selected);
+
+            this.DataContext = _vm;
+
+            Charger();
+            Localiser();
+        }
 
         public override void Initialiser(viewBase p_ParentView)
         {

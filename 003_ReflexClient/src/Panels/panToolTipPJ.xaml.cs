@@ -22,7 +22,7 @@ namespace ReflexClient.Panels
 
 		int _id_pj_concerne;
 
-		VM_ToolTip_PJ _vm_tooltip_pj;
+		ViewModelPopupInfoPJ _vm_tooltip_pj;
 
 		public panToolTipPJ(WindowBase p_parentWindow, ClaAppLayer p_baseCliente, ToolTipRequestEventArgs p_args, global::eSchemaTable p_tableConcerne)
 			: base()
@@ -36,13 +36,13 @@ namespace ReflexClient.Panels
 
 			this.Initialiser(p_baseCliente);
 
-			_vm_tooltip_pj = new VM_ToolTip_PJ(this._oBag, p_baseCliente, p_tableConcerne);
+			_vm_tooltip_pj = new ViewModelPopupInfoPJ(this._oBag, p_baseCliente, p_tableConcerne);
 
 			DialogService_Abonner(_vm_tooltip_pj);
 
-			_vm_tooltip_pj.Initialiser();
+			_vm_tooltip_pj.Init_DataSet();
 
-			_vm_tooltip_pj.LoadPJMandatory(_id_pj_concerne);
+			_vm_tooltip_pj.Fill_PJ(_id_pj_concerne);
 			this.DataContext = _vm_tooltip_pj;
 			Charger();
 			Localiser();

@@ -9,7 +9,7 @@ namespace ReflexClient.Panels {
     public partial class panToolTipParticip : ReflexClient.Panels.PanelBase {
         
         #region Private Fields
-        private ag _oViewModel;
+        private ViewModelPopupInfoParticip _oViewModel;
         
         private bool _participEstFavoris = false;
         #endregion
@@ -77,9 +77,9 @@ namespace ReflexClient.Panels {
         {
             eSchemaTable id_SchemaTable = p_args.Id_SchemaTable;
             bool flag = id_SchemaTable == eSchemaTable.AUTRE;
-            this._oViewModel = new ag(this._oBag, p_baseCliente);
-            this._oViewModel.a();
-            this._oViewModel.d(p_args.Id_Selected, flag);
+            this._oViewModel = new ViewModelPopupInfoParticip(this._oBag, p_baseCliente);
+            this._oViewModel.Init_DataSet();
+            this._oViewModel.Fill_Participant(p_args.Id_Selected, flag);
             ParticipEstFavoris = this._oViewModel.Model.est_favoris;
             this.DataContext = this._oViewModel;
             this.Charger();

@@ -81,6 +81,16 @@ namespace ReflexClient.Panels
             GestLiens();
         }
 
+        /// <summary>Adresse courte de la société : département et ville, puis pays.</summary>
+        private string Address()
+        {
+            var model = m_oVM.Model;
+            string ligne = ((model.code_departem_fr ?? "") + " " + (model.ville ?? "")).Trim();
+            if (!string.IsNullOrEmpty(model.lib_pays))
+                ligne = ligne.Length > 0 ? ligne + Environment.NewLine + model.lib_pays : model.lib_pays;
+            return ligne;
+        }
+
         private void GestLiens()
         {
             

@@ -14,7 +14,7 @@ namespace ReflexClient.Panels
     public partial class panToolTipTache : PanelBase
     {
         #region Variable(s) global(e)s
-		VM_panToolTipTache c_FictViewModel_ToolTibTache;
+		VM_DetailTache c_FictViewModel_ToolTibTache;
 		#endregion
 
 		#region CONSTRUCTEUR(s)
@@ -38,9 +38,9 @@ namespace ReflexClient.Panels
             Int16 wiidParent;
 			wiidParent = (Int16)p_args.Id_Parent;
 
- 			c_FictViewModel_ToolTibTache = new VM_panToolTipTache( _oBag, pobjBase, wiidParent);
-			c_FictViewModel_ToolTibTache.Charger();
-			c_FictViewModel_ToolTibTache.Selectionner_Tache( p_args.Id_Selected );
+			c_FictViewModel_ToolTibTache = new VM_DetailTache( _oBag, pobjBase, wiidParent);
+			c_FictViewModel_ToolTibTache.Initialiser();
+			c_FictViewModel_ToolTibTache.NouveauVisualiser( p_args.Id_Selected );
 
 			Charger();
 			Localiser();
@@ -123,14 +123,37 @@ namespace ReflexClient.Panels
         #endregion
 
         #region METHODE(s)
+		/// <summary>
+		/// Les trois boutons de statut proposent les statuts vers lesquels la tâche peut basculer.
+		/// </summary>
+		private void Mettre_a_Jour()
+		{
+			Button[] boutons = { btn_modif_statut_gauche, btn_modif_statut_milieu, btn_modif_statut_droite };
+			MahApps.Metro.IconPacks.PackIconMaterial[] images = { img_btn_modif_statut_gauche, img_btn_modif_statut_milieu, img_btn_modif_statut_droite };
+			TextBlock[] textes = { txt_btn_modif_statut_gauche, txt_btn_modif_statut_milieu, txt_btn_modif_statut_droite };
+			var statuts = c_FictViewModel_ToolTibTache.Model.list_statut_basculable;
+			for (int i = 0; i < boutons.Length; i++)
+			{
+				if (statuts == null || i >= statuts.Count)
+				{
+					boutons[i].Visibility = Visibility.Collapsed;
+					continue;
+				}
+				boutons[i].Tag = statuts[i];
+				images[i].Kind = c_FictViewModel_ToolTibTache.Get_PackIcon_From_Id_Statut(statuts[i]);
+				textes[i].Text = _oBaseCliente.Cache.LibFix_StatutTache.TryGetValue(statuts[i], out string libelle) ? libelle : statuts[i].ToString();
+				boutons[i].Visibility = Visibility.Visible;
+			}
+		}
+
         private void ModifierStatut(eStatutTache p_value)
         {
-			c_FictViewModel_ToolTibTache.Modif_Statut_Tache(p_value);
+			c_FictViewModel_ToolTibTache.Changer_Statut(p_value);
 			this.Raise_Pannel_Tache_Fermer_ToolTip(null);
 		}
         #endregion
 
 
-        internal VM_panToolTipTache ViewModel { get { return c_FictViewModel_ToolTibTache; } }
+        internal VM_DetailTache ViewModel { get { return c_FictViewModel_ToolTibTache; } }
     }
 }

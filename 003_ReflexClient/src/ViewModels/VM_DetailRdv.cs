@@ -305,6 +305,12 @@ namespace ReflexClient.ViewModels
 
         #region Méthodes Publiques
 
+        /// <summary> Prépare les pièces jointes avant la lecture d'un rendez-vous </summary>
+        public void Initialiser()
+        {
+            this._SubVM_PJ.Initialiser();
+        }
+
         public bool Action_Nouveau_Rendezvous()
         {
             this.Model = new modelDetailRdv();

@@ -355,6 +355,20 @@ namespace ReflexClient.Common
 
     public partial class dsPersonne
     {
+        public partial class dtPersonneDataTable
+        {
+            /// <summary>The person of this table (users: 42, contacts...) and id, or null.</summary>
+            public dtPersonneRow FindByid_tableid_enreg(short p_id_table, int p_id_enreg)
+            {
+                foreach (dtPersonneRow l_Row in this.Rows)
+                {
+                    if (l_Row.RowState != DataRowState.Deleted && l_Row.id_table == p_id_table && l_Row.id_enreg == p_id_enreg)
+                        return l_Row;
+                }
+                return null;
+            }
+        }
+
         public partial class crmp_groupe_user_detDataTable
         {
             /// <summary>A filter on the persons of dtPersonne keeping the members of the user group.</summary>
