@@ -278,6 +278,24 @@ namespace ReflexClient
             return new Point(pScreenPoint.X / _CurrentScreen.coef_dpiX, pScreenPoint.Y / _CurrentScreen.coef_dpiY);
         }
 
+        /// <summary>Message d'erreur de saisie de l'utilisateur (filtre non valide, champ inconnu...).</summary>
+        public void ReflexErreurUtilisateur(string p_Message, string p_Titre)
+        {
+            _oDialogService.MessageBox_Show(p_Message, p_Titre, MessageBoxImage.Error);
+        }
+
+        /// <summary>Avertissement à l'utilisateur (saisie incomplète).</summary>
+        public void ReflexAvertissementUtilisateur(string p_Message, string p_Titre)
+        {
+            _oDialogService.MessageBox_Show(p_Message, p_Titre, MessageBoxImage.Warning);
+        }
+
+        /// <summary>Message d'erreur sous le titre de la fenêtre.</summary>
+        public void ShowMyMessageBoxError(string p_Message)
+        {
+            _oDialogService.MessageBox_Show(p_Message, this.Title, MessageBoxImage.Error);
+        }
+
         /// <summary>
         /// Recomputes only when Top has grown past the last value seen. _Top starts at 0, so a
         /// window whose Top stays at or below 0 never gets a cap, and moving a window back up keeps

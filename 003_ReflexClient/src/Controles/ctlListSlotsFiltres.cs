@@ -53,6 +53,23 @@ namespace ReflexClient.Controles
         claSchemaTable m_SchemaTable;
 
         //////////
+        // Constantes
+        ////
+
+        // Préfixes des champs de date d'un cube (Date-Y, Date-M, Date-W...) ; les deux autres sont de
+        // la même famille
+        const String cCol_Prefix_Date = "Date-";
+        const String cCol_Prefix_DateTime = "DateTime-";
+        const String cCol_Prefix_Time = "Time-";
+
+        // Filtre des valeurs génériques : elles partagent une table et se distinguent par leur type
+        const String cGenerique_Debut = "typ_generique='";
+        const String cGenerique_Fin = "'";
+
+        // Un filtre terminé par ce séparateur attend la date choisie au calendrier (filtres spéciaux)
+        const String cDate_Operateur_Fin = ":";
+
+        //////////
         // Fields
         ////
 
@@ -723,6 +740,60 @@ namespace ReflexClient.Controles
             _dlgCalendrier.Dispose();
         }
 
+
+        /* Invoque le sélecteur des codes de la table jointe du champ ; p_filtre_table restreint
+         * la table (type générique, valeur du champ parent) */
+        private void Slot_Picker_MainCollDialog(ctlSlotFiltre p_filtre, Point p_position, dtListeChampRow p_drSource, String p_filtre_table)
+        {
+            DataSet _ds_codes;
+
+            try
+            {
+                _ds_codes = GetDataReffSet(p_drSource.JoinTable, 0, p_filtre_table);
+            }
+            catch (Exception ex)
+            {
+                if (null != m_rrepWindow)
+                    m_rrepWindow.ReflexErreurUtilisateur(m_localisation.GetText(Asy.IdRes, "_#0833", "Echec de la lecture des données : ") + Environment.NewLine + ex.Message, Convert.ToString(p_filtre.lbl_name.Content));
+                return;
+            }
+            if (_ds_codes.Tables.Count == 0) return;
+
+            // Le sélecteur lit les deux premières colonnes (code, libellé) sous ces noms
+            DataTable _dt_codes = _ds_codes.Tables[0];
+            if (_dt_codes.Columns.Count < 2) return;
+            _dt_codes.Columns[0].ColumnName = "Code";
+            _dt_codes.Columns[1].ColumnName = "Libelle";
+
+            WinPickerCodeLib _dlgPicker = new WinPickerCodeLib(m_Bag);
+            _dlgPicker.ds_ListeCodes = _ds_codes;
+            _dlgPicker.DataTableName = p_drSource.JoinTable;
+            _dlgPicker.SelectionMultiplePermise = true;
+
+            // Choix par libellé, sauf pour les codes et identifiants
+            _dlgPicker.SelectionLibelle = !p_drSource.FieldName.StartsWith("cod") && !p_drSource.FieldName.StartsWith("id") && !p_drSource.IsCubeTableField;
+
+            _dlgPicker.FilterExpression = p_filtre.Decharger();
+            _dlgPicker.Libelle_Liste = Convert.ToString(p_filtre.lbl_name.Content);
+
+            if (p_drSource.FieldName.StartsWith("id") || p_drSource.FieldName.StartsWith("meta_"))
+            {
+                _dlgPicker.Titre_Colonne_Code = m_localisation.GetText(Asy.IdRes, "_#0499", "Identifiant");
+            }
+            if (p_drSource.FieldName.StartsWith("id"))
+            {
+                _dlgPicker.Type_Colonne_Code = eVswDataType.Integer;
+            }
+            _dlgPicker.Charger();
+
+            _dlgPicker.Positionner(p_position);
+            if (null != m_rrepWindow) _dlgPicker.Owner = m_rrepWindow;
+
+            if (_dlgPicker.ShowDialog() == true)
+            {
+                p_filtre.Charger(_dlgPicker.FilterExpression);
+            }
+        }
 
         private DataSet GetDataReffSet(String p_tablename, int p_colordervalue, String p_colfilterstring)
         {

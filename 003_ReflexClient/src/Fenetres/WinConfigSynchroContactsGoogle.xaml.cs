@@ -94,7 +94,7 @@ public partial class WinConfigSynchroContactsGoogle : WindowBase
 			ISourceSyncContact source_google = null;
 			string sErrMsg = "";
 
-			if ( ! claAppSynchroContact.Initialiser_Source_Syncronisation_Contact( eContactSource.GoogleContacts, config, out source_google, out sErrMsg ) )
+			if ( ! claAppSynchroContact.Initialiser_Source_Syncronisation_Contact( eContactSource.GoogleContacts, config, ref source_google, ref sErrMsg ) )
 			{
 				string sMsg1 = _oLocal.GetText( this.Asy.IdRes, "UIErreurs", "ConnexionContactsGoogle" );
 				string sMsg2 = sMsg1 + " : " + sErrMsg;

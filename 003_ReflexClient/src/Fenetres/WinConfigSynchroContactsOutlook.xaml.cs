@@ -52,7 +52,7 @@ namespace ReflexClient.Fenetres
 
 				ISourceSyncContact oSource = null;
 				string strErrMsg = "";
-                if (AppLayer.claAppSynchroContact.Initialiser_Source_Syncronisation_Contact(eContactSource.OUTLOOK_LOCAL, appConfig, out oSource, out strErrMsg) == false)
+                if (AppLayer.claAppSynchroContact.Initialiser_Source_Syncronisation_Contact(eContactSource.OUTLOOK_LOCAL, appConfig, ref oSource, ref strErrMsg) == false)
                 {
 					ErrorMsg = _oLocal.GetText(Asy.IdRes, eLibelle.TXT_SYNCHRO_OUTLOOK_CONNEXION_KO, eLibelle.MSG_EXCEL_ALIGN_RIGHT);
 					ErrorMsg += System.Environment.NewLine + System.Environment.NewLine + "Error SIP: " + strErrMsg;

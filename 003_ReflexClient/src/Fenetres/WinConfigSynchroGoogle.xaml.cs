@@ -102,7 +102,7 @@ namespace ReflexClient.Fenetres
 			if (_oBaseCliente.Pref_Serveur.Agenda_Config_Unique)
 			{
 				string sStatut = string.Empty;
-				if (!_oAppCourante.Controler_Unicite_Config_Agenda(_oCalendSelect.IdCalend, out sStatut))
+				if (!_oAppCourante.Controler_Unicite_Config_Agenda(_oCalendSelect.IdCalend, ref sStatut))
 				{
 					string sMsg2 = _oLocal.GetText(Asy.IdRes, "Synchroniser.err_calend_deja_selectione", "err_calend_deja_selectione:Ce calendrier est déjà actif pour un autre compte utilisateur.");
 
@@ -126,13 +126,13 @@ namespace ReflexClient.Fenetres
 			try
 			{
 				var oAgendaConfig = new claAppConfigSynchroAgenda(_oBaseCliente);
-				ISourceSync oSource = null;
+				ISourceSyncAgenda oSource = null;
 				oAgendaConfig.Email = p_sEmail;
 
-				if (claAppSynchroAgenda.Initialiser_Source_Syncronisation_Agenda(eAgendaSource.GoogleCalendar, oAgendaConfig, out oSource, out sMsg))
+				if (claAppSynchroAgenda.Initialiser_Source_Syncronisation_Agenda(eAgendaSource.GoogleCalendar, oAgendaConfig, ref oSource, ref sMsg))
 				{
 					//Création de la source de synchro
-					_oSource = (ISourceSyncAgenda)oSource;
+					_oSource = oSource;
 					bRet = _oSource.SeConnecter(true);
 
 					var sMsg2 = "";

@@ -9,6 +9,7 @@ using ReflexClient.ViewModels;
 using ReflexClient.AppLayer;
 using ReflexClient.Common;
 using ReflexClient.Models;
+using ReflexClient.Utility;
 
 namespace ReflexClient.Fenetres
 {
@@ -17,11 +18,11 @@ namespace ReflexClient.Fenetres
     /// </summary>
     public partial class WinDetailAbsence : WindowBase
     {
-        private VM_ListeAbsence _oVM;
+        private VM_DetailAbsence _oVM;
         private static WinDetailAbsence _instance;
         private bool _abo_mess;
         private bool _maj_dates_en_cours;
-        private Popup_Class _oToolTip;
+        private claToolTipAction _oToolTip;
 
         public WinDetailAbsence(ReflexClient.Common.claBag p_oBag, ClaAppLayer p_oBaseCliente, short p_id_user_agenda)
             : base(p_oBag, p_oBaseCliente)
@@ -29,10 +30,10 @@ namespace ReflexClient.Fenetres
         InitializeComponent();
 
             DefInstance = this;
-            DataContext = _oVM = new VM_ListeAbsence(p_oBag, p_oBaseCliente, p_id_user_agenda);
+            DataContext = _oVM = new VM_DetailAbsence(p_oBag, p_oBaseCliente, p_id_user_agenda);
             DialogService_Abonner(_oVM);
             _oVM.Model_Charge += _oVM_Model_Charge;
-            _oVM.Charger();
+            _oVM.New_Model_Absence();
             InitialiserControles();
             InitialiserTextes();
         }
@@ -73,8 +74,8 @@ namespace ReflexClient.Fenetres
             dat_Date_fin.WorkEndTime = _oBaseCliente.UserBaseSettings.Pref_Agenda_Heure_Fin_Travail;
             dat_Date_fin.StartDateTimeControl = dat_Date_debut;
 
-            txt_ComplPublic.MaxLength = _oVM.dsa.crmd_absence.complement_publicColumn.MaxLength;
-            txt_libPrive.MaxLength = _oVM.dsa.crmd_absence.titre_priveColumn.MaxLength;
+            txt_ComplPublic.MaxLength = _oVM.ds_Absence.crmd_absence.complement_publicColumn.MaxLength;
+            txt_libPrive.MaxLength = _oVM.ds_Absence.crmd_absence.titre_priveColumn.MaxLength;
             Init_journee_entiere = true;
             txt_message1.Text = "";
         }
@@ -107,16 +108,16 @@ namespace ReflexClient.Fenetres
             switch (e.Action)
             {
                 case eActionRequest.Creation:
-                    _oVM.Init_dates = Init_dates;
+                    _oVM.InputDateRange = Init_dates;
                     _oVM.Init_journee_entiere = Init_journee_entiere;
-                    if (!_oVM.Creer()) { return false; }
+                    if (!_oVM.New_Model()) { return false; }
                     break;
                 case eActionRequest.Init_Read:
                     Montrer_Absence(e.Id_Selected);
-                    if (!_oVM.Charger(e.Id_Selected)) { return false; }
+                    if (!_oVM.New_Model(e.Id_Selected)) { return false; }
                     break;
                 case eActionRequest.Init_ReRead:
-                    if (!_oVM.Recharger_Absence_Courante(e.Id_Selected)) { return false; }
+                    _oVM.RafraichirModelAbsence(e.Id_Selected);
                     break;
                 default:
                     break;
@@ -185,11 +186,12 @@ namespace ReflexClient.Fenetres
             {
                 txt_message1.Text = _oLocal.GetText(Asy.IdRes, "txt_005", "Absence trouvée aussi chez {0} en tant que Ressource.", new string[] { _oBaseCliente.Config_Synchro_Agenda.Libelle_Source });
             }
-            if ((Ressource_Creee_Par_Sources)_oVM.Model.Id_origine_creation == Ressource_Creee_Par_Sources.Agenda_Google)
+            // Absence venue de l'agenda Google synchronisé
+            if (_oVM.Model.Id_origine_creation != (int)eOrigineCreationEvt.ReflexClient && _oBaseCliente.Config_Synchro_Agenda.Source == eAgendaSource.GoogleCalendar)
             {
                 txt_msg_info_origine_agenda_externe.Text = _oLocal.GetText(Asy.IdRes, "Txt_006", "Cet agenda est géré depuis Google Agenda.", new string[] { });
             }
-            _oToolTip = new Popup_Class(_oBag, _oBaseCliente, this, _oVM.Model, AbsenceToolTip, popupToolTip);
+            _oToolTip = new claToolTipAction(_oBag, _oBaseCliente, this, _oVM.Model, AbsenceToolTip, popupToolTip);
         }
 
 
@@ -208,7 +210,7 @@ namespace ReflexClient.Fenetres
 
         private void btn_OK_Click(object sender, RoutedEventArgs e)
         {
-            if (_oVM.Enregistrer(false))
+            if (_oVM.Sauvegarder(false))
             {
                 Close();
             }
@@ -229,7 +231,7 @@ namespace ReflexClient.Fenetres
 
         private void btn_Restore_Click(object sender, RoutedEventArgs e)
         {
-            if (_oVM.Restaurer())
+            if (_oVM.Reactiver())
             {
                 Close();
             }

@@ -8,6 +8,8 @@ using ReflexClient.Controles;
 using ReflexClient.ViewModels;
 using MahApps.Metro.Controls;
 
+using ReflexClient.Utility;
+
 namespace ReflexClient.Fenetres
 {
     public partial class WinDetailAnnonce : WindowBase
@@ -15,7 +17,7 @@ namespace ReflexClient.Fenetres
         VM_DetailAnnonce _ViewModel;
         bool _manipinfo;
         bool _manipinfo2;
-        UCD_tooltip_annonce _util;
+        claToolTipAction _util;
 
         private static WinDetailAnnonce _DefInstance = null;
         public static WinDetailAnnonce DefInstance
@@ -168,7 +170,7 @@ namespace ReflexClient.Fenetres
                 bar_boutons.btn_Cancel.Content = _oLocal.GetText(Asy.SurLaLigne, 25, eLibelleObjet.CTL, eLibelleRubrique.Unused);
             }
 
-            _util = new UCD_tooltip_annonce(_oBag, _oBaseCliente, this, _ViewModel.Model, AnnonceToolTip, popupToolTip);
+            _util = new claToolTipAction(_oBag, _oBaseCliente, this, _ViewModel.Model, AnnonceToolTip, popupToolTip);
         }
 
         private void this__Loaded(object sender, RoutedEventArgs e)
@@ -261,7 +263,7 @@ namespace ReflexClient.Fenetres
                 return;
 
             string texte = _oLocal.GetText(Asy.IdRes, "", "", new string[] { _ViewModel.Model.agenda_uid });
-            _util.Afficher(eTypeToolTip.Info_Agenda, btn, -1, _ViewModel.Model.id_annonce, null, null, null, texte, "");
+            _util.Start(eTypeToolTip.Info_Agenda, btn, -1, _ViewModel.Model.id_annonce, null, null, null, texte, "");
         }
     }
 }

@@ -209,7 +209,7 @@ namespace ReflexClient.Fenetres
         private void Remplir_Liste()
         {
             _dsListe = new DataSet();
-            _App_Opport.ListeParam_Fill_Liste(_dsListe, _dtListeChamp, default(eDemandeRequeteSQL)); 
+            _App_Opport.Fill_Liste(_dsListe, _dtListeChamp, default(eDemandeRequeteSQL)); 
 
             // Préparer la vue pour le tri
             _dvListe = new DataView();

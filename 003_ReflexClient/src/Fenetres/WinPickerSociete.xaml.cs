@@ -187,9 +187,9 @@ namespace ReflexClient.Fenetres
             _dtlistechamp.RequireField(ReflexSiteConstantes.c_SRC_Soundex_Soc);
             _dtlistechamp.RequireField(ReflexBI.cChampId);
             // Ne pas prendre les sociétés annulées
-            _App_Societe.ListeParam_InclureAnnules = false;
+            _App_Societe.InclureAnnules = false;
 
-            _App_Societe.ListeParam_Fill_Liste(_ListeSocietes, _dtlistechamp, eDemandeRequeteSQL.Leger);
+            _App_Societe.Fill_Liste(_ListeSocietes, _dtlistechamp, eDemandeRequeteSQL.Leger);
 
             _ListeSocietesDV = new DataView();
             _ListeSocietesDV.Table = _ListeSocietes.Tables[0];

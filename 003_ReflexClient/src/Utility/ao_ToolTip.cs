@@ -134,6 +134,78 @@ namespace ReflexClient.Utility
 
         #endregion
 
+        #region Affichage du ToolTip
+
+        /// <summary>
+        /// Ouvre la bulle d'information sur p_Sender : le panneau du type demandé (opportunité,
+        /// professionnel, participant ou données de la fiche ouverte), son titre et ses actions.
+        /// </summary>
+        /// <param name="p_Type">Type de bulle</param>
+        /// <param name="p_Sender">Contrôle sous lequel la bulle s'ouvre</param>
+        /// <param name="p_IdTable">Table de l'élément (participants, professionnels), -1 sinon</param>
+        /// <param name="p_IdRequest">Identifiant de l'élément</param>
+        /// <param name="p_Model">Modèle de l'élément (professionnel : sa pièce jointe)</param>
+        /// <param name="p_cmdAction">Commande d'ouverture (professionnel)</param>
+        /// <param name="p_cmdDelAction">Commande de suppression (professionnel)</param>
+        /// <param name="p_Contexte">Texte des données de la fiche</param>
+        /// <param name="p_Accroche">Accroche des données de la fiche</param>
+        public void Start(eTypeToolTip p_Type, System.Windows.FrameworkElement p_Sender, int p_IdTable, int p_IdRequest, object p_Model, ICommand p_cmdAction, ICommand p_cmdDelAction, string p_Contexte, string p_Accroche)
+        {
+            eSchemaTable eSchTabRequest = eSchemaTable.Aucun;
+            ToolTipRequestEventArgs cToolTipRequestArgs;
+            bool bolIsFavoris = false;
+            string strTooltipHeader;
+            PanelBase Pan_CtrlLoaded;
+            bool bolLoaded;
+
+            if (cToopTip == null || cVue_ToolTip == null) return;
+
+            cToopTip.IsOpen = false;
+
+            switch (p_Type)
+            {
+                case eTypeToolTip.Opportunity:
+                    bolLoaded = Loaded_Opport(p_IdRequest, out eSchTabRequest, out cToolTipRequestArgs, out bolIsFavoris, out strTooltipHeader, out Pan_CtrlLoaded);
+                    break;
+                case eTypeToolTip.Professionnel:
+                    bolLoaded = Loaded_Professionnel(p_IdRequest, p_IdTable, p_Model, p_cmdAction, p_cmdDelAction, out eSchTabRequest, out cToolTipRequestArgs, out bolIsFavoris, out strTooltipHeader, out Pan_CtrlLoaded);
+                    break;
+                case eTypeToolTip.Contact:
+                case eTypeToolTip.Personne:
+                    bolLoaded = Loaded_Participant(p_IdRequest, p_IdTable, out eSchTabRequest, out cToolTipRequestArgs, out bolIsFavoris, out strTooltipHeader, out Pan_CtrlLoaded);
+                    break;
+                case eTypeToolTip.Info_Agenda:
+                case eTypeToolTip.Date:
+                    bolLoaded = Loaded_Annex_Data(p_Contexte, p_Accroche, out strTooltipHeader, out Pan_CtrlLoaded);
+                    break;
+                default:
+                    return;
+            }
+
+            if (!bolLoaded || Pan_CtrlLoaded == null) return;
+
+            claToolTipData AppToolTipData = new claToolTipData()
+            {
+                TypeToolTip = p_Type,
+                IdTable = (p_IdTable > 0) ? p_IdTable : (int)eSchTabRequest,
+                IdRequest = p_IdRequest,
+                EstFavoris = bolIsFavoris
+            };
+
+            cVue_ToolTip.Title = strTooltipHeader;
+            cVue_ToolTip.DataRow = AppToolTipData;
+            cVue_ToolTip.MainPanel = Pan_CtrlLoaded;
+            cVue_ToolTip.CloseCommand = new RelayCommand(o => cToopTip.IsOpen = false);
+            cVue_ToolTip.EditCommand = new RelayCommand(o => Vue_Consult(o));
+            cVue_ToolTip.FavorisCommand = new RelayCommand(o => Action_Favoris(ref o));
+
+            cToopTip.PlacementTarget = p_Sender;
+            cToopTip.Placement = PlacementMode.Bottom;
+            cToopTip.IsOpen = true;
+        }
+
+        #endregion
+
         #region Chargement des paramètres du ToolTip
 
         /// <summary>Chargement des PopUp des opportunity</summary>
@@ -264,11 +336,6 @@ namespace ReflexClient.Utility
             {
                 //Popup du formulaire des annonces
                 strTooltipHeader = cLoc.GetText(Asy.IdRes, "TT_Annonce_Head", "Données de l'annonce");
-            }
-            else if ((cWBase as WinDetailMemo) != null)
-            {
-                //Popup du formulaire des mémos
-                strTooltipHeader = cLoc.GetText(Asy.IdRes, "MemoPopUpHead", "Consulter les informations du mémo");
             }
             else
             {

@@ -62,6 +62,9 @@ namespace ReflexClient.ViewModels
             get { return _inputDateRange; }
             set { _inputDateRange = value; }
         }
+        /// <summary>Une nouvelle absence couvre des journées entières</summary>
+        public bool Init_journee_entiere { get; set; } = true;
+
         public bool Afficher_status
         {
             get { return _Afficher_status; }
@@ -142,7 +145,7 @@ namespace ReflexClient.ViewModels
             }
             _oRow_Absence = _oDsAbsence.crmd_absence[0];
 
-            l();
+            Remplir_Model();
             CalcAccess();
         }
         /// <summary>
@@ -166,8 +169,8 @@ namespace ReflexClient.ViewModels
             _oAppAbsence.New_Detail_Absence(_oDsAbsence);
             _oRow_Absence = _oDsAbsence.crmd_absence[0];
 
-            n();
-            l();
+            Initialiser_Nouvelle_Absence();
+            Remplir_Model();
             CalcAccess();
             Raise_Model_Charge(new EventArgs());
 
@@ -204,7 +207,7 @@ namespace ReflexClient.ViewModels
 
             _oRow_Absence = _oDsAbsence.crmd_absence[0];
 
-            l();
+            Remplir_Model();
             CalcAccess();
             Mettre_A_Jour_Date_Consultation(Id_Absence);
 
@@ -251,7 +254,7 @@ namespace ReflexClient.ViewModels
 
             _oDsAbsence.AcceptChanges();
             _ModelDetail.AcceptChanges();
-            g(_oRow_Absence.id_absence);
+            Signaler_Modification(_oRow_Absence.id_absence);
             Envoyer_Rafraichissement(_oRow_Absence.id_absence);
             Toaster_Send_Success(_oLocal.GetText(Asy.IdRes, "Absence ajoutée.", "Absence added."), "");
             return true;
@@ -268,7 +271,7 @@ namespace ReflexClient.ViewModels
 
             _oDsAbsence.AcceptChanges();
             _ModelDetail.AcceptChanges();
-            g(_oRow_Absence.id_absence);
+            Signaler_Modification(_oRow_Absence.id_absence);
             Envoyer_Rafraichissement(_oRow_Absence.id_absence);
             Toaster_Send_Success(_oLocal.GetText(Asy.IdRes, "Absence modifiée.", "Absence modified."), "");
             return true;
@@ -283,7 +286,7 @@ namespace ReflexClient.ViewModels
                 return false;
             }
 
-            g(Id_Absence);
+            Signaler_Modification(Id_Absence);
             Envoyer_Rafraichissement(Id_Absence);
             Toaster_Send_Success(_oLocal.GetText(Asy.IdRes, "Absence annulée.", "Absence cancelled."), "");
             return true;
@@ -298,7 +301,7 @@ namespace ReflexClient.ViewModels
                 return false;
             }
 
-            g(Id_Absence);
+            Signaler_Modification(Id_Absence);
             Envoyer_Rafraichissement(Id_Absence);
             Toaster_Send_Success(_oLocal.GetText(Asy.IdRes, "Absence réactivée.", "Absence reactivated."), "");
             return true;
@@ -313,7 +316,7 @@ namespace ReflexClient.ViewModels
             if (!Validation())
                 return false;
 
-            m();
+            Mettre_A_Jour_Absence();
 
             if (ModeSaisie == eModeSaisie.Ajout)
             {
@@ -438,6 +441,118 @@ namespace ReflexClient.ViewModels
             Model_est_Charge = false;
             Changer_ModeSaisie(eModeSaisie.Aucun);
         }
+
+        #region ----------------- MODEL <-> ABSENCE -------------------
+
+        /// <summary>
+        /// Nouvelle absence : l'agenda de l'utilisateur demandé, les dates demandées (journées
+        /// entières, ou de l'heure de début à l'heure de fin de travail).
+        /// </summary>
+        private void Initialiser_Nouvelle_Absence()
+        {
+            _oRow_Absence.id_user_agenda = _Id_User;
+            _oRow_Absence.id_user_creation = _oBag.UserInfo.Id_User;
+            _oRow_Absence.id_origine_creation = (byte)eOrigineCreationEvt.ReflexClient;
+
+            var oMotif = _oBaseCliente.Cache.ds_MotifAbsence.crmp_motif_absence.FirstOrDefault();
+            if (oMotif != null)
+                _oRow_Absence.id_motif_absence = oMotif.id_motif_absence;
+
+            DateTime dDebut = InputDateRange.Item1;
+            DateTime dFin = InputDateRange.Item2;
+            if (dFin < dDebut)
+            {
+                dDebut = InputDateRange.Item2;
+                dFin = InputDateRange.Item1;
+            }
+
+            _oRow_Absence.journee_entiere = Init_journee_entiere;
+            if (Init_journee_entiere)
+            {
+                _oRow_Absence.date_debut = dDebut.Date;
+                _oRow_Absence.date_fin = dFin.Date;
+                if (_oRow_Absence.date_debut == _oRow_Absence.date_fin)
+                    _oRow_Absence.date_fin = _oRow_Absence.date_fin.AddDays(1);
+            }
+            else
+            {
+                _oRow_Absence.date_debut = TimeZoneInfo.ConvertTimeToUtc(dDebut.Date.Add(_oBaseCliente.UserBaseSettings.Pref_Agenda_Heure_Debut_Travail));
+                _oRow_Absence.date_fin = TimeZoneInfo.ConvertTimeToUtc(dFin.Date.Add(_oBaseCliente.UserBaseSettings.Pref_Agenda_Heure_Fin_Travail));
+            }
+        }
+
+        /// <summary>Recopie l'absence dans le modèle affiché</summary>
+        private void Remplir_Model()
+        {
+            Model.id_absence = _oRow_Absence.id_absence;
+            Model.lib_id_absence = (_oRow_Absence.id_absence > 0) ? _oRow_Absence.id_absence.ToString() : "";
+            Model.agenda_uid = _oRow_Absence.agenda_uid;
+            Model.id_motif_absence = _oRow_Absence.id_motif_absence;
+            Model.ComplementPublic = _oRow_Absence.complement_public;
+            Model.TitrePrive = _oRow_Absence.titre_prive;
+            Model.chk_Journee_entiere = _oRow_Absence.journee_entiere;
+            Model.Date_debut = _oRow_Absence.date_debut;
+            Model.Date_fin = _oRow_Absence.date_fin;
+            Model.TextDatesDebFin = ReflexHelper.GetTextRangeDate(_oBag, _oRow_Absence.date_debut, _oRow_Absence.date_fin, _oRow_Absence.journee_entiere);
+            Model.id_user_agenda = _oRow_Absence.id_user_agenda;
+
+            if (_oRow_Absence.id_user_agenda == _oBag.UserInfo.Id_User)
+            {
+                Model.prenom_nom_user_agenda = _oBag.UserInfo.Nom_Prenom;
+            }
+            else
+            {
+                dsPersonne.dtPersonneRow oUser = _oBaseCliente.Cache.Get_User(_oRow_Absence.id_user_agenda);
+                Model.prenom_nom_user_agenda = (oUser == null) ? "" : oUser.nom_prenom;
+            }
+
+            Model.chk_uid_non_trouve = _oRow_Absence.sync_uid_non_trouve;
+            Model.chk_recreer_agenda_externe = false;
+            Model.Id_origine_creation = _oRow_Absence.id_origine_creation;
+            Model.Est_Sync_Agenda_Externe = !string.IsNullOrEmpty(_oRow_Absence.agenda_uid);
+
+            Model.AcceptChanges();
+            Model_est_Charge = true;
+        }
+
+        /// <summary>Recopie le modèle saisi dans l'absence avant son enregistrement</summary>
+        private void Mettre_A_Jour_Absence()
+        {
+            _oRow_Absence.id_motif_absence = Model.id_motif_absence;
+            _oRow_Absence.complement_public = Model.ComplementPublic ?? "";
+            _oRow_Absence.titre_prive = Model.TitrePrive ?? "";
+            _oRow_Absence.journee_entiere = Model.chk_Journee_entiere;
+            _oRow_Absence.date_debut = Model.Date_debut;
+            _oRow_Absence.date_fin = Model.Date_fin;
+            _oRow_Absence.id_user_agenda = Model.id_user_agenda;
+
+            // L'absence introuvable dans l'agenda externe y sera recréée : elle perd son identifiant
+            if (Model.chk_recreer_agenda_externe)
+            {
+                _oRow_Absence.agenda_uid = "";
+                _oRow_Absence.sync_uid_non_trouve = false;
+            }
+        }
+
+        /// <summary>L'utilisateur de l'absence a changé : l'absence et les autorisations suivent</summary>
+        public void RafraichirSourceMapping()
+        {
+            if (_oRow_Absence == null) return;
+
+            Mettre_A_Jour_Absence();
+            CalcAccess();
+        }
+
+        /// <summary>Signale à l'agenda l'absence ajoutée, modifiée, annulée ou réactivée</summary>
+        private void Signaler_Modification(int Id_Absence)
+        {
+            var oSelection = new claMessengerSelection(eSchemaTable.Aucune, -1);
+            oSelection.Id_Table = eSchemaTable.Absence;
+            oSelection.ItemList.Add(Id_Absence, "", false);
+            Messenger.Default.Send<claMessengerSelection>(oSelection, eMessengerContext.ItemChange);
+        }
+
+        #endregion
 
         #region ----------------- AUTYORISATIONS -------------------
 

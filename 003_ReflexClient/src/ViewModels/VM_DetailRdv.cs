@@ -285,7 +285,7 @@ namespace ReflexClient.ViewModels
         private void m_Supprimer_PJ(object p_param)
         {
             int id_doc = -1;
-            claItemPJ item = p_param as claItemPJ;
+            modelPJ item = p_param as modelPJ;
             if (item != null)
                 id_doc = item.Id_doc;
             else
@@ -690,7 +690,7 @@ namespace ReflexClient.ViewModels
                 dsPersonne.dtPersonneRow _p = this._oBaseCliente.Cache.Get_User(_rowRdv.id_user_agenda);
                 if (_p is null)
                 {
-                    this.Model.Nom_user_agenda = "8oMO/fLn0Yb8k+3w" + this._oLocal.GetText(this.Asy.IdRes, "5490", "Utilisateur") + "5f1b2061";
+                    this.Model.Nom_user_agenda = "8oMO/fLn0Yb8k+3w" + this._oLocal.GetText(Asy.IdRes, "5490", "Utilisateur") + "5f1b2061";
                     this.Model.Email_user_agenda = "";
                     this.Model.Image_user_agenda = ReflexHelper.Get_Avatar_Defaut();
                 }
@@ -1355,7 +1355,7 @@ namespace ReflexClient.ViewModels
 
             p_Particip.Id_table = 0;
             p_Particip.Id_enreg = 0;
-            p_Particip.Nom_prenom = "8oMO/fLn0Yb8k+3w" + this._oLocal.GetText(this.Asy.IdRes, "6190", "Personne inconnu") + "5f1b2061";
+            p_Particip.Nom_prenom = "8oMO/fLn0Yb8k+3w" + this._oLocal.GetText(Asy.IdRes, "6190", "Personne inconnu") + "5f1b2061";
             p_Particip.Image_personne = ReflexHelper.Get_Avatar_Defaut();
         }
 
@@ -1471,6 +1471,37 @@ namespace ReflexClient.ViewModels
                 return false;
             }
             return true;
+        }
+
+        /// <summary>Recopie le modèle saisi dans le rendez-vous et ses participants avant l'enregistrement</summary>
+        private void m_Updater_crmd_rdv()
+        {
+            this._rowRdv.titre = this.Model.Titre ?? "";
+            this._rowRdv.lieu = this.Model.Lieu ?? "";
+            this._rowRdv.description = this.Model.Description ?? "";
+            this._rowRdv.note = this.Model.Note ?? "";
+
+            this._rowRdv.id_user_agenda = this.Model.Id_user_agenda;
+            this._rowRdv.id_fam_rdv = this.Model.id_fam_rdv;
+            this._rowRdv.id_societe = this.Model.id_Societe;
+            this._rowRdv.id_opport = this.Model.id_Opport;
+            this._rowRdv.confirme = this.Model.chk_Confirme;
+
+            this._rowRdv.journee_entiere = this.Model.chk_Journee_entiere;
+            this._rowRdv.date_debut = this.Model.Date_debut;
+            this._rowRdv.date_fin = this.Model.Date_fin;
+            this._rowRdv.timezone = this.Model.TimeZone ?? "";
+
+            this._rowRdv.agenda_a_synchroniser = this.Model.chk_Agenda_a_synchroniser;
+
+            // Le rendez-vous introuvable dans l'agenda externe y sera recréé : il perd son identifiant
+            if (this.Model.chk_recreer_agenda_externe)
+            {
+                this._rowRdv.agenda_uid = "";
+                this._rowRdv.sync_uid_non_trouve = false;
+            }
+
+            this.m_Updater_crmd_rdv_particip();
         }
 
         private void m_Updater_crmd_rdv_particip()

@@ -139,7 +139,7 @@ namespace ReflexClient.ViewModels
       _dv_Liste_Evt.Table = null;
 
       // Toutes les taches
-      _oAppTache.ListeParam_Id_Tache = -1;
+      _oAppTache.Id_Unique = -1;
 
       // Recréer un dataset pour la data source
       _ds_Liste_Evt = new dsAgendaEvt3();
@@ -273,7 +273,7 @@ namespace ReflexClient.ViewModels
       switch (p_Selection.Id_Table)
       {
         case eSchemaTable.dtTache:
-          _oAppTache.ListeParam_Id_Tache = idTache;
+          _oAppTache.Id_Unique = idTache;
           _oAppTache.Fill_Liste_Module_Non_planifie(p_dsAgendaEvt, this._oBag.UserInfo.Id_User);
           break;
         default:

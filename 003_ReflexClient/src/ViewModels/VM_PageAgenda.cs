@@ -432,10 +432,10 @@ namespace ReflexClient.ViewModels
          // Réinitialiser le Table de la DataView
          _dv_Liste_Evt.Table = null;
 
-         _AppRdv.ListeParam_Id_Rdv = -1;
-         _AppAbsence.ListeParam_Id_Absence = -1;
-         _AppAnnonce.ListeParam_Id_Annonce = -1;
-         _AppTache.ListeParam_Id_Tache = -1;
+         _AppRdv.Id_Unique = -1;
+         _AppAbsence.Id_Unique = -1;
+         _AppAnnonce.Id_Unique = -1;
+         _AppTache.Id_Unique = -1;
 
          if (_Action_Chargement_Terminee == false)
          {
@@ -650,19 +650,19 @@ namespace ReflexClient.ViewModels
          switch (p_Selection.Id_Table)
          {
             case eSchemaTable.Rendezvous:
-               _AppRdv.ListeParam_Id_Rdv = p_Id;
+               _AppRdv.Id_Unique = p_Id;
                _AppRdv.Fill_Liste_Page_agenda(p_ds, p_Id_User_Liste, _UTC_dt_PremierEvenement, Constantes.ctDATE_MAX);
                break;
             case eSchemaTable.Absence:
-               _AppAbsence.ListeParam_Id_Absence = p_Id;
+               _AppAbsence.Id_Unique = p_Id;
                _AppAbsence.Fill_Liste_Page_agenda(p_ds, p_Id_User_Liste, _UTC_dt_PremierEvenement, Constantes.ctDATE_MAX);
                break;
             case eSchemaTable.Annonce:
-               _AppAnnonce.ListeParam_Id_Annonce = p_Id;
+               _AppAnnonce.Id_Unique = p_Id;
                _AppAnnonce.Fill_Liste_Page_agenda(p_ds, p_Id_User_Liste, _UTC_dt_PremierEvenement, Constantes.ctDATE_MAX);
                break;
             case eSchemaTable.Tache:
-               _AppTache.ListeParam_Id_Tache = p_Id;
+               _AppTache.Id_Unique = p_Id;
                _AppTache.Fill_Liste_Page_agenda(p_ds, p_Id_User_Liste, _UTC_dt_PremierEvenement, Constantes.ctDATE_MAX);
                break;
          }
