@@ -1,4 +1,5 @@
 using System;
+using Asy = ReflexClient.Asy;
 using System.Collections.Generic;
 using System.Collections;
 using System.Data;

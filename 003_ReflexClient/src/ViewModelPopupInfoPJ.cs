@@ -104,7 +104,7 @@ class ViewModelPopupInfoPJ : ViewModelBase
         }
 
         Model.prenom_nom_user_creation = _dsDocHeader1Row.lib_user_creation;
-        Model.taille_origine_ko = int.TryParse(_dsDocHeader1Row.taille_ori_ko, out int taille) ? taille : 0;
+        Model.taille_origine_ko = _dsDocHeader1Row.taille_ori_ko;
         Model.date_creation = _dsDocHeader1Row.date_creation;
     }
 }

@@ -2,6 +2,7 @@
 
 namespace ReflexClient.Fenetres
 {
+    using Asy = ReflexClient.Asy;
     using AppLayer;
     using Common;
     using System;

@@ -184,7 +184,7 @@ namespace ReflexClient.Fenetres
                 else
                 {
                     string msg = _oLocal.GetText(Asy.IdRes, "Script_Merci_cocher_champs", "Script_Merci_cocher_champs_explic");
-                    Alert(msg, base.Title);
+                    ReflexAvertissementUtilisateur(msg, base.Title);
                 }
 
                 return;

@@ -68,16 +68,16 @@ namespace ReflexClient.Fenetres
       {
          this.Title = "";
 
-         ong_User.Header = " " + this._oLocal.GetText(this.bag.IdRes, "23457", "Utilisateurs") + " ";
+         ong_User.Header = " " + this._oLocal.GetText(Asy.IdRes, "23457", "Utilisateurs") + " ";
 
-         this.lbl_user_groupe.Content = this._oLocal.GetText(this.bag.IdRes, "28400", "Groupe") + " : ";
-         this.bar_boutons.btn_Cancel.Content = this._oLocal.GetText(this.bag.IdRes, "24613", "Annuler");
+         this.lbl_user_groupe.Content = this._oLocal.GetText(Asy.IdRes, "28400", "Groupe") + " : ";
+         this.bar_boutons.btn_Cancel.Content = this._oLocal.GetText(Asy.IdRes, "24613", "Annuler");
 
-         ong_Contact.Header = " " + this._oLocal.GetText(this.bag.IdRes, "22372", "Contacts") + " ";
-         this.rad_contact_societe.Content = (this._oLocal.GetText(this.bag.IdRes, "45363", "Société"));
-         this.rad_contact_groupe.Content = (this._oLocal.GetText(this.bag.IdRes, "45364", "Groupe"));
-         this.rad_contact_tous.Content = (this._oLocal.GetText(this.bag.IdRes, "3341" /* Tous */, "Tous")).ToLower();
-         this.bar_boutons.btn_OK.Content = (this._oLocal.GetText(this.bag.IdRes, "13075", "OK"));
+         ong_Contact.Header = " " + this._oLocal.GetText(Asy.IdRes, "22372", "Contacts") + " ";
+         this.rad_contact_societe.Content = (this._oLocal.GetText(Asy.IdRes, "45363", "Société"));
+         this.rad_contact_groupe.Content = (this._oLocal.GetText(Asy.IdRes, "45364", "Groupe"));
+         this.rad_contact_tous.Content = (this._oLocal.GetText(Asy.IdRes, "3341" /* Tous */, "Tous")).ToLower();
+         this.bar_boutons.btn_OK.Content = (this._oLocal.GetText(Asy.IdRes, "13075", "OK"));
 
          this.lbl_description.Content = "";
       }
@@ -244,7 +244,7 @@ namespace ReflexClient.Fenetres
          //Une personne sans courriel ne peut pas etre cochée si le courriel est obligatoire
          if (this.Email_Obligatoire && !(bool)drv.Row["selected"] && String.IsNullOrWhiteSpace((String)drv.Row["cpe_EMAIL"]))
          {
-            string sMessage = this._oLocal.GetText(this.bag.IdRes, "0", "Une adresse courriel est obligatoire pour cette personne");
+            string sMessage = this._oLocal.GetText(Asy.IdRes, "0", "Une adresse courriel est obligatoire pour cette personne");
             MessageBox.Show(sMessage, (string)this.lbl_description.Content);
             return;
          }
@@ -279,7 +279,7 @@ namespace ReflexClient.Fenetres
 
          CalreVo.Wpf.vswDataGridTextColumn ColonneEmail;
          ColonneEmail = this._Grid_Contact.AddTextColumn("cpe_EMAIL_TEST");
-         ColonneEmail.Header = this._oLocal.GetText(this.bag.IdRes, "13788", "Email");
+         ColonneEmail.Header = this._oLocal.GetText(Asy.IdRes, "13788", "Email");
          ColonneEmail.Width = new System.Windows.Controls.DataGridLength(1, DataGridLengthUnitType.Star);
          ColonneEmail.MinWidth = 50;
          ColonneEmail.SetFormat(CalreVo.Wpf.eVswDataType.dtText, "");
@@ -290,7 +290,7 @@ namespace ReflexClient.Fenetres
          CalreVo.Wpf.vswDataGridTextColumn ColonneLibelle;
 
          ColonneLibelle = this._Grid_Contact.AddTextColumn("cpe_NOM");
-         ColonneLibelle.Header = this._oLocal.GetText(this.bag.IdRes, "3108", "prénom");
+         ColonneLibelle.Header = this._oLocal.GetText(Asy.IdRes, "3108", "prénom");
          ColonneLibelle.Width = (double)150;
          ColonneLibelle.MinWidth = 50;
          ColonneLibelle.SetFormat(CalreVo.Wpf.eVswDataType.dtText, "");
@@ -302,7 +302,7 @@ namespace ReflexClient.Fenetres
          _ColonnePrenom = this._Grid_Contact.AddTextColumn("cpe_PRENOM");
 
          //-- NOM en entête de colonne
-         _ColonnePrenom.Header = this._oLocal.GetText(this.bag.IdRes, "15567", "nom");
+         _ColonnePrenom.Header = this._oLocal.GetText(Asy.IdRes, "15567", "nom");
          _ColonnePrenom.Width = (double)150;
          _ColonnePrenom.MinWidth = 50;
          _ColonnePrenom.SetFormat(CalreVo.Wpf.eVswDataType.dtText, "");
@@ -334,7 +334,7 @@ namespace ReflexClient.Fenetres
 
          CalreVo.Wpf.vswDataGridTextColumn _ColonneEmail;
          _ColonneEmail = this._Grid_User.AddTextColumn("cpe_EMAIL");
-         _ColonneEmail.Header = this._oLocal.GetText(this.bag.IdRes, "13788", "Email");
+         _ColonneEmail.Header = this._oLocal.GetText(Asy.IdRes, "13788", "Email");
          _ColonneEmail.Width = new System.Windows.Controls.DataGridLength(1, DataGridLengthUnitType.Star);
          _ColonneEmail.MinWidth = 250;
          _ColonneEmail.SetFormat(CalreVo.Wpf.eVswDataType.dtText, "");

@@ -1,5 +1,6 @@
 namespace ReflexClient.Fenetres
 {
+    using Asy = ReflexClient.Asy;
     using Controles;
     using Common;
     using System;

@@ -1,5 +1,6 @@
 namespace ReflexClient.ViewModels
 {
+    using Asy = ReflexClient.Asy;
     using System;
     using System.Collections;
     using System.Collections.Generic;

@@ -1,5 +1,6 @@
 namespace ReflexClient.ViewModels
 {
+    using Asy = ReflexClient.Asy;
     using ReflexClient.AppLayer;
     using ReflexClient.Common;
     using ReflexClient.Models;

@@ -31,7 +31,7 @@ namespace ReflexClient.Views
 
         public static readonly DependencyProperty TitleProperty =
        DependencyProperty.Register("Title", typeof(string),
-       typeof(viewModuleActivites), new FrameworkPropertyMetadata(string.Empty,
+       typeof(viewBase), new FrameworkPropertyMetadata(string.Empty,
            FrameworkPropertyMetadataOptions.AffectsRender |
                FrameworkPropertyMetadataOptions.BindsTwoWayByDefault));
 

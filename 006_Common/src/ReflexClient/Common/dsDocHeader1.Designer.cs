@@ -197,9 +197,9 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnlib_user_creation);
                 this.columnnom_fichier = new global::System.Data.DataColumn("nom_fichier", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnnom_fichier);
-                this.columntaille_ori_ko = new global::System.Data.DataColumn("taille_ori_ko", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columntaille_ori_ko = new global::System.Data.DataColumn("taille_ori_ko", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columntaille_ori_ko);
-                this.columntaille_zip_body = new global::System.Data.DataColumn("taille_zip_body", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columntaille_zip_body = new global::System.Data.DataColumn("taille_zip_body", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columntaille_zip_body);
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_doc}, true));
@@ -326,10 +326,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string taille_ori_ko {
+            public int taille_ori_ko {
                 get {
                     try {
-                        return ((string)(this[this.tablecrmd_doc_header.taille_ori_koColumn]));
+                        return ((int)(this[this.tablecrmd_doc_header.taille_ori_koColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'taille_ori_ko\' in table \'crmd_doc_header\' is DBNull.", e);
@@ -340,10 +340,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string taille_zip_body {
+            public int taille_zip_body {
                 get {
                     try {
-                        return ((string)(this[this.tablecrmd_doc_header.taille_zip_bodyColumn]));
+                        return ((int)(this[this.tablecrmd_doc_header.taille_zip_bodyColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'taille_zip_body\' in table \'crmd_doc_header\' is DBNull.", e);
