@@ -423,12 +423,12 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
             }
 
             withBlock.titre = m_drv_tache.titre;
-            if (m_drv_tache.date_echeance != ReflexClient.Constantes.ctDATE_MIN) {
+            if (m_drv_tache.date_echeance != Constantes.ctDATE_MIN) {
                 withBlock.text_date_echeance = ReflexClient.ReflexHelper.GetTextRangeDate(_oBag, m_drv_tache.date_echeance, m_drv_tache.date_echeance.AddDays(1), true);
             }
 
             withBlock.date_echeance = m_drv_tache.date_echeance;
-            if (m_drv_tache.date_planif != ReflexClient.Constantes.ctDATE_MIN) {
+            if (m_drv_tache.date_planif != Constantes.ctDATE_MIN) {
                 withBlock.text_date_planif = ReflexClient.ReflexHelper.GetTextRangeDate(_oBag, m_drv_tache.date_planif, m_drv_tache.date_fin_planif, m_drv_tache.journee_entiere);
             }
 
@@ -467,6 +467,35 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
         }
     }
 
+    /// <summary>
+    /// Recopie le modèle saisi dans la tâche avant son enregistrement (une tâche datée est planifiée).
+    /// </summary>
+    private void Fill_DS_From_Model() {
+        m_drv_tache.titre = m_Model.titre ?? "";
+        m_drv_tache.description = m_Model.Description ?? "";
+        m_drv_tache.note = m_Model.Note ?? "";
+        m_drv_tache.id_type_tache = m_Model.id_type_tache;
+        m_drv_tache.id_user_agenda = m_Model.id_user_agenda;
+        m_drv_tache.id_priorite = m_Model.id_priorite;
+        m_drv_tache.id_statut_tache = m_Model.id_statut;
+        m_drv_tache.id_societe = m_Model.id_societe;
+        m_drv_tache.id_opport = m_Model.id_opport;
+        m_drv_complement.lib_societe = m_Model.lib_societe ?? "";
+        m_drv_complement.objet_opport = m_Model.lib_opport ?? "";
+
+        m_drv_tache.date_echeance = m_Model.date_echeance;
+        m_drv_tache.journee_entiere = m_Model.chk_journee_entiere;
+        m_drv_tache.date_planif = m_Model.date_planif;
+        m_drv_tache.date_fin_planif = m_Model.date_fin_planif;
+        m_drv_tache.planifie = (m_Model.date_planif > Constantes.ctDATE_MIN);
+
+        // La tâche introuvable dans l'agenda externe y sera recréée : elle perd son identifiant
+        if (m_Model.chk_recreer_agenda_externe) {
+            m_drv_tache.agenda_uid = "";
+            m_drv_tache.sync_uid_non_trouve = false;
+        }
+    }
+
     //--------------------------------------------
     private void InitializeModel() {
         m_drv_tache.id_user_agenda = m_Id_User;
@@ -476,7 +505,7 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
         m_drv_tache.id_societe = ((ReflexClient.Common.claElement)Societe).Id;
         m_drv_tache.id_opport = Opport.Id;
 
-        m_drv_tache.date_echeance = ReflexClient.Constantes.ctDATE_MIN;
+        m_drv_tache.date_echeance = Constantes.ctDATE_MIN;
 
         m_drv_complement.objet_opport = Opport.Libelle;
 
@@ -486,9 +515,9 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
 
         m_drv_tache.id_user_creation = _oBag.UserInfo.Id_User;
 
-        if (DateDeb_DateFin.Item1 <= ReflexClient.Constantes.ctDATE_MIN) {
-            m_drv_tache.date_planif = ReflexClient.Constantes.ctDATE_MIN;
-            m_drv_tache.date_fin_planif = ReflexClient.Constantes.ctDATE_MIN;
+        if (DateDeb_DateFin.Item1 <= Constantes.ctDATE_MIN) {
+            m_drv_tache.date_planif = Constantes.ctDATE_MIN;
+            m_drv_tache.date_fin_planif = Constantes.ctDATE_MIN;
             m_drv_tache.journee_entiere = true;
             m_drv_tache.planifie = false;
             return;
@@ -826,8 +855,8 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
     private void supprimerDocPJ_Executed(object oPJ) {
         int Id_Entity = -1;
 
-        if (oPJ is VM_PJ_Item) {
-            Id_Entity = ((VM_PJ_Item)oPJ).Id;
+        if (oPJ is ReflexClient.Models.modelPJ) {
+            Id_Entity = ((ReflexClient.Models.modelPJ)oPJ).Id_doc;
         } else {
             Id_Entity = (int)oPJ;
         }
@@ -917,7 +946,7 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
             return false;
         }
 
-        Actualiser_Apres_Anonymisation();
+        VisualiserApresEdition(m_drv_tache.id_tache);
 
         return true;
     }

@@ -1455,7 +1455,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_table);
                 this.columnid_user_agenda = new global::System.Data.DataColumn("id_user_agenda", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_user_agenda);
-                this.columnplanifie = new global::System.Data.DataColumn("planifie", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnplanifie = new global::System.Data.DataColumn("planifie", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnplanifie);
                 this.columnagenda_uid = new global::System.Data.DataColumn("agenda_uid", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnagenda_uid);
@@ -1557,10 +1557,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string planifie {
+            public bool planifie {
                 get {
                     try {
-                        return ((string)(this[this.tabledtEvtSynchronise.planifieColumn]));
+                        return ((bool)(this[this.tabledtEvtSynchronise.planifieColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'planifie\' in table \'dtEvtSynchronise\' is DBNull.", e);

@@ -235,7 +235,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_annonce);
                 this.columnid_groupe_user = new global::System.Data.DataColumn("id_groupe_user", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_groupe_user);
-                this.columnplanifie = new global::System.Data.DataColumn("planifie", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnplanifie = new global::System.Data.DataColumn("planifie", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnplanifie);
                 this.columnsync_uid_non_trouve = new global::System.Data.DataColumn("sync_uid_non_trouve", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnsync_uid_non_trouve);
@@ -412,10 +412,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string planifie {
+            public bool planifie {
                 get {
                     try {
-                        return ((string)(this[this.tablecrmd_annonce.planifieColumn]));
+                        return ((bool)(this[this.tablecrmd_annonce.planifieColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'planifie\' in table \'crmd_annonce\' is DBNull.", e);

@@ -1400,7 +1400,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnjournee_entiere);
                 this.columnnote = new global::System.Data.DataColumn("note", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnnote);
-                this.columnplanifie = new global::System.Data.DataColumn("planifie", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnplanifie = new global::System.Data.DataColumn("planifie", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnplanifie);
                 this.columnsync_annule = new global::System.Data.DataColumn("sync_annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnsync_annule);
@@ -1753,10 +1753,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string planifie {
+            public bool planifie {
                 get {
                     try {
-                        return ((string)(this[this.tablecrmd_tache.planifieColumn]));
+                        return ((bool)(this[this.tablecrmd_tache.planifieColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'planifie\' in table \'crmd_tache\' is DBNull.", e);
