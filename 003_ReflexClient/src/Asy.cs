@@ -17,5 +17,8 @@ namespace ReflexClient
         public const string XML_SAioAT = "XML_SAioAT";
         public const string XML_SAoAScs = "XML_SAoAScs";
         public const string XML_SAsStSCrAoAC = "XML_SAsStSCrAoAC";
+
+        // Text given beside a key whose text is not in the sources: none, so GetText shows the key.
+        public const string Valeur = "";
     }
 }

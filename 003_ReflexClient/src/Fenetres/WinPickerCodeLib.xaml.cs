@@ -131,12 +131,12 @@ namespace ReflexClient.Fenetres
 		private void ChargerTrad()
 		{
 			this.Title = "";
-			bar_boutons.btn_OK.Content = _oLocal.GetText(Asy.IdRes, "btn_OK", "OK", new string[] { });
-			bar_boutons.btn_Cancel.Content = _oLocal.GetText(Asy.IdRes, "btn_Cancel", "Annuler", new string[] { });
-			strTitreColonneCode = _oLocal.GetText(Asy.IdRes, "GRILLE-Colonne-Title-Code", "Code", new string[] { });
-			rad_Exclure.Content = _oLocal.GetText(Asy.IdRes, "BOUTONS-Exclude", "Exclure", new string[] { }) + " :";
-			strTitreColonneLibelle = _oLocal.GetText(Asy.IdRes, "GRILLE-Colonne-Title-Libelle", "Libellé", new string[] { });
-			rad_Inclure.Content = _oLocal.GetText(Asy.IdRes, "BOUTONS-Include", "Inclure", new string[] { }) + " :";
+			bar_boutons.btn_OK.Content = _oLocal.GetText(Asy.IdRes, "btn_OK", Asy.Valeur, new string[] { });
+			bar_boutons.btn_Cancel.Content = _oLocal.GetText(Asy.IdRes, "btn_Cancel", Asy.Valeur, new string[] { });
+			strTitreColonneCode = _oLocal.GetText(Asy.IdRes, "GRILLE-Colonne-Title-Code", Asy.Valeur, new string[] { });
+			rad_Exclure.Content = _oLocal.GetText(Asy.IdRes, "BOUTONS-Exclude", Asy.Valeur, new string[] { }) + " :";
+			strTitreColonneLibelle = _oLocal.GetText(Asy.IdRes, "GRILLE-Colonne-Title-Libelle", Asy.Valeur, new string[] { });
+			rad_Inclure.Content = _oLocal.GetText(Asy.IdRes, "BOUTONS-Include", Asy.Valeur, new string[] { }) + " :";
 		}
 
 		/// <summary>
@@ -144,7 +144,7 @@ namespace ReflexClient.Fenetres
 		/// </summary>
 		public void Charger()
 		{
-			lbl_description.Content = _oLocal.GetText(Asy.IdRes, "listePublique", "%1", new string[] { strLibelle });
+			lbl_description.Content = _oLocal.GetText(Asy.IdRes, "listePublique", Asy.Valeur, new string[] { strLibelle });
 
 			switch (get_strSql_DataTable)
 			{
