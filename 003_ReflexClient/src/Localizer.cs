@@ -2,40 +2,39 @@ namespace ReflexClient
 {
     /// <summary>
     /// Textes de la fiche tâche. Leur fichier de ressources n'est pas dans les sources : chaque
-    /// texte est écrit d'après son nom, comme ceux de la fiche absence ({0} : le titre, le numéro,
-    /// la priorité ou le statut de la tâche).
+    /// texte est sa clé, comme GetText montre la clé d'un texte absent.
     /// </summary>
     internal static class Localizer
     {
-        public static string ERR_ID_Caption => "Erreur";
-        public static string VM_DetailTache_Id => "Tâche n° {0}";
-        public static string VM_DetailTache_ModeNouveau => "Nouvelle tâche";
-        public static string VM_DetailTache_ModeVisualisation => "Tâche";
-        public static string VM_DetailTache_Priorite => "Priorité {0}";
-        public static string VM_DetailTache_Statut => "Statut {0}";
-        public static string VM_DetailTache_Message_AucunTypeTache_Caption => "Tâche impossible";
-        public static string VM_DetailTache_Message_AucunTypeTache => "Aucun type de tâche créé.";
-        public static string VM_DetailTache_Message_AucunTypeTache_Detail => "Veuillez en ajouter un au préalable.";
-        public static string VM_DetailTache_Message_tacheSauvegardee => "Tâche {0} ajoutée.";
-        public static string VM_DetailTache_Message_tacheMiseAjour => "Tâche modifiée.";
-        public static string VM_DetailTache_Message_TacheAnonymiserImpossible_Caption => "Suppression impossible";
-        public static string VM_DetailTache_Message_TacheAnonymisee => "Tâche annulée.";
-        public static string VM_DetailTache_Message_TacheReactiverImpossible_Caption => "Réactivation impossible";
-        public static string VM_DetailTache_Message_TacheReactivee => "Tâche réactivée.";
-        public static string VM_DetailTache_Message_ConfirmationCreation => "Ajouter Tâche";
-        public static string VM_DetailTache_Message_ConfirmationCreationCorps => "Voulez-vous enregistrer la nouvelle tâche « {0} » ?";
-        public static string VM_DetailTache_Message_ConfirmationModification => "Modification de la tâche";
-        public static string VM_DetailTache_Message_ConfirmationModificationCorps => "Voulez-vous enregistrer les modifications de la tâche « {0} » ?";
-        public static string VM_DetailTache_Message_ConfirmationAnonymisation => "Confirmez-vous la suppression de cette tâche ?";
-        public static string VM_DetailTache_Message_AnonymisationNonAutorisee => "Vous n'êtes pas autorisé à annuler cette tâche.";
-        public static string VM_DetailTache_Message_ConfirmationAnonymisationCorps => "Vous êtes sur le point de transférer une tâche dans les tâches annulées.";
-        public static string VM_DetailTache_Message_ConfirmationAnonymisationDetail => "Voulez-vous confirmer ?";
-        public static string VM_DetailTache_Message_ConfirmationReactivation => "Confirmez-vous la réactivation de cette tâche ?";
-        public static string VM_DetailTache_Message_ReactivationNonAutorisee => "Vous n'êtes pas autorisé à réactiver cette tâche.";
-        public static string VM_DetailTache_Message_ConfirmationReactivationCorps => "Vous êtes sur le point de réactiver la tâche « {0} ».";
-        public static string VM_DetailTache_Message_ConfirmationReactivationDetail => "Elle ne sera pas référencée comme nouvelle tâche.";
-        public static string VM_DetailTache_Message_Mandatory => "Le titre de la tâche est obligatoire.";
-        public static string VM_DetailTache_Message_MandatoryTechnicien => "L'agenda de la tâche est obligatoire.";
-        public static string VM_DetailTache_Message_Mandatory_Caption => "Saisie obligatoire";
+        public static string ERR_ID_Caption => nameof(ERR_ID_Caption);
+        public static string VM_DetailTache_Id => nameof(VM_DetailTache_Id);
+        public static string VM_DetailTache_ModeNouveau => nameof(VM_DetailTache_ModeNouveau);
+        public static string VM_DetailTache_ModeVisualisation => nameof(VM_DetailTache_ModeVisualisation);
+        public static string VM_DetailTache_Priorite => nameof(VM_DetailTache_Priorite);
+        public static string VM_DetailTache_Statut => nameof(VM_DetailTache_Statut);
+        public static string VM_DetailTache_Message_AucunTypeTache_Caption => nameof(VM_DetailTache_Message_AucunTypeTache_Caption);
+        public static string VM_DetailTache_Message_AucunTypeTache => nameof(VM_DetailTache_Message_AucunTypeTache);
+        public static string VM_DetailTache_Message_AucunTypeTache_Detail => nameof(VM_DetailTache_Message_AucunTypeTache_Detail);
+        public static string VM_DetailTache_Message_tacheSauvegardee => nameof(VM_DetailTache_Message_tacheSauvegardee);
+        public static string VM_DetailTache_Message_tacheMiseAjour => nameof(VM_DetailTache_Message_tacheMiseAjour);
+        public static string VM_DetailTache_Message_TacheAnonymiserImpossible_Caption => nameof(VM_DetailTache_Message_TacheAnonymiserImpossible_Caption);
+        public static string VM_DetailTache_Message_TacheAnonymisee => nameof(VM_DetailTache_Message_TacheAnonymisee);
+        public static string VM_DetailTache_Message_TacheReactiverImpossible_Caption => nameof(VM_DetailTache_Message_TacheReactiverImpossible_Caption);
+        public static string VM_DetailTache_Message_TacheReactivee => nameof(VM_DetailTache_Message_TacheReactivee);
+        public static string VM_DetailTache_Message_ConfirmationCreation => nameof(VM_DetailTache_Message_ConfirmationCreation);
+        public static string VM_DetailTache_Message_ConfirmationCreationCorps => nameof(VM_DetailTache_Message_ConfirmationCreationCorps);
+        public static string VM_DetailTache_Message_ConfirmationModification => nameof(VM_DetailTache_Message_ConfirmationModification);
+        public static string VM_DetailTache_Message_ConfirmationModificationCorps => nameof(VM_DetailTache_Message_ConfirmationModificationCorps);
+        public static string VM_DetailTache_Message_ConfirmationAnonymisation => nameof(VM_DetailTache_Message_ConfirmationAnonymisation);
+        public static string VM_DetailTache_Message_AnonymisationNonAutorisee => nameof(VM_DetailTache_Message_AnonymisationNonAutorisee);
+        public static string VM_DetailTache_Message_ConfirmationAnonymisationCorps => nameof(VM_DetailTache_Message_ConfirmationAnonymisationCorps);
+        public static string VM_DetailTache_Message_ConfirmationAnonymisationDetail => nameof(VM_DetailTache_Message_ConfirmationAnonymisationDetail);
+        public static string VM_DetailTache_Message_ConfirmationReactivation => nameof(VM_DetailTache_Message_ConfirmationReactivation);
+        public static string VM_DetailTache_Message_ReactivationNonAutorisee => nameof(VM_DetailTache_Message_ReactivationNonAutorisee);
+        public static string VM_DetailTache_Message_ConfirmationReactivationCorps => nameof(VM_DetailTache_Message_ConfirmationReactivationCorps);
+        public static string VM_DetailTache_Message_ConfirmationReactivationDetail => nameof(VM_DetailTache_Message_ConfirmationReactivationDetail);
+        public static string VM_DetailTache_Message_Mandatory => nameof(VM_DetailTache_Message_Mandatory);
+        public static string VM_DetailTache_Message_MandatoryTechnicien => nameof(VM_DetailTache_Message_MandatoryTechnicien);
+        public static string VM_DetailTache_Message_Mandatory_Caption => nameof(VM_DetailTache_Message_Mandatory_Caption);
     }
 }
