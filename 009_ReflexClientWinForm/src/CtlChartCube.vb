@@ -292,7 +292,7 @@ Public Class CtlChartCube
         End With
     End Sub
 
-    Public Sub Configurer_Axe_Vertical(ByVal p_Titre As String, ByVal p_Axe_Secondaire As Boolean)
+    Public Sub Configurer_Axe_Vertical(ByVal p_Titre As String, Optional ByVal p_Axe_Secondaire As Boolean = False)
         Dim axe As Axis
 
         If p_Axe_Secondaire Then
@@ -309,7 +309,7 @@ Public Class CtlChartCube
         axe.MinorTickMark.TickMarkStyle = TickMarkStyle.InsideArea
     End Sub
 
-    Public Sub Configurer_Graduation_Verticale(ByVal p_Valeurs() As Double, ByVal p_flag_Unite_2 As Boolean)
+    Public Sub Configurer_Graduation_Verticale(ByVal p_Valeurs() As Double, Optional ByVal p_flag_Unite_2 As Boolean = False)
         Dim axe As Axis
         Dim unite As claWinCubeChartUnit
 
@@ -445,7 +445,7 @@ Public Class CtlChartCube
         Return serie
     End Function
 
-    Public Function Ajouter_Serie_Courbe_Total(ByVal p_Axe_Y_Secondaire As Boolean) As Series
+    Public Function Ajouter_Serie_Courbe_Total(Optional ByVal p_Axe_Y_Secondaire As Boolean = False) As Series
         Dim serie As Series
         serie = New Series
         Series.Add(serie)

@@ -510,9 +510,9 @@ Partial Public Class frmDetailSociete
 
 		' Analyse du filtre visuel
 		' ------------------------
-		SqlTools.addCheckedFilter(strFiltreRelation, strFiltrePartTrait, chk_FiltreOpport_Societe.Checked, "id_type_relation", eRelation.Societe)
-		SqlTools.addCheckedFilter(strFiltreRelation, strFiltrePartTrait, chk_FiltreOpport_Part.Checked, "id_type_relation", eRelation.Partenaire)
-		SqlTools.addCheckedFilter(strFiltreRelation, strFiltrePartTrait, chk_FiltreOpport_Conc.Checked, "id_type_relation", eRelation.Concurrent)
+		SqlTools.addCheckedFilter(strFiltreRelation, strFiltrePartTrait, chk_FiltreOpport_Societe.Checked, "id_type_relation", eSchemaTypeRelation.Client)
+		SqlTools.addCheckedFilter(strFiltreRelation, strFiltrePartTrait, chk_FiltreOpport_Part.Checked, "id_type_relation", eSchemaTypeRelation.Partenaire)
+		SqlTools.addCheckedFilter(strFiltreRelation, strFiltrePartTrait, chk_FiltreOpport_Conc.Checked, "id_type_relation", eSchemaTypeRelation.Concurrent)
 
 		SqlTools.addAnd(strFiltreTotal, strFiltreRelation)
 		SqlTools.addAnd(strFiltreTotal, strFiltrePartTrait)

@@ -577,7 +577,7 @@ Partial Public Class claWinCube
     ''' </summary>
     Public Sub Tableur_Exporter()
         'Export par le fichier
-        If Me._dicTypeExportFichier.SelectedItem.Id = dicTypeExportFichier.eTypeExportFichier.ExportTableurDirect Then  'Export Tableur direct
+        If Me._dicTypeExportFichier.SelectedItem.Id = dicTypeExportFichier.eTypeExportFichier.Tableur Then  'Export Tableur direct
             ' Export via le RELAIS
             If _oBag.UserGlobalSettings.Tableur.Relais Then
                 Me.f_VMC_Exporter()

@@ -86,7 +86,7 @@ Partial Public Class claWinCube
         _Phase_Tableur = "Start OLE Message Filter"
         ' Registered before the first automation calls. Every exit after this point must call
         ' Revoke, which is why the column-limit exit below revokes it itself.
-        OLEMessageFilter.Register()
+        CalreVo.Controls.MessageFilterHost.Register()
 
         Try
             _Phase_Tableur = "Excel Version"
@@ -105,7 +105,7 @@ Partial Public Class claWinCube
         ' instance.
         If oExportController.nb_col_tab_cube > Nb_Max_Columns Then
 
-            OLEMessageFilter.Revoke()
+            CalreVo.Controls.MessageFilterHost.Unregister()
             Runtime.InteropServices.Marshal.ReleaseComObject(oApp)
             oApp = Nothing
 
@@ -439,7 +439,7 @@ Partial Public Class claWinCube
             End Try
 
             ' Revoked after the last automation call and before the COM references are released.
-            OLEMessageFilter.Revoke()
+            CalreVo.Controls.MessageFilterHost.Unregister()
 
             oRange = Nothing
             ' Released from sheet to book to application.

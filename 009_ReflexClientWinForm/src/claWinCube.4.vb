@@ -3,7 +3,6 @@ Imports ReflexCube
 Imports ReflexClient.Common
 
 Partial Public Class claWinCube
-    Inherits claWinModule
 
 #Region "variables"
     'Les variables suivantes servent à remonter la propriété vers la forme

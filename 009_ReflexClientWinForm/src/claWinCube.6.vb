@@ -41,7 +41,7 @@ Partial Public Class claWinCube
         End If
 
         o_OO_cell = p_ooSheet.getCellRangeByName(s_RangeName)
-        o_OO_cell.CellBackColor = Color_to_Integer(p_Group.Box.BackColor)
+        o_OO_cell.CellBackColor = OoCalcTools.Color_to_Integer(p_Group.Box.BackColor)
         o_OO_cell.NumberFormat = p_OOStyle.FormatId_String
         o_OO_cell.VertJustify = 1
         ' Level 1 always gets the Haut_M border. Deeper levels get Haut_F only when the box

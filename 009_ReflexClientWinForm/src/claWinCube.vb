@@ -130,6 +130,27 @@ Partial Public Class claWinCube
 
 
 #End Region
+#Region "Constructeur"
+
+    ''' <summary>
+    ''' The window layer of one cube form: its cube control, its documents (models of the cube's type)
+    ''' and the export formats offered.
+    ''' </summary>
+    Public Sub New(ByVal p_frmCube As frmCube, ByVal p_oBag As ReflexClient.Common.claBag,
+                   ByVal p_oBaseCliente As ClaAppLayer, ByVal p_App_Cube As claAppCubeAbstract)
+        Me._frmCube = p_frmCube
+        Me._oBag = p_oBag
+        Me._oLocal = p_oBag.Local
+        Me._oBaseCliente = p_oBaseCliente
+        Me._App_Cube = p_App_Cube
+        Me._oCube = p_frmCube._oCube
+        Me._DateTimeInfo = Globalization.CultureInfo.CurrentCulture.DateTimeFormat
+        Me._oAppXmldoc = New claAppXmldoc(p_oBag, eDomaineDoc.Cubes, CByte(p_App_Cube.TypeCube))
+        Me._ds_DetailDoc = New dsXmldoc0
+        Me._dicTypeExportFichier = New dicTypeExportFichier(p_oBag, dicTypeExportFichier.eProfilExportFichier.ALL)
+    End Sub
+
+#End Region
 #Region "Initialiser un document vide"
 
     Public Sub Fichier_Initialiser_Tableau_Vide()

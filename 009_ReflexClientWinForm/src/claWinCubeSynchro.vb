@@ -1015,6 +1015,34 @@ Public Partial Class claWinCubeSynchro
 #End Region
 
 #Region "IdEnvLocal dans dataset TableERP"
+    ''' <summary>
+    ''' Consolidation, phase 1: each code of the table just loaded from the ERP (under its parent code)
+    ''' gets its consolidation entry for the local environment. A code seen for the first time is
+    ''' consolidated under itself with its own wording. The entries are written with the rest of
+    ''' _ds_Conso once the table is done.
+    ''' </summary>
+    Private Sub Mise_a_Jour_Table_Consolidation(ByVal p_IdTable As eSchemaTable)
+        Dim l_SchemaTable As claSchemaTable = g_AppLayer.Schema.Tables(p_IdTable)
+        Dim l_Code, l_Parent As String
+        Dim l_Conso As dsConsolidation0.crmks_consolidationRow
+
+        If Not l_SchemaTable.Consolidable Then Exit Sub
+        For Each l_Row As DataRow In _ds_TableERP.Tables(0).Rows
+            l_Code = CStr(l_Row(l_SchemaTable.Col_Cle))
+            l_Parent = If(String.IsNullOrEmpty(l_SchemaTable.Col_Cle_Parent), "", CStr(l_Row(l_SchemaTable.Col_Cle_Parent)))
+            If _ds_Conso.crmks_consolidation.FindCode(CInt(p_IdTable), _Id_env_Local, l_Parent, l_Code) IsNot Nothing Then Continue For
+
+            l_Conso = _ds_Conso.crmks_consolidation.Newcrmks_consolidationRow()
+            l_Conso.id_table = CShort(p_IdTable)
+            l_Conso.id_env_source = _Id_env_Local
+            l_Conso.cod_parent_source = l_Parent
+            l_Conso.cod_source = l_Code
+            l_Conso.cod_consolidation = l_Code
+            l_Conso.lib_consolidation = If(String.IsNullOrEmpty(l_SchemaTable.Col_Libelle), l_Code, CStr(l_Row(l_SchemaTable.Col_Libelle)))
+            _ds_Conso.crmks_consolidation.Addcrmks_consolidationRow(l_Conso)
+        Next
+    End Sub
+
     Private Sub Mise_a_Jour_Id_Env_Local_TableERP()
         ' Mise à jour de l'id_env du dataset récupéré de la synchro avec l'id_env de l'Environnement utilisé
         ' exemple : si le client synchronise à travers la passerelle il faut mettre à jour l'id_env dans dataset par l'id_env local
@@ -1584,7 +1612,7 @@ Public Partial Class claWinCubeSynchro
             p_msg = Kernel.SystemTools.GetStacktrace(False, True)
         End If
 
-        _oBag.AddTrace(p_msg, DossierTools.eTracetype.Error_nonbloquante)
+        _oBag.AddTrace(p_msg)
 
         ' Only critical messages also go to the application journal.
         If p_style = MsgBoxStyle.Critical Then

@@ -13,6 +13,16 @@ Public Class claWinProfilChampMeta
     Private _Id_Table_Meta As eSchemaTable
     Private _AppMetaConfig As claAppMetaConfig
 
+    ''' <summary>
+    ''' Droits du profil sur les onglets "méta" de la fiche de la table p_Id_Table_Meta (société, contact,
+    ''' opportunité).
+    ''' </summary>
+    Public Sub New(ByVal p_Bag As claBag, ByVal p_Id_Table_Meta As eSchemaTable, ByVal p_IdProfil As Integer)
+        MyBase.New(p_Bag, p_IdProfil, 0, eProfilTable.meta_societe, Nothing)
+        _Id_Table_Meta = p_Id_Table_Meta
+        _AppMetaConfig = New claAppMetaConfig(p_Bag, p_Bag.UserInfo.Id_Env, p_Id_Table_Meta)
+    End Sub
+
 
     Public Overrides Function Initialise_Restrictions() As Boolean
         If Not (Creation_Restrictions()) Then Return False
@@ -65,13 +75,13 @@ Public Class claWinProfilChampMeta
 
         ' A value matching no case leaves both flags False, which hides the tab.
         Select Case id_Hab
-            Case eProfilValeur.Lecture_Ecriture
+            Case eAutorisationProfilChamp.modification
                 oc_invi = True
                 oc_RO = False
-            Case eProfilValeur.Lecture
+            Case eAutorisationProfilChamp.consultation
                 oc_invi = True
                 oc_RO = True
-            Case eProfilValeur.Invisible
+            Case eAutorisationProfilChamp.invisible
                 oc_invi = False
                 oc_RO = False
         End Select

@@ -963,7 +963,7 @@ Public Class frmAdminMeta
       '-- Séparateur de section
       e.Centered = True
       ' cod_couleur is read as an ARGB integer for the separator background.
-      e.BackBrush = New SolidBrush(Color.FromArgb(CInt(e.Grid(e.Row, _iCol_couleur))))
+      e.BackBrush = New SolidBrush(Color.FromArgb(CInt(e.Grid.Item(e.Row, _iCol_couleur))))
       e.ForeBrush = Brushes.Black
 
     Else

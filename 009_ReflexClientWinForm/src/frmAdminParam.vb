@@ -1754,7 +1754,7 @@ Partial Public Class frmAdminParam
 
         gri_Param.SetRowBrushes(e)
         ' Les traitements de la session courante sont affichés en bleu
-        If gri_Param(e.Row, 0) = _AppSynchro.Id_Session Then
+        If gri_Param.Item(e.Row, 0) = _AppSynchro.Id_Session Then
             e.ForeBrush = New SolidBrush(Color.Blue)
         End If
 

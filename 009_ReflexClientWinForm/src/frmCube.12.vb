@@ -334,7 +334,7 @@ Partial Public Class frmCube
                 ' strings. The remaining case stores them as numbers, where 0 means open.
                 Select Case _WinCube.Doc.ConfigTableau.Numerotation_Jours
 
-                    Case enumJourNumerotation.Jour_de_lAnnee
+                    Case eNumerotationJour.Jour_de_lAnnee
                         .Criteres_Date.Filtre_JourAnDeb = Jour_Deb
                         .Criteres_Date.Filtre_JourAnFin = Jour_Fin
                         .Criteres_Date.Filtre_JourMoisDeb = ""
@@ -342,7 +342,7 @@ Partial Public Class frmCube
                         .Criteres_Date.Filtre_JourSemDeb = 0
                         .Criteres_Date.Filtre_JourSemFin = 0
 
-                    Case enumJourNumerotation.Jour_du_Mois
+                    Case eNumerotationJour.Jour_du_Mois
 
                         .Criteres_Date.Filtre_JourAnDeb = ""
                         .Criteres_Date.Filtre_JourAnFin = ""

@@ -605,8 +605,8 @@ Partial Public Class frmCube
 
         ' When "measure" sits in an outer slot of an axis, the two remaining slots are checked as
         ' a date pair. Q followed by W, D or C fails. M followed by W or C fails, and M followed
-        ' by D fails only under Classique day numbering. W followed by C fails, and W followed by
-        ' D fails when Numerotation_Jours is below Du1au5etDu6au0. That last test depends on the
+        ' by D fails only when days are numbered in the year. W followed by C fails, and W followed by
+        ' D fails when Numerotation_Jours is below Jour_de_la_Semaine. That last test depends on the
         ' declared order of eNumerotationJour, so reordering the enum changes which layouts are
         ' accepted.
         If _AxeCol.Cat(0).FieldName_NEXT = "measure" Then
@@ -620,13 +620,13 @@ Partial Public Class frmCube
             ElseIf _AxeCol.Cat(1).FieldName_NEXT.StartsWith("Date-M") Then
                 '2°niveau est une date 'M' (mois)
                 If _AxeCol.Cat(2).FieldName_NEXT.StartsWith("Date-W") OrElse
-                    (_AxeCol.Cat(2).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours = eNumerotationJour.Classique) OrElse
+                    (_AxeCol.Cat(2).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours = eNumerotationJour.Jour_de_lAnnee) OrElse
                     _AxeCol.Cat(2).FieldName_NEXT.StartsWith("Date-C") Then
                     l_bool_coherence = False
                 End If
             ElseIf _AxeCol.Cat(1).FieldName_NEXT.StartsWith("Date-W") Then
                 '2°niveau est une date 'W' (semaine)
-                If (_AxeCol.Cat(2).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours < eNumerotationJour.Du1au5etDu6au0) OrElse
+                If (_AxeCol.Cat(2).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours < eNumerotationJour.Jour_de_la_Semaine) OrElse
                     _AxeCol.Cat(2).FieldName_NEXT.StartsWith("Date-C") Then
                     l_bool_coherence = False
                 End If
@@ -646,13 +646,13 @@ Partial Public Class frmCube
             ElseIf _AxeCol.Cat(0).FieldName_NEXT.StartsWith("Date-M") Then
                 '2°niveau est une date 'M' (mois)
                 If _AxeCol.Cat(1).FieldName_NEXT.StartsWith("Date-W") OrElse
-                    (_AxeCol.Cat(1).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours = eNumerotationJour.Classique) OrElse
+                    (_AxeCol.Cat(1).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours = eNumerotationJour.Jour_de_lAnnee) OrElse
                     _AxeCol.Cat(1).FieldName_NEXT.StartsWith("Date-C") Then
                     l_bool_coherence = False
                 End If
             ElseIf _AxeCol.Cat(0).FieldName_NEXT.StartsWith("Date-W") Then
                 '2°niveau est une date 'W' (semaine)
-                If (_AxeCol.Cat(1).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours < eNumerotationJour.Du1au5etDu6au0) OrElse
+                If (_AxeCol.Cat(1).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours < eNumerotationJour.Jour_de_la_Semaine) OrElse
                     _AxeCol.Cat(1).FieldName_NEXT.StartsWith("Date-C") Then
                     l_bool_coherence = False
                 End If
@@ -670,13 +670,13 @@ Partial Public Class frmCube
             ElseIf _AxeRow.Cat(1).FieldName_NEXT.StartsWith("Date-M") Then
                 '2°niveau est une date 'M' (mois)
                 If _AxeRow.Cat(2).FieldName_NEXT.StartsWith("Date-W") OrElse
-                    (_AxeRow.Cat(2).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours = eNumerotationJour.Classique) OrElse
+                    (_AxeRow.Cat(2).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours = eNumerotationJour.Jour_de_lAnnee) OrElse
                     _AxeRow.Cat(2).FieldName_NEXT.StartsWith("Date-C") Then
                     l_bool_coherence = False
                 End If
             ElseIf _AxeRow.Cat(1).FieldName_NEXT.StartsWith("Date-W") Then
                 '2°niveau est une date 'W' (semaine)
-                If (_AxeRow.Cat(2).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours < eNumerotationJour.Du1au5etDu6au0) OrElse
+                If (_AxeRow.Cat(2).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours < eNumerotationJour.Jour_de_la_Semaine) OrElse
                     _AxeRow.Cat(2).FieldName_NEXT.StartsWith("Date-C") Then
                     l_bool_coherence = False
                 End If
@@ -693,13 +693,13 @@ Partial Public Class frmCube
             ElseIf _AxeRow.Cat(0).FieldName_NEXT.StartsWith("Date-M") Then
                 '2°niveau est une date 'M' (mois)
                 If _AxeRow.Cat(1).FieldName_NEXT.StartsWith("Date-W") OrElse
-                    (_AxeRow.Cat(1).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours = eNumerotationJour.Classique) OrElse
+                    (_AxeRow.Cat(1).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours = eNumerotationJour.Jour_de_lAnnee) OrElse
                     _AxeRow.Cat(1).FieldName_NEXT.StartsWith("Date-C") Then
                     l_bool_coherence = False
                 End If
             ElseIf _AxeRow.Cat(0).FieldName_NEXT.StartsWith("Date-W") Then
                 '2°niveau est une date 'W' (semaine)
-                If (_AxeRow.Cat(1).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours < eNumerotationJour.Du1au5etDu6au0) OrElse
+                If (_AxeRow.Cat(1).FieldName_NEXT.StartsWith("Date-D") AndAlso _WinCube.Doc.ConfigTableau.Numerotation_Jours < eNumerotationJour.Jour_de_la_Semaine) OrElse
                     _AxeRow.Cat(1).FieldName_NEXT.StartsWith("Date-C") Then
                     l_bool_coherence = False
                 End If

@@ -251,9 +251,9 @@ Partial Public Class frmCube
         End Select
 
 
-        _WinCube.dicTypeExportFichier(dicTypeExportFichier.eTypeExportFichier.Tableur_excel).Description = oItemExp.Text
+        _WinCube.dicTypeExportFichier(dicTypeExportFichier.eTypeExportFichier.Tableur).Description = oItemExp.Text
 
-        Formulaire_Export_Selectionner(dicTypeExportFichier.eTypeExportFichier.Tableur_excel)
+        Formulaire_Export_Selectionner(dicTypeExportFichier.eTypeExportFichier.Tableur)
         Formulaire_Export_Autoriser(False)
 
     End Sub

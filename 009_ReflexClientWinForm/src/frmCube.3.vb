@@ -126,7 +126,7 @@ Partial Public Class frmCube
                 If p_Id_Export = dicTypeExportFichier.eTypeExportFichier.Aucun Then
                     mnu_ExportTableur.Text = btn_ts_Actions_ExportTableur.Text
                 Else
-                    mnu_ExportTableur.Text = _oLocal.GetText(Asy.IdRes, "_#1736", newDefaultText:="Export") _
+                    mnu_ExportTableur.Text = _oLocal.GetText(Asy.IdRes, "_#1736", "Export") _
                                            & " " _
                                            & btn_ts_Actions_ExportTableur.Text
                 End If
@@ -148,7 +148,7 @@ Partial Public Class frmCube
 
     Private Sub Formulaire_Charger_Combo_Periode()
         ' The index is read before Clear and put back afterwards. This relies on both variants
-        ' keeping the same item order as eNbPeriodes_Pre_Cal: years or fiscal years, then
+        ' keeping the same item order: years or fiscal years, then
         ' quarters, months, weeks, days.
         Dim iSelectedIndex As Integer = cbo_FiltreNbPeriodes.SelectedIndex
         ' Static per form instance. It records whether the list currently starts with fiscal
@@ -166,24 +166,24 @@ Partial Public Class frmCube
             cbo_FiltreNbPeriodes.Items.Clear()
 
             If _WinCube.Doc Is Nothing OrElse _WinCube.Doc.ConfigTableau.Exercice_Mois = 0 Then
-                cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#0575", newDefaultText:="Années"))
+                cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#0575", "Années"))
                 bFirstExercice = False
             Else
-                cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#1059", newDefaultText:="Exercices"))
+                cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#1059", "Exercices"))
                 bFirstExercice = True
             End If
 
-            cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#0686", newDefaultText:="Trimestres"))
-            cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#0687", newDefaultText:="Mois"))
-            cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#0753", newDefaultText:="Semaines"))
-            cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#0792", newDefaultText:="Jours"))
+            cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#0686", "Trimestres"))
+            cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#0687", "Mois"))
+            cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#0753", "Semaines"))
+            cbo_FiltreNbPeriodes.Items.Add(item:=_oLocal.GetText(Asy.IdRes, "_#0792", "Jours"))
         End If
 
 
         ' When nothing was selected, the period defaults to years, or fiscal years in that
         ' variant.
         If iSelectedIndex = -1 Then
-            cbo_FiltreNbPeriodes.SelectedIndex = eNbPeriodes_Pre_Cal.Annee
+            cbo_FiltreNbPeriodes.SelectedIndex = 0
         Else
             cbo_FiltreNbPeriodes.SelectedIndex = iSelectedIndex
         End If
@@ -196,7 +196,7 @@ Partial Public Class frmCube
         ' With no sales stage configured, the user is warned and False is returned without
         ' binding the combo.
         If _oBaseCliente.Cache.ds_EtapeVente.crmp_etape_vente.Count = 0 Then
-            _WinBox.AffMsg_Erreur(_oLocal.GetText(Asy.IdRes, "_#1388", newDefaultText:="Vous devez configurer les opportunités avant de pouvoir utiliser ce cube."), "")
+            _WinBox.AffMsg_Erreur(_oLocal.GetText(Asy.IdRes, "_#1388", "Vous devez configurer les opportunités avant de pouvoir utiliser ce cube."), "")
             Formulaire_Charger_Combo_Opport_Etape = False
         Else
             cbo_Opport_Etape.DataSource = _oBaseCliente.Cache.ds_EtapeVente.crmp_etape_vente
@@ -304,55 +304,55 @@ Partial Public Class frmCube
         _tvw_Graph_DefaultNode = Nothing
 
         Dim oTn0 As TreeNode
-        oTn0 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1681", newDefaultText:="Histogrammes"))
+        oTn0 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1681", "Histogrammes"))
         ' Tags hold the graph type, which Graph_Positionner_Type_Graphique matches through
         ' SelectNodeByTag.
         oTn0.Tag = dicGraphGroupCube.eGraphTypeCube.Histo
         oTn0.ImageKey = "Histogramme_16.png"
 
         Dim oTn2 As TreeNode
-        oTn2 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1682", newDefaultText:="Barres"))
+        oTn2 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1682", "Barres"))
         oTn2.Tag = dicGraphGroupCube.eGraphTypeCube.Barre
         oTn2.ImageKey = "Barre_16.png"
 
         Dim oTn3 As TreeNode
-        oTn3 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1683", newDefaultText:="Courbes"))
+        oTn3 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1683", "Courbes"))
         oTn3.Tag = dicGraphGroupCube.eGraphTypeCube.Courbe
         oTn3.ImageKey = "Courbe_16.png"
         oTn3.SelectedImageKey = oTn3.ImageKey
 
         Dim oTn5 As TreeNode
-        oTn5 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1684", newDefaultText:="Aires"))
+        oTn5 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1684", "Aires"))
         oTn5.Tag = dicGraphGroupCube.eGraphTypeCube.Aire
         oTn5.ImageKey = "Aire_16.png"
 
         Dim oTn7 As TreeNode
-        oTn7 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1536", newDefaultText:="Secteurs"))
+        oTn7 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1536", "Secteurs"))
         oTn7.Tag = dicGraphGroupCube.eGraphTypeCube.Secteur
         oTn7.ImageKey = "Secteur_16.png"
 
         Dim oTn8 As TreeNode
-        oTn8 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#2038", newDefaultText:="Treemap"))
+        oTn8 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#2038", "Treemap"))
         oTn8.Tag = dicGraphGroupCube.eGraphTypeCube.Treemap
         oTn8.ImageKey = "Treemap_16.png"
 
         Dim oTn9 As TreeNode
-        oTn9 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1676", newDefaultText:="Pyramides"))
+        oTn9 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1676", "Pyramides"))
         oTn9.Tag = dicGraphGroupCube.eGraphTypeCube.Pyramide
         oTn9.ImageKey = "Pyramide_16.png"
 
         Dim oTn10 As TreeNode
-        oTn10 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1677", newDefaultText:="Radars"))
+        oTn10 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1677", "Radars"))
         oTn10.Tag = dicGraphGroupCube.eGraphTypeCube.Radar
         oTn10.ImageKey = "Radar_16_2.png"
 
         Dim oTn11 As TreeNode
-        oTn11 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1679", newDefaultText:="Nuages de points"))
+        oTn11 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1679", "Nuages de points"))
         oTn11.Tag = dicGraphGroupCube.eGraphTypeCube.Nuage
         oTn11.ImageKey = "Nuage_16.png"
 
         Dim oTn12 As TreeNode
-        oTn12 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1665", newDefaultText:="Bulles"))
+        oTn12 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1665", "Bulles"))
         oTn12.Tag = dicGraphGroupCube.eGraphTypeCube.Bulle
         oTn12.ImageKey = "Bulle_16.png"
 
@@ -498,15 +498,15 @@ Partial Public Class frmCube
             Graph_Charger_Combobox_Axes()
 
             If _dic_Graph.SelectedItem.Modele = dicGraphCube.eGraphCubeModele.Treemap Then
-                cbo_Graph_Abscisse.LabelText = _oLocal.GetText(Asy.IdRes, "_#2043", newDefaultText:="Données affichées") _
+                cbo_Graph_Abscisse.LabelText = _oLocal.GetText(Asy.IdRes, "_#2043", "Données affichées") _
                                              & " :"
             ElseIf _dic_Graph.SelectedItem.ChartType = DataVisualization.Charting.SeriesChartType.Bar _
                         OrElse _dic_Graph.SelectedItem.ChartType = DataVisualization.Charting.SeriesChartType.StackedBar _
                         OrElse _dic_Graph.SelectedItem.ChartType = DataVisualization.Charting.SeriesChartType.StackedBar100 Then
-                cbo_Graph_Abscisse.LabelText = _oLocal.GetText(Asy.IdRes, "_#1685", newDefaultText:="avec en ordonnée") _
+                cbo_Graph_Abscisse.LabelText = _oLocal.GetText(Asy.IdRes, "_#1685", "avec en ordonnée") _
                                              & " :"
             Else
-                cbo_Graph_Abscisse.LabelText = _oLocal.GetText(Asy.IdRes, "_#1686", newDefaultText:="avec en abscisse") _
+                cbo_Graph_Abscisse.LabelText = _oLocal.GetText(Asy.IdRes, "_#1686", "avec en abscisse") _
                                              & " :"
             End If
 
@@ -540,7 +540,7 @@ Partial Public Class frmCube
             If _dic_Graph.SelectedItem.Modele = dicGraphCube.eGraphCubeModele.DeuxMesures Then
                 If _flag_Calcul_Existe_Categorie_Mesures Then
                     If Graph_Charger_Controles_Mesures_2() Then
-                        cbo_Graph_Mesure1.LabelText = _oLocal.GetText(Asy.IdRes, "_#1687", newDefaultText:="Mesure en ordonnée") _
+                        cbo_Graph_Mesure1.LabelText = _oLocal.GetText(Asy.IdRes, "_#1687", "Mesure en ordonnée") _
                                                     & " :"
                         Graph_Agencer_Liste_Mesures(p_Voir_Mesure1:=True, p_Voir_Mesure2:=True, p_Voir_Liste:=False)
                     Else
@@ -553,7 +553,7 @@ Partial Public Class frmCube
                         OrElse (_dic_Graph.SelectedItem.Modele = dicGraphCube.eGraphCubeModele.Detaille AndAlso _WinCube.Doc.ConfigGraphique.Axe_Detaille.IsMeasure) Then
                 Graph_Agencer_Liste_Mesures(p_Voir_Mesure1:=False, p_Voir_Mesure2:=False, p_Voir_Liste:=True)
             ElseIf Cube_Existe_Categorie_Mesure() Then
-                cbo_Graph_Mesure1.LabelText = _oLocal.GetText(Asy.IdRes, "_#1688", newDefaultText:="Mesure à afficher") _
+                cbo_Graph_Mesure1.LabelText = _oLocal.GetText(Asy.IdRes, "_#1688", "Mesure à afficher") _
                                             & " :"
                 Graph_Agencer_Liste_Mesures(p_Voir_Mesure1:=True, p_Voir_Mesure2:=False, p_Voir_Liste:=False)
             Else
@@ -585,7 +585,7 @@ Partial Public Class frmCube
         If _dic_Graph.SelectedItem.Modele <> dicGraphCube.eGraphCubeModele.DeuxMesures Then
 
             If sCodeMesureCol.Length > 0 Then
-                cbo_Graph_Abscisse.AddKey(_oLocal.GetText(Asy.IdRes, "_#1239", newDefaultText:="Mesures"), sCodeMesureCol)
+                cbo_Graph_Abscisse.AddKey(_oLocal.GetText(Asy.IdRes, "_#1239", "Mesures"), sCodeMesureCol)
             End If
 
         End If
@@ -604,7 +604,7 @@ Partial Public Class frmCube
             Graph_Fill_cbo_Axe(cbo_Graph_Detaille, _AxeCol, sCodeMesureCol)
             Graph_Fill_cbo_Axe(cbo_Graph_Detaille, _AxeRow, sCodeMesureCol)
             If sCodeMesureCol.Length > 0 Then
-                cbo_Graph_Detaille.AddKey(_oLocal.GetText(Asy.IdRes, "_#1239", newDefaultText:="Mesures"), sCodeMesureCol)
+                cbo_Graph_Detaille.AddKey(_oLocal.GetText(Asy.IdRes, "_#1239", "Mesures"), sCodeMesureCol)
             End If
 
             With _WinCube.Doc.ConfigGraphique.Axe_Detaille

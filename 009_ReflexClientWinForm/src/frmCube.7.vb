@@ -845,6 +845,25 @@ Partial Public Class frmCube
 
 #Region "Menu Contextuel - Action"
 
+    ''' <summary>
+    ''' Shows the clicked level as code, wording or both. The choice is kept on the category, so the
+    ''' document saves it, and is applied to the axis level at once.
+    ''' </summary>
+    Private Sub MenuContextuel_Action_Afficher(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim param As sMenuCubeParam = CType(sender.tag, sMenuCubeParam)
+        Dim dr As Common.dsCubeConfig.dtCubeCategorieRow = CType(_dt_CatRef.Rows.Find(param.Categorie0), Common.dsCubeConfig.dtCubeCategorieRow)
+
+        If dr IsNot Nothing Then dr.TitleDisplay = CByte(param.TitleDisplay)
+        If param.Dimension = eCubeDimension.Row Then
+            _oCube.RowAxisLevel(param.Level).TitleDisplay = param.TitleDisplay
+        Else
+            _oCube.ColumnAxisLevel(param.Level).TitleDisplay = param.TitleDisplay
+        End If
+
+        Formulaire_Signaler_Modification()
+        If param.DoubleEffet = False Then Cube_MiseAJour()
+    End Sub
+
 #End Region
 
 #End Region

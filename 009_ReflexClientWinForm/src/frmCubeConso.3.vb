@@ -229,7 +229,7 @@ Partial Public Class frmCubeConso
             ' Loads the cube list in batch mode too, since the batch path returns just after.
             Charger_Liste_Cubes_depuis_Registre() 'enregistre la liste des cubes dans le registre
 
-            _oBag.AddTrace("Configuration de frmCubeConso terminée", eEventTrace.eAttention)
+            _oBag.AddTrace("Configuration de frmCubeConso terminée")
             Return True
 
         End If

@@ -734,7 +734,7 @@ Partial Public Class frmCubeConso
 
                     If l_Resultat_OK Then
                         Call f_Afficher_Action_en_cours(g_Local.GetText(Asy.IdRes, "_#0586", "Suppression des données du cube terminée."))
-                        Call f_AffMsg(g_Local.GetText(Asy.IdRes, "_#0587", "La suppression de toutes les données du cube a été réalisée avec succès."))
+                        Call f_AffMsg(g_Local.GetText(Asy.IdRes, "_#0587", "La suppression de toutes les données du cube a été réalisée avec succès."), MsgBoxStyle.Information, Me.Text)
                     End If
 
                 End If

@@ -149,7 +149,7 @@ Public Class frmCubeConsoTable
 
     Private Sub Formulaire_Configurer_Export()
 
-        _dicTypeExportFichier = New dicTypeExportFichier(_oBag, dicTypeExportFichier.eProfilExportFichier.Consolidation)
+        _dicTypeExportFichier = New dicTypeExportFichier(_oBag, dicTypeExportFichier.eProfilExportFichier.ALL)
         Dim _item As ToolStripItem
         Dim _item_0 As ToolStripItem
 
@@ -181,9 +181,9 @@ Public Class frmCubeConsoTable
         End With
 
         ' Sélectionner le type de fichier par défaut
-        _dicTypeExportFichier.Select(dicTypeExportFichier.eTypeExportFichier.ExportTableur)
+        _dicTypeExportFichier.Select(dicTypeExportFichier.eTypeExportFichier.Tableur)
         ' Spreadsheet export is the button's default until another item is picked.
-        Formulaire_Agencer_Export(dicTypeExportFichier.eTypeExportFichier.ExportTableur, _item_0)
+        Formulaire_Agencer_Export(dicTypeExportFichier.eTypeExportFichier.Tableur, _item_0)
     End Sub
 
     Private Sub Formulaire_Agencer()
@@ -1376,7 +1376,7 @@ Public Class frmCubeConsoTable
         ' The chosen type stays selected, so a later plain click on the button repeats it.
         _dicTypeExportFichier.Select(p_Id_Export)
 
-        If p_Id_Export = dicTypeExportFichier.eTypeExportFichier.ExportTableur Then
+        If p_Id_Export = dicTypeExportFichier.eTypeExportFichier.Tableur Then
             Grille_Exporter_Tableur()
         Else
             Grille_Exporter_Fichier()
@@ -1452,14 +1452,14 @@ Public Class frmCubeConsoTable
 
         Try
             Select Case _dicTypeExportFichier.SelectedItem.Id
-                Case dicTypeExportFichier.eTypeExportFichier.ExportFichierXLSX
+                Case dicTypeExportFichier.eTypeExportFichier.XLSX
                     _resExport = gri_ListeCodes.ExportOpenXML(_NomFichierExport)
-                Case dicTypeExportFichier.eTypeExportFichier.ExportFichierCSV65001PV
+                Case dicTypeExportFichier.eTypeExportFichier.CSV_pointvirgule
                     ' The three CSV types differ only by separator: semicolon, comma, tab.
                     _resExport = gri_ListeCodes.ExportCSV(_NomFichierExport, ";")
-                Case dicTypeExportFichier.eTypeExportFichier.ExportFichierCSV65001V
+                Case dicTypeExportFichier.eTypeExportFichier.CSV_virgule
                     _resExport = gri_ListeCodes.ExportCSV(_NomFichierExport, ",")
-                Case dicTypeExportFichier.eTypeExportFichier.ExportFichierCSV65001T
+                Case dicTypeExportFichier.eTypeExportFichier.TXT_tab
                     _resExport = gri_ListeCodes.ExportCSV(_NomFichierExport, vbTab)
                 ' An unknown type writes nothing and shows no success message.
                 Case Else

@@ -252,7 +252,7 @@ Partial Public Class frmCubeMaj
 
         Formulaire_Localiser()
 
-        Me._dicTypeFichier = New dicTypeExportFichier(_oBag, dicTypeExportFichier.eProfilExportFichier.Import)
+        Me._dicTypeFichier = New dicTypeExportFichier(_oBag, dicTypeExportFichier.eProfilExportFichier.Fichiers)
 
         '-------------------------------
         'cas du batch

@@ -251,7 +251,7 @@ Partial Public Class frmCubeMaj
       Dim xTitreMsg As String = g_Local.GetText(Asy.IdRes, "_#0202", "Connexion")
 
       ' File-source errors are traced and shown inside the form instead of in a message box.
-      _oBag.AddTrace(_oBaseERP.ErrorMsg, eTraceLevel.Error)
+      _oBag.AddTrace(_oBaseERP.ErrorMsg)
       Source_Fichiers_Afficher_Erreur(_oBaseERP.ErrorMsg)
 
     End If

@@ -377,7 +377,7 @@ Partial Public Class frmCubeMaj
     End Sub
 
     Private Sub btn_ExporterConfigCube_Click(sender As Object, e As EventArgs) Handles btn_ExporterConfigCube.Click
-        Formulaire_Saisie_Enregistrer()
+        Formulaire_Saisie_Enregistrer(False)
         Exporter_Config_XML(cbo_ImportExport_TypeCube.SelectedValue)
     End Sub
 

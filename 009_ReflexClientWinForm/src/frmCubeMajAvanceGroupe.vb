@@ -884,7 +884,7 @@ Partial Public Class frmCubeMajAvanceGroupe
             .dt_MesuERP = Me._dt_MesureConfig
             .LibCol = g_Local.GetText(Asy.Idres, "_#0983", "Mesure ERP")
             .IndexCol = rowMesure.Index
-            .TypeSaisie = eTypeColonne.Est_Mesure
+            .TypeSaisie = 2
             .Picker_Groupe_Verrouille = True
         End With
         FSaisieCol.Formulaire_Configurer(Me._oBag, Me._App_cube)

@@ -113,27 +113,27 @@ Public Class frmCubeMajRestrictions
 
     Private Sub Formulaire_Localiser()
 
-        Me.box_RestrictionConstruction.Text = Global.g_Local.GetText(Asy.IdRes, "_#2014", "Restrictions de construction")
+        Me.box_RestrictionConstruction.Text = g_Local.GetText(Asy.IdRes, "_#2014", "Restrictions de construction")
 
-        Me.txt_AnneeMini.LabelText = Global.g_Local.GetText(Asy.IdRes, "_#2015", "Année de début")
+        Me.txt_AnneeMini.LabelText = g_Local.GetText(Asy.IdRes, "_#2015", "Année de début")
 
-        Me.txt_ComplementSelect.LabelText = Global.g_Local.GetText(Asy.IdRes, "_#0864", "Complément de sélection")
+        Me.txt_ComplementSelect.LabelText = g_Local.GetText(Asy.IdRes, "_#0864", "Complément de sélection")
 
-        Me.btn_AfficherRequete.Text = Global.g_Local.GetText(Asy.IdRes, "_#0950", "Voir la requête")
+        Me.btn_AfficherRequete.Text = g_Local.GetText(Asy.IdRes, "_#0950", "Voir la requête")
 
-        Me.btn_TesterSyntaxe.Text = Global.g_Local.GetText(Asy.IdRes, "_#0865", "Tester la syntaxe")
+        Me.btn_TesterSyntaxe.Text = g_Local.GetText(Asy.IdRes, "_#0865", "Tester la syntaxe")
 
-        Me.box_RestrictionExterne.Text = Global.g_Local.GetText(Asy.IdRes, "_#2025", "Restrictions 'mesures externes'") & " (" & Global.g_Local.GetText(Asy.IdRes, "_#2026", "Sélection des données dans le fichier %1", "Excel") & ")"
+        Me.box_RestrictionExterne.Text = g_Local.GetText(Asy.IdRes, "_#2025", "Restrictions 'mesures externes'") & " (" & g_Local.GetText(Asy.IdRes, "_#2026", "Sélection des données dans le fichier %1", "Excel") & ")"
 
-        Me.txt_SelectExterne.LabelText = Global.g_Local.GetText(Asy.IdRes, "_#0864", "Complément de sélection")
+        Me.txt_SelectExterne.LabelText = g_Local.GetText(Asy.IdRes, "_#0864", "Complément de sélection")
 
-        Me.btn_TesterSyntaxeExterne.Text = Global.g_Local.GetText(Asy.IdRes, "_#0865", "Tester la syntaxe")
+        Me.btn_TesterSyntaxeExterne.Text = g_Local.GetText(Asy.IdRes, "_#0865", "Tester la syntaxe")
 
-        Me.box_RestrictionVisualisation.Text = Global.g_Local.GetText(Asy.IdRes, "_#2016", "Restrictions de visualisation")
+        Me.box_RestrictionVisualisation.Text = g_Local.GetText(Asy.IdRes, "_#2016", "Restrictions de visualisation")
 
-        Me.chk_CacherColonnesNonRenseignees.Text = Global.g_Local.GetText(Asy.IdRes, "_#2017", "Cacher les axes de données non renseignés par l'ERP")
+        Me.chk_CacherColonnesNonRenseignees.Text = g_Local.GetText(Asy.IdRes, "_#2017", "Cacher les axes de données non renseignés par l'ERP")
 
-        Me.btn_Annuler.Text = Global.g_Local.GetText(Asy.IdRes, "_#0426", "Annuler")
+        Me.btn_Annuler.Text = g_Local.GetText(Asy.IdRes, "_#0426", "Annuler")
 
     End Sub
 
@@ -150,7 +150,7 @@ Public Class frmCubeMajRestrictions
 
         Me.Formulaire_Localiser()
 
-        Me.Text = Global.g_Local.GetText(Asy.IdRes, "_#2018", "Restrictions de synchronisation du cube %1", Me._App_cube.Info.NomCube)
+        Me.Text = g_Local.GetText(Asy.IdRes, "_#2018", "Restrictions de synchronisation du cube %1", Me._App_cube.Info.NomCube)
 
         Me.Formulaire_Saisie_Charger()
 
@@ -170,7 +170,7 @@ Public Class frmCubeMajRestrictions
 
             Me.pan_RestrictionConstruction.Visible = False
 
-            Me.lbl_Message_Onglet_Cube.Text = Global.g_Local.GetText(Asy.IdRes, "_#1350", "La synchronisation ne s'applique pas au cube %1.", Me._App_cube.Info.TitreCube)
+            Me.lbl_Message_Onglet_Cube.Text = g_Local.GetText(Asy.IdRes, "_#1350", "La synchronisation ne s'applique pas au cube %1.", Me._App_cube.Info.TitreCube)
             Me.lbl_Message_Onglet_Cube.Visible = True
             Me.pan_RestrictionExterne.Visible = False
 
@@ -185,7 +185,7 @@ Public Class frmCubeMajRestrictions
             Else
 
                 Me.pan_RestrictionConstruction.Visible = False
-                Me.lbl_Message_Onglet_Cube.Text = Global.g_Local.GetText(Asy.IdRes, "_#1011", "La synchronisation du cube %1 est réalisée par la synchronisation du cube %2.%/Reportez vous à la configuration de celui-ci.", Me._App_cube.Info.TitreCube, System.Enum.GetName(GetType(eTypeCube), Me._App_cube.Info.TypeCubeParent))
+                Me.lbl_Message_Onglet_Cube.Text = g_Local.GetText(Asy.IdRes, "_#1011", "La synchronisation du cube %1 est réalisée par la synchronisation du cube %2.%/Reportez vous à la configuration de celui-ci.", Me._App_cube.Info.TitreCube, System.Enum.GetName(GetType(eTypeCube), Me._App_cube.Info.TypeCubeParent))
                 Me.lbl_Message_Onglet_Cube.Visible = True
                 Me.pan_RestrictionExterne.Visible = True
 
@@ -240,13 +240,13 @@ Public Class frmCubeMajRestrictions
         Select Case Me._App_cube.NomTableRestriction
 
             Case "crmk_commercial"
-                Me.txt_RestrictionCodes.LabelText = Global.g_Local.GetText(Asy.IdRes, "_#0873", "Liste codes commerciaux")
+                Me.txt_RestrictionCodes.LabelText = g_Local.GetText(Asy.IdRes, "_#0873", "Liste codes commerciaux")
 
             Case "crmk_acheteur"
-                Me.txt_RestrictionCodes.LabelText = Global.g_Local.GetText(Asy.IdRes, "_#0874", "Liste codes acheteurs")
+                Me.txt_RestrictionCodes.LabelText = g_Local.GetText(Asy.IdRes, "_#0874", "Liste codes acheteurs")
 
             Case Else
-                Me.txt_RestrictionCodes.LabelText = Global.g_Local.GetText(Asy.IdRes, "_#0875", "Liste codes autorisés")
+                Me.txt_RestrictionCodes.LabelText = g_Local.GetText(Asy.IdRes, "_#0875", "Liste codes autorisés")
 
         End Select
 
@@ -394,9 +394,9 @@ Public Class frmCubeMajRestrictions
         Else
 
             If blnSyntaxeOK Then
-                MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0767", "Syntaxe correcte."), MsgBoxStyle.Information, "")
+                MsgBox(g_Local.GetText(Asy.IdRes, "_#0767", "Syntaxe correcte."), MsgBoxStyle.Information, "")
             Else
-                MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0768", "Syntaxe incorrecte.") & vbCrLf & vbCrLf & strMessage, MsgBoxStyle.Critical, "")
+                MsgBox(g_Local.GetText(Asy.IdRes, "_#0768", "Syntaxe incorrecte.") & vbCrLf & vbCrLf & strMessage, MsgBoxStyle.Critical, "")
             End If
 
         End If
@@ -432,9 +432,9 @@ Public Class frmCubeMajRestrictions
         Else
 
             If blnSyntaxeOK Then
-                MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0767", "Syntaxe correcte."), MsgBoxStyle.Information, "")
+                MsgBox(g_Local.GetText(Asy.IdRes, "_#0767", "Syntaxe correcte."), MsgBoxStyle.Information, "")
             Else
-                MsgBox(Global.g_Local.GetText(Asy.IdRes, "_#0768", "Syntaxe incorrecte.") & vbCrLf & vbCrLf & strMessage, MsgBoxStyle.Critical, "")
+                MsgBox(g_Local.GetText(Asy.IdRes, "_#0768", "Syntaxe incorrecte.") & vbCrLf & vbCrLf & strMessage, MsgBoxStyle.Critical, "")
             End If
 
         End If

@@ -32,8 +32,8 @@ Partial Public Class frmCube
         For Each objMesure In _oCube.MeasureList
             If objMesure.Visible Then
                 Me.cbo_Graph_Mesure1.AddKey(
-                    p_Value:=objMesure.CondensedMeasureName,
-                    p_Key:=objMesure.CubeName)
+                    Item:=objMesure.CondensedMeasureName,
+                    Key:=objMesure.CubeName)
 
                 Flag_Visible = Me._dt_MesureSelect.IsSelectedInGraph(objMesure.CubeName)
 
@@ -51,8 +51,8 @@ Partial Public Class frmCube
         If Me.chklis_Graph_Mesure.Items.Count > 0 AndAlso Not FlagSelection Then
             Me.chklis_Graph_Mesure.SetItemChecked(0, True)
             Me._dt_MesureSelect.SelectInGraph(
-                CubeMeasureName:=CType(Me.chklis_Graph_Mesure.Items.Item(0), VSCubeMeasure).CubeName,
-                FlagVisible:=True)
+                p_CubeName:=CType(Me.chklis_Graph_Mesure.Items.Item(0), VSCubeMeasure).CubeName,
+                p_IsSelected:=True)
         End If
 
         ' The saved Mesure1 is restored only after the picker is filled, since SelectKey can only
@@ -83,8 +83,8 @@ Partial Public Class frmCube
             ' loaded and selected.
             If objMesure.Visible AndAlso objMesure.CubeName <> Me.cbo_Graph_Mesure1.SelectedKey Then
                 Me.cbo_Graph_Mesure2.AddKey(
-                    p_Value:=objMesure.CondensedMeasureName,
-                    p_Key:=objMesure.CubeName)
+                    Item:=objMesure.CondensedMeasureName,
+                    Key:=objMesure.CubeName)
             End If
         Next
 
@@ -246,8 +246,8 @@ Partial Public Class frmCube
 
                 If lst_Measure.Count = 0 Then
                     Me.Graph_Afficher_Message_Echec(
-                        p_Message:="Internal error : Graphique_Nouveau -> Selected Measure List is empty",
-                        p_Controler_TotalGeneral:=False)
+                        p_Msg:="Internal error : Graphique_Nouveau -> Selected Measure List is empty",
+                        p_Compatibilite:=False)
                     Me.Graph_Detruire()
                     Return False
                 End If
@@ -346,8 +346,8 @@ Partial Public Class frmCube
             If Me._oCube.ColumnAxis.NbLevels = 3 AndAlso Me._oCube.ColumnAxis.Level(1).IsMeasure Then
                 Message = Me._oLocal.GetText(Asy.IdRes, "_#0642", "Les mesures ne doivent pas être placées entre 2 autres catégories.", New String() {})
                 Me.Graph_Afficher_Message_Echec(
-                    p_Message:=Message,
-                    p_Controler_TotalGeneral:=False)
+                    p_Msg:=Message,
+                    p_Compatibilite:=False)
                 Return False
             End If
 
@@ -369,8 +369,8 @@ Partial Public Class frmCube
             If Me._oCube.RowAxis.NbLevels = 3 AndAlso Me._oCube.RowAxis.Level(1).IsMeasure Then
                 Message = Me._oLocal.GetText(Asy.IdRes, "_#0642", "Les mesures ne doivent pas être placées entre 2 autres catégories.", New String() {})
                 Me.Graph_Afficher_Message_Echec(
-                    p_Message:=Message,
-                    p_Controler_TotalGeneral:=False)
+                    p_Msg:=Message,
+                    p_Compatibilite:=False)
                 Return False
             End If
 
@@ -392,8 +392,8 @@ Partial Public Class frmCube
             If lst_Measure.Count = 0 Then
                 Message = Me._oLocal.GetText(Asy.IdRes, "_#1690", "Veuillez sélectionner au moins une mesure.", New String() {})
                 Me.Graph_Afficher_Message_Echec(
-                    p_Message:=Message,
-                    p_Controler_TotalGeneral:=False)
+                    p_Msg:=Message,
+                    p_Compatibilite:=False)
                 Return False
             End If
 
@@ -409,8 +409,8 @@ Partial Public Class frmCube
                 ElseIf Mesure_DT.id_Style <> Id_Style Then
                     Message = Me._oLocal.GetText(Asy.IdRes, "_#1691", "Les mesures sélectionnées doivent être de la même unité.", New String() {})
                     Me.Graph_Afficher_Message_Echec(
-                        p_Message:=Message,
-                        p_Controler_TotalGeneral:=False)
+                        p_Msg:=Message,
+                        p_Compatibilite:=False)
                     Return False
                 End If
 
@@ -425,16 +425,16 @@ Partial Public Class frmCube
             If Not Me._flag_Calcul_Existe_Categorie_Mesures Then
                 Message = Me._oLocal.GetText(Asy.IdRes, "_#1692", "La catégorie des mesures doit être présente sur l'un des axes.", New String() {})
                 Me.Graph_Afficher_Message_Echec(
-                    p_Message:=Message,
-                    p_Controler_TotalGeneral:=False)
+                    p_Msg:=Message,
+                    p_Compatibilite:=False)
                 Return False
             End If
 
             If Me._oCube.GetVisibleMeasureCount < 2 Then
                 Message = Me._oLocal.GetText(Asy.IdRes, "_#1693", "Il faut au moins 2 mesures sélectionnées.", New String() {})
                 Me.Graph_Afficher_Message_Echec(
-                    p_Message:=Message,
-                    p_Controler_TotalGeneral:=False)
+                    p_Msg:=Message,
+                    p_Compatibilite:=False)
                 Return False
             End If
 
@@ -511,8 +511,8 @@ Partial Public Class frmCube
             If Me._WinCube.ModeConsultation Then
                 Message = Me._oLocal.GetText(Asy.IdRes, "_#0548", "Cette représentation graphique nécessite la présence de totaux ou de sous-totaux dans le tableau.", New String() {})
                 Me.Graph_Afficher_Message_Echec(
-                    p_Message:=Message,
-                    p_Controler_TotalGeneral:=False)
+                    p_Msg:=Message,
+                    p_Compatibilite:=False)
 
                 Return False
             Else

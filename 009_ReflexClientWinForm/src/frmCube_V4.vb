@@ -46,9 +46,9 @@ Partial Public Class frmCube
     End Property
 
     Private _FormulaireGele As Boolean = False
-    Private _Contexte_AppelDepuisFicheSociete As Boolean = False
-    Private _Contexte_IdSociete As Integer = -1
-    Private _Contexte_CodeSociete As String = ""
+    Friend _Contexte_AppelDepuisFicheSociete As Boolean = False
+    Friend _Contexte_IdSociete As Integer = -1
+    Friend _Contexte_CodeSociete As String = ""
 
     'Indique l'ID du xmldoc qui sera enregistré lors de l'enregistrement en contexte fiche société
     Public _Contexte_Id_xmldoc As Integer = -1
@@ -92,7 +92,7 @@ Partial Public Class frmCube
     ''' <summary>
     ''' In VB the bound is the upper index, so this array holds exactly one handle.
     ''' </summary>
-    Private _EventHandle(0) As Threading.EventWaitHandle
+    Friend _EventHandle(0) As Threading.EventWaitHandle
 
 
     Private _Titre_Filtre As String = ""             'Valeurs du champ
@@ -123,7 +123,7 @@ Partial Public Class frmCube
     ''' Bound 9 gives ten formats, indexed 0 to 9.
     ''' </summary>
     Private _CubeFormat(9) As VSCubeFormat
-    Private WithEvents _oCube As VSCube
+    Friend WithEvents _oCube As VSCube
 
 #End Region
 
@@ -147,7 +147,7 @@ Partial Public Class frmCube
     ''' <summary>
     ''' Ten filter boxes, indexed 0 to 9.
     ''' </summary>
-    Private _tab_txt_Filtre(9) As VSFilterTextBox
+    Friend _tab_txt_Filtre(9) As VSFilterTextBox
 
 
 #End Region
@@ -324,7 +324,7 @@ Partial Public Class frmCube
     Private _Msg_Sum_R0_NOT_Visible As String = ""
     Private _Msg_Sum_R1_NOT_Visible As String = ""
     Private _Msg_Controle As String = ""
-    Private _Msg_Test_Syntaxe As String = ""
+    Friend _Msg_Test_Syntaxe As String = ""
 
     Private _Color_VertNiveau1 As Color = Color.FromArgb(-852026)
     Private _Color_Cube_Extraction_New As Color

@@ -16,7 +16,7 @@ Partial Class frmDetailContact
 
     'LocalID Forcé
     Public _Id_Societe_Forcee As Int32 = 0
-    Private _Id_Etablis_Force As Int32 = 0
+    Friend _Id_Etablis_Force As Int32 = 0
     Private _Cod_Pays_Defaut As String = ""
 
     'Id de l'ecran courant à charger

@@ -433,7 +433,7 @@ Partial Public Class frmDetailContact
         ' both panels.
         Select Case _EcranCourant
 
-            Case Ecran.Opport
+            Case eEcran.OPPORTUNITES
 
                 Nb_Ligne_Liste = Me.dv_ListeOpport.Count
 

@@ -174,22 +174,22 @@ Partial Public Class frmDetailContact
         ' lists attached to those columns in Opport_Init_Grille.
         Select Case e.Column
             Case 0
-                e.ImageIndex = CInt(gri_ListeOpport(e.Row, 0))
+                e.ImageIndex = CInt(gri_ListeOpport.Item(e.Row, 0))
             Case 2
-                e.ImageIndex = CInt(gri_ListeOpport(e.Row, 2))
+                e.ImageIndex = CInt(gri_ListeOpport.Item(e.Row, 2))
             Case 5
-                e.ImageIndex = CInt(gri_ListeOpport(e.Row, 5))
+                e.ImageIndex = CInt(gri_ListeOpport.Item(e.Row, 5))
         End Select
 
         ' Colour rules in priority order: a non-zero state in column 9 (the same field the closed
         ' filter tests against 0) greys the row and overrides any delay; otherwise a delay of 1 is
         ' orange and 2 is red. Selected rows get lighter shades so they stay readable on the
         ' selection background.
-        If gri_ListeOpport(e.Row, 9) > 0 Then
+        If gri_ListeOpport.Item(e.Row, 9) > 0 Then
             e.ForeBrush = IIf(e.RowState = eDataGridRowState.Selected, New SolidBrush(System.Drawing.Color.LightGray), New SolidBrush(System.Drawing.Color.Gray))
-        ElseIf gri_ListeOpport(e.Row, 12) = 1 Then
+        ElseIf gri_ListeOpport.Item(e.Row, 12) = 1 Then
             e.ForeBrush = IIf(e.RowState = eDataGridRowState.Selected, New SolidBrush(System.Drawing.Color.LightPink), New SolidBrush(System.Drawing.Color.Orange))
-        ElseIf gri_ListeOpport(e.Row, 12) = 2 Then
+        ElseIf gri_ListeOpport.Item(e.Row, 12) = 2 Then
             e.ForeBrush = IIf(e.RowState = eDataGridRowState.Selected, New SolidBrush(System.Drawing.Color.LightPink), New SolidBrush(System.Drawing.Color.Red))
         End If
     End Sub
@@ -227,8 +227,8 @@ Partial Public Class frmDetailContact
 
     Private Sub gri_Listeopport_LeftClick(ByVal sender As Object, ByVal e As VSCellPositionEventArgs) Handles gri_ListeOpport.LeftClick
         ' Null cells leave the previous tooltip in place.
-        If Not IsDBNull(gri_ListeOpport(e.Row, e.Column)) Then
-            _ToolTip.SetToolTip(gri_ListeOpport, gri_ListeOpport(e.Row, e.Column))
+        If Not IsDBNull(gri_ListeOpport.Item(e.Row, e.Column)) Then
+            _ToolTip.SetToolTip(gri_ListeOpport, gri_ListeOpport.Item(e.Row, e.Column))
         End If
     End Sub
 

@@ -67,7 +67,7 @@ Partial Public Class frmDetailContact
         If Not String.IsNullOrWhiteSpace(row_DetailContact.email_perso) Then
             ' The personal address is added after the professional one, separated by a comma, so
             ' both feed one list.
-            Concat(l_Filtre_Email, ",", PrepareString(row_DetailContact.email_perso.Trim.ToLower, True))
+            StringTools.Concat(l_Filtre_Email, ",", PrepareString(row_DetailContact.email_perso.Trim.ToLower, True))
         End If
 
         'Plus d'email -> on vide les données
@@ -656,7 +656,7 @@ Partial Public Class frmDetailContact
     Private Sub ChangementAffichage_general()
         'Si onglet général deja visibles
         If Not (_EcranCourant = 0) Then
-            If _EcranCourant = eDetailContactEcran.Generale Then
+            If _EcranCourant = eEcran.GENERAL Then
                 ongr_Contact.SelectedTab = ong_General
                 Exit Sub
             End If
@@ -688,7 +688,7 @@ Partial Public Class frmDetailContact
             Me.mnu_AllerGeneral.Checked = True
 
             'Setter la variable d'ecran courant
-            _EcranCourant = eDetailContactEcran.Generale
+            _EcranCourant = eEcran.GENERAL
 
             'Setter la barre de statut
             Formulaire_Rafraichir_Bar_Statut()
@@ -701,7 +701,7 @@ Partial Public Class frmDetailContact
     Private Sub ChangementAffichage_Creation()
 
         'Si onglet création deja visibles
-        If Not (_EcranCourant = 0 Or _EcranCourant = eDetailContactEcran.Creation) Then
+        If Not (_EcranCourant = 0 Or _EcranCourant = eEcran.CREATION) Then
             'Vider une fois pour toutes le contener des onglets.
             _EcranCourant = 0
             With Me.ongr_Contact
@@ -725,7 +725,7 @@ Partial Public Class frmDetailContact
             Me.ts_btn_General.Checked = True
 
             'Setter la variable d'ecran courant
-            _EcranCourant = eDetailContactEcran.Creation
+            _EcranCourant = eEcran.CREATION
 
             'Setter la barre de statut
             Formulaire_Rafraichir_Bar_Statut()
@@ -735,7 +735,7 @@ Partial Public Class frmDetailContact
     Private Sub ChangementAffichage_Opportunités()
 
         'Si onglet Opportunités  deja visibles
-        If Not (_EcranCourant = eDetailContactEcran.Opportunites Or _EcranCourant = 0) Then
+        If Not (_EcranCourant = eEcran.OPPORTUNITES Or _EcranCourant = 0) Then
 
             'Mettre à zéro l'écran.
             _EcranCourant = 0
@@ -764,7 +764,7 @@ Partial Public Class frmDetailContact
             gri_ListeOpport.Select(0)
 
             'Setter la variable d'ecran courant
-            _EcranCourant = eDetailContactEcran.Opportunites
+            _EcranCourant = eEcran.OPPORTUNITES
 
             'Setter la barre de statut
             Formulaire_Rafraichir_Bar_Statut()
@@ -775,7 +775,7 @@ Partial Public Class frmDetailContact
     Private Sub ChangementAffichage_Rdv()
 
         'Si onglet Rdv  deja visibles
-        If Not (_EcranCourant = eDetailContactEcran.Rdv OrElse _EcranCourant = 0) Then
+        If Not (_EcranCourant = eEcran.RDV OrElse _EcranCourant = 0) Then
 
             'Mettre à zéro l'écran.
             _EcranCourant = 0
@@ -804,7 +804,7 @@ Partial Public Class frmDetailContact
             gri_ListeRdv.Select(0)
 
             'Setter la variable d'ecran courant
-            _EcranCourant = eDetailContactEcran.Rdv
+            _EcranCourant = eEcran.RDV
 
             'Setter la barre de statut
             Formulaire_Rafraichir_Bar_Statut()

@@ -125,7 +125,7 @@ Partial Public Class frmDetailEtablis
     Me.Formulaire_Plug_Champs()
     Me._lstHabilitations = Me.Formulaire_Plug_Habilitation
 
-    Me._Formulaire_Type_Relation = eTypeRelation.ParDefaut
+    Me._Formulaire_Type_Relation = eSchemaTypeRelation.Aucun
     Me._blnChercheTypeRelation = False
 
     Me.Formulaire_Init_Droits()

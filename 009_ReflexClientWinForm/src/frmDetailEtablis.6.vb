@@ -52,8 +52,8 @@ Partial Public Class frmDetailEtablis
     End Sub
     Private Sub gri_Listeopport_LeftClick(ByVal sender As Object, ByVal e As VSCellPositionEventArgs) Handles gri_ListeOpport.LeftClick
         ' CType of a DBNull cell to String would throw, so null cells get no tooltip.
-        If Not IsDBNull(Me.gri_ListeOpport(e.Row, e.Column)) Then
-            _ToolTip.SetToolTip(Me.gri_ListeOpport, CType(Me.gri_ListeOpport(e.Row, e.Column), String))
+        If Not IsDBNull(Me.gri_ListeOpport.Item(e.Row, e.Column)) Then
+            _ToolTip.SetToolTip(Me.gri_ListeOpport, CType(Me.gri_ListeOpport.Item(e.Row, e.Column), String))
         End If
 
     End Sub

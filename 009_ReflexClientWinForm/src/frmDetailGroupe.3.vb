@@ -424,13 +424,13 @@ Partial Public Class frmDetailGroupe
 
         Select Case Me._EcranCourant
 
-            Case eTypeClick.Societe
+            Case eEcran.SOCIETES
                 nbElements = Me.dv_ListeSociete.Count()
 
-            Case eTypeClick.Contact
+            Case eEcran.CONTACTS
                 nbElements = Me.dv_ListeContact.Count()
 
-            Case eTypeClick.Opportunite
+            Case eEcran.OPPORTUNITES
                 nbElements = Me.dv_ListeOpport.Count()
 
                 'Formatage du message
@@ -444,19 +444,19 @@ Partial Public Class frmDetailGroupe
                                 Format(Me._MtOpport_Pondere_Selection, "#,0"), _
                                 g_AppLayer.Pref_Serveur.Symb_Devise)
 
-            Case eTypeClick.Partenaire
+            Case eEcran.PARTENAIRES
                 nbElements = Me.dv_ListePart.Count()
 
-            Case eTypeClick.Concurrent
+            Case eEcran.CONCURRENTS
                 nbElements = Me.dv_ListeConc.Count()
 
-            Case eTypeClick.Action_Societe
+            Case eEcran.RDV
                 ' Action des sociétés du groupe mais n'est pas encore implentée !
 
-            Case eTypeClick.Action_Contact
+            Case eEcran.RDV
                 ' Action des contacts du groupe mais n'est pas encore implentée !
 
-            Case eTypeClick.Action_Opportunite
+            Case eEcran.RDV
                 ' Action des opportunités du groupe mais n'est pas encore implentée !
 
         End Select

@@ -80,7 +80,7 @@ Partial Public Class frmDetailGroupe
         Formulaire_Agencer()
 
         Formulaire_Titrer()
-        If _EcranCourant = eGroupeEcran.eGeneral Then
+        If _EcranCourant = eEcran.GENERAL Then
             Me.ActiveControl = txt_Lib_Groupe
             txt_Lib_Groupe.Focus()
         End If
@@ -845,8 +845,8 @@ Partial Public Class frmDetailGroupe
 
     Private Sub gri_ListeContact_LeftClick(ByVal sender As Object, ByVal e As CalreVo.Controls.VSCellPositionEventArgs) Handles gri_ListeContact.LeftClick
         ' DBNull cells are skipped, and other values are converted to text for the tooltip.
-        If Not IsDBNull(gri_ListeContact(e.Row, e.Column)) Then
-            _ToolTip.SetToolTip(gri_ListeContact, gri_ListeContact(e.Row, e.Column))
+        If Not IsDBNull(gri_ListeContact.Item(e.Row, e.Column)) Then
+            _ToolTip.SetToolTip(gri_ListeContact, gri_ListeContact.Item(e.Row, e.Column))
         End If
 
     End Sub

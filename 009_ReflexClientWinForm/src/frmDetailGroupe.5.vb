@@ -597,7 +597,7 @@ Partial Public Class frmDetailGroupe
 			.ColumnType = eTextBoxColumnType.[Integer]
 			.TextAlignment = StringAlignment.Far
 			' Amounts are shown with the currency symbol from the server preferences.
-			.RightUnit = Pref_Serveur.Symb_Devise
+			.RightUnit = g_AppLayer.Pref_Serveur.Symb_Devise
 			.ThousandsVisible = True
 			.Width = 10 * 7
 		End With
@@ -607,7 +607,7 @@ Partial Public Class frmDetailGroupe
 			.MappingName = "montant_pondere"
 			.ColumnType = eTextBoxColumnType.[Integer]
 			.TextAlignment = StringAlignment.Far
-			.RightUnit = Pref_Serveur.Symb_Devise
+			.RightUnit = g_AppLayer.Pref_Serveur.Symb_Devise
 			.ThousandsVisible = True
 			.Width = 10 * 7
 		End With

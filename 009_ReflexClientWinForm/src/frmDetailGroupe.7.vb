@@ -51,8 +51,8 @@ Partial Public Class frmDetailGroupe
     Private Sub gri_listepart_LeftClick(ByVal sender As Object, ByVal e As CalreVo.Controls.VSCellPositionEventArgs) Handles gri_ListePart.LeftClick
         ' DBNull cells are skipped because CStr cannot convert them. The tooltip then keeps its
         ' previous text.
-        If Not IsDBNull(gri_ListePart(e.Row, e.Column)) Then
-            _ToolTip.SetToolTip(gri_ListePart, CStr(gri_ListePart(e.Row, e.Column)))
+        If Not IsDBNull(gri_ListePart.Item(e.Row, e.Column)) Then
+            _ToolTip.SetToolTip(gri_ListePart, CStr(gri_ListePart.Item(e.Row, e.Column)))
         End If
     End Sub
 
@@ -242,8 +242,8 @@ Partial Public Class frmDetailGroupe
         ' Nothing is switched before the form has set a first screen. When the general screen is
         ' already shown, only its tab is re-selected. That screen holds both the General and Notes
         ' tabs, and the user may be on Notes.
-        If _EcranCourant = eReturnForm.NotInitialized Then Exit Sub
-        If _EcranCourant = eReturnForm.Form_General Then
+        If _EcranCourant = eEcran.AUCUN Then Exit Sub
+        If _EcranCourant = eEcran.GENERAL Then
             ongr_Groupe.SelectedTab = ong_General
             Exit Sub
         End If
@@ -252,7 +252,7 @@ Partial Public Class frmDetailGroupe
         ' ChangementAffichage_* routine exits at its first test on that value, so tab or menu
         ' events raised by clearing and re-adding pages cannot start a second switch. The real
         ' value is stored only after the menus and toolbar match the new screen.
-        _EcranCourant = eReturnForm.NotInitialized
+        _EcranCourant = eEcran.AUCUN
         With ongr_Groupe
             .SuspendLayout()
             .TabPages.Clear()
@@ -269,15 +269,15 @@ Partial Public Class frmDetailGroupe
         mnu_AllerGeneral.Checked = True
         mnut_Memo.Visible = True
         ts_btn_General.Checked = True
-        _EcranCourant = eReturnForm.Form_General
+        _EcranCourant = eEcran.GENERAL
         ' The status bar is refreshed only after _EcranCourant holds the new screen.
         Formulaire_Rafraichir_Bar_Statut()
     End Sub
     Private Sub ChangementAffichage_Creation()
         ' This also exits before a first screen is set. The creation screen shows only the general
         ' tab. It has no Notes tab and leaves the memo menu hidden.
-        If _EcranCourant = eReturnForm.NotInitialized Or _EcranCourant = eReturnForm.Form_Creation Then Exit Sub
-        _EcranCourant = eReturnForm.NotInitialized
+        If _EcranCourant = eEcran.AUCUN Or _EcranCourant = eEcran.CREATION Then Exit Sub
+        _EcranCourant = eEcran.AUCUN
         With ongr_Groupe
             .SuspendLayout()
             .TabPages.Clear()
@@ -290,12 +290,12 @@ Partial Public Class frmDetailGroupe
         mnu_AllerGeneral.Checked = True
 
         ts_btn_General.Checked = True
-        _EcranCourant = eReturnForm.Form_Creation
+        _EcranCourant = eEcran.CREATION
         Formulaire_Rafraichir_Bar_Statut()
     End Sub
     Private Sub ChangementAffichage_Contacts()
-        If _EcranCourant = eReturnForm.Form_ContactsListe Or _EcranCourant = eReturnForm.NotInitialized Then Exit Sub
-        _EcranCourant = eReturnForm.NotInitialized
+        If _EcranCourant = eEcran.CONTACTS Or _EcranCourant = eEcran.AUCUN Then Exit Sub
+        _EcranCourant = eEcran.AUCUN
         With ongr_Groupe
             .SuspendLayout()
             .TabPages.Clear()
@@ -309,12 +309,12 @@ Partial Public Class frmDetailGroupe
         mnut_Contacts.Visible = True
         ts_btn_ListeContact.Checked = True
         gri_ListeContact.Select(0)
-        _EcranCourant = eReturnForm.Form_ContactsListe
+        _EcranCourant = eEcran.CONTACTS
         Formulaire_Rafraichir_Bar_Statut()
     End Sub
     Private Sub ChangementAffichage_Societes()
-        If _EcranCourant = eReturnForm.Form_SocietesListe Or _EcranCourant = eReturnForm.NotInitialized Then Exit Sub
-        _EcranCourant = eReturnForm.NotInitialized
+        If _EcranCourant = eEcran.SOCIETES Or _EcranCourant = eEcran.AUCUN Then Exit Sub
+        _EcranCourant = eEcran.AUCUN
         With ongr_Groupe
             .SuspendLayout()
             .TabPages.Clear()
@@ -328,12 +328,12 @@ Partial Public Class frmDetailGroupe
         mnut_Societes.Visible = True
         ts_btn_ListeSocietes.Checked = True
         gri_ListeSociete.Select(0)
-        _EcranCourant = eReturnForm.Form_SocietesListe
+        _EcranCourant = eEcran.SOCIETES
         Formulaire_Rafraichir_Bar_Statut()
     End Sub
     Private Sub ChangementAffichage_Actions()
-        If _EcranCourant = eReturnForm.Form_ActionsListe Or _EcranCourant = eReturnForm.NotInitialized Then Exit Sub
-        _EcranCourant = eReturnForm.NotInitialized
+        If _EcranCourant = eEcran.RDV Or _EcranCourant = eEcran.AUCUN Then Exit Sub
+        _EcranCourant = eEcran.AUCUN
         With ongr_Groupe
             .SuspendLayout()
             .TabPages.Clear()
@@ -347,12 +347,12 @@ Partial Public Class frmDetailGroupe
         mnut_Actions.Visible = True
         ts_btn_ListeActions.Checked = True
         gri_ListeAction.Select(0)
-        _EcranCourant = eReturnForm.Form_ActionsListe
+        _EcranCourant = eEcran.RDV
         Formulaire_Rafraichir_Bar_Statut()
     End Sub
     Private Sub ChangementAffichage_Opportunités()
-        If _EcranCourant = eReturnForm.Form_OpportunitesListe Or _EcranCourant = eReturnForm.NotInitialized Then Exit Sub
-        _EcranCourant = eReturnForm.NotInitialized
+        If _EcranCourant = eEcran.OPPORTUNITES Or _EcranCourant = eEcran.AUCUN Then Exit Sub
+        _EcranCourant = eEcran.AUCUN
         With ongr_Groupe
             .SuspendLayout()
             .TabPages.Clear()
@@ -366,12 +366,12 @@ Partial Public Class frmDetailGroupe
         mnut_Opportunites.Visible = True
         ts_btn_ListeOpportunites.Checked = True
         gri_ListeOpport.Select(0)
-        _EcranCourant = eReturnForm.Form_OpportunitesListe
+        _EcranCourant = eEcran.OPPORTUNITES
         Formulaire_Rafraichir_Bar_Statut()
     End Sub
     Private Sub ChangementAffichage_Partenaires()
-        If _EcranCourant = eReturnForm.Form_PartenairesListe Or _EcranCourant = eReturnForm.NotInitialized Then Exit Sub
-        _EcranCourant = eReturnForm.NotInitialized
+        If _EcranCourant = eEcran.PARTENAIRES Or _EcranCourant = eEcran.AUCUN Then Exit Sub
+        _EcranCourant = eEcran.AUCUN
         With ongr_Groupe
             .SuspendLayout()
             .TabPages.Clear()
@@ -385,12 +385,12 @@ Partial Public Class frmDetailGroupe
         mnut_Partenaires.Visible = True
         ts_btn_ListePartenaires.Checked = True
         gri_ListePart.Select(0)
-        _EcranCourant = eReturnForm.Form_PartenairesListe
+        _EcranCourant = eEcran.PARTENAIRES
         Formulaire_Rafraichir_Bar_Statut()
     End Sub
     Private Sub ChangementAffichage_Concurrents()
-        If _EcranCourant = eReturnForm.Form_ConcurrentsListe Or _EcranCourant = eReturnForm.NotInitialized Then Exit Sub
-        _EcranCourant = eReturnForm.NotInitialized
+        If _EcranCourant = eEcran.CONCURRENTS Or _EcranCourant = eEcran.AUCUN Then Exit Sub
+        _EcranCourant = eEcran.AUCUN
         With ongr_Groupe
             .SuspendLayout()
             .TabPages.Clear()
@@ -404,7 +404,7 @@ Partial Public Class frmDetailGroupe
         mnut_Concurrents.Visible = True
         ts_btn_ListeConcurrents.Checked = True
         gri_ListeConc.Select(0)
-        _EcranCourant = eReturnForm.Form_ConcurrentsListe
+        _EcranCourant = eEcran.CONCURRENTS
         Formulaire_Rafraichir_Bar_Statut()
     End Sub
 
@@ -796,7 +796,7 @@ Partial Public Class frmDetailGroupe
         ' adjustment, and its caption is the short title plus the tab's label. Every other screen,
         ' including general and creation, prints in portrait without adjustment.
         Select Case _EcranCourant
-            Case eReturnForm.Form_ContactsListe
+            Case eEcran.CONTACTS
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 ' The contacts caption comes from a localized resource, with the French text as
@@ -804,31 +804,31 @@ Partial Public Class frmDetailGroupe
                 gri_ListeContact.CaptionText = _Formulaire_Titre_Court & " - " & _oLocal.GetText(Asy.IdRes, "_#0024", "Liste des contacts")
                 gri_ListeContact.InitPrint()
                 Exit Sub
-            Case eReturnForm.Form_SocietesListe
+            Case eEcran.SOCIETES
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 gri_ListeSociete.CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Societe_Titre.Text
                 gri_ListeSociete.InitPrint()
                 Exit Sub
-            Case eReturnForm.Form_ConcurrentsListe
+            Case eEcran.CONCURRENTS
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 gri_ListeConc.CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Concurrent_Titre.Text
                 gri_ListeConc.InitPrint()
                 Exit Sub
-            Case eReturnForm.Form_PartenairesListe
+            Case eEcran.PARTENAIRES
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 gri_ListePart.CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Partenaire_Titre.Text
                 gri_ListePart.InitPrint()
                 Exit Sub
-            Case eReturnForm.Form_OpportunitesListe
+            Case eEcran.OPPORTUNITES
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 gri_ListeOpport.CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Opport_Titre.Text
                 gri_ListeOpport.InitPrint()
                 Exit Sub
-            Case eReturnForm.Form_ActionsListe
+            Case eEcran.RDV
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 gri_ListeAction.CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Action_Titre.Text
@@ -850,23 +850,23 @@ Partial Public Class frmDetailGroupe
         _WinPrint.Imprimer_bas_page(e, False)
 
         Select Case _EcranCourant
-            Case eReturnForm.Form_General, eReturnForm.Form_Creation
+            Case eEcran.GENERAL, eEcran.CREATION
                 Impression_Detail(e)
-            Case eReturnForm.Form_ContactsListe
+            Case eEcran.CONTACTS
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListeContact)
                 gri_ListeContact.PrintPage(e, _WinPrint.PrintScale)
-            Case eReturnForm.Form_SocietesListe
+            Case eEcran.SOCIETES
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListeSociete)
                 gri_ListeSociete.PrintPage(e, _WinPrint.PrintScale)
-            Case eReturnForm.Form_ConcurrentsListe
+            Case eEcran.CONCURRENTS
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListeConc)
                 gri_ListeConc.PrintPage(e, _WinPrint.PrintScale)
-            Case eReturnForm.Form_PartenairesListe
+            Case eEcran.PARTENAIRES
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListePart)
                 gri_ListePart.PrintPage(e, _WinPrint.PrintScale)
-            Case eReturnForm.Form_OpportunitesListe
+            Case eEcran.OPPORTUNITES
                 Impression_ListeOpport(e)
-            Case eReturnForm.Form_ActionsListe
+            Case eEcran.RDV
                 Impression_ListeAction(e)
             Case Else
                 Exit Sub

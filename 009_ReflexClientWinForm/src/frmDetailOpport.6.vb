@@ -26,8 +26,8 @@ Partial Public Class frmDetailOpport
 
     Private Sub gri_Listeopportetape_LeftClick(ByVal sender As Object, ByVal e As VSCellPositionEventArgs) Handles gri_ListeOpportEtape.LeftClick
         ' Affichage dans un tooltip du contenu de la cellule (utile si contenu tronqué dans la cellule)
-        If (Not IsDBNull(gri_ListeOpportEtape(e.Row, e.Column))) _
-            Then _ToolTip.SetToolTip(gri_ListeOpportEtape, CStr(gri_ListeOpportEtape(e.Row, e.Column)))
+        If (Not IsDBNull(gri_ListeOpportEtape.Item(e.Row, e.Column))) _
+            Then _ToolTip.SetToolTip(gri_ListeOpportEtape, CStr(gri_ListeOpportEtape.Item(e.Row, e.Column)))
     End Sub
 
     Private Sub gri_Listeopportetape_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles gri_ListeOpportEtape.KeyDown
@@ -618,7 +618,7 @@ Partial Public Class frmDetailOpport
 
         ' Column 0 of the grid is the hidden favori column, so favourite contacts are drawn in
         ' blue. Selected rows keep the brushes set by SetRowBrushes.
-        If (gri_ListeContact(e.Row, 0) = True) _
+        If (gri_ListeContact.Item(e.Row, 0) = True) _
             And (e.RowState <> eDataGridRowState.Selected) Then
 
             e.ForeBrush = New SolidBrush(Color.Blue)
@@ -658,8 +658,8 @@ Partial Public Class frmDetailOpport
 
     Private Sub gri_ListeContact_LeftClick(ByVal sender As Object, ByVal e As VSCellPositionEventArgs) Handles gri_ListeContact.LeftClick
         ' Affichage dans un tooltip du contenu de la cellule (utile si contenu tronqué dans la cellule)
-        If (Not IsDBNull(gri_ListeContact(e.Row, e.Column))) _
-            Then _ToolTip.SetToolTip(gri_ListeContact, CStr(gri_ListeContact(e.Row, e.Column)))
+        If (Not IsDBNull(gri_ListeContact.Item(e.Row, e.Column))) _
+            Then _ToolTip.SetToolTip(gri_ListeContact, CStr(gri_ListeContact.Item(e.Row, e.Column)))
     End Sub
 
     Private Sub gri_ListeContact_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles gri_ListeContact.KeyDown

@@ -169,16 +169,16 @@ Partial Public Class frmDetailOpport
 
     ' When already on the general screen, the pages are kept and only the General tab is selected
     ' again.
-    If _EcranCourant = eEcranCourant.General Then
+    If _EcranCourant = eEcran.GENERAL Then
       ongr_Opport.SelectedTab = ong_General
     Else
       ' A screen of Undefined makes this call do nothing. That covers a call made while the tabs
       ' below are being rebuilt, and a call made before any screen has been set.
-      If _EcranCourant <> eEcranCourant.Undefined Then
+      If _EcranCourant <> eEcran.AUCUN Then
 
         ' Undefined closes the guard for the whole rebuild, so tab events raised by Clear, Add or
         ' SelectedTab cannot start a second view switch.
-        _EcranCourant = eEcranCourant.Undefined
+        _EcranCourant = eEcran.AUCUN
 
         ' Page order on the general screen: General, Detail, one page per _WinMeta.Onglets entry
         ' in list order, then Notes last. Layout is held until all pages are in place.
@@ -208,7 +208,7 @@ Partial Public Class frmDetailOpport
         ts_btn_General.Checked = True
         ' The new screen is stored only after the pages and menus are rebuilt. This keeps the
         ' guard closed until then, and the value is already set when the status bar is refreshed.
-        _EcranCourant = eEcranCourant.General
+        _EcranCourant = eEcran.GENERAL
 
         Formulaire_Rafraichir_Bar_Statut()
 
@@ -223,10 +223,10 @@ Partial Public Class frmDetailOpport
   ''' </summary>
   Private Sub ChangementAffichage_Creation()
 
-    If _EcranCourant <> eEcranCourant.Creation _
-    And _EcranCourant <> eEcranCourant.Undefined Then
+    If _EcranCourant <> eEcran.CREATION _
+    And _EcranCourant <> eEcran.AUCUN Then
 
-      _EcranCourant = eEcranCourant.Undefined
+      _EcranCourant = eEcran.AUCUN
 
       With ongr_Opport
         .SuspendLayout()
@@ -244,7 +244,7 @@ Partial Public Class frmDetailOpport
 
       mnu_AllerGeneral.Checked = True
       ts_btn_General.Checked = True
-      _EcranCourant = eEcranCourant.Creation
+      _EcranCourant = eEcran.CREATION
       Formulaire_Rafraichir_Bar_Statut()
 
     End If
@@ -253,10 +253,10 @@ Partial Public Class frmDetailOpport
 
   Private Sub ChangementAffichage_Contacts()
 
-    If _EcranCourant <> eEcranCourant.Contacts _
-    And _EcranCourant <> eEcranCourant.Undefined Then
+    If _EcranCourant <> eEcran.CONTACTS _
+    And _EcranCourant <> eEcran.AUCUN Then
 
-      _EcranCourant = eEcranCourant.Undefined
+      _EcranCourant = eEcran.AUCUN
 
       With ongr_Opport
         .SuspendLayout()
@@ -273,7 +273,7 @@ Partial Public Class frmDetailOpport
       mnut_Contacts.Visible = True
       ts_btn_ListeContact.Checked = True
       gri_ListeContact.Select(0)
-      _EcranCourant = eEcranCourant.Contacts
+      _EcranCourant = eEcran.CONTACTS
       Formulaire_Rafraichir_Bar_Statut()
 
     End If
@@ -282,10 +282,10 @@ Partial Public Class frmDetailOpport
 
   Private Sub ChangementAffichage_Rdv()
 
-    If _EcranCourant <> eEcranCourant.rdv _
-    And _EcranCourant <> eEcranCourant.Undefined Then
+    If _EcranCourant <> eEcran.RDV _
+    And _EcranCourant <> eEcran.AUCUN Then
 
-      _EcranCourant = eEcranCourant.Undefined
+      _EcranCourant = eEcran.AUCUN
 
       With ongr_Opport
         .SuspendLayout()
@@ -300,7 +300,7 @@ Partial Public Class frmDetailOpport
       mnut_Rdv.Visible = True
       ts_btn_ListeRdv.Checked = True
       gri_ListeRdv.Select(0)
-      _EcranCourant = eEcranCourant.rdv
+      _EcranCourant = eEcran.RDV
       Formulaire_Rafraichir_Bar_Statut()
 
     End If
@@ -308,10 +308,10 @@ Partial Public Class frmDetailOpport
 
   Private Sub ChangementAffichage_Taches()
 
-    If _EcranCourant <> eEcranCourant.Taches _
-    And _EcranCourant <> eEcranCourant.Undefined Then
+    If _EcranCourant <> eEcran.TACHES _
+    And _EcranCourant <> eEcran.AUCUN Then
 
-      _EcranCourant = eEcranCourant.Undefined
+      _EcranCourant = eEcran.AUCUN
 
       With ongr_Opport
         .SuspendLayout()
@@ -326,7 +326,7 @@ Partial Public Class frmDetailOpport
       mnut_Taches.Visible = True
       ts_btn_ListeTache.Checked = True
       gri_ListeTache.Select(0)
-      _EcranCourant = eEcranCourant.Taches
+      _EcranCourant = eEcran.TACHES
       Formulaire_Rafraichir_Bar_Statut()
 
     End If
@@ -334,10 +334,10 @@ Partial Public Class frmDetailOpport
 
   Private Sub ChangementAffichage_Partenaires()
 
-    If _EcranCourant <> eEcranCourant.Partenaires _
-    And _EcranCourant <> eEcranCourant.Undefined Then
+    If _EcranCourant <> eEcran.PARTENAIRES _
+    And _EcranCourant <> eEcran.AUCUN Then
 
-      _EcranCourant = eEcranCourant.Undefined
+      _EcranCourant = eEcran.AUCUN
 
       With ongr_Opport
         .SuspendLayout()
@@ -353,7 +353,7 @@ Partial Public Class frmDetailOpport
       mnut_Partenaires.Visible = True
       ts_btn_ListePartenaires.Checked = True
       gri_ListeOpportPart.Select(0)
-      _EcranCourant = eEcranCourant.Partenaires
+      _EcranCourant = eEcran.PARTENAIRES
 
       Formulaire_Rafraichir_Bar_Statut()
 
@@ -362,10 +362,10 @@ Partial Public Class frmDetailOpport
 
   Private Sub ChangementAffichage_Concurrents()
 
-    If _EcranCourant <> eEcranCourant.Concurrents _
-    And _EcranCourant <> eEcranCourant.Undefined Then
+    If _EcranCourant <> eEcran.CONCURRENTS _
+    And _EcranCourant <> eEcran.AUCUN Then
 
-      _EcranCourant = eEcranCourant.Undefined
+      _EcranCourant = eEcran.AUCUN
 
       With ongr_Opport
         .SuspendLayout()
@@ -381,7 +381,7 @@ Partial Public Class frmDetailOpport
       mnut_Concurrents.Visible = True
       ts_btn_ListeConcurrents.Checked = True
       gri_ListeOpportConc.Select(0)
-      _EcranCourant = eEcranCourant.Concurrents
+      _EcranCourant = eEcran.CONCURRENTS
 
       Formulaire_Rafraichir_Bar_Statut()
 
@@ -1021,17 +1021,17 @@ Partial Public Class frmDetailOpport
     ' section label, for example "Opp A - Contacts". Every other screen, appointments and tasks
     ' included, prints in portrait without the option.
     Select Case _EcranCourant
-      Case eEcranCourant.Contacts
+      Case eEcran.CONTACTS
         _WinPrint.AdjustmentVisible = True
         _WinPrint.PageSettings.Landscape = True
         gri_ListeContact.CaptionText = _Formulaire_Titre_Court + " - " + lbl_ts_Contact_Titre.Text
         gri_ListeContact.InitPrint()
-      Case eEcranCourant.Concurrents
+      Case eEcran.CONCURRENTS
         _WinPrint.AdjustmentVisible = True
         _WinPrint.PageSettings.Landscape = True
         gri_ListeOpportConc.CaptionText = _Formulaire_Titre_Court + " - " + lbl_ts_Concurrent_Titre.Text
         gri_ListeOpportConc.InitPrint()
-      Case eEcranCourant.Partenaires
+      Case eEcran.PARTENAIRES
         _WinPrint.AdjustmentVisible = True
         _WinPrint.PageSettings.Landscape = True
         gri_ListeOpportPart.CaptionText = _Formulaire_Titre_Court + " - " + lbl_ts_Partenaire_Titre.Text

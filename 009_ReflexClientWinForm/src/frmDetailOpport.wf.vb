@@ -19,20 +19,20 @@ Partial Public Class frmDetailOpport
         _WinPrint.Imprimer_bas_page(e, False)
 
         Select Case _EcranCourant
-            Case ReflexClient.WinForm.eEcran.PRT_OPPORTUNITES_PART_liste
+            Case eEcran.PRT_OPPORTUNITES_PART_liste
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListeOpportPart)
                 gri_ListeOpportPart.PrintPage(e, _WinPrint.PrintScale)
 
-            Case ReflexClient.WinForm.eEcran.PRT_OPPORTUNITES_CONC_liste
+            Case eEcran.PRT_OPPORTUNITES_CONC_liste
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListeOpportConc)
                 gri_ListeOpportConc.PrintPage(e, _WinPrint.PrintScale)
 
-            Case ReflexClient.WinForm.eEcran.PRT_OPPORTUNITES_CONTACTS_liste
+            Case eEcran.PRT_OPPORTUNITES_CONTACTS_liste
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListeContact)
                 gri_ListeContact.PrintPage(e, _WinPrint.PrintScale)
 
             ' Both the general screen and the detail screen print the same full detail sheet.
-            Case ReflexClient.WinForm.eEcran.PRT_OPPORTUNITES_saisie, ReflexClient.WinForm.eEcran.PRT_OPPORTUNITES_DETAIL_saisie
+            Case eEcran.PRT_OPPORTUNITES_saisie, eEcran.PRT_OPPORTUNITES_DETAIL_saisie
                 Impression_Detail(e)
         End Select
 

@@ -105,6 +105,19 @@ Partial Public Class frmDetailSociete
 #Region "[Cube]"
 
     ''' <summary>
+    ''' Loads the saved models of the current cube type into the Cubes tab, filtered by the
+    ''' personal / reference / shared choice.
+    ''' </summary>
+    Private Sub Cube_Charger_Liste_Modeles()
+        Dim l_Doc As New claAppXmldoc(_oBag, eDomaineDoc.Cubes, CByte(_Contexte_TypeCube))
+        dv_Cubes = New DataView(l_Doc.Fill_Liste_Documents().dtDoc)
+        Cube_Filtrer_Liste()
+        lst_Cubes.DataSource = dv_Cubes
+        lst_Cubes.DisplayMember = "libelle_doc"
+        lst_Cubes.ValueMember = "id_doc"
+    End Sub
+
+    ''' <summary>
     ''' The person cube is addressed by company id, every other cube by ERP code, and only the
     ''' matching context field is set. When Formulaire_Configurer returns False, nothing is shown.
     ''' </summary>
@@ -179,6 +192,18 @@ Partial Public Class frmDetailSociete
 #End Region
 
 #Region "[Liste Cube]"
+
+    ''' <summary>
+    ''' Loads the saved lists of the current cube type, with the same filter as the cube models.
+    ''' </summary>
+    Private Sub ListeCube_Charger_Liste_Modeles()
+        Dim l_Doc As New claAppXmldoc(_oBag, eDomaineDoc.Listes_Cubes, CByte(_Contexte_TypeCube))
+        dv_Listes_Cubes = New DataView(l_Doc.Fill_Liste_Documents().dtDoc)
+        ListeCube_Filtrer_Liste()
+        lst_ListesCube.DataSource = dv_Listes_Cubes
+        lst_ListesCube.DisplayMember = "libelle_doc"
+        lst_ListesCube.ValueMember = "id_doc"
+    End Sub
 
     ''' <summary>
     ''' Same split as the cube form: company id for the person cube, ERP code for the others. The

@@ -15,16 +15,16 @@ Partial Public Class frmDetailSociete
     ''' already on the general view.
     ''' </summary>
     Private Sub ChangementAffichage_general(ByVal p_Raffraichir As Boolean)
-        If _EcranCourant <> eEcranCourant.PasAffichage Then
+        If _EcranCourant <> eEcran.AUCUN Then
             ' When already on the general view and no refresh is requested, only the tab is
             ' reselected and nothing is rebuilt.
-            If _EcranCourant = eEcranCourant.EcranGeneral And Not p_Raffraichir Then
+            If _EcranCourant = eEcran.GENERAL And Not p_Raffraichir Then
                 ongr_Societe.SelectedTab = ong_General
             Else
                 ' Every view switch returns early while the state is PasAffichage. Any switch
                 ' triggered during the rebuild below, by tab events or by DoEvents, is therefore
                 ' ignored, and the real state is set only at the end.
-                _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+                _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
                 Dim lCourantOnglet As TabPage
                 ' A refresh keeps the user on the tab being viewed, while a plain switch always
                 ' lands on the general tab.
@@ -64,7 +64,7 @@ Partial Public Class frmDetailSociete
                 ChangementAffichage_Init()
                 mnut_Memo.Visible = True
                 mnu_AllerGeneral.Checked = True
-                _EcranCourant = eEcranCourant.EcranGeneral
+                _EcranCourant = eEcran.GENERAL
                 Formulaire_Rafraichir_Bar_Statut()
                 ts_btn_General.Checked = True
             End If
@@ -77,8 +77,8 @@ Partial Public Class frmDetailSociete
     ''' switch is in progress.
     ''' </summary>
     Private Sub ChangementAffichage_Creation()
-        If Not (_EcranCourant = eEcranCourant.PasAffichage Or _EcranCourant = eEcranCourant.Creation) Then
-            _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+        If Not (_EcranCourant = eEcran.AUCUN Or _EcranCourant = eEcran.CREATION) Then
+            _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
             With ongr_Societe
                 .SuspendLayout()
                 .TabPages.Clear()
@@ -93,7 +93,7 @@ Partial Public Class frmDetailSociete
             ChangementAffichage_Init()
             mnu_AllerGeneral.Checked = True
             ts_btn_General.Checked = True
-            _EcranCourant = eEcranCourant.Creation
+            _EcranCourant = eEcran.CREATION
             Formulaire_Rafraichir_Bar_Statut()
         End If
     End Sub
@@ -104,8 +104,8 @@ Partial Public Class frmDetailSociete
     ''' button, and selects the first grid row.
     ''' </summary>
     Private Sub ChangementAffichage_groupe()
-        If _EcranCourant <> eEcranCourant.Groupe AndAlso _EcranCourant <> eEcranCourant.PasAffichage Then
-            _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+        If _EcranCourant <> eEcran.GROUPES AndAlso _EcranCourant <> eEcran.AUCUN Then
+            _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
             With ongr_Societe
                 .SuspendLayout()
                 .TabPages.Clear()
@@ -119,14 +119,14 @@ Partial Public Class frmDetailSociete
             ts_btn_Groupe.Checked = True
             ' The first row is selected on every entry; the previous selection is not kept.
             gri_ListeSocietesGroupe.Select(0)
-            _EcranCourant = eEcranCourant.Groupe
+            _EcranCourant = eEcran.GROUPES
             Formulaire_Rafraichir_Bar_Statut()
         End If
     End Sub
 
     Private Sub ChangementAffichage_etablissements()
-        If _EcranCourant <> eEcranCourant.ListeEtablis AndAlso _EcranCourant <> eEcranCourant.PasAffichage Then
-            _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+        If _EcranCourant <> eEcran.ETABLISSEMENTS AndAlso _EcranCourant <> eEcran.AUCUN Then
+            _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
             With ongr_Societe
                 .SuspendLayout()
                 .TabPages.Clear()
@@ -148,7 +148,7 @@ Partial Public Class frmDetailSociete
                 btn_ts_Etablis_Nouveau.Enabled = True
             End If
             gri_ListeEtablis.Select(0)
-            _EcranCourant = eEcranCourant.ListeEtablis
+            _EcranCourant = eEcran.ETABLISSEMENTS
             Formulaire_Rafraichir_Bar_Statut()
         End If
     End Sub
@@ -158,8 +158,8 @@ Partial Public Class frmDetailSociete
     ''' toolbar button is checked.
     ''' </summary>
     Private Sub ChangementAffichage_filiales()
-        If _EcranCourant <> eEcranCourant.ListeFiliales AndAlso _EcranCourant <> eEcranCourant.PasAffichage Then
-            _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+        If _EcranCourant <> eEcran.FILIALES AndAlso _EcranCourant <> eEcran.AUCUN Then
+            _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
             With ongr_Societe
                 .SuspendLayout()
                 .TabPages.Clear()
@@ -171,15 +171,15 @@ Partial Public Class frmDetailSociete
             ChangementAffichage_Init()
             mnu_AllerFiliales.Checked = True
             mnut_Filiales.Visible = True
-            _EcranCourant = eEcranCourant.ListeFiliales
+            _EcranCourant = eEcran.FILIALES
             Formulaire_Rafraichir_Bar_Statut()
             ts_btn_ListeFiliales.Checked = True
         End If
     End Sub
 
     Private Sub ChangementAffichage_Contacts()
-        If _EcranCourant <> eEcranCourant.ListeContact AndAlso _EcranCourant <> eEcranCourant.PasAffichage Then
-            _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+        If _EcranCourant <> eEcran.CONTACTS AndAlso _EcranCourant <> eEcran.AUCUN Then
+            _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
             With ongr_Societe
                 .SuspendLayout()
                 .TabPages.Clear()
@@ -192,14 +192,14 @@ Partial Public Class frmDetailSociete
             mnut_Contacts.Visible = True
             ts_btn_ListeContact.Checked = True
             gri_ListeContact.Select(0)
-            _EcranCourant = eEcranCourant.ListeContact
+            _EcranCourant = eEcran.CONTACTS
             Formulaire_Rafraichir_Bar_Statut()
         End If
     End Sub
 
     Private Sub ChangementAffichage_Opportunités()
-        If _EcranCourant <> eEcranCourant.ListeOppo AndAlso _EcranCourant <> eEcranCourant.PasAffichage Then
-            _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+        If _EcranCourant <> eEcran.OPPORTUNITES AndAlso _EcranCourant <> eEcran.AUCUN Then
+            _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
             With ongr_Societe
                 .SuspendLayout()
                 .TabPages.Clear()
@@ -212,14 +212,14 @@ Partial Public Class frmDetailSociete
             mnut_Opportunites.Visible = True
             ts_btn_ListeOpportunites.Checked = True
             gri_ListeOpport.Select(0)
-            _EcranCourant = eEcranCourant.ListeOppo
+            _EcranCourant = eEcran.OPPORTUNITES
             Formulaire_Rafraichir_Bar_Statut()
         End If
     End Sub
 
     Private Sub ChangementAffichage_Rdv()
-        If _EcranCourant <> eEcranCourant.ListeRdv AndAlso _EcranCourant <> eEcranCourant.PasAffichage Then
-            _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+        If _EcranCourant <> eEcran.RDV AndAlso _EcranCourant <> eEcran.AUCUN Then
+            _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
             With ongr_Societe
                 .SuspendLayout()
                 .TabPages.Clear()
@@ -232,14 +232,14 @@ Partial Public Class frmDetailSociete
             mnut_Rdv.Visible = True
             ts_btn_ListeRdv.Checked = True
             gri_ListeRdv.Select(0)
-            _EcranCourant = eEcranCourant.ListeRdv
+            _EcranCourant = eEcran.RDV
             Formulaire_Rafraichir_Bar_Statut()
         End If
     End Sub
 
     Private Sub ChangementAffichage_Taches()
-        If _EcranCourant <> eEcranCourant.ListeTache AndAlso _EcranCourant <> eEcranCourant.PasAffichage Then
-            _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+        If _EcranCourant <> eEcran.TACHES AndAlso _EcranCourant <> eEcran.AUCUN Then
+            _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
             With ongr_Societe
                 .SuspendLayout()
                 .TabPages.Clear()
@@ -252,14 +252,14 @@ Partial Public Class frmDetailSociete
             mnut_Taches.Visible = True
             ts_btn_ListeTache.Checked = True
             gri_ListeTache.Select(0)
-            _EcranCourant = eEcranCourant.ListeTache
+            _EcranCourant = eEcran.TACHES
             Formulaire_Rafraichir_Bar_Statut()
         End If
     End Sub
 
     Private Sub ChangementAffichage_Partenaires()
-        If _EcranCourant <> eEcranCourant.ListePartenaires AndAlso _EcranCourant <> eEcranCourant.PasAffichage Then
-            _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+        If _EcranCourant <> eEcran.PARTENAIRES AndAlso _EcranCourant <> eEcran.AUCUN Then
+            _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
             With ongr_Societe
                 .SuspendLayout()
                 .TabPages.Clear()
@@ -272,14 +272,14 @@ Partial Public Class frmDetailSociete
             mnut_Partenaires.Visible = True
             ts_btn_ListePartenaires.Checked = True
             gri_ListePart.Select(0)
-            _EcranCourant = eEcranCourant.ListePartenaires
+            _EcranCourant = eEcran.PARTENAIRES
             Formulaire_Rafraichir_Bar_Statut()
         End If
     End Sub
 
     Private Sub ChangementAffichage_Concurrents()
-        If _EcranCourant <> eEcranCourant.ListeConcurrents AndAlso _EcranCourant <> eEcranCourant.PasAffichage Then
-            _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+        If _EcranCourant <> eEcran.CONCURRENTS AndAlso _EcranCourant <> eEcran.AUCUN Then
+            _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
             With ongr_Societe
                 .SuspendLayout()
                 .TabPages.Clear()
@@ -292,7 +292,7 @@ Partial Public Class frmDetailSociete
             mnut_Concurrents.Visible = True
             ts_btn_ListeConcurrents.Checked = True
             gri_ListeConc.Select(0)
-            _EcranCourant = eEcranCourant.ListeConcurrents
+            _EcranCourant = eEcran.CONCURRENTS
             Formulaire_Rafraichir_Bar_Statut()
         End If
     End Sub
@@ -302,12 +302,12 @@ Partial Public Class frmDetailSociete
     ''' before the tab is built.
     ''' </summary>
     Private Sub ChangementAffichage_Cubes(ByVal p_TypeCube As eTypeCube)
-        If _EcranCourant <> eEcranCourant.PasAffichage Then
+        If _EcranCourant <> eEcran.AUCUN Then
             ' Only cube types found in the licensed cube table are shown. For any other type
             ' nothing changes and the current view stays.
             Dim lDrCube As dsCubeSchema.dtCubeInfoRow = claAppCubeProvider.dt_CubeInfoLicence.FindByTypeCube(p_TypeCube)
             If lDrCube IsNot Nothing Then
-                _EcranCourant = eEcranCourant.PasAffichage 'Inutile de recharger tous les onglets
+                _EcranCourant = eEcran.AUCUN 'Inutile de recharger tous les onglets
                 ' The cube's type and table become the current context before either model list is
                 ' loaded.
                 _Contexte_TypeCube = p_TypeCube
@@ -328,7 +328,7 @@ Partial Public Class frmDetailSociete
                 ts_btn_Cube(p_TypeCube).Checked = True
                 ' Unlike the other views, the state is set before the list positioning call, so
                 ' Formulaire_Localiser_Cubes_Listes runs with view switching allowed again.
-                _EcranCourant = eEcranCourant.CubeListe
+                _EcranCourant = eEcran.CUBES
                 Formulaire_Localiser_Cubes_Listes()
 
                 Formulaire_Rafraichir_Bar_Statut()

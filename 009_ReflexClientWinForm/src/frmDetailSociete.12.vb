@@ -181,49 +181,49 @@ Partial Public Class frmDetailSociete
         ' diagram included, prints portrait. Each grid caption is prefixed with the short form
         ' title.
         Select Case _EcranCourant
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteGroupe
+            Case eEcran.GROUPES
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 gri_ListeSocietesGroupe.CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Groupe_Titre.Text
                 gri_ListeSocietesGroupe.InitPrint()
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteContact
+            Case eEcran.CONTACTS
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 gri_ListeContact.CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Contact_Titre.Text
                 gri_ListeContact.InitPrint()
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteEtablis
+            Case eEcran.ETABLISSEMENTS
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 gri_ListeEtablis.CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Etablis_Titre.Text
                 gri_ListeEtablis.InitPrint()
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteOpport
+            Case eEcran.OPPORTUNITES
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 Me.gri_ListeOpport.CaptionText = Me._Formulaire_Titre_Court & " - " & Me.lbl_ts_Opport_Titre.Text
                 gri_ListeOpport.InitPrint()
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteRdv
+            Case eEcran.RDV
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 Me.gri_ListeRdv.CaptionText = Me._Formulaire_Titre_Court & " - " & Me.lbl_ts_Rdv_Titre.Text
                 gri_ListeRdv.InitPrint()
 
-            Case frmTache_DialogueCst.WinLink_Detail_SocieteTache
+            Case eEcran.TACHES
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 gri_ListeTache.CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Tache_Titre.Text
                 gri_ListeTache.InitPrint()
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteConc
+            Case eEcran.CONCURRENTS
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 gri_ListeConc.CaptionText = _Formulaire_Titre_Court & " - " & Me.lbl_ts_Concurrent_Titre.Text
                 gri_ListeConc.InitPrint()
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocietePart
+            Case eEcran.PARTENAIRES
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
                 gri_ListePart.CaptionText = _Formulaire_Titre_Court & " - " & Me.lbl_ts_Partenaire_Titre.Text
@@ -244,38 +244,38 @@ Partial Public Class frmDetailSociete
 
         Select Case _EcranCourant
             ' The standard and extended detail screens share the same multi-page layout.
-            Case Cst_App_Dialogue.WinLink_Detail, ecl_Detail_Etendu
+            Case eEcran.GENERAL, eEcran.CREATION
                 Impression_Detail(e)
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteGroupe
+            Case eEcran.GROUPES
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListeSocietesGroupe)
                 gri_ListeSocietesGroupe.PrintPage(e, _WinPrint.PrintScale)
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteContact
+            Case eEcran.CONTACTS
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListeContact)
                 gri_ListeContact.PrintPage(e, _WinPrint.PrintScale)
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteEtablis
+            Case eEcran.ETABLISSEMENTS
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListeEtablis)
                 gri_ListeEtablis.PrintPage(e, _WinPrint.PrintScale)
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteFili
+            Case eEcran.FILIALES
                 Impression_Filiales(e)
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteOpport
+            Case eEcran.OPPORTUNITES
                 Impression_ListeOpport(e)
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteRdv
+            Case eEcran.RDV
                 Impression_ListeRdv(e)
 
-            Case frmTache_DialogueCst.WinLink_Detail_SocieteTache
+            Case eEcran.TACHES
                 Impression_ListeTache(e)
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocieteConc
+            Case eEcran.CONCURRENTS
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListeConc)
                 gri_ListeConc.PrintPage(e, _WinPrint.PrintScale)
 
-            Case Cst_App_Dialogue.WinLink_Detail_SocietePart
+            Case eEcran.PARTENAIRES
                 _WinPrint.Ajuster_Echelle_Impression(e, gri_ListePart)
                 gri_ListePart.PrintPage(e, _WinPrint.PrintScale)
 

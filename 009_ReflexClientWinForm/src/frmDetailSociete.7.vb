@@ -481,7 +481,7 @@ Partial Public Class frmDetailSociete
         ' Bloc central
         oBoxCentral = dia_Filiale.AddCentralBox(Row_DetailSociete.id_societe)
         If Not oBoxCentral Is Nothing Then
-            oBoxCentral.Text = Row_DetailSociete.lib_societe
+            oBoxCentral.Text(0) = Row_DetailSociete.lib_societe
             If Row_DetailSociete.id_groupe > 0 Then oBoxCentral.Text(1) = _oLocal.GetText(Asy.IdRes, "_#0016", "Groupe") & " " & txt_Groupe.Text
             oBoxCentral.BackColor = Color.Khaki
         End If
@@ -551,7 +551,7 @@ Partial Public Class frmDetailSociete
             End If
 
             If Not oDiagramBox Is Nothing Then
-                oDiagramBox.Text = p_row.lib_societe
+                oDiagramBox.Text(0) = p_row.lib_societe
                 oDiagramBox.MaxLinksIn = p_row.nb_societe_mere
                 oDiagramBox.MaxLinksOut = p_row.nb_societe_filiale
 
@@ -592,7 +592,7 @@ Partial Public Class frmDetailSociete
             End If
 
             If Not oDiagramBox Is Nothing Then
-                oDiagramBox.Text = p_row.lib_societe
+                oDiagramBox.Text(0) = p_row.lib_societe
                 oDiagramBox.MaxLinksIn = p_row.nb_societe_mere
                 oDiagramBox.MaxLinksOut = p_row.nb_societe_filiale
 
@@ -631,7 +631,7 @@ Partial Public Class frmDetailSociete
             ' every real relation type.
             oDiagramBox = .AddBottomStackBox(p_row.id_societe, _Id_relation_groupe)
             If Not oDiagramBox Is Nothing Then
-                oDiagramBox.Text = p_row.lib_societe
+                oDiagramBox.Text(0) = p_row.lib_societe
                 oDiagramBox.MaxLinksIn = 1
                 oDiagramBox.MaxLinksOut = 0
 

@@ -615,7 +615,7 @@ Partial Public Class frmDetailSociete
 
         Dim drv As DataRow = dv_ListeRdv.Item(gri_ListeRdv.CurrentRowIndex).Row
 
-        Dim ar As New ActionRequestEventArgs(eActionRequest.Modify, drv("id_rdv"), drv("titre"))
+        Dim ar As New ActionRequestEventArgs(eActionRequest.Modify, CInt(drv("id_rdv")), CStr(drv("titre")))
         ar.Id_SchemaTable = eSchemaTable.crmd_rdv
         ar.Parent_Window = Me
         Messenger.Default.Send(ar, eMessengerContext.AgendaEvent)

@@ -457,10 +457,10 @@ Partial Public Class frmDetailSociete
         'Add tooltips when clicking on grid cell
         '-----------------------------------------
 
-        If Not IsDBNull(gri_ListeConc(e.Row, e.Column)) Then
+        If Not IsDBNull(gri_ListeConc.Item(e.Row, e.Column)) Then
             ' The tooltip shows the full text of the clicked cell. DBNull cells are skipped
             ' because CStr would throw on them, so the previous tooltip remains.
-            _ToolTip.SetToolTip(gri_ListeConc, CStr(gri_ListeConc(e.Row, e.Column)))
+            _ToolTip.SetToolTip(gri_ListeConc, CStr(gri_ListeConc.Item(e.Row, e.Column)))
         End If
 
 
@@ -589,12 +589,12 @@ Partial Public Class frmDetailSociete
                 ' zero-based. Favori is 0, lib_societe 1 and lib_groupe 2, so id_potentiel is read
                 ' at 3. The value is used directly as an image index in ima_Potentiel, so it must
                 ' not be DBNull and must fall within the image list.
-                e.ImageIndex = CInt(gri_ListeConc(e.Row, 3))
+                e.ImageIndex = CInt(gri_ListeConc.Item(e.Row, 3))
 
         End Select
         ' Favourite rows (column 0 true) get blue text, except when selected, so the selection
         ' colours stay readable.
-        If gri_ListeConc(e.Row, 0) = True AndAlso e.RowState <> eDataGridRowState.Selected Then
+        If gri_ListeConc.Item(e.Row, 0) = True AndAlso e.RowState <> eDataGridRowState.Selected Then
             e.ForeBrush = New SolidBrush(Color.Blue)
         End If
 
@@ -738,8 +738,8 @@ Partial Public Class frmDetailSociete
         '------------------------
         'Add tooltips on cells
         '------------------------
-        If Not IsDBNull(gri_ListePart(e.Row, e.Column)) Then
-            _ToolTip.SetToolTip(gri_ListePart, CStr(gri_ListePart(e.Row, e.Column)))
+        If Not IsDBNull(gri_ListePart.Item(e.Row, e.Column)) Then
+            _ToolTip.SetToolTip(gri_ListePart, CStr(gri_ListePart.Item(e.Row, e.Column)))
         End If
 
     End Sub
@@ -857,11 +857,11 @@ Partial Public Class frmDetailSociete
             Case 4
                 ' This uses the same indexing as the competitor grid: the column built with index
                 ' 4 reads id_potentiel at zero-based grid column 3.
-                e.ImageIndex = CInt(gri_ListePart(e.Row, 3))
+                e.ImageIndex = CInt(gri_ListePart.Item(e.Row, 3))
         End Select
 
 
-        If gri_ListePart(e.Row, 0) = True AndAlso e.RowState <> eDataGridRowState.Selected Then
+        If gri_ListePart.Item(e.Row, 0) = True AndAlso e.RowState <> eDataGridRowState.Selected Then
             e.ForeBrush = New SolidBrush(Color.Blue)
         End If
 

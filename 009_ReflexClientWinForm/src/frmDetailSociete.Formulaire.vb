@@ -78,7 +78,7 @@ Partial Public Class frmDetailSociete
             ' The general layout is refreshed only when tab restrictions report a change and the
             ' main or specific screen is showing.
             If Me._WinMeta.Appliquer_Restrictions_Onglets(Me.Row_DetailSociete.id_type_relation) Then
-                If (Me._EcranCourant = eSocDetEcran.Specifique) OrElse (Me._EcranCourant = eSocDetEcran.Principal) Then
+                If (Me._EcranCourant = eEcran.CREATION) OrElse (Me._EcranCourant = eEcran.GENERAL) Then
                     Me.ChangementAffichage_general(True)
                 End If
             End If

@@ -467,7 +467,7 @@ Public Class frmDialogCopieCubeListe
         Pan_MessageAttente.Visible = False
         ' On import, the exchange folder is saved only when it was the chosen source. On export,
         ' it is always saved.
-        If rad_Echange.Checked Then Global.g_AppLayer.UserBaseSettings.Save_EchangeDossier(_Path_Fichier_Echange)
+        If rad_Echange.Checked Then g_AppLayer.UserBaseSettings.Save_EchangeDossier(_Path_Fichier_Echange)
 
         If _nbModelesImport = 0 Then
             MsgBox(_oLocal.GetText(Asy.IdRes, "_#0742", "Aucun modèle n'a été importé."), MsgBoxStyle.Exclamation, Me.Text)
@@ -541,7 +541,7 @@ Public Class frmDialogCopieCubeListe
         Next
 
         Pan_MessageAttente.Visible = False
-        Global.g_AppLayer.UserBaseSettings.Save_EchangeDossier(_Path_Fichier_Echange)
+        g_AppLayer.UserBaseSettings.Save_EchangeDossier(_Path_Fichier_Echange)
 
         If _nbModelesExport = 0 Then
             MsgBox(_oLocal.GetText(Asy.IdRes, "_#0745", "Aucun modèle n'a été exporté."), MsgBoxStyle.Exclamation, Me.Text)

@@ -177,7 +177,7 @@ Public Class frmDialogMemo
         End With
 
         _SaisieEnregistree = False
-        _App_memo = New claAppMemo(_oBag, _Id_Table)
+        _App_memo = New claAppMemo(_oBag, g_AppLayer, _Id_Table)
         _AppSynchro = New claAppSynchroCRM(_oBag, _oBag.UserInfo.Profil_CRM_Acceder)
         _App_User = New claAppUser(_oBag)
         ds_ListeUser = New dsUser1

@@ -259,7 +259,7 @@ Public Class frmDialogOpportConc
 
         ' A new record needs a competition level. With an empty level table, the combo would offer
         ' nothing to choose.
-        If Global.g_AppLayer.Cache.ds_NivConcur.crmp_niv_concur.Rows.Count = 0 Then
+        If g_AppLayer.Cache.ds_NivConcur.crmp_niv_concur.Rows.Count = 0 Then
             'La table des niveaux de concurrence n'est pas remplie , impossible de créer une concurrence
             '-----------------------------------------------------------------------------
             _Msg_Titre = g_Local.GetText(Asy.IdRes, "_#0183", "Création d'une concurrence")

@@ -311,7 +311,7 @@ Partial Public Class frmListe
 
     Private Sub Formulaire_Configurer_Export()
         Dim menuStandard As ToolStripItem
-        _dicTypeExportFichier = New dicTypeExportFichier(_oBag, dicTypeExportFichier.eProfilExportFichier.DataGridView)
+        _dicTypeExportFichier = New dicTypeExportFichier(_oBag, dicTypeExportFichier.eProfilExportFichier.ALL)
         ' Each export type becomes one drop-down entry. Its Tag holds the type Id, and its Name
         ' comes from GetName.
         For Each oTypeExportFichier In _dicTypeExportFichier.Values
@@ -336,8 +336,8 @@ Partial Public Class frmListe
 
         ' Microsoft is the preselected export type, and the layout is applied to the standard
         ' entry.
-        _dicTypeExportFichier.Select(dicTypeExportFichier.eTypeExportFichier.Microsoft)
-        Formulaire_Agencer_Export(dicTypeExportFichier.eTypeExportFichier.Microsoft, menuStandard)
+        _dicTypeExportFichier.Select(dicTypeExportFichier.eTypeExportFichier.Tableur)
+        Formulaire_Agencer_Export(dicTypeExportFichier.eTypeExportFichier.Tableur, menuStandard)
     End Sub
 
 #End Region

@@ -263,6 +263,16 @@ Partial Public Class frmListe
 #End Region
 
 #Region "Methodes d'Aiguillage"
+	''' <summary>Comportement versionné : crée le cube du type de la liste (Contexte_TypeCube) et note s'il a
+	''' un axe temporel. Faux quand le cube ne peut pas être créé.</summary>
+	Private Function Switch_Initialiser_Liste() As Boolean
+		_App_Cube = ReflexCube.claAppCubeProvider.NewCube(_oBag, _Contexte_TypeCube, False, _Contexte_AppelDepuisFicheSociete)
+		If _App_Cube Is Nothing Then Return False
+		Switch_Get_Table_AxesTemporels()
+		_Contexte_AxeTemporel = _dt_AxeTemporel IsNot Nothing AndAlso _dt_AxeTemporel.Rows.Count > 0
+		Return True
+	End Function
+
 	''' <summary>Comportement versionné : Renvoie le dernier select SQL utilisé</summary>
 	Private Function Switch_Get_LastRequest() As String
 		Return _App_Cube.LastExtractorRequest

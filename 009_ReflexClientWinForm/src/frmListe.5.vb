@@ -156,15 +156,15 @@ Partial Public Class frmListe
             _oControlXML.Sauver(chk_Cde_dossier_clos)
         End If
 
-        ' The choice is saved as an enum value, not as radio states. Societe is written when
+        ' The choice is saved as an enum value, not as radio states. Tout is written when
         ' neither Commande nor Reception is selected.
         If _Contexte_TypeCube = eTypeCube.CdeAchat_Cube Then
             If rad_Achat_Commande.Checked Then
-                _oControlXML.Sauver_Valeur(_ctKeyGranularite, eSociete_Contact_Compare.Contact)
+                _oControlXML.Sauver_Valeur(_ctKeyGranularite, eGranulariteAchat.Commande)
             ElseIf rad_Achat_Reception.Checked Then
-                _oControlXML.Sauver_Valeur(_ctKeyGranularite, eSociete_Contact_Compare.Adresse_Livraison)
+                _oControlXML.Sauver_Valeur(_ctKeyGranularite, eGranulariteAchat.Reception)
             Else
-                _oControlXML.Sauver_Valeur(_ctKeyGranularite, eSociete_Contact_Compare.Societe)
+                _oControlXML.Sauver_Valeur(_ctKeyGranularite, eGranulariteAchat.Tout)
             End If
         End If
         If _Contexte_TypeCube = eTypeCube.FacturationVente_Cube Then

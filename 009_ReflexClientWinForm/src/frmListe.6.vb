@@ -820,7 +820,7 @@ Partial Public Class frmListe
             _tab_txt_Filtre(p_Index).Validate()
             Dim oRectangle As Rectangle
             With oPopup
-                ._Contexte = eSelectionValeurs.Champ
+                ._Contexte = 1
                 ._dt_Champ = _dt_ChampRef
                 ._dt_Champ_Groupe = _dt_Groupe
                 oRectangle = _tab_txt_Filtre(p_Index).RectangleToScreen(_tab_txt_Filtre(p_Index).ClientRectangle)

@@ -128,14 +128,14 @@ Partial Public Class frmListe
                     Case dicTypeExportFichier.eTypeExportFichier.XLSX
                         Export_Ok = gri_Liste.ExportOpenXML(Fichier_Cible)
 
-                    Case dicTypeExportFichier.eTypeExportFichier.CSV_ptvirgule
+                    Case dicTypeExportFichier.eTypeExportFichier.CSV_pointvirgule
                         Export_Ok = gri_Liste.ExportCSV(Fichier_Cible, ";")
 
                     Case dicTypeExportFichier.eTypeExportFichier.CSV_virgule
                         Export_Ok = gri_Liste.ExportCSV(Fichier_Cible, ",")
 
                     ' Chr(9) is the tab character.
-                    Case dicTypeExportFichier.eTypeExportFichier.CSV_tab
+                    Case dicTypeExportFichier.eTypeExportFichier.TXT_tab
                         Export_Ok = gri_Liste.ExportCSV(Fichier_Cible, Chr(9))
 
                     Case Else

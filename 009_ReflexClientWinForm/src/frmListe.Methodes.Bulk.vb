@@ -186,7 +186,7 @@ Partial Public Class frmListe
             Else
                 ' On failure the picker is discarded and _Msg_Erreur is shown. The box text is
                 ' left unchanged.
-                If Not Switch_Fill_Picker_Generique(ds:=oPicker.ds_ListeCodes, p_ChampRef:=p_ChampRef, p_filtre_picker:=p_filtre_picker) Then
+                If Not Switch_Fill_Picker_Generique(ds:=oPicker.ds_ListeCodes, p_ChampRef:=p_ChampRef, p_Filtre:=p_filtre_picker) Then
                     Call oPicker.Dispose()
                     Call MsgBox(_oLocal.GetText(Asy.IdRes, "_#0833", "Echec de la lecture des données : ") + Environment.NewLine + _Msg_Erreur, MsgBoxStyle.Critical, p_TextBox.LabelText)
                     '__Ressources: Echec de la lecture des données : 

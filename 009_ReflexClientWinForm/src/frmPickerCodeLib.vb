@@ -277,11 +277,11 @@ Public Class frmPickerCodeLib
         Dim flag_Select As Boolean
         Dim flag_First As Boolean
 
-        If Not IsDBNull(gri_ListeCodes(e.Row, e.Column)) AndAlso gri_ListeCodes.CurrentRowIndex <> -1 Then
+        If Not IsDBNull(gri_ListeCodes.Item(e.Row, e.Column)) AndAlso gri_ListeCodes.CurrentRowIndex <> -1 Then
 
             ' Tip Tol
             If e.Column > 0 Then
-                _ToolTip.SetToolTip(gri_ListeCodes, gri_ListeCodes(e.Row, e.Column))
+                _ToolTip.SetToolTip(gri_ListeCodes, gri_ListeCodes.Item(e.Row, e.Column))
             End If
 
             ' First bascule

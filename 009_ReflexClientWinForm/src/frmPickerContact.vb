@@ -278,7 +278,7 @@ Public Class frmPickerContact
         If e.Column = 1 Then
             ' Column 0 holds rang, which is used here directly as the index into ima_Rang, so it
             ' must stay within 0 to 8.
-            e.ImageIndex = CInt(gri_ListeContact(e.Row, 0))
+            e.ImageIndex = CInt(gri_ListeContact.Item(e.Row, 0))
         End If
 
     End Sub
@@ -292,8 +292,8 @@ Public Class frmPickerContact
     Private Sub gri_ListeContact_LeftClick(ByVal sender As Object, ByVal e As CalreVo.Controls.VSCellPositionEventArgs) Handles gri_ListeContact.LeftClick
 
         ' Skips DBNull cells, which CStr cannot convert.
-        If Not (IsDBNull(gri_ListeContact(e.Row, e.Column))) Then
-            _ToolTip.SetToolTip(gri_ListeContact, CStr(gri_ListeContact(e.Row, e.Column)))
+        If Not (IsDBNull(gri_ListeContact.Item(e.Row, e.Column))) Then
+            _ToolTip.SetToolTip(gri_ListeContact, CStr(gri_ListeContact.Item(e.Row, e.Column)))
         End If
 
     End Sub

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' COM message filter for the registering thread. It retries calls that a busy server rejects.
 ''' </summary>
-Friend Class MessageFilterHost
+Public Class MessageFilterHost
     Implements IComMessageFilter
 
     Const SERVERCALL_ISHANDLED As Integer = &H0

@@ -56,10 +56,18 @@ Public Class VSCustomTabPage
     ''' Shadows hides TabPage.Visible only when the object is typed as this class; through a
     ''' TabPage reference the base property is used.
     ''' </summary>
-    Public Shadows ReadOnly Property Visible() As Boolean
+    Public Shadows Property Visible() As Boolean
         Get
             Return __blnVisible
         End Get
+        Set(ByVal value As Boolean)
+            ' A tab page cannot hide its own tab, so the owner hears the change and shows or removes
+            ' the page.
+            If __blnVisible <> value Then
+                __blnVisible = value
+                RaiseEvent VisibilityChange(Me, value)
+            End If
+        End Set
     End Property
 
     Private _ReadOnly As Boolean = False
