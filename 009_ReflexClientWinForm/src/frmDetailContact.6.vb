@@ -24,11 +24,11 @@ Partial Public Class frmDetailContact
         ' A société id of -1 matches no record, so the fill returns the column layout with no
         ' rows. Tables(0) still exists for the view, and the grid shows an empty list with its
         ' columns.
-        _App_Rdv.ListeParam_Filtre_DataBase = "rv.id_societe = -1"
+        _App_Rdv.Filtre_DataBase = "rv.id_societe = -1"
         ' The e-mail list is cleared as well, so a list left from the previous contact does not
         ' narrow or widen this empty query.
         _App_Rdv.ListeParam_Filtre_Liste_Email = ""
-        _App_Rdv.ListeParam_Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.Standard)
+        _App_Rdv.Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.Standard)
 
         'Affimer la datatable dans la dataset.
         dv_ListeRdv.Table = ds_ListeRdv.Tables(0)
@@ -54,7 +54,7 @@ Partial Public Class frmDetailContact
         ds_ListeRdv = New DataSet
 
         'Filtre que l'utilisateur désire
-        _App_Rdv.ListeParam_Filtre_DataBase = ""
+        _App_Rdv.Filtre_DataBase = ""
 
         'Email pro
         If Not String.IsNullOrWhiteSpace(row_DetailContact.email_pro) Then
@@ -77,7 +77,7 @@ Partial Public Class frmDetailContact
         Else
             _App_Rdv.ListeParam_Filtre_Liste_Email = l_Filtre_Email
         End If
-        _App_Rdv.ListeParam_Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.Standard)
+        _App_Rdv.Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.Standard)
 
         '-- correction outlook 277804- premier RDV date de fin trop tardive si journée entière
         Dim l_dr As DataRow

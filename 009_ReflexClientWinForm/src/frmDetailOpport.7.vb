@@ -99,9 +99,9 @@ Partial Public Class frmDetailOpport
 
         ' The -1 id binds the grid to a table with the list's columns before any opportunity row
         ' is set. This lets the grid be laid out while row_DetailOpport is still Nothing.
-        _App_Rdv.ListeParam_Filtre_DataBase = "rv.id_opport = -1"
+        _App_Rdv.Filtre_DataBase = "rv.id_opport = -1"
 
-        _App_Rdv.ListeParam_Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.GET_CUSTOM)
+        _App_Rdv.Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.GET_CUSTOM)
 
         'on relit le dataset temporaire mais sans définir de schémaTable
         dv_ListeRdv.Table = ds_ListeRdv.Tables(0)
@@ -126,9 +126,9 @@ Partial Public Class frmDetailOpport
         dv_ListeRdv = New DataView
         ds_ListeRdv = New DataSet
 
-        _App_Rdv.ListeParam_Filtre_DataBase = String.Format("rv.id_opport = {0}", row_DetailOpport.id_opport)
+        _App_Rdv.Filtre_DataBase = String.Format("rv.id_opport = {0}", row_DetailOpport.id_opport)
 
-        _App_Rdv.ListeParam_Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.GET_CUSTOM)
+        _App_Rdv.Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.GET_CUSTOM)
 
         For Each Rdv As DataRow In ds_ListeRdv.Tables(0).Rows
             ' All-day entries are shown with their end date moved back one day, so the grid shows
@@ -462,9 +462,9 @@ Partial Public Class frmDetailOpport
 
         ' As with appointments, the -1 id binds the task grid to a table with the list's columns
         ' before an opportunity is loaded.
-        _App_Tache.ListeParam_Filtre_DataBase = "ta.id_societe = -1"
+        _App_Tache.Filtre_DataBase = "ta.id_societe = -1"
 
-        _App_Tache.ListeParam_Fill_Liste(ds_ListeTache, dt_ChampRef_Tache, eDemandeRequeteSQL.GET_CUSTOM)
+        _App_Tache.Fill_Liste(ds_ListeTache, dt_ChampRef_Tache, eDemandeRequeteSQL.GET_CUSTOM)
 
         'on relit le dataset temporaire mais sans définir de schémaTable
         dv_ListeTache.Table = ds_ListeTache.Tables(0)
@@ -486,9 +486,9 @@ Partial Public Class frmDetailOpport
         dv_ListeTache = New DataView
         ds_ListeTache = New DataSet
 
-        _App_Tache.ListeParam_Filtre_DataBase = String.Format("ta.id_opport = {0}", row_DetailOpport.id_opport)
+        _App_Tache.Filtre_DataBase = String.Format("ta.id_opport = {0}", row_DetailOpport.id_opport)
 
-        _App_Tache.ListeParam_Fill_Liste(ds_ListeTache, dt_ChampRef_Tache, eDemandeRequeteSQL.GET_CUSTOM)
+        _App_Tache.Fill_Liste(ds_ListeTache, dt_ChampRef_Tache, eDemandeRequeteSQL.GET_CUSTOM)
 
         'on relit le dataset temporaire mais sans définir de schémaTable
         dv_ListeTache.Table = ds_ListeTache.Tables(0)

@@ -480,8 +480,8 @@ Partial Public Class frmDetailSociete
         ds_ListeRdv = New DataSet
         ' This filter is not meant to match any appointment. It loads the list's columns into the
         ' grid before any company is shown.
-        _App_Rdv.ListeParam_Filtre_DataBase = "rv.id_societe = -1"
-        _App_Rdv.ListeParam_Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.Standard)
+        _App_Rdv.Filtre_DataBase = "rv.id_societe = -1"
+        _App_Rdv.Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.Standard)
 
         dv_ListeRdv.Table = ds_ListeRdv.Tables(0)
         gri_ListeRdv.DataSource = dv_ListeRdv
@@ -496,9 +496,9 @@ Partial Public Class frmDetailSociete
         dv_ListeRdv = New DataView
         ds_ListeRdv = New DataSet
 
-        _App_Rdv.ListeParam_Filtre_DataBase = _
+        _App_Rdv.Filtre_DataBase = _
             String.Format("rv.id_societe = {0}", Row_DetailSociete.id_societe)
-        _App_Rdv.ListeParam_Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.Standard)
+        _App_Rdv.Fill_Liste(ds_ListeRdv, dt_ChampRef_Rdv, eDemandeRequeteSQL.Standard)
         'rdv journée entière :
         'on affiche le jour de la date de fin = on enlève un jour à la date de fin dans le DS (pas de conséquence en base)
         For Each r As DataRow In ds_ListeRdv.Tables(0).Rows

@@ -36,11 +36,11 @@ Partial Public Class frmDetailSociete
 
         ' This is the empty load: the filter uses -1 instead of a company id. Tache_Charger_Liste
         ' runs the same fill with the id from Row_DetailSociete.
-        _App_Tache.ListeParam_Filtre_DataBase = "ta.id_societe = -1"
+        _App_Tache.Filtre_DataBase = "ta.id_societe = -1"
 
-        _App_Tache.ListeParam_Fill_Liste(ds_ListeTache, dt_ChampRef_Tache)
+        _App_Tache.Fill_Liste(ds_ListeTache, dt_ChampRef_Tache, eDemandeRequeteSQL.Standard)
 
-        ' ListeParam_Fill_Liste must leave at least one table in the data set, otherwise Tables(0)
+        ' Fill_Liste must leave at least one table in the data set, otherwise Tables(0)
         ' throws.
         dv_ListeTache.Table = ds_ListeTache.Tables(0)
 
@@ -75,9 +75,9 @@ Partial Public Class frmDetailSociete
 
         ' Row_DetailSociete must be set here, since its integer id is formatted straight into the
         ' database filter.
-        _App_Tache.ListeParam_Filtre_DataBase = String.Format("ta.id_societe = {0}", Row_DetailSociete.id_societe)
+        _App_Tache.Filtre_DataBase = String.Format("ta.id_societe = {0}", Row_DetailSociete.id_societe)
 
-        _App_Tache.ListeParam_Fill_Liste(ds_ListeTache, dt_ChampRef_Tache)
+        _App_Tache.Fill_Liste(ds_ListeTache, dt_ChampRef_Tache, eDemandeRequeteSQL.Standard)
 
         dv_ListeTache.Table = ds_ListeTache.Tables(0)
 
