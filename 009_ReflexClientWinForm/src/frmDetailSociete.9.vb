@@ -36,11 +36,11 @@ Partial Public Class frmDetailSociete
 
         ' This is the empty load: the filter uses -1 instead of a company id. Tache_Charger_Liste
         ' runs the same fill with the id from Row_DetailSociete.
-        _App_Tache.ListeParam_Filtre_DataBase = "ta.id_societe = -1"
+        _App_Tache.Filtre_DataBase = "ta.id_societe = -1"
 
-        _App_Tache.ListeParam_Fill_Liste(ds_ListeTache, dt_ChampRef_Tache)
+        _App_Tache.Fill_Liste(ds_ListeTache, dt_ChampRef_Tache, eDemandeRequeteSQL.Standard)
 
-        ' ListeParam_Fill_Liste must leave at least one table in the data set, otherwise Tables(0)
+        ' Fill_Liste must leave at least one table in the data set, otherwise Tables(0)
         ' throws.
         dv_ListeTache.Table = ds_ListeTache.Tables(0)
 
@@ -75,9 +75,9 @@ Partial Public Class frmDetailSociete
 
         ' Row_DetailSociete must be set here, since its integer id is formatted straight into the
         ' database filter.
-        _App_Tache.ListeParam_Filtre_DataBase = String.Format("ta.id_societe = {0}", Row_DetailSociete.id_societe)
+        _App_Tache.Filtre_DataBase = String.Format("ta.id_societe = {0}", Row_DetailSociete.id_societe)
 
-        _App_Tache.ListeParam_Fill_Liste(ds_ListeTache, dt_ChampRef_Tache)
+        _App_Tache.Fill_Liste(ds_ListeTache, dt_ChampRef_Tache, eDemandeRequeteSQL.Standard)
 
         dv_ListeTache.Table = ds_ListeTache.Tables(0)
 
@@ -457,10 +457,10 @@ Partial Public Class frmDetailSociete
         'Add tooltips when clicking on grid cell
         '-----------------------------------------
 
-        If Not IsDBNull(gri_ListeConc(e.Row, e.Column)) Then
+        If Not IsDBNull(gri_ListeConc.Item(e.Row, e.Column)) Then
             ' The tooltip shows the full text of the clicked cell. DBNull cells are skipped
             ' because CStr would throw on them, so the previous tooltip remains.
-            _ToolTip.SetToolTip(gri_ListeConc, CStr(gri_ListeConc(e.Row, e.Column)))
+            _ToolTip.SetToolTip(gri_ListeConc, CStr(gri_ListeConc.Item(e.Row, e.Column)))
         End If
 
 
@@ -589,12 +589,12 @@ Partial Public Class frmDetailSociete
                 ' zero-based. Favori is 0, lib_societe 1 and lib_groupe 2, so id_potentiel is read
                 ' at 3. The value is used directly as an image index in ima_Potentiel, so it must
                 ' not be DBNull and must fall within the image list.
-                e.ImageIndex = CInt(gri_ListeConc(e.Row, 3))
+                e.ImageIndex = CInt(gri_ListeConc.Item(e.Row, 3))
 
         End Select
         ' Favourite rows (column 0 true) get blue text, except when selected, so the selection
         ' colours stay readable.
-        If gri_ListeConc(e.Row, 0) = True AndAlso e.RowState <> eDataGridRowState.Selected Then
+        If gri_ListeConc.Item(e.Row, 0) = True AndAlso e.RowState <> eDataGridRowState.Selected Then
             e.ForeBrush = New SolidBrush(Color.Blue)
         End If
 
@@ -738,8 +738,8 @@ Partial Public Class frmDetailSociete
         '------------------------
         'Add tooltips on cells
         '------------------------
-        If Not IsDBNull(gri_ListePart(e.Row, e.Column)) Then
-            _ToolTip.SetToolTip(gri_ListePart, CStr(gri_ListePart(e.Row, e.Column)))
+        If Not IsDBNull(gri_ListePart.Item(e.Row, e.Column)) Then
+            _ToolTip.SetToolTip(gri_ListePart, CStr(gri_ListePart.Item(e.Row, e.Column)))
         End If
 
     End Sub
@@ -857,11 +857,11 @@ Partial Public Class frmDetailSociete
             Case 4
                 ' This uses the same indexing as the competitor grid: the column built with index
                 ' 4 reads id_potentiel at zero-based grid column 3.
-                e.ImageIndex = CInt(gri_ListePart(e.Row, 3))
+                e.ImageIndex = CInt(gri_ListePart.Item(e.Row, 3))
         End Select
 
 
-        If gri_ListePart(e.Row, 0) = True AndAlso e.RowState <> eDataGridRowState.Selected Then
+        If gri_ListePart.Item(e.Row, 0) = True AndAlso e.RowState <> eDataGridRowState.Selected Then
             e.ForeBrush = New SolidBrush(Color.Blue)
         End If
 
