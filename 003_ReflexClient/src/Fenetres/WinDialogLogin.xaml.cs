@@ -81,7 +81,7 @@ namespace ReflexClient.Fenetres
             if (string.IsNullOrWhiteSpace(txt_Login.Text))
             {
                 string strMessageErreur = _oLocal.GetText(Asy.IdRes, "connexionNom", "Connexion Administrateur");
-                DlgMessage(strMessageErreur, "");
+                DialogService.MessageBox_Show(strMessageErreur, "");
                 txt_Login.Focus();
                 return;
             }

@@ -1,6 +1,7 @@
 using ReflexClient.Common;
 using ReflexCube;
 using System;
+using System.Data;
 using System.Linq;
 using System.Windows.Input;
 using CalreVo.Wpf;
