@@ -35,9 +35,12 @@ Public Class claWinPrint
       _PrintDocument = p_PrintDocument
 
       ' Margins use hundredths of an inch. The print cursor always starts at the top-left margin.
-      _PageSettings.Margins = New Printing.Margins(50, 50, 75, 100)
-      _X = _PageSettings.Margins.Left
-      _Y = _PageSettings.Margins.Top
+      ' They are read from the Margins object itself: without any printer installed, reading them
+      ' back from the page settings throws (Mono).
+      Dim oMarges As New Printing.Margins(50, 50, 75, 100)
+      _PageSettings.Margins = oMarges
+      _X = oMarges.Left
+      _Y = oMarges.Top
 
    End Sub
 
