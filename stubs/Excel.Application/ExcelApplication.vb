@@ -1,6 +1,7 @@
-' Stand-in for the Excel application that the grids reach with CreateObject("Excel.Application"):
-' only the members CalreVo.Controls calls. It keeps the workbooks in memory; SaveAs and SaveCopyAs
-' write each sheet's cells to the file as tab-separated text, one sheet after another.
+' Stand-in for the Excel application that the grids and the cube reach with
+' CreateObject("Excel.Application"): only the members CalreVo.Controls and ReflexClient.WinForm
+' call. It keeps the workbooks in memory; SaveAs and SaveCopyAs write each sheet's cells to the
+' file as tab-separated text, one sheet after another.
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.Text.RegularExpressions
@@ -11,6 +12,8 @@ Public Class Application
     Public Property ScreenUpdating As Boolean = True
     Public Property CutCopyMode As Integer
     Public Property WindowState As Integer
+    ''' <summary>The version the stand-in answers as (the 16384-column sheets of Excel 2007 and later).</summary>
+    Public ReadOnly Property Version As String = "16.0"
     Public ReadOnly Property Workbooks As New Workbooks()
 
     Public Sub Quit()
@@ -32,6 +35,12 @@ Public Class Workbook
     Private ReadOnly _sheets As New List(Of Worksheet) From {New Worksheet("Feuil1")}
 
     Public ReadOnly Property Sheets(ByVal index As Integer) As Worksheet
+        Get
+            Return _sheets(index - 1)
+        End Get
+    End Property
+
+    Public ReadOnly Property Worksheets(ByVal index As Integer) As Worksheet
         Get
             Return _sheets(index - 1)
         End Get
@@ -93,6 +102,16 @@ Public Class Worksheet
         Return n
     End Function
 
+    Friend Function AnyValue(ByVal row1 As Integer, ByVal row2 As Integer, ByVal column1 As Integer, ByVal column2 As Integer) As Boolean
+        For Each row As KeyValuePair(Of Integer, SortedDictionary(Of Integer, Object)) In Values
+            If row.Key < row1 OrElse row.Key > row2 Then Continue For
+            For Each cell As KeyValuePair(Of Integer, Object) In row.Value
+                If cell.Key >= column1 AndAlso cell.Key <= column2 AndAlso Convert.ToString(cell.Value) <> "" Then Return True
+            Next
+        Next
+        Return False
+    End Function
+
     Friend Sub WriteTo(ByVal w As TextWriter)
         w.WriteLine("[" & Name & "]")
         If Values.Count = 0 Then Return
@@ -141,7 +160,10 @@ Public Class Range
     End Property
 
     Public Property NumberFormat As Object
+    Public Property NumberFormatLocal As Object
     Public Property HorizontalAlignment As Integer
+    Public Property VerticalAlignment As Integer
+    Public Property WrapText As Boolean
     Public Property Pattern As Object
     Public ReadOnly Property Font As New Font()
     Public ReadOnly Property Interior As New Interior()
@@ -156,6 +178,30 @@ Public Class Range
     Public ReadOnly Property EntireColumn As Range
         Get
             Return New Range(_sheet, 1, _column1, 1048576, _column2)
+        End Get
+    End Property
+
+    ''' <summary>Merged cells are not kept: the values stay where they were written.</summary>
+    Public Sub Merge()
+    End Sub
+
+    ''' <summary>Column widths are not kept.</summary>
+    Public Sub AutoFit()
+    End Sub
+
+    ''' <summary>The block of filled cells around the first cell, bounded by empty rows and columns.</summary>
+    Public ReadOnly Property CurrentRegion As Range
+        Get
+            Dim r1 As Integer = _row1, r2 As Integer = _row1, c1 As Integer = _column1, c2 As Integer = _column1
+            Dim grown As Boolean = True
+            While grown
+                grown = False
+                If r1 > 1 AndAlso _sheet.AnyValue(r1 - 1, r1 - 1, c1, c2) Then r1 -= 1 : grown = True
+                If _sheet.AnyValue(r2 + 1, r2 + 1, c1, c2) Then r2 += 1 : grown = True
+                If c1 > 1 AndAlso _sheet.AnyValue(r1, r2, c1 - 1, c1 - 1) Then c1 -= 1 : grown = True
+                If _sheet.AnyValue(r1, r2, c2 + 1, c2 + 1) Then c2 += 1 : grown = True
+            End While
+            Return New Range(_sheet, r1, c1, r2, c2)
         End Get
     End Property
 
