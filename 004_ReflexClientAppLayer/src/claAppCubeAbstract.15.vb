@@ -147,6 +147,25 @@ TestFin:
         End Get
     End Property
 
+    Public Property Doc_v4 As claCubeDoc_v4
+        Get
+            Return _oDocNew
+        End Get
+        Set(value As claCubeDoc_v4)
+            _oDocNew = value
+        End Set
+    End Property
+
+    ''' <summary>Les mesures externes sont fusionnées au cube au prochain Fill_Cube (posé par l'écran avant chaque lecture).</summary>
+    Public Property flag_Calcul_Fusionner_Magasin_Externe As Boolean
+        Get
+            Return _flag_Calcul_Fusionner_Magasin_Externe
+        End Get
+        Set(value As Boolean)
+            _flag_Calcul_Fusionner_Magasin_Externe = value
+        End Set
+    End Property
+
     Public Property Doc As claCubeDoc
         Get
             Return _oDoc
@@ -162,8 +181,21 @@ TestFin:
     ''' </summary>
     Public Sub Set_Date_Reference(ByVal p_Doc As claCubeDoc, ByVal p_Date_Jour As Date)
         _oDoc = p_Doc
-        _oXMLCubeConfigTableau = p_Doc.ConfigTableau
-        With p_Doc.ConfigTableau
+        Set_Date_Reference(p_Doc.ConfigTableau, p_Date_Jour)
+    End Sub
+
+    ''' <summary>
+    ''' Le même, pour le document v4 de la fenêtre cube WPF (ses magasins externes sont chargés quand aucun document
+    ''' v3 n'est posé).
+    ''' </summary>
+    Public Sub Set_Date_Reference(ByVal p_Doc As claCubeDoc_v4, ByVal p_Date_Jour As Date)
+        _oDocNew = p_Doc
+        Set_Date_Reference(p_Doc.ConfigTableau, p_Date_Jour)
+    End Sub
+
+    Private Sub Set_Date_Reference(ByVal p_ConfigTableau As claXMLCubeConfigTableau, ByVal p_Date_Jour As Date)
+        _oXMLCubeConfigTableau = p_ConfigTableau
+        With p_ConfigTableau
             Select Case .DateRef_Choix
                 Case 1 : _Date_Reference = p_Date_Jour.AddMonths(-.DateRef_Nombre)
                 Case 2 : _Date_Reference = p_Date_Jour.AddYears(-.DateRef_Nombre)

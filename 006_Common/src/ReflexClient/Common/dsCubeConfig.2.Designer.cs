@@ -598,7 +598,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnDisplayTable);
                 this.columnFieldName = new global::System.Data.DataColumn("FieldName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnFieldName);
-                this.columnFilterContainsOneValue = new global::System.Data.DataColumn("FilterContainsOneValue", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnFilterContainsOneValue = new global::System.Data.DataColumn("FilterContainsOneValue", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnFilterContainsOneValue);
                 this.columnFilterEnabled = new global::System.Data.DataColumn("FilterEnabled", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnFilterEnabled);
@@ -624,7 +624,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnRowAxis);
                 this.columnSQLSelect = new global::System.Data.DataColumn("SQLSelect", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnSQLSelect);
-                this.columnTitleDisplay = new global::System.Data.DataColumn("TitleDisplay", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnTitleDisplay = new global::System.Data.DataColumn("TitleDisplay", typeof(byte), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnTitleDisplay);
                 this.columnTyp_Generique = new global::System.Data.DataColumn("Typ_Generique", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnTyp_Generique);
@@ -767,10 +767,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string FilterContainsOneValue {
+            public bool FilterContainsOneValue {
                 get {
                     try {
-                        return ((string)(this[this.tabledtCubeCategorie.FilterContainsOneValueColumn]));
+                        return ((bool)(this[this.tabledtCubeCategorie.FilterContainsOneValueColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'FilterContainsOneValue\' in table \'dtCubeCategorie\' is DBNull.", e);
@@ -949,10 +949,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string TitleDisplay {
+            public byte TitleDisplay {
                 get {
                     try {
-                        return ((string)(this[this.tabledtCubeCategorie.TitleDisplayColumn]));
+                        return ((byte)(this[this.tabledtCubeCategorie.TitleDisplayColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'TitleDisplay\' in table \'dtCubeCategorie\' is DBNull.", e);
@@ -1451,7 +1451,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnColorization);
                 this.columnCondensedLongName = new global::System.Data.DataColumn("CondensedLongName", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnCondensedLongName);
-                this.columnDecimalDigits = new global::System.Data.DataColumn("DecimalDigits", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnDecimalDigits = new global::System.Data.DataColumn("DecimalDigits", typeof(sbyte), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnDecimalDigits);
                 this.columnExpression = new global::System.Data.DataColumn("Expression", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnExpression);
@@ -1572,10 +1572,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string DecimalDigits {
+            public sbyte DecimalDigits {
                 get {
                     try {
-                        return ((string)(this[this.tabledtCubeMesure.DecimalDigitsColumn]));
+                        return ((sbyte)(this[this.tabledtCubeMesure.DecimalDigitsColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'DecimalDigits\' in table \'dtCubeMesure\' is DBNull.", e);
