@@ -139,10 +139,10 @@ namespace ReflexClient.ViewModels
         {
             // ---------Récup des réglages numériques Perso---------
             // remise à Jeu des num Dec
-            eq = "0.00";
+            _Export_FormatNombre = "0.00";
 
-            eo = NumberFormatInfo.CurrentInfo.NumberDecimalSeparator;
-            ep = NumberFormatInfo.CurrentInfo.NumberGroupSeparator;
+            _Export_PointDecimal = NumberFormatInfo.CurrentInfo.NumberDecimalSeparator;
+            _Export_SepMilliers = NumberFormatInfo.CurrentInfo.NumberGroupSeparator;
         }
 
 

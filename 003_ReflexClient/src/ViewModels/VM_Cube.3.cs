@@ -88,22 +88,22 @@ namespace ReflexClient.ViewModels
                     if (_App_Cube.FiltreSpecif_Cde_Production)
                     {
                         if (!_App_Cube.FiltreSpecif_Cde_Autre)
-                            Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_COMMERCIALE_PLAN", "Commandes commerciales et production") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_INTER_ACHAT", "inter-achat") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_FERMES", "fermes"));
+                            AppendStatusLine(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_COMMERCIALE_PLAN", "Commandes commerciales et production") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_INTER_ACHAT", "inter-achat") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_FERMES", "fermes"));
                     }
                     else if (_App_Cube.FiltreSpecif_Cde_Autre)
-                        Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_COMMERCIALE_PLAN", "Commandes commerciales et production") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_INTER_ACHAT", "inter-achat") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_AVEC_DEVIS", "avec devis"));
+                        AppendStatusLine(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_COMMERCIALE_PLAN", "Commandes commerciales et production") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_INTER_ACHAT", "inter-achat") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_AVEC_DEVIS", "avec devis"));
                     else
-                        Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_COMMERCIALE_PLAN", "Commandes commerciales et production"));
+                        AppendStatusLine(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_COMMERCIALE_PLAN", "Commandes commerciales et production"));
                 }
                 else if (_App_Cube.FiltreSpecif_Cde_Production)
                 {
                     if (_App_Cube.FiltreSpecif_Cde_Autre)
-                        Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_FERMES", "fermes") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_INTER_ACHAT", "inter-achat") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_AVEC_DEVIS", "avec devis"));
+                        AppendStatusLine(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_FERMES", "fermes") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_INTER_ACHAT", "inter-achat") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_AVEC_DEVIS", "avec devis"));
                     else
-                        Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_FERMES", "fermes"));
+                        AppendStatusLine(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_FERMES", "fermes"));
                 }
                 else if (_App_Cube.FiltreSpecif_Cde_Autre)
-                    Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_AVEC_DEVIS", "avec devis"));
+                    AppendStatusLine(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_AVEC_DEVIS", "avec devis"));
             }
 
             // Etats = Prix de revient
@@ -112,23 +112,23 @@ namespace ReflexClient.ViewModels
                 if (_App_Cube.FiltreSpecif_Prv_Dossier_Histo)
                 {
                     if (_App_Cube.FiltreSpecif_Prv_Dossier_Clos)
-                        Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_PRV_DOSSIER", "Achat dossier") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_INTER_ACHAT", "inter-achat") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_SEULEMENT_CLOS", "clos seulement"));
+                        AppendStatusLine(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_PRV_DOSSIER", "Achat dossier") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_INTER_ACHAT", "inter-achat") + ", " + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_CDE_SEULEMENT_CLOS", "clos seulement"));
                     else
-                        Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_PRV_DOSSIER", "Achat dossier"));
+                        AppendStatusLine(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_PRV_DOSSIER", "Achat dossier"));
                 }
                 else if (_App_Cube.FiltreSpecif_Prv_Dossier_Clos)
-                    Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_PRV_DOSSIER_CLOS", "Achat dossier clos seulement"));
+                    AppendStatusLine(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_PRV_DOSSIER_CLOS", "Achat dossier clos seulement"));
             }
 
             // Etats = Affrètements
             if (_App_Cube.Config_FiltreAffretement && _App_Cube.FiltreSpecif_Aff_Definitif)
-                Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_AFF_DEFINITIF", "Affrètement définitif"));
+                AppendStatusLine(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_AFF_DEFINITIF", "Affrètement définitif"));
 
             // Etats - Opportunités
             _App_Cube.FiltreSpecif_Opport_Etat = "";
             _App_Cube.FiltreSpecif_Opport_Etape = "";
             _App_Cube.FiltreSpecif_Opport_Probabilite = "";
-            if (_App_Cube.Config_FiltreOpport) Cube_Charger_Filtre_Opport();
+            if (_App_Cube.Config_FiltreOpport) ApplyOpportunityFilters();
 
             // Filtre Année
             var v_Filtre_AnneeDeb = 0;
@@ -141,16 +141,16 @@ namespace ReflexClient.ViewModels
                 if (_App_Cube.Criteres_Date.Filtre_AnneeDeb == "0000") _App_Cube.Criteres_Date.Filtre_AnneeDeb = "";
                 _App_Cube.Criteres_Date.Filtre_AnneeFin = _Model.Doc.Tableau.txt_FiltreAnneeFin;
                 if (_App_Cube.Criteres_Date.Filtre_AnneeFin == "0000") _App_Cube.Criteres_Date.Filtre_AnneeFin = "";
-                Cube_Charger_MajDimension("Année", _Model.Doc.Tableau.txt_FiltreAnneeDeb, _Model.Doc.Tableau.txt_FiltreAnneeDeb == _Model.Doc.Tableau.txt_FiltreAnneeFin);
+                SetCategoryFilter("Année", _Model.Doc.Tableau.txt_FiltreAnneeDeb, _Model.Doc.Tableau.txt_FiltreAnneeDeb == _Model.Doc.Tableau.txt_FiltreAnneeFin);
 
                 if (_App_Cube.Criteres_Date.Filtre_AnneeDeb == _App_Cube.Criteres_Date.Filtre_AnneeFin)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Année"), "", _App_Cube.Criteres_Date.Filtre_AnneeDeb);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Année"), "", _App_Cube.Criteres_Date.Filtre_AnneeDeb);
                 else if (_App_Cube.Criteres_Date.Filtre_AnneeFin.Length == 0)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Année"), "", "≥ " + _App_Cube.Criteres_Date.Filtre_AnneeDeb);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Année"), "", "≥ " + _App_Cube.Criteres_Date.Filtre_AnneeDeb);
                 else if (_App_Cube.Criteres_Date.Filtre_AnneeDeb.Length == 0)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Année"), "", "≤ " + _App_Cube.Criteres_Date.Filtre_AnneeFin);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Année"), "", "≤ " + _App_Cube.Criteres_Date.Filtre_AnneeFin);
                 else
-                    Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DE", "de"), _App_Cube.Criteres_Date.Filtre_AnneeDeb, _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_A", "à"), _App_Cube.Criteres_Date.Filtre_AnneeFin);
+                    AppendStatusDetail(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DE", "de"), _App_Cube.Criteres_Date.Filtre_AnneeDeb, _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_A", "à"), _App_Cube.Criteres_Date.Filtre_AnneeFin);
             }
             else
             {
@@ -159,7 +159,7 @@ namespace ReflexClient.ViewModels
             }
             var v_Limite_AnneeDeb_0000 = 0;
             var v_Limite_AnneeFin_3333 = 0;
-            if (Charger_Bornes_Annee(out v_Limite_AnneeDeb_0000, out v_Limite_AnneeFin_3333))
+            if (DefinirPeriodeConsultation(out v_Limite_AnneeDeb_0000, out v_Limite_AnneeFin_3333))
             {
                 if (_App_Cube.Criteres_Date.Filtre_AnneeDeb == "")
                     _App_Cube.Criteres_Date.Filtre_AnneeDeb = v_Limite_AnneeDeb_0000.ToString();
@@ -182,18 +182,18 @@ namespace ReflexClient.ViewModels
                 if (_App_Cube.Criteres_Date.Filtre_TrimestreDeb == "0000") _App_Cube.Criteres_Date.Filtre_TrimestreDeb = "";
                 _App_Cube.Criteres_Date.Filtre_TrimestreFin = _Model.Doc.Tableau.txt_FiltreTrimestreFin;
                 if (_App_Cube.Criteres_Date.Filtre_TrimestreFin == "0000") _App_Cube.Criteres_Date.Filtre_TrimestreFin = "";
-                Cube_Charger_MajDimension("Trimestre", _Model.Doc.Tableau.txt_FiltreTrimestreDeb, _Model.Doc.Tableau.txt_FiltreTrimestreDeb == _Model.Doc.Tableau.txt_FiltreTrimestreFin);
+                SetCategoryFilter("Trimestre", _Model.Doc.Tableau.txt_FiltreTrimestreDeb, _Model.Doc.Tableau.txt_FiltreTrimestreDeb == _Model.Doc.Tableau.txt_FiltreTrimestreFin);
                 if (v_Filtre_AnneeDeb > 0 || v_Filtre_AnneeFin > 0)
-                    Cube_Charger_MajDimension("AnneeTrimestre", _Model.Doc.Tableau.txt_FiltreAnneeDeb + "-" + _Model.Doc.Tableau.txt_FiltreTrimestreDeb, _Model.Doc.Tableau.txt_FiltreAnneeDeb == _Model.Doc.Tableau.txt_FiltreAnneeFin && _Model.Doc.Tableau.txt_FiltreTrimestreDeb == _Model.Doc.Tableau.txt_FiltreTrimestreFin);
+                    SetCategoryFilter("AnneeTrimestre", _Model.Doc.Tableau.txt_FiltreAnneeDeb + "-" + _Model.Doc.Tableau.txt_FiltreTrimestreDeb, _Model.Doc.Tableau.txt_FiltreAnneeDeb == _Model.Doc.Tableau.txt_FiltreAnneeFin && _Model.Doc.Tableau.txt_FiltreTrimestreDeb == _Model.Doc.Tableau.txt_FiltreTrimestreFin);
 
                 if (_App_Cube.Criteres_Date.Filtre_TrimestreDeb == _App_Cube.Criteres_Date.Filtre_TrimestreFin)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Trimestre"), "", _App_Cube.Criteres_Date.Filtre_TrimestreDeb);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Trimestre"), "", _App_Cube.Criteres_Date.Filtre_TrimestreDeb);
                 else if (_App_Cube.Criteres_Date.Filtre_TrimestreFin.Length == 0)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Trimestre"), "", "≥ " + _App_Cube.Criteres_Date.Filtre_TrimestreDeb);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Trimestre"), "", "≥ " + _App_Cube.Criteres_Date.Filtre_TrimestreDeb);
                 else if (_App_Cube.Criteres_Date.Filtre_TrimestreDeb.Length == 0)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Trimestre"), "", "≤ " + _App_Cube.Criteres_Date.Filtre_TrimestreFin);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Trimestre"), "", "≤ " + _App_Cube.Criteres_Date.Filtre_TrimestreFin);
                 else
-                    Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DU", "du"), _App_Cube.Criteres_Date.Filtre_TrimestreDeb, _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_AU", "au"), _App_Cube.Criteres_Date.Filtre_TrimestreFin);
+                    AppendStatusDetail(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DU", "du"), _App_Cube.Criteres_Date.Filtre_TrimestreDeb, _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_AU", "au"), _App_Cube.Criteres_Date.Filtre_TrimestreFin);
             }
             else
             {
@@ -212,18 +212,18 @@ namespace ReflexClient.ViewModels
                 if (_App_Cube.Criteres_Date.Filtre_MoisDeb == "0000") _App_Cube.Criteres_Date.Filtre_MoisDeb = "";
                 _App_Cube.Criteres_Date.Filtre_MoisFin = _Model.Doc.Tableau.txt_FiltreMoisFin;
                 if (_App_Cube.Criteres_Date.Filtre_MoisFin == "0000") _App_Cube.Criteres_Date.Filtre_MoisFin = "";
-                Cube_Charger_MajDimension("Mois", _Model.Doc.Tableau.txt_FiltreMoisDeb, _Model.Doc.Tableau.txt_FiltreMoisDeb == _Model.Doc.Tableau.txt_FiltreMoisFin);
+                SetCategoryFilter("Mois", _Model.Doc.Tableau.txt_FiltreMoisDeb, _Model.Doc.Tableau.txt_FiltreMoisDeb == _Model.Doc.Tableau.txt_FiltreMoisFin);
                 if (v_Filtre_AnneeDeb > 0 || v_Filtre_AnneeFin > 0)
-                    Cube_Charger_MajDimension("AnneeMois", _Model.Doc.Tableau.txt_FiltreAnneeDeb + "-" + _Model.Doc.Tableau.txt_FiltreMoisDeb, _Model.Doc.Tableau.txt_FiltreAnneeDeb == _Model.Doc.Tableau.txt_FiltreAnneeFin && _Model.Doc.Tableau.txt_FiltreMoisDeb == _Model.Doc.Tableau.txt_FiltreMoisFin);
+                    SetCategoryFilter("AnneeMois", _Model.Doc.Tableau.txt_FiltreAnneeDeb + "-" + _Model.Doc.Tableau.txt_FiltreMoisDeb, _Model.Doc.Tableau.txt_FiltreAnneeDeb == _Model.Doc.Tableau.txt_FiltreAnneeFin && _Model.Doc.Tableau.txt_FiltreMoisDeb == _Model.Doc.Tableau.txt_FiltreMoisFin);
 
                 if (_App_Cube.Criteres_Date.Filtre_MoisDeb == _App_Cube.Criteres_Date.Filtre_MoisFin)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Mois"), "", _App_Cube.Criteres_Date.Filtre_MoisDeb);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Mois"), "", _App_Cube.Criteres_Date.Filtre_MoisDeb);
                 else if (_App_Cube.Criteres_Date.Filtre_MoisFin.Length == 0)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Mois"), "", "≥ " + _App_Cube.Criteres_Date.Filtre_MoisDeb);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Mois"), "", "≥ " + _App_Cube.Criteres_Date.Filtre_MoisDeb);
                 else if (_App_Cube.Criteres_Date.Filtre_MoisDeb.Length == 0)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Mois"), "", "≤ " + _App_Cube.Criteres_Date.Filtre_MoisFin);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Mois"), "", "≤ " + _App_Cube.Criteres_Date.Filtre_MoisFin);
                 else
-                    Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DE", "de"), _App_Cube.Criteres_Date.Filtre_MoisDeb, _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_A", "à"), _App_Cube.Criteres_Date.Filtre_MoisFin);
+                    AppendStatusDetail(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DE", "de"), _App_Cube.Criteres_Date.Filtre_MoisDeb, _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_A", "à"), _App_Cube.Criteres_Date.Filtre_MoisFin);
             }
             else
             {
@@ -240,16 +240,16 @@ namespace ReflexClient.ViewModels
             {
                 _App_Cube.Criteres_Date.Filtre_SemaineDeb = v_Filtre_SemaineDeb;
                 _App_Cube.Criteres_Date.Filtre_SemaineFin = v_Filtre_SemaineFin;
-                Cube_Charger_MajDimension("Semaine", _Model.Doc.Tableau.txt_FiltreSemDeb, _Model.Doc.Tableau.txt_FiltreSemDeb == _Model.Doc.Tableau.txt_FiltreSemFin);
+                SetCategoryFilter("Semaine", _Model.Doc.Tableau.txt_FiltreSemDeb, _Model.Doc.Tableau.txt_FiltreSemDeb == _Model.Doc.Tableau.txt_FiltreSemFin);
 
                 if (_App_Cube.Criteres_Date.Filtre_SemaineDeb == _App_Cube.Criteres_Date.Filtre_SemaineFin)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Semaine"), "", _App_Cube.Criteres_Date.Filtre_SemaineDeb.ToString());
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Semaine"), "", _App_Cube.Criteres_Date.Filtre_SemaineDeb.ToString());
                 else if (_App_Cube.Criteres_Date.Filtre_SemaineFin == 0)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Semaine"), "", "≥ " + _App_Cube.Criteres_Date.Filtre_SemaineDeb.ToString());
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Semaine"), "", "≥ " + _App_Cube.Criteres_Date.Filtre_SemaineDeb.ToString());
                 else if (_App_Cube.Criteres_Date.Filtre_SemaineDeb == 0)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Semaine"), "", "≤ " + _App_Cube.Criteres_Date.Filtre_SemaineFin.ToString());
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Semaine"), "", "≤ " + _App_Cube.Criteres_Date.Filtre_SemaineFin.ToString());
                 else
-                    Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DU", "du"), _App_Cube.Criteres_Date.Filtre_SemaineDeb.ToString(), _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_AU", "au"), _App_Cube.Criteres_Date.Filtre_SemaineFin.ToString());
+                    AppendStatusDetail(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DU", "du"), _App_Cube.Criteres_Date.Filtre_SemaineDeb.ToString(), _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_AU", "au"), _App_Cube.Criteres_Date.Filtre_SemaineFin.ToString());
             }
             else
             {
@@ -268,16 +268,16 @@ namespace ReflexClient.ViewModels
                 if (v_Filtre_DateDeb == "0000") v_Filtre_DateDeb = "";
                 v_Filtre_DateFin = _Model.Doc.Tableau.txt_FiltreJourFin;
                 if (v_Filtre_DateFin == "0000") v_Filtre_DateFin = "";
-                Cube_Charger_MajDimension("Jour", _Model.Doc.Tableau.txt_FiltreJourDeb, _Model.Doc.Tableau.txt_FiltreJourDeb == _Model.Doc.Tableau.txt_FiltreJourFin);
+                SetCategoryFilter("Jour", _Model.Doc.Tableau.txt_FiltreJourDeb, _Model.Doc.Tableau.txt_FiltreJourDeb == _Model.Doc.Tableau.txt_FiltreJourFin);
 
                 if (v_Filtre_DateDeb == v_Filtre_DateFin)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Jour"), "", v_Filtre_DateDeb);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Jour"), "", v_Filtre_DateDeb);
                 else if (v_Filtre_DateFin.Length == 0)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Jour"), "", "≥ " + v_Filtre_DateDeb);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Jour"), "", "≥ " + v_Filtre_DateDeb);
                 else if (v_Filtre_DateDeb.Length == 0)
-                    Cube_Ajouter_Filtre(_App_Cube.Get_Libelle_Categorie_Singulier("Jour"), "", "≤ " + v_Filtre_DateFin);
+                    AppendStatusDetail(_App_Cube.Get_Libelle_Categorie_Singulier("Jour"), "", "≤ " + v_Filtre_DateFin);
                 else
-                    Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DU", "du"), v_Filtre_DateDeb, _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_A", "à"), v_Filtre_DateFin);
+                    AppendStatusDetail(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DU", "du"), v_Filtre_DateDeb, _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_A", "à"), v_Filtre_DateFin);
                 switch (_Model.Doc.ConfigTableau.Numerotation_Jours)
                 {
                     case 0: // Numérotation jours année
@@ -318,7 +318,7 @@ namespace ReflexClient.ViewModels
 
             // Filtre plage date
             if (_Model.Doc.Tableau.dat_FiltreDateDu > Constantes.ctDATE_MIN || _Model.Doc.Tableau.dat_FiltreDateAu > Constantes.ctDATE_MIN)
-                Cube_Charger_MajDimension("PeriodeReportingDate", DateTimeTools.DateTimeToISO(_Model.Doc.Tableau.dat_FiltreDateDu), _Model.Doc.Tableau.dat_FiltreDateDu == _Model.Doc.Tableau.dat_FiltreDateAu);
+                SetCategoryFilter("PeriodeReportingDate", DateTimeTools.DateTimeToISO(_Model.Doc.Tableau.dat_FiltreDateDu), _Model.Doc.Tableau.dat_FiltreDateDu == _Model.Doc.Tableau.dat_FiltreDateAu);
             if (_Model.Doc.Tableau.dat_FiltreDateDu > Constantes.ctDATE_MIN)
                 _App_Cube.Criteres_Date.Filtre_DateDeb = _Model.Doc.Tableau.dat_FiltreDateDu;
             else
@@ -389,12 +389,12 @@ namespace ReflexClient.ViewModels
             if (_App_Cube.Criteres_Date.Filtre_DateDeb > DateTime.MinValue)
             {
                 if (_App_Cube.Criteres_Date.Filtre_DateFin < DateTime.MaxValue)
-                    Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DU", "du"), _oLocal.Format(_App_Cube.Criteres_Date.Filtre_DateDeb, "DATE"), _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_AU", "au"), _oLocal.Format(_App_Cube.Criteres_Date.Filtre_DateFin, "DATE"));
+                    AppendStatusDetail(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_DU", "du"), _oLocal.Format(_App_Cube.Criteres_Date.Filtre_DateDeb, "DATE"), _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_AU", "au"), _oLocal.Format(_App_Cube.Criteres_Date.Filtre_DateFin, "DATE"));
                 else
-                    Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_APARTIR", "à partir du"), "", _oLocal.Format(_App_Cube.Criteres_Date.Filtre_DateDeb, "DATE"));
+                    AppendStatusDetail(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_APARTIR", "à partir du"), "", _oLocal.Format(_App_Cube.Criteres_Date.Filtre_DateDeb, "DATE"));
             }
             else if (_App_Cube.Criteres_Date.Filtre_DateFin < DateTime.MaxValue)
-                Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_JUSQUAU", "jusqu'au"), "", _oLocal.Format(_App_Cube.Criteres_Date.Filtre_DateFin, "DATE"));
+                AppendStatusDetail(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_JUSQUAU", "jusqu'au"), "", _oLocal.Format(_App_Cube.Criteres_Date.Filtre_DateFin, "DATE"));
 
             // Limites de dates liées à "L'année à ce jour"
             if (_Model.Doc.Tableau.chk_AnneeACeJour)
@@ -402,9 +402,9 @@ namespace ReflexClient.ViewModels
                 _App_Cube.Criteres_Date.AnneeACeJour_Actif = true;
                 _App_Cube.Criteres_Date.Date_AnneeACeJour = _Model.Doc.Tableau.dat_AnneeACeJour;
                 if (_Model.Doc.ConfigTableau.Exercice_Mois == 0) // Année situation
-                    Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_AACJ1", "Année à ce jour"), "", _Model.Doc.Tableau.dat_AnneeACeJour.ToShortDateString());
+                    AppendStatusDetail(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_AACJ1", "Année à ce jour"), "", _Model.Doc.Tableau.dat_AnneeACeJour.ToShortDateString());
                 else  // Exercice différent
-                    Cube_Ajouter_Filtre(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_EACJ", "Exercice à ce jour"), "", _Model.Doc.Tableau.dat_AnneeACeJour.ToShortDateString());
+                    AppendStatusDetail(_oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_EACJ", "Exercice à ce jour"), "", _Model.Doc.Tableau.dat_AnneeACeJour.ToShortDateString());
                 if (_App_Cube.Criteres_Date.Filtre_DateFin == DateTime.MaxValue || _App_Cube.Criteres_Date.Filtre_DateFin > _App_Cube.Criteres_Date.Date_AnneeACeJour)
                     _App_Cube.Criteres_Date.Filtre_DateFin = _App_Cube.Criteres_Date.Date_AnneeACeJour;
             }
@@ -427,7 +427,7 @@ namespace ReflexClient.ViewModels
 
             // Complement filtre SQL
             if (_Model.Doc.ConfigTableau.Activer_ComplementSQL && _Model.Doc.ConfigTableau.Filtre_ComplementSQL.Length > 0)
-                Cube_Ajouter_Filtre("[" + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_COMPLEMENTSQL", "complément SQL") + "]");
+                AppendStatusLine("[" + _oLocal.GetText(Asy.IdRes, "Langue_Cube_lbl/RESSOURCE_FILTRE_COMPLEMENTSQL", "complément SQL") + "]");
 
             if (p_demande_requete == eDemandeRequeteSQL.Donnees)
             {

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using ReflexClient.Common;
 
 namespace ReflexClient.ViewModels
@@ -12,6 +13,42 @@ namespace ReflexClient.ViewModels
                 row.IsFiltered = false;
                 row.FilterContainsOneValue = false;
             }
+        }
+
+        /// <summary>
+        /// Avant une lecture : le texte des filtres repart à vide et aucune catégorie n'est filtrée
+        /// </summary>
+        private void Tableau_Actualiser_Caption()
+        {
+            _Texte_Statut = "";
+            ResetCategoryFilters();
+        }
+
+        /// <summary>
+        /// Filtre d'une zone de sélection (catégorie, texte saisi) : "n_a" lit les valeurs vides, "&lt;&gt; n_a" les
+        /// autres, sinon le texte est traduit en filtre SQL. Faux si le texte n'est pas conforme.
+        /// </summary>
+        private bool Cube_Charger_Filtre(KeyValuePair<string, string> p_Filtre)
+        {
+            string fieldName = p_Filtre.Key;
+            string text = p_Filtre.Value;
+            string filter;
+            bool containsOneValue = false;
+
+            if (text.ToLower() == "n_a")
+                filter = GetColumnExpression(fieldName) + " IS NULL";
+            else if (text.ToLower().Replace(" ", "") == "<>n_a")
+                filter = GetColumnExpression(fieldName) + " IS NOT NULL";
+            else if (!FilterHelper.BuildFilterExpression(new claXMLListeFiltre { FieldName = fieldName, FilterText = text }, _dt_CatRef, _dt_AxeTemporel, out filter, out containsOneValue))
+            {
+                _lastLoadError = _oLocal.GetText(Asy.IdRes, "_#0834", "La sélection sur la catégorie %1 n'est pas conforme.", _App_Cube.Get_Libelle_Categorie(fieldName));
+                return false;
+            }
+
+            _App_Cube.list_Filtre_Selection.Add(new claElement(fieldName, filter, false));
+            AppendStatusDetail(_App_Cube.Get_Libelle_Categorie(fieldName), text, "");
+            SetCategoryFilter(fieldName, text, containsOneValue);
+            return true;
         }
 
         private string GetColumnExpression(string fieldName)
@@ -111,6 +148,11 @@ namespace ReflexClient.ViewModels
                 _Texte_Statut = _oLocal.GetText(Asy.IdRes, ar.a("", 60958), ar.a("", 58000)) + ar.a("", 62773);
 
             _Texte_Statut = _Texte_Statut + part1.TrimEnd() + ar.a("", 61529) + part2 + ar.a("", 61529) + part3.TrimEnd() + ar.a("", 61529) + part4;
+        }
+
+        private void AppendStatusDetail(string label, string values, string text)
+        {
+            AppendStatusDetail(label, values.Length == 0 ? "" : "[" + FormatValueList(values) + "]", text, "");
         }
 
         private void AppendStatusLine(string line)

@@ -46,7 +46,7 @@ namespace ReflexClient.ViewModels
             {
                 case 0: // Date
                     _oCube.CubeDate.DayNumbering = eCubeDayNumbering.Date;
-                    if (br())
+                    if (Existe_categorie())
                     {
                         _oCube.CubeDate.DisplayDayAndMonth = true;
                     }
@@ -55,7 +55,7 @@ namespace ReflexClient.ViewModels
                     if (_Model.Doc.Existe_Categories_Semaine_Jour())
                     {
                         _oCube.CubeDate.DayNumbering = eCubeDayNumbering.WeekDay;
-                        if (br())
+                        if (Existe_categorie())
                         {
                             _oCube.CubeDate.DisplayDayAndMonth = true;
                         }
@@ -67,7 +67,7 @@ namespace ReflexClient.ViewModels
                     break;
                 default:
                     _oCube.CubeDate.DayNumbering = eCubeDayNumbering.DayOfYear;
-                    if (_Model.Doc.Existe_Categories_Semaine_Jour() && br())
+                    if (_Model.Doc.Existe_Categories_Semaine_Jour() && Existe_categorie())
                     {
                         _oCube.CubeDate.DisplayDayAndMonth = true;
                     }
@@ -86,8 +86,8 @@ namespace ReflexClient.ViewModels
             }
 
             // Columns
-            ag();
-            af();
+            m_Set_Formats_Mesures();
+            m_ConfigLimite();
             Build_Column_Axis();
 
             // Rows
@@ -96,23 +96,23 @@ namespace ReflexClient.ViewModels
             // Rows > Columns (Sum individuel- Repartition ind - Cum_ind)
             if (_flag_Calcul_Existe_Categorie_Mesures)
             {
-                ai();
+                m_CubeConfigMeasure();
             }
             else
             {
-                ah();
+                m_Add_Measure();
             }
 
             // Values
-            ae();
+            m_CubeConfigCellWidth();
 
             // Filtres Mesures
-            bf();
+            Cube_Parametrer_Score();
 
             // Vérifier si mesure ou premier niveau category (Sum- Cum- Repart)
             if (_Model.Doc.AxeCol.Cat[0].FieldName == "M")
             {
-                bd(_oCube.ColumnAxis.ReportFieldName, 0);
+                Cube_Ajouter_Ecarts(_oCube.ColumnAxis.ReportFieldName, 0);
             }
             colAxisHasGap = _Model.Doc.AxeCol.Cat[1].FieldName == "G" || _Model.Doc.AxeCol.Cat[2].FieldName == "G";
             rowAxisHasGap = _Model.Doc.AxeRow.Cat[1].FieldName == "G" || _Model.Doc.AxeRow.Cat[2].FieldName == "G";
@@ -122,11 +122,11 @@ namespace ReflexClient.ViewModels
             {
                 if (colAxisHasGap)
                 {
-                    ao("C_R", _LevelIndex_MesuresCalculees_Report);
+                    Cube_Ajout_Mesure("C_R", _LevelIndex_MesuresCalculees_Report);
                 }
                 else
                 {
-                    aw("C_R");
+                    Cube_Ajout_Indicateur("C_R");
                 }
             }
             else
@@ -136,11 +136,11 @@ namespace ReflexClient.ViewModels
                 {
                     if (colAxisHasGap)
                     {
-                        aq("C_R", _LevelIndex_MesuresCalculees_Report);
+                        Cube_Ajout_Mesure_Aggregation_WithoutTotalChange("C_R", _LevelIndex_MesuresCalculees_Report);
                     }
                     else
                     {
-                        ax("C_R");
+                        Cube_Ajout_Indicateur_Aggregation("C_R");
                     }
                 }
             }
@@ -150,61 +150,61 @@ namespace ReflexClient.ViewModels
             {
                 if (colAxisHasGap)
                 {
-                    bb("C_R", _LevelIndex_MesuresCalculees_Report);
+                    Cube_Ajouter_Totaux_Mesures("C_R", _LevelIndex_MesuresCalculees_Report);
                 }
                 else
                 {
-                    bc("C_R");
+                    Cube_Ajouter_Total_Categorie("C_R");
                 }
             }
 
             // Repartition_C
             if (_Model.Doc.Tableau.chk_Repartition_C_Report)
             {
-                bi(false);
+                AddTotalCalc(false);
             }
 
             // repartition_cum_c
             if (_Model.Doc.Tableau.chk_RepartitionCum_C_Report)
             {
-                bi(true);
+                AddTotalCalc(true);
             }
 
             // calcul des sous total des colonnes 
-            bl();
+            AddRowTotalCalcs();
 
             // En lignes
             if (_Model.Doc.Tableau.chk_Sum_R_Report)
             {
                 if (rowAxisHasGap)
                 {
-                    ar("R_R", _Model.Doc.Tableau.chk_Score_R_Report, false);
+                    Cube_Ajout_Mesure("R_R", _Model.Doc.Tableau.chk_Score_R_Report, false);
                 }
                 else
                 {
-                    ay("R_R", _Model.Doc.Tableau.chk_Score_R_Report, false);
+                    Cube_Ajout_Indicateur("R_R", _Model.Doc.Tableau.chk_Score_R_Report, false);
                 }
             }
             else if (_flag_Calcul_Forcer_Sum_R_Report)
             {
                 if (rowAxisHasGap)
                 {
-                    @as("R_R");
+                    Cube_Ajout_Mesure_Aggregation("R_R");
                 }
                 else
                 {
-                    az("R_R");
+                    Cube_Ajout_Indicateur_Aggregation_Libelle("R_R");
                 }
             }
 
             // TRI
             if (_Model.Doc.ConfigTableau.Classement)
             {
-                bk();
+                AddMeasureStyleCalc();
             }
 
             // Filtres Cat
-            ad();
+            m_CubeConfigSort();
 
             return _oCube.Build();
         }
@@ -225,10 +225,10 @@ namespace ReflexClient.ViewModels
                 }
 
                 // COLUMN2
-                bg(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[0].FieldName);
+                Cube_Parametrer_Groupe_Score(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[0].FieldName);
                 if (_Model.Doc.AxeCol.Cat[1].IsGapField)
                 {
-                    bd(_Model.Doc.AxeCol.Cat[0].FieldName, 1);
+                    Cube_Ajouter_Ecarts(_Model.Doc.AxeCol.Cat[0].FieldName, 1);
                 }
 
                 // SUM
@@ -236,11 +236,11 @@ namespace ReflexClient.ViewModels
                 {
                     if (_Model.Doc.AxeCol.Cat[0].IsMeasureField)
                     {
-                        ap(_Model.Doc.AxeCol.Cat[0].FieldName, 1);
+                        Cube_Ajout_Mesure_WithWantedCode(_Model.Doc.AxeCol.Cat[0].FieldName, 1);
                     }
                     else
                     {
-                        aw(_Model.Doc.AxeCol.Cat[0].FieldName);
+                        Cube_Ajout_Indicateur(_Model.Doc.AxeCol.Cat[0].FieldName);
                     }
                 }
             }
@@ -261,18 +261,18 @@ namespace ReflexClient.ViewModels
                 }
 
                 // COLUMN1
-                bg(_oCube.ColumnLevel1, _Model.Doc.AxeCol.Cat[0].FieldName);
+                Cube_Parametrer_Groupe_Score(_oCube.ColumnLevel1, _Model.Doc.AxeCol.Cat[0].FieldName);
 
                 // COLUMN2
-                bg(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[0].FieldName);
-                bg(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[1].FieldName);
+                Cube_Parametrer_Groupe_Score(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[0].FieldName);
+                Cube_Parametrer_Groupe_Score(_oCube.ColumnLevel2, _Model.Doc.AxeCol.Cat[1].FieldName);
 
                 level = 1;
                 while (level <= 2)
                 {
                     if (_Model.Doc.AxeCol.Cat[level].IsGapField)
                     {
-                        bd(_Model.Doc.AxeCol.Cat[level - 1].FieldName, level);
+                        Cube_Ajouter_Ecarts(_Model.Doc.AxeCol.Cat[level - 1].FieldName, level);
                     }
                     level = level + 1;
                 }
@@ -282,17 +282,17 @@ namespace ReflexClient.ViewModels
                 {
                     if (_Model.Doc.AxeCol.Cat[0].IsMeasureField)
                     {
-                        ap(_Model.Doc.AxeCol.Cat[0].FieldName, 0);
+                        Cube_Ajout_Mesure_WithWantedCode(_Model.Doc.AxeCol.Cat[0].FieldName, 0);
                     }
                     else
                     {
                         if (_Model.Doc.AxeCol.Cat[2].IsMeasureField)
                         {
-                            ao(_Model.Doc.AxeCol.Cat[0].FieldName, 1);
+                            Cube_Ajout_Mesure(_Model.Doc.AxeCol.Cat[0].FieldName, 1);
                         }
                         else
                         {
-                            aw(_Model.Doc.AxeCol.Cat[0].FieldName);
+                            Cube_Ajout_Indicateur(_Model.Doc.AxeCol.Cat[0].FieldName);
                         }
                     }
                 }
@@ -300,17 +300,17 @@ namespace ReflexClient.ViewModels
                 {
                     if (_Model.Doc.AxeCol.Cat[0].IsMeasureField)
                     {
-                        ap(_Model.Doc.AxeCol.Cat[1].FieldName, 0);
+                        Cube_Ajout_Mesure_WithWantedCode(_Model.Doc.AxeCol.Cat[1].FieldName, 0);
                     }
                     else
                     {
                         if (_Model.Doc.AxeCol.Cat[1].IsMeasureField)
                         {
-                            ap(_Model.Doc.AxeCol.Cat[1].FieldName, 1);
+                            Cube_Ajout_Mesure_WithWantedCode(_Model.Doc.AxeCol.Cat[1].FieldName, 1);
                         }
                         else
                         {
-                            aw(_Model.Doc.AxeCol.Cat[1].FieldName);
+                            Cube_Ajout_Indicateur(_Model.Doc.AxeCol.Cat[1].FieldName);
                         }
                     }
                 }
@@ -343,22 +343,22 @@ namespace ReflexClient.ViewModels
                 {
                     if (_Model.Doc.AxeRow.Cat[1].IsMeasureField)
                     {
-                        bn(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_1);
+                        AddMeasureTotalCalcs(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_1);
                     }
                     else
                     {
-                        bm(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_1);
+                        AddLineTotalCalcs(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_1);
                     }
                 }
                 if (_Model.Doc.AxeRow.Cat[0].chk_Sum)
                 {
                     if (_Model.Doc.AxeRow.Cat[1].IsMeasureField)
                     {
-                        ar(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.AxeRow.Cat[0].chk_Score, _Model.Doc.AxeRow.Cat[0].chk_Highlight);
+                        Cube_Ajout_Mesure(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.AxeRow.Cat[0].chk_Score, _Model.Doc.AxeRow.Cat[0].chk_Highlight);
                     }
                     else
                     {
-                        ay(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.AxeRow.Cat[0].chk_Score, _Model.Doc.AxeRow.Cat[0].chk_Highlight);
+                        Cube_Ajout_Indicateur(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.AxeRow.Cat[0].chk_Score, _Model.Doc.AxeRow.Cat[0].chk_Highlight);
                     }
                 }
                 else
@@ -367,11 +367,11 @@ namespace ReflexClient.ViewModels
                     {
                         if (_Model.Doc.AxeRow.Cat[1].IsMeasureField)
                         {
-                            @as(_Model.Doc.AxeRow.Cat[0].FieldName);
+                            Cube_Ajout_Mesure_Aggregation(_Model.Doc.AxeRow.Cat[0].FieldName);
                         }
                         else
                         {
-                            az(_Model.Doc.AxeRow.Cat[0].FieldName);
+                            Cube_Ajout_Indicateur_Aggregation_Libelle(_Model.Doc.AxeRow.Cat[0].FieldName);
                         }
                     }
                 }
@@ -387,22 +387,22 @@ namespace ReflexClient.ViewModels
                 {
                     if (_Model.Doc.AxeRow.Cat[1].FieldName == "J" || _Model.Doc.AxeRow.Cat[2].FieldName == "J")
                     {
-                        bn(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_1);
+                        AddMeasureTotalCalcs(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_1);
                     }
                     else
                     {
-                        bm(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_1);
+                        AddLineTotalCalcs(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_1);
                     }
                 }
                 if (_oCube.RowLevel2.TopRows > 0)
                 {
                     if (_Model.Doc.AxeRow.Cat[2].FieldName == "J")
                     {
-                        bn(_Model.Doc.AxeRow.Cat[1].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_2);
+                        AddMeasureTotalCalcs(_Model.Doc.AxeRow.Cat[1].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_2);
                     }
                     else
                     {
-                        bm(_Model.Doc.AxeRow.Cat[1].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_2);
+                        AddLineTotalCalcs(_Model.Doc.AxeRow.Cat[1].FieldName, _Model.Doc.ConfigTableau.Limite_NbLignes_2);
                     }
                 }
                 if (_Model.Doc.AxeRow.Cat[0].chk_Sum)
@@ -411,11 +411,11 @@ namespace ReflexClient.ViewModels
                     {
                         if (_Model.Doc.AxeRow.Cat[2].IsMeasureField)
                         {
-                            ar(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.AxeRow.Cat[0].chk_Score, _Model.Doc.AxeRow.Cat[0].chk_Highlight);
+                            Cube_Ajout_Mesure(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.AxeRow.Cat[0].chk_Score, _Model.Doc.AxeRow.Cat[0].chk_Highlight);
                         }
                         else
                         {
-                            ay(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.AxeRow.Cat[0].chk_Score, _Model.Doc.AxeRow.Cat[0].chk_Highlight);
+                            Cube_Ajout_Indicateur(_Model.Doc.AxeRow.Cat[0].FieldName, _Model.Doc.AxeRow.Cat[0].chk_Score, _Model.Doc.AxeRow.Cat[0].chk_Highlight);
                         }
                     }
                 }
@@ -427,11 +427,11 @@ namespace ReflexClient.ViewModels
                         {
                             if (_Model.Doc.AxeRow.Cat[2].IsMeasureField)
                             {
-                                @as(_Model.Doc.AxeRow.Cat[0].FieldName);
+                                Cube_Ajout_Mesure_Aggregation(_Model.Doc.AxeRow.Cat[0].FieldName);
                             }
                             else
                             {
-                                az(_Model.Doc.AxeRow.Cat[0].FieldName);
+                                Cube_Ajout_Indicateur_Aggregation_Libelle(_Model.Doc.AxeRow.Cat[0].FieldName);
                             }
                         }
                     }
@@ -440,7 +440,7 @@ namespace ReflexClient.ViewModels
                 {
                     if (!_Model.Doc.AxeRow.Cat[0].IsMeasureField)
                     {
-                        ay(_Model.Doc.AxeRow.Cat[1].FieldName, _Model.Doc.AxeRow.Cat[1].chk_Score, _Model.Doc.AxeRow.Cat[1].chk_Highlight);
+                        Cube_Ajout_Indicateur(_Model.Doc.AxeRow.Cat[1].FieldName, _Model.Doc.AxeRow.Cat[1].chk_Score, _Model.Doc.AxeRow.Cat[1].chk_Highlight);
                     }
                 }
                 else
@@ -449,7 +449,7 @@ namespace ReflexClient.ViewModels
                     {
                         if (!_Model.Doc.AxeRow.Cat[0].IsMeasureField)
                         {
-                            az(_Model.Doc.AxeRow.Cat[1].FieldName);
+                            Cube_Ajout_Indicateur_Aggregation_Libelle(_Model.Doc.AxeRow.Cat[1].FieldName);
                         }
                     }
                 }
@@ -478,7 +478,7 @@ namespace ReflexClient.ViewModels
             }
             level.TitleDisplay = (Common.eCubeTitleDisplay)catRow.TitleDisplay;
 
-            if (bq(fieldName))
+            if (Est_categorie_graphique(fieldName))
             {
                 level.IsScoreGroup = false;
             }

@@ -225,7 +225,7 @@ namespace ReflexClient.ViewModels
 
             foreach (VSCubeFormat fmt in this._dic_StyleMesure.Values)
             {
-                fmt.Set_ExcelFormatString(_ExcelFormatCulture, _ExcelFormatCurrencySymbol);
+                fmt.Set_ExcelFormatString(_Export_SepMilliers, _Export_PointDecimal);
             }
         }
 
@@ -244,12 +244,12 @@ namespace ReflexClient.ViewModels
 
                 val_cubeMesure.LongName = DirRow.CondensedLongName;
 
-                val_cubeMesure.Style.Format = this._dic_StyleMesure[(eCubeStyleMesure)DirRow.id_Style].Clone();
+                val_cubeMesure.Style.Format = (VSCubeFormat)this._dic_StyleMesure[(eCubeStyleMesure)DirRow.id_Style].Clone();
 
                 if (DirRow.DecimalDigits > -1)
                 {
                     val_cubeMesure.Style.Format.DecimalDigits = DirRow.DecimalDigits;
-                    val_cubeMesure.Style.Format.Set_ExcelFormatString(_ExcelFormatCulture, _ExcelFormatCurrencySymbol);
+                    val_cubeMesure.Style.Format.Set_ExcelFormatString(_Export_SepMilliers, _Export_PointDecimal);
                 }
 
 
@@ -257,7 +257,7 @@ namespace ReflexClient.ViewModels
             }
 
 
-            this.m_SetScoreWidth(val_cubeMesure.Score);
+            this.Cube_Parametrer_Plages_Score(val_cubeMesure.Score);
 
             this._oCube.AddMeasure(val_cubeMesure);
 
@@ -277,7 +277,7 @@ namespace ReflexClient.ViewModels
                 DirSelect = (dsCubeConfig.dtCubeMesureSelectRow)DirArr[i];
                 if (DirSelect.IsCalc)
                 {
-                    if (this.mintDecimalDigits <= -1) continue;
+                    if (this._LevelIndex_MesuresCalculees_Report <= -1) continue;
                     this.m_Add_MeasureCalc(DirSelect, blnSameTyp);
                 }
                 else
@@ -289,6 +289,65 @@ namespace ReflexClient.ViewModels
 
             //'main
             if (!blnSameTyp) { this.mstrTableauMesureEnCours = _App_Cube.Get_Libelle_Mesure(strMainName); }
+        }
+
+        /// <summary>
+        /// Mesure calculée : son opération vient de la mesure, sinon de son type ; sans opération elle n'est pas ajoutée.
+        /// Les opérandes sont posés au niveau des colonnes qui porte les mesures.
+        /// </summary>
+        private void m_Add_MeasureCalc(dsCubeConfig.dtCubeMesureSelectRow DirMeasure, bool blnSameTyp)
+        {
+            dsCubeConfig.dtCubeMesureRow DirMesure = null, DirTyp = null, DirCalc;
+
+            _dt_MesureRef.FindSelectedMeasures(DirMeasure, out DirMesure, out DirTyp);
+
+            var Val_cubeMesure = new vswCubeMeasure();
+            Val_cubeMesure.CubeName = DirMeasure.CubeName;
+            Val_cubeMesure.MeasureName = DirMesure.MeasureName;
+            Val_cubeMesure.LongName = DirMesure.CondensedLongName.Trim();
+            if (DirMesure.Generic && !blnSameTyp)
+            {
+                Val_cubeMesure.MeasureName = Val_cubeMesure.MeasureName + " : " + DirTyp.MeasureName;
+                Val_cubeMesure.LongName = Val_cubeMesure.LongName + " : " + DirTyp.CondensedLongName.Trim();
+            }
+            Val_cubeMesure.Visible = DirMeasure.Visible;
+            Val_cubeMesure.IsCalc = true;
+
+            if (DirMesure.Operat.Length > 0)
+                DirCalc = DirMesure;
+            else if (DirTyp != null && DirTyp.Operat.Length > 0)
+                DirCalc = DirTyp;
+            else
+                return;
+
+            vswCubeCalc calc = Val_cubeMesure.Calc;
+            calc.CalcName = Val_cubeMesure.MeasureName;
+            calc.CalcCode = Val_cubeMesure.CubeName;
+            calc.OperandCumExists = DirCalc.OperandCumExists;
+            calc.MeasureCubeName = Val_cubeMesure.CubeName;
+            calc.UpFieldName = "";
+            calc.Operat = DirCalc.Operat;
+            calc.Expression = DirCalc.Expression;
+            for (int i = 0; i < 3; i++)
+            {
+                if (!_Model.Doc.AxeCol.Cat[i].IsMeasureField) continue;
+                int level = _Model.Doc.AxeCol.Convert_CatIndex_2_LevelIndex(i);
+                calc.OperandA.WantedCode[level] = DirMeasure.CubeName_OperandA;
+                calc.OperandB.WantedCode[level] = DirMeasure.CubeName_OperandB;
+            }
+            calc.HighlightVisible = true;
+
+            if (DirCalc.Generic)
+                DirMeasure.id_Style = InfoMesure_To_CellStyle(DirCalc, DirTyp, (dsCubeConfig.dtCubeMesureRow)_dt_MesureRef.Rows.Find(DirCalc.OperandA), calc);
+            else
+                DirMeasure.id_Style = InfoMesure_To_CellStyle(DirCalc, calc);
+
+            if (DirMeasure.CubeName == _Model.Doc.ConfigTableau.ScoreMeasure)
+            {
+                this.Cube_Parametrer_Plages_Score(Val_cubeMesure.Score);
+                _oCube.PrimaryMeasureCubeName = DirMeasure.CubeName;
+            }
+            this._oCube.AddMeasure(Val_cubeMesure);
         }
 
         /// <summary>
@@ -322,13 +381,13 @@ namespace ReflexClient.ViewModels
                 if (DirMesure.FieldName.StartsWith("Rec") && !DirMesure.SQLSelect.Contains("avg"))//'sql might be something random, have to inspect actual name
                 {
                     DirMeasure.id_Style = (short)eCubeStyleMesure.cmEntier;
-                    Val_cubeMesure.Style.Format = this._dic_StyleMesure[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
+                    Val_cubeMesure.Style.Format = (VSCubeFormat)this._dic_StyleMesure[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
                     intDecimalDigits = -1;
                 }
                 else
                 {
                     DirMeasure.id_Style = DirCst.id_Style;
-                    Val_cubeMesure.Style.Format = this._dic_StyleMesure[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
+                    Val_cubeMesure.Style.Format = (VSCubeFormat)this._dic_StyleMesure[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
                     intDecimalDigits = DirCst.DecimalDigits;
                     Val_cubeMesure.Style.Colorization = DirCst.Colorization;
                 }
@@ -336,7 +395,7 @@ namespace ReflexClient.ViewModels
             else
             {
                 DirMeasure.id_Style = DirMesure.id_Style;
-                Val_cubeMesure.Style.Format = this._dic_StyleMesure[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
+                Val_cubeMesure.Style.Format = (VSCubeFormat)this._dic_StyleMesure[(eCubeStyleMesure)DirMeasure.id_Style].Clone();
                 intDecimalDigits = DirMesure.DecimalDigits;
                 Val_cubeMesure.Style.Colorization = DirMesure.Colorization;
             }
@@ -344,13 +403,13 @@ namespace ReflexClient.ViewModels
             if (intDecimalDigits > -1)
             {
                 Val_cubeMesure.Style.Format.DecimalDigits = intDecimalDigits;
-                Val_cubeMesure.Style.Format.Set_ExcelFormatString(_ExcelFormatCulture, _ExcelFormatCurrencySymbol);
+                Val_cubeMesure.Style.Format.Set_ExcelFormatString(_Export_SepMilliers, _Export_PointDecimal);
             }
 
 
             if (DirMeasure.CubeName == _Model.Doc.ConfigTableau.ScoreMeasure)
             {
-                this.m_SetScoreWidth(Val_cubeMesure.Score);
+                this.Cube_Parametrer_Plages_Score(Val_cubeMesure.Score);
                 _oCube.PrimaryMeasureCubeName = DirMeasure.CubeName;
             }
 

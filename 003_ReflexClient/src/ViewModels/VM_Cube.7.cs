@@ -1,3 +1,4 @@
+using ReflexCube;
 using System;
 using System.Data;
 using System.Linq;
@@ -54,7 +55,7 @@ namespace ReflexClient.ViewModels
                 }
             }
 
-            Calc.Style.Format = _dic_StyleMesure[result].Clone();
+            Calc.Style.Format = (VSCubeFormat)_dic_StyleMesure[result].Clone();
 
             string operat = rowDTRef.Operat;
 
@@ -84,7 +85,7 @@ namespace ReflexClient.ViewModels
             if (t > -1)
             {
                 Calc.Style.Format.DecimalDigits = t;
-                Calc.Style.Format.Set_ExcelFormatString(INFOS_EXCEL_SYMBOLE, INFOS_EXCEL_DISPLAY);
+                Calc.Style.Format.Set_ExcelFormatString(_Export_SepMilliers, _Export_PointDecimal);
             }
 
             Calc.Style.Colorization = rowDTRef.Colorization;
@@ -96,12 +97,12 @@ namespace ReflexClient.ViewModels
         {
             eCubeStyleMesure result = (eCubeStyleMesure)rowDTRef.id_Style;
 
-            Calc.Style.Format = _dic_StyleMesure[result].Clone();
+            Calc.Style.Format = (VSCubeFormat)_dic_StyleMesure[result].Clone();
 
             if (rowDTRef.DecimalDigits > -1)
             {
                 Calc.Style.Format.DecimalDigits = rowDTRef.DecimalDigits;
-                Calc.Style.Format.Set_ExcelFormatString(INFOS_EXCEL_SYMBOLE, INFOS_EXCEL_DISPLAY);
+                Calc.Style.Format.Set_ExcelFormatString(_Export_SepMilliers, _Export_PointDecimal);
             }
 
             Calc.Style.Colorization = rowDTRef.Colorization;
@@ -196,7 +197,7 @@ namespace ReflexClient.ViewModels
                 }
             }
 
-            calc.CalcName = Cube_Get_Libelle_Calcul_De_Mesure(rowDTRef, rowDTCntv, Mesure);
+            calc.CalcName = GetMeasureTotalTitle(rowDTRef, rowDTCntv, Mesure);
             calc.CalcCode = Cube_Parametrer_Code_Total_Mesure(rowDT.CubeName);
             calc.MeasureCubeName = rowDT.CubeName;
 
@@ -263,7 +264,7 @@ namespace ReflexClient.ViewModels
 
             vswCubeCalc calc = new Controles.Cube.vswCubeCalc();
 
-            calc.CalcName = Cube_Get_Libelle_Calcul_De_Mesure(rowDTRef, rowDTCntv, Operation);
+            calc.CalcName = GetMeasureTotalTitle(rowDTRef, rowDTCntv, Operation);
 
             if (withWantedCode)
             {
@@ -397,12 +398,12 @@ namespace ReflexClient.ViewModels
                 calc.CalcCode = "{C2}";
             }
 
-            calc.Style.Format = _dic_StyleMesure[(eCubeStyleMesure)(byte)rowDT.id_Style].Clone();
+            calc.Style.Format = (VSCubeFormat)_dic_StyleMesure[(eCubeStyleMesure)(byte)rowDT.id_Style].Clone();
 
             if (rowDT.DecimalDigits > -1)
             {
                 calc.Style.Format.DecimalDigits = rowDT.DecimalDigits;
-                calc.Style.Format.Set_ExcelFormatString(INFOS_EXCEL_SYMBOLE, INFOS_EXCEL_DISPLAY);
+                calc.Style.Format.Set_ExcelFormatString(_Export_SepMilliers, _Export_PointDecimal);
             }
 
             calc.Style.Colorization = rowDT.Colorization;

@@ -1,3 +1,4 @@
+using ReflexCube;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -18,7 +19,7 @@ namespace ReflexClient.ViewModels
         private void Cube_Ajouter_Totaux_Mesures(string fieldName, int categorie)
         {
             int index = 0;
-            DataRow[] lignes = _dt_MesureSelectFull.Select(_dt_MesureSelectFull.id_CubeMesureColumn.ColumnName + " = " + categorie, _dt_MesureSelectFull.PositionColumn.ColumnName);
+            DataRow[] lignes = _dt_MesureSelectFull.Select(_dt_MesureSelectFull.VisibleColumn.ColumnName + " = True", _dt_MesureSelectFull.PositionColumn.ColumnName);
             while (index < lignes.Length)
             {
                 dtCubeMesureSelectRow selection = (dtCubeMesureSelectRow)lignes[index];
@@ -36,11 +37,11 @@ namespace ReflexClient.ViewModels
                         };
                         if (mesure.Generic)
                         {
-                            calc.CalcName = _oLocal.GetText(Asy.IdRes, "COLCO", "CUBECOLCO1", "Total " + _Model.Doc.AxeCol.Cat[categorie].Libelle) + "_" + mesure.MeasureName + "_" + mesureDetail.MeasureName;
+                            calc.CalcName = _oLocal.GetText(Asy.IdRes, "COLCO", "CUBECOLCO1", "Total " + _App_Cube.Get_Libelle_Categorie(fieldName)) + "_" + mesure.MeasureName + "_" + mesureDetail.MeasureName;
                         }
                         else
                         {
-                            calc.CalcName = _oLocal.GetText(Asy.IdRes, "COLCO", "CUBECOLCO1", "Total " + _Model.Doc.AxeCol.Cat[categorie].Libelle) + "_" + mesure.MeasureName;
+                            calc.CalcName = _oLocal.GetText(Asy.IdRes, "COLCO", "CUBECOLCO1", "Total " + _App_Cube.Get_Libelle_Categorie(fieldName)) + "_" + mesure.MeasureName;
                         }
                         calc.CalcCode = vswCubeCalc._CONSTANTBYFIELDPREFIXE + selection.CubeName;
                         calc.Operat = vswCubeCalc._ADD;
@@ -62,11 +63,11 @@ namespace ReflexClient.ViewModels
                         calc.MeasureCubeName = selection.CubeName;
                         if (mesure.Generic)
                         {
-                            selection.id_Style = this.an(mesureDetail, calc);
+                            selection.id_Style = InfoMesure_To_CellStyle(mesureDetail, calc);
                         }
                         else
                         {
-                            selection.id_Style = this.an(mesure, calc);
+                            selection.id_Style = InfoMesure_To_CellStyle(mesure, calc);
                         }
                         calc.ScoreVisible = false;
                         calc.HighlightVisible = true;
@@ -112,11 +113,11 @@ namespace ReflexClient.ViewModels
                 vswCubeCalc.OperandA.WantedCode1 = vswCubeCalc._UNDEFINED;
                 vswCubeCalc.OperandA.WantedCode2 = vswCubeCalc._UNDEFINED;
             }
-            vswCubeCalc.Style.Format = _dic_StyleMesure[(eCubeStyleMesure)mesure.id_Style].Clone();
+            vswCubeCalc.Style.Format = (VSCubeFormat)_dic_StyleMesure[(eCubeStyleMesure)mesure.id_Style].Clone();
             vswCubeCalc.Style.Format.DecimalDigits = mesure.DecimalDigits;
             if (mesure.DecimalDigits > -1)
             {
-                vswCubeCalc.Style.Format.Set_ExcelFormatString(ep, eo);
+                vswCubeCalc.Style.Format.Set_ExcelFormatString(_Export_SepMilliers, _Export_PointDecimal);
             }
             vswCubeCalc.Style.Colorization = mesure.Colorization;
             vswCubeCalc.ScoreVisible = false;
@@ -158,7 +159,7 @@ namespace ReflexClient.ViewModels
                 vswCubeCalc.CalcCode = "ECARTPCT";
                 vswCubeCalc.Operat = "%";
                 vswCubeCalc.StyleMustBeDuplicated = false;
-                vswCubeCalc.Style.Format = _dic_StyleMesure[eCubeStyleMesure.Pourcentage].Clone();
+                vswCubeCalc.Style.Format = (VSCubeFormat)_dic_StyleMesure[eCubeStyleMesure.Pourcentage].Clone();
                 vswCubeCalc.Style.Format.Sign = eCubeSign.Toujours;
                 vswCubeCalc.Style.Colorization = dtCubeMesureRow.Colorization;
                 vswCubeCalc.IsPriorityFormat = true;
@@ -201,7 +202,7 @@ namespace ReflexClient.ViewModels
         }
         private void Cube_Parametrer_Score()
         {
-            if (bp() && (_Model.Doc.AxeRow.Cat[0].chk_Score || _Model.Doc.AxeRow.Cat[1].chk_Score || _Model.Doc.AxeRow.Cat[2].chk_Score || _Model.Doc.Tableau.chk_Score_R_Report))
+            if (Colonnes_contiennent_categorie_graphique() && (_Model.Doc.AxeRow.Cat[0].chk_Score || _Model.Doc.AxeRow.Cat[1].chk_Score || _Model.Doc.AxeRow.Cat[2].chk_Score || _Model.Doc.Tableau.chk_Score_R_Report))
             {
                 _oCube.ScoreDimension = eCubeDimension.Column;
                 if (_Model.Doc.AxeRow.Cat[1].IsFilled)

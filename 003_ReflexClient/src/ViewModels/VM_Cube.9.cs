@@ -1,4 +1,5 @@
-using ReflexClient.Common.dsCubeConfig;
+using ReflexCube;
+using static ReflexClient.Common.dsCubeConfig;
 using ReflexClient.Controles.Cube;
 using ReflexClient.Models;
 using ReflexClient.ViewModels;
@@ -29,7 +30,7 @@ namespace ReflexClient.ViewModels
                 calc.Operat = R.C1;
             }
 
-            calc.Style.Format = _dic_StyleMesure[vsclient.eCubeStyleMesure.TotLig_Value].Clone();
+            calc.Style.Format = (VSCubeFormat)_dic_StyleMesure[vsclient.eCubeStyleMesure.TotLig_Value].Clone();
             calc.IsPriorityFormat = true;
             calc.ScoreVisible = false;
             calc.HighlightVisible = true;
@@ -175,11 +176,11 @@ namespace ReflexClient.ViewModels
                     calc1.CalcCode = fieldName == R.Products ? R.M6 + row.CubeName : R.M8 + row.CubeName;
                     calc1.Operat = R.C12;
                     calc1.MeasureCubeName = row.CubeName;
-                    calc1.Style.Format = _dic_StyleMesure[(vsclient.eCubeStyleMesure)dr1.id_Style].Clone();
+                    calc1.Style.Format = (VSCubeFormat)_dic_StyleMesure[(vsclient.eCubeStyleMesure)dr1.id_Style].Clone();
                     if (dr1.DecimalDigits > -1)
                     {
                         calc1.Style.Format.DecimalDigits = dr1.DecimalDigits;
-                        calc1.Style.Format.Set_ExcelFormatString(ep, eo);
+                        calc1.Style.Format.Set_ExcelFormatString(_Export_SepMilliers, _Export_PointDecimal);
                     }
                     calc1.Style.Colorization = dr1.Colorization;
                     _oCube.AddCalc(calc1);
@@ -198,11 +199,11 @@ namespace ReflexClient.ViewModels
                 calc2.CalcCode = fieldName == R.Products ? R.M414 + row1.CubeName : R.M409 + row1.CubeName;
                 calc2.Operat = R.M422;
                 calc2.MeasureCubeName = row1.CubeName;
-                calc2.Style.Format = _dic_StyleMesure[(vsclient.eCubeStyleMesure)dr1.id_Style].Clone();
+                calc2.Style.Format = (VSCubeFormat)_dic_StyleMesure[(vsclient.eCubeStyleMesure)dr1.id_Style].Clone();
                 if (dr1.DecimalDigits > -1)
                 {
                     calc2.Style.Format.DecimalDigits = dr1.DecimalDigits;
-                    calc2.Style.Format.Set_ExcelFormatString(ep, eo);
+                    calc2.Style.Format.Set_ExcelFormatString(_Export_SepMilliers, _Export_PointDecimal);
                 }
                 calc2.Style.Colorization = dr1.Colorization;
                 _oCube.AddCalc(calc2);

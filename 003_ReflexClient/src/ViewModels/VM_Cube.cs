@@ -44,6 +44,24 @@ namespace ReflexClient.ViewModels
                 if (Pfl_ChargerMesureSelectPropertyOperation(Ui_Dt, uiRow.CubeName, uiRow.FieldName_Typ))
                     Pfl_ChargerMesureSelectPropertyOperation(Ui_Dt, uiRow.CubeName, uiRow.FieldName_Gen);
         }
+        /// <summary>
+        /// Vrai pour un nom de champ vide ou connu des mesures ; sinon la mesure p_CubeName est retirée de la sélection
+        /// et un message le dit (un autre pour une mesure confidentielle). p_dt est la copie parcourue par l'appelant.
+        /// </summary>
+        private bool Pfl_ChargerMesureSelectPropertyOperation(dtCubeMesureSelectDataTable p_dt, string p_CubeName, string p_FieldName) {
+            if (p_FieldName.Length == 0 || _dt_MesureRef.FindByFieldName(p_FieldName) != null)
+                return true;
+            string titre = _oLocal.GetText(Asy.IdRes, "_#0143", "Ouverture d'un cube");
+            string message;
+            if (_App_Cube.ListeMesuresConfidentielles.Contains(p_FieldName))
+                message = _oLocal.GetText(Asy.IdRes, "_#1612", "Ce modèle contient la mesure confidentielle '%1'%/que vous n'êtes pas habilité à consulter.", _App_Cube.Get_Libelle_Mesure(p_FieldName))
+                        + Environment.NewLine + _oLocal.GetText(Asy.IdRes, "_#1613", "Merci de contacter votre administrateur.");
+            else
+                message = _oLocal.GetText(Asy.IdRes, "_#0566", "La mesure '%1'%/n'est pas définie sur votre poste et a été ignorée.", _App_Cube.Get_Libelle_Mesure(p_FieldName));
+            _dt_MesureSelect.Rows.Remove(_dt_MesureSelect.FindByCubeName(p_CubeName));
+            MessageBox_Show(message, titre, MessageBoxImage.Information);
+            return false;
+        }
         private void Ppr_EnregistrerCategoriesCalculees() => _Model.Doc.tab_Mesures = _dt_MesureSelect.Serialiser();
         private void Pfl_CorrigerGraphiqueMesureActuelle() {
             if (!_dt_MesureSelect.Exists_CubeName(_Model.Doc.ConfigGraphique.Mesure1))

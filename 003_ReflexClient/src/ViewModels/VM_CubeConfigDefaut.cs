@@ -51,7 +51,7 @@ namespace ReflexClient.ViewModels
       _dt_MesureRef   = _App_Cube.Get_table_Mesure(true);
       _dt_AxeTemporel = _App_Cube.Get_table_AxeTemporel();
       _tab_CatEnfant  = (dsCubeConfig.dtCubeCategorieRow[])_dt_CatRef.Select("");
-      Construction_Config_Mesure();
+      setBackParameters();
     }
 
     #endregion
@@ -98,6 +98,14 @@ namespace ReflexClient.ViewModels
     private Boolean                               _flag_Calcul_Fusionner_Magasin_Externe = false;
     // Détail des filtres du cube, affiché dans la barre d'état
     private string                                _Texte_Statut = "";
+    // Séparateurs des nombres (milliers, décimales) et format numérique des cellules exportées
+    private string                                _Export_SepMilliers = "";
+    private string                                _Export_PointDecimal = "";
+    private string                                _Export_FormatNombre = "";
+    // Libellé de la mesure affichée, message de la dernière lecture en échec, dernière requête construite
+    private string                                mstrTableauMesureEnCours = "";
+    private string                                _lastLoadError = "";
+    private string                                _lastExtractorRequest = "";
 
     //
     protected claAppXmldoc                        _App_Doc         ;
@@ -251,6 +259,36 @@ namespace ReflexClient.ViewModels
     #region Méthodes Locales
 
     /// <summary>
+    /// Remettre à vide la construction : cube vidé, catégories toutes disponibles, aucune mesure sélectionnée,
+    /// totaux du rapport et limites de lignes retirés, première mesure par défaut
+    /// </summary>
+    private void Construction_RAZ()
+    {
+      _oCube.Clear();
+      _dt_CatDispo = new dsCubeConfig.dtCubeCategorieDataTable();
+      _dt_CatDispo.TableName = "_dt_CatDispo";
+      foreach (DataRow row in _dt_CatRef.Rows)
+        _dt_CatDispo.ImportRow(row);
+      _dt_MesureSelect = new dsCubeConfig.dtCubeMesureSelectDataTable();
+      _dt_MesureSelectFull = null;
+
+      Model.Doc.Tableau.chk_Sum_C_Report = false;
+      Model.Doc.Tableau.chk_Cum_C_Report = false;
+      Model.Doc.Tableau.chk_Sum_R_Report = false;
+
+      Model.Doc.ConfigTableau.Classement = false;
+      Model.Doc.ConfigTableau.LimiterLignes = false;
+      Model.Doc.ConfigTableau.Limite_NbLignes = 50;
+      Model.Doc.ConfigTableau.DecomposerAutres = false;
+      Model.Doc.ConfigTableau.LimiterLignes_1 = false;
+      Model.Doc.ConfigTableau.Limite_NbLignes_1 = 50;
+      Model.Doc.ConfigTableau.DecomposerAutres_1 = false;
+      Model.Doc.ConfigTableau.LimiterLignes_2 = false;
+      Model.Doc.ConfigTableau.Limite_NbLignes_2 = 50;
+      Model.Doc.ConfigTableau.DefaultMeasure = _dt_MesureRef[0].FieldName;
+    }
+
+    /// <summary>
     /// Ouvrir le fichier sélectionné
     /// </summary>
     /// <param name="p_id_Xmldoc">IdFichier</param>
@@ -276,7 +314,7 @@ namespace ReflexClient.ViewModels
 
       row_DetailDoc = _ds_DetailDoc.crmd_xmldoc[0];
       // contrôle si le cube est configuré
-      if (!Controler_Tableau())
+      if (!ControlLayoutAndOrChargerMoCube())
       {
         Model_est_Charge = false;
         return false;
@@ -323,14 +361,14 @@ namespace ReflexClient.ViewModels
       // Reprendre le nb de niveau de titre
       Categorie_Existe_Reprendre_Config();
       // 
-      Spdh_Periode_Existe_Reprendre_Config();
+      Pfl_RenseignerCategoriesCalculees();
       //
       Mesures_Controler_Config();
       // 
-      Spdh_Nb_Periode_Existe_Reprendre_Config();
+      Pfl_CorrigerGraphiqueMesureActuelle();
 
       // Mesure_Calcul
-      Mesure_Calcul_Reprendre_Config();
+      Mesure_Remplacer_MotsCles_Tables();
     }
 
     /// <summary>
@@ -386,7 +424,10 @@ namespace ReflexClient.ViewModels
     {
       Mesure_Preparer_Liste();
       if (!Cube_Charger_Dataset_Donnees(eDemandeRequeteSQL.Standard))
+      {
+        MessageBox_Show(_lastLoadError, _App_Cube.Info.TitreCube, MessageBoxImage.Error);
         return false;
+      }
       if (!Cube_Build())
         return false;
       return true;

@@ -4,6 +4,14 @@ namespace ReflexClient.Controles.Cube
 {
     public class vswCubeCalc : ICloneable
     {
+        // Codes and operator of the running totals the cube view model adds: any code at a level
+        // (the cube's neutral code), the running sum the grids compute, and the codes of the report
+        // running total and of a level's running total (followed by the measure's cube name).
+        public const string _UNDEFINED = vswCube.ct_NeutralCode;
+        public const string _ADD = ReflexClient.Common.claDataColumnExpression.SumRelative;
+        public const string _CONSTANTCALC = "REPORT-CUM";
+        public const string _CONSTANTBYFIELDPREFIXE = "LEVEL-CUM-";
+
         private string p_CalcCode;
         private string p_CalcName;
         private string p_UpFieldName;

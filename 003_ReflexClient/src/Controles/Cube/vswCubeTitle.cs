@@ -14,6 +14,9 @@ namespace ReflexClient.Controles.Cube
         }
 
         public string Label { get; set; }
+        /// <summary>Axis title: the word before the first axis name and the word between two axis names.</summary>
+        public string Label1 { get; set; } = "";
+        public string Label2 { get; set; } = "";
         public string Text { get; set; }
         public Typeface LabelTypeface { get; set; }
         public double LabelFontSize { get; set; }
