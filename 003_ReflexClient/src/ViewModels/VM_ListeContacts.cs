@@ -2,6 +2,7 @@ using ReflexClient.AppLayer;
 using ReflexClient.Common;
 using ReflexClient.Models;
 using System;
+using System.Linq;
 using CalreVo.Kernel;
 namespace ReflexClient.ViewModels
 {
@@ -244,8 +245,8 @@ namespace ReflexClient.ViewModels
 
             _iAppListeParam.InclureAnnules = Model.Config.chk_annules;
 
-            if (_ListeColonnesAutonome != null && _ListeColonnesAutonome.Count > 0)
-                _iAppListeParam.ListeParam_Select = string.Join(",", _ListeColonnesAutonome) + ",";
+            if (ListeChamps != null && ListeChamps.Count > 0)
+                _iAppListeParam.ListeParam_Select = string.Join(",", ListeChamps.Select(c => c.FieldName)) + ",";
 
             if (_SubVM_Config.Filtres_Construire_SQL_Filtres() == false)
             {

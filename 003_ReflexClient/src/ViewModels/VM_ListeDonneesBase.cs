@@ -58,7 +58,6 @@ namespace ReflexClient.ViewModels
         protected bool _Colonnes_sont_Modifiees;
         protected Dictionary<string, object> _OriginalValues_Config = new Dictionary<string, object>();
         protected string _Msg_Test_Syntaxe = "";
-        protected List<string> _ListeColonnesAutonome;
         protected int _Max_Rows_Accepte = 10000;
         private bool _back_Edition_ligne_est_autorisee = true;
         private ICommand _cmd_Recharger_Liste;
@@ -194,6 +193,19 @@ namespace ReflexClient.ViewModels
         #endregion
 
         #region Initialisation
+
+        /// <summary>
+        /// Sans vue ni message (la synchronisation des contacts lit ainsi une liste enregistrée) :
+        /// la liste est lue avec les seules colonnes de ListeChamps.
+        /// </summary>
+        public void Initialiser_mode_autonome()
+        {
+            _ModeAutonome = true;
+            Initialiser();
+        }
+
+        /// <summary>Les colonnes lues en mode autonome.</summary>
+        public List<claXMLListeParamChamp> ListeChamps { get; set; }
 
         protected virtual void Initialiser()
         {
