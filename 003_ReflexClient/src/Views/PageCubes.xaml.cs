@@ -37,6 +37,20 @@ namespace ReflexClient.Views
 
         #region UserControl
 
+        private void UserControl_Loaded(object sender, RoutedEventArgs e)
+        {
+            xv = (VM_PageCubes)DataContext;
+            _oBag = xv.Bag;
+            _oLocal = _oBag.Local;
+            _oBaseCliente = xv.BaseCliente;
+
+            DialogService_Abonner(xv);
+            xv.ListeCubes_Actualisation += ListeCubes_Actualisation;
+            xv.ListeCubes_est_Actualisee += ListeCubes_est_Actualisee;
+
+            xv.Charger_vue();
+        }
+
         private void UserControl_Unloaded(object sender, RoutedEventArgs e)
         {
             try
@@ -70,6 +84,19 @@ namespace ReflexClient.Views
             _Grid.Columns.Clear();
             _Grid.ItemsSource = null;
         }
+
+        void ListeCubes_est_Actualisee(object sender, EventArgs e)
+        {
+            if (!Dispatcher.CheckAccess())
+            {
+                Dispatcher.Invoke((Action)(() => ListeCubes_est_Actualisee(sender, e)));
+                return;
+            }
+
+            _Mise_A_Jour_colonnes();
+            _Grid.ItemsSource = xv.dv_ListeCubes;
+            _Grid.SelectedItem = xv.SelectedItem;
+        }
         #endregion
 
         #region _Grid
@@ -101,9 +128,9 @@ namespace ReflexClient.Views
             if (l_lignedt == null)
                 return;
 
-            if (xv.cmd_Charger_Liste_Modeles.CanExecute((int)l_lignedt["IdCube"]))
+            if (xv.cmd_Charger_Liste_Modeles.CanExecute((int)l_lignedt[dsListeDoc_Const.strColId_doc]))
             {
-                xv.cmd_Charger_Liste_Modeles.Execute((int)l_lignedt["IdCube"]);
+                xv.cmd_Charger_Liste_Modeles.Execute((int)l_lignedt[dsListeDoc_Const.strColId_doc]);
             }
         }
 
@@ -134,7 +161,7 @@ namespace ReflexClient.Views
                 MinWidth = 30
             };
 
-            dgtcol_code = new vswDataGridTextColumn("info_publique");
+            dgtcol_code = new vswDataGridTextColumn("libelle_doc");
 
             dgtcol_code.Width = new DataGridLength(1, DataGridLengthUnitType.Star);
 

@@ -93,6 +93,33 @@ public partial class viewListeModelesCube : viewBase
         _View_est_Initialisee = true;
     }
 
+    private void ListeDocuments_Actualisation(object sender, EventArgs e)
+    {
+        if (!Dispatcher.CheckAccess())
+        {
+            Dispatcher.Invoke((Action)(() => ListeDocuments_Actualisation(sender, e)));
+            return;
+        }
+
+        // Le filtre de nom saisi est gardé pour le type de cube, puis la liste est vidée
+        save_FilterText();
+        _Grid.Columns.Clear();
+        _Grid.ItemsSource = null;
+    }
+
+    private void ListeDocuments_Actualisee(object sender, EventArgs e)
+    {
+        if (!Dispatcher.CheckAccess())
+        {
+            Dispatcher.Invoke((Action)(() => ListeDocuments_Actualisee(sender, e)));
+            return;
+        }
+
+        Construire_association_template_colonne_Documents();
+        _Grid.ItemsSource = _ViewModel.dv_ListeDoc;
+        Action_Filtrer();
+    }
+
     private void MAJ_Menu()
     {
         this._ToolBar1.SetText("btn_rechercher", _oLocal.GetText(Asy.IdRes, "vue_cubes_cubes_txt_boutonItem_rechercher", "Rechercher"));
