@@ -37,6 +37,12 @@ namespace ReflexClient.Controles
             ViewModel.ActiverContact(fenetrePrincipale);
         }
 
+        // Les interrupteurs, liés au modèle de la fenêtre principale, enregistrent la configuration des synchronisations automatiques
+        private void tsw_Synchro_Click(object sender, RoutedEventArgs e)
+        {
+            MainViewModel.DefInstance.Synchronisation_Sauver_Configuration();
+        }
+
         private void This_Loaded(object sender, RoutedEventArgs e)
         {
             fenetrePrincipale = (WindowBase)ParentWindow;
