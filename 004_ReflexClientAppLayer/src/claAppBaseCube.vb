@@ -570,6 +570,12 @@ Partial Public MustInherit Class claAppBaseCube
         Return _DataERP.Registre.ReadKey(s_Key, p_ValeurDefaut)
     End Function
 
+    Public Sub Fill_Liste_Registre_Env(ByRef ds As dsRegistre0, ByVal p_Key As String)
+        Dim s_Key As String = If(p_Key.StartsWith("Env_"), p_Key, "Env_" & _Id_env & "_" & p_Key)
+        ds.Clear()
+        _DataERP.Registre.Fill_Liste_Registre(ds, s_Key)
+    End Sub
+
 #End Region
 
 End Class

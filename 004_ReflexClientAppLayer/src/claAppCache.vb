@@ -22,6 +22,11 @@ Public Class claAppCache
     Private _ds_MotifAbsence As dsMotifAbsence0
     Private _ds_Relation As dsRelation0
     Private _ds_TypeTache As dsTypeTache0
+    Private _ds_Naf As dsNaf0
+    Private _ds_SectActivite As dsSectActivite0
+    Private _ds_Commercial As dsCommercial0
+    Private _ds_User_CodeLibelle As DataSet
+    Private _ds_Codes As New Dictionary(Of Type, DataSet)
 
     Private _LibFix_AgendaSource As New Dictionary(Of eAgendaSource, String)
     Private _LibFix_ContactSource As New Dictionary(Of eContactSource, String)
@@ -121,10 +126,193 @@ Public Class claAppCache
         End Get
     End Property
 
-    ''' <summary>États d'une opportunité (code, libellé), pour les listes déroulantes.</summary>
+    Public ReadOnly Property ds_Naf As dsNaf0
+        Get
+            If _ds_Naf Is Nothing Then
+                _ds_Naf = New dsNaf0
+                Fill_Liste_CodeLibelle_Naf(_ds_Naf)
+            End If
+            Return _ds_Naf
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_SectActivite As dsSectActivite0
+        Get
+            If _ds_SectActivite Is Nothing Then _ds_SectActivite = f_Charger(New dsSectActivite0, "id_sect_activite")
+            Return _ds_SectActivite
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Commercial As dsCommercial0
+        Get
+            If _ds_Commercial Is Nothing Then _ds_Commercial = f_Charger(New dsCommercial0, "id_commercial")
+            Return _ds_Commercial
+        End Get
+    End Property
+
+    ''' <summary>Utilisateurs de l'environnement (code, libellé).</summary>
+    Public ReadOnly Property ds_User_CodeLibelle As DataSet
+        Get
+            If _ds_User_CodeLibelle Is Nothing Then
+                _ErrorMsg = ""
+                _ds_User_CodeLibelle = New DataSet
+                Try
+                    Call New claDataUser(oDataBase).Fill_Liste_CodeLibelle(_ds_User_CodeLibelle, CByte(_Id_env))
+                Catch ex As Exception
+                    _ErrorMsg = ex.Message
+                End Try
+                If _ds_User_CodeLibelle.Tables.Count = 0 Then
+                    _ds_User_CodeLibelle.Tables.Add("CodeLibelle")
+                    _ds_User_CodeLibelle.Tables(0).Columns.Add("code", GetType(String))
+                    _ds_User_CodeLibelle.Tables(0).Columns.Add("libelle", GetType(String))
+                End If
+            End If
+            Return _ds_User_CodeLibelle
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Civilite As dsCivilite0
+        Get
+            Return f_Code(Of dsCivilite0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Titre As dsTitre0
+        Get
+            Return f_Code(Of dsTitre0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Service As dsService0
+        Get
+            Return f_Code(Of dsService0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Nationalite As dsNationalite0
+        Get
+            Return f_Code(Of dsNationalite0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_TypeEtablis As dsTypeEtablis0
+        Get
+            Return f_Code(Of dsTypeEtablis0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Ambiance As dsAmbiance0
+        Get
+            Return f_Code(Of dsAmbiance0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Mode_Reglement As dsModeReglem0
+        Get
+            Return f_Code(Of dsModeReglem0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Echeance As dsEcheance0
+        Get
+            Return f_Code(Of dsEcheance0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Validite As dsValidite0
+        Get
+            Return f_Code(Of dsValidite0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_ScenarioVent As dsScenarioVent0
+        Get
+            Return f_Code(Of dsScenarioVent0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Origine As dsOrigine0
+        Get
+            Return f_Code(Of dsOrigine0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_FamOpport As dsFamOpport0
+        Get
+            Return f_Code(Of dsFamOpport0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_MotifCloture As dsMotifCloture0
+        Get
+            Return f_Code(Of dsMotifCloture0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Categorie As dsCategorie0
+        Get
+            Return f_Code(Of dsCategorie0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_DernEtat As dsDernEtat0
+        Get
+            Return f_Code(Of dsDernEtat0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_FormeJuridique As dsFormeJuridi0
+        Get
+            Return f_Code(Of dsFormeJuridi0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_Score As dsScore0
+        Get
+            Return f_Code(Of dsScore0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_SuiviAffaire As dsSuiviAffaire0
+        Get
+            Return f_Code(Of dsSuiviAffaire0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_NivConcur As dsNivConcur0
+        Get
+            Return f_Code(Of dsNivConcur0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_ProduitServ As dsProduitServ0
+        Get
+            Return f_Code(Of dsProduitServ0)()
+        End Get
+    End Property
+
+    Public ReadOnly Property ds_NivInteret As dsNivInteret0
+        Get
+            Return f_Code(Of dsNivInteret0)()
+        End Get
+    End Property
+
+    ''' <summary>États d'une opportunité (id, libelle), pour les listes déroulantes.</summary>
     Public ReadOnly Property dt_EtatOpport As DataTable
         Get
-            Return f_Table_CodeLibelle(_LibFix_EtatOpport)
+            Return f_Table_CodeLibelle(_LibFix_EtatOpport, "id")
+        End Get
+    End Property
+
+    Public ReadOnly Property dt_Priorite As DataTable
+        Get
+            Return f_Table_CodeLibelle(_LibFix_Priorite, "id")
+        End Get
+    End Property
+
+    Public ReadOnly Property dt_Potentiel As DataTable
+        Get
+            Return f_Table_CodeLibelle(_LibFix_potentiel, "id")
         End Get
     End Property
 
@@ -268,7 +456,73 @@ Public Class claAppCache
         _ds_MotifAbsence = Nothing
         _ds_Relation = Nothing
         _ds_TypeTache = Nothing
+        _ds_Naf = Nothing
+        _ds_SectActivite = Nothing
+        _ds_Commercial = Nothing
+        _ds_Codes.Clear()
     End Sub
+
+    ''' <summary>La table de codes que l'administration des paramètres édite (Nothing pour une autre table).</summary>
+    Public Function Get_Dataset(ByVal p_Id_Table As eSchemaTable) As DataSet
+        Select Case p_Id_Table
+            Case eSchemaTable.service : Return ds_Service
+            Case eSchemaTable.service_relation : Return ds_Relation
+            Case eSchemaTable.opportamb : Return ds_Ambiance
+            Case eSchemaTable.opportscore1 : Return ds_Score
+            Case eSchemaTable.socgrptypeetab : Return ds_TypeEtablis
+            Case eSchemaTable.opportclore : Return ds_MotifCloture
+            Case eSchemaTable.opportniveauconcurre : Return ds_NivConcur
+            Case eSchemaTable.opportniveauinteret : Return ds_NivInteret
+            Case eSchemaTable.naf_Division
+                Dim l_ds As New dsNafDivision0
+                Fill_Liste_CodeLibelle_NafDivision(l_ds)
+                Return l_ds
+            Case eSchemaTable.Nationalite : Return ds_Nationalite
+            Case eSchemaTable.Civilite : Return ds_Civilite
+            Case eSchemaTable.Titre : Return ds_Titre
+            Case eSchemaTable.soceste : Return ds_FormeJuridique
+            Case eSchemaTable.commercial : Return ds_Commercial
+            Case eSchemaTable.utilisat : Return ds_SuiviAffaire
+            Case eSchemaTable.soccatjuridi : Return ds_Categorie
+            Case eSchemaTable.secteuractivite : Return ds_SectActivite
+            Case eSchemaTable.opportorigin : Return ds_Origine
+            Case eSchemaTable.devisModeReglement : Return ds_Mode_Reglement
+            Case eSchemaTable.devisEcheance : Return ds_Echeance
+            Case eSchemaTable.devisValidite : Return ds_Validite
+            Case eSchemaTable.opportetat : Return ds_DernEtat
+            Case eSchemaTable.pense_bete_categorie : Return ds_CategorieMem
+            Case eSchemaTable.rdvtype : Return ds_FamRdv
+            Case eSchemaTable.action_type_tache : Return ds_TypeTache
+            Case eSchemaTable.action_motif_absence : Return ds_MotifAbsence
+            Case eSchemaTable.opportgamme : Return ds_ProduitServ
+            Case eSchemaTable.opport_famille : Return ds_FamOpport
+            Case eSchemaTable.opportetape : Return ds_EtapeVente
+            Case eSchemaTable.scenariovente : Return ds_ScenarioVent
+            Case Else : Return Nothing
+        End Select
+    End Function
+
+    Public Function Get_Lib_TypeEtablis(ByVal p_Id As Integer) As String
+        Return f_Libelle(ds_TypeEtablis.crmp_type_etablis, p_Id)
+    End Function
+
+    Public Function Get_Lib_MotifCloture(ByVal p_Id As Integer) As String
+        Return f_Libelle(ds_MotifCloture.crmp_motif_cloture, p_Id)
+    End Function
+
+    ''' <summary>Le service du titre (0 s'il n'en a pas).</summary>
+    Public Function Get_IdService_Titre(ByVal p_Id_Titre As Integer) As Short
+        Dim l_Row As DataRow = ds_Titre.crmp_titre.Rows.Find(CShort(p_Id_Titre))
+        If l_Row Is Nothing OrElse IsDBNull(l_Row("id_service")) Then Return 0
+        Return CShort(l_Row("id_service"))
+    End Function
+
+    ''' <summary>Code (0) et libellé (1) du NAF.</summary>
+    Public Function Get_Cod_Lib_Naf(ByVal p_Id_Naf As Integer) As String()
+        Dim l_Row As dsNaf0.crmp_nafRow = ds_Naf.crmp_naf.FindByid_naf(CShort(p_Id_Naf))
+        If l_Row Is Nothing Then Return New String() {"", ""}
+        Return New String() {If(l_Row.IsNull("cod_naf"), "", l_Row.cod_naf), If(l_Row.IsNull("lib_naf"), "", l_Row.lib_naf)}
+    End Function
 
     Public Function Get_Lib_Motif_Absence(ByVal p_Id_Motif As Integer) As String
         For Each l_Row As dsMotifAbsence0.crmp_motif_absenceRow In ds_MotifAbsence.crmp_motif_absence
@@ -412,14 +666,31 @@ Public Class claAppCache
         Return p_ds
     End Function
 
-    Private Shared Function f_Table_CodeLibelle(ByVal p_Libelles As Dictionary(Of Integer, String)) As DataTable
+    Private Shared Function f_Table_CodeLibelle(ByVal p_Libelles As Dictionary(Of Integer, String), Optional ByVal p_Colonne_Code As String = "Code") As DataTable
         Dim l_Table As New DataTable("CodeLibelle")
-        l_Table.Columns.Add("Code", GetType(Integer))
+        l_Table.Columns.Add(p_Colonne_Code, GetType(Integer))
         l_Table.Columns.Add("Libelle", GetType(String))
         For Each l_Libelle As KeyValuePair(Of Integer, String) In p_Libelles
             l_Table.Rows.Add(l_Libelle.Key, l_Libelle.Value)
         Next
         Return l_Table
+    End Function
+
+    ''' <summary>La table de codes de ce type, lue à sa première utilisation.</summary>
+    Private Function f_Code(Of T As {dsTableCode0, New})() As T
+        Dim l_ds As DataSet = Nothing
+        If Not _ds_Codes.TryGetValue(GetType(T), l_ds) Then
+            Dim l_New As New T
+            l_ds = f_Charger(l_New, l_New.Tables(0).Columns(0).ColumnName)
+            _ds_Codes(GetType(T)) = l_ds
+        End If
+        Return CType(l_ds, T)
+    End Function
+
+    Private Shared Function f_Libelle(ByVal p_Table As DataTable, ByVal p_Id As Integer) As String
+        Dim l_Row As DataRow = p_Table.Rows.Find(CShort(p_Id))
+        If l_Row Is Nothing OrElse IsDBNull(l_Row(1)) Then Return ""
+        Return CStr(l_Row(1))
     End Function
 
     Private Shared Sub f_Remplir_CodeLibelle(ByVal ds As DataSet, ByVal p_Libelles As Dictionary(Of Integer, String))

@@ -266,6 +266,58 @@ Partial Public Class claAppContact
 
 
     ''' <summary>
+    ''' Créer le contact dans la bdd (son identifiant est attribué ici)
+    ''' </summary>
+    ''' <param name="ds">Le détail du contact</param>
+    ''' <param name="dsMeta">Les propriétés de l'objet interactif</param>
+    ''' <returns>True si créé avec succés</returns>
+    Public Function Add_Detail_Contact(ByVal ds As dsContact0, ByVal dsMeta As dsMetaData0) As Boolean
+        Dim RowContact As dsContact0.crmd_contactRow
+        RowContact = CType(ds.crmd_contact.Rows(0), dsContact0.crmd_contactRow)
+        f_Raz_indicateurs()
+        _Contact_Principal_est_remplace = False
+        _Table_Societe_est_modifiee = False
+        _Raffraichir_Liste_Personnes = True
+        f_Set_tracabilite_datarow_ADD(RowContact)
+        oDataBase.BeginTransaction()
+        If Not RowContact_Controle_Nom(RowContact) Then
+            oDataBase.Rollback()
+            Return False
+        End If
+        RowContact.id_contact = CInt(oDataBase.GetNextId(eSchemaTable.crmd_contact))
+        If RowContact.id_contact = 0 Then
+            _ErrorMsg = oDataBase.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+        If Not _oAppModif.Trace_Add(eSchemaTable.crmd_contact, RowContact.id_contact) Then
+            _ErrorMsg = _oAppModif.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+        If Not Detail_Met_A_Jour_les_responsables(ds) OrElse Not Detail_Met_A_Jour_les_principaux(ds) Then
+            oDataBase.Rollback()
+            Return False
+        End If
+        If Not _oDataContact.Update_Detail_Contact(ds) Then
+            _ErrorMsg = _oDataContact.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+        'Media
+        If Not _oAppMeta.Update_Blocs_Meta_data(dsMeta, RowContact.id_contact) Then
+            _ErrorMsg = _oAppMeta.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+        If Not oDataBase.Commit() Then
+            _ErrorMsg = oDataBase.ErrorMsg
+            Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Suppression logique d'un contact
     ''' </summary>
     ''' <param name="p_id_Contact">L'identifiant du contact</param>

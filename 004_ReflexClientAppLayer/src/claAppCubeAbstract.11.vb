@@ -227,6 +227,20 @@ Partial Public MustInherit Class claAppCubeAbstract
 #End Region
 
 #Region "MesureConfig"
+    ''' <summary>Nombre de décimales proposé pour un style de mesure, dans le cube ou dans une liste (montants à 2 décimales).</summary>
+    Public Function Get_Default_DecimalDigits(ByVal p_Style As Common.eCubeStyleMesure, ByVal p_Liste As Boolean) As Integer
+        Select Case p_Style
+            Case Common.eCubeStyleMesure.Pourcentage, Common.eCubeStyleMesure.Heure
+                Return 2
+            Case Common.eCubeStyleMesure.Quantite
+                Return 3
+            Case Common.eCubeStyleMesure.Monetaire
+                Return If(p_Liste, 2, 0)
+            Case Else
+                Return 0
+        End Select
+    End Function
+
     Public Function Mesure_Config_GetNewPosition(ByVal p_GroupName As String) As Integer
         Return _dsCubeSchema.GetNewPosition(p_GroupName)
     End Function

@@ -76,6 +76,16 @@ TestFin:
 
     Private _flag_Calcul_Fusionner_Magasin_Externe As Boolean
 
+    ''' <summary>Les mesures externes du magasin sont fusionnées au calcul du cube.</summary>
+    Public Property flag_Calcul_Fusionner_Magasin_Externe As Boolean
+        Get
+            Return _flag_Calcul_Fusionner_Magasin_Externe
+        End Get
+        Set(value As Boolean)
+            _flag_Calcul_Fusionner_Magasin_Externe = value
+        End Set
+    End Property
+
     '****************************************************************
     '*      Propriétés
     '****************************************************************

@@ -77,6 +77,21 @@ next_column:
         Return Filtre_SQL_Where
     End Function
 
+    ''' <summary>Les groupes de champs du cube, pour les listes.</summary>
+    Public Function ListeParam_Get_table_Groupes() As dsListeConfig.dtListeGroupeDataTable
+        Dim dt As New dsListeConfig.dtListeGroupeDataTable
+        For Each oRowGroupe As Common.dsCubeSchema.dtCubeGroupeRow In _dsCubeSchema.dtCubeGroupe.Rows
+            Dim oRow As dsListeConfig.dtListeGroupeRow = dt.NewdtListeGroupeRow
+            oRow.GroupName = oRowGroupe.GroupName
+            oRow.LongName = If(oRowGroupe.IsNull("LongName"), oRowGroupe.GroupName, oRowGroupe.LongName)
+            oRow.ParentName = If(oRowGroupe.IsNull("ParentName"), "", oRowGroupe.ParentName)
+            oRow.Position = If(oRowGroupe.IsNull("Position"), 0, oRowGroupe.Position)
+            dt.AdddtListeGroupeRow(oRow)
+        Next
+        dt.AcceptChanges()
+        Return dt
+    End Function
+
     Public Function ListeParam_Get_table_Champs() As dsListeConfig.dtListeChampDataTable
 
         Dim new_Champ As dsListeConfig.dtListeChampRow

@@ -120,6 +120,25 @@ Partial Public MustInherit Class claAppCubeAbstract
         Return True
     End Function
 
+    ''' <summary>
+    ''' Tester un complément de sélection : compter les lignes de la table du cube qui le vérifient (la requête
+    ''' reste dans LastExtractorRequest).
+    ''' </summary>
+    Public Function Tester_Syntaxe_SQL_Restriction(p_Select_Restriction As String) As Boolean
+
+        f_Raz_indicateurs()
+        p_Select_Restriction = Retirer_Lignes_Commentaire(p_Select_Restriction, "--")
+        If String.IsNullOrWhiteSpace(p_Select_Restriction) Then Return True
+
+        Dim oResultat As Object = _oDataExtractor.Debug_SQL_ExecuteScalar("select count(*) from " & _NomTableCube & " where " & p_Select_Restriction, Now)
+        If TypeOf oResultat Is String Then
+            _ErrorMsg = CStr(oResultat)
+            Return False
+        End If
+
+        Return True
+    End Function
+
     Public Function Max_Date_Bloc_TableCube(p_CodeBloc As String) As Date
         If _oDataCube.Max_Date_Bloc_TableCube(p_CodeBloc) Then
             Return DirectCast(_oDataCube, claDataAccess4).Result_Date

@@ -296,6 +296,27 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
         If _oAppExternal IsNot Nothing Then _oAppExternal.Fermer_Magasin()
     End Sub
 
+    ''' <summary>Le magasin des mesures externes du cube (fichiers source importés dans ses modèles).</summary>
+    Public ReadOnly Property External As claAppCubeExternal
+        Get
+            Return _oAppExternal
+        End Get
+    End Property
+
+    ''' <summary>Dossier par défaut des fichiers source des mesures externes.</summary>
+    Public ReadOnly Property RepertoireMesuresExternes As String
+        Get
+            Return System.IO.Path.Combine(RepertoireSauvegardeCube, "MesuresExternes")
+        End Get
+    End Property
+
+    ''' <summary>Message du dernier enregistrement de données (bascule vers la méthode classique), pour la fenêtre de progression.</summary>
+    Public ReadOnly Property MessageProgression As String
+        Get
+            Return _StatusMsg
+        End Get
+    End Property
+
     ''' <summary>Dossier des modèles de cube de l'utilisateur, et celui de ce cube.</summary>
     Public ReadOnly Property RepertoireSauvegardeCube As String
         Get

@@ -48,6 +48,19 @@ Partial Public Class claAppCubeConso
     End Sub
 
     ''' <summary>
+    ''' Codes de consolidation d'une table (ceux de sa table parent pour une table qui en a une)
+    ''' </summary>
+    Public Sub Fill_Liste_Codes(ByVal ds As ReflexClient.Common.dsConsolidation1, ByVal p_SchemaTable As ReflexClient.Common.claSchemaTable)
+        '-- Vidage prealable du DataSet
+        ds.Clear()
+        If p_SchemaTable.Id_Table_Parent > 0 Then
+            ow.Fill_Liste_Codes(ds, CType(p_SchemaTable.Id_Table, eSchemaTable), CType(p_SchemaTable.Id_Table_Parent, eSchemaTable))
+        Else
+            ow.Fill_Liste_Codes(ds, CType(p_SchemaTable.Id_Table, eSchemaTable))
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Fill pour l'ecran de Detail de Consolidation
     ''' </summary>
     ''' <param name="ds">dataset</param>

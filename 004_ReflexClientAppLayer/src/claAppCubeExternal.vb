@@ -312,6 +312,23 @@ Partial Public Class claAppCubeExternal
     End Function 'Fill_dsDatamart
 #End Region
 
+    '***Function Ouvrir_Magasin : ouvrir le journal du magasin du doc (import ou vérification), puis charger le datamart
+    Public Function Ouvrir_Magasin(ByVal p_oDoc As claCubeDoc, ByVal p_Importer As Boolean) As Boolean
+        _ErrorMsg = ""
+        Fermer_Magasin()
+        _bModeImport = p_Importer
+        Try
+            System.IO.Directory.CreateDirectory(_AppCube.RepertoireSauvegardeCube_TypeCube)
+            _Journal = New claJournal(Get_Path_Journal(p_oDoc, p_Importer), False)
+            Charger_Magasin(p_oDoc)
+        Catch ex As Exception
+            If String.IsNullOrEmpty(_ErrorMsg) Then _ErrorMsg = ex.Message
+            Fermer_Magasin()
+            Return False
+        End Try
+        Return True
+    End Function
+
     '***Sub Fermer_Magasin : fermer le journal du magasin créé en mémoire
     Public Sub Fermer_Magasin()
         If Me._Journal Is Nothing Then Return

@@ -195,6 +195,34 @@ Partial Public Class claAppGroupe
 
         Return True
     End Function
+    Public Function Update_Detail_Groupe(ByVal ds As dsGroupe0) As Boolean
+
+        Dim drGroupe As dsGroupe0.crmd_groupeRow = CType(ds.crmd_groupe.Rows(0), dsGroupe0.crmd_groupeRow)
+
+        Call f_Raz_indicateurs()
+
+        Call Me.f_Set_tracabilite_datarow_UPDATE(drGroupe)
+
+        oDataBase.BeginTransaction()
+
+        If Not f_AdoSoundex(drGroupe) Then
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not Update_Entity_Groupe(ds, drGroupe.id_groupe) Then
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not oDataBase.Commit Then
+            _ErrorMsg = oDataBase.ErrorMsg
+            Return False
+        End If
+
+        Return True
+    End Function
+
     Public Sub Update_Date_consultation(ByVal p_Id_cle As Integer)
         _DataGenerique.Update_Date_consultation(eSchemaTable.Crm_Groupe, p_Id_cle)
     End Sub

@@ -172,6 +172,120 @@ Partial Public Class claAppOpport
     End Sub
 
     '------------------------------------------------------------------
+    'Fill_Detail_Opport
+    '------------------------------------------------------------------
+    Public Function Fill_Detail_Opport(ByVal ds As dsOpport0, ByVal dsMeta As dsMetaData0, ByVal p_Id_Opport As Integer) As Boolean
+        f_Raz_indicateurs()
+        ds.Clear()
+        If Not Me._oDataOpport.Fill_Detail_opport(ds, p_Id_Opport) Then
+            Me._ErrorMsg = Me._oDataOpport.ErrorMsg
+            Return False
+        End If
+        _oAppMeta.Fill_Blocs_Meta_data(dsMeta, p_Id_Opport)
+        Return True
+    End Function
+
+    '------------------------------------------------------------------
+    'New_Detail_Opport
+    '------------------------------------------------------------------
+    Public Sub New_Detail_Opport(ByVal ds As dsOpport0, ByVal dsMeta As dsMetaData0)
+        ds.Clear()
+        ds.crmd_opport_info.AddNewRow(0, CByte(_Id_env))
+        _oAppMeta.New_Blocs_Meta_data(dsMeta)
+    End Sub
+
+    '------------------------------------------------------------------
+    'Update_Detail_Opport
+    '------------------------------------------------------------------
+    Public Function Update_Detail_Opport(ByVal ds As dsOpport0, ByVal dsMeta As dsMetaData0) As Boolean
+        Dim l_oDrOpport As dsOpport0.crmd_opport_infoRow = CType(ds.crmd_opport_info.Rows(0), dsOpport0.crmd_opport_infoRow)
+
+        f_Raz_indicateurs()
+
+        Call f_Set_tracabilite_datarow_UPDATE(l_oDrOpport)
+
+        oDataBase.BeginTransaction()
+
+        If Not (Me.Check_DM(l_oDrOpport)) OrElse Not (Me.Check_UC(l_oDrOpport)) Then
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not Me.f_Enregistrer_Modif(ds, l_oDrOpport.id_opport) Then
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not _oAppMeta.Update_Blocs_Meta_data(dsMeta, l_oDrOpport.id_opport) Then
+            Me._ErrorMsg = _oAppMeta.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not oDataBase.Commit() Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
+            Return False
+        End If
+
+        Return True
+    End Function
+
+    '------------------------------------------------------------------
+    ' Suppression logique (annule) et restauration d'une opportunité
+    '------------------------------------------------------------------
+    Public Function Remove_opport(ByVal p_Id_Opport As Integer) As Boolean
+        Return f_Annuler_Opport(p_Id_Opport, True)
+    End Function
+
+    Public Function UnRemove_opport(ByVal p_Id_Opport As Integer) As Boolean
+        Return f_Annuler_Opport(p_Id_Opport, False)
+    End Function
+
+    Private Function f_Annuler_Opport(ByVal p_Id_Opport As Integer, ByVal p_Annule As Boolean) As Boolean
+        Dim l_Ds_modif As New dsOpport0
+        Dim l_DrOpport As dsOpport0.crmd_opport_infoRow
+
+        f_Raz_indicateurs()
+
+        l_Ds_modif.crmd_opport_info.IdentifyColumns()
+        If Not Me._oDataOpport.Fill_Detail_opport(l_Ds_modif, p_Id_Opport) Then
+            Me._ErrorMsg = Me._oDataOpport.ErrorMsg
+            Return False
+        End If
+
+        l_DrOpport = CType(l_Ds_modif.crmd_opport_info.Rows(0), dsOpport0.crmd_opport_infoRow)
+        If l_DrOpport.annule = p_Annule Then
+            Me._ErrorMsg = If(p_Annule, Loc.GetText(Asy.IdRes, "textDejaRemove1", "textDejaRemove2"), Loc.GetText(Asy.IdRes, "textDejaUnRemove1", "textDejaUnRemove2"))
+            Return False
+        End If
+
+        If Not If(p_Annule, Check_Suppression(p_Id_Opport), Check_Annulation(p_Id_Opport)) Then Return False
+
+        l_DrOpport.annule = p_Annule
+        Call f_Set_tracabilite_datarow_UPDATE(l_DrOpport)
+
+        oDataBase.BeginTransaction()
+
+        If Not Me.f_Enregistrer_Modif(l_Ds_modif, p_Id_Opport) Then
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not If(p_Annule, _oAppMeta.Remove_Meta_data_ByCle(p_Id_Opport), _oAppMeta.UnRemove_Meta_data_ByCle(p_Id_Opport)) Then
+            Me._ErrorMsg = _oAppMeta.ErrorMsg
+            oDataBase.Rollback()
+            Return False
+        End If
+
+        If Not oDataBase.Commit() Then
+            Me._ErrorMsg = oDataBase.ErrorMsg
+            Return False
+        End If
+
+        Return True
+    End Function
+
+    '------------------------------------------------------------------
     'Add_Detail_Opport
     '------------------------------------------------------------------
     Public Function Add_Detail_Opport(ByVal ds As dsOpport0, ByVal dsMeta As dsMetaData0) As Boolean

@@ -388,6 +388,19 @@ Public Class claAppSociete
 
     End Sub
 
+    ''' <summary>Une nouvelle société (une ligne) et son complément sans contact principal.</summary>
+    Public Sub New_Detail_Societe(ByVal ds As dsSociete0, ByVal dsMeta As dsMetaData0)
+        ds.Clear()
+        ds.crmd_societe.AddNewRow(0, CByte(_Id_env))
+
+        Dim l_Row_Complement As dsSociete0.complementRow = ds.complement.NewcomplementRow
+        l_Row_Complement.id_contact = 0
+        l_Row_Complement.nom_prenom_contact = ""
+        ds.complement.AddcomplementRow(l_Row_Complement)
+
+        Call _AppMeta.New_Blocs_Meta_data(dsMeta)
+    End Sub
+
     Public Function Add_Detail_Societe(ByVal ds As dsSociete0, ByVal dsMeta As dsMetaData0) As Boolean
 
         Dim DataRow As dsSociete0.crmd_societeRow = ds.crmd_societe.Rows(0)

@@ -396,6 +396,31 @@ Public Class claAppXmldoc
 
     End Function
 
+    ''' <summary>
+    ''' Enregistre les données sérialisées du document (données, version, date de mise à jour), seules.
+    ''' </summary>
+    Public Function Update_Serial_Data(ByVal p_id_Xmldoc As Integer, ByVal p_Serial_Data As String, ByVal p_Version_data As Integer, ByVal p_Date_maj_data As DateTime) As Boolean
+
+        f_Raz_indicateurs()
+
+        Dim ds As New dsXmldoc0
+        Dim row As dsXmldoc0.crmd_xmldocRow = ds.crmd_xmldoc.Newcrmd_xmldocRow()
+        row.id_xmldoc = p_id_Xmldoc
+        ds.crmd_xmldoc.Rows.Add(row)
+        ds.AcceptChanges()
+
+        row.serial_data = p_Serial_Data
+        row.version_data = p_Version_data
+        row.date_maj_data = p_Date_maj_data
+
+        If Not Me.oDataXmldoc.Update_Serial_Data(ds) Then
+            Me._ErrorMsg = Me.oDataXmldoc.ErrorMsg
+            Return False
+        End If
+
+        Return True
+    End Function
+
     Public Sub Update_Date_consultation(ByVal p_Id_cle As Integer)
         Me.oDataGenerique.Update_Date_consultation(eSchemaTable.crmd_xmldoc, p_Id_cle)
     End Sub

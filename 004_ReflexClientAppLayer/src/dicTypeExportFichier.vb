@@ -10,16 +10,20 @@ Public Class dicTypeExportFichier
         FichierXLSX = 2
         Fichiers = 3
         TableurCOM = 4
+        TransfertADO = 8
 
         ALL = 7
     End Enum
 
     Public Enum eTypeExportFichier As Short
+        Aucun = -1
         Tableur
         XLSX
         CSV_pointvirgule
         CSV_virgule
         TXT_tab
+        ADO_Excel
+        ADO_Entrepot
     End Enum
 
     Public Class claTypeExportFichier
@@ -147,8 +151,21 @@ Public Class dicTypeExportFichier
                     })
         End If
 
+        ' Transfert d'un tableau trop grand pour être affiché : dans un classeur ou dans l'entrepôt (fichier CSV)
+        If (Profil.HasFlag(eProfilExportFichier.TransfertADO)) Then
+            Add(eTypeExportFichier.ADO_Excel, New claTypeExportFichier() With {
+                        .Description = Loc.GetText(Asy.IdRes, "Reflex_Transfert_Tableur", "Transférer dans le tableur"),
+                        .Image = My.Resources.resAppImages.ExportFichier_Xlsx,
+                        .Extension = "xlsx"
+                    })
 
-
+            Add(eTypeExportFichier.ADO_Entrepot, New claTypeExportFichier() With {
+                        .Description = Loc.GetText(Asy.IdRes, "Reflex_Transfert_Entrepot", "Transférer dans l'entrepôt de données"),
+                        .Image = My.Resources.resAppImages.ExportFichier_CsvPointVirgule,
+                        .Extension = "csv",
+                        .Separator = ";"
+                    })
+        End If
     End Sub
 
 End Class

@@ -134,6 +134,31 @@ namespace ReflexClient.AppLayer
 		}
 
 		/// <summary>
+		/// Positionner les champs de la liste dans l'ordre du tableau des champs d'un document (à partir
+		/// de p_Ordre_Debut, avec sa largeur) ; les champs absents du tableau n'ont plus de position.
+		/// Le choix des champs affichés (Checked) reste celui de la table.
+		/// </summary>
+		//--------------------------
+		public void Liste_Positionner_Champs(Common.dsListeConfig.dtListeChampDataTable p_dtChamps, List<Common.claXMLListeParamChamp> p_Tableau_Champs, int p_Ordre_Debut)
+		{
+			int Ordre = p_Ordre_Debut;
+
+			foreach (Common.dsListeConfig.dtListeChampRow oDataRow in p_dtChamps)
+			{
+				oDataRow.Order = -1;
+			}
+
+			foreach (Common.claXMLListeParamChamp oChamp in p_Tableau_Champs)
+			{
+				Common.dsListeConfig.dtListeChampRow oDataRow = p_dtChamps.FindByFieldName(oChamp.FieldName);
+				if (oDataRow == null) continue;
+
+				oDataRow.Order = Ordre++;
+				if (oChamp.Width > 0) oDataRow.Width = oChamp.Width;
+			}
+		}
+
+		/// <summary>
 		/// Désactiver Champ hors groupe
 		/// </summary>
 		/// <param name="p_dtChamps"></param>

@@ -3,6 +3,7 @@ Imports ReflexClient.AppLayer
 Imports ReflexClient.Common
 Imports CalreVo.Controls
 Imports ReflexCube
+Imports ReflexClient.WinForm.claWinCubeConvert_v3_v4
 Imports ReflexClient.WinForm.frmCube
 
 Imports CalreVo.Kernel
@@ -146,7 +147,7 @@ Partial Public Class claWinCube
         Me._DateTimeInfo = Globalization.CultureInfo.CurrentCulture.DateTimeFormat
         Me._oAppXmldoc = New claAppXmldoc(p_oBag, eDomaineDoc.Cubes, CByte(p_App_Cube.TypeCube))
         Me._ds_DetailDoc = New dsXmldoc0
-        Me._dicTypeExportFichier = New dicTypeExportFichier(p_oBag, dicTypeExportFichier.eProfilExportFichier.ALL)
+        Me._dicTypeExportFichier = New dicTypeExportFichier(p_oBag, dicTypeExportFichier.eProfilExportFichier.ALL Or dicTypeExportFichier.eProfilExportFichier.TransfertADO)
     End Sub
 
 #End Region
@@ -622,6 +623,33 @@ Partial Public Class claWinCube
         Me.Document_Sauver_Selection()
         Me.Document_Sauver_Filtres()
         Me.Document_Sauver_Graphique()
+    End Sub
+
+    ''' <summary>
+    ''' Migrer la version du fichier XML de la version 3 à la version 4.
+    ''' </summary>
+    ''' <remarks>Dans cette version de Reflex, la dessérialisation du fichier XML pour le cube ne pourra se faire qu'à partir de la version 4.</remarks>
+    Private Sub Document_Migrer_Fichier_v3()
+
+        ' The v3 converter steps are interleaved with the current readers, and the XML itself
+        ' is migrated last, after the layout is restored.
+        Dim oMigrationCube As New claWinCubeConvert_v3_v4(Me._frmCube, Me._oBag, Me._App_Cube, Me._oDoc)
+
+        oMigrationCube.Mesure_Selectionnees_DeSerialiser_v3()
+        oMigrationCube.Mesure_Comparatif_DeSerialiser_v3()
+        Me.Document_Lire_Tableau()
+        Me.Document_Lire_Categories()
+        Me.Document_Lire_Selection()
+
+        oMigrationCube.Filtres_DeSerialiser_v3()
+
+        Me.Document_Lire_Config_Tableau()
+
+        oMigrationCube.Fichier_XML_Migrer_Graphique_v3()
+
+        Me.Controles_Restaurer_Agencement()
+
+        oMigrationCube.Fichier_XML_Migrer_v3()
     End Sub
 
     Private Sub Document_Lire()

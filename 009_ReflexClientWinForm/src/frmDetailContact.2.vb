@@ -2,6 +2,7 @@ Imports ClosedXML.Excel
 Imports System.ComponentModel
 Imports System.Drawing.Printing
 Imports CalreVo.Data
+Imports ReflexClient.Common
 Imports CalreVo.Kernel
 Imports CalreVo.Controls
 Imports CalreVo.Wpf

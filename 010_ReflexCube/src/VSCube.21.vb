@@ -26,6 +26,33 @@ Partial Public Class VSCube
         DrawAxisLabels(g, origin)
     End Sub
 
+    ''' <summary>
+    ''' Imprime la page p_Page (à partir de 1) du cube construit sur g, déjà mis à l'échelle p_Echelle :
+    ''' le cube est découpé en bandes de la hauteur de la zone imprimable de la page, et aussi en
+    ''' colonnes de sa largeur quand p_Decouper_Largeur. Renvoie True s'il reste des pages à imprimer.
+    ''' </summary>
+    Public Function Print(ByVal g As Graphics, ByVal p_PageSettings As System.Drawing.Printing.PageSettings,
+                          ByVal p_Page As Integer, ByVal p_Echelle As Single, ByVal p_Decouper_Largeur As Boolean) As Boolean
+        If p_Echelle <= 0 Then p_Echelle = 1.0!
+        Dim marges As System.Drawing.Printing.Margins = p_PageSettings.Margins
+        Dim largeur As Integer = Math.Max(1, CInt((p_PageSettings.Bounds.Width - marges.Left - marges.Right) / p_Echelle))
+        Dim hauteur As Integer = Math.Max(1, CInt((p_PageSettings.Bounds.Height - marges.Top - marges.Bottom) / p_Echelle))
+
+        Dim nbColonnes As Integer = If(p_Decouper_Largeur, Math.Max(1, CInt(Math.Ceiling(CubeWidth / largeur))), 1)
+        Dim nbBandes As Integer = Math.Max(1, CInt(Math.Ceiling(CubeHeight / hauteur)))
+        Dim index As Integer = Math.Max(0, p_Page - 1)
+        Dim bande As Integer = index \ nbColonnes
+        Dim colonne As Integer = index Mod nbColonnes
+
+        Dim etat As Drawing2D.GraphicsState = g.Save()
+        g.TranslateTransform(marges.Left / p_Echelle - colonne * largeur, marges.Top / p_Echelle - bande * hauteur)
+        g.SetClip(New Rectangle(colonne * largeur, bande * hauteur, largeur, hauteur))
+        DrawCube(g)
+        g.Restore(etat)
+
+        Return index + 1 < nbColonnes * nbBandes
+    End Function
+
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         RaiseEvent BeforePaint(Me, e)
         If IsBuilt AndAlso Not IsValid AndAlso Not IsSorted Then

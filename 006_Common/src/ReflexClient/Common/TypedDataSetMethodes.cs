@@ -1,4 +1,5 @@
-using System;
+﻿using System;
+using System.Text.RegularExpressions;
 using System.Collections;
 using System.Collections.Generic;
 using System.Data;
@@ -60,6 +61,14 @@ namespace ReflexClient.Common
         public partial class crmd_groupeDataTable
         {
             public crmd_groupeRow AddNewRow(int p_Id, byte p_Id_env) => TypedDataTableTools.Nouvel_Enregistrement(this, p_Id, p_Id_env);
+        }
+    }
+
+    public partial class dsOpport0
+    {
+        public partial class crmd_opport_infoDataTable
+        {
+            public crmd_opport_infoRow AddNewRow(int p_Id, byte p_Id_env) => TypedDataTableTools.Nouvel_Enregistrement(this, p_Id, p_Id_env);
         }
     }
 
@@ -283,6 +292,13 @@ namespace ReflexClient.Common
                 {
                     l_Row.Required = false;
                 }
+            }
+
+            /// <summary>Hides the field.</summary>
+            public void DeselectField(string p_FieldName)
+            {
+                dtListeChampRow l_Row = this.FindByFieldName(p_FieldName);
+                if (l_Row != null) l_Row.Checked = false;
             }
         }
     }
@@ -555,6 +571,14 @@ namespace ReflexClient.Common
                 FindSelectedMeasures(p_Select, out l_Typ, out l_Gen);
                 return l_Typ != null && !l_Typ.IsNull("OperandCumExists") && l_Typ.OperandCumExists;
             }
+
+            public bool ExistsFieldName(string p_FieldName) => this.FindByFieldName(p_FieldName) != null;
+        }
+
+        public partial class dtCubeMesureRow
+        {
+            /// <summary>A calculated measure: an operation on its operands.</summary>
+            public bool IsCalc => !this.IsNull("Operat") && this.Operat.Length > 0;
         }
 
         public partial class dtCubeMesureSelectDataTable
@@ -662,6 +686,13 @@ namespace ReflexClient.Common
 
         public partial class dtCubeInfoDataTable
         {
+            /// <summary>The name of the cube of this type, or the type's name when the table lacks it.</summary>
+            public string GetNomCube(eTypeCube p_TypeCube)
+            {
+                dtCubeInfoRow l_Row = this.FindByTypeCube((short)p_TypeCube);
+                return l_Row == null || l_Row.IsNull(this.NomCubeColumn) ? p_TypeCube.ToString() : l_Row.NomCube;
+            }
+
             /// <summary>The cube whose table is this one, or null.</summary>
             public dtCubeInfoRow FindByNomTable(string p_NomTable)
             {
@@ -681,6 +712,20 @@ namespace ReflexClient.Common
             /// <summary>A new measure with its defaults, not yet added to the table.</summary>
             public dtMesureRow InitNewRow() => TypedDataTableTools.Nouvelle_Ligne(this);
 
+            public void RemovedtMesureRow(dtMesureRow p_Row) => this.Rows.Remove(p_Row);
+
+            /// <summary>The next index under this register root (highest index of its measures + 1), -1 when none is left.</summary>
+            public int GetNewIndex(string p_RacineCle)
+            {
+                int l_Max = 0;
+                foreach (dtMesureRow l_Row in this.Rows)
+                {
+                    if (l_Row.RowState == DataRowState.Deleted || l_Row.IsNull("RacineCle") || l_Row.IsNull("Index")) continue;
+                    if (l_Row.RacineCle.StartsWith(p_RacineCle, StringComparison.OrdinalIgnoreCase) && l_Row.Index > l_Max) l_Max = l_Row.Index;
+                }
+                return l_Max >= short.MaxValue ? -1 : l_Max + 1;
+            }
+
             public bool ExistsFieldCode(string p_FieldCode) => this.Select("FieldCode = '" + p_FieldCode.Replace("'", "''") + "'").Length > 0;
 
             public bool ExistsRacineCle(string p_RacineCle) => this.Select("RacineCle = '" + p_RacineCle.Replace("'", "''") + "'").Length > 0;
@@ -688,6 +733,9 @@ namespace ReflexClient.Common
 
         public partial class dtMesureRow
         {
+            /// <summary>The long name on one line (line breaks and repeated spaces made single spaces).</summary>
+            public string CondensedLongName => this.IsNull("LongName") ? "" : Regex.Replace(this.LongName, @"\s+", " ").Trim();
+
             /// <summary>An ERP measure is named after its number in the ERP.</summary>
             public void SetFieldName_Mesure_ERP() => this.FieldName = "mes_erp_" + this.Index.ToString(CultureInfo.InvariantCulture);
 
@@ -701,6 +749,15 @@ namespace ReflexClient.Common
         {
             public dtGroupeRow InitNewRow() => TypedDataTableTools.Nouvelle_Ligne(this);
 
+            public dtGroupeRow FindByGroupName(string p_GroupName)
+            {
+                foreach (dtGroupeRow l_Row in this.Rows)
+                {
+                    if (l_Row.RowState != DataRowState.Deleted && !l_Row.IsNull("GroupName") && l_Row.GroupName == p_GroupName) return l_Row;
+                }
+                return null;
+            }
+
             public bool ExistsRacineCle(string p_RacineCle) => this.Select("RacineCle = '" + p_RacineCle.Replace("'", "''") + "'").Length > 0;
         }
     }
@@ -712,6 +769,11 @@ namespace ReflexClient.Common
         public partial class crmd_societeRow
         {
             public crmd_societeDataTable crmd_societeTable => this.tablecrmd_societe;
+        }
+
+        public partial class crmd_societeDataTable
+        {
+            public crmd_societeRow AddNewRow(int p_Id, byte p_Id_env) => TypedDataTableTools.Nouvel_Enregistrement(this, p_Id, p_Id_env);
         }
     }
 

@@ -54,6 +54,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmp_commercialDataTable : global::System.Data.TypedTableBase<crmp_commercialRow> {
+            private global::System.Data.DataColumn columnlib_commercial;
+            
+            public global::System.Data.DataColumn lib_commercialColumn {
+                get {
+                    return this.columnlib_commercial;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnid_commercial;
+            
+            public global::System.Data.DataColumn id_commercialColumn {
+                get {
+                    return this.columnid_commercial;
+                }
+            }
+            
             
             public crmp_commercialDataTable() {
                 this.TableName = "crmp_commercial";
@@ -94,9 +110,15 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnlib_commercial = base.Columns["lib_commercial"];
+                this.columnid_commercial = base.Columns["id_commercial"];
             }
             
             private void InitClass() {
+                this.columnlib_commercial = new global::System.Data.DataColumn("lib_commercial", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_commercial);
+                this.columnid_commercial = new global::System.Data.DataColumn("id_commercial", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_commercial);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -113,6 +135,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmp_commercialRow : global::System.Data.DataRow {
+            public string lib_commercial {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_commercial.lib_commercialColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_commercial\' in table \'crmp_commercial\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_commercial.lib_commercialColumn] = value;
+                }
+            }
+            
+            public int id_commercial {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmp_commercial.id_commercialColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_commercial\' in table \'crmp_commercial\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_commercial.id_commercialColumn] = value;
+                }
+            }
+            
             
             private crmp_commercialDataTable tablecrmp_commercial;
             

@@ -520,6 +520,28 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_contactRow : global::System.Data.DataRow {
+            public short id_service {
+                get {
+                    try {
+                        return ((short)(this[this.tablecrmd_contact.id_serviceColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_service\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.id_serviceColumn] = value;
+                }
+            }
+            
+            public bool Isemail_proNull() {
+                return this.IsNull(this.tablecrmd_contact.email_proColumn);
+            }
+            
+            public bool Isemail_persoNull() {
+                return this.IsNull(this.tablecrmd_contact.email_persoColumn);
+            }
+            
 
             public string contact_uid {
                 get {

@@ -54,6 +54,54 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_contactDataTable : global::System.Data.TypedTableBase<crmd_contactRow> {
+            private global::System.Data.DataColumn columnprincipal_etablis;
+            
+            public global::System.Data.DataColumn principal_etablisColumn {
+                get {
+                    return this.columnprincipal_etablis;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnprincipal;
+            
+            public global::System.Data.DataColumn principalColumn {
+                get {
+                    return this.columnprincipal;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnannule;
+            
+            public global::System.Data.DataColumn annuleColumn {
+                get {
+                    return this.columnannule;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnid_suivi_affaire;
+            
+            public global::System.Data.DataColumn id_suivi_affaireColumn {
+                get {
+                    return this.columnid_suivi_affaire;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnlib_civilite;
+            
+            public global::System.Data.DataColumn lib_civiliteColumn {
+                get {
+                    return this.columnlib_civilite;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnlib_titre;
+            
+            public global::System.Data.DataColumn lib_titreColumn {
+                get {
+                    return this.columnlib_titre;
+                }
+            }
+            
             
             private global::System.Data.DataColumn columnemail_pro;
             
@@ -243,6 +291,12 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnprincipal_etablis = base.Columns["principal_etablis"];
+                this.columnprincipal = base.Columns["principal"];
+                this.columnannule = base.Columns["annule"];
+                this.columnid_suivi_affaire = base.Columns["id_suivi_affaire"];
+                this.columnlib_civilite = base.Columns["lib_civilite"];
+                this.columnlib_titre = base.Columns["lib_titre"];
                 this.columnemail_pro = base.Columns["email_pro"];
                 this.columnfavori = base.Columns["favori"];
                 this.columnfiltre_equipe = base.Columns["filtre_equipe"];
@@ -264,6 +318,18 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnprincipal_etablis = new global::System.Data.DataColumn("principal_etablis", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnprincipal_etablis);
+                this.columnprincipal = new global::System.Data.DataColumn("principal", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnprincipal);
+                this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnannule);
+                this.columnid_suivi_affaire = new global::System.Data.DataColumn("id_suivi_affaire", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_suivi_affaire);
+                this.columnlib_civilite = new global::System.Data.DataColumn("lib_civilite", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_civilite);
+                this.columnlib_titre = new global::System.Data.DataColumn("lib_titre", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_titre);
                 this.columnemail_pro = new global::System.Data.DataColumn("email_pro", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnemail_pro);
                 this.columnfavori = new global::System.Data.DataColumn("favori", typeof(bool), null, global::System.Data.MappingType.Element);
@@ -319,6 +385,90 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_contactRow : global::System.Data.DataRow {
+            public bool principal_etablis {
+                get {
+                    try {
+                        return ((bool)(this[this.tablecrmd_contact.principal_etablisColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'principal_etablis\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.principal_etablisColumn] = value;
+                }
+            }
+            
+            public bool principal {
+                get {
+                    try {
+                        return ((bool)(this[this.tablecrmd_contact.principalColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'principal\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.principalColumn] = value;
+                }
+            }
+            
+            public bool annule {
+                get {
+                    try {
+                        return ((bool)(this[this.tablecrmd_contact.annuleColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'annule\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.annuleColumn] = value;
+                }
+            }
+            
+            public int id_suivi_affaire {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_contact.id_suivi_affaireColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_suivi_affaire\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.id_suivi_affaireColumn] = value;
+                }
+            }
+            
+            public string lib_civilite {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.lib_civiliteColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_civilite\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.lib_civiliteColumn] = value;
+                }
+            }
+            
+            public string lib_titre {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_contact.lib_titreColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_titre\' in table \'crmd_contact\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_contact.lib_titreColumn] = value;
+                }
+            }
+            
             
             private crmd_contactDataTable tablecrmd_contact;
             

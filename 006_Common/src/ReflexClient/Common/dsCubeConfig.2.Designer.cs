@@ -327,6 +327,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class dtCubeCategorieDataTable : global::System.Data.TypedTableBase<dtCubeCategorieRow> {
+            private global::System.Data.DataColumn columnColumnAxis;
+            
+            public global::System.Data.DataColumn ColumnAxisColumn {
+                get {
+                    return this.columnColumnAxis;
+                }
+            }
+            
             
             private global::System.Data.DataColumn columnAutoFilterNew;
             
@@ -556,6 +564,7 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnColumnAxis = base.Columns["ColumnAxis"];
                 this.columnAutoFilterNew = base.Columns["AutoFilterNew"];
                 this.columnAutoFilterOld = base.Columns["AutoFilterOld"];
                 this.columnCodColumn = base.Columns["CodColumn"];
@@ -582,6 +591,9 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnColumnAxis = new global::System.Data.DataColumn("ColumnAxis", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnColumnAxis);
+                this.columnColumnAxis.DefaultValue = true;
                 this.columnAutoFilterNew = new global::System.Data.DataColumn("AutoFilterNew", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnAutoFilterNew);
                 this.columnAutoFilterOld = new global::System.Data.DataColumn("AutoFilterOld", typeof(string), null, global::System.Data.MappingType.Element);
@@ -622,6 +634,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnPosition);
                 this.columnRowAxis = new global::System.Data.DataColumn("RowAxis", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnRowAxis);
+                this.columnRowAxis.DefaultValue = true;
                 this.columnSQLSelect = new global::System.Data.DataColumn("SQLSelect", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnSQLSelect);
                 this.columnTitleDisplay = new global::System.Data.DataColumn("TitleDisplay", typeof(string), null, global::System.Data.MappingType.Element);
@@ -647,6 +660,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class dtCubeCategorieRow : global::System.Data.DataRow {
+            public bool ColumnAxis {
+                get {
+                    try {
+                        return ((bool)(this[this.tabledtCubeCategorie.ColumnAxisColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'ColumnAxis\' in table \'dtCubeCategorie\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtCubeCategorie.ColumnAxisColumn] = value;
+                }
+            }
+            
             
             private dtCubeCategorieDataTable tabledtCubeCategorie;
             
@@ -2313,6 +2340,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class dtCubeZoomDataTable : global::System.Data.TypedTableBase<dtCubeZoomRow> {
+            private global::System.Data.DataColumn columnDateClic;
+            
+            public global::System.Data.DataColumn DateClicColumn {
+                get {
+                    return this.columnDateClic;
+                }
+            }
+            
             
             private global::System.Data.DataColumn columnCatEnfant;
             
@@ -2375,11 +2410,14 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnDateClic = base.Columns["DateClic"];
                 this.columnCatEnfant = base.Columns["CatEnfant"];
                 this.columnCatParent = base.Columns["CatParent"];
             }
             
             private void InitClass() {
+                this.columnDateClic = new global::System.Data.DataColumn("DateClic", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnDateClic);
                 this.columnCatEnfant = new global::System.Data.DataColumn("CatEnfant", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnCatEnfant);
                 this.columnCatParent = new global::System.Data.DataColumn("CatParent", typeof(string), null, global::System.Data.MappingType.Element);
@@ -2405,6 +2443,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class dtCubeZoomRow : global::System.Data.DataRow {
+            public global::System.DateTime DateClic {
+                get {
+                    try {
+                        return ((global::System.DateTime)(this[this.tabledtCubeZoom.DateClicColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'DateClic\' in table \'dtCubeZoom\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtCubeZoom.DateClicColumn] = value;
+                }
+            }
+            
             
             private dtCubeZoomDataTable tabledtCubeZoom;
             

@@ -64,6 +64,30 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class complementDataTable : global::System.Data.TypedTableBase<complementRow> {
+            private global::System.Data.DataColumn columnid_contact_societe;
+            
+            public global::System.Data.DataColumn id_contact_societeColumn {
+                get {
+                    return this.columnid_contact_societe;
+                }
+            }
+            
+            private global::System.Data.DataColumn columncod_siren;
+            
+            public global::System.Data.DataColumn cod_sirenColumn {
+                get {
+                    return this.columncod_siren;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnid_contact_etablis;
+            
+            public global::System.Data.DataColumn id_contact_etablisColumn {
+                get {
+                    return this.columnid_contact_etablis;
+                }
+            }
+            
             
             private global::System.Data.DataColumn columnnom_prenom_contact_etablis;
             
@@ -112,10 +136,19 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_contact_societe = base.Columns["id_contact_societe"];
+                this.columncod_siren = base.Columns["cod_siren"];
+                this.columnid_contact_etablis = base.Columns["id_contact_etablis"];
                 this.columnnom_prenom_contact_etablis = base.Columns["nom_prenom_contact_etablis"];
             }
             
             private void InitClass() {
+                this.columnid_contact_societe = new global::System.Data.DataColumn("id_contact_societe", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_contact_societe);
+                this.columncod_siren = new global::System.Data.DataColumn("cod_siren", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columncod_siren);
+                this.columnid_contact_etablis = new global::System.Data.DataColumn("id_contact_etablis", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_contact_etablis);
                 this.columnnom_prenom_contact_etablis = new global::System.Data.DataColumn("nom_prenom_contact_etablis", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnnom_prenom_contact_etablis);
             }
@@ -134,6 +167,48 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class complementRow : global::System.Data.DataRow {
+            public int id_contact_societe {
+                get {
+                    try {
+                        return ((int)(this[this.tablecomplement.id_contact_societeColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_contact_societe\' in table \'complement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecomplement.id_contact_societeColumn] = value;
+                }
+            }
+            
+            public string cod_siren {
+                get {
+                    try {
+                        return ((string)(this[this.tablecomplement.cod_sirenColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'cod_siren\' in table \'complement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecomplement.cod_sirenColumn] = value;
+                }
+            }
+            
+            public int id_contact_etablis {
+                get {
+                    try {
+                        return ((int)(this[this.tablecomplement.id_contact_etablisColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_contact_etablis\' in table \'complement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecomplement.id_contact_etablisColumn] = value;
+                }
+            }
+            
             
             private complementDataTable tablecomplement;
             
@@ -562,6 +637,10 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_etablissementRow : global::System.Data.DataRow {
+            public bool Iscod_fin_siretNull() {
+                return this.IsNull(this.tablecrmd_etablissement.cod_fin_siretColumn);
+            }
+            
             
             private crmd_etablissementDataTable tablecrmd_etablissement;
             

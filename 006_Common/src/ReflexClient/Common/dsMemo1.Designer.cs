@@ -75,6 +75,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_doc_headerDataTable : global::System.Data.TypedTableBase<crmd_doc_headerRow> {
+            private global::System.Data.DataColumn columnextension_doc;
+            
+            public global::System.Data.DataColumn extension_docColumn {
+                get {
+                    return this.columnextension_doc;
+                }
+            }
+            
             
             private global::System.Data.DataColumn columnid_doc;
             
@@ -152,6 +160,7 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnextension_doc = base.Columns["extension_doc"];
                 this.columnid_doc = base.Columns["id_doc"];
                 this.columnid_memo = base.Columns["id_memo"];
                 this.columnnom_fichier = base.Columns["nom_fichier"];
@@ -159,6 +168,8 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnextension_doc = new global::System.Data.DataColumn("extension_doc", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnextension_doc);
                 this.columnid_doc = new global::System.Data.DataColumn("id_doc", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_doc);
                 this.columnid_memo = new global::System.Data.DataColumn("id_memo", typeof(int), null, global::System.Data.MappingType.Element);
@@ -186,6 +197,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_doc_headerRow : global::System.Data.DataRow {
+            public string extension_doc {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_doc_header.extension_docColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'extension_doc\' in table \'crmd_doc_header\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_doc_header.extension_docColumn] = value;
+                }
+            }
+            
             
             private crmd_doc_headerDataTable tablecrmd_doc_header;
             
@@ -289,6 +314,38 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_memoDataTable : global::System.Data.TypedTableBase<crmd_memoRow> {
+            private global::System.Data.DataColumn columnmemo;
+            
+            public global::System.Data.DataColumn memoColumn {
+                get {
+                    return this.columnmemo;
+                }
+            }
+            
+            private global::System.Data.DataColumn columndate_creation;
+            
+            public global::System.Data.DataColumn date_creationColumn {
+                get {
+                    return this.columndate_creation;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnlib_categorie_memo;
+            
+            public global::System.Data.DataColumn lib_categorie_memoColumn {
+                get {
+                    return this.columnlib_categorie_memo;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnlib_user_creation;
+            
+            public global::System.Data.DataColumn lib_user_creationColumn {
+                get {
+                    return this.columnlib_user_creation;
+                }
+            }
+            
             
             private global::System.Data.DataColumn columnid_memo;
             
@@ -345,11 +402,23 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnmemo = base.Columns["memo"];
+                this.columndate_creation = base.Columns["date_creation"];
+                this.columnlib_categorie_memo = base.Columns["lib_categorie_memo"];
+                this.columnlib_user_creation = base.Columns["lib_user_creation"];
                 this.columnid_memo = base.Columns["id_memo"];
                 this.columntitre = base.Columns["titre"];
             }
             
             private void InitClass() {
+                this.columnmemo = new global::System.Data.DataColumn("memo", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnmemo);
+                this.columndate_creation = new global::System.Data.DataColumn("date_creation", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_creation);
+                this.columnlib_categorie_memo = new global::System.Data.DataColumn("lib_categorie_memo", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_categorie_memo);
+                this.columnlib_user_creation = new global::System.Data.DataColumn("lib_user_creation", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_user_creation);
                 this.columnid_memo = new global::System.Data.DataColumn("id_memo", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_memo);
                 this.columntitre = new global::System.Data.DataColumn("titre", typeof(string), null, global::System.Data.MappingType.Element);
@@ -373,6 +442,62 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_memoRow : global::System.Data.DataRow {
+            public string memo {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_memo.memoColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'memo\' in table \'crmd_memo\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_memo.memoColumn] = value;
+                }
+            }
+            
+            public global::System.DateTime date_creation {
+                get {
+                    try {
+                        return ((global::System.DateTime)(this[this.tablecrmd_memo.date_creationColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'date_creation\' in table \'crmd_memo\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_memo.date_creationColumn] = value;
+                }
+            }
+            
+            public string lib_categorie_memo {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_memo.lib_categorie_memoColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_categorie_memo\' in table \'crmd_memo\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_memo.lib_categorie_memoColumn] = value;
+                }
+            }
+            
+            public string lib_user_creation {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_memo.lib_user_creationColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_user_creation\' in table \'crmd_memo\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_memo.lib_user_creationColumn] = value;
+                }
+            }
+            
             
             private crmd_memoDataTable tablecrmd_memo;
             

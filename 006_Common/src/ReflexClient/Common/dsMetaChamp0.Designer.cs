@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmp_meta_champDataTable : global::System.Data.TypedTableBase<crmp_meta_champRow> {
+            private global::System.Data.DataColumn columnmemo_champ;
+            
+            public global::System.Data.DataColumn memo_champColumn {
+                get {
+                    return this.columnmemo_champ;
+                }
+            }
+            
             
             private global::System.Data.DataColumn columnRow;
             
@@ -206,6 +214,7 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnmemo_champ = base.Columns["memo_champ"];
                 this.columnRow = base.Columns["Row"];
                 this.columnactif = base.Columns["actif"];
                 this.columncod_couleur = base.Columns["cod_couleur"];
@@ -223,6 +232,8 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnmemo_champ = new global::System.Data.DataColumn("memo_champ", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnmemo_champ);
                 this.columnRow = new global::System.Data.DataColumn("Row", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnRow);
                 this.columnactif = new global::System.Data.DataColumn("actif", typeof(bool), null, global::System.Data.MappingType.Element);
@@ -267,6 +278,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmp_meta_champRow : global::System.Data.DataRow {
+            public string memo_champ {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmp_meta_champ.memo_champColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'memo_champ\' in table \'crmp_meta_champ\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_meta_champ.memo_champColumn] = value;
+                }
+            }
+            
             
             private crmp_meta_champDataTable tablecrmp_meta_champ;
             

@@ -115,6 +115,16 @@ namespace ReflexClient.Common {
                 return ((crmp_nafRow)(this.NewRow()));
             }
             
+            /// <summary>The row of this NAF code (its spaces ignored), or null.</summary>
+            public crmp_nafRow FindByCodNAF(string cod_naf) {
+                foreach (crmp_nafRow row in this.Rows) {
+                    if (!row.IsNull(this.columncod_naf) && string.Equals(row.cod_naf.Trim(), (cod_naf ?? "").Trim(), global::System.StringComparison.OrdinalIgnoreCase)) {
+                        return row;
+                    }
+                }
+                return null;
+            }
+            
             public crmp_nafRow FindByid_naf(short id_naf) {
                 return ((crmp_nafRow)(this.Rows.Find(new object[] {
                             id_naf})));

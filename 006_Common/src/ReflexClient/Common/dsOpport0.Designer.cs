@@ -54,6 +54,70 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_opport_infoDataTable : global::System.Data.TypedTableBase<crmd_opport_infoRow> {
+            private global::System.Data.DataColumn columnmemo_origine;
+            
+            public global::System.Data.DataColumn memo_origineColumn {
+                get {
+                    return this.columnmemo_origine;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnid_user_modif;
+            
+            public global::System.Data.DataColumn id_user_modifColumn {
+                get {
+                    return this.columnid_user_modif;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnid_user_creation;
+            
+            public global::System.Data.DataColumn id_user_creationColumn {
+                get {
+                    return this.columnid_user_creation;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnid_projet;
+            
+            public global::System.Data.DataColumn id_projetColumn {
+                get {
+                    return this.columnid_projet;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnid_user_resp;
+            
+            public global::System.Data.DataColumn id_user_respColumn {
+                get {
+                    return this.columnid_user_resp;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnid_contact;
+            
+            public global::System.Data.DataColumn id_contactColumn {
+                get {
+                    return this.columnid_contact;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnid_etablissement;
+            
+            public global::System.Data.DataColumn id_etablissementColumn {
+                get {
+                    return this.columnid_etablissement;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnannule;
+            
+            public global::System.Data.DataColumn annuleColumn {
+                get {
+                    return this.columnannule;
+                }
+            }
+            
 
             private global::System.Data.DataColumn columnid_env;
 
@@ -166,6 +230,14 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnmemo_origine = base.Columns["memo_origine"];
+                this.columnid_user_modif = base.Columns["id_user_modif"];
+                this.columnid_user_creation = base.Columns["id_user_creation"];
+                this.columnid_projet = base.Columns["id_projet"];
+                this.columnid_user_resp = base.Columns["id_user_resp"];
+                this.columnid_contact = base.Columns["id_contact"];
+                this.columnid_etablissement = base.Columns["id_etablissement"];
+                this.columnannule = base.Columns["annule"];
                 this.columndate_cloture = base.Columns["date_cloture"];
                 this.columnid_etape_courante = base.Columns["id_etape_courante"];
                 this.columnid_etat_opport = base.Columns["id_etat_opport"];
@@ -178,6 +250,22 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnmemo_origine = new global::System.Data.DataColumn("memo_origine", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnmemo_origine);
+                this.columnid_user_modif = new global::System.Data.DataColumn("id_user_modif", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_modif);
+                this.columnid_user_creation = new global::System.Data.DataColumn("id_user_creation", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_creation);
+                this.columnid_projet = new global::System.Data.DataColumn("id_projet", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_projet);
+                this.columnid_user_resp = new global::System.Data.DataColumn("id_user_resp", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_resp);
+                this.columnid_contact = new global::System.Data.DataColumn("id_contact", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_contact);
+                this.columnid_etablissement = new global::System.Data.DataColumn("id_etablissement", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_etablissement);
+                this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnannule);
                 this.columndate_cloture = new global::System.Data.DataColumn("date_cloture", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columndate_cloture);
                 this.columnid_etape_courante = new global::System.Data.DataColumn("id_etape_courante", typeof(int), null, global::System.Data.MappingType.Element);
@@ -212,6 +300,126 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_opport_infoRow : global::System.Data.DataRow {
+            public bool Isid_motif_clotureNull() {
+                return this.IsNull(this.tablecrmd_opport_info.id_motif_clotureColumn);
+            }
+            
+            public bool Isdate_clotureNull() {
+                return this.IsNull(this.tablecrmd_opport_info.date_clotureColumn);
+            }
+            
+            public string memo_origine {
+                get {
+                    try {
+                        return ((string)(this[this.tablecrmd_opport_info.memo_origineColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'memo_origine\' in table \'crmd_opport_info\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_info.memo_origineColumn] = value;
+                }
+            }
+            
+            public int id_user_modif {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_opport_info.id_user_modifColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_user_modif\' in table \'crmd_opport_info\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_info.id_user_modifColumn] = value;
+                }
+            }
+            
+            public int id_user_creation {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_opport_info.id_user_creationColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_user_creation\' in table \'crmd_opport_info\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_info.id_user_creationColumn] = value;
+                }
+            }
+            
+            public int id_projet {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_opport_info.id_projetColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_projet\' in table \'crmd_opport_info\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_info.id_projetColumn] = value;
+                }
+            }
+            
+            public int id_user_resp {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_opport_info.id_user_respColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_user_resp\' in table \'crmd_opport_info\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_info.id_user_respColumn] = value;
+                }
+            }
+            
+            public int id_contact {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_opport_info.id_contactColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_contact\' in table \'crmd_opport_info\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_info.id_contactColumn] = value;
+                }
+            }
+            
+            public int id_etablissement {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_opport_info.id_etablissementColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_etablissement\' in table \'crmd_opport_info\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_info.id_etablissementColumn] = value;
+                }
+            }
+            
+            public bool annule {
+                get {
+                    try {
+                        return ((bool)(this[this.tablecrmd_opport_info.annuleColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'annule\' in table \'crmd_opport_info\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_info.annuleColumn] = value;
+                }
+            }
+            
 
             public byte id_env {
                 get {

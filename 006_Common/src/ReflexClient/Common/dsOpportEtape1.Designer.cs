@@ -54,6 +54,22 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_opport_etapeDataTable : global::System.Data.TypedTableBase<crmd_opport_etapeRow> {
+            private global::System.Data.DataColumn columnprobabilite;
+            
+            public global::System.Data.DataColumn probabiliteColumn {
+                get {
+                    return this.columnprobabilite;
+                }
+            }
+            
+            private global::System.Data.DataColumn columnnum_ordre;
+            
+            public global::System.Data.DataColumn num_ordreColumn {
+                get {
+                    return this.columnnum_ordre;
+                }
+            }
+            
             
             private global::System.Data.DataColumn columndate_deb_etape;
             
@@ -142,6 +158,8 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnprobabilite = base.Columns["probabilite"];
+                this.columnnum_ordre = base.Columns["num_ordre"];
                 this.columndate_deb_etape = base.Columns["date_deb_etape"];
                 this.columnetape_courante = base.Columns["etape_courante"];
                 this.columnid_etape_vente = base.Columns["id_etape_vente"];
@@ -151,6 +169,10 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnprobabilite = new global::System.Data.DataColumn("probabilite", typeof(decimal), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnprobabilite);
+                this.columnnum_ordre = new global::System.Data.DataColumn("num_ordre", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnum_ordre);
                 this.columndate_deb_etape = new global::System.Data.DataColumn("date_deb_etape", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columndate_deb_etape);
                 this.columnetape_courante = new global::System.Data.DataColumn("etape_courante", typeof(string), null, global::System.Data.MappingType.Element);
@@ -181,6 +203,34 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_opport_etapeRow : global::System.Data.DataRow {
+            public decimal probabilite {
+                get {
+                    try {
+                        return ((decimal)(this[this.tablecrmd_opport_etape.probabiliteColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'probabilite\' in table \'crmd_opport_etape\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_etape.probabiliteColumn] = value;
+                }
+            }
+            
+            public int num_ordre {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_opport_etape.num_ordreColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'num_ordre\' in table \'crmd_opport_etape\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_opport_etape.num_ordreColumn] = value;
+                }
+            }
+            
             
             private crmd_opport_etapeDataTable tablecrmd_opport_etape;
             

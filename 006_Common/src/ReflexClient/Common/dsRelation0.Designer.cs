@@ -130,6 +130,14 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnlib_relation);
                 this.columnnum_icone = new global::System.Data.DataColumn("num_icone", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnnum_icone);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnid_relation}, true));
+                this.columnid_relation.AllowDBNull = false;
+            }
+            
+            public crmp_relationRow FindByid_relation(int id_relation) {
+                return ((crmp_relationRow)(this.Rows.Find(new object[] {
+                            id_relation})));
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {

@@ -692,6 +692,14 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_societeRow : global::System.Data.DataRow {
+            public bool Iscod_fin_siretNull() {
+                return this.IsNull(this.tablecrmd_societe.cod_fin_siretColumn);
+            }
+            
+            public bool Iscod_sirenNull() {
+                return this.IsNull(this.tablecrmd_societe.cod_sirenColumn);
+            }
+            
             
             private crmd_societeDataTable tablecrmd_societe;
             

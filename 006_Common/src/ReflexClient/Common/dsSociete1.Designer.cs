@@ -54,6 +54,14 @@ namespace ReflexClient.Common {
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class crmd_societeDataTable : global::System.Data.TypedTableBase<crmd_societeRow> {
+            private global::System.Data.DataColumn columnid_suivi_affaire;
+            
+            public global::System.Data.DataColumn id_suivi_affaireColumn {
+                get {
+                    return this.columnid_suivi_affaire;
+                }
+            }
+            
             
             private global::System.Data.DataColumn columnannule;
             
@@ -275,6 +283,7 @@ namespace ReflexClient.Common {
             }
             
             internal void InitVars() {
+                this.columnid_suivi_affaire = base.Columns["id_suivi_affaire"];
                 this.columnannule = base.Columns["annule"];
                 this.columncod_pays = base.Columns["cod_pays"];
                 this.columnfavori = base.Columns["favori"];
@@ -300,6 +309,8 @@ namespace ReflexClient.Common {
             }
             
             private void InitClass() {
+                this.columnid_suivi_affaire = new global::System.Data.DataColumn("id_suivi_affaire", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_suivi_affaire);
                 this.columnannule = new global::System.Data.DataColumn("annule", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnannule);
                 this.columncod_pays = new global::System.Data.DataColumn("cod_pays", typeof(string), null, global::System.Data.MappingType.Element);
@@ -363,6 +374,20 @@ namespace ReflexClient.Common {
         ///Represents strongly named DataRow class.
         ///</summary>
         public partial class crmd_societeRow : global::System.Data.DataRow {
+            public int id_suivi_affaire {
+                get {
+                    try {
+                        return ((int)(this[this.tablecrmd_societe.id_suivi_affaireColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_suivi_affaire\' in table \'crmd_societe\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmd_societe.id_suivi_affaireColumn] = value;
+                }
+            }
+            
             
             private crmd_societeDataTable tablecrmd_societe;
             
