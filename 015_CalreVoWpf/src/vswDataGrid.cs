@@ -1033,10 +1033,10 @@ namespace CalreVo.Wpf
         }
 
         /// <summary>
-        /// Export du contenu de la liste en CSV (";"), en Unicode pour les formats "csv_unicode" et
-        /// "csv_avec_format_unicode", sinon dans le codage Windows du poste.
+        /// Export du contenu de la liste en CSV (séparateur p_Separator, ";" par défaut), en Unicode
+        /// pour les formats "csv_unicode" et "csv_avec_format_unicode", sinon dans le codage Windows du poste.
         /// </summary>
-        public bool ExportCSV(string p_Path, string p_Format)
+        public bool ExportCSV(string p_Path, string p_Format, string p_Separator = ";")
         {
             ErrorMsg = "";
 
@@ -1050,7 +1050,7 @@ namespace CalreVo.Wpf
                 _ExportCurrentStep = "Ecriture du fichier CSV";
                 var encoding = p_Format.EndsWith("unicode") ? System.Text.Encoding.Unicode : System.Text.Encoding.Default;
 
-                using (var writer = new claCsvStreamWriter(p_Path, ";", false, encoding))
+                using (var writer = new claCsvStreamWriter(p_Path, p_Separator, false, encoding))
                 {
                     if (WriteInExportCsv(writer) == false)
                     {

@@ -50,6 +50,7 @@ namespace CalreVo.Wpf
         string FieldName { get; set; }
         string HeaderText { get; set; }
         string FilterExpression { get; }
+        string FilterText { get; set; }
         double ActualWidth { get; }
         int DisplayIndex { get; }
         Visibility Visibility { get; set; }
