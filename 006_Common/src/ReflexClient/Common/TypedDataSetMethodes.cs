@@ -216,6 +216,17 @@ namespace ReflexClient.Common
                 return null;
             }
 
+            /// <summary>The users and groups the document is shared with (table, record), its cancelled shares left out.</summary>
+            public List<Tuple<short, int>> ToList_active_users()
+            {
+                List<Tuple<short, int>> l_Liste = new List<Tuple<short, int>>();
+                foreach (crmd_xmldoc_partRow l_Row in this.Rows)
+                {
+                    if (l_Row.RowState != DataRowState.Deleted && !l_Row.annule) l_Liste.Add(Tuple.Create((short)l_Row.id_table, l_Row.id_enreg));
+                }
+                return l_Liste;
+            }
+
             /// <summary>Cancels every share of the document.</summary>
             public void Annuler_Tout()
             {
