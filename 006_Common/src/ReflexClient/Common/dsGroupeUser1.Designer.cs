@@ -24,12 +24,20 @@ namespace ReflexClient.Common {
             return cln;
         }
         
+        /// <summary>Groupes d'utilisateurs de la liste d'administration (colonnes données par la lecture).</summary>
+        public global::System.Data.DataTable crmp_groupe_user {
+            get {
+                return this.Tables["crmp_groupe_user"];
+            }
+        }
+        
         internal void InitVars() {
         }
         
         private void InitClass() {
             this.DataSetName = "dsGroupeUser1";
             this.EnforceConstraints = true;
+            this.Tables.Add("crmp_groupe_user");
         }
         
     }

@@ -92,6 +92,8 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnselected_origin;
             
+            private global::System.Data.DataColumn columnactif;
+            
             public groupes_et_usersDataTable() {
                 this.TableName = "groupes_et_users";
                 this.BeginInit();
@@ -126,6 +128,12 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn selected_originColumn {
                 get {
                     return this.columnselected_origin;
+                }
+            }
+            
+            public global::System.Data.DataColumn actifColumn {
+                get {
+                    return this.columnactif;
                 }
             }
             
@@ -176,6 +184,7 @@ namespace ReflexClient.Common {
                 this.columnlibelle = base.Columns["libelle"];
                 this.columnselected = base.Columns["selected"];
                 this.columnselected_origin = base.Columns["selected_origin"];
+                this.columnactif = base.Columns["actif"];
             }
             
             private void InitClass() {
@@ -187,8 +196,10 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnlibelle);
                 this.columnselected = new global::System.Data.DataColumn("selected", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnselected);
-                this.columnselected_origin = new global::System.Data.DataColumn("selected_origin", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnselected_origin = new global::System.Data.DataColumn("selected_origin", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnselected_origin);
+                this.columnactif = new global::System.Data.DataColumn("actif", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnactif);
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_enreg,
                                 this.columnid_table}, true));
@@ -274,10 +285,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string selected_origin {
+            public bool selected_origin {
                 get {
                     try {
-                        return ((string)(this[this.tablegroupes_et_users.selected_originColumn]));
+                        return ((bool)(this[this.tablegroupes_et_users.selected_originColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'selected_origin\' in table \'groupes_et_users\' is DBNull.", e);
@@ -285,6 +296,20 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablegroupes_et_users.selected_originColumn] = value;
+                }
+            }
+            
+            public bool actif {
+                get {
+                    try {
+                        return ((bool)(this[this.tablegroupes_et_users.actifColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'actif\' in table \'groupes_et_users\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablegroupes_et_users.actifColumn] = value;
                 }
             }
             

@@ -921,7 +921,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnlib_champ);
                 this.columnnum_champ = new global::System.Data.DataColumn("num_champ", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnnum_champ);
-                this.columnopt_invisible = new global::System.Data.DataColumn("opt_invisible", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnopt_invisible = new global::System.Data.DataColumn("opt_invisible", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnopt_invisible);
             }
             
@@ -989,10 +989,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string opt_invisible {
+            public bool opt_invisible {
                 get {
                     try {
-                        return ((string)(this[this.tabledata_Champ.opt_invisibleColumn]));
+                        return ((bool)(this[this.tabledata_Champ.opt_invisibleColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'opt_invisible\' in table \'data_Champ\' is DBNull.", e);

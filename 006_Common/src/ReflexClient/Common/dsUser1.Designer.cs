@@ -67,6 +67,8 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnnom_prenom_user;
             
+            private global::System.Data.DataColumn columnactif;
+            
             public crmp_userDataTable() {
                 this.TableName = "crmp_user";
                 this.BeginInit();
@@ -83,6 +85,12 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn nom_prenom_userColumn {
                 get {
                     return this.columnnom_prenom_user;
+                }
+            }
+            
+            public global::System.Data.DataColumn actifColumn {
+                get {
+                    return this.columnactif;
                 }
             }
             
@@ -125,6 +133,7 @@ namespace ReflexClient.Common {
             internal void InitVars() {
                 this.columnid_user = base.Columns["id_user"];
                 this.columnnom_prenom_user = base.Columns["nom_prenom_user"];
+                this.columnactif = base.Columns["actif"];
                 this.columnemail = base.Columns["email"];
             }
             
@@ -133,6 +142,8 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_user);
                 this.columnnom_prenom_user = new global::System.Data.DataColumn("nom_prenom_user", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnnom_prenom_user);
+                this.columnactif = new global::System.Data.DataColumn("actif", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnactif);
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_user}, true));
                 this.columnid_user.AllowDBNull = false;
@@ -201,6 +212,20 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tablecrmp_user.nom_prenom_userColumn] = value;
+                }
+            }
+            
+            public bool actif {
+                get {
+                    try {
+                        return ((bool)(this[this.tablecrmp_user.actifColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'actif\' in table \'crmp_user\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tablecrmp_user.actifColumn] = value;
                 }
             }
             
