@@ -46,6 +46,15 @@ Partial Public Class claAppUser
         Next
     End Sub
 
+    ''' <summary>Le groupe et ses lignes de détail (ses utilisateurs).</summary>
+    Public Function Fill_Detail_Groupe_User(ByVal ds As dsGroupeUser0, ByVal p_id_groupe_user As Integer) As Boolean
+        ds.Clear()
+        f_Raz_indicateurs()
+        If _oData.Fill_Detail_Groupe_User(ds, p_id_groupe_user) Then Return True
+        _ErrorMsg = _oData.ErrorMsg
+        Return False
+    End Function
+
     Public Function Add_Detail_Groupe_User(ByVal ds As dsGroupeUser0) As Boolean
         Dim dr As dsGroupeUser0.crmp_groupe_userRow = ds.crmp_groupe_user(0)
 
