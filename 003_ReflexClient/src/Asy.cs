@@ -5,6 +5,12 @@ namespace ReflexClient
         // ReSharper disable once UnusedMember.Global
         public static int IdRes { get; }
 
+        // Hidden-string helpers: the resource id of the numbered texts "on the line", and the name of
+        // the notes' soundex column. They decode nothing: the id is the default one, the name is
+        // the member's own.
+        public static int SurLaLigne { get; }
+        public const string stESP = "stESP";
+
         // Text keys of the synchronisation messages (MainViewModel.5): GetText shows the text given
         // beside the key while the resource has none.
         public const string XML_SU = "XML_SU";
@@ -20,5 +26,15 @@ namespace ReflexClient
 
         // Text given beside a key whose text is not in the sources: none, so GetText shows the key.
         public const string Valeur = "";
+
+        // Hidden-string helper: WebResParametersDico.Get(code) stands for a text hidden under a
+        // code. It decodes nothing: it returns its argument unchanged.
+        public static class WebResParametersDico
+        {
+            public static string Get(string p_Code)
+            {
+                return p_Code;
+            }
+        }
     }
 }
