@@ -25,7 +25,7 @@ internal partial class ConsoleViewLib
   {
     try
     {
-      string l_FullFileName = ClaIniFile.Get_UserAppData_Path();
+      string l_FullFileName = claXmlIniManager.Get_UserAppData_Path();
 
       l_FullFileName = Path.Combine(l_FullFileName, this.p_AppAll.Nom_BaseClient.Replace(".exe", "") + "_ClientErrorLog.txt");
 
@@ -40,7 +40,7 @@ internal partial class ConsoleViewLib
   {
     try
     {
-      string l_FullFileName = ClaIniFile.Get_UserAppData_Path();
+      string l_FullFileName = claXmlIniManager.Get_UserAppData_Path();
 
       l_FullFileName = Path.Combine(l_FullFileName, $"Old{this.p_AppAll.Nom_BaseClient.Substring("Reflex".Length)}File65001_ClientLog.rtx");
 
@@ -56,7 +56,20 @@ internal partial class ConsoleViewLib
     this.m_OpenCurrentLogFile(true, null);
   }
 
-  private void m_OpenLogFile(string p_File, string p_Titre, bool p_IsMarkdown, bool p_IsModal = true, bool p_ScrollToEndAtOpening = false, ReflexClient.WindowBase p_Owner = null)
+  /// <summary>
+  /// Journal de l'application, là où ClaAppLayer.Ouvrir_Fichier_Journal l'écrit (dossier LOG, nom de
+  /// la base sans son préfixe, "_Appli.log").
+  /// </summary>
+  internal void m_OpenCurrentLogFile(bool p_IsModal, ReflexClient.WindowBase p_Owner)
+  {
+    string l_Nom = this.p_AppAll.Nom_BaseClient ?? "";
+    if (!l_Nom.StartsWith(ct.ReflexBaseName)) return;
+
+    string l_FullFileName = Path.Combine(dicTypeExportFichier.claTypeExportFichier.ObtenirCheminDossierExportVS2015("LOG"), l_Nom.Substring(ct.ReflexBaseName.Length) + "_Appli.log");
+    this.m_OpenLogFile(l_FullFileName, Path.GetFileName(l_FullFileName), false, p_IsModal, true, p_Owner);
+  }
+
+  internal void m_OpenLogFile(string p_File, string p_Titre, bool p_IsMarkdown, bool p_IsModal = true, bool p_ScrollToEndAtOpening = false, ReflexClient.WindowBase p_Owner = null)
   {
     try
     {

@@ -528,6 +528,15 @@ partial class VM_detailMemo : ViewModelBase
 	}
 
 
+	/// <summary>Le modèle saisi (titre, catégorie, texte) dans la note avant son enregistrement</summary>
+	private void Calculer_Proprietes()
+	{
+		this.oDr.titre = this.Model.titre;
+		this.oDr.id_categorie_memo = this.Model.id_Categorie_memo;
+		this.oDr.memo = this.Model.Memo;
+	}
+
+
 	private void Set_User_Labels(dsMemo0.crmd_memoRow aDr)
 	{
 		this.User_modif_est_visible = aDr.id_user_creation != aDr.id_user_modif || aDr.date_creation != aDr.date_modif;

@@ -59,7 +59,7 @@ namespace ReflexClient.Controles
                 MaControle.btn_Delete_est_Visible = false;
         }
 
-        public static readonly DependencyProperty btn_Cancel_est_VisibleProperty = DependencyProperty.Register("btn_Cancel_est_Visible", typeof(bool), typeof(ctlBarreBoutonsBas));
+        public static readonly DependencyProperty btn_Cancel_est_VisibleProperty = DependencyProperty.Register("btn_Cancel_est_Visible", typeof(bool), typeof(ctlBarreBoutonsBas), new PropertyMetadata(true));
         [Description("Indique que le bouton Cancel est visible")]
         [Category("Controle")]
         [Browsable(true)]
@@ -70,7 +70,7 @@ namespace ReflexClient.Controles
             get { return (bool)GetValue(btn_Cancel_est_VisibleProperty); }
         }
         //Control la visibilité du bouton OK
-        public static readonly DependencyProperty btn_OK_est_VisibleProperty = DependencyProperty.Register("btn_OK_est_Visible", typeof(bool), typeof(ctlBarreBoutonsBas));
+        public static readonly DependencyProperty btn_OK_est_VisibleProperty = DependencyProperty.Register("btn_OK_est_Visible", typeof(bool), typeof(ctlBarreBoutonsBas), new PropertyMetadata(true));
         [Description("Indique que le bouton OK est visible")]
         [Category("Controle")]
         [Browsable(true)]

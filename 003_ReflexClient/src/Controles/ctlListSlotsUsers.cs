@@ -243,7 +243,7 @@ namespace ReflexClient.Controles
                 // dans la listbox
                 foreach (var qp in copie_dsGroupeUser.groupes_et_users.Where(p => p.selected == true))
                 {
-                    var t = new Tuple<Int16, Int32>(qp.id_table, qp.id_enreg);
+                    var t = new Tuple<Int16, Int32>((short)qp.id_table, qp.id_enreg);
 
                     // test du contenu des slots affichés
                     var r = rechercher_slot(t);
@@ -252,6 +252,31 @@ namespace ReflexClient.Controles
                     Ajouter_Slot(t, qp.libelle);
                 }
 
+            }
+        }
+
+        /// <summary>
+        /// ajoute le slot d'un utilisateur (table 1) ou d'un groupe : supprimable par son bouton avant
+        /// le slot d'ajout si la modification est autorisée, sinon marqué de l'icône de son type
+        /// </summary>
+        void Ajouter_Slot(Tuple<Int16, Int32> p_id, string p_libelle)
+        {
+            var slot = new ctlSlotLabel();
+            slot.Id_table_et_enreg = p_id;
+            slot.lbl_name.Text = p_libelle;
+
+            if (Modification_est_autorisee)
+            {
+                slot.btn_gauche.Content = slot.RemoveIcon;
+                slot.LeftButtonClick += Slot_Supprimer_Click;
+                this.Items.Insert(Math.Max(0, this.Items.Count - 1), slot);
+            }
+            else
+            {
+                var icone = new IcoPack.PackIconMaterial { Width = 12, Height = 12 };
+                icone.Kind = p_id.Item1 == 1 ? IcoPack.PackIconMaterialKind.Account : IcoPack.PackIconMaterialKind.AccountMultiple;
+                slot.btn_gauche.Content = icone;
+                this.Items.Add(slot);
             }
         }
 

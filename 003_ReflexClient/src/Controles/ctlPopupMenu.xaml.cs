@@ -83,19 +83,19 @@ namespace ReflexClient.Controles
         {
             var assembly = System.Reflection.Assembly.GetExecutingAssembly();
             string filename = string.Format("Nouveau_v{0}.{1}.html", assembly.GetName().Version.Major, assembly.GetName().Version.Minor);
-            ((WindowBase)this.ParentWindow).DialogService.Start_Process_File($@"{Load.ExecPath}\Ressources\{filename}", true);
+            ((WindowBase)this.ParentWindow).DialogService.Start_Process_File($@"{AppDomain.CurrentDomain.BaseDirectory.TrimEnd('\\', '/')}\Ressources\{filename}", true);
         }
 
         private void mnu_Notes_Maj_Click(object sender, RoutedEventArgs e)
         {
             WindowBase Win = (WindowBase)ParentWindow;
-            WinUser cw_win = new WinUser(Win.Bag, Win.BaseCliente);
-            cw_win.cw_PopUp(true, Win);
+            WinMajPlusInfos cw_win = new WinMajPlusInfos(Win.Bag, Win.BaseCliente);
+            cw_win.f_Afficher(true, Win);
         }
 
         private void mnu_Doc_Utilisateur_Click(object sender, RoutedEventArgs e)
         {
-            ((WindowBase)this.ParentWindow).DialogService.Start_Process_File($@"{Load.ExecPath}\Ressources\ReflexInfo.html", true);
+            ((WindowBase)this.ParentWindow).DialogService.Start_Process_File($@"{AppDomain.CurrentDomain.BaseDirectory.TrimEnd('\\', '/')}\Ressources\ReflexInfo.html", true);
         }
 
         private void mnu_Style_Click(object sender, RoutedEventArgs e)

@@ -41,6 +41,13 @@ namespace ReflexClient.Fenetres
             Initialiser_Titre();
         }
 
+        /// <summary>Titre de la fenêtre et environnement du groupe</summary>
+        private void Initialiser_Titre()
+        {
+            Title = _oLocal.GetText(Asy.IdRes, "DESIGN_GRPUTILISATEUR", "DESCRIPTION");
+            lbl_lib_env.Content = _lib_env_admin;
+        }
+
         #region Event
         private void txt_Rechercher_Filter_Changed(object sender, EventArgs e)
         {

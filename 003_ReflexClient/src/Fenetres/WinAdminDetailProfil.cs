@@ -18,6 +18,9 @@ namespace ReflexClient.Fenetres
 
 
 
+        // Texte donné à côté des clés des libellés : il n'est pas dans les sources, GetText montre la clé.
+        private const string LibCommun = Asy.Valeur;
+
         #region CONSTRUCTOR
         /// <summary>
         ///<para>Constructeur de la classe <see cref="WinAdminDetailProfil"/>.</para>

@@ -209,6 +209,13 @@ namespace ReflexClient.Fenetres
 
             #region "Type relation"
 
+            private void ChargerCbxTable()
+            {
+                cbx_table.ItemsSource = new DataView(this._dsProfil.data_Table);
+                cbx_table.SelectedValuePath = "id_table";
+                cbx_table.DisplayMemberPath = "lib_table";
+            }
+
             private void ChargerCbxTypeRelation()
             {
                 cbx_type.ItemsSource = new DataView(this._dsProfil.data_Type_Relation);
@@ -252,7 +259,7 @@ namespace ReflexClient.Fenetres
                 }
                 catch (Exception)
                 {
-                    Msg("", "");
+                    ReflexErreurUtilisateur("", "");
                     return false;
                 }
 
@@ -269,7 +276,7 @@ namespace ReflexClient.Fenetres
 					{
 						_message = _oLocal.GetText(Asy.IdRes,"ICi1A88_229","ICi1A88_229");
 						_caption = _oLocal.GetText(Asy.IdRes,"ICi1A89_22b","ICi1A89_22b");
-						Msg(_message,_caption);
+						ReflexErreurUtilisateur(_message,_caption);
 					}
 
 					_bRetour = _resultat;
@@ -393,7 +400,7 @@ namespace ReflexClient.Fenetres
                             _msgBoxTxt = _oLocal.GetText(Asy.IdRes, "ICi1A89_536", "ICi1A89_536") + System.Environment.NewLine + Err.Message;
                             _msgBoxCaption = _oLocal.GetText(Asy.IdRes, "ICi1A87_329", "ICi1A87_329");
                         }
-                        Msg(_msgBoxTxt,_msgBoxCaption);
+                        ReflexErreurUtilisateur(_msgBoxTxt,_msgBoxCaption);
                     }
                 }
                 else
@@ -401,7 +408,7 @@ namespace ReflexClient.Fenetres
                     String PmMsgText;
                     PmMsgText = _oLocal.GetText(Asy.IdRes, "ICi1A88_229", "ICi1A88_229") + System.Environment.NewLine + _oAppProfil.ErrorMsg;
                     string _msgBoxCaption = _oLocal.GetText(Asy.IdRes, "ICi1A8b_229", "ICi1A8b_229");
-                    Msg(PmMsgText, _msgBoxCaption);
+                    ReflexErreurUtilisateur(PmMsgText, _msgBoxCaption);
                 }
 
                 return svRetour;

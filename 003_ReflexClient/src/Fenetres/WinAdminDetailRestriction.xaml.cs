@@ -224,6 +224,45 @@ namespace ReflexClient.Fenetres
 
         #endregion
 
+        #region Chargement
+
+        /// <summary>
+        /// Ouvre la restriction de la liste dans le sous-domaine choisi (nouvelle, ouverte ou dupliquée)
+        /// </summary>
+        public bool Charger(ActionRequestEventArgs p_oArgs, System.Collections.Generic.KeyValuePair<byte, string> p_Sous_domaine)
+        {
+            _oModelView.Charger_Sous_Domaine(p_Sous_domaine);
+
+            switch (p_oArgs.Action)
+            {
+                case eActionRequest.MAJ_Ajouter:
+                    return _oModelView.Action_Nouvelle_Restriction();
+                case eActionRequest.MAJ_Modifier:
+                    return _oModelView.Action_Ouvrir_Restriction(p_oArgs.Id_Selected);
+                case eActionRequest.MAJ_Dupliquer:
+                    return _oModelView.Action_Dupliquer_Restriction(p_oArgs.Id_Selected);
+                default:
+                    return false;
+            }
+        }
+
+        /// <summary>
+        /// L'éditeur SQL demande le test (ou la requête) du filtre avancé qu'il contient
+        /// </summary>
+        private void ev_Demande_TestSyntaxe(object sender, RequestEventArgs e)
+        {
+            object[] oData = (object[])e.Data;
+            string sFiltre = _oModelView.Model.filtre_avance;
+
+            _oModelView.Model.filtre_avance = (string)oData[0];
+            e.Completed = _oModelView.Action_Tester_Syntaxe((eDemandeRequeteSQL)oData[1]);
+            e.Message = _oModelView.Msg_Test_Syntaxe;
+            e.Result = _oModelView.LastRequest;
+            _oModelView.Model.filtre_avance = sFiltre;
+        }
+
+        #endregion
+
         #region Events(Récupérés)
 
         private void btn_OK_Click(object sender, RoutedEventArgs e)

@@ -82,7 +82,7 @@ namespace ReflexClient.Fenetres
             //----------------
             // Afficher la fenêtre de modification de la vue
             //----------------
-            WinAdminDetailGroupeUser v_oWin = new WinAdminDetailGroupeUser(_oBag, zg.BaseCliente, (byte)v_oEnv.Row[AllLib.mZZCol()], (string)v_oEnv.Row[AllLib.mZZSigle()])
+            WinAdminDetailGroupeUser v_oWin = new WinAdminDetailGroupeUser(_oBag, zg.BaseCliente, ((dsEnv0.crmp_envRow)v_oEnv.Row).id_env, ((dsEnv0.crmp_envRow)v_oEnv.Row).lib_env)
             {
                 Top = this.Top + 32,
                 Left = this.Left + 32,
@@ -139,6 +139,24 @@ namespace ReflexClient.Fenetres
             ((System.Windows.Controls.ItemsControl)_Grid).ItemsSource = zg.dv_Liste;
 
             Grille_Filtrer_Liste();
+        }
+
+        /// <summary>La grille de la liste, l'environnement à choisir ; pas de bouton OK</summary>
+        private void Pan_Liste_Controle()
+        {
+            _Grid = pan_ListeStandard.Grid;
+            Id_Table = eSchemaTable.GroupeUtilisateur;
+            cbo_Env.Visibility = Visibility.Visible;
+            bar_boutons.btn_OK_est_Visible = false;
+        }
+
+        /// <summary>Colonne du libellé des groupes</summary>
+        private void Initialiser_Grille()
+        {
+            _Grid.Columns.Clear();
+            CalreVo.Wpf.vswDataGridTextColumn oColonne = _Grid.AddTextColumn("lib_groupe_user");
+            oColonne.Header = _oLocal.GetText(Asy.IdRes, "DESIGN_GRPUTILISATEUR", "DESCRIPTION");
+            oColonne.Width = new System.Windows.Controls.DataGridLength(1, System.Windows.Controls.DataGridLengthUnitType.Star);
         }
 
         private string Grille_Filtre_Recherche()

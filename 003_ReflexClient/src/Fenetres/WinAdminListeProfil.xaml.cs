@@ -148,13 +148,49 @@ namespace ReflexClient.Fenetres
 
         }
 
+        /// <summary>
+        /// La fenêtre s'ouvre au centre de sa propriétaire (aucune position n'est gardée d'une
+        /// ouverture à l'autre)
+        /// </summary>
+        private void Restaurer_Positions()
+        {
+            WindowStartupLocation = WindowStartupLocation.CenterOwner;
+        }
+
+        /// <summary>Colonnes de la liste : libellé du profil, actif</summary>
+        private void Configurer_Grille()
+        {
+            _Grid.Columns.Clear();
+
+            CalreVo.Wpf.vswDataGridTextColumn oLibelle = _Grid.AddTextColumn("lib_profil");
+            oLibelle.Header = _oLocal.GetText(Asy.IdRes, "fe_nom_profil", Asy.Valeur);
+            oLibelle.Width = new DataGridLength(1, DataGridLengthUnitType.Star);
+
+            CalreVo.Wpf.vswDataGridCheckBoxColumn oActif = _Grid.AddCheckBoxColumn("actif");
+            oActif.Header = _oLocal.GetText(Asy.IdRes, "actif", Asy.Valeur);
+        }
+
+        /// <summary>Critères de la liste : la recherche saisie, et les profils inactifs seulement si demandé</summary>
+        private string GetCriteresCouleur()
+        {
+            string l_filtre = "";
+
+            _flag_Afficher_rang = _oSoundex.InitSearchRank(txt_Rechercher.Text);
+            SqlTools.addAnd(ref l_filtre, this.zn.Construire_Filtre_soundex(_oSoundex, txt_Rechercher.Text));
+
+            if (chk_voir_annules.IsChecked != true)
+                SqlTools.addAnd(ref l_filtre, "actif = true");
+
+            return l_filtre;
+        }
+
         protected void Grille_Positionner(System.Int16 p_id_profil)
         {
 
             try
             {
 
-                DataRowView drFound = this.zn.dv_Liste.Cast<DataRowView>().FirstOrDefault(a => a.Row.Field<short>("id_prf") == p_id_profil);
+                DataRowView drFound = this.zn.dv_Liste.Cast<DataRowView>().FirstOrDefault(a => a.Row.Field<int>("id_profil") == p_id_profil);
                 _Grid.SelectedItem = drFound;
             }
             catch

@@ -115,7 +115,7 @@ namespace ReflexClient.Fenetres
         {
             _idProfil = p_idProfil;
             _oVM.Charger_vue(_idProfil);
-            Init_Traduction();
+            Traduction();
             _Grid.ItemsSource = _oVM.dv_Liste;
             Grille_Filtrer_Liste();
         }

@@ -32,6 +32,22 @@ namespace ReflexClient.Fenetres
             Traduire_Fenetre();
         }
 
+        private void Action_Demande_Liste(object sender, ActionRequestEventArgs e)
+        {
+            switch (e.Action)
+            {
+                case eActionRequest.MAJ_Ajouter:
+                case eActionRequest.MAJ_Modifier:
+                case eActionRequest.MAJ_Dupliquer:
+                    Modifier_Restriction(e);
+                    return;
+
+                case eActionRequest.MAJ_Supprimer:
+                    Desactiver_Restriction(e);
+                    return;
+            }
+        }
+
         private void cbo_Env_SelectionChanged(object sender, System.Windows.Controls.SelectionChangedEventArgs e)
         {
             if (_Fenetre_est_Initialisee)
@@ -108,12 +124,12 @@ namespace ReflexClient.Fenetres
         private void Traduire_Fenetre()
         {
             eModuleReflex module = _Module;
-            if ((module == eModuleReflex.ADM))
+            if ((module == eModuleReflex.Cubes))
             {
                 base.Title = _oLocal.GetText(Asy.IdRes, ar.a("", 63361), ar.a("", 57447));
                 lbl_Filtre.Text = _oLocal.GetText(Asy.IdRes, ar.a("", 59540), ar.a("", 59374));
             }
-            else if ((module == eModuleReflex.DES))
+            else if ((module == eModuleReflex.ModuleDossier))
             {
                 string sWindowTitle = _oLocal.GetText(Asy.IdRes, ar.a("", 61443), ar.a("", 62448));
                 base.Title = sWindowTitle;
@@ -150,7 +166,7 @@ namespace ReflexClient.Fenetres
         private void Charger_Types()
         {
             eModuleReflex module = _Module;
-            if ((module == eModuleReflex.DES))
+            if ((module == eModuleReflex.ModuleDossier))
             {
                 System.Collections.Generic.List<System.Collections.Generic.KeyValuePair<byte, string>> source;
                 source = new System.Collections.Generic.List<System.Collections.Generic.KeyValuePair<byte, string>>();
@@ -159,7 +175,7 @@ namespace ReflexClient.Fenetres
                 cbo_Type.ItemsSource = source;
                 cbo_Type.SelectedIndex = 0;
             }
-            else if ((module == eModuleReflex.ADM))
+            else if ((module == eModuleReflex.Cubes))
             {
                 cbo_Type.SelectedIndex = 0;
             }
@@ -219,6 +235,13 @@ namespace ReflexClient.Fenetres
                     _VM.dv_Liste.RowFilter = "";
                 }
             }
+        }
+
+        /// <summary>Filtre de la recherche saisie (soundex), comme les autres listes d'administration</summary>
+        private string Construire_Filtre()
+        {
+            _flag_Afficher_rang = _oSoundex.InitSearchRank(txt_Rechercher.Text);
+            return _VM.Construire_Filtre_soundex(_oSoundex, txt_Rechercher.Text);
         }
 
         protected void Grille_Positionner(short p_id_restriction)

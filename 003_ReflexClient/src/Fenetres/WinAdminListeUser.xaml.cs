@@ -73,7 +73,24 @@ namespace ReflexClient.Fenetres
         //------------------------------------------------------------------------------------------
         //-- Désactiver l'User
         //------------------------------------------------------------------------------------------
-        private void Desactiver_User(ActionRequestEventArgs oEvent)
+        private void Pan_ListeStandard_Demande_Action_Liste(object sender, ActionRequestEventArgs e)
+        {
+            switch (e.Action)
+            {
+                case eActionRequest.NouveauUser:
+                case eActionRequest.OuvrirUser:
+                case eActionRequest.DupliquerUser:
+                    Ouvrir_Detail_User(e);
+                    return;
+
+                case eActionRequest.Supprimer:
+                    Desactiver_User(e);
+                    return;
+            }
+        }
+
+        //------------------------------------------------------------------------------------------
+                private void Desactiver_User(ActionRequestEventArgs oEvent)
         {
             if (vm.Action_Desactiver_User(oEvent.Id_Selected, oEvent.Name_Selected) == true)
             {

@@ -37,6 +37,27 @@ namespace ReflexClient.Fenetres
 
         #endregion
 
+        #region Initialisation
+
+        /// <summary>
+        /// Titre, et tuiles selon les accès de l'utilisateur (MainModel.Acces_Admin_*) : groupes et
+        /// restrictions avec les utilisateurs
+        /// </summary>
+        private void Initialiser_Fenetre()
+        {
+            Title = _oLocal.GetText(Asy.IdRes, "Administration", "Administration");
+
+            MainModel oModel = _oMainViewModel.Model;
+            til_Admin_Profils.Visibility = oModel.Acces_Admin_Profils ? Visibility.Visible : Visibility.Collapsed;
+            til_Admin_Users.Visibility = oModel.Acces_Admin_Users ? Visibility.Visible : Visibility.Collapsed;
+            til_Admin_Groupes_Users.Visibility = oModel.Acces_Admin_Users ? Visibility.Visible : Visibility.Collapsed;
+            til_Admin_Crit.Visibility = oModel.Acces_Admin_Users ? Visibility.Visible : Visibility.Collapsed;
+            til_Admin_Param.Visibility = oModel.Acces_Admin_Param ? Visibility.Visible : Visibility.Collapsed;
+            til_Admin_Champs_param.Visibility = oModel.Acces_Admin_Champs_param ? Visibility.Visible : Visibility.Collapsed;
+        }
+
+        #endregion
+
         #region Gestion des evenements de la fenetre
 
         private void this__PreviewKeyDown(object sender, KeyEventArgs e)
@@ -313,7 +334,7 @@ namespace ReflexClient.Fenetres
             {
                 string l_MessageInfo = _oLocal.GetText(Asy.IdRes, "Synchro modèles non effectuée", "Paramétrage de la synchro des données sur des entités en erreur, veuillez vérifier votre système");
                 string l_Libelle = _oLocal.GetText(Asy.IdRes, "Synchro modèles", "Synchro modèles");
-                Afficher_Message(l_Libelle, l_MessageInfo, MessageBoxImage.None, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+                _oDialogService.MessageBox_Show(l_MessageInfo, l_Libelle, MessageBoxImage.None, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
                 WindowIsBusy = true;
                 this.IsEnabled = true;
                 _oMainViewModel.Action_Synchroniser_CRM_Apres_Admin_Meta(Action_Terminer_Synchro);

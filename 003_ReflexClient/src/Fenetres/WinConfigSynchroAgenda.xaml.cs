@@ -44,6 +44,14 @@ namespace ReflexClient.Fenetres
 			Rafraichir_Langue();
 		}
 
+		/// <summary>Utilisateurs dont l'agenda peut être synchronisé (copie de ceux du cache), par nom</summary>
+		private void Charger_Users()
+		{
+			this._dsPersonneUserDestination = (dsPersonne)this._oBaseCliente.Cache.ds_Personne.Copy();
+			this.dv_User = new DataView(this._dsPersonneUserDestination.dtPersonne) { Sort = "nom_prenom" };
+			this.cbo_user.ItemsSource = this.dv_User;
+		}
+
 		private void Rafraichir_Langue()
 		{
 			this.Title = _oLocal.GetText(Asy.IdRes, "Resynchronisation de l'agenda", "Reload Agenda");
@@ -184,7 +192,7 @@ namespace ReflexClient.Fenetres
 			if (chk_Rdv.IsChecked == false && chk_Taches.IsChecked == false && chk_Absences.IsChecked == false && chk_Annonces.IsChecked == false)
 			{
 				string s_Message = _oLocal.GetText(Asy.IdRes, "Vous devez au moins sélectionner un paramére de synchronisation Agenda.", "Agenda Synchronization settings");
-				c(s_Message, "");
+				ReflexErreurUtilisateur(s_Message, "");
 				chk_Rdv.Focus();
 				return false;
 			}
@@ -234,7 +242,7 @@ namespace ReflexClient.Fenetres
 			var w = new WinConfigSynchroAgendaOutlook(this._oBag, this._oBaseCliente);
 			if (!w.Charger())
 			{
-				this.c(w.ErrorMsg, w.Title);
+				ReflexErreurUtilisateur(w.ErrorMsg, w.Title);
 				return false;
 			};
 
@@ -257,7 +265,7 @@ namespace ReflexClient.Fenetres
 			WinConfigSynchroAgendaGoogle w = new WinConfigSynchroAgendaGoogle(this._oBag, this._oBaseCliente);
 			if (!w.Charger(this._NomUserEmail))
 			{
-				this.c(w.ErrorMsg, w.Title);
+				ReflexErreurUtilisateur(w.ErrorMsg, w.Title);
 				return false;
 			};
 
@@ -283,7 +291,7 @@ namespace ReflexClient.Fenetres
 			s = s + Environment.NewLine + _oLocal.GetText(Asy.IdRes, "La synchronisation ne sera plus possible.", "Synchronization will no longer be possible.");
 			s = s + Environment.NewLine + _oLocal.GetText(Asy.IdRes, "Êtes-vous sûr(e) de vouloir continuer ?", "Do you want to continue ?");
 
-			if (this.f(s, this.Title, MessageBoxImage.Exclamation, MessageBoxButton.YesNo, MessageBoxResult.No, MessageBoxOptions.None) == MessageBoxResult.No)
+			if (_oDialogService.MessageBox_Show(s, this.Title, MessageBoxImage.Exclamation, MessageBoxButton.YesNo, MessageBoxResult.No, MessageBoxOptions.None) == MessageBoxResult.No)
 				return;
 
 			this.Annuler_Acces_Compte();
@@ -315,12 +323,12 @@ namespace ReflexClient.Fenetres
 
 					s_Message = _oLocal.GetText(Asy.IdRes, "Impossible d'accéder au compte '", "Failed accessing account '");
 					s_Message = s_Message + Environment.NewLine + "Message : " + s.MsgLog;
-					c(s_Message, "");
+					ReflexErreurUtilisateur(s_Message, "");
 				}
 				else
 				{
 					s_MsgLog = _oLocal.GetText(Asy.IdRes, "Erreur récupération messages logs : ", "Error retrieving messages logs : ") + Environment.NewLine + "Message : " + s_MsgLog;
-					c(s_MsgLog, "");
+					ReflexErreurUtilisateur(s_MsgLog, "");
 				}
 
 			}
@@ -331,7 +339,7 @@ namespace ReflexClient.Fenetres
 				string s_Message = _oLocal.GetText(Asy.IdRes, "Erreur lors de la suppression la configuration actuelle.", "Error removing current settings.");
 
 				s_Message = s_Message + Environment.NewLine + "Message : " + ex.Message;
-				c(s_Message, "");
+				ReflexErreurUtilisateur(s_Message, "");
 			}
 			finally
 			{
@@ -437,7 +445,7 @@ namespace ReflexClient.Fenetres
 			{
 				string s = _oLocal.GetText(Asy.IdRes, "Aucun email défini sur l'utilisateur sélectionné.", "No email set for selected user.");
 
-				c(s, "");
+				ReflexErreurUtilisateur(s, "");
 				this.cbo_user.Focus();
 
 				return false;

@@ -84,16 +84,16 @@ namespace ReflexClient.Fenetres
             if (StringTools.Est_Adresse_Email(szAdr) == false)
             {
                 szErreur = _oLocal.GetText(Asy.IdRes, "ConfigSynchroCourriel.Invalide", "L'adresse de messagerie est incorrecte.");
-                Show_Erreur_Avertir(szErreur);
+                ShowMyMessageBoxError(szErreur);
                 return bReturn;
             }
 
             // warning the user if the Gmail mail address is not the official suffix
             if (szAdr.EndsWith("@gmail.com") == false)
             {
-                if (Afficher_Question(
-                            _oLocal.GetText(Asy.IdRes, "WinConfigSynchroAgendaGoogle.ValiderAdr.Common", "Common address"),
+                if (_oDialogService.MessageBox_Show(
                             _oLocal.GetText(Asy.IdRes, "WinConfigSynchroAgendaGoogle.ValiderAdr.AdrInhab", "The suffix of the mail address that is provided\nis not the common gmail suffix. Do you want to continue ?"),
+                            _oLocal.GetText(Asy.IdRes, "WinConfigSynchroAgendaGoogle.ValiderAdr.Common", "Common address"),
                             MessageBoxImage.Warning, MessageBoxButton.YesNo) != MessageBoxResult.Yes)
                     return false;
             }
@@ -108,14 +108,14 @@ namespace ReflexClient.Fenetres
             claCalend o_CalSelected = cbo_calendrier.SelectedItem as claCalend;
             if (o_CalSelected == null)
             {
-                Show_Erreur_Avertir("No calendar has been selected or the calendar list is empty.");
+                ShowMyMessageBoxError("No calendar has been selected or the calendar list is empty.");
                 return false;
             }
 
             _oCalendSelected = (from x in _lstCalAll where x.IdCalend == o_CalSelected.IdCalend select x).FirstOrDefault();
             if (_oCalendSelected == null)
             {
-                Show_Erreur_Avertir("No calendar has been selected or the calendar list is empty.");
+                ShowMyMessageBoxError("No calendar has been selected or the calendar list is empty.");
                 return false;
             }
 
@@ -129,7 +129,7 @@ namespace ReflexClient.Fenetres
 
                     szErreur += Environment.NewLine + _oLocal.GetText(Asy.IdRes, "WinConfigSynchroAgenda.LoginReflex", "Reflex username:", szEmail);
 
-                    Show_Erreur_Avertir(szErreur);
+                    ShowMyMessageBoxError(szErreur);
 
                     return false;
                 }
@@ -162,14 +162,14 @@ namespace ReflexClient.Fenetres
                     {
                         string szErreur = _oLocal.GetText(Asy.IdRes, "ConfigSynchroAgendaGoogle.ConfigSynchro", "La configuration de synchronisation de votre agenda est invalide");
                         szErreur = szErreur + ": " + _oSourceSynAgenda.MsgLog;
-                        Show_Erreur_Avertir(szErreur);
+                        ShowMyMessageBoxError(szErreur);
                     }
                 }
                 else
                 {
                     string szErreur = _oLocal.GetText(Asy.IdRes, "ConfigSynchroAgendaGoogle.Init_Source_Syncronisation.Error", "Vous n'avez pas configurer le paramètre de synchronisation avec ");
                     szErreur = szErreur + ": " + szSource;
-                    Show_Erreur_Avertir(szErreur);
+                    ShowMyMessageBoxError(szErreur);
                 }
             }
             catch (Exception ex)
@@ -178,7 +178,7 @@ namespace ReflexClient.Fenetres
 
                 string szErreur = _oLocal.GetText(Asy.IdRes, "WinConfigSynchroAgendaGoogle.Seconnecter.Erreur", "Erreur dans la connexion à Google");
                 szErreur = szErreur + ": " + ex.Message;
-                Show_Erreur_Avertir(szErreur);
+                ShowMyMessageBoxError(szErreur);
             }
 
             return bReturn;
@@ -213,7 +213,7 @@ namespace ReflexClient.Fenetres
                     if (_lstCalAll.Count <= 0)
                     {
                         string szErreur = _oLocal.GetText(Asy.IdRes, "ConfigSynchroAgendaGoogle.NoCal", "Aucun calendrier n'a été trouvé pour cette personne");
-                        Show_Erreur_Avertir(szErreur);
+                        ShowMyMessageBoxError(szErreur);
                     }
                     else
                     {
@@ -227,7 +227,7 @@ namespace ReflexClient.Fenetres
                     string szErreur = _oLocal.GetText(Asy.IdRes, "ConfigSynchroAgendaGoogle.RecupCal.Erreur", "Erreur dans la récupération des calendriers");
                     szErreur = szErreur + ": " + ex.Message;
                     szErreur = szErreur + ": " + _oSourceSynAgenda.MsgLog;
-                    Show_Erreur_Avertir(szErreur);
+                    ShowMyMessageBoxError(szErreur);
                 }
             }
 

@@ -138,7 +138,7 @@ namespace ReflexClient.Fenetres
             }
             catch (Exception e)
             {
-                AfficherMessageErreur(e.Message, "");
+                ReflexErreurUtilisateur(e.Message, "");
                 return false;
             }
 
@@ -147,6 +147,18 @@ namespace ReflexClient.Fenetres
             return true;
         }
 
+
+        /// <summary>Dossiers racine d'Outlook qui ne sont pas des comptes mail (la source les relève)</summary>
+        private string FormaterMessageDossiersRacine()
+        {
+            return _Source.DossiersRacineOutlookNonCompteEmail;
+        }
+
+        /// <summary>Indication du calendrier principal, après son nom (comme la configuration Google)</summary>
+        private string strIndicationPrincipaleString
+        {
+            get { return " (" + _oLocal.GetText(Asy.IdRes, "Synchroniser.principal", "Principal") + ")"; }
+        }
 
         private void AfficherFormulaire()
         {
@@ -171,7 +183,7 @@ namespace ReflexClient.Fenetres
             }
             catch (Exception exp)
             {
-                AfficherMessageErreur(exp.Message, "");
+                ReflexErreurUtilisateur(exp.Message, "");
                 return;
             }
 
@@ -215,21 +227,21 @@ namespace ReflexClient.Fenetres
             _CompteEmail = cbo_mailbox.SelectedItem as claCompteMailOutlook;
             if (_CompteEmail == null)
             {
-                AfficherMessageErreur(_oLocal.GetText((int)eResApp.COMMUN, (int)eResAppCommun.tMSG_ERROR_DATA_LIEN_AGENDA), "");
+                ReflexErreurUtilisateur(_oLocal.GetText((int)eResApp.COMMUN, (int)eResAppCommun.tMSG_ERROR_DATA_LIEN_AGENDA), "");
                 return false;
             }
 
             var oCalendSelect = cbo_calendrier.SelectedItem as claCalend;
             if (oCalendSelect == null)
             {
-                AfficherMessageErreur(_oLocal.GetText((int)eResApp.COMMUN, (int)eResAppCommun.tDESC_AUCUN_CALENDRIER_DISP), "");
+                ReflexErreurUtilisateur(_oLocal.GetText((int)eResApp.COMMUN, (int)eResAppCommun.tDESC_AUCUN_CALENDRIER_DISP), "");
                 return false;
             }
 
             _Calendrier = _Calendriers.FirstOrDefault(x => x.IdCalend == oCalendSelect.IdCalend);
             if (_Calendrier == null)
             {
-                AfficherMessageErreur(_oLocal.GetText((int)eResApp.COMMUN, (int)eResAppCommun.tDESC_AUCUN_CALENDRIER_DISP), "");
+                ReflexErreurUtilisateur(_oLocal.GetText((int)eResApp.COMMUN, (int)eResAppCommun.tDESC_AUCUN_CALENDRIER_DISP), "");
                 return false;
             }
 
@@ -245,7 +257,7 @@ namespace ReflexClient.Fenetres
                     {
                         _strMsgErreur = _oLocal.GetText((int)eResApp.COMMUN, (int)eResAppCommun.tMSG_WARNING_CONFIGSYNC_UNIQUE);
                         _strMsgErreur = _strMsgErreur + Environment.NewLine + _oLocal.GetText((int)eResApp.COMMUN, (int)eResAppCommun.tMSG_WARNING_CONFIGSYNC_UNIQUE_AVECNOM, strConfigExistante);
-                        AfficherMessageErreur(_strMsgErreur, "");
+                        ReflexErreurUtilisateur(_strMsgErreur, "");
                         return false;
                     }
                 }

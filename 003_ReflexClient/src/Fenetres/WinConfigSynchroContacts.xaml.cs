@@ -42,6 +42,58 @@ namespace ReflexClient.Fenetres
         
 
         //**************************************************************
+        /// <summary>Liste des utilisateurs (à la construction de la fenêtre)</summary>
+        void Chargement()
+        {
+            Charger_Combo_User();
+        }
+
+        /// <summary>
+        /// Affiche la configuration enregistrée : utilisateur, source et son compte, liste de contacts
+        /// (comme la configuration de l'agenda)
+        /// </summary>
+        public void Charger()
+        {
+            claAppConfigSynchroContacts oConfig = _oBaseCliente.Config_Synchro_Contacts;
+
+            short id_User = oConfig.Id_User <= 0 ? _oBag.UserInfo.Id_User : oConfig.Id_User;
+            cbo_user.SelectedValue = (int)id_User;
+            if (cbo_user.SelectedIndex == -1)
+                cbo_user.SelectedIndex = 0;
+
+            _ContactSource = oConfig.Source;
+            _ContactSourceCourante = _ContactSource;
+            rad_Source_Aucune.IsChecked = _ContactSource == eContactSource.Aucune;
+            rad_Source_Outlook.IsChecked = _ContactSource == eContactSource.Outlook;
+            rad_Source_Google.IsChecked = _ContactSource == eContactSource.Google;
+            Source_est_configuree = _ContactSource != eContactSource.Aucune;
+
+            if (Source_est_configuree)
+            {
+                _NomGroupeCourant = oConfig.Nom_Groupe;
+                _AdrEmail = oConfig.Email;
+                if (_ContactSource == eContactSource.Outlook)
+                    _CompteExchange = new CalreVo.Sync.Outlook_Local.claCompteMailOutlook(oConfig.Email, oConfig.Id_Mailbox);
+                Source_Configurer_Actuel(_ContactSource, oConfig.Email, _NomGroupeCourant);
+            }
+
+            Charger_Combo_Groupe_By_Id_User((int)cbo_user.SelectedValue);
+            cbo_lst_contacts.SelectedValue = oConfig.Id_XmlDoc;
+            if (cbo_lst_contacts.SelectedIndex == -1 && cbo_lst_contacts.HasItems)
+                cbo_lst_contacts.SelectedIndex = 0;
+        }
+
+        /// <summary>
+        /// Le groupe de contacts de la nouvelle source : son nom ; la synchronisation le crée dans la
+        /// source à son premier passage (identifiant vide, claAppSynchroContact.VerifierGroupeContact)
+        /// </summary>
+        void Sauvegarder_Groupe_Contacts()
+        {
+            _oBaseCliente.Config_Synchro_Contacts.Id_Groupe = string.Empty;
+            _oBaseCliente.Config_Synchro_Contacts.Nom_Groupe = _NomGroupeCourant;
+        }
+
+        //**************************************************************
         void Sauvegarder()
         {
             if (Source_est_modifiee)
@@ -92,7 +144,7 @@ namespace ReflexClient.Fenetres
             {
                 string sMsg = _oLocal.GetText(Asy.IdRes,CodeLocal.no__listeGroupeContact,CodeLocal.no__listeGroupeContact,new string[]{});
                 sMsg = sMsg + Environment.NewLine + _oLocal.GetText(Asy.IdRes, CodeLocal.msg__creerGroupeContact, CodeLocal.msg__creerGroupeContact, new string[] { });
-                AfficherErreur(sMsg, "");
+                ReflexErreurUtilisateur(sMsg, "");
                 return false;
             }
 
@@ -160,6 +212,36 @@ namespace ReflexClient.Fenetres
         }
 
 
+        //******************************************************************
+        bool CompteMailOutlook_Charger()
+        {
+            WinConfigSynchroContactsOutlook oWin = new WinConfigSynchroContactsOutlook(_oBag, _oBaseCliente);
+            oWin.Owner = this;
+            oWin.WindowStartupLocation = WindowStartupLocation.CenterOwner;
+
+            if (oWin.Charger() == false)
+            {
+                ReflexErreurUtilisateur(oWin.ErrorMsg, oWin.Title);
+                return false;
+            }
+
+            Nullable<bool> b = oWin.ShowDialog();
+            if (b != true)
+                return false;
+
+            _ContactSourceCourante = eContactSource.Outlook;
+
+            this._CompteExchange = oWin.CompteEmail;
+
+            _NomGroupeCourant = ReflexClient.AppLayer.claAppSynchroContact.GenererNomGroupeContact(_oBag);
+
+            Source_Configurer_Actuel(_ContactSourceCourante, _CompteExchange.AdrEmail, _NomGroupeCourant);
+
+            this.Source_est_configuree = true;
+            this.Source_est_modifiee = true;
+            return true;
+        }
+
         //******************************************************************        
         bool Source_Charger_Google()
         {
@@ -169,7 +251,7 @@ namespace ReflexClient.Fenetres
 
                 if (oWin.Charger(this._Email) == false)
                 {
-                    AfficherErreur(oWin.ErrorMsg, oWin.Title);
+                    ReflexErreurUtilisateur(oWin.ErrorMsg, oWin.Title);
                     return false;
                 }
 
@@ -208,7 +290,7 @@ namespace ReflexClient.Fenetres
                 {
                     string sErreur = _oLocal.GetText(Asy.IdRes, CodeLocal.msg__erreurSuppressionSource, CodeLocal.msg__erreurSuppressionSource, new string[] { });
                     sErreur = sErreur + Environment.NewLine + sMsg;
-                    AfficherErreur(sErreur, "");
+                    ReflexErreurUtilisateur(sErreur, "");
 
                     return;
                 }
@@ -219,7 +301,7 @@ namespace ReflexClient.Fenetres
                  {
                     string sErreur = _oLocal.GetText(Asy.IdRes, CodeLocal.msg__erreurConnexionSource, CodeLocal.msg__erreurConnexionSource, new string[] { });
                     sErreur = sErreur + Environment.NewLine + oSource.MsgLog;
-                    AfficherErreur(sErreur, "");
+                    ReflexErreurUtilisateur(sErreur, "");
                     return;
                  }
 
@@ -232,7 +314,7 @@ namespace ReflexClient.Fenetres
                 string sErreur = _oLocal.GetText(Asy.IdRes, CodeLocal.msg__erreurFatalSync, CodeLocal.msg__erreurFatalSync, new string[] { });
                 sErreur = sErreur + Environment.NewLine + ex.Message;
 
-                AfficherErreur(sErreur, "");
+                ReflexErreurUtilisateur(sErreur, "");
 
                 return;
 
@@ -246,6 +328,22 @@ namespace ReflexClient.Fenetres
                 this.Source_est_configuree = false;
 
             }
+        }
+
+        //**************************************************************
+        private void btn_supprimer_config_Click(object sender, RoutedEventArgs e)
+        {
+            // Confirmation comme pour la configuration de l'agenda
+            string sMsg = _oLocal.GetText(Asy.IdRes, "ATTENTION !" + Environment.NewLine + "Vous êtes sur le point de supprimer la configuration actuelle.",
+                                        "WARNING!" + Environment.NewLine + "You are about to remove the current configuration.");
+            sMsg = sMsg + Environment.NewLine + _oLocal.GetText(Asy.IdRes, "La synchronisation ne sera plus possible.", "Synchronization will no longer be possible.");
+            sMsg = sMsg + Environment.NewLine + _oLocal.GetText(Asy.IdRes, "Êtes-vous sûr(e) de vouloir continuer ?", "Do you want to continue ?");
+
+            if (_oDialogService.MessageBox_Show(sMsg, this.Title, MessageBoxImage.Exclamation, MessageBoxButton.YesNo, MessageBoxResult.No, MessageBoxOptions.None) == MessageBoxResult.No)
+                return;
+
+            supprimerConfiguration();
+            rad_Source_Aucune.IsChecked = true;
         }
 
         //**************************************************************
@@ -346,7 +444,7 @@ namespace ReflexClient.Fenetres
             if (string.IsNullOrWhiteSpace(oPersonneRow.email) == true)
             {
                 string sMsg = _oLocal.GetText(Asy.IdRes,CodeLocal.msg__userSansAdrMail,CodeLocal.msg__userSansAdrMail,new string[]{});
-                AfficherErreur(sMsg, "");
+                ReflexErreurUtilisateur(sMsg, "");
                 cbo_user.Focus();
                 B = false;
             }

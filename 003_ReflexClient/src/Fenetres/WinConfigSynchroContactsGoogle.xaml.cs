@@ -39,11 +39,11 @@ public partial class WinConfigSynchroContactsGoogle : WindowBase
 
 	private void Charger_Textes_Ecran()
 	{
-		Title = _oLocal.GetText( this.Asy.IdRes, "UITitres", "WinConfigSynchroContactGoogle" );
-		lbl_desc.Text = _oLocal.GetText( this.Asy.IdRes, "UIAffichages", "WinConfigSynchroContactGoogle" );
-		lbl_adrMail.Content = _oLocal.GetText( this.Asy.IdRes, "UILibelles", "Mail" ) + " :";
-		bar_boutons.btn_OK.Content = _oLocal.GetText( this.Asy.IdRes, "UIActions", "ParamExport" );
-		bar_boutons.btn_Cancel.Content = _oLocal.GetText( this.Asy.IdRes, "UIActions", "actFermer" );
+		Title = _oLocal.GetText( Asy.IdRes, "UITitres", "WinConfigSynchroContactGoogle" );
+		lbl_desc.Text = _oLocal.GetText( Asy.IdRes, "UIAffichages", "WinConfigSynchroContactGoogle" );
+		lbl_adrMail.Content = _oLocal.GetText( Asy.IdRes, "UILibelles", "Mail" ) + " :";
+		bar_boutons.btn_OK.Content = _oLocal.GetText( Asy.IdRes, "UIActions", "ParamExport" );
+		bar_boutons.btn_Cancel.Content = _oLocal.GetText( Asy.IdRes, "UIActions", "actFermer" );
 	}
 
 	public bool Charger( string p_email )
@@ -62,17 +62,17 @@ public partial class WinConfigSynchroContactsGoogle : WindowBase
 		string sAdrEmail = txt_adr_mail.Text;
 		if ( ! StringTools.Est_Adresse_Email( sAdrEmail ) )
 		{
-			sMsg = _oLocal.GetText( this.Asy.IdRes, "UIAffichages", "ValeurInvalide" );
-			Message( sMsg );
+			sMsg = _oLocal.GetText( Asy.IdRes, "UIAffichages", "ValeurInvalide" );
+			ShowMyMessageBoxError( sMsg );
 
 			return bRet;
 		}
 
-		if ( ! sAdrEmail.EndsWith(claAppConfigSynchroContacts.CST_DOMAINE_GOOGLE) )
+		if ( ! sAdrEmail.EndsWith("@gmail.com") )
 		{
-			sTitre = _oLocal.GetText( this.Asy.IdRes, "UITitres", "EmailInvalide" );
-			sMsgErr = _oLocal.GetText( this.Asy.IdRes, "UIErreurs", "EmailInvalide" );
-			if ( Afficher_MessageBox( sTitre, sMsgErr, MessageBoxImage.Exclamation, MessageBoxButton.YesNo ) != MessageBoxResult.Yes )
+			sTitre = _oLocal.GetText( Asy.IdRes, "UITitres", "EmailInvalide" );
+			sMsgErr = _oLocal.GetText( Asy.IdRes, "UIErreurs", "EmailInvalide" );
+			if ( _oDialogService.MessageBox_Show( sMsgErr, sTitre, MessageBoxImage.Exclamation, MessageBoxButton.YesNo ) != MessageBoxResult.Yes )
 			{
 				return bRet;
 			}
@@ -96,9 +96,9 @@ public partial class WinConfigSynchroContactsGoogle : WindowBase
 
 			if ( ! claAppSynchroContact.Initialiser_Source_Syncronisation_Contact( eContactSource.GoogleContacts, config, ref source_google, ref sErrMsg ) )
 			{
-				string sMsg1 = _oLocal.GetText( this.Asy.IdRes, "UIErreurs", "ConnexionContactsGoogle" );
+				string sMsg1 = _oLocal.GetText( Asy.IdRes, "UIErreurs", "ConnexionContactsGoogle" );
 				string sMsg2 = sMsg1 + " : " + sErrMsg;
-				Message( sMsg2 );
+				ShowMyMessageBoxError( sMsg2 );
 				return false;
 			}
 
@@ -107,18 +107,18 @@ public partial class WinConfigSynchroContactsGoogle : WindowBase
 
 			if ( ! bRet )
 			{
-				string sMsg = _oLocal.GetText( this.Asy.IdRes, "UIErreurs", "ConnexionContactsGoogle" );
+				string sMsg = _oLocal.GetText( Asy.IdRes, "UIErreurs", "ConnexionContactsGoogle" );
 				sMsg = sMsg + " : " + _source_google.MsgLog;
-				Message( sMsg );
+				ShowMyMessageBoxError( sMsg );
 			}
 
 		}
 		catch(Exception exc)
 		{
 			bRet = false;
-			string sMsg1 = _oLocal.GetText( this.Asy.IdRes, "UIAffichages", "ConnexionContactsGoogle" );
+			string sMsg1 = _oLocal.GetText( Asy.IdRes, "UIAffichages", "ConnexionContactsGoogle" );
 			string sMsg2 = sMsg1 + " : " + exc.Message;
-			Message( sMsg2 );
+			ShowMyMessageBoxError( sMsg2 );
 		}
 		return bRet;
 	}
@@ -137,7 +137,7 @@ public partial class WinConfigSynchroContactsGoogle : WindowBase
 
 			string sAdrEmail =  txt_adr_mail.Text;
 			txt_adr_mail.IsEnabled = false;
-			lbl_statut_cnx.Text = _oLocal.GetText( this.Asy.IdRes, "UIAffichages", "CxGoogle", new string[] { "NextBtn" } );
+			lbl_statut_cnx.Text = _oLocal.GetText( Asy.IdRes, "UIAffichages", "CxGoogle", new string[] { "NextBtn" } );
 			lbl_statut_cnx.Visibility = Visibility.Visible;
 			
 			if ( Connecter_Compte_Google(sAdrEmail) )

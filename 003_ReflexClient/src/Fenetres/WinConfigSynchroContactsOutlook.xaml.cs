@@ -5,7 +5,6 @@ using System.ComponentModel;
 using System.Windows;
 using System.Windows.Controls;
 
-using eContactSource = global::eContactSource;
 using ISourceSyncContact = CalreVo.Sync.ISourceSyncContact;
 
 namespace ReflexClient.Fenetres
@@ -86,7 +85,7 @@ namespace ReflexClient.Fenetres
             }
             catch (Exception ex)
             {
-                _Alert_Error(ex.Message, "");
+                ReflexErreurUtilisateur(ex.Message, "");
                 return false;
             }
 
@@ -101,7 +100,7 @@ namespace ReflexClient.Fenetres
 			_compteSelectionne = cbo_mailbox.SelectedItem as CalreVo.Sync.Outlook_Local.claCompteMailOutlook;
 			if (_compteSelectionne == null)
 			{
-				_Alert_Error("Veuillez choisir une boîte mail.", "");
+				ReflexErreurUtilisateur("Veuillez choisir une boîte mail.", "");
 				return false;
 			}
 

@@ -65,7 +65,7 @@ namespace ReflexClient.Fenetres
 			if (!StringTools.Est_Adresse_Email(sMail))
 			{
 				sMsg = _oLocal.GetText(Asy.IdRes, "Synchroniser.err_adr_mail_invalide", "err_adr_mail_invalide:L'adresse éléctronique saisie n'est pas au bon format.");
-				LancerBoiteADialogue(sMsg);
+				ShowMyMessageBoxError(sMsg);
 				return false;
 			}
 
@@ -76,7 +76,7 @@ namespace ReflexClient.Fenetres
 
 				sMsg = _oLocal.GetText(Asy.IdRes, "Synchroniser.err_adr_mail_pas_gmail", "err_adr_mail_pas_gmail:L'adresse mail saisie n'est pas 'gmail', elle risque de ne pas fonctionner.");
 
-				if (BoiteADialogue(sMsg, sTitre, MessageBoxImage.Warning, MessageBoxButton.YesNo) != MessageBoxResult.Yes)
+				if (_oDialogService.MessageBox_Show(sMsg, sTitre, MessageBoxImage.Warning, MessageBoxButton.YesNo) != MessageBoxResult.Yes)
 					return false;
 			}
 
@@ -88,14 +88,14 @@ namespace ReflexClient.Fenetres
 
 			if (oCalendSelect == null)
 			{
-				LancerBoiteADialogue("Vous devez sélectionner un calendrier.");
+				ShowMyMessageBoxError("Vous devez sélectionner un calendrier.");
 				return false;
 			}
 
 			_oCalendSelect = _lstCalend.FirstOrDefault(x => x.IdCalend == oCalendSelect.IdCalend);
 			if (_oCalendSelect == null)
 			{
-				LancerBoiteADialogue("Le calendrier selectionné n'est plus accessible.");
+				ShowMyMessageBoxError("Le calendrier selectionné n'est plus accessible.");
 				return false;
 			}
 
@@ -108,7 +108,7 @@ namespace ReflexClient.Fenetres
 
 					sMsg2 += Environment.NewLine + _oLocal.GetText(Asy.IdRes, "Synchroniser.user_synchro", "user_synchro:Utilisateur déjà synchronisé : {0}", sStatut);
 
-					LancerBoiteADialogue(sMsg2);
+					ShowMyMessageBoxError(sMsg2);
 
 					return false;
 				}
@@ -140,7 +140,7 @@ namespace ReflexClient.Fenetres
 					{
 						sMsg2 = _oLocal.GetText(Asy.IdRes, "Synchroniser.err_connex_erreur", "err_connex_erreur:Erreur lors de la connexion.");
 						sMsg2 += $"{Environment.NewLine}{_oSource.MsgLog}";
-						LancerBoiteADialogue(sMsg2);
+						ShowMyMessageBoxError(sMsg2);
 					}
 				}
 				else
@@ -148,7 +148,7 @@ namespace ReflexClient.Fenetres
 					var sMsg2 = _oLocal.GetText(Asy.IdRes, "Synchroniser.err_connex_erreur3", "err_connex_erreur3:Erreur lors de l'initialisation du service de synchronisation.");
 					sMsg2 += $"{Environment.NewLine}{sMsg}";
 
-					LancerBoiteADialogue(sMsg2);
+					ShowMyMessageBoxError(sMsg2);
 				}
 			}
 			catch (Exception excep)
@@ -158,7 +158,7 @@ namespace ReflexClient.Fenetres
 
 				sMsg2 += $"{Environment.NewLine}{excep.Message}";
 
-				LancerBoiteADialogue(sMsg2);
+				ShowMyMessageBoxError(sMsg2);
 			}
 
 			return bRet;
@@ -198,7 +198,7 @@ namespace ReflexClient.Fenetres
 					{
 						var sMsg = _oLocal.GetText(Asy.IdRes, "Synchroniser.recup_calend_zero", "recup_calend_zero:Le compte Google utilisé ne semble pas comporter de calendrier.");
 
-						LancerBoiteADialogue(sMsg);
+						ShowMyMessageBoxError(sMsg);
 
 						bRet = false;
 					}
@@ -210,7 +210,7 @@ namespace ReflexClient.Fenetres
 
 					sMsg = sMsg + Environment.NewLine + excep.Message + Environment.NewLine + _oSource.MsgLog;
 
-					LancerBoiteADialogue(sMsg);
+					ShowMyMessageBoxError(sMsg);
 				}
 			}
 

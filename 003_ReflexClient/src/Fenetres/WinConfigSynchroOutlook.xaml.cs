@@ -89,9 +89,9 @@ namespace ReflexClient.Fenetres
             try
             {
                 claAppConfigSynchroAgenda oAppConfigSynchroAgenda = new claAppConfigSynchroAgenda(_oBaseCliente);
-                ISourceSync oSourceSynchro = null;
+                ISourceSyncAgenda oSourceSynchro = null;
                 string erreurSynchro = "";
-                if ((claAppSynchroAgenda.Initialiser_Source_Syncronisation_Agenda(eAgendaSource.OutlookComposant, oAppConfigSynchroAgenda, ref oSourceSynchro, ref erreurSynchro) == false))
+                if ((claAppSynchroAgenda.Initialiser_Source_Syncronisation_Agenda(global::eAgendaSource.Outlook, oAppConfigSynchroAgenda, ref oSourceSynchro, ref erreurSynchro) == false))
                 {
                     ErrorMsg = _oLocal.GetText(Asy.IdRes, "msgErreur_ImpossibleConnecterOutlook", "Impossible de se connecter à Outlook");
                     ErrorMsg += "\n\n" + erreurSynchro;
@@ -135,7 +135,7 @@ namespace ReflexClient.Fenetres
             }
             catch (Exception ex)
             {
-                this.AffMessage(ex.Message);
+                this.ShowMyMessageBoxError(ex.Message);
                 return false;
             }
 
@@ -161,20 +161,20 @@ namespace ReflexClient.Fenetres
             _oCompteEmail = cbo_mailbox.SelectedItem as claCompteMailOutlook;
             if (_oCompteEmail == null)
             {
-                this.AffMessage("Il faut choisir un compte mail");
+                this.ShowMyMessageBoxError("Il faut choisir un compte mail");
                 return false;
             }
             // On recupere le calendrier dans la liste
             var cal = cbo_calendrier.SelectedItem as claCalend;
             if (cal == null)
             {
-                this.AffMessage("Il faut sélectionner un calendrier sur le compte mail");
+                this.ShowMyMessageBoxError("Il faut sélectionner un calendrier sur le compte mail");
                 return false;
             }
             _oCalend = _oListeCalend.FirstOrDefault(c => c.IdCalend == cal.IdCalend);
             if (_oCalend == null)
             {
-                this.AffMessage("Il faut sélectionner un calendrier sur le compte mail");
+                this.ShowMyMessageBoxError("Il faut sélectionner un calendrier sur le compte mail");
                 return false;
             }
 
@@ -187,7 +187,7 @@ namespace ReflexClient.Fenetres
                 {
                     erreur = _oLocal.GetText(Asy.IdRes, "mgErreur_Calendrier_Externe_deja_connecté", "mgErreur_Calendrier_Externe_deja_connecté");
                     erreur += Environment.NewLine + _oLocal.GetText(Asy.IdRes, "msgErreur_TacheSynchroConfigure", "msgErreur_TacheSynchroConfigure", sNomTacheSynchro);
-                    AffMessage(erreur);
+                    ShowMyMessageBoxError(erreur);
                     return false;
                 }
             }
@@ -215,7 +215,7 @@ namespace ReflexClient.Fenetres
             }
             catch (Exception ex)
             {
-                this.AffMessage(ex.Message);                
+                this.ShowMyMessageBoxError(ex.Message);                
                 return;
             }
             // on creer une nouvelle liste pour les calendriers sans affectation du calendrier. 

@@ -59,6 +59,14 @@ namespace ReflexClient.Fenetres
             _ViewModel.Model_Charge += _ViewModel_Model_Charge;
         }
 
+        /// <summary>
+        /// La fiche s'ouvre sans propriétaire (MainViewModel.Annonce_Ouvrir_Detail) : au centre de l'écran
+        /// </summary>
+        private void Init_Location_Window()
+        {
+            WindowStartupLocation = WindowStartupLocation.CenterScreen;
+        }
+
         public bool Charger(ActionRequestEventArgs e)
         {
 
@@ -67,7 +75,8 @@ namespace ReflexClient.Fenetres
                 case eActionRequest.Add:
 
                     // On transmet les dates a la methode
-                    if (!_ViewModel.Ajouter(_Init_dates))
+                    _ViewModel.ValeursDatesAvant = _Init_dates ?? Tuple.Create(DateTime.Today, DateTime.Today);
+                    if (!_ViewModel.Initialiser_vers_Model_non_charge())
                         return false;
 
                     break;
@@ -76,13 +85,13 @@ namespace ReflexClient.Fenetres
 
                     ChargerIndicateurs(e.Id_Selected);
 
-                    if (!_ViewModel.Modifier(e.Id_Selected))
+                    if (!_ViewModel.Initialiser_vers_Model(e.Id_Selected))
                         return false;
                     break;
 
                 case eActionRequest.Duplicate:
 
-                    if (!_ViewModel.Dupliquer(e.Id_Selected))
+                    if (!_ViewModel.Initialiser_vers_Model_avec_details(e.Id_Selected))
                         return false;
 
                     break;
@@ -200,7 +209,7 @@ namespace ReflexClient.Fenetres
 
         private void btn_OK_Click(object sender, RoutedEventArgs e)
         {
-            if (_ViewModel.Enregistrer(false))
+            if (_ViewModel.OnPost(false))
                 Close();
         }
 
@@ -211,19 +220,19 @@ namespace ReflexClient.Fenetres
 
         private void btn_Delete_Click(object sender, RoutedEventArgs e)
         {
-            if (_ViewModel.Supprimer())
+            if (_ViewModel.OnDelete())
                 Close();
         }
 
         private void btn_Restore_Click(object sender, RoutedEventArgs e)
         {
-            if (_ViewModel.Restaurer())
+            if (_ViewModel.OnReactivate())
                 Close();
         }
 
         private void chk_planifie_Click(object sender, RoutedEventArgs e)
         {
-            _ViewModel.Changer_Planification();
+            _ViewModel.PlanifierAuto();
         }
 
         private void lbl_Info_Creation_Annonce_MouseLeftButtonUp(object sender, MouseButtonEventArgs e)

@@ -259,12 +259,12 @@ namespace ReflexClient.Fenetres
             if (args.Completed)
             {
                 strText = _oLocal.GetText(Asy.IdRes, "La syntaxe est correcte", "Syntax is correct");
-                this.ShowMessage(strText, strcpt, MessageBoxImage.Asterisk, MessageBoxButton.OK);
+                _oDialogService.MessageBox_Show(strText, strcpt, MessageBoxImage.Asterisk, MessageBoxButton.OK);
                 return;
             }
 
             strText = _oLocal.GetText(Asy.IdRes, "La syntaxe est incorrecte", "Syntax is incorrect") + Environment.NewLine + Environment.NewLine + args.Message;
-            this.ShowMessage(strText, strcpt, MessageBoxImage.Hand, MessageBoxButton.OK);
+            _oDialogService.MessageBox_Show(strText, strcpt, MessageBoxImage.Hand, MessageBoxButton.OK);
         }
 
         private void BtnAfficherRequeteClick(object sender, RoutedEventArgs e)
@@ -285,7 +285,7 @@ namespace ReflexClient.Fenetres
             Clipboard.Clear();
             Clipboard.SetText(strMiseEnForme);
 
-            this.ShowMessage(strRequete, strcpt, MessageBoxImage.Asterisk, MessageBoxButton.OK);
+            _oDialogService.MessageBox_Show(strRequete, strcpt, MessageBoxImage.Asterisk, MessageBoxButton.OK);
         }
 
         private void BtnAideClick(object sender, RoutedEventArgs e)
@@ -363,7 +363,7 @@ namespace ReflexClient.Fenetres
             {//verif des noms de table cachés
                 var strText = _oLocal.GetText(Asy.IdRes, "Le texte contient les noms de table cachés | Ce nom sera remplacé par le nom de la table par défaut si vous choisissez de continuer % | Cliquez sur OUI pour choisir entre Annuler (retour dans editeur) et Continuer (remplacement noms caches)", "The text contains hidden table names | This name will be replaced by the default table name if you choose to continue % | Click YES to choose between Cancel (back to editor) and Continue (replace hidden names)") + Environment.NewLine + Environment.NewLine;
                 strText += _oLocal.GetText(Asy.IdRes, "Vous avez choisi Continuer | Le nom % de ce caché sera remplacé dans la requete par la table par défaut | Confirmez ou faites Annuler", "You chose Continue | The hidden name % will be replaced in the query by the default table | Confirm or Cancel", "@@NODENAME@@");
-                this.ShowMessage(strText, strcpt, MessageBoxImage.Hand, MessageBoxButton.OK);
+                _oDialogService.MessageBox_Show(strText, strcpt, MessageBoxImage.Hand, MessageBoxButton.OK);
                 return false;
             }
             return true;

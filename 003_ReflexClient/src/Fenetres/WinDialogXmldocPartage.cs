@@ -43,6 +43,16 @@ namespace ReflexClient.Fenetres {
             lst_slots.Charger((short)p_id_user_prop, p_list_users_partage);
         }
 
+        /// <summary>
+        /// Ouverte en dialogue (ShowDialog) : la fenêtre se borde de la couleur d'accent du thème
+        /// </summary>
+        void Refresh_colors_if_with_dialog_mode() {
+            var oAccent = TryFindResource("AccentColorBrush") as System.Windows.Media.Brush;
+            if (oAccent == null) return;
+            BorderBrush = oAccent;
+            BorderThickness = new Thickness(1);
+        }
+
         void RefreshData() {
             if (AllowUpdate) {
                 if (rad_partage.IsChecked == true) {
@@ -63,7 +73,7 @@ namespace ReflexClient.Fenetres {
         private bool Verifie_contenu_du_formulaire() {
             if (rad_partage.IsChecked == true && lst_slots.Items.Count == 1) {
                 string msg = _oLocal.GetText(Asy.IdRes, "a4133_msg_need_one_user");
-                ErrorMessageNoPopup(msg, Title);
+                ReflexErreurUtilisateur(msg, Title);
                 lst_slots.Focus();
                 return false;
             }

@@ -206,6 +206,37 @@ namespace ReflexClient.Fenetres
             n2.SetFormat(CalreVo.Wpf.eVswDataType.String, ""); //indique le type de donnée
         }
 
+        /// <summary>
+        /// Filtre la liste : la recherche saisie (client, opportunité), la société choisie, les
+        /// opportunités clôturées seulement si demandé (comme le filtre des listes d'opportunités),
+        /// puis le filtre de la grille
+        /// </summary>
+        private void LoadData()
+        {
+            if (_dvListe == null)
+                return;
+
+            string sFiltre = "";
+            SqlTools.addLikeMidFilter(ref sFiltre, txt_Rechercher.Text, "[1]", "[2]");
+            if (_id_Societe > 0 && _dvListe.Table.Columns.Contains("id_societe"))
+                SqlTools.addAnd(ref sFiltre, "id_societe = " + _id_Societe);
+            if (tsw_clotures.IsChecked != true && _dvListe.Table.Columns.Contains("date_cloture"))
+                SqlTools.addAnd(ref sFiltre, "date_cloture is null");
+
+            _Grid.BuildFilter();
+            if (!_Grid.SyntaxError)
+                SqlTools.addAnd(ref sFiltre, _Grid.FilterExpression);
+
+            try
+            {
+                _dvListe.RowFilter = sFiltre;
+            }
+            catch
+            {
+                _dvListe.RowFilter = "";
+            }
+        }
+
         private void Remplir_Liste()
         {
             _dsListe = new DataSet();

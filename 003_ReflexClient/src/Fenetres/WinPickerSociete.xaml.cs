@@ -177,6 +177,46 @@ namespace ReflexClient.Fenetres
 
         #region liste des sociétés
 
+        /// <summary>Tous les types de relation sont montrés à l'ouverture</summary>
+        private void InitialiserFiltres()
+        {
+            tsw_suspects.IsChecked = true;
+            tsw_prospects.IsChecked = true;
+            tsw_clients.IsChecked = true;
+            tsw_fournisseurs.IsChecked = true;
+            tsw_partenaires.IsChecked = true;
+            tsw_concurrents.IsChecked = true;
+        }
+
+        /// <summary>
+        /// Colonnes de la grille : le rang de la recherche (montré pendant une recherche, Fill_grid),
+        /// la raison sociale et la ville que la sélection rend
+        /// </summary>
+        private void InitialiserColonnes()
+        {
+            _Grid.Columns.Clear();
+
+            c_AppelColumn = new vswDataGridTemplateColumn(ReflexSiteConstantes.c_Soundex_Rank_Soc)
+            {
+                CanUserReorder = false,
+                CanUserSort = true,
+                Width = 80,
+                Visibility = Visibility.Collapsed
+            };
+            c_AppelColumn.SortMemberPath = ReflexSiteConstantes.c_Soundex_Rank_Soc;
+            _Grid.Columns.Add(c_AppelColumn);
+
+            vswDataGridTextColumn oColSociete = _Grid.AddTextColumn("raisonsociale");
+            oColSociete.Header = _oLocal.GetText(Asy.IdRes, "raisonsociale");
+            oColSociete.Width = new DataGridLength(1, DataGridLengthUnitType.Star);
+            oColSociete.SetFormat(eVswDataType.String, "");
+
+            vswDataGridTextColumn oColVille = _Grid.AddTextColumn("VILLE");
+            oColVille.Header = _oLocal.GetText(Asy.IdRes, "VILLE");
+            oColVille.Width = new DataGridLength(200);
+            oColVille.SetFormat(eVswDataType.String, "");
+        }
+
         DataSet _ListeSocietes;
         DataView _ListeSocietesDV;
         dsListeConfig.dtListeChampDataTable _dtlistechamp;

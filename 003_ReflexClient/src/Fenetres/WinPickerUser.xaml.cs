@@ -130,8 +130,15 @@ namespace ReflexClient.Fenetres
                 _Grid.SelectionMode = DataGridSelectionMode.Extended;
             }
             InitialiserColonnes();
-            g();
+            Lier_Liste();
             AppliquerFiltre();
+        }
+
+        /// <summary>Les groupes et utilisateurs fournis (ds_ListeGroupeUser) dans la grille</summary>
+        private void Lier_Liste()
+        {
+            dv_Liste = new DataView(m_dsListeGroupeUser.groupes_et_users);
+            _Grid.ItemsSource = dv_Liste;
         }
 
         private void InitialiserColonnes()

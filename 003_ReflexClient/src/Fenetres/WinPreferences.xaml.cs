@@ -46,7 +46,7 @@ namespace ReflexClient.Fenetres
             _oRfxMainModel = p_VM.Model;
             _oWinRFXGlobalSettings = p_VM.WinUser;
 
-            _Expanders = this.FindChildren<Expander>();
+            _Expanders = WpfHelper.FindChildren<Expander>(this);
             _wrapper = new clsWinPreferences_Wrapper(p_oBag, p_oBaseCliente);
 
             _Charger_Listes();
@@ -56,6 +56,34 @@ namespace ReflexClient.Fenetres
         #endregion
 
         #region Méthodes privées
+
+        /// <summary>
+        /// Listes à choix : langues (celle du système, puis celles de l'application), niveaux de
+        /// conservation des fichiers joints, premier jour de la semaine et règle de la première
+        /// semaine de l'année.
+        /// </summary>
+        private void _Charger_Listes()
+        {
+            var l_Langues = new List<KeyValuePair<string, string>>();
+            l_Langues.Add(new KeyValuePair<string, string>(Constantes.ctLANGUE_SYSTEME, _oLocal.GetText(Asy.IdRes, "@NmsLBL_LangueSysteme", "Langue du système")));
+            l_Langues.AddRange(vswLocalisation.GetLanguageList());
+            cbo_Language.ItemsSource = l_Langues;
+
+            var l_Niveaux_PJ = new List<KeyValuePair<short, string>>();
+            for (short i = 0; i <= 1; i++)
+                l_Niveaux_PJ.Add(new KeyValuePair<short, string>(i, _oLocal.GetText(Asy.IdRes, "claRfxSynchroCRM_Niveau_PJ", "Niveau {0}", i.ToString())));
+            cbo_sync_PJ.ItemsSource = l_Niveaux_PJ;
+
+            var l_Jours = new List<KeyValuePair<DayOfWeek, string>>();
+            foreach (DayOfWeek l_Jour in Enum.GetValues(typeof(DayOfWeek)))
+                l_Jours.Add(new KeyValuePair<DayOfWeek, string>(l_Jour, StringTools.FirstLetterToUpper(_oLocal.DateTimeInfo.GetDayName(l_Jour))));
+            cbo_premier_jour_semaine.ItemsSource = l_Jours;
+
+            var l_Regles = new List<KeyValuePair<CalendarWeekRule, string>>();
+            foreach (CalendarWeekRule l_Regle in Enum.GetValues(typeof(CalendarWeekRule)))
+                l_Regles.Add(new KeyValuePair<CalendarWeekRule, string>(l_Regle, l_Regle.ToString()));
+            cbo_premiere_semaine_annee.ItemsSource = l_Regles;
+        }
 
         private void _libeller_textes()
         {
@@ -126,7 +154,7 @@ namespace ReflexClient.Fenetres
             // Agenda.
             sep_Agenda_travail.Text = _oLocal.GetText(Asy.IdRes, "@NmsTIT_PrefAgenda", "AGENDA");
             lbl_Agenda_travail.Content = _oLocal.GetText(Asy.IdRes, "@NmsLBL_PrefAgenda_travail", "Heures et jours de travail") + " traDeuxPoints";
-            lbl_Agenda_heu_debut.Content = _oLocal.GetText(Asy.IdRes, "@NmsLBL_PrefAgenda_heu_debut", "début").FirstLetterToUpper();
+            lbl_Agenda_heu_debut.Content = StringTools.FirstLetterToUpper(_oLocal.GetText(Asy.IdRes, "@NmsLBL_PrefAgenda_heu_debut", "début"));
             lbl_Agenda_heu_fin.Content = _oLocal.GetText(Asy.IdRes, "@NmsLBL_PrefAgenda_heu_fin", "fin");
             lbl_Agenda_semaine.Content = _oLocal.GetText(Asy.IdRes, "@NmsLBL_PrefAgenda_semaine", "Jours") + " traDeuxPoints";
 
@@ -244,7 +272,7 @@ namespace ReflexClient.Fenetres
             // Pas besoin de différencier le cas d'un CRM qui offre un plus haut niveau que la version actuelle de RFX.
             if (_oBaseCliente.UserBaseSettings.Pref_Synchronisation_PJ_Niveau > 1)
             {
-                cbo_sync_PJ.SelectedValue = 1;
+                cbo_sync_PJ.SelectedValue = (short)1;
             }
             else
             {
@@ -406,7 +434,7 @@ namespace ReflexClient.Fenetres
                 string str_Message;
 
                 str_Message = _oLocal.GetText(Asy.IdRes, "@NmsMSG_ERREUR_Agenda_Heures", "Veuillez corriger les heures de travail.");
-                MsgBoxErreur(str_Message, "");
+                ReflexErreurUtilisateur(str_Message, "");
                 heu_fin.Focus();
 
                 return false;
@@ -436,7 +464,7 @@ namespace ReflexClient.Fenetres
                         string str_Message;
 
                         str_Message = _oLocal.GetText(Asy.IdRes, "@NmsMSG_ERREUR_Agenda_Jours_semaine_espace", "Veuillez cocher des jours travaillés consécutifs.");
-                        MsgBoxErreur(str_Message, "");
+                        ReflexErreurUtilisateur(str_Message, "");
                         chk_Agenda_dimanche.Focus();
 
                         return false;
@@ -460,7 +488,7 @@ namespace ReflexClient.Fenetres
                     "Veuillez cocher au moins {0} jours.",
                     "2");
 
-                MsgBoxErreur(str_Message, "");
+                ReflexErreurUtilisateur(str_Message, "");
                 chk_Agenda_dimanche.Focus();
 
                 return false;
@@ -513,7 +541,7 @@ namespace ReflexClient.Fenetres
             if (!Controler_saisie_Num_port(txt_Num_Port_VMC.Text))
             {
                 message_retour = _oLocal.GetText(Asy.IdRes, "@NmsPAS_ConnexionPortVMCPasSpecifie", "Entrez le port de connexion du service VMC d'Opale.");
-                MsgBoxAvertissement(message_retour, "");
+                ReflexAvertissementUtilisateur(message_retour, "");
                 return;
             }
 
@@ -525,7 +553,7 @@ namespace ReflexClient.Fenetres
             if (v_vmc.Connexion_Serveur(int.Parse(txt_Num_Port_VMC.Text)) == false)
             {
                 this.WindowIsBusy = false;
-                MsgBoxAvertissement(v_vmc.Message_Erreur, "");
+                ReflexAvertissementUtilisateur(v_vmc.Message_Erreur, "");
                 btn_test_cnx_VMC.IsEnabled = true;
                 return;
             }
@@ -542,7 +570,7 @@ namespace ReflexClient.Fenetres
                 }
                 message_retour = message_retour + Environment.NewLine + _oLocal.GetText(Asy.IdRes, "@MSG_BoxPreferences", "Veuillez lancer une mise à jour de Visualiseur modèles communs et relancer le test.");
                 btn_test_cnx_VMC.IsEnabled = true;
-                MsgBoxAvertissement(message_retour, base.Title);
+                ReflexAvertissementUtilisateur(message_retour, base.Title);
                 return;
             }
             v_vmc.Deconnexion_Serveur();
@@ -552,7 +580,7 @@ namespace ReflexClient.Fenetres
             btn_test_cnx_VMC.IsEnabled = true;
 
             message_retour = _oLocal.GetText(Asy.IdRes, "@NmsMSG_Connexion_VMC_OK", "Connexion au serveur VMC réussie.");
-            MsgBoxProject(message_retour, base.Title, MessageBoxImage.Asterisk, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+            _oDialogService.MessageBox_Show(message_retour, base.Title, MessageBoxImage.Asterisk, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
         }
 
         private void btn_Config_SynchroAgenda_Click(object sender, RoutedEventArgs e)
@@ -641,6 +669,21 @@ namespace ReflexClient.Fenetres
             Close();
         }
 
+        /// <summary>
+        /// Epure les pièces jointes de la base cliente comme la synchronisation le fait (corps des
+        /// documents annulés, puis les plus anciens au-delà de la capacité de la base)
+        /// </summary>
+        private void btn_epurer_PJ_Click(object sender, RoutedEventArgs e)
+        {
+            this.WindowIsBusy = true;
+            var oSynchro = new claAppSynchroCRM(_oBag, _oBaseCliente, false);
+            bool bOk = oSynchro.Effectue_AutoEpuration_Client();
+            this.WindowIsBusy = false;
+
+            if (!bOk)
+                ReflexErreurUtilisateur(oSynchro.CompteRendu_Session, Title);
+        }
+
         private void url_journal_synchro_crm_Click(object sender, RoutedEventArgs e)
         {
             _wrapper.Navigate_Journal_Synchro_crm(this);
@@ -677,7 +720,7 @@ namespace ReflexClient.Fenetres
 
                 usr_libelle = _oLocal.GetText(Asy.IdRes, "@NmsMSG_LanceParamExcel", "Attention, l'application utilisera les paramètres par défaut {0} au prochain démarrage d'Excel.", libelle_langue);
 
-                if (MsgBoxProject(usr_libelle, Title, MessageBoxImage.Question, MessageBoxButton.YesNo, MessageBoxResult.Yes, MessageBoxOptions.None) == MessageBoxResult.Yes)
+                if (_oDialogService.MessageBox_Show(usr_libelle, Title, MessageBoxImage.Question, MessageBoxButton.YesNo, MessageBoxResult.Yes, MessageBoxOptions.None) == MessageBoxResult.Yes)
                 {
                     _oBag.UserGlobalSettings.Tableur.Reset_Excel(old_Language);
                     _oBag.UserGlobalSettings.Tableur.Reset_OpenOffice(old_Language);
@@ -686,7 +729,7 @@ namespace ReflexClient.Fenetres
 
             usr_libelle = _oLocal.GetText(Asy.IdRes, "@NmsMSG_BoxRedemarrageChangementLangue", "La langue sera appliquée au prochain démarrage de l'application..");
 
-            MsgBoxProject(usr_libelle, Title, MessageBoxImage.Asterisk, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+            _oDialogService.MessageBox_Show(usr_libelle, Title, MessageBoxImage.Asterisk, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
         }
 
         /// <summary>
@@ -909,7 +952,7 @@ namespace ReflexClient.Fenetres
                 Asy.IdRes,
                 "@NmsMSG_Configuration_en_cours", "La configuration " + System.Environment.NewLine + "\"{0}\"" + System.Environment.NewLine + "est toujours enregistrée.", id);
 
-            MsgBoxInformation(msg, "");
+            _oDialogService.MessageBox_Show(msg, "", MessageBoxImage.Information);
         }
         #endregion
 

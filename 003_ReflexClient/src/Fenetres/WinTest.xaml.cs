@@ -41,7 +41,7 @@ namespace ReflexClient.Fenetres
             anneeDebut = 2015;
             anneeFin = 2020;
 
-            claAppXmldoc oxDoc = new claAppXmldoc(m_oBag, eDomaineDoc.cube);
+            claAppXmldoc oxDoc = new claAppXmldoc(m_oBag, eDomaineDoc.cube, 0);
 
             if (oxDoc.Changer_Date_Document_Cube(anneeDebut, anneeFin))
             {

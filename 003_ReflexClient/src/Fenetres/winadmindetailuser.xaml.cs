@@ -150,10 +150,10 @@ namespace ReflexClient.Fenetres
             col_3.IsReadOnly = true;
 
             // Colonne check
-            DataGridColumn col = _Grid.AddTemplateColumn(ctlListeCubesUsers.c_colonne_check);
+            DataGridColumn col = _Grid.AddTemplateColumn(VM_AdminDetailUser.ColCheck);
             col.Header = _oLocal.GetText(Asy.IdRes, "Déf171", "Autoriser_Typage_1");
             col.Width = new DataGridLength(50, DataGridLengthUnitType.Auto);
-            ((CalreVo.Wpf.vswDataGridTemplateColumn)col).CellTemplate = (DataTemplate)_Grid.TryFindResource(ctlListeCubesUsers.c_colonne_check);
+            ((CalreVo.Wpf.vswDataGridTemplateColumn)col).CellTemplate = (DataTemplate)_Grid.TryFindResource(VM_AdminDetailUser.ColCheck);
 
             // Colonne description
             col = _Grid.AddTemplateColumn(VM_AdminDetailUser.ColLibelle);
@@ -249,14 +249,14 @@ namespace ReflexClient.Fenetres
 
             if (txt_Password.Password == c_xxxxx || txt_Password.Password.Length < 3 || txt_Password.Password.Length > 10)
             {
-                MsgBox(_oLocal.GetText(Asy.IdRes, "Déf187", "Vous_devez_obligatoirement_saisir_un_mot_de_passe_sécurisé_(3_caractères_minimums)"), "");
+                ReflexAvertissementUtilisateur(_oLocal.GetText(Asy.IdRes, "Déf187", "Vous_devez_obligatoirement_saisir_un_mot_de_passe_sécurisé_(3_caractères_minimums)"), "");
                 txt_Password.Focus();
 
                 return false;
             }
             if (txt_Password_Confirm.Password.Length == 0)
             {
-                MsgBox(_oLocal.GetText(Asy.IdRes, "Déf186", "Vous_devez_obligatoirement_saisir_un_mot_de_passe_et_le_confirmer"), "");
+                ReflexAvertissementUtilisateur(_oLocal.GetText(Asy.IdRes, "Déf186", "Vous_devez_obligatoirement_saisir_un_mot_de_passe_et_le_confirmer"), "");
                 txt_Password_Confirm.Focus();
 
                 return false;
@@ -264,7 +264,7 @@ namespace ReflexClient.Fenetres
             // Si les mots de passe ne sont pas identiques
             if (txt_Password.Password != txt_Password_Confirm.Password)
             {
-                MsgBox(_oLocal.GetText(Asy.IdRes, "Déf188", "Les_mots_de_passe_ne_correspondent_pas"), "");
+                ReflexAvertissementUtilisateur(_oLocal.GetText(Asy.IdRes, "Déf188", "Les_mots_de_passe_ne_correspondent_pas"), "");
                 txt_Password_Confirm.Focus();
 
                 return false;
@@ -281,7 +281,7 @@ namespace ReflexClient.Fenetres
 
             if (StringTools.Est_Adresse_Email(txt_Email.Text) == false)
             {
-                MsgBox(_oLocal.GetText(Asy.IdRes, "Déf189", "L'adresse_email_que_vous_avez_saisi_ne_semble_pas_valide"), "");
+                ReflexAvertissementUtilisateur(_oLocal.GetText(Asy.IdRes, "Déf189", "L'adresse_email_que_vous_avez_saisi_ne_semble_pas_valide"), "");
                 txt_Email.Focus();
                 return false;
             }

@@ -291,6 +291,15 @@ public partial class panListeStandard : PanelBase
   }
 
   protected virtual void Controle_Initialiser_Heritage() { return; }
+
+  /// <summary>
+  /// Les boutons de la barre n'ont pas de texte dans les sources ; les formats d'export prennent
+  /// leur description de dicTypeExportFichier (Toolbar_Export_Initialiser).
+  /// </summary>
+  public override void Localiser()
+  {
+    return;
+  }
   public override void Charger()
   {
     return;
@@ -300,7 +309,7 @@ public partial class panListeStandard : PanelBase
   #region "Toolbar"
   private void Toolbar_Export_Initialiser()
   {
-    _dicTypeExportFichier = new dicTypeExportFichier(_oBag, dicTypeExportFichier.eProfilExportFichier.panListeStandard);
+    _dicTypeExportFichier = new dicTypeExportFichier(_oBag, dicTypeExportFichier.eProfilExportFichier.ALL);
 
     ContextMenu oCtx_Menu = Resources[key_btn_menu_export] as ContextMenu;
     oCtx_Menu.Items.Clear();
@@ -315,7 +324,7 @@ public partial class panListeStandard : PanelBase
         Tag = oTypeExport.Id,
       };
       var oCanvas = new Canvas() { Width = 16, Height = 16 };
-      if (oTypeExport.Id == dicTypeExportFichier.eTypeExportFichier.vmc)
+      if (oTypeExport.Id == dicTypeExportFichier.eTypeExportFichier.Tableur)
       {
         oCanvas.Children.Add(new PackIconSimpleIcons() { Kind = (PackIconSimpleIconsKind)212, Foreground = oBrush });
       }
@@ -330,7 +339,7 @@ public partial class panListeStandard : PanelBase
     }
 
     // initialiser le tableur première option
-    _dicTypeExportFichier.Select(dicTypeExportFichier.eTypeExportFichier.vmc);
+    _dicTypeExportFichier.Select(dicTypeExportFichier.eTypeExportFichier.Tableur);
 
   }
   #endregion
@@ -405,7 +414,7 @@ public partial class panListeStandard : PanelBase
 
   private void _methode_execution_requete_ToolbarExportClick(object sender, RoutedEventArgs e)
   {
-    RunWhith_ExportTableur(dicTypeExportFichier.eTypeExportFichier.vmc);
+    RunWhith_ExportTableur(dicTypeExportFichier.eTypeExportFichier.Tableur);
     return;
   }
 
@@ -766,7 +775,7 @@ public partial class panListeStandard : PanelBase
     _dicTypeExportFichier.Select(p_Type_Export);
 
     // export vmc via le serveur tableur
-    if (p_Type_Export == dicTypeExportFichier.eTypeExportFichier.vmc && _oBag.UserGlobalSettings.Tableur.Relais)
+    if (p_Type_Export == dicTypeExportFichier.eTypeExportFichier.Tableur && _oBag.UserGlobalSettings.Tableur.Relais)
     {
       Export_TableurDynamique();
       return;
@@ -790,7 +799,7 @@ public partial class panListeStandard : PanelBase
 
     #region "Vérifier/creér le dossier de rangement de l'export"
     v_EstOK = false;
-    if (_dicTypeExportFichier.SelectedItem.Id == dicTypeExportFichier.eTypeExportFichier.vmc)
+    if (_dicTypeExportFichier.SelectedItem.Id == dicTypeExportFichier.eTypeExportFichier.Tableur)
     {
       if (System.IO.Directory.Exists(v_nomDossierTemp) == false)
       {
@@ -828,18 +837,14 @@ public partial class panListeStandard : PanelBase
     {
       switch (_dicTypeExportFichier.SelectedItem.Id)
       {
-        case dicTypeExportFichier.eTypeExportFichier.vmc:
-        case dicTypeExportFichier.eTypeExportFichier.excel:
+        case dicTypeExportFichier.eTypeExportFichier.Tableur:
+        case dicTypeExportFichier.eTypeExportFichier.XLSX:
           v_EstOK = Grid.ExportOpenXML(nomFichierExport);
           break;
-        case dicTypeExportFichier.eTypeExportFichier.csv_ansi:
-          v_EstOK = Grid.ExportCSV(nomFichierExport, "csv_ansi");
-          break;
-        case dicTypeExportFichier.eTypeExportFichier.csv_unicode:
-          v_EstOK = Grid.ExportCSV(nomFichierExport, "csv_unicode");
-          break;
-        case dicTypeExportFichier.eTypeExportFichier.csv_avec_format_unicode:
-          v_EstOK = Grid.ExportCSV(nomFichierExport, "csv_avec_format_unicode");
+        case dicTypeExportFichier.eTypeExportFichier.CSV_pointvirgule:
+        case dicTypeExportFichier.eTypeExportFichier.CSV_virgule:
+        case dicTypeExportFichier.eTypeExportFichier.TXT_tab:
+          v_EstOK = Grid.ExportCSV(nomFichierExport, "csv_ansi", _dicTypeExportFichier.SelectedItem.Separator);
           break;
         default:
           v_EstOK = false;
@@ -865,7 +870,7 @@ public partial class panListeStandard : PanelBase
       return;
     }
 
-    if (_dicTypeExportFichier.SelectedItem.Id == dicTypeExportFichier.eTypeExportFichier.vmc)
+    if (_dicTypeExportFichier.SelectedItem.Id == dicTypeExportFichier.eTypeExportFichier.Tableur)
     {
       var v_pileProcess = new Process();
       v_pileProcess.StartInfo = new ProcessStartInfo();
@@ -959,8 +964,8 @@ public partial class panListeStandard : PanelBase
 
     #region "1 - Préparation"
     // export xls
-    var oTypesExport = new dicTypeExportFichier(_oBag, dicTypeExportFichier.eProfilExportFichier.tableur);
-    oTypesExport.Select(dicTypeExportFichier.eTypeExportFichier.excel);
+    var oTypesExport = new dicTypeExportFichier(_oBag, dicTypeExportFichier.eProfilExportFichier.FichierXLSX);
+    oTypesExport.Select(dicTypeExportFichier.eTypeExportFichier.XLSX);
     if (this.ExportClickDialogBox(oTypesExport.SelectedItem, out nomFichierExport) == false)
     {
       return;
@@ -1354,6 +1359,63 @@ public partial class panListeStandard : PanelBase
   #endregion
 
   #region "Élément liste"
+  /// <summary>
+  /// Titre de la bulle : le nom de la liste et l'identifiant de l'élément
+  /// </summary>
+  private string p_Get_ResumeTitre(eSchemaTable p_Id_Table, int p_Id_Element)
+  {
+    return Nom_Liste + " (" + p_Id_Element + ")";
+  }
+
+  /// <summary>
+  /// Libellé de l'élément : la colonne libellé de la liste, s'il y en a une
+  /// </summary>
+  private string p_Get_Libelle(eSchemaTable p_Id_Table, System.Data.DataRow p_Row)
+  {
+    if (string.IsNullOrEmpty(Nom_col_Libelle) || !p_Row.Table.Columns.Contains(Nom_col_Libelle))
+    {
+      return string.Empty;
+    }
+    return Convert.ToString(p_Row[Nom_col_Libelle]);
+  }
+
+  /// <summary>
+  /// Suppression possible, sauf les listes individus d'un lot (comme Demandes_Action_Edition)
+  /// </summary>
+  private bool p_Est_Supprimable(eSchemaTable p_Id_Table, System.Data.DataRow p_Row)
+  {
+    if (p_Row.Table.Columns.Contains(Constantes.ctChampListIndividu) && p_Row[Constantes.ctChampListIndividu] is bool)
+    {
+      return !(bool)p_Row[Constantes.ctChampListIndividu];
+    }
+    return true;
+  }
+
+  /// <summary>
+  /// Panneau de bulle de l'élément selon sa table ; null pour une table sans bulle
+  /// </summary>
+  private PanelBase p_Get_PanelView(eSchemaTable p_Id_Table, int p_Id_Element)
+  {
+    var oArgs = new ToolTipRequestEventArgs(eActionRequest.DisplayToolTip, p_Id_Table, p_Id_Element);
+    switch (p_Id_Table)
+    {
+      case eSchemaTable.crmd_societe:
+        return new panToolTipSociete(_ParentView, _oBaseCliente, oArgs);
+      case eSchemaTable.crmd_contact:
+        return new panToolTipParticip(_ParentView, _oBaseCliente, oArgs);
+      case eSchemaTable.crmd_groupe:
+        return new panToolTipGroupe(_ParentView, _oBaseCliente, oArgs);
+      case eSchemaTable.crmd_opport:
+        return new panToolTipOpport(_ParentView, _oBaseCliente, oArgs);
+      case eSchemaTable.crmd_memo:
+        return new panToolTipMemo(_ParentView, _oBaseCliente, oArgs);
+      case eSchemaTable.crmd_tache:
+        return new panToolTipTache(_ParentView, _oBaseCliente, oArgs);
+      default:
+        return null;
+    }
+  }
+
   /// <summary>
   /// Retourner l'Id du parent
   /// </summary>

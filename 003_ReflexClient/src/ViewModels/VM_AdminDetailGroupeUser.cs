@@ -16,6 +16,18 @@ namespace ReflexClient.ViewModels
     public partial class VM_AdminDetailGroupeUser : ViewModelBase
     {
 
+        // Colonne (hors base) des utilisateurs choisis dans la liste des utilisateurs, et filtre des choisis
+        private const string C_COLNAME_USER_CdIsSelect = "cd_is_selected";
+        private const string C_FILTRE_LISTE_SELECT = C_COLNAME_USER_CdIsSelect + " = true";
+
+        /// <summary>Colonnes de la liste des utilisateurs et clé du titre des erreurs de saisie.</summary>
+        private static class ClaTools
+        {
+            public const string C_COLNAME_USER_NomPrenom = "nom_prenom_user";
+            public const string C_COLNAME_USER_CdIsSelect = VM_AdminDetailGroupeUser.C_COLNAME_USER_CdIsSelect;
+            public const string C_MB_CAPTION_SAISIE_ERROR = "C_MB_CAPTION_SAISIE_ERROR";
+        }
+
         byte id_env;
         claAppUser oUser;
 
@@ -144,6 +156,47 @@ namespace ReflexClient.ViewModels
             return true;
         }
 
+        /// <summary>Texte d'une clé (son texte n'est pas dans les sources : GetText montre la clé).</summary>
+        private string GetText(string p_Cle, params object[] p_Parametres)
+        {
+            return _oLocal.GetText(Asy.IdRes, p_Cle, "", p_Parametres);
+        }
+
+        /// <summary>Un nouveau groupe de l'environnement, sans utilisateur</summary>
+        private bool SaisieNouveau_Initialiser()
+        {
+            this.Changer_ModeSaisie(eModeSaisie.Saisie_Nouveau);
+
+            this.dsGroupeUser.Clear();
+            this.drEdit = this.dsGroupeUser.crmp_groupe_user.Newcrmp_groupe_userRow();
+            this.drEdit.id_groupe_user = 0;
+            this.drEdit.lib_groupe_user = "";
+            this.drEdit[this.dsGroupeUser.crmp_groupe_user.id_envColumn] = this.id_env;
+            this.drEdit[this.dsGroupeUser.crmp_groupe_user.annuleColumn] = false;
+            this.dsGroupeUser.crmp_groupe_user.Addcrmp_groupe_userRow(this.drEdit);
+
+            this.MAJ_dsListeUser();
+            this.Raise_Model_Charge(new EventArgs());
+            return true;
+        }
+
+        /// <summary>Le groupe lu avec ses utilisateurs, cochés dans la liste</summary>
+        private bool SaisieMAJ_Initialiser(int p_id_groupe_user)
+        {
+            this.Changer_ModeSaisie(eModeSaisie.Saisie_MAJ);
+
+            if (!this.oUser.Fill_Detail_Groupe_User(this.dsGroupeUser, p_id_groupe_user) || this.dsGroupeUser.crmp_groupe_user.Count == 0)
+            {
+                MessageBox_Show_Error(this.oUser.ErrorMsg, this.GetText("cr_anonym"));
+                return false;
+            }
+            this.drEdit = this.dsGroupeUser.crmp_groupe_user[0];
+
+            this.MAJ_dsListeUser();
+            this.Raise_Model_Charge(new EventArgs());
+            return true;
+        }
+
         private bool SaisieDuplication_Initialiser()
         {
 
@@ -256,8 +309,7 @@ namespace ReflexClient.ViewModels
             //  Construire la condition 
             String Condition = "";
 
-            SqlTools.addLikeMidFilter(ref Condition, p_oSoundex.Ref_Exactly, "UPPER(U.LIB_PRENOM_USER)" +
-                DataBase.LikeSep + "UPPER(U.LIB_COURT_USER)");
+            SqlTools.addLikeMidFilter(ref Condition, p_oSoundex.Ref_Exactly, "UPPER(U.LIB_PRENOM_USER)", "UPPER(U.LIB_COURT_USER)");
 
             SqlTools.addAnd(ref sFiltre, Condition);
 

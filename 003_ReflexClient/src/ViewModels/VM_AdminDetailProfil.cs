@@ -15,6 +15,32 @@ namespace ReflexClient.ViewModels
     ***************************************************************************/
     public partial class VM_AdminDetailProfil : ViewModelBase
     {
+        /// <summary>
+        /// Clés des textes (leur texte est donné à côté), valeurs des privilèges dans le registre du
+        /// profil ("1"/"0", que claAppProfil contrôle) et préfixe des privilèges accordés par défaut
+        /// (les suppressions, cochées par défaut sur un nouveau profil).
+        /// </summary>
+        private static class cst
+        {
+            public const string A_ete_cree_avec_succes = "A_ete_cree_avec_succes";
+            public const string Aucune_modification_detectee = "Aucune_modification_detectee";
+            public const string De_Profil = "De_Profil";
+            public const string Description_Profil = "Description_Profil";
+            public const string Duplication = "Duplication";
+            public const string Enregistrement_profil = "Enregistrement_profil";
+            public const string La_mise_a_jour_du_profil_a_ete_realisee = "La_mise_a_jour_du_profil_a_ete_realisee";
+            public const string Modification_Profil = "Modification_Profil";
+            public const string Nouveau_Profil = "Nouveau_Profil";
+            public const string Une_erreur_est_intervenue_lors_de_la_creation_du_profil = "Une_erreur_est_intervenue_lors_de_la_creation_du_profil";
+            public const string Une_erreur_est_intervenue_lors_de_la_modification_du_profil = "Une_erreur_est_intervenue_lors_de_la_modification_du_profil";
+            public const string Veuillez_completer_le_libelle_du_profil = "Veuillez_completer_le_libelle_du_profil";
+            public const string Voulez_vous_enregistrer_le_profil = "Voulez_vous_enregistrer_le_profil";
+            public const string Voulez_vous_reellement_enregistrer_les_modifications_sur_le_profil = "Voulez_vous_reellement_enregistrer_les_modifications_sur_le_profil";
+            public const string Ok = "1";
+            public const string No = "0";
+            public const string Prefixe_Privilege_Defaut = "Priv_Suppr";
+        }
+
         private WinForm.claWinUser tm;
         private AppLayer.claAppProfil appAdmProfil;
 
@@ -216,6 +242,53 @@ namespace ReflexClient.ViewModels
 
         private void fp_Action_InitialiserPrivilegeDefault()
         {
+        }
+
+        /// <summary>Le profil courant (libellé, actif) dans le modèle affiché</summary>
+        private void fp_Charger_Model()
+        {
+            Model.id_profil = this.cmp_CurProfil.id_profil;
+            Model.lib_profil = this.cmp_CurProfil.lib_profil;
+            Model.actif = this.cmp_CurProfil.actif;
+            Model.AcceptChanges();
+        }
+
+        /// <summary>
+        /// Le profil s'édite en création comme en consultation (l'enregistrement le met à jour) :
+        /// la saisie et l'activation du CRM restent ouvertes
+        /// </summary>
+        private void fp_Appliquer_ModeSaisie(eModeSaisie p_ModeSaisie)
+        {
+            Modification_est_autorisee = true;
+            Model.chk_crm_activee_enable = true;
+        }
+
+        /// <summary>
+        /// Le profil ouvert et ses privilèges deviennent un nouveau profil (nouveaux identifiants de
+        /// privilèges ; celui du profil est donné à l'ajout)
+        /// </summary>
+        private void fp_Action_Dupliquer_Profil(int p_id_profil_a_dupliquer)
+        {
+            Changer_ModeSaisie(eModeSaisie.Insertion);
+
+            this.cmp_CurProfil.Change_status_to_Added();
+            foreach (dsProfil1.crmp_profil_regisRow rdr in this.cmp_DetailProfil.crmp_profil_regis.Rows)
+            {
+                this.appAdmProfil.GetNextIdProfilRegis(ref this.cmp_iIndexCle);
+                rdr.Change_status_to_Added();
+                rdr.id_profil_regis = this.cmp_iIndexCle;
+            }
+
+            fp_Charger_Model();
+            fp_Appliquer_ModeSaisie(eModeSaisie.Insertion);
+        }
+
+        /// <summary>Le modèle saisi (libellé, actif, privilèges) dans le profil avant son enregistrement</summary>
+        private void fp_PrivToOpenApp()
+        {
+            this.cmp_CurProfil.lib_profil = Model.lib_profil;
+            this.cmp_CurProfil.actif = Model.actif;
+            fp_Action_Charger_Privilege_To_Dataset(this.cmp_CurProfil.id_profil);
         }
 
         private bool Model_Ajouter()

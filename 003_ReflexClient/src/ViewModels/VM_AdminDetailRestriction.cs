@@ -73,6 +73,16 @@ namespace ReflexClient.ViewModels
         ) : base(p_oBag, p_oBaseCliente)
         {
             _id_env_admin = p_id_env_admin;
+            _App_Restriction = new claAppRestriction(_oBag);
+        }
+
+        /// <summary>
+        /// Sous-domaine de la restriction (choisi dans la liste) et son catalogue de champs
+        /// </summary>
+        public void Charger_Sous_Domaine(KeyValuePair<byte, string> p_item_Sous_domaine)
+        {
+            _item_Sous_domaine = p_item_Sous_domaine;
+            f_Charger_Catalogue_Heritage();
         }
 
         public void Initialiser()
@@ -188,6 +198,15 @@ namespace ReflexClient.ViewModels
         }
 
         #endregion Model Auto-généré - Initialidation vers Model VIEW
+
+        /// <summary>Recopie le modèle saisi dans la restriction avant son enregistrement</summary>
+        private void Model_Sauvegarder()
+        {
+            row_DetailRestriction.lib_restriction = Model.Lib_restriction;
+            row_DetailRestriction.actif = Model.chk_actif;
+
+            f_Serialiser_Filtres_Heritage();
+        }
 
         #endregion Gestion du transfert vers/depuis le Model
         #endregion Action

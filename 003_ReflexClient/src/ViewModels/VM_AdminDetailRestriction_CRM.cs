@@ -8,7 +8,7 @@ using CalreVo.Kernel;
 using CalreVo.Wpf;
 
 using ReflexClient.Common;
-using ReflexClient.Common.dsListeConfig;
+using static ReflexClient.Common.dsListeConfig;
 using ReflexClient.AppLayer;
 using ReflexClient.Models;
 using ReflexClient.Fenetres;

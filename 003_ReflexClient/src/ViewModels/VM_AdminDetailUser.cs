@@ -20,6 +20,11 @@ namespace ReflexClient.ViewModels
 // ------------------------------------------------------------------------
 public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
 {
+    // Colonnes de la liste des droits sur les cubes (dtCube) : nom du cube, cube autorisé, cube confidentiel
+    public const string ColNom = "cubeLabel";
+    public const string ColCheck = "v";
+    public const string ColLibelle = "m";
+
     // déclarations
     // ------------
         claAppUser              apUser;
@@ -488,7 +493,7 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
         this.dtCube.Columns.Add("v", System.Type.GetType("System.Boolean"));
         this.dtCube.Columns.Add("m", System.Type.GetType("System.Boolean"));
         this.dtCube.Columns.Add("cubeLabel", System.Type.GetType("System.String"));
-        this.dtCube.Columns.Add("cube", System.Type.GetType("ReflexClient.ReflexCube.eTypeCube"));
+        this.dtCube.Columns.Add("cube", typeof(eTypeCube));
         this.dtCube.Columns.Add("id_table", System.Type.GetType("System.Int16"));
 
         this.dtCube.PrimaryKey = new DataColumn[] { this.dtCube.Columns["cube"] };
@@ -630,9 +635,9 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
         this.Model.id_env			    = this.drUser.id_env;
         this.Model.Telephone		    = this.drUser.telephone;
 
-        long l_roles= this.drUser.roles;
-        long l_roles_cube= this.drUser.roles_cube;
-        long l_roles_confidentiel= this.drUser.roles_confidentiel;
+        long l_roles= Convert.ToInt64(this.drUser.roles);
+        long l_roles_cube= Convert.ToInt64(this.drUser.roles_cube);
+        long l_roles_confidentiel= Convert.ToInt64(this.drUser.roles_confidentiel);
        
         if ( this.drUser.id_user == -7 )
         {
@@ -646,13 +651,13 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
         {
             this.user_n_est_pas_admin = true;
 
-            this.Model.chk_super_user         = ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.SUPER_USER );
-            this.Model.chk_admin_user         = ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_USER );
-            this.Model.chk_admin_param        = ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_PARAM );
+            this.Model.chk_super_user         = ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ePrivilege.SuperUser );
+            this.Model.chk_admin_user         = ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ePrivilege.ServeurUsersAdministrer );
+            this.Model.chk_admin_param        = ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ePrivilege.ServeurParametresAdministrer );
 
             if ( this._oBaseCliente.Liste_Cube_Serveur.Count > 0 ) 
             {
-                this.Model.chk_admin_cubes        = ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_CUBES);
+                this.Model.chk_admin_cubes        = ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ePrivilege.OptionCubesAdministrer);
             } 
             else
             {
@@ -660,12 +665,12 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
             }
         }
         
-        this.Model.chk_CRM_modif_enr  = ReflexClient.Common.claUserPrivilege.GetFromRole( l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_CRM_MODIFICATION_CLIENT);
+        this.Model.chk_CRM_modif_enr  = ReflexClient.Common.claUserPrivilege.GetFromRole( l_roles, (Int16)ePrivilege.OptionModifierCRM);
 
         // Invertion du chk
-        this.Model.chk_CRM_voir_mes_societes      = !ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_CRM_VIEW_OWN_CLIENT);
-        this.Model.chk_CRM_voir_enr_annules       =  ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_CRM_DELETED_CLIENT);
-        this.Model.chk_CRM_reactiver_enr_annules  =  ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_CRM_REACTIVATE_DEL_CLIENT);
+        this.Model.chk_CRM_voir_mes_societes      = !ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ePrivilege.OptionVoirToutesLesSocietes);
+        this.Model.chk_CRM_voir_enr_annules       =  ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ePrivilege.OptionVoirEnrAnnules);
+        this.Model.chk_CRM_reactiver_enr_annules  =  ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ePrivilege.OptionReactiverEnrAnnules);
 
         this.modification_env_est_autorisee = false;
 
@@ -678,7 +683,7 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
                 this.modification_env_est_autorisee = true;
         }
 
-        this.Model.chk_modif_cubes                = !ReflexClient.Common.claUserPrivilege.GetFromRole( l_roles, (short)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_MODIFICATION_CUBE);
+        this.Model.chk_modif_cubes                = !ReflexClient.Common.claUserPrivilege.GetFromRole( l_roles, (short)ePrivilege.OptionModifierCubes);
 
         Charger_Commercial_Commun();
 
@@ -688,7 +693,7 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
 
         if ( this.contexte_base_consolidee == true )
         {
-            this.Model.chk_synchro_sources_conso_cubes  = ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_SYNCHRO_CUBE_CONSOLIDATION);
+            this.Model.chk_synchro_sources_conso_cubes  = ReflexClient.Common.claUserPrivilege.GetFromRole(l_roles, (Int16)ePrivilege.OptionCubeConsoSynchroSources);
         }
         else
         {
@@ -760,23 +765,23 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
         long l_roles_cube = 0;
         long l_roles_cube_confidentiel = 0;
 
-        l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.SUPER_USER,     this.Model.chk_super_user  );
-        l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_USER,    this.Model.chk_admin_user  );
-        l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_PARAM,   this.Model.chk_admin_param );
+        l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ePrivilege.SuperUser,     this.Model.chk_super_user  );
+        l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ePrivilege.ServeurUsersAdministrer,    this.Model.chk_admin_user  );
+        l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ePrivilege.ServeurParametresAdministrer,   this.Model.chk_admin_param );
 
         if ( this.drUser.id_env > 0 )
         {
-            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_CRM_MODIFICATION_CLIENT,       this.Model.chk_CRM_modif_enr          );
-            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_CRM_DELETED_CLIENT,           this.Model.chk_CRM_voir_enr_annules   );
-            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_CRM_REACTIVATE_DEL_CLIENT,   this.Model.chk_CRM_reactiver_enr_annules);
+            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ePrivilege.OptionModifierCRM,       this.Model.chk_CRM_modif_enr          );
+            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ePrivilege.OptionVoirEnrAnnules,           this.Model.chk_CRM_voir_enr_annules   );
+            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ePrivilege.OptionReactiverEnrAnnules,   this.Model.chk_CRM_reactiver_enr_annules);
             // Invertion du chk
-            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_CRM_VIEW_OWN_CLIENT,         !this.Model.chk_CRM_voir_mes_societes );
+            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ePrivilege.OptionVoirToutesLesSocietes,         !this.Model.chk_CRM_voir_mes_societes );
 
-            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole(l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_CUBES, this.Model.chk_admin_cubes);
+            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole(l_roles, (Int16)ePrivilege.OptionCubesAdministrer, this.Model.chk_admin_cubes);
 
-            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_MODIFICATION_CUBE, !this.Model.chk_modif_cubes );
+            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ePrivilege.OptionModifierCubes, !this.Model.chk_modif_cubes );
 
-            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_SYNCHRO_CUBE_CONSOLIDATION, this.Model.chk_synchro_sources_conso_cubes );
+            l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ePrivilege.OptionCubeConsoSynchroSources, this.Model.chk_synchro_sources_conso_cubes );
 
             Sauvegarder_Utilisateur_Groupe();
 
@@ -785,9 +790,9 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
             l_roles_cube_confidentiel = tupDC.Item2;
         }
 
-        this.drUser.roles = l_roles;
-        this.drUser.roles_cube = l_roles_cube;
-        this.drUser.roles_confidentiel = l_roles_cube_confidentiel;
+        this.drUser.roles = l_roles.ToString();
+        this.drUser.roles_cube = l_roles_cube.ToString();
+        this.drUser.roles_confidentiel = l_roles_cube_confidentiel.ToString();
     }
 
     private void Dupliquer()
@@ -812,16 +817,16 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
         long l_roles_cube = 0;
         long l_roles_cube_confidentiel = 0;
 
-        l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ReflexClient.Common.claUserPrivilege.PRIVILEGE.ADMIN_CRM_MODIFICATION_CLIENT,    true );
+        l_roles = ReflexClient.Common.claUserPrivilege.SetToRole( l_roles, (Int16)ePrivilege.OptionModifierCRM,    true );
 
-        this.drUser.roles = l_roles;
+        this.drUser.roles = l_roles.ToString();
         
         var tupDCC = this.Prepare_Droit_Commercial_Coche();
         l_roles_cube = tupDCC.Item1;
         l_roles_cube_confidentiel = tupDCC.Item2;  
 
-        this.drUser.roles_cube = l_roles_cube;
-        this.drUser.roles_confidentiel = l_roles_cube_confidentiel;
+        this.drUser.roles_cube = l_roles_cube.ToString();
+        this.drUser.roles_confidentiel = l_roles_cube_confidentiel.ToString();
 
     }
 
@@ -870,7 +875,7 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
         foreach (Tuple<Int16, int> aEntry in p_list_groupes_et_users)
         {
             if (
-                ! this.dsU0.crmp_user_part.Exists((byte)p_module, (Int16)aEntry.Item1, (Int32)aEntry.Item2)
+                ! this.dsU0.crmp_user_part.Exists(this.drUser.id_user, (Int16)aEntry.Item1, (Int32)aEntry.Item2, (byte)p_module)
             )
             {
                 ReflexClient.Common.dsUser0.crmp_user_partRow new_row = this.dsU0.crmp_user_part.AddNewRow();

@@ -22,6 +22,12 @@ namespace ReflexClient.ViewModels
         private string _Titre_Liste;
         private bool _Edition_ligne_est_autorisee;
 
+        public VM_AdminListeGroupeUser(claBag p_oBag, ClaAppLayer p_oBaseCliente) : base(p_oBag, p_oBaseCliente)
+        {
+            ap = new claAppUser(_oBag);
+            Set_Combos();
+        }
+
         public void Charger_vue()
         { 
 

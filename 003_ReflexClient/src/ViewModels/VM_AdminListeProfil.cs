@@ -66,7 +66,7 @@ namespace ReflexClient.ViewModels
 			if (_ViewModel_est_Initialise == false)
 			{
 				ds_Liste = new dsProfil1();
-				_oAppLayer.Fill_Liste_Profil(ds_Liste, sarissa: false);
+				_oAppLayer.Fill_Liste_Profil(ds_Liste, false);
 				_ViewModel_est_Initialise = true;
 
 				_dv_Liste = new DataView((DataTable)ds_Liste.crmp_profil);
@@ -74,10 +74,25 @@ namespace ReflexClient.ViewModels
 				_dv_Liste.RowFilter = "";
 			}
 			else
-				_oAppLayer.Fill_Liste_Profil(ds_Liste, sarissa: false);
+				_oAppLayer.Fill_Liste_Profil(ds_Liste, false);
 		}
 
 		#region suppression
+
+		/// <summary>
+		/// Désactivation d'un profil après confirmation (comme celle d'une restriction)
+		/// </summary>
+		public bool Action_Desactiver_Profil(int p_id_profil, string p_lib_profil)
+		{
+			string l_titre = _oLocal.GetText(Asy.IdRes, "Désactivation d'un profil", "Profile deactivation");
+			string l_msg = _oLocal.GetText(Asy.IdRes, "Souhaitez-vous désactiver le profil {0} ?", "Do you want to deactivate the profile {0}?", p_lib_profil);
+
+			if (MessageBox_Show(l_msg, l_titre, MessageBoxImage.Question, MessageBoxButton.YesNo, MessageBoxResult.No) == MessageBoxResult.No)
+			{
+				return false;
+			}
+			return Model_Desactiver(p_id_profil);
+		}
 		
 		protected bool Model_Desactiver(int p_id_profil)
         {

@@ -114,6 +114,13 @@ namespace ReflexClient.ViewModels
         /// <remarks>
         /// On passe par une table car comme cela fonctionne pas avec des DataSet (ils ont besoin d'un DataMember à définir).
         /// </remarks>
+        /// <summary>Libellé de la ligne de la table de référence (table, champ, type de relation) du champ de profil</summary>
+        private static object Libelle(DataTable p_Table, string p_Filtre, string p_Colonne)
+        {
+            DataRow[] l_Rows = p_Table.Select(p_Filtre);
+            return l_Rows.Length > 0 ? l_Rows[0][p_Colonne] : "";
+        }
+
         private void Charger_dt_Liste()
         {
             // Vider les anciennes lignes :
@@ -138,9 +145,9 @@ namespace ReflexClient.ViewModels
             {
                 DataRow dtRow           = dt_Liste.NewRow();
                         dtRow["id_profil_champ"         ] = row["id_profil_champ"];
-                        dtRow["lib_table"               ] = row.data_TableRow.lib_table;
-                        dtRow["lib_champ"               ] = row.data_ChampRowParent.lib_champ;
-                        dtRow["lib_type_relation"       ] = row.data_Type_RelationRow.lib_type_relation;
+                        dtRow["lib_table"               ] = Libelle(this._dsProfil.data_Table, "id_table = " + row.id_table, "lib_table");
+                        dtRow["lib_champ"               ] = Libelle(this._dsProfil.data_Champ, "id_table = " + row.id_table + " AND num_champ = " + row.num_champ, "lib_champ");
+                        dtRow["lib_type_relation"       ] = Libelle(this._dsProfil.data_Type_Relation, "id_type_relation = " + row.id_type_relation, "lib_type_relation");
                         dtRow["flag_champ_visible_ok"   ] = row["flag_champ_visible_ok"];
                         dtRow["flag_champ_edition_ok"   ] = row["flag_champ_edition_ok"];
                         dtRow["flag_champ_obligatoire_ok"] = row["flag_champ_obligatoire_ok"];

@@ -79,7 +79,7 @@ namespace ReflexClient.ViewModels
 		{
 			ReflexClient.AppLayer.claAppEnv l_oAppLayerEnv = new ReflexClient.AppLayer.claAppEnv(_oBag);
 			_ds_ListeEnv = new ReflexClient.Common.dsEnv0();
-			l_oAppLayerEnv.Fill_Liste_Env(_ds_ListeEnv, isSarissa: true);
+			l_oAppLayerEnv.Fill_Liste_Env(_ds_ListeEnv, true);
 			_ds_ListeEnv.crmp_env.DefaultView.RowFilter = "type_env_mae<100";
 		}
 

@@ -53,6 +53,20 @@ namespace ReflexClient.ViewModels
             }
         }
 
+        /// <summary>
+        /// Désactivation d'un utilisateur après confirmation (comme celle d'une restriction)
+        /// </summary>
+        public bool Action_Desactiver_User(int p_id_user, string p_nom_user)
+        {
+            string l_titre = _oLocal.GetText(Asy.IdRes, "Désactivation d'un utilisateur", "User deactivation");
+            string l_msg = _oLocal.GetText(Asy.IdRes, "Souhaitez-vous désactiver l'utilisateur {0} ?", "Do you want to deactivate the user {0}?", p_nom_user);
+
+            if (MessageBox_Show(l_msg, l_titre, MessageBoxImage.Question, MessageBoxButton.YesNo, MessageBoxResult.No) == MessageBoxResult.No)
+                return false;
+
+            return Model_Desactiver(p_id_user);
+        }
+
         //================================================================
         //------------------- METHODES INTERNES --------------------------
         //================================================================

@@ -34,6 +34,15 @@ namespace ReflexClient.ViewModels
             _oAppAnnonce = new claAppAnnonce(_oBag);
         }
 
+        /// <summary>
+        /// Au chargement de la fenêtre : le dataset de l'annonce affichée
+        /// </summary>
+        public void OnLoad()
+        {
+            _ods = new dsAnnonce0();
+            _ods.crmd_annonce.IdentifyColumns();
+        }
+
         #endregion Initialisation
 
         #region Gestion dataset et table pour visualisation
@@ -219,6 +228,29 @@ namespace ReflexClient.ViewModels
         }
 
         /// <summary>
+        /// Recopier l'annonce dans le modèle affiché
+        /// </summary>
+        private void Feed_Model()
+        {
+            Model.id_annonce = _oRow.id_annonce;
+            Model.lib_id_annonce = (_oRow.id_annonce > 0) ? _oRow.id_annonce.ToString() : "";
+            Model.agenda_uid = _oRow.agenda_uid;
+            Model.Id_Groupe_User = _oRow.id_groupe_user;
+            Model.Titre = _oRow.titre;
+            Model.Planifie = _oRow.planifie;
+            Model.Date_debut = _oRow.date_debut;
+            Model.Date_fin = _oRow.date_fin;
+            Model.TextDatesDebFin = ReflexHelper.GetTextRangeDate(_oBag, _oRow.date_debut, _oRow.date_fin, true);
+            Model.Description = _oRow.description;
+            Model.chk_uid_non_trouve = _oRow.sync_uid_non_trouve;
+            Model.chk_recreer_agenda_externe = false;
+            Model.Est_Sync_Agenda_Externe = !string.IsNullOrEmpty(_oRow.agenda_uid);
+
+            Model.AcceptChanges();
+            Model_est_Charge = true;
+        }
+
+        /// <summary>
         /// Initialiser le groupe, la planification et des dates valides
         /// </summary>
         private void Majorer_Date_fin()
@@ -346,6 +378,17 @@ namespace ReflexClient.ViewModels
             this.Toaster_Send_Success(this._oLocal.GetText(Asy.IdRes, CAA.Reactivation, CAA.Faite), "");
 
             return true;
+        }
+
+        /// <summary>
+        /// Signaler à l'agenda l'annonce ajoutée, modifiée, annulée ou réactivée (il la recharge)
+        /// </summary>
+        private void MettreAJourRowAvecPlanificationAction(Int32 idAnnonce)
+        {
+            claMessengerSelection oSelection = new claMessengerSelection(eSchemaTable.Aucune, -1);
+            oSelection.Id_Table = eSchemaTable.Annonce;
+            oSelection.ItemList.Add(idAnnonce, "", false);
+            Messenger.Default.Send<claMessengerSelection>(oSelection, eMessengerContext.ItemChange);
         }
 
         /// <summary>

@@ -142,6 +142,23 @@ namespace ReflexClient.Views
     [ValueConversion(typeof(bool), typeof(Object))]
     public partial class Synchro_Icon_Converter : IValueConverter
     {
+        /// <summary>Elément synchronisé : une coche, comme les icônes de partage ; sinon rien.</summary>
+        public object Convert(object value, Type targetType,
+            object parameter, CultureInfo culture)
+        {
+            Canvas F_Canvas = new Canvas();
+            if (value is bool && (bool)value)
+            {
+                F_Canvas.Children.Add(new MahApps.Metro.IconPacks.PackIconMaterial
+                {
+                    Kind = MahApps.Metro.IconPacks.PackIconMaterialKind.Check,
+                    Width = 24,
+                    Height = 24
+                });
+            }
+            return F_Canvas;
+        }
+
         //No need to implement converting back on a one-way binding 
         public object ConvertBack(object value, Type targetType,
             object parameter, CultureInfo culture)

@@ -19,7 +19,7 @@ namespace ReflexClient.Views
 	{
 		#region " Ré-implémentions "
 		
-		VM_PageListeDocs LeVM;
+		VM_ListeCRM LeVM;
 		#endregion
 
 		#region " Constructeur "
@@ -36,7 +36,7 @@ namespace ReflexClient.Views
 		{
 			if (DesignerProperties.GetIsInDesignMode(new DependencyObject())) return;
 			
-			this.LeVM = (VM_PageListeDocs)this.DataContext;
+			this.LeVM = (VM_ListeCRM)this.DataContext;
 			
 			#region " Backstage "
 			
@@ -339,12 +339,12 @@ namespace ReflexClient.Views
 			// Si plus d'un document sélectionné, alors il faut tous les mettre à jour
 			if (l_id.Count > 1)
 			{
-				LeVM.recuperer_docs_par_id(l_id);
-				dsXmldoc0.crmd_xmldocRow premier_doc = LeVM.ds_Xmldoc.crmd_xmldoc[0];
+				LeVM.Action_Charger_Detail_Document(l_id);
+				dsXmldoc0.crmd_xmldocRow premier_doc = LeVM.DsXmldoc.crmd_xmldoc[0];
 
 /// Vérifier que l'on peut bien changer le niveau de partage sur TOUS les documents sélectionnés.
-				bool toustepareil = LeVM.ds_Xmldoc.crmd_xmldoc.All(dr => dr.niveau_part == premier_doc.niveau_part);
-				bool meme_prop_user = LeVM.ds_Xmldoc.crmd_xmldoc.All(dr => dr.id_user_prop == premier_doc.id_user_prop);
+				bool toustepareil = LeVM.DsXmldoc.crmd_xmldoc.All(dr => dr.niveau_part == premier_doc.niveau_part);
+				bool meme_prop_user = LeVM.DsXmldoc.crmd_xmldoc.All(dr => dr.id_user_prop == premier_doc.id_user_prop);
 
 				if (!toustepareil)
 				{
@@ -358,14 +358,14 @@ namespace ReflexClient.Views
 					MessageBox_Show_Error(la_chaine, "");
 					return;
 				}
-				if (LeVM.Verification_Droit_Partage())
+				if (LeVM.Peut_Etre_Partage())
 				{
 					eNiveauPartageDoc zNiveauPartage;
 					List<Tuple<short, int>> ztreeDialogCheck;
 
 					if (mydialog_partage_docs(premier_doc, new List<Tuple<short, int>>(), true, out zNiveauPartage, out ztreeDialogCheck))
 					{
-						LeVM.Dupplication_multidoc(zNiveauPartage, ztreeDialogCheck);
+						LeVM.Partager_plusieurs(zNiveauPartage, ztreeDialogCheck);
 						_Grid.UnselectAll();
 					}
 				}
@@ -378,20 +378,20 @@ namespace ReflexClient.Views
 			}
 			else if(l_id.Count == 1)
             {
-				LeVM.recuperer_docs_par_id(l_id);
+				LeVM.Action_Charger_Detail_Document(l_id);
 				
 				///Un seul document : on ouvre la dialogbox des paramètres de partage.
-				dsXmldoc0.crmd_xmldocRow ligne_doc = LeVM.ds_Xmldoc.crmd_xmldoc[0];
+				dsXmldoc0.crmd_xmldocRow ligne_doc = LeVM.DsXmldoc.crmd_xmldoc[0];
 				
-				if (LeVM.Verification_Droit_Partage())
+				if (LeVM.Peut_Etre_Partage())
 				{
 					eNiveauPartageDoc zNiveauPartage;
 					List<Tuple<short, int>> ztreeDialogCheck;
 					
-					if (mydialog_partage_docs(ligne_doc, LeVM.ds_Xmldoc.crmd_xmldoc_part.ToList_active_users(), false, out zNiveauPartage, out ztreeDialogCheck))
+					if (mydialog_partage_docs(ligne_doc, LeVM.DsXmldoc.crmd_xmldoc_part.ToList_active_users(), false, out zNiveauPartage, out ztreeDialogCheck))
 					{
 						//Mets à jour les tables de partages.
-						LeVM.Maj_Partage_Doc(zNiveauPartage, ztreeDialogCheck);
+						LeVM.Partager(zNiveauPartage, ztreeDialogCheck);
 					}
 				}
                 else

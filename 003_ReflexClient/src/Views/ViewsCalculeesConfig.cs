@@ -5,7 +5,7 @@ using ReflexCube;
 using ReflexClient.Fenetres;
 using ReflexClient.Panels;
 
-using WebResModuleParameters = Asy.WebResParametersDico;
+using WebResModuleParameters = ReflexClient.Asy.WebResParametersDico;
 
 namespace ReflexClient.Views
 {

@@ -4,6 +4,8 @@ using System.Windows.Controls;
 using ReflexClient.Fenetres;
 using ReflexClient.Panels;
 
+using WebModuleParameters = ReflexClient.Asy.WebResParametersDico;
+
 namespace ReflexClient.Views
 {
     /// <summary>

@@ -277,6 +277,7 @@ namespace ReflexClient.Views {
             txt_Rechercher.Text = _oVM_Document.Model.txt_rechercher;
             chk_filtre1.IsChecked = _oVM_Document.Model.chk_filtre1;
             chk_filtre2.IsChecked = _oVM_Document.Model.chk_filtre2;
+            chk_favoris.IsChecked = _oVM_Document.Model.chk_favoris;
         }
 
         /// <summary>
@@ -644,6 +645,7 @@ namespace ReflexClient.Views {
             _oVM_Document.Model.txt_rechercher = xTexte;
             _oVM_Document.Model.chk_filtre1 = chk_filtre1.IsChecked == true;
             _oVM_Document.Model.chk_filtre2 = chk_filtre2.IsChecked == true;
+            _oVM_Document.Model.chk_favoris = chk_favoris.IsChecked == true;
             _flag_Afficher_rang = false;
             if (xTexte.Length == 0 || string.IsNullOrEmpty(_oVM_Document.Nom_colonne_Soundex)) {
                 return "";

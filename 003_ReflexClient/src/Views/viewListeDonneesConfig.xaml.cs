@@ -128,6 +128,25 @@ namespace ReflexClient.Views
             e.Handled = true;
         }
 
+        /// <summary>
+        /// Modèle de la liste chargé ou réaffiché : la vue se relie à la configuration et les filtres
+        /// avancés sont rechargés dans leur liste
+        /// </summary>
+        private void RebindObject(object sender, EventArgs e)
+        {
+            if (!this.Dispatcher.CheckAccess())
+            {
+                this.Dispatcher.Invoke(() => RebindObject(sender, e));
+                return;
+            }
+
+            this.DataContext = null;
+            this.DataContext = SubVM_Config;
+
+            if (SubVM_Config.Model != null)
+                lst_Slots_Filtres.Charger(SubVM_Config.Model.list_filtres, SubVM_Config.VM_Document.dt_ChampRef, SubVM_Config.VM_Document.dt_Groupe);
+        }
+
         private void Controle_Basculer_Switch_Config()
         {
             viewListeDonnees ctlListView = CalreVo.Wpf.WpfHelper.FindParent<viewListeDonnees>(this) as viewListeDonnees;
