@@ -7,7 +7,9 @@ namespace ReflexClient.Tests
 {
     // Options of the batch mode (batch -t:tenant -l:login -cltr:functions), read by MainBatch.Lire_Options.
     // MainBatch's constructor hooks the WPF application, which Mono lacks: the object is made
-    // without it and given only the bag the options are read into.
+    // without it and given only the bag the options are read into. The batch settings write their
+    // journal in the user's settings folder, which other tests move: same collection as theirs.
+    [Collection("UserSettingsFolder")]
     public class MainBatchOptionsTests
     {
         private static claBag Lire_Options(out string p_Tenant, params string[] p_Args)
