@@ -77,6 +77,18 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columntitre;
             
+            private global::System.Data.DataColumn columnconfirme;
+            
+            private global::System.Data.DataColumn columnid_user_creation;
+            
+            private global::System.Data.DataColumn columntitre_prive;
+            
+            private global::System.Data.DataColumn columnlib_annexe;
+            
+            private global::System.Data.DataColumn columnjournee_entiere;
+            
+            private global::System.Data.DataColumn columndate_fin;
+            
             public dtEvenementDataTable() {
                 this.TableName = "dtEvenement";
                 this.BeginInit();
@@ -150,6 +162,42 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public global::System.Data.DataColumn confirmeColumn {
+                get {
+                    return this.columnconfirme;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_user_creationColumn {
+                get {
+                    return this.columnid_user_creation;
+                }
+            }
+            
+            public global::System.Data.DataColumn titre_priveColumn {
+                get {
+                    return this.columntitre_prive;
+                }
+            }
+            
+            public global::System.Data.DataColumn lib_annexeColumn {
+                get {
+                    return this.columnlib_annexe;
+                }
+            }
+            
+            public global::System.Data.DataColumn journee_entiereColumn {
+                get {
+                    return this.columnjournee_entiere;
+                }
+            }
+            
+            public global::System.Data.DataColumn date_finColumn {
+                get {
+                    return this.columndate_fin;
+                }
+            }
+            
             [global::System.ComponentModel.Browsable(false)]
             public int Count {
                 get {
@@ -198,6 +246,12 @@ namespace ReflexClient.Common {
                 this.columnreponse = base.Columns["reponse"];
                 this.columnreponse_max = base.Columns["reponse_max"];
                 this.columntitre = base.Columns["titre"];
+                this.columnconfirme = base.Columns["confirme"];
+                this.columnid_user_creation = base.Columns["id_user_creation"];
+                this.columntitre_prive = base.Columns["titre_prive"];
+                this.columnlib_annexe = base.Columns["lib_annexe"];
+                this.columnjournee_entiere = base.Columns["journee_entiere"];
+                this.columndate_fin = base.Columns["date_fin"];
             }
             
             private void InitClass() {
@@ -213,16 +267,28 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_user_agenda);
                 this.columninvitation = new global::System.Data.DataColumn("invitation", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columninvitation);
-                this.columnnouveau = new global::System.Data.DataColumn("nouveau", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnnouveau = new global::System.Data.DataColumn("nouveau", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnnouveau);
                 this.columnoccurrence = new global::System.Data.DataColumn("occurrence", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnoccurrence);
                 this.columnreponse = new global::System.Data.DataColumn("reponse", typeof(byte), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnreponse);
-                this.columnreponse_max = new global::System.Data.DataColumn("reponse_max", typeof(string), null, global::System.Data.MappingType.Element);
+                this.columnreponse_max = new global::System.Data.DataColumn("reponse_max", typeof(byte), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnreponse_max);
                 this.columntitre = new global::System.Data.DataColumn("titre", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columntitre);
+                this.columnconfirme = new global::System.Data.DataColumn("confirme", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnconfirme);
+                this.columnid_user_creation = new global::System.Data.DataColumn("id_user_creation", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_user_creation);
+                this.columntitre_prive = new global::System.Data.DataColumn("titre_prive", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columntitre_prive);
+                this.columnlib_annexe = new global::System.Data.DataColumn("lib_annexe", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnlib_annexe);
+                this.columnjournee_entiere = new global::System.Data.DataColumn("journee_entiere", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnjournee_entiere);
+                this.columndate_fin = new global::System.Data.DataColumn("date_fin", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columndate_fin);
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_event}, true));
                 this.columnid_event.AllowDBNull = false;
@@ -334,10 +400,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string nouveau {
+            public bool nouveau {
                 get {
                     try {
-                        return ((string)(this[this.tabledtEvenement.nouveauColumn]));
+                        return ((bool)(this[this.tabledtEvenement.nouveauColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'nouveau\' in table \'dtEvenement\' is DBNull.", e);
@@ -376,10 +442,10 @@ namespace ReflexClient.Common {
                 }
             }
             
-            public string reponse_max {
+            public byte reponse_max {
                 get {
                     try {
-                        return ((string)(this[this.tabledtEvenement.reponse_maxColumn]));
+                        return ((byte)(this[this.tabledtEvenement.reponse_maxColumn]));
                     }
                     catch (global::System.InvalidCastException e) {
                         throw new global::System.Data.StrongTypingException("The value for column \'reponse_max\' in table \'dtEvenement\' is DBNull.", e);
@@ -401,6 +467,90 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tabledtEvenement.titreColumn] = value;
+                }
+            }
+            
+            public bool confirme {
+                get {
+                    try {
+                        return ((bool)(this[this.tabledtEvenement.confirmeColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'confirme\' in table \'dtEvenement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvenement.confirmeColumn] = value;
+                }
+            }
+            
+            public short id_user_creation {
+                get {
+                    try {
+                        return ((short)(this[this.tabledtEvenement.id_user_creationColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_user_creation\' in table \'dtEvenement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvenement.id_user_creationColumn] = value;
+                }
+            }
+            
+            public string titre_prive {
+                get {
+                    try {
+                        return ((string)(this[this.tabledtEvenement.titre_priveColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'titre_prive\' in table \'dtEvenement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvenement.titre_priveColumn] = value;
+                }
+            }
+            
+            public string lib_annexe {
+                get {
+                    try {
+                        return ((string)(this[this.tabledtEvenement.lib_annexeColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'lib_annexe\' in table \'dtEvenement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvenement.lib_annexeColumn] = value;
+                }
+            }
+            
+            public bool journee_entiere {
+                get {
+                    try {
+                        return ((bool)(this[this.tabledtEvenement.journee_entiereColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'journee_entiere\' in table \'dtEvenement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvenement.journee_entiereColumn] = value;
+                }
+            }
+            
+            public global::System.DateTime date_fin {
+                get {
+                    try {
+                        return ((global::System.DateTime)(this[this.tabledtEvenement.date_finColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'date_fin\' in table \'dtEvenement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvenement.date_finColumn] = value;
                 }
             }
             

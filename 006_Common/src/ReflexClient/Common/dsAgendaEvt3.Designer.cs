@@ -79,6 +79,10 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnid_table;
             
+            private global::System.Data.DataColumn columnid_statut_tache;
+            
+            private global::System.Data.DataColumn columnnouveau;
+            
             public dtEvenementDataTable() {
                 this.TableName = "dtEvenement";
                 this.BeginInit();
@@ -101,6 +105,18 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn id_tableColumn {
                 get {
                     return this.columnid_table;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_statut_tacheColumn {
+                get {
+                    return this.columnid_statut_tache;
+                }
+            }
+            
+            public global::System.Data.DataColumn nouveauColumn {
+                get {
+                    return this.columnnouveau;
                 }
             }
             
@@ -139,6 +155,8 @@ namespace ReflexClient.Common {
                 this.columnid_enreg = base.Columns["id_enreg"];
                 this.columnid_event = base.Columns["id_event"];
                 this.columnid_table = base.Columns["id_table"];
+                this.columnid_statut_tache = base.Columns["id_statut_tache"];
+                this.columnnouveau = base.Columns["nouveau"];
             }
             
             private void InitClass() {
@@ -148,6 +166,10 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_event);
                 this.columnid_table = new global::System.Data.DataColumn("id_table", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_table);
+                this.columnid_statut_tache = new global::System.Data.DataColumn("id_statut_tache", typeof(byte), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_statut_tache);
+                this.columnnouveau = new global::System.Data.DataColumn("nouveau", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnouveau);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -211,6 +233,34 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tabledtEvenement.id_tableColumn] = value;
+                }
+            }
+            
+            public byte id_statut_tache {
+                get {
+                    try {
+                        return ((byte)(this[this.tabledtEvenement.id_statut_tacheColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_statut_tache\' in table \'dtEvenement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvenement.id_statut_tacheColumn] = value;
+                }
+            }
+            
+            public bool nouveau {
+                get {
+                    try {
+                        return ((bool)(this[this.tabledtEvenement.nouveauColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'nouveau\' in table \'dtEvenement\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtEvenement.nouveauColumn] = value;
                 }
             }
             

@@ -195,6 +195,10 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnlibelle_doc;
             
+            private global::System.Data.DataColumn columnnom_prenom_user;
+            
+            private global::System.Data.DataColumn columnid_groupe_liste;
+            
             public dtDocDataTable() {
                 this.TableName = "dtDoc";
                 this.BeginInit();
@@ -211,6 +215,18 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn libelle_docColumn {
                 get {
                     return this.columnlibelle_doc;
+                }
+            }
+            
+            public global::System.Data.DataColumn nom_prenom_userColumn {
+                get {
+                    return this.columnnom_prenom_user;
+                }
+            }
+            
+            public global::System.Data.DataColumn id_groupe_listeColumn {
+                get {
+                    return this.columnid_groupe_liste;
                 }
             }
             
@@ -252,6 +268,8 @@ namespace ReflexClient.Common {
             internal void InitVars() {
                 this.columnid_doc = base.Columns["id_doc"];
                 this.columnlibelle_doc = base.Columns["libelle_doc"];
+                this.columnnom_prenom_user = base.Columns["nom_prenom_user"];
+                this.columnid_groupe_liste = base.Columns["id_groupe_liste"];
             }
             
             private void InitClass() {
@@ -259,6 +277,10 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnid_doc);
                 this.columnlibelle_doc = new global::System.Data.DataColumn("libelle_doc", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnlibelle_doc);
+                this.columnnom_prenom_user = new global::System.Data.DataColumn("nom_prenom_user", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnnom_prenom_user);
+                this.columnid_groupe_liste = new global::System.Data.DataColumn("id_groupe_liste", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnid_groupe_liste);
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnid_doc}, true));
                 this.columnid_doc.AllowDBNull = false;
@@ -311,6 +333,34 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tabledtDoc.libelle_docColumn] = value;
+                }
+            }
+            
+            public string nom_prenom_user {
+                get {
+                    try {
+                        return ((string)(this[this.tabledtDoc.nom_prenom_userColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'nom_prenom_user\' in table \'dtDoc\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtDoc.nom_prenom_userColumn] = value;
+                }
+            }
+            
+            public int id_groupe_liste {
+                get {
+                    try {
+                        return ((int)(this[this.tabledtDoc.id_groupe_listeColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'id_groupe_liste\' in table \'dtDoc\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtDoc.id_groupe_listeColumn] = value;
                 }
             }
             

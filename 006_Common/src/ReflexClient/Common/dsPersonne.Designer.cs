@@ -309,9 +309,13 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnnom_prenom;
             
+            private global::System.Data.DataColumn columninitiales;
+            
             private global::System.Data.DataColumn columnnum_ordre;
             
             private global::System.Data.DataColumn columnselected;
+            
+            private global::System.Data.DataColumn columnselected_origin;
             
             public dtPersonneDataTable() {
                 this.TableName = "dtPersonne";
@@ -374,6 +378,12 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public global::System.Data.DataColumn initialesColumn {
+                get {
+                    return this.columninitiales;
+                }
+            }
+            
             public global::System.Data.DataColumn num_ordreColumn {
                 get {
                     return this.columnnum_ordre;
@@ -383,6 +393,12 @@ namespace ReflexClient.Common {
             public global::System.Data.DataColumn selectedColumn {
                 get {
                     return this.columnselected;
+                }
+            }
+            
+            public global::System.Data.DataColumn selected_originColumn {
+                get {
+                    return this.columnselected_origin;
                 }
             }
             
@@ -427,8 +443,10 @@ namespace ReflexClient.Common {
                 this.columnid_table = base.Columns["id_table"];
                 this.columnlib_societe = base.Columns["lib_societe"];
                 this.columnnom_prenom = base.Columns["nom_prenom"];
+                this.columninitiales = base.Columns["initiales"];
                 this.columnnum_ordre = base.Columns["num_ordre"];
                 this.columnselected = base.Columns["selected"];
+                this.columnselected_origin = base.Columns["selected_origin"];
             }
             
             private void InitClass() {
@@ -450,10 +468,14 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnlib_societe);
                 this.columnnom_prenom = new global::System.Data.DataColumn("nom_prenom", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnnom_prenom);
+                this.columninitiales = new global::System.Data.DataColumn("initiales", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columninitiales);
                 this.columnnum_ordre = new global::System.Data.DataColumn("num_ordre", typeof(int), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnnum_ordre);
                 this.columnselected = new global::System.Data.DataColumn("selected", typeof(bool), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnselected);
+                this.columnselected_origin = new global::System.Data.DataColumn("selected_origin", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnselected_origin);
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
@@ -604,6 +626,20 @@ namespace ReflexClient.Common {
                 }
             }
             
+            public string initiales {
+                get {
+                    try {
+                        return ((string)(this[this.tabledtPersonne.initialesColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'initiales\' in table \'dtPersonne\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtPersonne.initialesColumn] = value;
+                }
+            }
+            
             public int num_ordre {
                 get {
                     try {
@@ -629,6 +665,20 @@ namespace ReflexClient.Common {
                 }
                 set {
                     this[this.tabledtPersonne.selectedColumn] = value;
+                }
+            }
+            
+            public bool selected_origin {
+                get {
+                    try {
+                        return ((bool)(this[this.tabledtPersonne.selected_originColumn]));
+                    }
+                    catch (global::System.InvalidCastException e) {
+                        throw new global::System.Data.StrongTypingException("The value for column \'selected_origin\' in table \'dtPersonne\' is DBNull.", e);
+                    }
+                }
+                set {
+                    this[this.tabledtPersonne.selected_originColumn] = value;
                 }
             }
             
