@@ -1,4 +1,6 @@
+using System.Data;
 using System.Windows.Controls;
+using ReflexClient.Common;
 
 namespace ReflexClient.Controles
 {
@@ -9,5 +11,15 @@ namespace ReflexClient.Controles
     /// </summary>
     public class ctlSlotActivite : ContentControl
     {
+        /// <summary>Identifiant de l'activité de la case (-1 sans ligne)</summary>
+        public int Id_Enreg
+        {
+            get
+            {
+                DataRowView drv = DataContext as DataRowView;
+                dsAgendaEvt3.dtEvenementRow dr = drv == null ? null : drv.Row as dsAgendaEvt3.dtEvenementRow;
+                return dr == null ? -1 : dr.id_enreg;
+            }
+        }
     }
 }

@@ -103,6 +103,25 @@ namespace ReflexClient.ViewModels
          }
       }
 
+      /// <summary>
+      /// Première activation de la page : couches applicatives des évènements, module des
+      /// activités, utilisateur de la page, puis chargement des utilisateurs et des évènements
+      /// </summary>
+      private void Initialiser_Page()
+      {
+         _AppRdv = new claAppRdv(_oBag, _oBaseCliente);
+         _AppAbsence = new claAppAbsence(_oBag, _oBaseCliente);
+         _AppAnnonce = new claAppAnnonce(_oBag);
+         _AppTache = new claAppTache(_oBag, _oBaseCliente);
+
+         _SubVM_ModuleActivites.Initialiser();
+
+         _ViewModel_est_Initialise = true;
+
+         Action_Changer_Utilisateur();
+         Action_Charger_Page();
+      }
+
       public void Reafficher_vue()
       {
          if (_page_doit_etre_raffraichie == true)

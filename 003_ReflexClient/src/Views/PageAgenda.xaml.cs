@@ -134,7 +134,56 @@ namespace ReflexClient.Views
         }
         #endregion
 
+        #region "Initialisation"
+
+        /// <summary>
+        /// Le calendrier de la page est celui de la vue mensuelle ; les dates changées et les
+        /// suppressions faites dans la vue vont au modèle de vue
+        /// </summary>
+        private void Init_vue()
+        {
+            _oMonthView.SetCalendar(_calendarView);
+            _calendarView.Updated += _calendarView_Event_DateChanged;
+            _calendarView.Removing += _calendarView_Event_RightClicked;
+        }
+
+        /// <summary>Semaine selon les préférences de l'utilisateur, textes et agenda affiché</summary>
+        private void Init_affichage()
+        {
+            _calendarView.FirstDayOfWeek = _oBaseCliente.UserBaseSettings.Pref_Agenda_Premier_Jour_Semaine;
+            _calendarView.WeekRule = _oBaseCliente.UserBaseSettings.Pref_Agenda_Premiere_Semaine_Annee;
+            _calendarView.SetWorkDays(_oBaseCliente.UserBaseSettings.Pref_Agenda_Flags_Jours_Semaine_Travail);
+
+            chk_Mon_agenda.Content = _oLocal.GetText(Asy.IdRes, "Page_Agenda_Libelle_Mon_Agenda", "Mon agenda");
+            chk_Mon_agenda.IsChecked = _vmPage_Agenda.Mon_Agenda_checked;
+            txt_titre_liste_users.Text = _oLocal.GetText(Asy.IdRes, "Page_Agenda_Titre_Liste_Users", "Agendas partagés");
+        }
+
+        #endregion
+
         #region "Evenements des objets ViewModel or aux vsw controls"
+
+        private void vm_ListeEvenements_Actualisation(object oSender, EventArgs e)
+        {
+            if (this.Dispatcher.CheckAccess() == false)
+            {
+                this.Dispatcher.Invoke(() => { vm_ListeEvenements_Actualisation(oSender, e); });
+                return;
+            }
+
+            ResetCalendar();
+        }
+
+        private void vm_ListeUsers_Actualisation(object oSender, EventArgs e)
+        {
+            if (this.Dispatcher.CheckAccess() == false)
+            {
+                this.Dispatcher.Invoke(() => { vm_ListeUsers_Actualisation(oSender, e); });
+                return;
+            }
+
+            lst_users_agenda.ItemsSource = null;
+        }
 
         private void vm_ListeEvenements_Actualise(object oSender, EventArgs e)
         {
@@ -730,6 +779,34 @@ namespace ReflexClient.Views
             pop_Agenda.Placement = System.Windows.Controls.Primitives.PlacementMode.Right;
             pop_Agenda.IsOpen = true;
         }
+
+        /// <summary>Bulle d'une tâche non planifiée du module des activités, sous sa case</summary>
+        private void OuvrirInfosToolTipTache(ctlSlotActivite oCtl)
+        {
+            System.Data.DataRowView drv = oCtl.DataContext as System.Data.DataRowView;
+            dsAgendaEvt3.dtEvenementRow dr = drv == null ? null : drv.Row as dsAgendaEvt3.dtEvenementRow;
+            if (dr == null)
+                return;
+
+            FermerInfosToolTip();
+
+            this._Id_Evenement_ToolTip = dr.id_enreg;
+
+            tooltip_Agenda.Title = GetData(dr.id_table, dr.id_enreg, 0);
+            tooltip_Agenda.DataRow = new Tuple<int, int, string, int>((int)dr.id_table, dr.id_enreg, "", _oBag.UserInfo.Id_User);
+            tooltip_Agenda.DeleteActionVisible = false;
+            tooltip_Agenda.EditActionVisible = true;
+
+            PanelBase myPannel = ChargerPanelEvent(dr.id_table, dr.id_enreg);
+            if (myPannel is null)
+                return;
+
+            tooltip_Agenda.MainPanel = myPannel;
+
+            pop_Agenda.PlacementTarget = oCtl;
+            pop_Agenda.Placement = System.Windows.Controls.Primitives.PlacementMode.Right;
+            pop_Agenda.IsOpen = true;
+        }
         #endregion
 
         #region "fonctions d'aide à la visualisation du contenu"
@@ -1159,6 +1236,27 @@ namespace ReflexClient.Views
             }
         }
 
+        /// <summary>
+        /// Ajoute l'évènement au calendrier, à la couleur de son utilisateur et marqué de ses initiales
+        /// </summary>
+        private void AppendUserEvent(ReflexClient.Common.dsAgendaEvt1.dtEvenementRow drEnreg, string sInitiales)
+        {
+            if (drEnreg == null)
+                return;
+
+            bool bInvitation = drEnreg.id_user_agenda == _oBag.UserInfo.Id_User;
+
+            vswCalendarEvent evt = new vswCalendarEvent(drEnreg.id_event);
+            this.AppendUserEvent(drEnreg, ref evt, bInvitation);
+
+            evt.ChipText = sInitiales;
+            int idxCouleur;
+            if (_dic_User.TryGetValue(drEnreg.id_user_agenda, out idxCouleur))
+                evt.BackColorIndex = idxCouleur;
+
+            _calendarView.AddEvent(evt);
+        }
+
         private void RefreshEvent(ReflexClient.Common.dsAgendaEvt1.dtEvenementRow dr)
         {
             bool bInvitation = dr.id_user_agenda == _oBag.UserInfo.Id_User;
@@ -1198,6 +1296,62 @@ namespace ReflexClient.Views
 
                     break;
             }
+        }
+
+        private void AppendUserEvenementAnnonce(ReflexClient.Common.dsAgendaEvt1.dtEvenementRow drEnreg, ref vswCalendarEvent evt, bool bInvitation)
+        {
+            //
+            // Détermine l'aspect de l'annonce (modifiable par son créateur, comme une absence)
+            //
+            evt.EventType = eCalendarEventType.Announcement;
+
+            evt.SetDateTimeUTC(drEnreg.date_debut, drEnreg.date_fin, drEnreg.journee_entiere);
+
+            evt.Text = drEnreg.titre;
+
+            evt.RightIcon = drEnreg.nouveau ? eCalendarIcon.New : eCalendarIcon.None;
+
+            evt.Rights.CanUserModifyDates = false;
+            evt.Rights.CanUserDelete = false;
+
+            if (_oBag.UserInfo.Modification_CRM_Autorisee)
+            {
+                if (drEnreg.id_user_creation == _oBag.UserInfo.Id_User || _oBag.UserInfo.SuperUser)
+                {
+                    evt.Rights.CanUserDelete = true;
+                    evt.Rights.CanUserModifyDates = true;
+                }
+            }
+
+            evt.IsCanceled = false;
+        }
+
+        private void AppendUserEvenementTache(ReflexClient.Common.dsAgendaEvt1.dtEvenementRow drEnreg, ref vswCalendarEvent evt, bool bInvitation)
+        {
+            //
+            // Détermine l'aspect de la tâche planifiée
+            //
+            evt.EventType = eCalendarEventType.Task;
+
+            evt.SetDateTimeUTC(drEnreg.date_debut, drEnreg.date_fin, drEnreg.journee_entiere);
+
+            evt.Text = drEnreg.titre;
+
+            evt.RightIcon = eCalendarIcon.None;
+
+            evt.Rights.CanUserModifyDates = false;
+            evt.Rights.CanUserDelete = false;
+
+            if (_oBag.UserInfo.Modification_CRM_Autorisee)
+            {
+                if (bInvitation || drEnreg.id_user_creation == _oBag.UserInfo.Id_User || _oBag.UserInfo.SuperUser)
+                {
+                    evt.Rights.CanUserDelete = true;
+                    evt.Rights.CanUserModifyDates = true;
+                }
+            }
+
+            evt.IsCanceled = false;
         }
 
         private void AppendUserEvenementAbsence(ReflexClient.Common.dsAgendaEvt1.dtEvenementRow drEnreg, ref vswCalendarEvent evt, bool bInvitation)

@@ -157,6 +157,35 @@ namespace ReflexClient.Views
             }
 		}
 
+		/// <summary>
+		/// La liste des documents relue : la grille reprend la vue de la liste (ses colonnes sont
+		/// celles de la liste)
+		/// </summary>
+		private void Nettoyer_Reinstaller_Liste_SelectionMessenger(object o, EventArgs e)
+		{
+			if (!this.Dispatcher.CheckAccess()) {
+				this.Dispatcher.Invoke((Action)delegate {
+					this.Nettoyer_Reinstaller_Liste_SelectionMessenger(o, e);
+				});
+				return;
+			}
+
+			_Grid.ItemsSource = LeVM.dv_ListeDoc;
+		}
+
+		/// <summary>
+		/// Dialogue de partage du document (ou des documents) : le niveau et les utilisateurs choisis
+		/// </summary>
+		private bool mydialog_partage_docs(dsXmldoc0.crmd_xmldocRow p_doc, List<Tuple<short, int>> p_users, bool p_Plusieurs_Documents, out eNiveauPartageDoc p_niveau_part, out List<Tuple<short, int>> p_list_users)
+		{
+			var oDialogue = new ReflexClient.Fenetres.WinDialogXmldocPartage(_oBag, _oBaseCliente) { Owner = Window.GetWindow(this) };
+			oDialogue.Charger((int)p_doc.id_user_prop, (eNiveauPartageDoc)p_doc.niveau_part, p_users, true, p_Plusieurs_Documents);
+			bool bResultat = oDialogue.ShowDialog() == true;
+			p_niveau_part = oDialogue.niveau_part;
+			p_list_users = oDialogue.list_users_partage;
+			return bResultat;
+		}
+
 		private void UserControl_PreviewKeyDown(object sender, KeyEventArgs eArg)
 		{
 			if (eArg.Key == Key.F5)

@@ -51,14 +51,14 @@ namespace ReflexClient.Views
       }
 
       var itemTypeType = itemType;
-      if (item.GetType() == typeof(EcranVide))
+      if (item.GetType() == typeof(VM_PageAccueil))
       {
         return this.template_PageVide;
       }
 
-      if (itemTypeType == typeof(EcranPage))
+      if (itemTypeType == typeof(VM_ListeCRM))
       {
-        var idPage = ((EcranPage)item).Id_Page;
+        var idPage = ((VM_ListeCRM)item).Id_Page;
         switch (idPage)
         {
           case ePage.eptSocietes:

@@ -166,7 +166,7 @@ namespace ReflexClient.Views
                     if (n.nouveau)
                         bi = new System.Windows.Media.Imaging.BitmapImage(new Uri(Constantes.ctTableImageINSERT, UriKind.Relative));
                     else
-                        bi = ImagesTache.ImageStatut((eStatutTache)n.id_statut_tache);
+                        bi = VM_DetailTache.Get_Image_From_Id_Statut((eStatutTache)n.id_statut_tache);
                 }
                 catch (Exception)
                 {
@@ -197,7 +197,7 @@ namespace ReflexClient.Views
                     b = false;
                 if (b == false & (n == eStatutTache.Aucun))
                     return null;
-                bi = ImagesTache.ImageStatut(n);
+                bi = VM_DetailTache.Get_Image_From_Id_Statut(n);
             }
             catch (Exception)
             {
@@ -221,7 +221,7 @@ namespace ReflexClient.Views
             System.Windows.Media.Imaging.BitmapImage bi = null;
             try
             {
-                bi = ImagesTache.ImagePriorite(System.Convert.ToInt32(value));
+                bi = VM_DetailTache.Get_Image_From_Id_Priorite(System.Convert.ToInt32(value));
             }
             catch (Exception)
             {
