@@ -395,6 +395,34 @@ namespace ReflexClient.Fenetres
 			}
 		}
 
+		/// <summary>
+		/// Filtre par type de catégorie (tables BailleurCat, LocationCat) : un choix par type, du
+		/// type 1 au plus grand type de la liste (FiltrerGrille filtre sur le rang + 1).
+		/// </summary>
+		private void ChargerFiltreProfil()
+		{
+			cbo_Filtre.Items.Clear();
+			DataTable dtCodes = ds_ListeCodes.Tables[0];
+			if (!dtCodes.Columns.Contains("TypeCategorie"))
+				return;
+
+			int iTypeMax = 0;
+			foreach (DataRow row in dtCodes.Rows)
+			{
+				int iType;
+				if (int.TryParse(Convert.ToString(row["TypeCategorie"]), out iType) && iType > iTypeMax)
+					iTypeMax = iType;
+			}
+			for (int iType = 1; iType <= iTypeMax; iType++)
+				cbo_Filtre.Items.Add(iType.ToString());
+		}
+
+		/// <summary>Grille des catégories de bailleurs : les mêmes colonnes code et libellé.</summary>
+		private void ChargerListeBailleurCat()
+		{
+			ChargerGridCodeLib();
+		}
+
 		private void ChargerGridCodeLib()
 		{
 			_Grid.Columns.Clear();
