@@ -2166,6 +2166,9 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnSuffixeMesureERP);
                 this.columnValuesArray = new global::System.Data.DataColumn("ValuesArray", typeof(string), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnValuesArray);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnTypeCube}, true));
+                this.columnTypeCube.AllowDBNull = false;
             }
             
             protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
