@@ -30,7 +30,7 @@ Partial Public Class frmExemple
     ' viewListeModelesCube.Ouvrir_Document, list view
     Private Sub Ouvrir_Liste(ByVal p_TypeCube As eTypeCube, ByVal p_Id_xmldoc As Integer)
         Dim oForm As New frmListe()
-        oForm.Contexte_TableListe = eSchemaTable._
+        oForm.Contexte_TableListe = eSchemaTable.Aucun ' 003 passes eSchemaTable._ (the same value, a name VB cannot write)
         oForm.Contexte_TypeCube = p_TypeCube
         oForm.Contexte_Id_xmldoc = p_Id_xmldoc
         If Not oForm.Formulaire_Configurer(_oBag, _oUser, _oBaseCliente) Then
