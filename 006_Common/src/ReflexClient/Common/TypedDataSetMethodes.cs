@@ -216,15 +216,10 @@ namespace ReflexClient.Common
                 return null;
             }
 
-            /// <summary>The users and groups the document is shared with (table, record), its cancelled shares left out.</summary>
-            public List<Tuple<short, int>> ToList_active_users()
+            /// <summary>The document's shares still in force: (table, record) of each user or group.</summary>
+            public System.Collections.Generic.List<System.Tuple<short, int>> ToList_active_users()
             {
-                List<Tuple<short, int>> l_Liste = new List<Tuple<short, int>>();
-                foreach (crmd_xmldoc_partRow l_Row in this.Rows)
-                {
-                    if (l_Row.RowState != DataRowState.Deleted && !l_Row.annule) l_Liste.Add(Tuple.Create((short)l_Row.id_table, l_Row.id_enreg));
-                }
-                return l_Liste;
+                return System.Linq.Enumerable.ToList(this.Where(r => r.RowState != DataRowState.Deleted && !r.annule).Select(r => System.Tuple.Create((short)r.id_table, r.id_enreg)));
             }
 
             /// <summary>Cancels every share of the document.</summary>
