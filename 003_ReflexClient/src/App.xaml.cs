@@ -48,7 +48,9 @@ namespace ReflexClient
 
             p_mainViewModel = new MainViewModel();
             p_mainWindow = new MainWindow();
-            p_mainViewModel.Demarrer();
+            // Licence refused, no base or login given up: the application is shutting down
+            if (!p_mainViewModel.Demarrer())
+                return;
 
             p_mainWindow.DataContext = p_mainViewModel;
             p_mainWindow.Show();

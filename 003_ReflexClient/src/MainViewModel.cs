@@ -199,7 +199,7 @@ namespace ReflexClient
 
         #endregion
         #region Gestion de départ de l'application
-        public void Demarrer()
+        public bool Demarrer()
         {
             this._oBag.AddTraceIn("ReflexClientWPF.WPF.MainWindowViewModel.Demarrer()");
             SplashScreen splash;
@@ -235,7 +235,7 @@ namespace ReflexClient
             if (!_session.Initialiser_Application(_oBag, _oBaseCliente))
             {
                 System.Windows.Application.Current.Shutdown();
-                return;
+                return false;
             }
             this.WinUser = new claWinUser(this._oBag, this._oBaseCliente);
 
@@ -260,7 +260,7 @@ namespace ReflexClient
             {
                 this._oBaseCliente.Terminer();
                 System.Windows.Application.Current.Shutdown();
-                return;
+                return false;
             }
             this._win1Layer = new ReflexClient.WinForm.ClaWin1Layer(this._oBag.Local, this.WinUser, this._oBaseCliente);
 
@@ -273,6 +273,7 @@ namespace ReflexClient
 
             this._oBag.AddTraceOut("ReflexClientWPF.WPF.MainWindowViewModel.Demarrer()");
             this._oBag.AddTraceSeparator();
+            return true;
         }
 
         #region Gestion des évènements de synchronisation
