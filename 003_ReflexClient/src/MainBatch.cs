@@ -78,7 +78,12 @@ namespace ReflexClient
       if (!this.Initialiser_CRM())
         return false;
       this.rfxLN = new claRfxLN(this.bag, this.appLayer, this.winUser);
-      if (!this.rfxLN.Controler_Licence() || (!this.Controler_Consolidation() || !this.Poser_Lock()))
+      if (!this.rfxLN.Controler_Licence())
+      {
+        this.appLayer.Terminer();
+        return false;
+      }
+      if (!this.Controler_Consolidation() || !this.Poser_Lock())
         return false;
       this.bag.AddTraceOut("Identification");
       return true;

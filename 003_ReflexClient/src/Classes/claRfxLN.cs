@@ -71,6 +71,8 @@ namespace ReflexClient.Classes
                 // puis option consolidation automatique
                 if (!mykLicenceManager.VL("q"))
                 {
+                    // Sans fenêtre : le refus est écrit dans le journal du batch
+                    mykBags.Batch.Journal.AjouterWarning(mykLicenceManager.Texte_Etat_Licence());
                     mykBags.AddTraceOut("Lecture licence");
                     return false;
                 }
