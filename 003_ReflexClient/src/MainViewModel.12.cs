@@ -59,15 +59,13 @@ namespace ReflexClient
         }
 
         /// <summary>
-        /// The pages the user may open: home, the CRM lists and agenda, the cubes.
+        /// The pages the user may open: home, the CRM lists and agenda, the cubes. They are built
+        /// once: after a synchronisation the user is reloaded and the pages are refreshed
+        /// (Application_Raffraichir_Pages), the page shown stays.
         /// </summary>
         private void Application_Init_User_Pages()
         {
-            foreach (IViewModelPage page in _pages.Values)
-            {
-                try { page.Terminer(); } catch { }
-            }
-            _pages.Clear();
+            if (_pages.Count > 0) return;
 
             _pages.Add(ePage.ACCUEIL, new VM_PageAccueil(ePage.ACCUEIL));
 
