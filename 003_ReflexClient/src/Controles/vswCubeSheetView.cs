@@ -105,7 +105,7 @@ namespace ReflexClient.Controles
                 Canvas.SetLeft(m_SelectedRowHeaderVisualHost, m_HorizontalOffset);
             if (m_SelectedHeaderBoxVisualHost != null)
             {
-                if (m_SelectedHeaderBox.Group.Header.Axis.Dimension == eCubeDimension.SERIE)
+                if (m_SelectedHeaderBox.Group.Header.Axis.Dimension == eCubeDimension.Row)
                 {
                     Canvas.SetLeft(m_SelectedHeaderBoxVisualHost, m_HorizontalOffset);
                 }
@@ -135,7 +135,7 @@ namespace ReflexClient.Controles
             Draw_Selection();
             if (m_SelectedHeaderBox != null)
             {
-                if (m_SelectedHeaderBox.Header.Axis.Dimension == eCubeDimension.COMPTEUR)
+                if (m_SelectedHeaderBox.Header.Axis.Dimension == eCubeDimension.Column)
                 {
                     OnColumnHeaderClick(m_SelectedHeaderBox, p_point);
                 }
