@@ -107,7 +107,7 @@ namespace ReflexClient.Controles.Cube
             ShowStatus(tag);
 
             _CubeRawTable.CaseSensitive = true;
-            _Text3 = "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionZ).ToString();
+            _Text3 = "StatutCourant = " + Convert.ToInt32(eCubeDimension.None).ToString();
             if (_Text1.Length > 0) SqlTools.addAnd(ref _Text3, _Text1);
             SqlTools.addOr(ref _Text3, "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionY).ToString());
 
@@ -161,7 +161,7 @@ namespace ReflexClient.Controles.Cube
                 return false;
             }
 
-            _Text3 = "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionZ).ToString();
+            _Text3 = "StatutCourant = " + Convert.ToInt32(eCubeDimension.None).ToString();
             if (_Text1.Length > 0) SqlTools.addAnd(ref _Text3, _Text1);
 
             SqlTools.addOr(ref _Text3, "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionX).ToString());

@@ -294,7 +294,7 @@ namespace ReflexClient.Controles.Cube
                     init_header[iLevel].ToolTipText = fLevels[iLevel].LongName + CstColor.CarReturn + init_header[iLevel].Key.GetLabel(ReflexClient.Common.eCubeTitleDisplay.Code, false, CstColor.defaultColorCodeStyleWinPicker);
                 }
             }
-            if (! (this._MeasureDimension == ReflexClient.Common.eCubeDimension.Dimension1))
+            if (! (this._MeasureDimension == ReflexClient.Common.eCubeDimension.None))
             {
                 for (iLevel = oAxis.FirstLevelndex; iLevel <= 2; iLevel++)
                 {
@@ -309,7 +309,7 @@ namespace ReflexClient.Controles.Cube
                     }
                 }
             }
-            if ((this._MeasureDimension == ReflexClient.Common.eCubeDimension.Dimension1) && (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3))
+            if ((this._MeasureDimension == ReflexClient.Common.eCubeDimension.None) && (oAxis.Dimension == ReflexClient.Common.eCubeDimension.Dimension3))
                 init_header.Set_MeasureProperties(this._MeasureList[0]);
             return init_header;
         }

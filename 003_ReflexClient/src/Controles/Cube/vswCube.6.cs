@@ -232,9 +232,9 @@ namespace ReflexClient.Controles.Cube
             string measureName = "";
 
             if (_Text1.Length > 0)
-                this._Text3 = "CubeFilter=" + Convert.ToInt32(eCubeDimension.Entier).ToString() + " and column like '" + _Text1;
+                this._Text3 = "CubeFilter=" + Convert.ToInt32(eCubeDimension.None).ToString() + " and column like '" + _Text1;
             else
-                this._Text3 = "CubeFilter=" + Convert.ToInt32(eCubeDimension.Entier).ToString();
+                this._Text3 = "CubeFilter=" + Convert.ToInt32(eCubeDimension.None).ToString();
 
             this._Text4 = "";
 
@@ -246,7 +246,7 @@ namespace ReflexClient.Controles.Cube
                     {
                         _expression = "";
 
-                        if (_MeasureDimension == eCubeDimension.Entier)
+                        if (_MeasureDimension == eCubeDimension.None)
                             measureName = _MeasureList[0].CubeName;
                         else
                             measureName = "";
