@@ -107,9 +107,9 @@ namespace ReflexClient.Controles.Cube
             ShowStatus(tag);
 
             _CubeRawTable.CaseSensitive = true;
-            _Text3 = "StatutCourant = " + Convert.ToInt32(eCubeDimension.None).ToString();
+            _Text3 = ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.None).ToString();
             if (_Text1.Length > 0) SqlTools.addAnd(ref _Text3, _Text1);
-            SqlTools.addOr(ref _Text3, "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionY).ToString());
+            SqlTools.addOr(ref _Text3, ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.PositionY).ToString());
 
             _Text4 = "";
             _AxisColumn = new vswCubeAxis(this, eCubeDimension.PositionY);
@@ -161,10 +161,10 @@ namespace ReflexClient.Controles.Cube
                 return false;
             }
 
-            _Text3 = "StatutCourant = " + Convert.ToInt32(eCubeDimension.None).ToString();
+            _Text3 = ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.None).ToString();
             if (_Text1.Length > 0) SqlTools.addAnd(ref _Text3, _Text1);
 
-            SqlTools.addOr(ref _Text3, "StatutCourant = " + Convert.ToInt32(eCubeDimension.PositionX).ToString());
+            SqlTools.addOr(ref _Text3, ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.PositionX).ToString());
 
             SqlTools.addParentheses(ref _Text3);
             SqlTools.addAnd(ref _Text3, GetMeasureFilter());

@@ -232,9 +232,9 @@ namespace ReflexClient.Controles.Cube
             string measureName = "";
 
             if (_Text1.Length > 0)
-                this._Text3 = "CubeFilter=" + Convert.ToInt32(eCubeDimension.None).ToString() + " and column like '" + _Text1;
+                this._Text3 = ct_MeasureFieldName + "=" + Convert.ToInt32(eCubeDimension.None).ToString() + " and " + _Text1;
             else
-                this._Text3 = "CubeFilter=" + Convert.ToInt32(eCubeDimension.None).ToString();
+                this._Text3 = ct_MeasureFieldName + "=" + Convert.ToInt32(eCubeDimension.None).ToString();
 
             this._Text4 = "";
 
