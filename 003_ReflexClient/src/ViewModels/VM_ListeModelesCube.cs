@@ -198,7 +198,12 @@ namespace ReflexClient.ViewModels
         public bool Switch_vue_cubes
         {
             get { return _Switch_vue_cubes; }
-            set { SetProperty(ref _Switch_vue_cubes, value); }
+            set
+            {
+                // Les modèles listés dépendent de la vue (cubes ou listes) : relus au changement
+                if (SetProperty(ref _Switch_vue_cubes, value) && Model_est_Charge)
+                    Action_Charger_Liste_Modeles((int)Contexte_TypeCube);
+            }
         }
 
         /// <summary>
