@@ -271,6 +271,7 @@ namespace ReflexClient.Fenetres
             _col_select_contact.MinWidth = 30;
             _col_select_contact.Header = "";
             this._col_select_contact.SetFormat(false);
+            System.ComponentModel.DependencyPropertyDescriptor.FromProperty(CalreVo.Wpf.vswDataGridCheckBoxColumn.FilterIsCheckedProperty, typeof(CalreVo.Wpf.vswDataGridCheckBoxColumn)).AddValueChanged(_col_select_contact, _col_select_contact_ControlFilterPropertyChanged);
          }
 
          //*************************************************************************
@@ -326,6 +327,7 @@ namespace ReflexClient.Fenetres
             this._col_select_user.MinWidth = 30;
             this._col_select_user.IsSelectColumn = true;
             this._col_select_user.SetFormat(false);
+            System.ComponentModel.DependencyPropertyDescriptor.FromProperty(CalreVo.Wpf.vswDataGridCheckBoxColumn.FilterIsCheckedProperty, typeof(CalreVo.Wpf.vswDataGridCheckBoxColumn)).AddValueChanged(_col_select_user, _col_select_user_ControlFilterPropertyChanged);
          }
 
          //*************************************************************************
