@@ -681,6 +681,9 @@ namespace ReflexClient.ViewModels
             switch (p_oCleProfilRegis)
             {
                 //Privilege de Création
+                case eCleProfilRegis.Priv_Creer_Suspect:
+                    Model.chk_crea_Suspect = bVal1;
+                    break;
                 case eCleProfilRegis.Priv_Creer_Prospect:
                     Model.chk_crea_Prospect = bVal1;
                     break;
@@ -698,6 +701,9 @@ namespace ReflexClient.ViewModels
                     break;
                 
                 //Privilege d'Erp.
+                case eCleProfilRegis.Priv_ERP_Suspect:
+                    Model.chk_erp_Suspect = bVal1;
+                    break;
                 case eCleProfilRegis.Priv_ERP_Prospect:
                     Model.chk_erp_Prospect = bVal1;
                     break;
