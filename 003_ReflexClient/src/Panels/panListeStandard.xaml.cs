@@ -270,6 +270,12 @@ public partial class panListeStandard : PanelBase
 
     Toolbar_Export_Initialiser();
 
+    // Actions de la bulle de la liste
+    tooltip_list.CloseCommand = new RelayCommand(p => tooltip_list_Fermer(tooltip_list, EventArgs.Empty));
+    tooltip_list.EditCommand = EditEventToolTip;
+    tooltip_list.DeleteCommand = DeleteEventToolTip;
+    tooltip_list.FavorisCommand = FavorisToolTip;
+
     Localiser();
 
     _Table_Ref = _oBaseCliente.Schema.Tables[Id_Table];
