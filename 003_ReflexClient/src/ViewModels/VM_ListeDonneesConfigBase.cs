@@ -160,10 +160,10 @@ namespace ReflexClient.ViewModels
             {
                 if (!string.IsNullOrWhiteSpace(this._back_Model.sort_field[i]))
                 {
-                    StringTools.Concat(ref str, "order by [", this._back_Model.sort_field[i]);
+                    StringTools.Concat(ref str, ", ", "[" + this._back_Model.sort_field[i] + "]");
                     if (!this._back_Model.sort_asc[i])
                     {
-                        str = str + " [asc]";
+                        str = str + " DESC";
                     }
                 }
             }
