@@ -253,14 +253,14 @@ namespace ReflexClient.Fenetres
             string strGroupeFiltre = strGroupeParent.Replace("'", "''");
 
             arowChamps_Groupe =
-               (dsListeConfig.dtListeGroupeRow[])dt_Champ_Groupe_field.Select("ParentGroup = '" + strGroupeFiltre + "'", "");
+               (dsListeConfig.dtListeGroupeRow[])dt_Champ_Groupe_field.Select("isnull(ParentName,'') = '" + strGroupeFiltre + "'", "");
 
-            string strChampApplication = "ChampApplication";
+            string strChampApplication = "FilterEnabled";
             if (this.cible != eCible.Filtre)
-                strChampApplication = "filtrable"; 
+                strChampApplication = "GridEnabled";
 
            arowChamps = (dsListeConfig.dtListeChampRow[])this.dt_Champ.Select(
-                 "ParentGroup = '" + strGroupeFiltre + "' AND " + strChampApplication + " = 1"
+                 "isnull(GroupName,'') = '" + strGroupeFiltre + "' AND " + strChampApplication + " = True"
            , "FieldName ASC");
 
 
