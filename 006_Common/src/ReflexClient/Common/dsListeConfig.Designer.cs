@@ -505,6 +505,7 @@ namespace ReflexClient.Common {
                 base.Columns.Add(this.columnWidth);
                 this.columnid_Style = new global::System.Data.DataColumn("id_Style", typeof(short), null, global::System.Data.MappingType.Element);
                 base.Columns.Add(this.columnid_Style);
+                base.Columns.Add(new global::System.Data.DataColumn("Fixe", typeof(bool)) { DefaultValue = false });
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnFieldName}, true));
                 this.columnFieldName.AllowDBNull = false;
