@@ -14,7 +14,7 @@ namespace ReflexClient.ViewModels
 		/// Constructeur du ViewModel VM_ListeSocietes qui amène les actions et les fonctions.
 		/// </summary>
 		public VM_ListeSocietes(ReflexClient.Common.claBag p_oBag, ReflexClient.AppLayer.ClaAppLayer p_oBaseCliente)
-			: base(p_oBag, p_oBaseCliente, global::ePage.e004, global::eSchemaTable.listesocietes)
+			: base(p_oBag, p_oBaseCliente, global::ePage.ListeSocietes, global::eSchemaTable.listesocietes)
 		{
 			this._vm_Config = new VM_ListeSocietesConfig(this._oBag, p_oBaseCliente, this);
 
