@@ -8,7 +8,7 @@ namespace ReflexClient.ViewModels
 
 		private Common.claXMLListeParamAnnonces _oListeParam;
 
-		public VM_ListeAnnonces(claBag p_oBag, ReflexClient.AppLayer.ClaAppLayer p_oBaseCliente) : base(p_oBag, p_oBaseCliente, ePage.ID_PAGE_LISTE_ANNONCES, eSchemaTable.stTi192_flux)
+		public VM_ListeAnnonces(claBag p_oBag, ReflexClient.AppLayer.ClaAppLayer p_oBaseCliente) : base(p_oBag, p_oBaseCliente, ePage.ID_PAGE_LISTE_ANNONCES, eSchemaTable.ANNONCE)
 		{
             _SubVM_Config = new VM_ListeAnnoncesConfig(_oBag, p_oBaseCliente, this);
 

@@ -46,6 +46,20 @@ namespace ReflexClient.ViewModels
             if (_Liste_est_chargee)
                 Liste_Reafficher();
         }
+
+        /// <summary>Les couches de la liste : ses documents, sa configuration et les contacts.</summary>
+        protected override void Initialiser()
+        {
+            base.Initialiser();
+
+            _App_Doc = new ReflexClient.AppLayer.claAppXmldoc(_oBag, _Domaine_Doc, (byte)_Id_Page);
+            _iAppListeParam = new ReflexClient.AppLayer.claAppContact(_oBag);
+            _App_ListeParam = new ReflexClient.AppLayer.claAppListeParamContacts(_oBag, _oBaseCliente);
+            _App_ListeParam.Initialiser();
+            _dt_Groupe = _App_ListeParam.Get_table_Groupes();
+            _ViewModel_est_Initialise = true;
+            Raise_ViewModel_Initialise(new EventArgs());
+        }
         public override void Terminer()
         {
             base.Terminer();

@@ -47,7 +47,7 @@ namespace ReflexClient.ViewModels
         /// <param name="p_oBag">Classe conteneur</param>
         /// <param name="p_oBaseCliente">Base cliente</param>
         public VM_ListeNotes(claBag p_oBag, ClaAppLayer p_oBaseCliente)
-            : base(p_oBag, p_oBaseCliente, ePage.Liste_Notes, eSchemaTable.tp_XMLSyst_Listes_notes)
+            : base(p_oBag, p_oBaseCliente, ePage.Liste_Notes, eSchemaTable.MEMO)
         {
             this._VM_Config = new VM_ListeNotesConfig(_oBag, p_oBaseCliente, this);
             // Initialisation des droits sur les contrôles
@@ -85,6 +85,20 @@ namespace ReflexClient.ViewModels
 
             return;
 
+        }
+
+        /// <summary>Les couches de la liste : ses documents, sa configuration et les notes.</summary>
+        protected override void Initialiser()
+        {
+            base.Initialiser();
+
+            _App_Doc = new ReflexClient.AppLayer.claAppXmldoc(_oBag, _Domaine_Doc, (byte)_Id_Page);
+            _iAppListeParam = _tmp_App_Doc = new claAppMemo(_oBag, _oBaseCliente, eSchemaTable.none);
+            _App_ListeParam = new ReflexClient.AppLayer.claAppListeParamNotes(_oBag, _oBaseCliente);
+            _App_ListeParam.Initialiser();
+            _dt_Groupe = _App_ListeParam.Get_table_Groupes();
+            _ViewModel_est_Initialise = true;
+            Raise_ViewModel_Initialise(new EventArgs());
         }
         #endregion
 

@@ -41,11 +41,25 @@ namespace ReflexClient.ViewModels
 			}
 		}
 
+		/// <summary>Les couches de la liste : ses documents, sa configuration et les rendez-vous.</summary>
+		protected override void Initialiser()
+		{
+			base.Initialiser();
+
+			_App_Doc = new ReflexClient.AppLayer.claAppXmldoc(_oBag, _Domaine_Doc, (byte)_Id_Page);
+			_iAppListeParam = new ReflexClient.AppLayer.claAppRdv(_oBag, _oBaseCliente);
+			_App_ListeParam = new ReflexClient.AppLayer.claAppListeParamRdv(_oBag, _oBaseCliente);
+			_App_ListeParam.Initialiser();
+			_dt_Groupe = _App_ListeParam.Get_table_Groupes();
+			_ViewModel_est_Initialise = true;
+			Raise_ViewModel_Initialise(new EventArgs());
+		}
+
 		/// <summary>
 		/// Constructeur
 		/// </summary>
 		public VM_ListeRdv(claBag p_oBag, AppLayer.ClaAppLayer p_oBaseCliente)
-			: base(p_oBag, p_oBaseCliente, ePage.LISTE_RDV, eSchemaTable.REFLEX_DOCS)
+			: base(p_oBag, p_oBaseCliente, ePage.LISTE_RDV, eSchemaTable.RDV)
 		{
 			this.focus_Config = new VM_ListeRdvConfig(_oBag, p_oBaseCliente, this);
 			this._Nom_colonne_Soundex = "";
