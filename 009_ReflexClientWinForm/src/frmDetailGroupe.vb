@@ -134,7 +134,7 @@ Partial Public Class frmDetailGroupe
     ''' fails.
     ''' </summary>
     Private _EtatCheckBoxesAction() As sEtatCheckBoxesAction
-    Private _ToolTip As ToolTip
+    Private _ToolTip As New ToolTip
 #End Region
 
 End Class

@@ -7,10 +7,10 @@ Imports ReflexClient.WinForm
 
 ''' <summary>
 ''' Builds what 003's MainViewModel builds for 009 (claBag, ClaAppLayer, claWinUser, ClaWin1Layer)
-''' and opens a window whose buttons open 009's screens as 003 does. 003's own steps (licence
-''' check, choice of the base, login, synchronisations) are not part of it: without them the user
-''' has no option and no base is open, so a screen that reads the base ends in its own error
-''' handling.
+''' opens the user's last base as 003 does, and a window whose buttons open 009's screens as 003 does.
+''' 003's other steps (licence check, login, synchronisations) are not part of it: without them the
+''' user has no option. Without a server the base does not open (after the code's own retries) and
+''' a screen that reads the base ends in its own error handling.
 ''' </summary>
 Public Module Programme
 
@@ -32,6 +32,8 @@ Public Module Programme
         AddHandler Application.ThreadException, Sub(sender, e) MsgBox(e.Exception.Message, MsgBoxStyle.Critical)
 
         Dim oBaseCliente As New ClaAppLayer(oBag)
+        ' claRfxSession.Initialiser_Base: opens the user's last base (without a server, its own error message).
+        If Not oBaseCliente.Initialize(If(oBag.UserGlobalSettings.Lastbase = "", "ReflexClient", oBag.UserGlobalSettings.Lastbase)) Then MsgBox(oBaseCliente.ErrorMsg, MsgBoxStyle.Critical)
         Dim oWinUser As New claWinUser(oBag, oBaseCliente)
         Dim oWin1Layer As New ClaWin1Layer(oBag.Local, oWinUser, oBaseCliente)
 
