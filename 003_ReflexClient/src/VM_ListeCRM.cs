@@ -210,7 +210,7 @@ namespace ReflexClient
         public ReflexClient.ViewModels.VM_ListeDonneesBase VM_Document
         {
             get { return _VM_ListeDonnees; }
-            set { base.SetProperty(ref _VM_ListeDonnees, value, "iy"); }
+            set { base.SetProperty(ref _VM_ListeDonnees, value, "VM_Document"); }
         }
         // --------------------------------------------------------------
         private void fb_Controle_Doc_Selection()
