@@ -58,7 +58,8 @@ namespace MahApps.Metro.IconPacks
     public enum PackIconMaterialKind
     {
         None, Account, AccountMultiple, AccountOff, BugOutline, Cancel, Check, CheckboxBlankCircle,
-        CheckboxBlankCircleOutline, ClockAlert, Close, Database, HelpCircle, Hexagram, Logout, Minus, Plus, PlusThick
+        CheckboxBlankCircleOutline, ClockAlert, Close, Database, File, FileExcelBox, FileImage, FilePdfBox,
+        FileWordBox, HelpCircle, Hexagram, Logout, Minus, PackageVariant, Paperclip, Plus, PlusThick
     }
 
     public enum PackIconMaterialLightKind { None }
