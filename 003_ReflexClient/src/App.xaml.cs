@@ -45,6 +45,8 @@ namespace ReflexClient
 
 
             WindowsFormsHost.EnableWindowsFormsInterop();
+            // The Metro theme and accent the windows' brushes come from (BaseLight, Blue); MainViewModel then applies the user's
+            MahApps.Metro.ThemeManager.ChangeAppStyle(this, MahApps.Metro.ThemeManager.GetAccent("Blue"), MahApps.Metro.ThemeManager.GetAppTheme("BaseLight"));
 
             p_mainViewModel = new MainViewModel();
             p_mainWindow = new MainWindow();
