@@ -285,6 +285,11 @@ namespace CalreVo.Controls
                 return;
             }
             // GroupProportion: proportion in relation to the *group* node
+            if (_GroupNode.TotalValue == 0)
+            {
+                _GroupProportion = 0;
+                return;
+            }
             _GroupProportion = (double)(_TotalValue / _GroupNode.TotalValue);
         }
 

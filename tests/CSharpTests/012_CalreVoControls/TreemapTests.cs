@@ -27,5 +27,28 @@ namespace ReflexClient.Tests
                 Assert.InRange(share, (double)values[slice.Node.Item.Code] / 100 - 0.02, (double)values[slice.Node.Item.Code] / 100 + 0.02);
             }
         }
+
+        [Fact]
+        public void AGroupWhoseItemsAreAllZeroIsLaidOutBesideTheOthers()
+        {
+            var map = new VSTreemap { Width = 400, Height = 300 };
+            for (int i = 0; i < 4; i++)
+                map.Levels.Add(new VSTreemapLevel());
+            VSTreemapItem Item(int level, string code, decimal value, params VSTreemapItem[] subItems)
+            {
+                var item = new VSTreemapItem(level) { Code = code, Label = code, Value = value };
+                item.SubItems.AddRange(subItems);
+                return item;
+            }
+            // Region > country > empty and sold-out product groups > products
+            var region = Item(0, "Nord", 0, Item(1, "France", 0,
+                Item(2, "Vide", 0, Item(3, "V1", 0), Item(3, "V2", 0)),
+                Item(2, "Vendu", 0, Item(3, "P1", 5))));
+
+            map.BuildNodes(new List<VSTreemapItem> { region });
+            map.BuildSlices();
+
+            Assert.Contains(map.Slices, s => s.Node.Item?.Code == "P1");
+        }
     }
 }
