@@ -204,7 +204,7 @@ namespace CalreVo.Controls
                 // CalculateSize call and are 0 before one.
                 p_Rect.Y += (int)(_oTreemap.Title.Height + _oTreemap.SubTitle.TopPadding);
                 p_Rect.Height -= (int)(_oTreemap.Title.Height + _oTreemap.SubTitle.TopPadding);
-                g.DrawString(_oTreemap.SubTitle.Text, _oTreemap.SubTitle.Font, new SolidBrush(_oTreemap.Title.ForeColor), p_Rect, p_Format);
+                g.DrawString(_oTreemap.SubTitle.Text, _oTreemap.SubTitle.Font, new SolidBrush(_oTreemap.SubTitle.ForeColor), p_Rect, p_Format);
             }
         }
 
