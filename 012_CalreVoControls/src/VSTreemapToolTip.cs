@@ -101,7 +101,7 @@ namespace CalreVo.Controls
                 if (p_Line.Contains(":"))
                 {
                     // Commandes
-                    p_Cols = p_Line.Split(new string[] { ":" }, StringSplitOptions.None);
+                    p_Cols = p_Line.Split(new string[] { ":" }, 2, StringSplitOptions.None);
                     p_Cols[0] = p_Cols[0].Trim() + " :";
                     p_Cols[1] = p_Cols[1].Trim();
 
