@@ -3,7 +3,8 @@
 // memory, one list per calendar, for the life of the process, and answers from them. Each signed-in
 // user (the UserCredential given as HttpClientInitializer) has one primary calendar whose id is the
 // user's address, as on the service. Recurrence rules are kept but not expanded: the instances of a
-// series are the events inserted with its id as RecurringEventId.
+// series are the events inserted with its id as RecurringEventId. Listings come in pages of 250
+// events, the service's default page size, each naming the token of the next.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -41,6 +42,19 @@ namespace Google.Apis.Calendar.v3
         }
 
         internal static Exception NotFound(string what) => new InvalidOperationException("Not Found: " + what);
+
+        // The page that starts at the position the token holds.
+        internal static Events Page(IEnumerable<Event> events, string pageToken)
+        {
+            const int pageSize = 250;
+            var all = events.ToList();
+            int from = pageToken == null ? 0 : int.Parse(pageToken);
+            return new Events
+            {
+                Items = all.Skip(from).Take(pageSize).Select(e => e.Copy()).ToList(),
+                NextPageToken = from + pageSize < all.Count ? (from + pageSize).ToString() : null
+            };
+        }
     }
 
     public class CalendarListResource
@@ -82,6 +96,7 @@ namespace Google.Apis.Calendar.v3
             public bool? SingleEvents { get; set; }
             public string TimeZone { get; set; }
             public string ICalUID { get; set; }
+            public string PageToken { get; set; }
 
             public Events Execute()
             {
@@ -97,7 +112,7 @@ namespace Google.Apis.Calendar.v3
                         events = events.Where(e => e.End.Instant() > TimeMin.Value.ToUniversalTime());
                     if (TimeMax.HasValue)
                         events = events.Where(e => e.Start.Instant() < TimeMax.Value.ToUniversalTime());
-                    return new Events { Items = events.Select(e => e.Copy()).ToList() };
+                    return CalendarService.Page(events, PageToken);
                 }
             }
         }
@@ -163,6 +178,8 @@ namespace Google.Apis.Calendar.v3
             private readonly string m_calendarId, m_eventId;
             internal InstancesRequest(string calendarId, string eventId) { m_calendarId = calendarId; m_eventId = eventId; }
 
+            public string PageToken { get; set; }
+
             public Events Execute()
             {
                 lock (CalendarService.Agendas)
@@ -170,7 +187,7 @@ namespace Google.Apis.Calendar.v3
                     var agenda = CalendarService.Agenda(m_calendarId);
                     if (!agenda.Exists(e => e.Id == m_eventId))
                         throw CalendarService.NotFound(m_eventId);
-                    return new Events { Items = agenda.Where(e => e.RecurringEventId == m_eventId && e.Status != "cancelled").Select(e => e.Copy()).ToList() };
+                    return CalendarService.Page(agenda.Where(e => e.RecurringEventId == m_eventId && e.Status != "cancelled"), PageToken);
                 }
             }
         }

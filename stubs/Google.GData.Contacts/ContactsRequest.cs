@@ -2,7 +2,8 @@
 // Google.GData.Extensions), with only the members that CalreVo.Sync calls. There is no network
 // here: the contacts and groups given to ContactsRequest are kept in memory for the life of the
 // process, one account per access token, and answered from there. A new account holds the system
-// group every account has, as on the service.
+// group every account has, as on the service. Groups live in the groups feed and contacts in the
+// contacts feed: an entry is posted to, and found in, its own feed only.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -53,6 +54,11 @@ namespace Google.GData.Contacts
         public string Group { get; set; }
 
         public static string CreateContactsUri(string user) => "https://www.google.com/m8/feeds/contacts/" + user + "/full";
+    }
+
+    public class GroupsQuery
+    {
+        public static string CreateGroupsUri(string user) => "https://www.google.com/m8/feeds/groups/" + user + "/full";
     }
 }
 
@@ -151,6 +157,8 @@ namespace Google.Contacts
 
         public T Insert<T>(Uri feedUri, T entry) where T : Entry
         {
+            if (entry is Group != (Feed(feedUri) == "groups/"))
+                throw new InvalidOperationException("Bad Request: " + feedUri);
             lock (m_entries)
             {
                 entry.Id = feedUri.AbsoluteUri.Replace("/full", "/base") + "/" + Guid.NewGuid().ToString("N");
@@ -162,7 +170,7 @@ namespace Google.Contacts
         public T Retrieve<T>(Uri entryUri) where T : Entry
         {
             string id = entryUri.Segments.Last();
-            return Snapshot<T>().FirstOrDefault(e => e.Id.EndsWith("/" + id)) ?? throw new InvalidOperationException("Not Found: " + entryUri);
+            return Snapshot<T>().FirstOrDefault(e => e.Id.EndsWith("/" + id) && e.Id.Contains("/feeds/" + Feed(entryUri))) ?? throw new InvalidOperationException("Not Found: " + entryUri);
         }
 
         public T Update<T>(T entry) where T : Entry
@@ -185,6 +193,9 @@ namespace Google.Contacts
                     throw new InvalidOperationException("Not Found: " + entry.Id);
             }
         }
+
+        // "contacts/" or "groups/": the feed a URI names, after /m8/feeds/.
+        private static string Feed(Uri uri) => uri.Segments[3];
 
         private List<T> Snapshot<T>()
         {

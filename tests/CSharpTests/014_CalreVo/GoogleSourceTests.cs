@@ -104,6 +104,19 @@ namespace ReflexClient.Tests
         }
 
         [Fact]
+        public void EventsBeyondTheFirstResultPageAreListed()
+        {
+            string address = NewAddress();
+            var source = Agenda(address);
+            var service = Service();
+            for (int i = 0; i < 300; i++)
+                service.Events.Insert(new Event { Summary = "Créneau " + i, Start = new EventDateTime { DateTime = Start.AddMinutes(i) }, End = new EventDateTime { DateTime = Start.AddMinutes(i + 1) } }, address).Execute();
+
+            Assert.True(source.RecupererListEvt(false, out List<CalendarEvent> events, out int errors), source.MsgLog);
+            Assert.Equal(300, events.Count);
+        }
+
+        [Fact]
         public void AttendeesAreAddedAnsweredAndRemoved()
         {
             string address = NewAddress();

@@ -564,7 +564,7 @@ namespace CalreVo.Sync.Google
 				Tuple<string, DateTime> c_dataIdRecurr;
 
 				CalendarEvent.DecomposeUidRecurr(p_icalUID, out c_dataIdRecurr);
-				if (!PbRecupSerieEvts(c_dataIdRecurr.Item1, out c_seriesMast, out c_exceptions))
+				if (!PbRecupSerieEvts(c_dataIdRecurr.Item1, out c_seriesMast, out c_exceptions) || c_seriesMast == null)
 					return false;
 				// For a recurring UID, the colour is applied to the whole series master rather
 				// than to a single occurrence. The date part of the UID is ignored here.
@@ -839,8 +839,15 @@ namespace CalreVo.Sync.Google
 				c_request.TimeZone = "Europe/Paris";
 
 				Events c_agendaEvts = c_request.Execute();
+				List<Event> c_listEvtsPages = new List<Event>(c_agendaEvts.Items);
+				while (!string.IsNullOrEmpty(c_agendaEvts.NextPageToken))
+				{
+					c_request.PageToken = c_agendaEvts.NextPageToken;
+					c_agendaEvts = c_request.Execute();
+					c_listEvtsPages.AddRange(c_agendaEvts.Items);
+				}
 
-				foreach (Event c_curEvt in c_agendaEvts.Items)
+				foreach (Event c_curEvt in c_listEvtsPages)
 				{
 					// The same listing call is used for both passes. The recurring pass keeps only
 					// occurrences, and the non-recurring pass keeps only events with no
@@ -1063,10 +1070,18 @@ namespace CalreVo.Sync.Google
 
 			try
 			{
-				Events c_instances = m_gdSCService.Events.Instances(m_claCalendActuel.IdCalend, c_idSerie).Execute();
+				EventsResource.InstancesRequest c_instRequest = m_gdSCService.Events.Instances(m_claCalendActuel.IdCalend, c_idSerie);
+				Events c_instances = c_instRequest.Execute();
 				if (c_instances != null)
 				{
-					foreach (Event c_inst in c_instances.Items)
+					List<Event> c_listInst = new List<Event>(c_instances.Items);
+					while (!string.IsNullOrEmpty(c_instances.NextPageToken))
+					{
+						c_instRequest.PageToken = c_instances.NextPageToken;
+						c_instances = c_instRequest.Execute();
+						c_listInst.AddRange(c_instances.Items);
+					}
+					foreach (Event c_inst in c_listInst)
 					{
 						if (c_inst.OriginalStartTime.DateTime.HasValue)
 						{
@@ -1440,7 +1455,7 @@ namespace CalreVo.Sync.Google
 
 			try
 			{
-				c_grpOutDuGoogle = m_cttRequest.Insert(new Uri(global::Google.GData.Contacts.ContactsQuery.CreateContactsUri("default")), c_grpOutDuGoogle);
+				c_grpOutDuGoogle = m_cttRequest.Insert(new Uri(global::Google.GData.Contacts.GroupsQuery.CreateGroupsUri("default")), c_grpOutDuGoogle);
 				if (!string.IsNullOrEmpty(c_grpOutDuGoogle.Id))
 				{
 					p_grpContact = new claGroupeContact(c_grpOutDuGoogle.Id, c_grpOutDuGoogle.Title);
@@ -1743,7 +1758,7 @@ namespace CalreVo.Sync.Google
 					return false;
 				}
 
-				Uri c_readFeedUri = new Uri(string.Format("http://www.google.com/m8/feeds/contacts/sync.user%40mail.example/full/{0}", c_trimIDint));
+				Uri c_readFeedUri = new Uri(string.Format("https://www.google.com/m8/feeds/contacts/sync.user%40mail.example/full/{0}", c_trimIDint));
 
 				global::Google.Contacts.Contact contact = m_cttRequest.Retrieve<global::Google.Contacts.Contact>(c_readFeedUri);
 				if (contact != null)
@@ -1782,7 +1797,7 @@ namespace CalreVo.Sync.Google
 					return false;
 				}
 
-				Uri c_uriSimple = new Uri(string.Format(@"http://www.google.com/m8/feeds/contacts/sync.user%40mail.example/full/{0}", c_trimIDint));
+				Uri c_uriSimple = new Uri(string.Format(@"https://www.google.com/m8/feeds/groups/sync.user%40mail.example/full/{0}", c_trimIDint));
 
 				global::Google.Contacts.Group group = m_cttRequest.Retrieve<global::Google.Contacts.Group>(c_uriSimple);
 				if (group != null)
