@@ -55,6 +55,10 @@ namespace ReflexClient.Tests
             Assert.Equal((Start, Start.AddHours(1)), (appointment.StartUTC, appointment.EndUTC));
             Assert.Equal("claire@exemple.fr", appointment.Recipients[1].Address);
             Assert.Equal(OlMeetingStatus.olMeeting, appointment.MeetingStatus);
+
+            // A calendar that can no longer be opened fails the connection.
+            var gone = new claSourceOutlookLocal(mailAccount, new claCalend("gone", "Ancien agenda", false)) { ListeCateg = source.ListeCateg };
+            Assert.False(gone.SeConnecter(false));
         }
 
         [Fact]

@@ -193,7 +193,7 @@ namespace CalreVo.Sync.Outlook_Local
                     try
                     {
                         // Opening the configured calendar by its id can throw. Connection then
-                        // fails, but the category steps below still run.
+                        // fails, but the category check below still runs.
                         Folder v_folderCalend = (Microsoft.Office.Interop.Outlook.Folder)this.mApplication.GetNamespace("MAPI").GetFolderFromID(this.mCalendActuel.IdCalend, Type.Missing);
                         this.mFolderCalendActuel = (Folder)v_folderCalend;
                     }
@@ -216,7 +216,7 @@ namespace CalreVo.Sync.Outlook_Local
 
                     // Missing categories are created in the store so that items can be tagged with
                     // them.
-                    if (this.ListeCateg.Count > 0)
+                    if (this.ListeCateg.Count > 0 && this.mFolderCalendActuel != null)
                     {
                         this.AjouterCategManquantes();
                     }
@@ -406,13 +406,13 @@ namespace CalreVo.Sync.Outlook_Local
                     {
                         AppointmentItem v_occur = v_tuple.Item1;
                         bool v_dansHorizon;
-                        // All-day occurrences are tested against the non-recurring UTC bounds used
+                        // All-day occurrences are tested against the recurring UTC bounds used
                         // as wall-clock values. Timed occurrences are tested against the recurring
                         // horizon converted to local time. Both ends are exclusive overlap tests,
                         // and the end gets one extra day.
                         if (v_occur.AllDayEvent)
                         {
-                            v_dansHorizon = v_occur.Start < this.mDateFinHorizonUtcNonRecur.AddDays(1.0) && v_occur.End > this.mDateDebHorizonUtcNonRecur;
+                            v_dansHorizon = v_occur.Start < this.mDateFinHorizonUtcRecur.AddDays(1.0) && v_occur.End > this.mDateDebHorizonUtcRecur;
                         }
                         else
                         {
