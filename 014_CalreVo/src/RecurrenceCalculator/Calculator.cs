@@ -52,7 +52,7 @@ namespace RecurrenceCalculator
             // Move to the first enabled day, starting at the start date.
             var current = recurrence.StartDate.Date;
             // Skip forward from the start date to the first day whose weekday flag is set.
-            while (!IsSafeDateScope(current, recurrence))
+            while (IsExistWeeklyDay(recurrence) && !IsSafeDateScope(current, recurrence))
                 current = current.AddDays(1);
 
             var i = 0;
@@ -148,6 +148,9 @@ namespace RecurrenceCalculator
                                 ? DateTime.DaysInMonth(current.Year, current.Month)
                                 : recurrence.DayOfMonth) -
                         current.Day);
+
+                if (IsOccurrenceEndDate(i - 1, current, recurrence))
+                    yield break;
 
                 yield return current.Add(recurrence.StartDate.TimeOfDay);
 
@@ -367,9 +370,9 @@ namespace RecurrenceCalculator
 
             if (recurrence.RecurrenceType == RecurrenceType.Daily)
             {
-                // Daily rules pass with either a non-zero interval or at least one weekday flag
+                // Daily rules pass with either a positive interval or exactly Monday to Friday
                 // set.
-                if (recurrence.Interval == 0 && !IsExistWeeklyDay(recurrence))
+                if (recurrence.Interval < 1 && !IsExistWeekdayDidnotDay(recurrence))
                 {
                     return "Daily recurrence must have interval great than 0 or existing weekly on";
                 }
@@ -412,10 +415,10 @@ namespace RecurrenceCalculator
             }
             else if (recurrence.RecurrenceType == RecurrenceType.YearNth)
             {
-                if (recurrence.Interval < 0 || recurrence.Instance < 1 || recurrence.MonthOfYear < 1 ||
+                if (recurrence.Interval < 1 || recurrence.Instance < 1 || recurrence.MonthOfYear < 1 ||
                     !IsExistWeeklyDay(recurrence))
                 {
-                    return "Yearly recurrence must have interval great than or equal 0 and instance great than or equal 1 " +
+                    return "Yearly recurrence must have interval great than 0 and instance great than or equal 1 " +
                            "and month of year great than or equal 1" +
                            "and at least one day selected";
                 }

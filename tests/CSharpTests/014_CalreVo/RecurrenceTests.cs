@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using System.Threading.Tasks;
 using CalreVo.Sync.Outlook_Local;
 using RecurrenceCalculator;
 using Xunit;
@@ -25,6 +26,12 @@ namespace ReflexClient.Tests
         {
             var rule = EveryDayOfTheWeek(new RecurrenceSettings { RecurrenceType = RecurrenceType.Daily, StartDate = D(2024, 1, 1, 9, 30), Interval = 2, Occurrences = 3 });
             Assert.Equal(new[] { D(2024, 1, 1, 9, 30), D(2024, 1, 3, 9, 30), D(2024, 1, 5, 9, 30) }, Occurrences(rule));
+
+            // With no weekday flags set, the interval alone steps the series.
+            var noDays = new RecurrenceSettings { RecurrenceType = RecurrenceType.Daily, StartDate = D(2024, 1, 1, 9, 30), Interval = 2, Occurrences = 3 };
+            var steps = Task.Run(() => Occurrences(noDays));
+            Assert.True(steps.Wait(10000), "the daily series never ends");
+            Assert.Equal(new[] { D(2024, 1, 1, 9, 30), D(2024, 1, 3, 9, 30), D(2024, 1, 5, 9, 30) }, steps.Result);
         }
 
         [Fact]
@@ -57,6 +64,9 @@ namespace ReflexClient.Tests
             var day30 = new RecurrenceSettings { RecurrenceType = RecurrenceType.Monthly, StartDate = D(2024, 1, 30), Interval = 1, DayOfMonth = 30, Occurrences = 2 };
             Assert.Equal(new[] { D(2024, 1, 30), D(2024, 2, 29) }, Occurrences(day30));
 
+            var day31UntilMarch30 = new RecurrenceSettings { RecurrenceType = RecurrenceType.Monthly, StartDate = D(2023, 1, 31), Interval = 1, DayOfMonth = 31, EndDate = D(2023, 3, 30) };
+            Assert.Equal(new[] { D(2023, 1, 31), D(2023, 2, 28) }, Occurrences(day31UntilMarch30));
+
             var lastFriday = new RecurrenceSettings { RecurrenceType = RecurrenceType.MonthNth, StartDate = D(2024, 1, 1), Interval = 1, Instance = 5, Friday = true, Occurrences = 3 };
             Assert.Equal(new[] { D(2024, 1, 26), D(2024, 2, 23), D(2024, 3, 29) }, Occurrences(lastFriday));
         }
@@ -85,6 +95,15 @@ namespace ReflexClient.Tests
             var neither = new RecurrenceSettings { RecurrenceType = RecurrenceType.Monthly, StartDate = D(2024, 1, 1), Interval = 1, DayOfMonth = 1 };
             Assert.Throws<ArgumentException>(() => new Calculator().CalculateOccurrences(both));
             Assert.Throws<ArgumentException>(() => new Calculator().CalculateOccurrences(neither));
+        }
+
+        [Fact]
+        public void RulesWhoseDateNeverAdvancesAreRefused()
+        {
+            var mondays = new RecurrenceSettings { RecurrenceType = RecurrenceType.Daily, StartDate = D(2024, 1, 1), Interval = 0, Monday = true, EndDate = D(2024, 2, 1) };
+            var nthYearly = new RecurrenceSettings { RecurrenceType = RecurrenceType.YearNth, StartDate = D(2024, 1, 1), Interval = 0, Instance = 2, MonthOfYear = 3, Tuesday = true, EndDate = D(2026, 12, 31) };
+            Assert.Throws<ArgumentException>(() => new Calculator().CalculateOccurrences(mondays));
+            Assert.Throws<ArgumentException>(() => new Calculator().CalculateOccurrences(nthYearly));
         }
     }
 }
