@@ -19,6 +19,7 @@ namespace CalreVo.Wpf
 			{
 				// Saving as PNG keeps the alpha channel for the bitmap.
 				p_Image.Save(memory, System.Drawing.Imaging.ImageFormat.Png);
+				memory.Position = 0;
 				image = new BitmapImage();
 				image.BeginInit();
 				// OnLoad reads all pixels during EndInit, so the bitmap outlives the disposed
