@@ -1,5 +1,5 @@
 ' Stand-in for Oracle.DataAccess.Client (ODP.NET), which no registry serves: only the members that
-' 002_CalreVoData (claOra*) calls. No Oracle client or server exists here, so Open fails the way a
+' CalreVo.Data.odp (claOra*) calls. No Oracle client or server exists here, so Open fails the way a
 ' real client fails when no listener answers (ORA-12541), and every operation that needs an open
 ' connection throws the client's "Connection must be open" error.
 Namespace Client
