@@ -27,7 +27,7 @@ namespace ReflexClient
 
                 ls = _oBaseCliente.Registry_Version_App_Avant_Maj;
 
-               // premier run de l'app entiè_appGroupe
+               // premier run de l'app entière
                if (string.IsNullOrEmpty( ls ))
                {
                    lh = true;

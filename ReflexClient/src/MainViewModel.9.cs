@@ -30,13 +30,13 @@ namespace ReflexClient
             _session.OnApplicationDispatcherError(e, "Une erreur fatale est survenue dans le thread d'interface.");
         }
         /// <summary>
-        /// Ecoute les exceptions sur les threads en arriè_appGroupe-plan.
+        /// Ecoute les exceptions sur les threads en arrière-plan.
         /// </summary>
         /// <param name="sender"></param>
         /// <param name="e"></param>
         private void OnApplicationError(object sender, UnhandledExceptionEventArgs e)
         {
-            _session.OnApplicationError((Exception)e.ExceptionObject, "Une erreur fatale est survenue en arriè_appGroupe-plan.");
+            _session.OnApplicationError((Exception)e.ExceptionObject, "Une erreur fatale est survenue en arrière-plan.");
         }
         /// <summary>
         /// Ecoute les exceptions se trouvants dans des tâches.
