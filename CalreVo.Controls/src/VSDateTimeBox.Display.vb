@@ -10,22 +10,22 @@ Partial Public Class VSDateTimeBox
     Private Sub LayoutTextBoxes()
         ' Horizontal sizes are scaled by _leftPadding; a _boxWidth of 80 with 1.25 gives 100. CInt
         ' rounds to nearest, with .5 going to even.
-        Dim kebk10 As Integer = CInt(Me._boxLeft * Me._leftPadding)
-        Dim kebk11 As Integer = CInt(Me._boxWidth * Me._leftPadding)
-        Dim kebk12 As Integer = CInt(Me._timeBoxWidth * Me._leftPadding)
+        Dim scaledLeft As Integer = CInt(Me._boxLeft * Me._leftPadding)
+        Dim scaledDateWidth As Integer = CInt(Me._boxWidth * Me._leftPadding)
+        Dim scaledTimeWidth As Integer = CInt(Me._timeBoxWidth * Me._leftPadding)
 
         Select Case Me._dataType
             Case eDateTimeBoxDataType.Date
                 With Me.DateTextBox
                     .Visible = True
                     .Top = 0
-                    .Width = kebk11
+                    .Width = scaledDateWidth
                     ' A _boxLeft of -1 or less means no fixed left edge, so the box is placed from
                     ' the control's right edge.
                     If Me._boxLeft > -1 Then
-                        .Left = kebk10
+                        .Left = scaledLeft
                     Else
-                        .Left = Me.Width - kebk11 - Me._buttonBounds.Width - 3
+                        .Left = Me.Width - scaledDateWidth - Me._buttonBounds.Width - 3
                     End If
                     .Font = Me.Font
                 End With
@@ -34,16 +34,16 @@ Partial Public Class VSDateTimeBox
                 With Me.DateTextBox
                     .Visible = True
                     .Top = 0
-                    .Width = kebk11
+                    .Width = scaledDateWidth
                     If Me._boxLeft > -1 Then
-                        .Left = kebk10
+                        .Left = scaledLeft
                     Else
                         If Me._rightAligned = True Then
                             ' Right-aligned layout keeps the date image at the far right, so the
                             ' date box moves left by its width and 3 more pixels.
-                            .Left = Me.Width - kebk11 - Me._buttonBounds.Width - kebk12 - Me._dateImageBounds.Width - 9
+                            .Left = Me.Width - scaledDateWidth - Me._buttonBounds.Width - scaledTimeWidth - Me._dateImageBounds.Width - 9
                         Else
-                            .Left = Me.Width - kebk11 - Me._buttonBounds.Width - kebk12 - 6
+                            .Left = Me.Width - scaledDateWidth - Me._buttonBounds.Width - scaledTimeWidth - 6
                         End If
                     End If
                     .Font = Me.Font
@@ -51,14 +51,14 @@ Partial Public Class VSDateTimeBox
                 With Me.TimeTextBox
                     .Visible = True
                     .Top = 0
-                    .Width = kebk12
+                    .Width = scaledTimeWidth
                     If Me._boxLeft > -1 Then
                         ' The time box follows the date box, the button and a 6 pixel gap: 10 +
                         ' 100 + 20 + 6 gives 136.
-                        .Left = kebk10 + kebk11 + Me._buttonBounds.Width + 6
+                        .Left = scaledLeft + scaledDateWidth + Me._buttonBounds.Width + 6
                     Else
                         If Me._rightAligned = True Then
-                            ' TimeTextBox.Width was set to kebk12 just above, so that assignment
+                            ' TimeTextBox.Width was set to scaledTimeWidth just above, so that assignment
                             ' must come first.
                             .Left = Me.Width - Me.TimeTextBox.Width - Me._dateImageBounds.Width - 3
                         Else
@@ -72,9 +72,9 @@ Partial Public Class VSDateTimeBox
                 With Me.TimeTextBox
                     .Visible = True
                     .Top = 0
-                    .Width = kebk12
+                    .Width = scaledTimeWidth
                     If Me._boxLeft > -1 Then
-                        .Left = kebk10
+                        .Left = scaledLeft
                     Else
                         If Me._rightAligned = True Then
                             .Left = Me.Width - Me.TimeTextBox.Width - Me._dateImageBounds.Width - 3
@@ -87,11 +87,11 @@ Partial Public Class VSDateTimeBox
         End Select
     End Sub
 
-    Private Sub PaintCaption(ByVal kebk1 As Graphics)
-        Dim kebk3 As Rectangle
+    Private Sub PaintCaption(ByVal g As Graphics)
+        Dim captionRect As Rectangle
 
-        With kebk3
-            Dim kebk2 As New SolidBrush(If(Me.Enabled = True, Me.ForeColor, SystemColors.GrayText))
+        With captionRect
+            Dim captionBrush As New SolidBrush(If(Me.Enabled = True, Me.ForeColor, SystemColors.GrayText))
 
             .X = 0
             .Y = 0
@@ -105,30 +105,30 @@ Partial Public Class VSDateTimeBox
 
             ' The caption is drawn whatever _captionVisible is; that flag only adds the underline
             ' below.
-            kebk1.DrawString(Me._caption, Me._baseFont, kebk2, kebk3, Me._stringFormat)
+            g.DrawString(Me._caption, Me._baseFont, captionBrush, captionRect, Me._stringFormat)
 
             If Me._captionVisible = True Then
-                Dim kebk4 As Point = New Point(0, Me.Height - 1)
-                Dim kebk5 As Point = New Point(.Width, Me.Height - 1)
-                Using kebk6 As New Pen(Me._disabledTextColor)
-                    kebk1.DrawLine(kebk6, kebk4, kebk5)
+                Dim lineStart As Point = New Point(0, Me.Height - 1)
+                Dim lineEnd As Point = New Point(.Width, Me.Height - 1)
+                Using linePen As New Pen(Me._disabledTextColor)
+                    g.DrawLine(linePen, lineStart, lineEnd)
                 End Using
             End If
 
-            kebk2.Dispose()
+            captionBrush.Dispose()
         End With
     End Sub
 
-    Private Sub PaintDisplayText(ByVal kebk1 As Graphics)
-        Dim kebk4 As Rectangle
+    Private Sub PaintDisplayText(ByVal g As Graphics)
+        Dim textRect As Rectangle
 
         If Me._displayText.Length <> 0 Then
-            With kebk4
-                Dim kebk5 As SizeF = kebk1.MeasureString(Me._displayText, Me.Font)
+            With textRect
+                Dim textSize As SizeF = g.MeasureString(Me._displayText, Me.Font)
 
                 ' Rounding up keeps the rectangle at least as wide as the measured text, so the
                 ' last letter is not clipped.
-                .Width = Convert.ToInt32(Math.Ceiling(kebk5.Width))
+                .Width = Convert.ToInt32(Math.Ceiling(textSize.Width))
                 ' The day text ends where the first visible box begins; X goes negative when the
                 ' text is wider than that space.
                 .X = If(Me._dataType = eDateTimeBoxDataType.Time, Me.TimeTextBox.Left, Me.DateTextBox.Left) - .Width
@@ -140,8 +140,8 @@ Partial Public Class VSDateTimeBox
                 Me._stringFormat.Alignment = StringAlignment.Far
                 Me._stringFormat.LineAlignment = StringAlignment.Near
 
-                Using kebk6 As New SolidBrush(Me._disabledBackColor)
-                    kebk1.DrawString(Me._displayText, Me.Font, kebk6, kebk4, Me._stringFormat)
+                Using textBrush As New SolidBrush(Me._disabledBackColor)
+                    g.DrawString(Me._displayText, Me.Font, textBrush, textRect, Me._stringFormat)
                 End Using
             End With
         End If
@@ -149,53 +149,53 @@ Partial Public Class VSDateTimeBox
 
     Private Sub LayoutButtons()
         ' With no image the button is a square of Height - 2, so 22 gives 20 by 20 before scaling.
-        Dim kebk1 As Size = _
+        Dim buttonSize As Size = _
                If(Me._buttonImage Is Nothing, _
                   New System.Drawing.Size(Me.Height - 2, Me.Height - 2), _
                   Me._buttonImage.Size)
 
-        kebk1.Width = CInt(kebk1.Width * Me._leftPadding)
-        kebk1.Height = CInt(kebk1.Height * Me._heightScale)
+        buttonSize.Width = CInt(buttonSize.Width * Me._leftPadding)
+        buttonSize.Height = CInt(buttonSize.Height * Me._heightScale)
 
         ' Centred vertically and raised one pixel: with Height 22 and button 20, (22 - 20) \ 2 - 1
         ' gives 0.
-        Me._buttonBounds.Y = (Me.Height - kebk1.Height) \ 2 - 1
-        Me._buttonBounds.Width = kebk1.Width
-        Me._buttonBounds.Height = kebk1.Height
+        Me._buttonBounds.Y = (Me.Height - buttonSize.Height) \ 2 - 1
+        Me._buttonBounds.Width = buttonSize.Width
+        Me._buttonBounds.Height = buttonSize.Height
 
-        Dim kebk2 As Size = _
+        Dim dateImageSize As Size = _
                If(Me._altButtonImage Is Nothing, _
                   New System.Drawing.Size(Me.Height - 2, Me.Height - 2), _
                   Me._altButtonImage.Size)
 
-        kebk2.Width = CInt(kebk2.Width * Me._leftPadding)
-        kebk2.Height = CInt(kebk2.Height * Me._heightScale)
+        dateImageSize.Width = CInt(dateImageSize.Width * Me._leftPadding)
+        dateImageSize.Height = CInt(dateImageSize.Height * Me._heightScale)
 
-        Me._dateImageBounds.Y = (Me.Height - kebk2.Height) \ 2 - 1
-        Me._dateImageBounds.Width = kebk2.Width
-        Me._dateImageBounds.Height = kebk2.Height
+        Me._dateImageBounds.Y = (Me.Height - dateImageSize.Height) \ 2 - 1
+        Me._dateImageBounds.Width = dateImageSize.Width
+        Me._dateImageBounds.Height = dateImageSize.Height
     End Sub
 
-    Private Sub SetDate(ByVal kebk1 As DateTime)
+    Private Sub SetDate(ByVal newDate As DateTime)
         ' DateChanged is raised only when the value really changes; the text is refreshed either
         ' way.
-        If Me._dateValue <> kebk1 Then
-            Me._dateValue = kebk1
+        If Me._dateValue <> newDate Then
+            Me._dateValue = newDate
             Me.UpdateTextBoxes()
             ' The delegate is copied first so a handler removed after the check cannot leave it
             ' Nothing at Invoke.
-            Dim kebk2 As EventHandler = Me.DateChangedEvent
-            If kebk2 IsNot Nothing Then
-                kebk2.Invoke(Me, New EventArgs)
+            Dim handler As EventHandler = Me.DateChangedEvent
+            If handler IsNot Nothing Then
+                handler.Invoke(Me, New EventArgs)
             End If
         Else
             Me.UpdateTextBoxes()
         End If
     End Sub
 
-    Private Function FormatDate(ByVal kebk1 As DateTime) As String
+    Private Function FormatDate(ByVal value As DateTime) As String
         ' This fixed pattern does not use _dateFormat.
-        Return kebk1.ToString("dd/MM/yyyy")
+        Return value.ToString("dd/MM/yyyy")
     End Function
 
     Private Sub UpdateTextBoxes()
@@ -228,7 +228,7 @@ Partial Public Class VSDateTimeBox
         End If
 
         With Me._calendar
-            Dim kebk1 As Rectangle
+            Dim buttonScreenRect As Rectangle
 
             .MinDate = Me._minDate
             .MaxDate = Me._maxDate
@@ -242,8 +242,8 @@ Partial Public Class VSDateTimeBox
             .ShowWeekNumbers = Me._calShowWeekNumbersValue
 
             ' _buttonBounds is in client coordinates; the popup needs screen coordinates.
-            kebk1 = Me.RectangleToScreen(Me._buttonBounds)
-            .Location = kebk1.Location
+            buttonScreenRect = Me.RectangleToScreen(Me._buttonBounds)
+            .Location = buttonScreenRect.Location
 
             ' Text that will not parse opens the calendar on today instead of raising an error.
             If Me.DateTextBox.Text.Length <> 0 Then
@@ -259,19 +259,19 @@ Partial Public Class VSDateTimeBox
             Me._calendarOpen = True
 
             If .ShowDialog() = DialogResult.OK Then
-                Dim kebk2 As DateTime = Me._calendar.CurrentDate
+                Dim pickedDate As DateTime = Me._calendar.CurrentDate
 
                 If Me._dataType <> eDateTimeBoxDataType.Date Then
                     ' A picked date at midnight gets the typed time added as minutes; a date that
                     ' already carries a time keeps it.
-                    If kebk2.TimeOfDay = TimeSpan.Zero Then
-                        Dim kebk3 As Integer
+                    If pickedDate.TimeOfDay = TimeSpan.Zero Then
+                        Dim minutes As Integer
 
-                        If Me.TryParseTimeInput(kebk3) Then kebk2 = kebk2.AddMinutes(kebk3)
+                        If Me.TryParseTimeInput(minutes) Then pickedDate = pickedDate.AddMinutes(minutes)
                     End If
                 End If
 
-                Me.SetDate(kebk2)
+                Me.SetDate(pickedDate)
 
                 If Me._dataType <> eDateTimeBoxDataType.Date Then
                     Me.TimeTextBox.Focus()
@@ -281,7 +281,7 @@ Partial Public Class VSDateTimeBox
                         ' and focus goes back to the date box.
                         Me.ParentForm.SelectNextControl(Me, True, True, True, True)
                         Me.ParentForm.ActiveControl.Focus()
-                    Catch kebk4 As Exception
+                    Catch ex As Exception
                         Me.DateTextBox.Focus()
                     End Try
 
