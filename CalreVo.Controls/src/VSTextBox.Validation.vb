@@ -22,7 +22,7 @@ Partial Public Class VSTextBox
                         Exit Sub
                 End Select
         End Select
-        Dim lct As Double = TextToDouble(_BoxText)
+        Dim numericValue As Double = TextToDouble(_BoxText)
         ' The data type is applied on first display, while _formatInitialized is still False,
         ' before _displayFormat is used.
         If Not _formatInitialized Then
@@ -30,16 +30,16 @@ Partial Public Class VSTextBox
         End If
         ' Only ZeroYesHide blanks a zero value; every other mode shows zero through
         ' _displayFormat.
-        Select Case lct
+        Select Case numericValue
             Case 0.0#
                 Select Case _zeroBehavior
                     Case eTextBoxZero.ZeroYesHide
                         InnerBox.Text = ""
                     Case Else
-                        InnerBox.Text = lct.ToString(_displayFormat)
+                        InnerBox.Text = numericValue.ToString(_displayFormat)
                 End Select
             Case Else
-                InnerBox.Text = lct.ToString(_displayFormat)
+                InnerBox.Text = numericValue.ToString(_displayFormat)
         End Select
     End Sub
 
@@ -50,33 +50,33 @@ Partial Public Class VSTextBox
         If Not _formatInitialized Then ApplyDataType()
         ' Lower-cases the text and applies the StringTable replacements before matching, so the
         ' regex sees one normalized form.
-        Dim lcn As String = _BoxText.ToLower.Replace(StringTable.cmj(45603), StringTable.cmj(45631)).Replace(StringTable.cmj(45629), StringTable.cmj(45625)).Replace(StringTable.cmj(45623), StringTable.cmj(45618)).Replace(StringTable.cmj(45616), "")
-        Dim lcs As Double
-        Dim lct As TimeSpan
-        Dim lcx, lcy, lcz As Int32
-        Dim lco As Match = _validationRegex.Match(lcn)
+        Dim normalizedText As String = _BoxText.ToLower.Replace(StringTable.cmj(45603), StringTable.cmj(45631)).Replace(StringTable.cmj(45629), StringTable.cmj(45625)).Replace(StringTable.cmj(45623), StringTable.cmj(45618)).Replace(StringTable.cmj(45616), "")
+        Dim totalMinutes As Double
+        Dim duration As TimeSpan
+        Dim days, hours, minutes As Int32
+        Dim timeMatch As Match = _validationRegex.Match(normalizedText)
         ' Val returns 0 for an empty group value, so a group the regex did not capture counts as
         ' zero.
-        lcx = CInt(Val(lco.Groups(StringTable.cmj(45629)).Value))
-        lcy = CInt(Val(lco.Groups(StringTable.cmj(45582)).Value))
-        lcz = CInt(Val(lco.Groups(StringTable.cmj(45603)).Value))
-        ' Total in minutes, weighting lcx by 1440 and lcy by 60; e.g. lcx=1, lcy=2, lcz=30 gives
+        days = CInt(Val(timeMatch.Groups(StringTable.cmj(45629)).Value))
+        hours = CInt(Val(timeMatch.Groups(StringTable.cmj(45582)).Value))
+        minutes = CInt(Val(timeMatch.Groups(StringTable.cmj(45603)).Value))
+        ' Total in minutes, weighting days by 1440 and hours by 60; e.g. days=1, hours=2, minutes=30 gives
         ' 1440+120+30 = 1590.
-        lcs = lcx * (24 * 60) + lcy * 60 + lcz
-        Select Case lcs
+        totalMinutes = days * (24 * 60) + hours * 60 + minutes
+        Select Case totalMinutes
             Case 0.0#
                 Select Case _zeroBehavior
                     Case eTextBoxZero.ZeroYesHide
                         InnerBox.Text = ""
                     Case Else
-                        lct = TimeSpan.FromMinutes(lcs)
+                        duration = TimeSpan.FromMinutes(totalMinutes)
                         ' Hours come from the floored TotalHours, so they do not wrap at 24; 1590
                         ' minutes displays as 26 hours and minutes "30", padded to two digits.
-                        InnerBox.Text = Math.Floor(lct.TotalHours).ToString & StringTable.cmj(45577) & lct.Minutes.ToString.PadLeft(2, "0"c)
+                        InnerBox.Text = Math.Floor(duration.TotalHours).ToString & StringTable.cmj(45577) & duration.Minutes.ToString.PadLeft(2, "0"c)
                 End Select
             Case Else
-                lct = TimeSpan.FromMinutes(lcs)
-                InnerBox.Text = Math.Floor(lct.TotalHours).ToString & StringTable.cmj(45577) & lct.Minutes.ToString.PadLeft(2, "0"c)
+                duration = TimeSpan.FromMinutes(totalMinutes)
+                InnerBox.Text = Math.Floor(duration.TotalHours).ToString & StringTable.cmj(45577) & duration.Minutes.ToString.PadLeft(2, "0"c)
 
         End Select
     End Sub
@@ -142,96 +142,96 @@ Partial Public Class VSTextBox
     'Fonction de validation des nombres entiers
     Private Function ValidateIntegerInput(ByVal p_Text As String, ByRef p_Value As Object) As Boolean
         'Variable gerant la valeur de retour de la fonction.
-        Dim lbs As Boolean
+        Dim result As Boolean
         ' Empty input is treated as zero so the zero rule decides whether it is accepted.
-        Dim lcn As Long
+        Dim number As Long
         Select Case p_Text.Length
             Case 0
-                lcn = 0
+                number = 0
             Case Else
                 Try
                     ' Accepts a sign and thousands separators in the current culture but no
                     ' decimal point. Values beyond the Long range throw and are reported like any
                     ' other bad input.
-                    lcn = Long.Parse(p_Text, Globalization.NumberStyles.AllowLeadingSign Or Globalization.NumberStyles.AllowThousands)
+                    number = Long.Parse(p_Text, Globalization.NumberStyles.AllowLeadingSign Or Globalization.NumberStyles.AllowThousands)
                 Catch
                     ' Selecting the whole text lets the user retype straight over the rejected
                     ' value.
                     InnerBox.Select(0, InnerBox.Text.Length)
                     ShowValidationError(1)
-                    lbs = False
-                    Return lbs
+                    result = False
+                    Return result
                 End Try
         End Select
-        Select Case lcn
+        Select Case number
             ' Limits are checked only for non-zero values; with _minValue=5, a zero still passes
             ' unless the mode is ZeroNo.
             Case Is <> 0
                 'On vérifie que le nombre est dans les limites
-                If lcn < _minValue Or lcn > _maxValue Then
+                If number < _minValue Or number > _maxValue Then
                     InnerBox.Select(0, InnerBox.Text.Length)
                     ShowValidationError(1)
-                    lbs = False
-                    Return lbs
+                    result = False
+                    Return result
                 End If
             Case Else
                 Select Case _zeroBehavior
                     Case eTextBoxZero.ZeroNo
                         InnerBox.Select(0, InnerBox.Text.Length)
                         ShowValidationError(1)
-                        lbs = False
-                        Return lbs
+                        result = False
+                        Return result
                 End Select
         End Select
-        p_Value = lcn
-        lbs = True
-        Return lbs
+        p_Value = number
+        result = True
+        Return result
     End Function
 
     'Fonction de validation des nombres decimaux
     Private Function ValidateDecimalInput(ByVal p_Text As String, ByRef p_Value As Object) As Boolean
         'Variable gerant la valeur de retour de la fonction.
-        Dim lbs As Boolean
-        Dim lcx As Double
+        Dim result As Boolean
+        Dim number As Double
         Select Case p_Text.Length
             Case 0
-                lcx = 0.0#
+                number = 0.0#
             Case Else
                 Try
-                    lcx = Double.Parse(p_Text, Globalization.NumberStyles.AllowLeadingSign Or Globalization.NumberStyles.AllowDecimalPoint Or Globalization.NumberStyles.AllowThousands)
+                    number = Double.Parse(p_Text, Globalization.NumberStyles.AllowLeadingSign Or Globalization.NumberStyles.AllowDecimalPoint Or Globalization.NumberStyles.AllowThousands)
                     ' Rounding happens before the zero and range checks; with one decimal place,
                     ' 0.04 becomes 0 and falls under the zero rule. Math.Round accepts only 0 to
                     ' 15 digits, and anything outside that range lands in the Catch and is
                     ' reported as an input error.
-                    lcx = Math.Round(lcx, _decimalPlaces)
+                    number = Math.Round(number, _decimalPlaces)
                 Catch
                     InnerBox.Select(0, InnerBox.Text.Length)
                     ShowValidationError(1)
-                    lbs = False
-                    Return lbs
+                    result = False
+                    Return result
                 End Try
         End Select
-        Select Case lcx
+        Select Case number
             Case Is <> 0.0#
                 'On vérifie que le nombre est dans les limites
-                If lcx < _minValue Or lcx > _maxValue Then
+                If number < _minValue Or number > _maxValue Then
                     InnerBox.Select(0, InnerBox.Text.Length)
                     ShowValidationError(1)
-                    lbs = False
-                    Return lbs
+                    result = False
+                    Return result
                 End If
             Case Else
                 Select Case _zeroBehavior
                     Case eTextBoxZero.ZeroNo
                         InnerBox.Select(0, InnerBox.Text.Length)
                         ShowValidationError(1)
-                        lbs = False
-                        Return lbs
+                        result = False
+                        Return result
                 End Select
         End Select
-        p_Value = lcx
-        lbs = True
-        Return lbs
+        p_Value = number
+        result = True
+        Return result
     End Function
 
     'Fonction de validation du texte.
@@ -247,27 +247,27 @@ Partial Public Class VSTextBox
 
     'Affichage du message d'erreur de saisie
     Private Sub ShowValidationError(ByVal p_Code As Int32)
-        Dim lcm As String = Nothing
+        Dim message As String = Nothing
         ' Code 1 is the min/max message; any other code shows the empty-value message.
         Select Case p_Code
             Case 1
                 If _msgMinMax.Length > 0 Then
                     ' The limits replace the placeholders in the custom message and are formatted
                     ' with the current _displayFormat.
-                    lcm = _msgMinMax.Replace(StringTable.cmj(45597), _minValue.ToString(_displayFormat))
-                    lcm = lcm.Replace(StringTable.cmj(45568), _maxValue.ToString(_displayFormat))
+                    message = _msgMinMax.Replace(StringTable.cmj(45597), _minValue.ToString(_displayFormat))
+                    message = message.Replace(StringTable.cmj(45568), _maxValue.ToString(_displayFormat))
                 Else
-                    lcm = StringTable.cmj(45594) & _minValue.ToString(_displayFormat) & StringTable.cmj(46069) & _maxValue.ToString(_displayFormat) & StringTable.cmj(46064)
+                    message = StringTable.cmj(45594) & _minValue.ToString(_displayFormat) & StringTable.cmj(46069) & _maxValue.ToString(_displayFormat) & StringTable.cmj(46064)
                 End If
             Case Else
                 If _emptyValue.Length > 0 Then
-                    lcm = _emptyValue
+                    message = _emptyValue
                 Else
-                    lcm = StringTable.cmj(46030)
+                    message = StringTable.cmj(46030)
                 End If
         End Select
         ' The message box is modal and uses LabelText as its title.
-        MsgBox(lcm, MsgBoxStyle.Exclamation, LabelText)
+        MsgBox(message, MsgBoxStyle.Exclamation, LabelText)
     End Sub
 
 #End Region
@@ -285,17 +285,17 @@ Partial Public Class VSTextBox
                 If _readOnly = True Then
                     ' The handler is copied to a local before the Nothing test so the test and the
                     ' call use the same delegate.
-                    Dim lcn As EventHandler = LeftButtonClickEvent
-                    If lcn Is Nothing Then Exit Sub
-                    lcn.Invoke(Me, New EventArgs)
+                    Dim handler As EventHandler = LeftButtonClickEvent
+                    If handler Is Nothing Then Exit Sub
+                    handler.Invoke(Me, New EventArgs)
                 Else
                     If f_Valider_Saisie(InnerBox.Text) = False Then
                         InnerBox.Focus()
                     Else
                         ParseText(InnerBox.Text)
-                        Dim lcn As EventHandler = LeftButtonClickEvent
-                        If lcn Is Nothing Then Exit Sub
-                        lcn.Invoke(Me, New EventArgs)
+                        Dim handler As EventHandler = LeftButtonClickEvent
+                        If handler Is Nothing Then Exit Sub
+                        handler.Invoke(Me, New EventArgs)
                     End If
                 End If
             End If
@@ -307,17 +307,17 @@ Partial Public Class VSTextBox
         If _hasSecondaryButton = True Then
             If _fourthButtonVisible = True Then
                 If _readOnly = True Then
-                    Dim lcn As EventHandler = RightButtonClickEvent
-                    If lcn Is Nothing Then Exit Sub
-                    lcn.Invoke(Me, New EventArgs)
+                    Dim handler As EventHandler = RightButtonClickEvent
+                    If handler Is Nothing Then Exit Sub
+                    handler.Invoke(Me, New EventArgs)
                 Else
                     If f_Valider_Saisie(InnerBox.Text) = False Then
                         InnerBox.Focus()
                     Else
                         ParseText(InnerBox.Text)
-                        Dim lcn As EventHandler = RightButtonClickEvent
-                        If lcn Is Nothing Then Exit Sub
-                        lcn.Invoke(Me, New EventArgs)
+                        Dim handler As EventHandler = RightButtonClickEvent
+                        If handler Is Nothing Then Exit Sub
+                        handler.Invoke(Me, New EventArgs)
                     End If
                 End If
             End If
@@ -329,17 +329,17 @@ Partial Public Class VSTextBox
         If _hasTertiaryButton = True Then
             If _isThirdEnabled = True Then
                 If _readOnly = True Then
-                    Dim lcn As EventHandler = RightButton2ClickEvent
-                    If lcn Is Nothing Then Exit Sub
-                    lcn.Invoke(Me, New EventArgs)
+                    Dim handler As EventHandler = RightButton2ClickEvent
+                    If handler Is Nothing Then Exit Sub
+                    handler.Invoke(Me, New EventArgs)
                 Else
                     If f_Valider_Saisie(InnerBox.Text) = False Then
                         InnerBox.Focus()
                     Else
                         ParseText(InnerBox.Text)
-                        Dim lcn As EventHandler = RightButton2ClickEvent
-                        If lcn Is Nothing Then Exit Sub
-                        lcn.Invoke(Me, New EventArgs)
+                        Dim handler As EventHandler = RightButton2ClickEvent
+                        If handler Is Nothing Then Exit Sub
+                        handler.Invoke(Me, New EventArgs)
                     End If
                 End If
             End If
