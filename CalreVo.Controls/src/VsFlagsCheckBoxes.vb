@@ -5,30 +5,30 @@ Imports System.collections.generic
 Partial Public Class VsFlagsCheckBoxes
 
 #Region "Variables privées"
-    Private mj As Int32 = 100
-    Private mk As Int32 = 100
-    Private ml As String = ""
-    Private mm As StringAlignment
-    Private mn As StringFormat
-    Private mo As Boolean = True
-    Private mp As Font
-    Private mq As Color
-    Private mr As Boolean = False
-    Private ms As Int32 = 0
-    Private mt As Boolean = False
-    Private mu As Short = 1
-    Private mv As SortedList(Of Int32, VSCheckBox) = New SortedList(Of Int32, VSCheckBox)
-    Private mw As Single = 1
-    Private mx As Single = 1
-    Private mz As Boolean
+    Private _boxLeft As Int32 = 100
+    Private _boxWidth As Int32 = 100
+    Private _labelText As String = ""
+    Private _labelAlignment As StringAlignment
+    Private _labelFormat As StringFormat
+    Private _labelUnderLine As Boolean = True
+    Private _labelFont As Font
+    Private _lineColor As Color
+    Private _readOnly As Boolean = False
+    Private _nextIndex As Int32 = 0
+    Private _multiLignes As Boolean = False
+    Private _nombreColonnes As Short = 1
+    Private _checkBoxes As SortedList(Of Int32, VSCheckBox) = New SortedList(Of Int32, VSCheckBox)
+    Private _scaleX As Single = 1
+    Private _scaleY As Single = 1
+    Private _settingValue As Boolean
 #End Region
 
     Public Sub New()
-        na()
-        nb()
+        InitializeControl()
+        InitializeLabelFormat()
     End Sub
 
-    Private Sub na()
+    Private Sub InitializeControl()
         mi = New System.ComponentModel.Container()
         Me.SuspendLayout()
         Me.Name = "VsFlagsCheckBoxes"
@@ -39,11 +39,11 @@ Partial Public Class VsFlagsCheckBoxes
     ''' <summary>
     ''' Default caption drawing: left-aligned, centred vertically on one line, in the control's font.
     ''' </summary>
-    Private Sub nb()
-        mm = StringAlignment.Near
-        mn = New StringFormat With {.Alignment = mm, .LineAlignment = StringAlignment.Center, .Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
-        mp = Me.Font
-        mq = SystemColors.Window
+    Private Sub InitializeLabelFormat()
+        _labelAlignment = StringAlignment.Near
+        _labelFormat = New StringFormat With {.Alignment = _labelAlignment, .LineAlignment = StringAlignment.Center, .Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
+        _labelFont = Me.Font
+        _lineColor = SystemColors.Window
     End Sub
 
 #Region "Propriétés"
@@ -54,10 +54,10 @@ Partial Public Class VsFlagsCheckBoxes
      ComponentModel.Description("Texte du libellé devant la boite de saisie de la valeur.")> _
     Public Property LabelText() As String
         Get
-            Return ml
+            Return _labelText
         End Get
         Set(ByVal value As String)
-            ml = value
+            _labelText = value
             Invalidate()
         End Set
     End Property
@@ -67,10 +67,10 @@ Partial Public Class VsFlagsCheckBoxes
      ComponentModel.Description("Alignement horizontal du libellé.")> _
     Public Property LabelAlignment() As StringAlignment
         Get
-            Return mm
+            Return _labelAlignment
         End Get
         Set(ByVal value As StringAlignment)
-            mm = value
+            _labelAlignment = value
             Invalidate()
         End Set
     End Property
@@ -79,10 +79,10 @@ ComponentModel.DefaultValue(""), _
 ComponentModel.Description("Fonte du libellé.")> _
     Public Property LabelFont() As Font
         Get
-            Return mp
+            Return _labelFont
         End Get
         Set(ByVal value As Font)
-            mp = value
+            _labelFont = value
             Invalidate()
         End Set
     End Property
@@ -93,10 +93,10 @@ ComponentModel.Description("Fonte du libellé.")> _
     ComponentModel.Description("Position gauche de la partie 'boite' du controle.")> _
    Public Property BoxLeft() As Int32
         Get
-            Return mj
+            Return _boxLeft
         End Get
         Set(ByVal value As Int32)
-            mj = value
+            _boxLeft = value
             Invalidate()
         End Set
     End Property
@@ -107,10 +107,10 @@ ComponentModel.Description("Fonte du libellé.")> _
      ComponentModel.Description("Largeur de la partie 'combo' du controle.")> _
     Public Property BoxWidth() As Int32
         Get
-            Return mk
+            Return _boxWidth
         End Get
         Set(ByVal value As Int32)
-            mk = value
+            _boxWidth = value
             Invalidate()
         End Set
     End Property
@@ -120,7 +120,7 @@ ComponentModel.Description("Fonte du libellé.")> _
      ComponentModel.Description("indique si le combobox est en lecture seule.")> _
     Public ReadOnly Property [ReadOnly]() As Boolean
         Get
-            Return mr
+            Return _readOnly
         End Get
     End Property
 #End Region
@@ -130,10 +130,10 @@ ComponentModel.Description("Fonte du libellé.")> _
      ComponentModel.Description("Indique la couleur de la ligne sous le libellé.")> _
     Public Property LineColor() As Color
         Get
-            Return mq
+            Return _lineColor
         End Get
         Set(ByVal value As Color)
-            mq = value
+            _lineColor = value
         End Set
     End Property
 
@@ -142,10 +142,10 @@ ComponentModel.Description("Fonte du libellé.")> _
      ComponentModel.Description("Indique si le libellé doit être souligné.")> _
     Public Property LabelUnderLine() As Boolean
         Get
-            Return mo
+            Return _labelUnderLine
         End Get
         Set(ByVal value As Boolean)
-            mo = value
+            _labelUnderLine = value
             Invalidate()
         End Set
     End Property
@@ -154,12 +154,12 @@ ComponentModel.Description("Fonte du libellé.")> _
      ComponentModel.Description("Indique si les checkBox sont fichable sur plusieurs lignes.")> _
     Public Property MultiLignes() As Boolean
         Get
-            Return mt
+            Return _multiLignes
         End Get
         Set(ByVal value As Boolean)
             ' Repaints only when the value actually changes.
-            If Not mt = value Then
-                mt = value
+            If Not _multiLignes = value Then
+                _multiLignes = value
                 Invalidate()
             End If
         End Set
@@ -169,11 +169,11 @@ ComponentModel.Description("Fonte du libellé.")> _
      ComponentModel.Description("Indique si le nombre de colonnes sur lesquelles on affiche les checkBox .")> _
     Public Property NombreColonnes() As Short
         Get
-            Return mu
+            Return _nombreColonnes
         End Get
         Set(ByVal value As Short)
-            If Not mu = value Then
-                mu = value
+            If Not _nombreColonnes = value Then
+                _nombreColonnes = value
                 Invalidate()
             End If
         End Set
@@ -185,20 +185,20 @@ ComponentModel.Description("Fonte du libellé.")> _
     Private Sub ResizeBasedOnParentsScale()
         ' Without a parent form or scale dimensions, layout is left unscaled.
         If ParentForm Is Nothing OrElse ParentForm.CurrentAutoScaleDimensions.IsEmpty Then
-            mw = 1
-            mx = 1
+            _scaleX = 1
+            _scaleY = 1
         Else
             If ParentForm.AutoScaleMode = AutoScaleMode.Font Then
                 '' Scale based on parent form scale if font scaling is used
-                mw = ParentForm.CurrentAutoScaleDimensions.Width / 6.0! '6 being the system AutoScaleDimensions for Font-based scaling
-                mx = ParentForm.CurrentAutoScaleDimensions.Height / 13.0! '13 being the system AutoScaleDimensions for Font-based scaling
+                _scaleX = ParentForm.CurrentAutoScaleDimensions.Width / 6.0! '6 being the system AutoScaleDimensions for Font-based scaling
+                _scaleY = ParentForm.CurrentAutoScaleDimensions.Height / 13.0! '13 being the system AutoScaleDimensions for Font-based scaling
             ElseIf ParentForm.AutoScaleMode = AutoScaleMode.Dpi Then
-                ' With DPI scaling, 120 dpi gives mw = mx = 1.25.
-                mw = ParentForm.CurrentAutoScaleDimensions.Width / 96.0! '96 being the system AutoScaleDimensions for DPI-based scaling
-                mx = ParentForm.CurrentAutoScaleDimensions.Height / 96.0! '96 being the system AutoScaleDimensions for DPI-based scaling
+                ' With DPI scaling, 120 dpi gives _scaleX = _scaleY = 1.25.
+                _scaleX = ParentForm.CurrentAutoScaleDimensions.Width / 96.0! '96 being the system AutoScaleDimensions for DPI-based scaling
+                _scaleY = ParentForm.CurrentAutoScaleDimensions.Height / 96.0! '96 being the system AutoScaleDimensions for DPI-based scaling
             Else
-                mw = 1
-                mx = 1
+                _scaleX = 1
+                _scaleY = 1
             End If
         End If
     End Sub
@@ -209,50 +209,50 @@ ComponentModel.Description("Fonte du libellé.")> _
             Dim br As New SolidBrush(If(Enabled, ForeColor, SystemColors.GrayText))
             .X = 0
             .Y = 0
-            ' The caption is confined to the space left of the boxes, so a caption wider than mj
+            ' The caption is confined to the space left of the boxes, so a caption wider than _boxLeft
             ' is clipped.
-            .Width = mj
+            .Width = _boxLeft
             .Height = 22
-            mn.Alignment = mm
-            g.DrawString(ml, mp, br, rStaticText, mn)
+            _labelFormat.Alignment = _labelAlignment
+            g.DrawString(_labelText, _labelFont, br, rStaticText, _labelFormat)
             br.Dispose()
-            If mo Then
+            If _labelUnderLine Then
                 Dim pCoord As New Point
                 ' The underline is drawn on the last row of the 22-pixel caption band, which the
                 ' 20-pixel boxes at y = 2 share.
                 pCoord = New Point(0, 21)
-                Dim poo As New Pen(mq)
-                g.DrawLine(poo, pCoord, New Point(.Width, 21))
-                poo.Dispose()
+                Dim underlinePen As New Pen(_lineColor)
+                g.DrawLine(underlinePen, pCoord, New Point(.Width, 21))
+                underlinePen.Dispose()
             End If
         End With
     End Sub
     Private Sub OrganiseControls()
         Dim loNewSize As Point
-        ' Scales the per-box width and converts it to Int32. For example, mk = 100 with mw = 1.25
+        ' Scales the per-box width and converts it to Int32. For example, _boxWidth = 100 with _scaleX = 1.25
         ' gives 125.
-        Dim vWidth As Int32 = CType(CType((Me.mk * Me.mw), Int32), Int32)
+        Dim vWidth As Int32 = CType(CType((Me._boxWidth * Me._scaleX), Int32), Int32)
 
-        If Not mt Then
+        If Not _multiLignes Then
             For Each lCtrl As VSCheckBox In Me.Controls
-                ' In a single row, TabIndex is the column position. With mj = 100 and vWidth =
+                ' In a single row, TabIndex is the column position. With _boxLeft = 100 and vWidth =
                 ' 100, TabIndex 2 lands at x = 300.
-                lCtrl.Location = New Point(CType(Me.mj + vWidth * lCtrl.TabIndex, Int32), 2)
+                lCtrl.Location = New Point(CType(Me._boxLeft + vWidth * lCtrl.TabIndex, Int32), 2)
                 lCtrl.Size = New Size(vWidth, 20)
             Next
         Else
             Dim Ligne As Int32 = 0, oIndex As Int32 = 0
-            For Each lChk As VSCheckBox In Me.mv.Values
+            For Each lChk As VSCheckBox In Me._checkBoxes.Values
                 ' A new row starts once TabIndex reaches the first index of the current row plus
-                ' mu. With mu = 3, indexes 0–2 go on row 0 and 3–5 on row 1. This relies on mv
+                ' _nombreColonnes. With _nombreColonnes = 3, indexes 0–2 go on row 0 and 3–5 on row 1. This relies on _checkBoxes
                 ' yielding boxes in ascending key order.
-                If lChk.TabIndex >= oIndex + (mu) Then
+                If lChk.TabIndex >= oIndex + (_nombreColonnes) Then
                     oIndex = lChk.TabIndex
                     Ligne += (1)
                 End If
                 ' The column is the offset from the row's first index. The row height of 22 is
-                ' scaled by mx, so with mx = 1.5 row 2 sits at y = 2 + 66 = 68.
-                loNewSize = New Point(CType(Me.mj + vWidth * (lChk.TabIndex - oIndex), Int32), CType(2 + 22 * mx * Ligne, Int32))
+                ' scaled by _scaleY, so with _scaleY = 1.5 row 2 sits at y = 2 + 66 = 68.
+                loNewSize = New Point(CType(Me._boxLeft + vWidth * (lChk.TabIndex - oIndex), Int32), CType(2 + 22 * _scaleY * Ligne, Int32))
 
                 lChk.Location = loNewSize
                 lChk.Size = New Size(vWidth, 20)
@@ -264,11 +264,11 @@ ComponentModel.Description("Fonte du libellé.")> _
 #Region "Sub/Fonctions Public"
     Public Sub Clear()
         Me.Controls.Clear()
-        ms = 0
+        _nextIndex = 0
     End Sub
 
     Public Sub Add(ByVal p_Texte As String)
-        Add(p_Texte, ms)
+        Add(p_Texte, _nextIndex)
     End Sub
 
     ''' <summary>
@@ -280,20 +280,20 @@ ComponentModel.Description("Fonte du libellé.")> _
         lChk.TabIndex = p_Index
         lChk.Tag = 1 << p_Index
         AddHandler lChk.CheckedChanged, AddressOf FC_ValueChange
-        mv(p_Index) = lChk
+        _checkBoxes(p_Index) = lChk
         Me.Controls.Add(lChk)
-        ms = p_Index + 1
+        _nextIndex = p_Index + 1
         Invalidate()
     End Sub
 
     Public Sub SetValue(ByVal p_Flags As Int32)
-        mz = True
+        _settingValue = True
         For Each loObj As VSCheckBox In Me.Controls
             ' Each box's Tag holds its bit. For example, flags 5 with Tag 4 gives 4 and the box is
             ' checked, while Tag 2 gives 0 and the box is cleared.
             loObj.Checked = (p_Flags And loObj.Tag) > 0
         Next
-        mz = False
+        _settingValue = False
     End Sub
 
     Public Function GetValue() As Int32
@@ -313,7 +313,7 @@ ComponentModel.Description("Fonte du libellé.")> _
     Public Sub SetNewWidth(ByVal p_Width As Int32)
         Me.ResizeBasedOnParentsScale()
         ' Scales a design-time width. For example, 300 at 120 dpi gives 375.
-        Width = CType(CType(Me.mw * p_Width, Int32), Int32)
+        Width = CType(CType(Me._scaleX * p_Width, Int32), Int32)
     End Sub
 #End Region
 #Region "Evenements"
@@ -325,7 +325,7 @@ ComponentModel.Description("Fonte du libellé.")> _
             End If
         End If
 
-        ' The scale must be computed before OrganiseControls, which reads mw and mx. The layout is
+        ' The scale must be computed before OrganiseControls, which reads _scaleX and _scaleY. The layout is
         ' redone on every paint.
         Me.ResizeBasedOnParentsScale()
         Me.OrganiseControls()
@@ -341,9 +341,9 @@ ComponentModel.Description("Fonte du libellé.")> _
 
     Private Sub FC_ValueChange(ByVal sender As Object, _
                      ByVal e As System.EventArgs)
-        ' SetValue sets mz while it ticks boxes from code, so ValueChange is raised only for user
+        ' SetValue sets _settingValue while it ticks boxes from code, so ValueChange is raised only for user
         ' changes.
-        If mz Then Exit Sub
+        If _settingValue Then Exit Sub
         RaiseEvent ValueChange(Me, e)
     End Sub
 
