@@ -231,13 +231,13 @@ ComponentModel.Description("Fonte du libellé.")> _
         Dim loNewSize As Point
         ' Scales the per-box width and converts it to Int32. For example, _boxWidth = 100 with _scaleX = 1.25
         ' gives 125.
-        Dim vWidth As Int32 = CType(CType((Me._boxWidth * Me._scaleX), Int32), Int32)
+        Dim vWidth As Int32 = CType((Me._boxWidth * Me._scaleX), Int32)
 
         If Not _multiLignes Then
             For Each lCtrl As VSCheckBox In Me.Controls
                 ' In a single row, TabIndex is the column position. With _boxLeft = 100 and vWidth =
                 ' 100, TabIndex 2 lands at x = 300.
-                lCtrl.Location = New Point(CType(Me._boxLeft + vWidth * lCtrl.TabIndex, Int32), 2)
+                lCtrl.Location = New Point(Me._boxLeft + vWidth * lCtrl.TabIndex, 2)
                 lCtrl.Size = New Size(vWidth, 20)
             Next
         Else
@@ -252,7 +252,7 @@ ComponentModel.Description("Fonte du libellé.")> _
                 End If
                 ' The column is the offset from the row's first index. The row height of 22 is
                 ' scaled by _scaleY, so with _scaleY = 1.5 row 2 sits at y = 2 + 66 = 68.
-                loNewSize = New Point(CType(Me._boxLeft + vWidth * (lChk.TabIndex - oIndex), Int32), CType(2 + 22 * _scaleY * Ligne, Int32))
+                loNewSize = New Point(Me._boxLeft + vWidth * (lChk.TabIndex - oIndex), CType(2 + 22 * _scaleY * Ligne, Int32))
 
                 lChk.Location = loNewSize
                 lChk.Size = New Size(vWidth, 20)
@@ -313,7 +313,7 @@ ComponentModel.Description("Fonte du libellé.")> _
     Public Sub SetNewWidth(ByVal p_Width As Int32)
         Me.ResizeBasedOnParentsScale()
         ' Scales a design-time width. For example, 300 at 120 dpi gives 375.
-        Width = CType(CType(Me._scaleX * p_Width, Int32), Int32)
+        Width = CType(Me._scaleX * p_Width, Int32)
     End Sub
 #End Region
 #Region "Evenements"
