@@ -9,9 +9,9 @@ Public Class VSColorPad
     Private _ButtonHeight As Integer = 21
     Private _LabelText As String = ""
     Private sf As StringFormat
-    Private sc As StringAlignment
+    Private _labelAlignment As StringAlignment
     Private underline As Boolean = True
-    Private lnc As Color
+    Private _lineColor As Color
 
     Protected _BindData As Binding
 
@@ -77,10 +77,10 @@ Public Class VSColorPad
   <Description("Alignement horizontal du libellé.")>
   Public Property LabelAlignment As StringAlignment
     Get
-      Return sc
+      Return _labelAlignment
     End Get
     Set(value As StringAlignment)
-      sc = value
+      _labelAlignment = value
       Me.Invalidate()
     End Set
   End Property
@@ -90,10 +90,10 @@ Public Class VSColorPad
   <Description("Indique la couleur de la ligne sous le libellé.")>
   Public Property LineColor As Color
     Get
-      Return lnc
+      Return _lineColor
     End Get
     Set(value As Color)
-      lnc = value
+      _lineColor = value
     End Set
   End Property
 
@@ -177,8 +177,8 @@ Public Class VSColorPad
   ''' </summary>
   Private Sub InitializeColorPad()
     sf = New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
-    sc = StringAlignment.Near
-    lnc = SystemColors.Window
+    _labelAlignment = StringAlignment.Near
+    _lineColor = SystemColors.Window
     ColorToolStrip.Items.Add(tcp)
     AddHandler tcp.ColorClick, AddressOf tcp_ColorClick
     InitializeColorPicker()
@@ -272,7 +272,7 @@ Public Class VSColorPad
       ' width only.
       .Width = ColorToolStrip.Left
       .Height = Me.Height
-      sf.Alignment = sc
+      sf.Alignment = _labelAlignment
       sf.LineAlignment = StringAlignment.Center
       '-------------------------------------------
       ' Dessine le texte de l'étiquette (labeltext)        
@@ -286,7 +286,7 @@ Public Class VSColorPad
         Dim pn As Pen
 
         p2 = New Point(r.Width, Me.Height - 1)
-        pn = New Pen(lnc)
+        pn = New Pen(_lineColor)
 
         g.DrawLine(pn, p1, p2)
       End If
