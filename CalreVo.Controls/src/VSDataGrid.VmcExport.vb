@@ -159,8 +159,7 @@ Partial Public Class VSDataGrid
         If Not TryLoadTable() Then
             Return resList
         End If
-        Dim cagy As Integer = GetRowCount() - 1
-        For rowIdx = 0 To cagy
+        For rowIdx = 0 To GetRowCount() - 1
             Dim objColumn As VSDataGridTextBoxColumn
             Dim rowStr As String = ""
             Dim num1 As Object

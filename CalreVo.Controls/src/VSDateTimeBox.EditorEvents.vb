@@ -45,17 +45,16 @@ Partial Public Class VSDateTimeBox
         ' Focus moving to the sibling time box still checks the value. The outside handlers run
         ' only when focus leaves both boxes.
         Dim bActive As Boolean = Me.ActiveControl Is TimeTextBox
-        Dim pd As Boolean = TryValidateValue(bActive, v)
-        If pd = False Then
+        If TryValidateValue(bActive, v) = False Then
             e.Cancel = True
         ElseIf bActive Then
         Else
             ' The plain CancelEventHandler runs first. The VSCancelEventHandler is reached only if
             ' that one did not cancel, and its Cancel result replaces e.Cancel.
-            Dim vh As System.ComponentModel.CancelEventHandler = ValidatingEvent
-            If vh Is Nothing Then
+            Dim validatingHandler As System.ComponentModel.CancelEventHandler = ValidatingEvent
+            If validatingHandler Is Nothing Then
             Else
-                vh(c, e)
+                validatingHandler(c, e)
             End If
             If e.Cancel = True Then
             Else
@@ -76,15 +75,14 @@ Partial Public Class VSDateTimeBox
         Dim v As Object = Nothing
         ' Same rule as the date box, with the roles of the two boxes swapped.
         Dim bActive As Boolean = Me.ActiveControl Is DateTextBox
-        Dim pd As Boolean = TryValidateValue(bActive, v)
-        If pd = False Then
+        If TryValidateValue(bActive, v) = False Then
             e.Cancel = True
         ElseIf bActive Then
         Else
-            Dim vh As System.ComponentModel.CancelEventHandler = ValidatingEvent
-            If vh Is Nothing Then
+            Dim validatingHandler As System.ComponentModel.CancelEventHandler = ValidatingEvent
+            If validatingHandler Is Nothing Then
             Else
-                vh(c, e)
+                validatingHandler(c, e)
             End If
             If e.Cancel = True Then
             Else

@@ -8,7 +8,7 @@ Partial Public Class VsCodeLibellePicker
 #Region " Private methods w/ friend access "
 
 	' Joins the requested filter to the permanent one in the picker's grid filter.
-	Private Const cvf As String = " AND "
+	Private Const FilterAndSeparator As String = " AND "
 
 	' Cette méthode est appellée lorsque l'utilisateur clique sur le bouton de choix de code.
 	Private Sub ShowPicker()
@@ -29,7 +29,7 @@ Partial Public Class VsCodeLibellePicker
 			' Si motif fournit
 			If v_EvenementDemandeFiltrage.Filtre.Trim.Length > 0 Then
 				' Renseigner le motif de recherche 
-				_pickerForm.FiltreGrille += cvf & v_EvenementDemandeFiltrage.Filtre
+				_pickerForm.FiltreGrille += FilterAndSeparator & v_EvenementDemandeFiltrage.Filtre
 			End If
 
 			' Transmettre la liste de codes si existante.
