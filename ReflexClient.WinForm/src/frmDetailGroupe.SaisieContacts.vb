@@ -329,9 +329,9 @@ Partial Public Class frmDetailGroupe
         _FormulaireCharge = False
 
         If Not _App_Groupe.Add_Detail_Groupe(ds_DetailGroupe) Then
-            Dim lsttr = _oLocal.GetText(Asy.IdRes, "_#0065", "Création d'un groupe")
-            Dim lstr As String = _oLocal.GetText(Asy.IdRes, "_#0058", "Création impossible") & " : " & _App_Groupe.ErrorMsg
-            _WinBox.AffMsg_Erreur(lstr, lsttr)
+            Dim msg_Titre = _oLocal.GetText(Asy.IdRes, "_#0065", "Création d'un groupe")
+            Dim msg_Texte As String = _oLocal.GetText(Asy.IdRes, "_#0058", "Création impossible") & " : " & _App_Groupe.ErrorMsg
+            _WinBox.AffMsg_Erreur(msg_Texte, msg_Titre)
             _FormulaireCharge = True
             Return False
         End If
@@ -351,14 +351,14 @@ Partial Public Class frmDetailGroupe
     '
     Private Function Groupe_Data_Modifier() As Boolean
 
-        Dim lstr As String
-        Dim lsttr As String
+        Dim msg_Texte As String
+        Dim msg_Titre As String
         _FormulaireCharge = False
 
         If Not _App_Groupe.Update_Detail_Groupe(ds_DetailGroupe) Then
-            lsttr = _oLocal.GetText(Asy.IdRes, "_#0066", "Modification d'un groupe")
-            lstr = _oLocal.GetText(Asy.IdRes, "_#0059", "Modification impossible") & " : " & _App_Groupe.ErrorMsg
-            _WinBox.AffMsg_Erreur(lstr, lsttr)
+            msg_Titre = _oLocal.GetText(Asy.IdRes, "_#0066", "Modification d'un groupe")
+            msg_Texte = _oLocal.GetText(Asy.IdRes, "_#0059", "Modification impossible") & " : " & _App_Groupe.ErrorMsg
+            _WinBox.AffMsg_Erreur(msg_Texte, msg_Titre)
             _FormulaireCharge = True
             Return False
         End If
@@ -379,17 +379,17 @@ Partial Public Class frmDetailGroupe
     '----------------------------------------------------------------------------
     '
     Private Function Groupe_Data_Supprimer(ByVal p_Id_Groupe As Integer) As Boolean
-        Dim lstr As String
-        Dim lsttr As String
+        Dim msg_Texte As String
+        Dim msg_Titre As String
 
         _FormulaireCharge = False
 
         If Not _App_Groupe.Remove_Groupe(p_Id_Groupe) Then
 
-            lsttr = _oLocal.GetText(Asy.IdRes, "_#0075", "Suppression d'un groupe")
-            lstr = _oLocal.GetText(Asy.IdRes, "_#0051", "Suppression impossible") & " : " & _App_Groupe.ErrorMsg
+            msg_Titre = _oLocal.GetText(Asy.IdRes, "_#0075", "Suppression d'un groupe")
+            msg_Texte = _oLocal.GetText(Asy.IdRes, "_#0051", "Suppression impossible") & " : " & _App_Groupe.ErrorMsg
 
-            _WinBox.AffMsg_Erreur(lstr, lsttr)
+            _WinBox.AffMsg_Erreur(msg_Texte, msg_Titre)
 
             _FormulaireCharge = True
             Return False
@@ -412,17 +412,17 @@ Partial Public Class frmDetailGroupe
     '----------------------------------------------------------------------------
     '
     Private Function Groupe_Data_Reactiver(ByVal p_Id_Groupe As Integer) As Boolean
-        Dim lstr As String
-        Dim lsttr As String
+        Dim msg_Texte As String
+        Dim msg_Titre As String
 
         _FormulaireCharge = False
 
         If Not _App_Groupe.UnRemove_Groupe(p_Id_Groupe) Then
 
-            lsttr = _oLocal.GetText(Asy.IdRes, "_#0355", "Réactivation d'un groupe")
-            lstr = _oLocal.GetText(Asy.IdRes, "_#0264", "Réactivation impossible") & " : " & _App_Groupe.ErrorMsg
+            msg_Titre = _oLocal.GetText(Asy.IdRes, "_#0355", "Réactivation d'un groupe")
+            msg_Texte = _oLocal.GetText(Asy.IdRes, "_#0264", "Réactivation impossible") & " : " & _App_Groupe.ErrorMsg
 
-            _WinBox.AffMsg_Erreur(lstr, lsttr)
+            _WinBox.AffMsg_Erreur(msg_Texte, msg_Titre)
 
             _FormulaireCharge = True
             Return False
