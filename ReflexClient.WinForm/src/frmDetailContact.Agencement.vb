@@ -296,8 +296,8 @@ Partial Public Class frmDetailContact
         '-----------------------------------------------------
         'Construction de la combo Voir les opportunités
         '-----------------------------------------------------
-        _LibelleVoirOpport(0) = _oLocal.GetText(Asy.IdRes, "_#0139", "Toutes les opportunités")
-        _LibelleVoirOpport(1) = _oLocal.GetText(Asy.IdRes, "_#0140", "Mes opportunités")
+        _LibelleVoirOpport(_iVoirOpport_Tous) = _oLocal.GetText(Asy.IdRes, "_#0139", "Toutes les opportunités")
+        _LibelleVoirOpport(_iVoirOpport_Mes) = _oLocal.GetText(Asy.IdRes, "_#0140", "Mes opportunités")
 
         'Creation de la table associée
         _dt_VoirOpport = New DataTable
@@ -311,15 +311,15 @@ Partial Public Class frmDetailContact
         ' them; id 1 (mine) is always added.
         If _oBag.UserInfo.Liste_Users_Partage_Opport.Count > 0 OrElse _oBag.UserInfo.Voir_Toutes_les_Opportunites Then
             wRow = _dt_VoirOpport.NewRow
-            wRow("id") = 0S
-            wRow("libelle") = _LibelleVoirOpport(0)
+            wRow("id") = _iVoirOpport_Tous
+            wRow("libelle") = _LibelleVoirOpport(_iVoirOpport_Tous)
             _dt_VoirOpport.Rows.Add(wRow)
         End If
 
         'Ajouter la ligne voir les siennes
         wRow = _dt_VoirOpport.NewRow
-        wRow("id") = 1S
-        wRow("libelle") = _LibelleVoirOpport(1)
+        wRow("id") = _iVoirOpport_Mes
+        wRow("libelle") = _LibelleVoirOpport(_iVoirOpport_Mes)
         _dt_VoirOpport.Rows.Add(wRow)
 
         With cbo_VoirOpport

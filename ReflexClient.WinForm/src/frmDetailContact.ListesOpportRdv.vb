@@ -281,7 +281,7 @@ Partial Public Class frmDetailContact
         intVue = cbo_VoirOpport.SelectedValueMember
         ' Only view 1 adds a condition; any other value leaves the list unrestricted by view.
         Select Case intVue
-            Case 1
+            Case _iVoirOpport_Mes
                 Call SqlTools.addAnd(strFilter, " filtre_mes = true")
         End Select
 
