@@ -1,4 +1,0 @@
-Partial Class frmCubeMaj
-    Inherits System.Windows.Forms.Form
-
-End Class
