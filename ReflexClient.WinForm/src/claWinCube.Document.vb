@@ -180,7 +180,7 @@ Partial Public Class claWinCube
         For Each dtCatRow In _frmCube._dt_CatRef.Rows
             If dtCatRow.TitleDisplay <> 0 Then
                 display = CStr(dtCatRow.TitleDisplay)
-                _oDoc.tab_cat.Add(dtCatRow.FieldName, CStr(display))
+                _oDoc.tab_cat.Add(dtCatRow.FieldName, display)
             End If
         Next
     End Sub
@@ -382,8 +382,7 @@ Partial Public Class claWinCube
         End If
 
         If Not valide Then
-            Dim x As DataRow = _frmCube._dt_MesureSelect.FindByCubeName(p_CubeName)
-            _frmCube._dt_MesureSelect.Rows.Remove(x)
+            _frmCube._dt_MesureSelect.Rows.Remove(_frmCube._dt_MesureSelect.FindByCubeName(p_CubeName))
             MsgBox(libMessage, MsgBoxStyle.Information, libTitre)
             Return False
         Else
@@ -551,8 +550,7 @@ Partial Public Class claWinCube
     ''' </summary>
     Private Function Get_Libelle_Item_Tri(ByVal p_Value As String) As String
         Dim libSort As String = String.Empty
-        Dim sort As String = p_Value.ToUpper
-        Select Case sort
+        Select Case p_Value.ToUpper
             Case "LEVEL-SUM"
                 libSort = _oLocal.GetText(IdRes, "_#0472", "Total")
             Case Else

@@ -905,8 +905,7 @@ Public Partial Class claWinCubeSynchro
         ' reorganised if the last recorded reorganisation is more than one month old.
         If Not _Flag_Reorganiser_Index Then
             ' Verification de la dernière maintenance
-            Dim l_DateReorganisation_Registre As Date = g_AppLayer.Registre_Lire_Date_Derniere_Reorg()
-            If l_DateReorganisation_Registre.AddMonths(1) < Now Then
+            If g_AppLayer.Registre_Lire_Date_Derniere_Reorg().AddMonths(1) < Now Then
                 _Flag_Reorganiser_Index = True
             End If
         End If

@@ -96,9 +96,9 @@ Partial Public Class frmCube
 
         ' "n_a" in any case selects empty values. "<> n_a", with any spacing, selects non-empty
         ' ones. Everything else goes through BuildFilter.
-        If CStr(p_FilterTextBox.BoxText).ToLower = "n_a" Then
+        If p_FilterTextBox.BoxText.ToLower = "n_a" Then
             l_Filter = p_FilterTextBox.ColumnName & " IS NULL"
-        ElseIf CStr(p_FilterTextBox.BoxText).ToLower.Replace(" ", "") = "<>n_a" Then
+        ElseIf p_FilterTextBox.BoxText.ToLower.Replace(" ", "") = "<>n_a" Then
             l_Filter = p_FilterTextBox.ColumnName & " IS NOT NULL"
         Else
             If Not p_FilterTextBox.BuildFilter Then

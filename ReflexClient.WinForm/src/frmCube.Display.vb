@@ -393,8 +393,7 @@ Partial Public Class frmCube
             _WinCube.Doc.ConfigGraphique.Id_Graphique = dicGraphCube.eGraphCube.Aucun
         End If
 
-        Dim oGc As dicGraphCube.claGraphCube = _dic_Graph(_WinCube.Doc.ConfigGraphique.Id_Graphique)
-        Dim oGg As dicGraphGroupCube.claGraphGroupCube = _dic_GraphGroup(oGc.GraphGroup)
+        Dim oGg As dicGraphGroupCube.claGraphGroupCube = _dic_GraphGroup(_dic_Graph(_WinCube.Doc.ConfigGraphique.Id_Graphique).GraphGroup)
 
         tvw_Graph.SelectNodeByTag(oGg.GraphType)
 

@@ -111,8 +111,7 @@ Partial Public Class frmCubeConso
         ' batch, f_AffMsg returns Abort, so the deletion proceeds.
         If Not p_Muet And p_Start_Chrono Then
             Dim l_msg As String = g_Local.GetText(Asy.IdRes, "_#0583", "Confirmez-vous la suppression de toutes les données du cube local ?")
-            Dim reponse As MsgBoxResult = f_AffMsg(l_msg, MsgBoxStyle.Question Or MsgBoxStyle.OkCancel, l_titre)
-            If reponse = MsgBoxResult.Cancel Then
+            If f_AffMsg(l_msg, MsgBoxStyle.Question Or MsgBoxStyle.OkCancel, l_titre) = MsgBoxResult.Cancel Then
                 Return False
             End If
         End If

@@ -318,8 +318,7 @@ Partial Public Class frmCubeConso
         If _App_cube Is Nothing Then Exit Sub
         ' Nécessaire pour initialiser les données de l'environnement source
         ' et ainsi ouvrir un connexion obligatoire à la base ERP
-        Dim myRow As dsEnv0.crmp_envRow = CType(_ds_Env_Source.crmp_env.Rows(0), dsEnv0.crmp_envRow)
-        Charger_Infos_Source_Donnees(myRow)
+        Charger_Infos_Source_Donnees(CType(_ds_Env_Source.crmp_env.Rows(0), dsEnv0.crmp_envRow))
         myFrm.Passerelle_Datasourcename = _Source_Datasourcename
         myFrm.Passerelle_Databasename = _Source_Databasename
         myFrm.Passerelle_Id_Env = _Source_Id_Env_Distant

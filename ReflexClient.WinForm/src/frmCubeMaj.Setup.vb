@@ -554,8 +554,7 @@ Partial Public Class frmCubeMaj
         ' while building or testing the path disables it.
         If My.Computer.FileSystem.DirectoryExists(Me.txt_DossierSource.BoxText) Then
             Try
-                Dim p_FichierImportLog As String = My.Computer.FileSystem.CombinePath(Me.txt_DossierSource.BoxText, "import.log")
-                Me.btn_SourceFichier_Journal.Enabled = My.Computer.FileSystem.FileExists(p_FichierImportLog)
+                Me.btn_SourceFichier_Journal.Enabled = My.Computer.FileSystem.FileExists(My.Computer.FileSystem.CombinePath(Me.txt_DossierSource.BoxText, "import.log"))
             Catch ex As Exception
                 Me.btn_SourceFichier_Journal.Enabled = False
             End Try

@@ -2418,8 +2418,7 @@ Public Class frmCubeMajAvance
     ''' </summary>
     Private Sub MesuERP_Raffraichir_Dataset()
 
-        Dim dtTmp As dtMesureDataTable = MesuERP_Get_New_Dataset()
-        gri_MesuERP.dt_Mesure.Merge(dtTmp)
+        gri_MesuERP.dt_Mesure.Merge(MesuERP_Get_New_Dataset())
 
     End Sub
 
@@ -2452,8 +2451,7 @@ Public Class frmCubeMajAvance
 
     Private Sub MesuTyp_Raffraichir_Dataset()
 
-        Dim dtTmp As dtMesureDataTable = MesuTyp_Get_New_Dataset()
-        gri_MesuTyp.dt_Mesure.Merge(dtTmp)
+        gri_MesuTyp.dt_Mesure.Merge(MesuTyp_Get_New_Dataset())
 
     End Sub
 
@@ -2477,8 +2475,7 @@ Public Class frmCubeMajAvance
 
     Private Sub MesuExt_Raffraichir_Dataset()
 
-        Dim dtTmp As dtMesureDataTable = MesuExt_Get_New_Dataset()
-        gri_MesuExt.dt_Mesure.Merge(dtTmp)
+        gri_MesuExt.dt_Mesure.Merge(MesuExt_Get_New_Dataset())
 
     End Sub
 
@@ -2502,8 +2499,7 @@ Public Class frmCubeMajAvance
 
     Private Sub MesuGen_Raffraichir_Dataset()
 
-        Dim dtTmp As dtMesureDataTable = MesuGen_Get_New_Dataset()
-        gri_MesuGen.dt_Mesure.Merge(dtTmp)
+        gri_MesuGen.dt_Mesure.Merge(MesuGen_Get_New_Dataset())
 
     End Sub
 
@@ -2531,8 +2527,7 @@ Public Class frmCubeMajAvance
 
     Private Sub MesuCalcTyp_Raffraichir_Dataset()
 
-        Dim dtTmp As dtMesureDataTable = MesuCalcTyp_Get_New_Dataset()
-        gri_MesuCalcTyp.dt_Mesure.Merge(dtTmp)
+        gri_MesuCalcTyp.dt_Mesure.Merge(MesuCalcTyp_Get_New_Dataset())
 
     End Sub
 
@@ -2556,8 +2551,7 @@ Public Class frmCubeMajAvance
 
     Private Sub MesuCalcGen_Raffraichir_Dataset()
 
-        Dim dtTmp As dtMesureDataTable = MesuCalcGen_Get_New_Dataset()
-        gri_MesuCalcGen.dt_Mesure.Merge(dtTmp)
+        gri_MesuCalcGen.dt_Mesure.Merge(MesuCalcGen_Get_New_Dataset())
 
     End Sub
 
@@ -2787,8 +2781,7 @@ Public Class frmCubeMajAvance
 
     Private Sub AxeConf_Raffraichir_Dataset()
 
-        Dim dtTmp As DataTable = AxeConf_Get_New_Dataset()
-        dt_AxeConf.Merge(dtTmp)
+        dt_AxeConf.Merge(AxeConf_Get_New_Dataset())
 
     End Sub
 

@@ -337,8 +337,7 @@ Partial Public Class frmListe
     Next
 
     _oControlXML.Section = _ctSection_Options
-    Dim loc_BreakFieldName As String = Switch_Get_BreakFieldName()
-    Fichier_XML_Restaurer_cbo_Champ(cbo_PageBreak, loc_BreakFieldName)
+    Fichier_XML_Restaurer_cbo_Champ(cbo_PageBreak, Switch_Get_BreakFieldName())
     _oControlXML.Restaurer(chk_PageBreak, False)
     _oControlXML.Restaurer(chk_BreakSumPrinted, False)
     _oControlXML.Restaurer(chk_ReportSumPrinted, False)
