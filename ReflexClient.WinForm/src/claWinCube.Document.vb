@@ -302,7 +302,7 @@ Partial Public Class claWinCube
         With _frmCube
             ' Clears ten filter boxes (0 to 9) so filters from a previously loaded analysis do
             ' not survive. _tab_txt_Filtre needs at least ten entries.
-            For i As Integer = 0 To 9
+            For i As Integer = 0 To frmCube._ctMaxFiltre
                 DirectCast(._tab_txt_Filtre(i), Control).Tag = ""
                 ._tab_txt_Filtre(i).LabelText = ""
                 ._tab_txt_Filtre(i).BoxText = ""

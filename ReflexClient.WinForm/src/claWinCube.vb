@@ -192,7 +192,7 @@ Partial Public Class claWinCube
 
                 ' The ten free filter boxes are indexed 0 to 9. Tag, label and text are all
                 ' cleared so no earlier selection survives.
-                For i As Integer = 0 To 9
+                For i As Integer = 0 To frmCube._ctMaxFiltre
                     ._tab_txt_Filtre(i).Tag = ""
                     ._tab_txt_Filtre(i).LabelText = ""
                     ._tab_txt_Filtre(i).BoxText = ""

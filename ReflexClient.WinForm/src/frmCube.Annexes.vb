@@ -642,7 +642,7 @@ Partial Public Class frmCube
         Dim l_Capacite_Controle As Boolean = False
 
         'Check if the cube already have a similar filter
-        For i As Integer = 0 To 9
+        For i As Integer = 0 To _ctMaxFiltre
             If Not String.IsNullOrEmpty(CStr(_tab_txt_Filtre(i).Tag)) AndAlso _tab_txt_Filtre(i).Tag.ToString = p_FieldName Then
                 l_Capacite_Controle = True
                 Exit For
@@ -650,7 +650,7 @@ Partial Public Class frmCube
         Next
         If Not l_Capacite_Controle Then
             'Check if the cube slot is not busy
-            For i As Integer = 0 To 9
+            For i As Integer = 0 To _ctMaxFiltre
                 If String.IsNullOrEmpty(CStr(_tab_txt_Filtre(i).Tag)) Then
                     l_Capacite_Controle = True
                     Exit For
@@ -660,7 +660,7 @@ Partial Public Class frmCube
 
         If Not l_Capacite_Controle Then
             'Check if the cube slot is really free
-            For i As Integer = 9 To 0 Step -1
+            For i As Integer = _ctMaxFiltre To 0 Step -1
                 If String.IsNullOrEmpty(_tab_txt_Filtre(i).BoxText) Then
                     l_Capacite_Controle = True
                     Exit For
@@ -707,7 +707,7 @@ Partial Public Class frmCube
 
         If p_Recycler Then
             'Check if the cube already used the slot
-            For i = l_Debut To 9
+            For i = l_Debut To _ctMaxFiltre
                 If Not String.IsNullOrEmpty(CStr(_tab_txt_Filtre(i).Tag)) AndAlso _tab_txt_Filtre(i).Tag.ToString = p_FieldName Then
                     p_Old_Filter = _tab_txt_Filtre(i).BoxText
                     Selection_Remplir_FilterTextBox_Valeur(i, p_New_Filter)
@@ -719,7 +719,7 @@ Partial Public Class frmCube
 
         If Not l_Filtre_ok Then
             'Check if the cube slot is not busy
-            For i = l_Debut To 9
+            For i = l_Debut To _ctMaxFiltre
                 If String.IsNullOrEmpty(CStr(_tab_txt_Filtre(i).Tag)) Then
                     Selection_Remplir_FilterTextBox(i, p_FieldName, p_New_Filter)
                     l_Filtre_ok = True
@@ -730,7 +730,7 @@ Partial Public Class frmCube
 
         If Not l_Filtre_ok Then
             'Check if the cube slot is really free
-            For i = 9 To l_Debut Step -1
+            For i = _ctMaxFiltre To l_Debut Step -1
                 If String.IsNullOrEmpty(_tab_txt_Filtre(i).BoxText) Then
                     Selection_Remplir_FilterTextBox(i, p_FieldName, p_New_Filter)
                     l_Filtre_ok = True

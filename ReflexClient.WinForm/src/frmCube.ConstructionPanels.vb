@@ -84,7 +84,7 @@ Partial Public Class frmCube
         '-------------------------------------------------------------------------------------
         ' BOUTONS DE LA ZONE DE FILTRES
         '-------------------------------------------------------------------------------------
-        For I = 0 To 9
+        For I = 0 To _ctMaxFiltre
 
             ' A slot with no category in its Tag is read-only. Its side buttons are then disabled
             ' just below.

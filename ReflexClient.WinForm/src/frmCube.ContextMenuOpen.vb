@@ -601,7 +601,7 @@ Partial Public Class frmCube
         Dim l_ListeCat As String = ""
 
         ' Ajout listing des filtre actif 
-        For l_Idx As Integer = 0 To 9
+        For l_Idx As Integer = 0 To _ctMaxFiltre
             If Not String.IsNullOrEmpty(CStr(_tab_txt_Filtre(l_Idx).Tag)) AndAlso _
                Not String.IsNullOrEmpty(_tab_txt_Filtre(l_Idx).BoxText) Then
                 MenuContextuel_Items_Annulation_1_Filtre_Actif(CStr(_tab_txt_Filtre(l_Idx).Tag), l_ListeCat, l_Free)
@@ -670,7 +670,7 @@ Partial Public Class frmCube
     Private Sub MenuContextuel_Open_Annulation_Tous_Filtres_Actifs()
         Dim l_ListeCat As String = ""
 
-        For l_Idx As Integer = 0 To 9
+        For l_Idx As Integer = 0 To _ctMaxFiltre
             If Not String.IsNullOrEmpty(CStr(_tab_txt_Filtre(l_Idx).Tag)) AndAlso _
                Not String.IsNullOrEmpty(_tab_txt_Filtre(l_Idx).BoxText) Then
                 l_ListeCat &= ";" & _tab_txt_Filtre(l_Idx).Tag

@@ -90,7 +90,7 @@ Partial Public Class frmCube
             Dim i_champ As Integer
             ' Ten filter boxes are read. A box is used only when both its Tag and its text are
             ' set. The first box that fails to build stops the whole load.
-            For i_champ = 0 To 9
+            For i_champ = 0 To _ctMaxFiltre
                 If Not String.IsNullOrEmpty(_tab_txt_Filtre(i_champ).Tag) AndAlso
                     Not String.IsNullOrEmpty(_tab_txt_Filtre(i_champ).BoxText) Then
 

@@ -237,7 +237,7 @@ Partial Public Class frmCube
                 ' Only the first ten filter slots are searched, so _tab_txt_Filtre must hold at
                 ' least ten boxes. If no Tag matches, tmp stays "" and matches only an empty
                 ' p_Nouveau_Filtre.
-                For n As Integer = 0 To 9
+                For n As Integer = 0 To _ctMaxFiltre
                     If String.IsNullOrEmpty(_tab_txt_Filtre(n).Tag) = False Then
                         If _tab_txt_Filtre(n).Tag.ToString = p_FieldName Then
                             tmp = _tab_txt_Filtre(n).BoxText

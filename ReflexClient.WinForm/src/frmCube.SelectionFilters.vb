@@ -234,7 +234,7 @@ Partial Public Class frmCube
                         lstr_LibParent = p_row_cat.ParentFieldName
                     End If
                     Dim i As Integer
-                    For i = 0 To 9
+                    For i = 0 To _ctMaxFiltre
                         If Not String.IsNullOrEmpty(_tab_txt_Filtre(i).Tag) AndAlso _tab_txt_Filtre(i).Tag.ToString = p_row_cat.ParentFieldName Then
                             If String.IsNullOrEmpty(_tab_txt_Filtre(i).BoxText) Then
                                 lstr_msgErr = _oLocal.GetText(Asy.IdRes, "_#0702", "'%1' doit être renseigné.", lstr_LibParent)
@@ -373,7 +373,7 @@ Partial Public Class frmCube
         Dim i_Found As Boolean = False
         ' Est-ce qu'on a une valeur unique dans le filtre ?
         Dim j As Integer
-        For j = 0 To 9
+        For j = 0 To _ctMaxFiltre
             If Not String.IsNullOrEmpty(_tab_txt_Filtre(j).Tag) AndAlso _tab_txt_Filtre(j).Tag.ToString = p_FieldName Then
                 If _tab_txt_Filtre(j).ContainsUniqueValue Then
                     i_Found = True
@@ -387,7 +387,7 @@ Partial Public Class frmCube
         Dim j As Integer
         ' In the company-sheet context slot 0 holds the preset company filter and is kept; only
         ' slots 1-9 are cleared.
-        For j = CType(IIf(_Contexte_AppelDepuisFicheSociete, 1, 0), Integer) To 9
+        For j = CType(IIf(_Contexte_AppelDepuisFicheSociete, 1, 0), Integer) To _ctMaxFiltre
             _tab_txt_Filtre(j).BoxText = ""
         Next
         txt_FiltreAnneeDeb.BoxText = ""

@@ -286,7 +286,7 @@ Partial Public Class frmCube
             btn_FiltreAvance.Visible = False
             ' Indices 0 to 9 rely on Formulaire_Grouper_Controles having filled
             ' _tab_txt_Filtre.
-            For i = 0 To 9
+            For i = 0 To _ctMaxFiltre
                 CType(_tab_txt_Filtre(i), VSTextBox).LbtnVisible = False
             Next
 
@@ -322,7 +322,7 @@ Partial Public Class frmCube
             btn_ts_ChoixPanel_Selection.Visible = True
             btn_ts_ChoixPanel_FiltresTemporels.Visible = True
             btn_FiltreAvance.Visible = True
-            For i = 0 To 9
+            For i = 0 To _ctMaxFiltre
                 CType(_tab_txt_Filtre(i), VSTextBox).LbtnVisible = True
             Next
 
@@ -409,7 +409,7 @@ Partial Public Class frmCube
     ''' iml_Textbox must hold at least one image.
     ''' </summary>
     Private Sub Formulaire_Charger_Images()
-        For i = 0 To 9
+        For i = 0 To _ctMaxFiltre
             CType(_tab_txt_Filtre(i), VSTextBox).LbtnImage = CType(_tab_txt_Filtre(i), VSTextBox).RbtnImage
         Next
 

@@ -360,7 +360,7 @@ Partial Public Class frmListe
 
     ' Purger les titres de Boites.
     '-----------------------------
-    For loc_NumCol = 0 To 9
+    For loc_NumCol = 0 To _ctMaxFiltre
       CType(_tab_txt_Filtre(loc_NumCol), VSTextBox).Tag = ""
       CType(_tab_txt_Filtre(loc_NumCol), VSTextBox).LabelText = ""
       CType(_tab_txt_Filtre(loc_NumCol), VSTextBox).BoxText = ""

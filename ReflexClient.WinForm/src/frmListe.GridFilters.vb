@@ -899,7 +899,7 @@ Partial Public Class frmListe
 
 
         ' - Chercher si le champ existe déjà
-        For i As Integer = 0 To 9
+        For i As Integer = 0 To _ctMaxFiltre
             ' Only ten slots exist, indices 0 to 9. A slot that already holds this field keeps its
             ' place; only its value changes, and the previous value is returned in p_Old_Filter.
             If Not String.IsNullOrEmpty(Me._tab_txt_Filtre(i).Tag) AndAlso Me._tab_txt_Filtre(i).Tag = p_FieldName Then
@@ -912,7 +912,7 @@ Partial Public Class frmListe
 
         ' - Ajouter champ
         If Not lFieldNameFound Then
-            For i As Integer = 0 To 9
+            For i As Integer = 0 To _ctMaxFiltre
                 If String.IsNullOrEmpty(Me._tab_txt_Filtre(i).Tag) Then
                     Me.Filtres_Remplir_TextBox(i, p_FieldName, p_New_Filter)
                     lFieldNameFound = True

@@ -185,7 +185,7 @@ Partial Public Class frmListe
         Dim index As Integer
         ' Exactly ten filter boxes are saved, so _tab_txt_Filtre needs at least ten entries. A box
         ' is saved only when its Tag holds a field name.
-        For index = 0 To 9
+        For index = 0 To _ctMaxFiltre
             If Not String.IsNullOrEmpty(CStr(_tab_txt_Filtre(index).Tag)) Then
                 ' Stored as three parts under the box index: the index, the field name from Tag,
                 ' and the typed text.

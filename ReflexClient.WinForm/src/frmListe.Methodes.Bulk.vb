@@ -129,7 +129,7 @@ Partial Public Class frmListe
                                     Dim i As Integer
                                     ' Assumes exactly ten filter boxes. _tab_txt_Filtre must hold
                                     ' at least indexes 0 to 9.
-                                    For i = 0 To 9
+                                    For i = 0 To _ctMaxFiltre
                                         If Not String.IsNullOrEmpty(_tab_txt_Filtre(i).Tag) Then
                                             ' The first box carrying the parent field wins. Later
                                             ' boxes with the same field are ignored.
@@ -338,7 +338,7 @@ Partial Public Class frmListe
 
 
         'Seulement les filtres fields
-        For i As Integer = 0 To 9
+        For i As Integer = 0 To _ctMaxFiltre
             If Not String.IsNullOrEmpty(_tab_txt_Filtre(i).Tag) Then
                 If Not String.IsNullOrEmpty(_tab_txt_Filtre(i).BoxText) Then
                     oColonneRef = _dt_ChampRef.FindByFieldName(_tab_txt_Filtre(i).Tag.ToString)

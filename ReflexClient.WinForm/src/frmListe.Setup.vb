@@ -196,7 +196,7 @@ Partial Public Class frmListe
     Private Sub Formulaire_Charger_Images()
         Dim i As Integer
         ' The range 0 to 9 matches the ten filter boxes declared with upper bound 9.
-        For i = 0 To 9
+        For i = 0 To _ctMaxFiltre
             _tab_txt_Filtre(i).LbtnImage = _tab_txt_Filtre(i).RbtnImage
         Next
     End Sub

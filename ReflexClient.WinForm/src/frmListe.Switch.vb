@@ -59,7 +59,7 @@ Partial Public Class frmListe
 
 	Private Sub Formulaire_Agencer()
 		mnu_Renommer.Visible = False
-		For i = 0 To 9
+		For i = 0 To _ctMaxFiltre
 			' A filter box with no Tag (Nothing or an empty string) is read-only, and both of
 			' its right-hand buttons are disabled with it.
 			_tab_txt_Filtre(i).ReadOnly = String.IsNullOrEmpty(_tab_txt_Filtre(i).Tag)
@@ -654,11 +654,11 @@ Partial Public Class frmListe
 		' Raz loupes si impression (5)
 		'#####################################################################################################################
 		If _ModeSaisie = eModeSaisie.LECTURE Then
-			For i = 0 To 9
+			For i = 0 To _ctMaxFiltre
 				_tab_txt_Filtre(i).LbtnVisible = False
 			Next i
 		Else
-			For i = 0 To 9
+			For i = 0 To _ctMaxFiltre
 				_tab_txt_Filtre(i).LbtnVisible = True
 			Next
 		End If
