@@ -22,8 +22,7 @@ Public Class OoCalcTools
     ''' </summary>
     Public Shared Function GetFormatId(ByVal p_Document As Object, ByVal p_Format As String) As Integer
         If _Locale Is Nothing Then
-            Dim oServiceManager As Object = CreateObject("com.sun.star.ServiceManager")
-            _Locale = oServiceManager.Bridge_GetStruct("com.sun.star.lang.Locale")
+            _Locale = CreateObject("com.sun.star.ServiceManager").Bridge_GetStruct("com.sun.star.lang.Locale")
         End If
         Dim oFormats As Object = p_Document.getNumberFormats()
         Dim iId As Integer = CInt(oFormats.queryKey(p_Format, _Locale, False))

@@ -21,8 +21,7 @@ Public Class claJournal
             l_Fichier = Path.Combine(claXmlIniManager.Get_UserAppData_Path(), l_Fichier)
         End If
         _Fichier = l_Fichier
-        Dim l_Dossier As String = Path.GetDirectoryName(Path.GetFullPath(_Fichier))
-        Directory.CreateDirectory(l_Dossier)
+        Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(_Fichier)))
         If Not p_Ajouter OrElse Not File.Exists(_Fichier) Then File.WriteAllText(_Fichier, "")
     End Sub
 
