@@ -43,8 +43,7 @@ Partial Public Class frmExemple
     ' MainViewModel.Societe_Ouvrir_Detail, new company
     Private Sub Nouvelle_Societe()
         If frmDetailSociete.DefInstance Is Nothing Then
-            Dim ofrm As New frmDetailSociete()
-            ofrm.Formulaire_Initialiser(_oBag, _oUser, _oBaseCliente)
+            Call New frmDetailSociete().Formulaire_Initialiser(_oBag, _oUser, _oBaseCliente)
         End If
         frmDetailSociete.DefInstance.ds_ListeSociete = ds_ListeSociete
         frmDetailSociete.DefInstance.ds_ListeContact = ds_ListeContact
