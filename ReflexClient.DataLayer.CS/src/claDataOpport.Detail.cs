@@ -11,12 +11,12 @@ namespace ReflexClient.DataLayer
     /// </summary>
     public partial class claDataOpport : claDataEntity
     {
-        private claDataAdapter di;
-        private claDataAdapter dj;
-        private claDataAdapter dk;
-        private claDataAdapter dl;
-        private claDataAdapter dm;
-        private claDataCommand dn;
+        private claDataAdapter _daDetail;
+        private claDataAdapter _daGroupe;
+        private claDataAdapter _daSociete;
+        private claDataAdapter _daContact;
+        private claDataAdapter _daToolTip;
+        private claDataCommand _cmdObjet;
         private int _Id_Opport_Filtre = -1;
 
         public claDataOpport(byte p_Id_env, claUserInfo p_UserInfo, claDataBaseReflex p_Base)
@@ -25,26 +25,26 @@ namespace ReflexClient.DataLayer
             var t_Opport = new dsOpport0.crmd_opport_infoDataTable();
 
             // Détail d'une opportunité
-            di = _oDataObjectProvider.NewDataAdapter();
-            di.AddTableMappings(t_Opport.TableName);
-            di.SelectText = "SELECT * FROM crmd_opport_info WHERE id_opport = @id_opport";
-            di.AddSelectParameter("@id_opport", "id_opport", eDataType.Integer, false);
-            di.AddInsertParameter(t_Opport.id_opportColumn, false);
+            _daDetail = _oDataObjectProvider.NewDataAdapter();
+            _daDetail.AddTableMappings(t_Opport.TableName);
+            _daDetail.SelectText = "SELECT * FROM crmd_opport_info WHERE id_opport = @id_opport";
+            _daDetail.AddSelectParameter("@id_opport", "id_opport", eDataType.Integer, false);
+            _daDetail.AddInsertParameter(t_Opport.id_opportColumn, false);
             foreach (DataColumn colonne in t_Opport.Columns)
                 if (colonne != t_Opport.id_opportColumn)
-                    di.AddWriteParameter(colonne, false);
-            di.AddWhereParameter(t_Opport.id_opportColumn, false);
-            di.BuildWriteCommands();
+                    _daDetail.AddWriteParameter(colonne, false);
+            _daDetail.AddWhereParameter(t_Opport.id_opportColumn, false);
+            _daDetail.BuildWriteCommands();
 
             // Opportunités des sociétés d'un groupe, d'une société, d'un contact ; info-bulle ; objet
-            dj = f_Adapter_Lecture("SELECT opp.* FROM crmd_opport_info opp INNER JOIN crmd_societe soc ON soc.id_societe = opp.id_societe WHERE soc.id_groupe = @id_groupe", "@id_groupe");
-            dk = f_Adapter_Lecture("SELECT * FROM crmd_opport_info WHERE id_societe = @id_societe", "@id_societe");
-            dl = f_Adapter_Lecture("SELECT opp.* FROM crmd_opport_info opp INNER JOIN crmd_opport_part part ON part.id_opport = opp.id_opport WHERE part.id_contact = @id_contact", "@id_contact");
-            dm = f_Adapter_Lecture("SELECT * FROM crmd_opport_info WHERE id_env = @id_env AND id_opport = @id_opport", "@id_env", "@id_opport");
+            _daGroupe = f_Adapter_Lecture("SELECT opp.* FROM crmd_opport_info opp INNER JOIN crmd_societe soc ON soc.id_societe = opp.id_societe WHERE soc.id_groupe = @id_groupe", "@id_groupe");
+            _daSociete = f_Adapter_Lecture("SELECT * FROM crmd_opport_info WHERE id_societe = @id_societe", "@id_societe");
+            _daContact = f_Adapter_Lecture("SELECT opp.* FROM crmd_opport_info opp INNER JOIN crmd_opport_part part ON part.id_opport = opp.id_opport WHERE part.id_contact = @id_contact", "@id_contact");
+            _daToolTip = f_Adapter_Lecture("SELECT * FROM crmd_opport_info WHERE id_env = @id_env AND id_opport = @id_opport", "@id_env", "@id_opport");
 
-            dn = _oDataObjectProvider.NewDataCommand();
-            dn.CommandText = "SELECT objet FROM crmd_opport_info WHERE id_opport = @id_opport";
-            dn.AddParameter("@id_opport", "id_opport", eDataType.Integer, false);
+            _cmdObjet = _oDataObjectProvider.NewDataCommand();
+            _cmdObjet.CommandText = "SELECT objet FROM crmd_opport_info WHERE id_opport = @id_opport";
+            _cmdObjet.AddParameter("@id_opport", "id_opport", eDataType.Integer, false);
         }
 
         private claDataAdapter f_Adapter_Lecture(string p_Select, params string[] p_Parametres)
@@ -72,7 +72,7 @@ namespace ReflexClient.DataLayer
         /// <param name="ds"></param>
         public bool Fill_Detail_opport(dsOpport0 ds, int p_id_opport)
         {
-            CalreVo.Data.claDataAdapter _da = this.di;
+            CalreVo.Data.claDataAdapter _da = this._daDetail;
             _da.set_SelectParameters("@id_opport", p_id_opport);
             if (_da.Fill(ds) == false)
             {
@@ -87,9 +87,9 @@ namespace ReflexClient.DataLayer
         /// <param name="ds"></param>
         public bool Update_Detail_opport(dsOpport0 ds)
         {
-            if (di.Update(ds) == false)
+            if (_daDetail.Update(ds) == false)
             {
-                f_Catch_Error(di.ErrorMsg, di.SelectText, "Update_Detail_opport", ds.crmd_opport_info[0].id_opport.ToString());
+                f_Catch_Error(_daDetail.ErrorMsg, _daDetail.SelectText, "Update_Detail_opport", ds.crmd_opport_info[0].id_opport.ToString());
                 return false;
             }
             return true;
@@ -100,9 +100,8 @@ namespace ReflexClient.DataLayer
         /// <param name="ds"></param>
         public void Fill_Opport_Groupe(dsOpport1 ds, int p_id_groupe)
         {
-            CalreVo.Data.claDataAdapter _da = this.dj;
-            _da.set_SelectParameters("@id_groupe", p_id_groupe);
-            if (!dj.Fill(ds)) f_Throw_Error(dj.ErrorMsg, dj.SelectText, "Fill_Opport_Groupe", "");
+            _daGroupe.set_SelectParameters("@id_groupe", p_id_groupe);
+            if (!_daGroupe.Fill(ds)) f_Throw_Error(_daGroupe.ErrorMsg, _daGroupe.SelectText, "Fill_Opport_Groupe", "");
         }
         /// <summary>
         /// Remplit un jeu de données (dsOpport2) avec les infos d'info-bulle d'une opportunité
@@ -110,10 +109,9 @@ namespace ReflexClient.DataLayer
         /// <param name="ds"></param>
         public void Fill_Opport_ToolTip(dsOpport2 ds, int p_id_env, int p_id_opport)
         {
-            CalreVo.Data.claDataAdapter _da = this.dm;
-            _da.set_SelectParameters("@id_env", p_id_env);
-            dm.set_SelectParameters("@id_opport", p_id_opport);
-            if (!dm.Fill(ds)) f_Throw_Error(dm.ErrorMsg, dm.SelectText, "Fill_Opport_ToolTip", "");
+            _daToolTip.set_SelectParameters("@id_env", p_id_env);
+            _daToolTip.set_SelectParameters("@id_opport", p_id_opport);
+            if (!_daToolTip.Fill(ds)) f_Throw_Error(_daToolTip.ErrorMsg, _daToolTip.SelectText, "Fill_Opport_ToolTip", "");
         }
         /// <summary>
         /// Remplit un jeu de données (dsOpport1) avec une info liée à l'entité Société
@@ -121,9 +119,8 @@ namespace ReflexClient.DataLayer
         /// <param name="ds"></param>
         public void Fill_Xref_Societe(dsOpport1 ds, int p_id_societe)
         {
-            CalreVo.Data.claDataAdapter _da = this.dk;
-            _da.set_SelectParameters("@id_societe", p_id_societe);
-            if (!dk.Fill(ds)) f_Throw_Error(dk.ErrorMsg, dk.SelectText, "Fill_Xref_Societe", "");
+            _daSociete.set_SelectParameters("@id_societe", p_id_societe);
+            if (!_daSociete.Fill(ds)) f_Throw_Error(_daSociete.ErrorMsg, _daSociete.SelectText, "Fill_Xref_Societe", "");
         }
         /// <summary>
         /// Remplit un jeu de données (dsOpport1) avec une info liée à l'entité Contact
@@ -131,9 +128,8 @@ namespace ReflexClient.DataLayer
         /// <param name="ds"></param>
         public void Fill_Xref_Contact(dsOpport1 ds, int p_id_contact)
         {
-            CalreVo.Data.claDataAdapter _da = this.dl;
-            _da.set_SelectParameters("@id_contact", p_id_contact);
-            if (!dl.Fill(ds)) f_Throw_Error(dl.ErrorMsg, dl.SelectText, "Fill_Xref_Contact", "");
+            _daContact.set_SelectParameters("@id_contact", p_id_contact);
+            if (!_daContact.Fill(ds)) f_Throw_Error(_daContact.ErrorMsg, _daContact.SelectText, "Fill_Xref_Contact", "");
         }
         /// <summary>
         /// Remplit un jeu de données (System.Data.DataSet) avec des informations génériques 
@@ -204,10 +200,8 @@ namespace ReflexClient.DataLayer
         /// <param name="p_id_Opport">Identifiant de l'opportunité recherchée</param>
         public bool Get_Objet_Opport(int p_id_Opport)
         {
-            claDataOpport me = this;
-
-            me.f_Raz_Result();
-            CalreVo.Data.claDataCommand _dc = this.dn;
+            f_Raz_Result();
+            CalreVo.Data.claDataCommand _dc = this._cmdObjet;
             _dc.set_Parameters("@id_opport", p_id_Opport);
             if (_dc.ExecuteScalar() == false)
             {

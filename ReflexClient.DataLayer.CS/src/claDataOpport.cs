@@ -20,68 +20,68 @@ namespace ReflexClient.DataLayer
 
 		this.fa_Construire_SQL_Restriction_Mes_Opportunites(ref sRestriction);
 
-		dk = _oDataObjectProvider.NewDataAdapter();
+		_daSociete = _oDataObjectProvider.NewDataAdapter();
 
-		dk.SelectText = "SELECT DISTINCT " ;
-		dk.SelectText += "agend.id ENT_ID, ";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "" + sSQL_colonne;
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += " FROM agend ";
-		dk.SelectText += sSQL_jointures;
-		dk.SelectText += "";
+		_daSociete.SelectText = "SELECT DISTINCT " ;
+		_daSociete.SelectText += "agend.id ENT_ID, ";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "" + sSQL_colonne;
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += " FROM agend ";
+		_daSociete.SelectText += sSQL_jointures;
+		_daSociete.SelectText += "";
 		if (!string.IsNullOrWhiteSpace(sRestriction)) 
 			{
-			dk.SelectText += " WHERE " + sRestriction;
+			_daSociete.SelectText += " WHERE " + sRestriction;
 			}
-		dk.SelectText += "";
+		_daSociete.SelectText += "";
 
-		dk.SelectText += "";
-		dk.SelectText += "agend.id ENT_ID, ";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "" + sSQL_colonne;
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += " FROM agend ";
-		dk.SelectText += sSQL_jointures;
-		dk.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "agend.id ENT_ID, ";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "" + sSQL_colonne;
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += " FROM agend ";
+		_daSociete.SelectText += sSQL_jointures;
+		_daSociete.SelectText += "";
 		if (!string.IsNullOrWhiteSpace(sRestriction)) 
 			{
-			dk.SelectText += " WHERE " + sRestriction;
+			_daSociete.SelectText += " WHERE " + sRestriction;
 			}
-		dk.SelectText += "";
+		_daSociete.SelectText += "";
 
-		dk.SelectText += "";
-		dk.SelectText += "agend.id ENT_ID, ";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "" + sSQL_colonne;
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += "";
-		dk.SelectText += " FROM agend ";
-		dk.SelectText += sSQL_jointures;
-		dk.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "agend.id ENT_ID, ";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "" + sSQL_colonne;
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += "";
+		_daSociete.SelectText += " FROM agend ";
+		_daSociete.SelectText += sSQL_jointures;
+		_daSociete.SelectText += "";
 		if (!string.IsNullOrWhiteSpace(sRestriction)) 
 			{
-			dk.SelectText += " WHERE " + sRestriction;
+			_daSociete.SelectText += " WHERE " + sRestriction;
 			}
 
-		dk.AddTableMappings("_Table1");
-		dk.AddSelectParameter("@pn_id", "t_Nentier", eDataType.Integer, false);
+		_daSociete.AddTableMappings("_Table1");
+		_daSociete.AddSelectParameter("@pn_id", "t_Nentier", eDataType.Integer, false);
 
 	}
     }
