@@ -86,7 +86,7 @@ namespace ReflexClient.DataLayer
         /// <summary>
         /// Sociétés de l'environnement visibles par l'utilisateur (puis la société 0, non renseignée), groupes et pays
         /// </summary>
-        private void bs()
+        private void InitialiserAdaptateursSocietes()
         {
             string sWhere = "Soc.annule = 0 AND Soc.id_env = @id_env AND Soc.id_societe <> 0";
             fa_Construire_SQL_Restriction_Mes_Societes(ref sWhere);

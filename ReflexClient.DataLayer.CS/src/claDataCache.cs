@@ -22,7 +22,7 @@ namespace ReflexClient.DataLayer
         public claDataCache(byte p_Id_env, claUserInfo p_UserInfo, claDataBaseReflex p_Base) : base(p_Id_env, p_UserInfo, p_Base)
         {
             InitialiserAdaptateursPersonnes();
-            bs();
+            InitialiserAdaptateursSocietes();
         }
 
         private void InitialiserAdaptateursPersonnes()
@@ -34,13 +34,12 @@ namespace ReflexClient.DataLayer
             byte id_SchemaColonneGESTIONGROUPE;
             byte id_SchemaColonneTIERSGROUPE;
             string p_EnveloppeColonneSelection = "";
-            claDataCache oThis = this;
 
             nomPrivilege = Enum.GetName(typeof(eClePrivilegeProfilRegis), eClePrivilegeProfilRegis.ConsulterPersonnes);
 
             _daPersonnes1 = _oDataObjectProvider.NewFillAdapter();
             _daPersonnes2 = _oDataObjectProvider.NewFillAdapter();
-            oThis._daPersonnes3 = _oDataObjectProvider.NewFillAdapter();
+            _daPersonnes3 = _oDataObjectProvider.NewFillAdapter();
             _daPersonnes4 = _oDataObjectProvider.NewFillAdapter();
             _daDetailUser = _oDataObjectProvider.NewFillAdapter();
             _daDetailContact = _oDataObjectProvider.NewFillAdapter();
