@@ -8,13 +8,13 @@ Imports CalreVo.Kernel
 Public Class claDataGenerique
     Inherits claDataAccess
 
-    Private cz As New claSchemaBase
+    Private _oSchemaBase As New claSchemaBase
     Private da As CalreVo.Data.claDataAdapter
-    Private db As String = ""
-    Private dc As String = ""
+    Private _NomTable As String = ""
+    Private _NomColonneCle As String = ""
 
     ''' <summary>Permettre de lire les enregistrement système VM avec Me.eDelete différent de 0</summary>
-    Private dd As Boolean = False
+    Private _VoirAnnules As Boolean = False
 
     ''' <summary>
     ''' Initialise une classe de lecture / écriture
@@ -31,10 +31,10 @@ Public Class claDataGenerique
     ''' </summary>
     Public Property VoirAnnules As Boolean
         Get
-            Return dd
+            Return _VoirAnnules
         End Get
         Set(value As Boolean)
-            dd = value
+            _VoirAnnules = value
         End Set
     End Property
 
@@ -51,8 +51,8 @@ Public Class claDataGenerique
         bAjoutOrderBy = True
         Dim blnRQ_Where_Ajoutee As Boolean = False
         da = _oDataObjectProvider.NewDataAdapter
-        db = p_nom_table
-        dc = ""
+        _NomTable = p_nom_table
+        _NomColonneCle = ""
 
         With da
             .SelectText = TextLookup.hd("", 62535) + p_nom_table
@@ -64,7 +64,7 @@ Public Class claDataGenerique
             For Each dv In dt.Columns()
                 If bAjoutOrderBy Then
                     bAjoutOrderBy = False
-                    dc = dv.ColumnName
+                    _NomColonneCle = dv.ColumnName
                     .AddInsertParameter(TextLookup.hd("", 58583) + dv.ColumnName, dv.ColumnName, CalreVo.Data.claDataObjectProvider.Get_eDataType_DataColumn(dv), False)
                     .AddWhereParameter(TextLookup.hd("", 58583) + dv.ColumnName, dv.ColumnName, CalreVo.Data.claDataObjectProvider.Get_eDataType_DataColumn(dv), False)
                     .DeleteText = TextLookup.hd("", 60948) + p_nom_table + TextLookup.hd("", 60416) + dv.ColumnName + TextLookup.hd("", 58479) + dv.ColumnName
@@ -84,10 +84,10 @@ Public Class claDataGenerique
                         .SelectText = .SelectText + TextLookup.hd("", 60416)
                         blnRQ_Where_Ajoutee = True
                     End If
-                    .SelectText = .SelectText + " WHERE " + dc + ".ID_Env=" & _Id_env & ")"
+                    .SelectText = .SelectText + " WHERE " + _NomColonneCle + ".ID_Env=" & _Id_env & ")"
                     .AddInsertParameter(TextLookup.hd("", 58919), TextLookup.hd("", 58269), CalreVo.Data.eDataType.Integer, False)
 
-                ElseIf dv.ColumnName.ToLower = TextLookup.hd("", 61797) AndAlso Not dd Then
+                ElseIf dv.ColumnName.ToLower = TextLookup.hd("", 61797) AndAlso Not _VoirAnnules Then
 
                     If blnRQ_Where_Ajoutee Then
                         .SelectText = .SelectText + TextLookup.hd("", 63288)
@@ -135,7 +135,7 @@ Public Class claDataGenerique
             f_Throw_Error(TextLookup.hd("", 59887), "", TextLookup.hd("", 60366), "")
         ElseIf ds.Tables.Count = 0 Then
             f_Throw_Error(TextLookup.hd("", 63086), "", TextLookup.hd("", 60366), "")
-        ElseIf ds.Tables(0).TableName <> db Then
+        ElseIf ds.Tables(0).TableName <> _NomTable Then
             f_Throw_Error(TextLookup.hd("", 58165), "", TextLookup.hd("", 60366), "")
         End If
         With da
@@ -156,7 +156,7 @@ Public Class claDataGenerique
             f_Catch_Error(TextLookup.hd("", 62370), "", TextLookup.hd("", 61367), "")
             Return False
         End If
-        If ds.Tables(0).TableName <> db Then
+        If ds.Tables(0).TableName <> _NomTable Then
             f_Catch_Error(TextLookup.hd("", 61185), "", TextLookup.hd("", 61367), "")
             Return False
         End If
@@ -201,7 +201,7 @@ Public Class claDataGenerique
 
         f_Raz_Result()
         With _oDataObjectProvider.NewFillAdapter
-            Dim eSchema As claSchemaTable = cz.Find_Schema(p_nom_table)
+            Dim eSchema As claSchemaTable = _oSchemaBase.Find_Schema(p_nom_table)
             If eSchema Is Nothing Then
                 f_Throw_Error(TextLookup.hd("", 60398) + p_nom_table & TextLookup.hd("", 60689), "", TextLookup.hd("", 58241), p_nom_table)
             End If
@@ -228,7 +228,7 @@ Public Class claDataGenerique
         f_Raz_Result()
 
         With _oDataObjectProvider.NewDataCommand
-            eSchema = cz.Find_Schema(p_nom_table)
+            eSchema = _oSchemaBase.Find_Schema(p_nom_table)
             If eSchema Is Nothing Then
                 f_Throw_Error(TextLookup.hd("", 63569) & p_nom_table & TextLookup.hd("", 58805), "", TextLookup.hd("", 60037), p_nom_table)
             End If
@@ -313,7 +313,7 @@ Public Class claDataGenerique
         Dim eSchema As claSchemaTable
         Dim ocmd As CalreVo.Data.claDataCommand = _oDataObjectProvider.NewDataCommand()
         f_Raz_Result()
-        eSchema = cz.Find_Schema(p_Id_table)
+        eSchema = _oSchemaBase.Find_Schema(p_Id_table)
         ocmd.CommandText = String.Format(TextLookup.hd("", 63673), eSchema.Nom_Table, p_lstr_Date, eSchema.Col_Cle, p_Id_cle.ToString)
         If Not ocmd.ExecuteNonQuery() Then
             f_Throw_Error(ocmd.ErrorMsg, ocmd.CommandText, TextLookup.hd("", 63014), eSchema.Nom_Table & TextLookup.hd("", 58386) & p_Id_cle.ToString)
@@ -328,7 +328,7 @@ Public Class claDataGenerique
         Dim lstr_Date As String
         Dim ocmd As CalreVo.Data.claDataCommand = _oDataObjectProvider.NewDataCommand()
         f_Raz_Result()
-        eSchema = cz.Find_Schema(p_Id_table)
+        eSchema = _oSchemaBase.Find_Schema(p_Id_table)
         lstr_Date = _oDataObjectProvider.SQLvalue_DateTime(DateTimeTools.NowInSeconds())
         ocmd.CommandText = String.Format(TextLookup.hd("", 61306), eSchema.Nom_Table, lstr_Date, lstr_Date)
         If Not ocmd.ExecuteNonQuery() Then
@@ -341,7 +341,7 @@ Public Class claDataGenerique
         Dim lstr_sqlValue As String
         Dim ocmd As CalreVo.Data.claDataCommand = _oDataObjectProvider.NewDataCommand()
         f_Raz_Result()
-        eSchema = cz.Find_Schema(p_Id_table)
+        eSchema = _oSchemaBase.Find_Schema(p_Id_table)
         lstr_sqlValue = _oDataObjectProvider.SQLvalue_Boolean(p_Favori)
         ocmd.CommandText = String.Format(TextLookup.hd("", 61520), eSchema.Nom_Table, lstr_sqlValue, eSchema.Col_Cle, p_Id_cle.ToString)
         If Not ocmd.ExecuteNonQuery() Then
