@@ -6,7 +6,7 @@ Imports CalreVo.Data
 Partial Public Class claDataERPFichier
 	Inherits claDataERPAbstract
 
-	Private bd As claDataBulkCopy
+	Private _oBulkCopy As claDataBulkCopy
 
 
 	Public Sub New(ByVal p_Id_Env_Distant As Integer)
@@ -17,32 +17,27 @@ Partial Public Class claDataERPFichier
 
 
 	Public Overrides Function Initialize_Cube_From_Cnx(p_BaseInfo As claDataBaseInfo, p_Base As claDataBase) As Boolean
-		Dim red As Boolean
-
 		If MyBase.Initialize_Cube_From_Cnx(p_BaseInfo, p_Base) = False Then
 			Return False
 		End If
 
-		bd = _oDataObjectProvider.NewBulkCopy()
+		_oBulkCopy = _oDataObjectProvider.NewBulkCopy()
 
-		red = True
-
-		Return red
+		Return True
 
 	End Function
 
 	Public Function Creer_Table_Temporaire(ByVal dt As DataTable) As Boolean
 		Dim b As Boolean
-		Dim s, strTable As String
+		Dim strTable As String
 
 		Init_Erreur()
 
-		s = _Prefixe_Tables_Temporaires & dt.TableName
-		strTable = s
-		b = Me.bd.Write_New_dbTempTable(dt, strTable)
+		strTable = _Prefixe_Tables_Temporaires & dt.TableName
+		b = Me._oBulkCopy.Write_New_dbTempTable(dt, strTable)
 
 		If Not b Then
-			Me.f_Catch_Error(bd.ErrorMsg, "", "Erreur lors de la création de la table temporaire ERP", strTable)
+			Me.f_Catch_Error(_oBulkCopy.ErrorMsg, "", "Erreur lors de la création de la table temporaire ERP", strTable)
 			Return False
 		End If
 
@@ -56,17 +51,16 @@ Partial Public Class claDataERPFichier
 	''' </summary>
 	Public Function Completer_Table_Temporaire(ByVal dt As DataTable) As Boolean
 		Dim b As Boolean
-		Dim s, strTable As String
+		Dim strTable As String
 
 		Init_Erreur()
 
-		s = _Prefixe_Tables_Temporaires & dt.TableName
-		strTable = s
-		b = Me.bd.Write(dt, strTable)
+		strTable = _Prefixe_Tables_Temporaires & dt.TableName
+		b = Me._oBulkCopy.Write(dt, strTable)
 
 		If Not b Then
 
-			Me.f_Catch_Error(bd.ErrorMsg, "", "Erreur lors de la création de la table temporaire ERP", strTable)
+			Me.f_Catch_Error(_oBulkCopy.ErrorMsg, "", "Erreur lors de la création de la table temporaire ERP", strTable)
 			Return False
 
 		End If
@@ -81,7 +75,7 @@ Partial Public Class claDataERPFichier
 	Public Sub Detruire_Table_Temporaire(ByVal p_TableName As String)
 
 		p_TableName = Me._Prefixe_Tables_Temporaires & p_TableName
-		Me.bd.Drop_dbTempTable(p_TableName)
+		Me._oBulkCopy.Drop_dbTempTable(p_TableName)
 
 	End Sub
 
