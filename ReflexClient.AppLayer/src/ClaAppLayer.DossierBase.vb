@@ -10,17 +10,17 @@ Partial Public Class ClaAppLayer
     ''' <summary>
     ''' Ancienne base de données
     ''' </summary>
-    Private aaz As String
+    Private m_AncienneBase As String
 
     ''' <summary>
     ''' Nouvelle Base de donnée
     ''' </summary>
-    Private aba As String
+    Private m_NouvelleBase As String
 
     ''' <summary>
     ''' Ancien Dossier Devise de Sauvegarde des Bases de Données
     ''' </summary>
-    Private abb As String
+    Private m_AncienneDeviseSauvegarde As String
 
     ''' <summary>
     ''' Dossier de Sauvegarde
@@ -32,7 +32,7 @@ Partial Public Class ClaAppLayer
     ''' <summary>
     ''' Devise de Sauvegarde Des Bases
     ''' </summary>
-    Private abf As String
+    Private m_DeviseSauvegarde As String
 
     ''' <summary>
     ''' Dossier de Sauvegarde
@@ -42,7 +42,7 @@ Partial Public Class ClaAppLayer
     Private abh As Boolean
     Private abi As String
 
-    Private abk As Boolean
+    Private m_PasserelleConsolidation As Boolean
 
 
     Private abs As String
@@ -50,22 +50,22 @@ Partial Public Class ClaAppLayer
     ''' <summary>
     ''' date derniere sauvegarde demandée
     ''' </summary>
-    Private abt As Date
+    Private m_DateDerniereSauvegardeDemandee As Date
 
     ''' <summary>
     ''' date derniere sauvegarde effectuée
     ''' </summary>
-    Private abu As Date
+    Private m_DateDerniereSauvegardeEffectuee As Date
 
     ''' <summary>
     ''' Indique si la dernière sauvegarde demandée a été réalisée
     ''' </summary>
-    Private abv As Boolean
+    Private m_DerniereSauvegardeRealisee As Boolean
 
     ''' <summary>
     ''' Date d'activation du Cryptage des Données
     ''' </summary>
-    Private abw As Date
+    Private m_DateActivationCryptage As Date
 
     Private abx As Boolean
 
@@ -87,18 +87,18 @@ Partial Public Class ClaAppLayer
     ''' <summary>
     ''' True si la base est une base de consolidation
     ''' </summary>
-    Private ach As Boolean
+    Private m_EstBaseConsolidation As Boolean
 
     ''' <summary>
     ''' True si la prise en compte des droits est activé
     ''' </summary>
-    Private aci As Boolean
+    Private m_PriseDroitsConsolidation As Boolean
 
 
     ''' <summary>
     ''' True si la base est déverrouillée pour la modification des paramètres de consolidation
     ''' </summary>
-    Private acl As Boolean
+    Private m_ConsolidationDeverrouillee As Boolean
 
 
 
@@ -157,22 +157,22 @@ Partial Public Class ClaAppLayer
         Select Case p_Nom_Base
             Case Utf8ToStr(61464)
 
-                aaz = String.Empty 'ancienne base de données
-                aba = String.Empty
-                abb = String.Empty
+                m_AncienneBase = String.Empty 'ancienne base de données
+                m_NouvelleBase = String.Empty
+                m_AncienneDeviseSauvegarde = String.Empty
                 abc = String.Empty
                 m_Srv_Option_CRM = False
                 m_Srv_Option_Consolidation = False
                 m_Id_Env_Unique = CInt(Utf8ToStr(59604))
-                abf = String.Empty
+                m_DeviseSauvegarde = String.Empty
                 abg = String.Empty
                 abh = False
                 abi = Utf8ToStr(58417)
                 m_Cli_Sync_ERP = False
-                abk = False
+                m_PasserelleConsolidation = False
                 m_Liste_Cube_Serveur = New List(Of eTypeCube)
-                ach = False
-                aci = False
+                m_EstBaseConsolidation = False
+                m_PriseDroitsConsolidation = False
                 m_Base_Initialisee = False
                 m_Type_Base_Consolidation = eTypeBaseConsolidation.Aucune
                 m_Version_Base = Utf8ToStr(59604)
@@ -181,18 +181,18 @@ Partial Public Class ClaAppLayer
                 m_Id_base = CInt(Utf8ToStr(59604))
 
             Case Else
-                aaz = m_DataBase.Registre.ReadKey(Utf8ToStr(58031), "")
+                m_AncienneBase = m_DataBase.Registre.ReadKey(Utf8ToStr(58031), "")
 
-                aba = m_DataBase.Registre.ReadKey(Utf8ToStr(62146), Utf8ToStr(62597))
+                m_NouvelleBase = m_DataBase.Registre.ReadKey(Utf8ToStr(62146), Utf8ToStr(62597))
 
-                abb = m_DataBase.Registre.ReadKey(Utf8ToStr(60922), "")
+                m_AncienneDeviseSauvegarde = m_DataBase.Registre.ReadKey(Utf8ToStr(60922), "")
 
                 abc = m_DataBase.Registre.ReadKey(Utf8ToStr(59861), "")
 
                 m_Srv_Option_CRM = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(57789), Utf8ToStr(60384)))
                 m_Srv_Option_Consolidation = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(59844), Utf8ToStr(58224)))
 
-                If Me.acl = False Then
+                If Me.m_ConsolidationDeverrouillee = False Then
                     Definir_Options_Cube_Serveur()
                 End If
 
@@ -204,9 +204,9 @@ Partial Public Class ClaAppLayer
                 abg = m_DataBase.Registre.ReadKey(Utf8ToStr(58296), "")
                 abh = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(61001), Utf8ToStr(58224)))
                 abi = m_DataBase.Registre.ReadKey(Utf8ToStr(63217), Utf8ToStr(58417))
-                abf = m_DataBase.Registre.ReadKey(Utf8ToStr(57479), "")
-                If String.IsNullOrEmpty(abf) Then
-                    abf = abb
+                m_DeviseSauvegarde = m_DataBase.Registre.ReadKey(Utf8ToStr(57479), "")
+                If String.IsNullOrEmpty(m_DeviseSauvegarde) Then
+                    m_DeviseSauvegarde = m_AncienneDeviseSauvegarde
                 End If
 
                 If m_Srv_Option_CRM Then
@@ -222,21 +222,21 @@ Partial Public Class ClaAppLayer
                 End If
 
                 If m_Srv_Option_Consolidation Then
-                    abk = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(59395), Utf8ToStr(58224)))
+                    m_PasserelleConsolidation = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(59395), Utf8ToStr(58224)))
                 Else
-                    abk = False
+                    m_PasserelleConsolidation = False
                 End If
 
-                If Me.acl = False Then
+                If Me.m_ConsolidationDeverrouillee = False Then
                     Detecter_Base_Consolidee()
                     Determiner_Base_Consolidation()
                     Determiner_Prise_Droit_Consolidation()
                 End If
 
-                abt = CDate(m_DataBase.Registre.ReadKey(Utf8ToStr(63400), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
-                abu = CDate(m_DataBase.Registre.ReadKey(Utf8ToStr(62830), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
-                abv = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(57803), Utf8ToStr(60384)))
-                abw = CDate(m_DataBase.Registre.ReadKey(Utf8ToStr(62692), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
+                m_DateDerniereSauvegardeDemandee = CDate(m_DataBase.Registre.ReadKey(Utf8ToStr(63400), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
+                m_DateDerniereSauvegardeEffectuee = CDate(m_DataBase.Registre.ReadKey(Utf8ToStr(62830), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
+                m_DerniereSauvegardeRealisee = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(57803), Utf8ToStr(60384)))
+                m_DateActivationCryptage = CDate(m_DataBase.Registre.ReadKey(Utf8ToStr(62692), DateTimeTools.DateTimeToISO(Constantes.ctDATE_MIN)))
                 abx = CBool(m_DataBase.Registre.ReadKey(Utf8ToStr(58463), Utf8ToStr(60384)))
 
                 m_Base_Initialisee = m_DataBase.Base_Initialisee
@@ -251,8 +251,8 @@ Partial Public Class ClaAppLayer
     ''' <param name="p_Nom_Base">Nom de la base de données</param>
     Private Sub Lire_Base_Parametre_Client(p_Nom_Base As String)
         m_Nom_BaseClient = p_Nom_Base
-        aaz = m_DataBase.Registre.ReadKey(Utf8ToStr(58388), "")
-        aba = m_DataBase.Registre.ReadKey(Utf8ToStr(60883), Utf8ToStr(58694))
+        m_AncienneBase = m_DataBase.Registre.ReadKey(Utf8ToStr(58388), "")
+        m_NouvelleBase = m_DataBase.Registre.ReadKey(Utf8ToStr(60883), Utf8ToStr(58694))
         abc = m_DataBase.Registre.ReadKey(Utf8ToStr(59561), "")
         m_Id_base = m_DataBase.Id_Base
         m_Id_Env_Unique = m_DataBase.Id_Env_Unique
@@ -263,11 +263,11 @@ Partial Public Class ClaAppLayer
         m_Version_Base_Cube = m_DataBase.Registre.ReadKey(Utf8ToStr(58594), Utf8ToStr(60906))
         abs = m_DataBase.Registre.ReadKey(Utf8ToStr(62540), "")
         abi = m_DataBase.Registre.ReadKey(Utf8ToStr(63317), Utf8ToStr(62946))
-        abf = m_DataBase.Registre.ReadKey(Utf8ToStr(57802), "")
+        m_DeviseSauvegarde = m_DataBase.Registre.ReadKey(Utf8ToStr(57802), "")
 
-        If String.IsNullOrEmpty(abf) Then
-            abb = m_DataBase.Registre.ReadKey(Utf8ToStr(59425), "")
-            abf = abb
+        If String.IsNullOrEmpty(m_DeviseSauvegarde) Then
+            m_AncienneDeviseSauvegarde = m_DataBase.Registre.ReadKey(Utf8ToStr(59425), "")
+            m_DeviseSauvegarde = m_AncienneDeviseSauvegarde
         End If
 
         m_Base_Initialisee = m_DataBase.Base_Initialisee
@@ -292,7 +292,7 @@ Partial Public Class ClaAppLayer
     ''' </summary>
     Public Sub Detecter_Base_Consolidee()
         If m_Srv_Option_Consolidation Then
-            If abk Then
+            If m_PasserelleConsolidation Then
                 m_Type_Base_Consolidation = eTypeBaseConsolidation.Avancee
             Else
                 m_Type_Base_Consolidation = eTypeBaseConsolidation.Standard
@@ -310,9 +310,9 @@ Partial Public Class ClaAppLayer
     ''' Détermine si la base est une base de consolidation
     ''' </summary>
     Private Sub Determiner_Base_Consolidation()
-        ach = False
+        m_EstBaseConsolidation = False
         If Table_Existe(eSchemaTable.CONSO_PARAMETRE) AndAlso Table_Existe(eSchemaTable.CONSO_SOCIETE) Then
-            ach = True
+            m_EstBaseConsolidation = True
         End If
     End Sub
 
@@ -320,9 +320,9 @@ Partial Public Class ClaAppLayer
     ''' Détermine si la prise en compte des droits est activée
     ''' </summary>
     Private Sub Determiner_Prise_Droit_Consolidation()
-        aci = False
+        m_PriseDroitsConsolidation = False
         If Table_Existe(eSchemaTable.CONSO_DROIT_UTILISATEUR) AndAlso Table_Existe(eSchemaTable.CONSO_DROIT) AndAlso Table_Existe(eSchemaTable.CONSO_DROIT_GROUPE) AndAlso Table_Existe(eSchemaTable.CONSO_DROIT_SOCIETE) Then
-            aci = True
+            m_PriseDroitsConsolidation = True
         End If
     End Sub
 #End Region

@@ -15,9 +15,9 @@ Partial Public Class ClaAppLayer
 
 #Region "Initialisation DataTables (Mode Serveur)"
 
-    Private abp As String                ' Répertoire du modèle de base
-    Private abq As String                ' Modèle parent
-    Private abr As String                ' Répertoire du modèle parent universel
+    Private m_Repertoire_Modele_de_base As String                ' Répertoire du modèle de base
+    Private m_Repertoire_Modele_parent As String                ' Modèle parent
+    Private m_Repertoire_Modele_parent_universel As String                ' Répertoire du modèle parent universel
 
     ' Textes et noms de ce traitement (séparateurs, extensions, noms de tables et de dossiers modèles, messages) :
     ' STR_ChaineRes les lisait dans une ressource chiffrée qui n'est pas dans les sources. Textes cachés : rien
@@ -137,44 +137,44 @@ Partial Public Class ClaAppLayer
 1:
         Do
             '2/ Vérifier que le dossier modèle de base existe
-2:          abp = System.Windows.Forms.Application.StartupPath & p_SousRepertoire_DataInitServer & STR_ANTISLASH & p_ModeleBase
-3:          abq = ""
-4:          abr = ""
+2:          m_Repertoire_Modele_de_base = System.Windows.Forms.Application.StartupPath & p_SousRepertoire_DataInitServer & STR_ANTISLASH & p_ModeleBase
+3:          m_Repertoire_Modele_parent = ""
+4:          m_Repertoire_Modele_parent_universel = ""
 5:          Str_repertoire_Modele_de_base = System.Windows.Forms.Application.StartupPath & p_SousRepertoire_DataInitServer & ""
 
             '3/ Vérifier que le dossier modèle parent universel existe
 16:         '/ Si pas de modèle parent
 17:         If String.IsNullOrWhiteSpace(p_ModeleBaseParent) = True Then
-18:             abr = ""
+18:             m_Repertoire_Modele_parent_universel = ""
 19:             If p_ModeleBase.LastIndexOf("") > -1 Then
-20:                 abq = System.Windows.Forms.Application.StartupPath & p_SousRepertoire_DataInitServer & STR_ANTISLASH & p_ModeleBase.Remove(p_ModeleBase.LastIndexOf(""))
+20:                 m_Repertoire_Modele_parent = System.Windows.Forms.Application.StartupPath & p_SousRepertoire_DataInitServer & STR_ANTISLASH & p_ModeleBase.Remove(p_ModeleBase.LastIndexOf(""))
 21:             Else
-22:                 abq = ""
+22:                 m_Repertoire_Modele_parent = ""
 23:             End If
 24:         Else
-30:             abr = System.Windows.Forms.Application.StartupPath & STR_SLASH & STR_BASE_MODELE_PARENT_UNIVERSELLE & STR_ANTISLASH & p_ModeleBaseParent
+30:             m_Repertoire_Modele_parent_universel = System.Windows.Forms.Application.StartupPath & STR_SLASH & STR_BASE_MODELE_PARENT_UNIVERSELLE & STR_ANTISLASH & p_ModeleBaseParent
 31:             If p_ModeleBaseParent.LastIndexOf("") > -1 Then
-32:                 abq = System.Windows.Forms.Application.StartupPath & p_SousRepertoire_DataInitServer & STR_ANTISLASH & p_ModeleBaseParent.Remove(p_ModeleBaseParent.LastIndexOf(""))
+32:                 m_Repertoire_Modele_parent = System.Windows.Forms.Application.StartupPath & p_SousRepertoire_DataInitServer & STR_ANTISLASH & p_ModeleBaseParent.Remove(p_ModeleBaseParent.LastIndexOf(""))
 33:             Else
-34:                 abq = ""
+34:                 m_Repertoire_Modele_parent = ""
 35:             End If
 40:         End If
 
-41:         If My.Computer.FileSystem.DirectoryExists(abp) = False Then
-42:             m_ErrorMsg = STR_Chemin_directory_invalide & abp
+41:         If My.Computer.FileSystem.DirectoryExists(m_Repertoire_Modele_de_base) = False Then
+42:             m_ErrorMsg = STR_Chemin_directory_invalide & m_Repertoire_Modele_de_base
 43:             Return False
 44:         End If
 
-45:         If String.IsNullOrWhiteSpace(abr) = False Then
-46:             If My.Computer.FileSystem.DirectoryExists(abr) = False Then
-47:                 m_ErrorMsg = STR_Chemin_directory_invalide & abr
+45:         If String.IsNullOrWhiteSpace(m_Repertoire_Modele_parent_universel) = False Then
+46:             If My.Computer.FileSystem.DirectoryExists(m_Repertoire_Modele_parent_universel) = False Then
+47:                 m_ErrorMsg = STR_Chemin_directory_invalide & m_Repertoire_Modele_parent_universel
 48:                 Return False
 49:             End If
 50:         End If
 
-51:         If String.IsNullOrWhiteSpace(abq) = False Then
-52:             If My.Computer.FileSystem.DirectoryExists(abq) = False Then
-53:                 abq = ""
+51:         If String.IsNullOrWhiteSpace(m_Repertoire_Modele_parent) = False Then
+52:             If My.Computer.FileSystem.DirectoryExists(m_Repertoire_Modele_parent) = False Then
+53:                 m_Repertoire_Modele_parent = ""
 54:             End If
 60:         End If
 
@@ -192,7 +192,7 @@ Partial Public Class ClaAppLayer
 100:                    Return False
 102:                End If
 119:            ElseIf l_vTables.Tables(l_Num_Table) <> STR_NOM_DATATABLE_PLAN_COMPTABLE_REFLEX Then
-129:                If InitDataTable_viaModeleBase(l_vTables.Tables(l_Num_Table), abp, abq, abr) Then
+129:                If InitDataTable_viaModeleBase(l_vTables.Tables(l_Num_Table), m_Repertoire_Modele_de_base, m_Repertoire_Modele_parent, m_Repertoire_Modele_parent_universel) Then
 138:                Else
 139:                    Return False
 141:                End If
@@ -204,7 +204,7 @@ Partial Public Class ClaAppLayer
 154:        l_vTables.InitTablesSysteme()
 
 155:        For l_Num_ModeleBase = 1 To l_vTables.NbTablesSysteme
-156:            If InitDataTable_viaModeleBase(l_vTables.TablesSysteme(l_Num_ModeleBase), abp, abq, abr) Then
+156:            If InitDataTable_viaModeleBase(l_vTables.TablesSysteme(l_Num_ModeleBase), m_Repertoire_Modele_de_base, m_Repertoire_Modele_parent, m_Repertoire_Modele_parent_universel) Then
 162:            Else
 163:                Return False
 165:            End If
@@ -217,7 +217,7 @@ Partial Public Class ClaAppLayer
 
             ' Initialisation des tables de la base Doc
 176:        For Each Str_Table In l_vTables.TablesDoc
-177:            If InitDataTable_viaModeleBase(Str_Table, abp, abq, abr) Then
+177:            If InitDataTable_viaModeleBase(Str_Table, m_Repertoire_Modele_de_base, m_Repertoire_Modele_parent, m_Repertoire_Modele_parent_universel) Then
 183:            Else
 184:                m_DataBase.UseBaseCRM()
 185:                Return False
@@ -241,7 +241,7 @@ Partial Public Class ClaAppLayer
         Dim Str_Message_Init_DataTable As String = l_IDText & STR_Slash
 
 3:      Rafraichir_Progression((99), Str_Message_Init_DataTable & STR_AD_User)
-4:      If Not InitDataTable_viaModeleBase(STR_AD_User, abp, abq, abr) Then
+4:      If Not InitDataTable_viaModeleBase(STR_AD_User, m_Repertoire_Modele_de_base, m_Repertoire_Modele_parent, m_Repertoire_Modele_parent_universel) Then
 5:          Return False
 6:      End If
 

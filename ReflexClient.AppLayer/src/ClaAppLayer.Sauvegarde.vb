@@ -205,7 +205,7 @@ Partial Public Class ClaAppLayer
        ' Sauvegarder - base passerelle de la consolidation (sous la clé que Selectionner_Dossier relit)
        Public Sub SauvegarderPasserelleConsolidation(p_Passerelle As Boolean)
            m_DataBase.Registre.WriteKey(Utf8ToStr(59395), CStr(p_Passerelle))
-           abk = p_Passerelle
+           m_PasserelleConsolidation = p_Passerelle
            Detecter_Base_Consolidee()
        End Sub
 
