@@ -12,7 +12,7 @@ Partial Public MustInherit Class claAppCubeAbstract
    Public Parametre_Code_Stat_PF(9) As sParametrePrileza
    Public Parametre_Code_Stat_Affret(1) As sParametrePrileza
 
-   Private mn As dicCubeCategorieDate
+   Private _dicCategoriesDate As dicCubeCategorieDate
 
    Protected Sub f_Schema_Ajouter_Categories_Code_Stat_PF(ByVal p_after_fieldname As String)
       f_Schema_Ajouter_Categories_Code_Stat_xxx(p_after_fieldname, Libelle_Code_Stat_PF, _
@@ -84,8 +84,8 @@ Partial Public MustInherit Class claAppCubeAbstract
    End Function
    Private Function Get_Libelle_Categorie(ByVal p_code As String, ByVal p_court As Boolean, ByVal p_plur As Boolean) As String
       Dim r As dtCubeChampRow
-      If mn.ContainsKey(p_code) Then
-         Return mn.Get_Libelle(p_code, p_court, p_plur, _Exercice_Mois = 0)
+      If _dicCategoriesDate.ContainsKey(p_code) Then
+         Return _dicCategoriesDate.Get_Libelle(p_code, p_court, p_plur, _Exercice_Mois = 0)
       End If
       Dim key As String = p_code.ToUpper
       Select Case key

@@ -7,11 +7,11 @@ Partial Public MustInherit Class claAppCubeAbstract
 
 #Region "Variables"
 
-    Private lv As claAppCache
+    Private _oAppCache As claAppCache
 
     Protected _Contexte_Consolidation As Boolean
     Protected _Confidentiel_Autorise As Boolean
-    Private mc As New List(Of String)
+    Private _ListeMesuresConfidentielles As New List(Of String)
 
     Protected _dsCubeSchema As dsCubeSchema
 
@@ -181,7 +181,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
             Dim dr As dsCubeSchema.dtCubeChampRow = CType(drv.Row, dsCubeSchema.dtCubeChampRow)
 
-            mc.Add(dr.FieldName)
+            _ListeMesuresConfidentielles.Add(dr.FieldName)
 
             f_Desactiver_Colonne(dr.FieldName)
 
@@ -195,14 +195,14 @@ Partial Public MustInherit Class claAppCubeAbstract
         For Each clCubeChampCourant In _dsCubeSchema.dtCubeChamp
 
             If Not String.IsNullOrEmpty(clCubeChampCourant.CodColumn.Trim()) Then
-                clCubeChampCourant.Cube_DisplaySQLSelect = DirectCast(lv, claAppCache).Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.CodColumn, clCubeChampCourant.Cube_DisplayFieldName)
+                clCubeChampCourant.Cube_DisplaySQLSelect = DirectCast(_oAppCache, claAppCache).Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.CodColumn, clCubeChampCourant.Cube_DisplayFieldName)
             Else
-                clCubeChampCourant.Cube_DisplaySQLSelect = DirectCast(lv, claAppCache).Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.FieldName, clCubeChampCourant.Cube_DisplayFieldName)
+                clCubeChampCourant.Cube_DisplaySQLSelect = DirectCast(_oAppCache, claAppCache).Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.FieldName, clCubeChampCourant.Cube_DisplayFieldName)
 
             End If
 
             If clCubeChampCourant.List_InDisplayTable = False Then
-                clCubeChampCourant.List_SQLSelect = DirectCast(lv, claAppCache).Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.DisplayColumn, clCubeChampCourant.FieldName)
+                clCubeChampCourant.List_SQLSelect = DirectCast(_oAppCache, claAppCache).Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.DisplayColumn, clCubeChampCourant.FieldName)
             End If
 
         Next

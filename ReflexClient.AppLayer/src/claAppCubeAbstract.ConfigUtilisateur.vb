@@ -129,25 +129,25 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
             Case cst_fld_Pays_Code
                 Call New claDataGeo(CByte(_Id_env), oDataBase).Fill_Liste_CodeLibelle_Pays(ds)
             Case cst_fld_Naf_Code
-                lv.Fill_Liste_CodeLibelle_Naf(ds)
+                _oAppCache.Fill_Liste_CodeLibelle_Naf(ds)
             Case "commande_divisionnaf_code"
-                lv.Fill_Liste_CodeLibelle_NafDivision(ds)
+                _oAppCache.Fill_Liste_CodeLibelle_NafDivision(ds)
             Case cst_fld_Societe_ScenarioVent_Code
-                lv.Fill_Liste_CodeLibelle_ScenarioVent(ds)
+                _oAppCache.Fill_Liste_CodeLibelle_ScenarioVent(ds)
             Case cst_fld_Societe_FormeJuridique_Code
-                lv.Fill_Liste_CodeLibelle_FormeJuridi(ds)
+                _oAppCache.Fill_Liste_CodeLibelle_FormeJuridi(ds)
             Case cst_fld_User_Nom
                 Call New claDataUser(oDataBase).Fill_Liste_CodeLibelle(ds, CByte(_Id_env))
             Case cst_fld_Contact_TypeRelation_Code
-                lv.Fill_Liste_CodeLibelle_TypeRelation(ds)
+                _oAppCache.Fill_Liste_CodeLibelle_TypeRelation(ds)
             Case cst_fld_Opport_Potentiel_Code
-                lv.Fill_Liste_CodeLibelle_Potentiel(ds)
+                _oAppCache.Fill_Liste_CodeLibelle_Potentiel(ds)
             Case cst_fld_Opport_EtatOpport_Code
-                lv.Fill_Liste_CodeLibelle_EtatOpport(ds)
+                _oAppCache.Fill_Liste_CodeLibelle_EtatOpport(ds)
             Case cst_fld_Opport_Priorite_Code
-                lv.Fill_Liste_CodeLibelle_Priorite(ds)
+                _oAppCache.Fill_Liste_CodeLibelle_Priorite(ds)
             Case cst_fld_Contact_Statut_geo
-                lv.Fill_Liste_CodeLibelle_StatutGeocod(ds)
+                _oAppCache.Fill_Liste_CodeLibelle_StatutGeocod(ds)
             Case Else
                 If p_Nom_Table.StartsWith("") Then
                     Return FillBindingSource(ds, p_FieldName, p_Nom_Table, p_Filtre)

@@ -127,7 +127,7 @@ Partial Public MustInherit Class claAppCubeAbstract
     End Sub
 
     '----------------------------------------------------------------------------------------------------------[Execution Events]
-    Private ms As String = ""          'message temporaire de la session
+    Private _MessageJournal_session As String = ""          'message temporaire de la session
 
     Public Structure sParametrePrileza
         Public Actif As Boolean
@@ -141,10 +141,10 @@ Partial Public MustInherit Class claAppCubeAbstract
     'Defaut de conception, l'assistant signal les données manquante; connaître le type de donnee manquante doit etre une exception
     '+ annule l'execution du code en cours...
     Protected Sub f_Add_MessageJournal_Session(p_Msg As String)
-        If ms.Length > 0 Then
-            ms &= vbLf & p_Msg
+        If _MessageJournal_session.Length > 0 Then
+            _MessageJournal_session &= vbLf & p_Msg
         Else
-            ms &= p_Msg
+            _MessageJournal_session &= p_Msg
         End If
     End Sub
 

@@ -5,17 +5,17 @@ Imports ReflexClient.DataLayer
 Partial Public MustInherit Class claAppCubeAbstract
 	Inherits claAppRoot
 
-	Private lt As New claAppSchemaBase
+	Private _oSchemaBase As New claAppSchemaBase
 
 #Region "Properties"
 
 	'Server Properties '
 	'-------------------'
-	Private lw As String
+	Private _RepertoireXML As String
 
-	Private mm As DataSet
+	Private _ds_Export_Config As DataSet
 
-	Private mo As String
+	Private _RepertoireExport_Donnees As String
 
 	Private Sub Verifier_FROM_Champs(ByRef x As ReflexClient.Common.dsListeConfig.dtListeChampDataTable)
 		Dim l1 As DataView = New DataView(x)
@@ -100,7 +100,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 	Public Sub ImportXML_Config_Complete()
 		Dim _ligne As DataRow
 
-		For Each _ligne In mm.Tables(0).Rows
+		For Each _ligne In _ds_Export_Config.Tables(0).Rows
 			With _ligne
 
 				'met à jour le fichier de registre avec le nom et le chemin des tables de config
@@ -122,12 +122,12 @@ Partial Public MustInherit Class claAppCubeAbstract
 
 		f_Raz_indicateurs()
 
-		Me.mo = lw & " in " & _oDataCube.ClientDataBaseName & " : " & Now.ToString("HH:mm:ss")
+		Me._RepertoireExport_Donnees = _RepertoireXML & " in " & _oDataCube.ClientDataBaseName & " : " & Now.ToString("HH:mm:ss")
 
-		If Not Directory.Exists(mo) Then
+		If Not Directory.Exists(_RepertoireExport_Donnees) Then
 
 			Try
-				Directory.CreateDirectory(mo)
+				Directory.CreateDirectory(_RepertoireExport_Donnees)
 			Catch ex As Exception
 				_ErrorMsg = "Echec creation répertoire xml : " & ex.Message
 				ExportXML_Donnees = False
@@ -135,18 +135,18 @@ Partial Public MustInherit Class claAppCubeAbstract
 			End Try
 		End If
 
-		lt.Init_TablesCube()
+		_oSchemaBase.Init_TablesCube()
 
-		For Each _table In lt.Tables.Values
-			strPathFichier = mo & "\" & _table & ".xml"
+		For Each _table In _oSchemaBase.Tables.Values
+			strPathFichier = _RepertoireExport_Donnees & "\" & _table & ".xml"
 			bSuccess = ExportXML_Donnees_Table(_table, strPathFichier)
 			If Not bSuccess Then Exit For
 		Next
 
 		If Not bSuccess Then
-			If My.Computer.FileSystem.DirectoryExists(mo) Then
+			If My.Computer.FileSystem.DirectoryExists(_RepertoireExport_Donnees) Then
 				Try
-					My.Computer.FileSystem.DeleteDirectory(mo, FileIO.DeleteDirectoryOption.DeleteAllContents)
+					My.Computer.FileSystem.DeleteDirectory(_RepertoireExport_Donnees, FileIO.DeleteDirectoryOption.DeleteAllContents)
 				Catch ex As Exception
 
 				End Try
@@ -173,9 +173,9 @@ Partial Public MustInherit Class claAppCubeAbstract
 	Public Function ImportXML_Donnees(ByVal p_Repertoire As String, ByVal p_Repertoire_Parent1 As String, ByVal p_Repertoire_Parent2 As String) As Boolean
 		Dim i As Integer = 0
 		f_Raz_indicateurs()
-		lt.Init_TablesCube()
-		For Each _table As String In lt.Tables.Values
-			_PourcentageProgression = i * 100 \ lt.Tables.Count
+		_oSchemaBase.Init_TablesCube()
+		For Each _table As String In _oSchemaBase.Tables.Values
+			_PourcentageProgression = i * 100 \ _oSchemaBase.Tables.Count
 			_EtatProgression = _table
 			RaiseEvent RafraichirFenetreProgression()
 			i += 1

@@ -19,9 +19,9 @@ Partial Public MustInherit Class claAppCubeAbstract
 
     Private lz As String
 
-    Private mh As DateTime
+    Private _Date_Derniere_Maj_Codes_Consolides As DateTime
 
-    Private mi As DateTime
+    Private _Date_Derniere_Modif_Codes_Consolides As DateTime
 
 #End Region
 
@@ -31,7 +31,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
     Public Sub ImportXML_Config_Axes_et_Mesures()
 
-        For Each o As DataRow In mm.Tables(0).Rows
+        For Each o As DataRow In _ds_Export_Config.Tables(0).Rows
 
             Dim cle_fille As String = CStr(o("cle_fille"))
 
@@ -129,13 +129,13 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         Dim minisotime As String = CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.ReadKey(SYSTEM_V4_TABLES_CODES_STYPES_LAST_REFRESH, CalreVo.Kernel.DateTimeTools.DateTimeToISO(Date.MinValue))
 
-        Me.mh = CDate(minisotime)
+        Me._Date_Derniere_Maj_Codes_Consolides = CDate(minisotime)
 
         Dim maxisotime As String = CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.ReadKey(SYSTEM_V4_TABLES_CODES_STYPES_LAST_MODIF, CalreVo.Kernel.DateTimeTools.DateTimeToISO(Now))
 
-        Me.mi = CDate(maxisotime)
+        Me._Date_Derniere_Modif_Codes_Consolides = CDate(maxisotime)
 
-        Return (Me.mi > Me.mh)
+        Return (Me._Date_Derniere_Modif_Codes_Consolides > Me._Date_Derniere_Maj_Codes_Consolides)
 
 
     End Function
@@ -264,7 +264,7 @@ Partial Public MustInherit Class claAppCubeAbstract
     Public Sub Registre_ExportKey_Env(ByVal p_Key As String, _
                                      ByVal p_ValeurDefaut As String)
 
-        Dim dr As DataRow = Me.mm.Tables(0).NewRow
+        Dim dr As DataRow = Me._ds_Export_Config.Tables(0).NewRow
 
         Dim p_KeyLocal As String
 
@@ -312,7 +312,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
     Public Sub Registre_Export_Element_Env(ByVal p_TableName As String, ByVal p_Cle As String, ByVal p_Valeur As String)
 
-        Dim dr As DataRow = Me.mm.Tables(0).NewRow
+        Dim dr As DataRow = Me._ds_Export_Config.Tables(0).NewRow
 
         dr("cle_pere") = p_TableName
 
@@ -328,7 +328,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         dr("valeur") = p_Valeur
 
-        Me.mm.Tables(0).Rows.Add(dr)
+        Me._ds_Export_Config.Tables(0).Rows.Add(dr)
 
     End Sub
 

@@ -71,7 +71,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
         _DepuisSynchro = p_DepuisSynchro
         _DepuisFicheSociete = p_DepuisFicheSociete
         _Lite = p_Lite
-        mn = New dicCubeCategorieDate(p_oBag)
+        _dicCategoriesDate = New dicCubeCategorieDate(p_oBag)
     End Sub
 
     ''' <summary>
@@ -238,43 +238,43 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
     ''' <summary>Colonnes confidentielles retirées du cube (utilisateur sans droit).</summary>
     Public Property ListeMesuresConfidentielles As List(Of String)
         Get
-            Return mc
+            Return _ListeMesuresConfidentielles
         End Get
         Set(value As List(Of String))
-            mc = value
+            _ListeMesuresConfidentielles = value
         End Set
     End Property
 
     ''' <summary>Messages notés pendant la session (repli d'enregistrement, erreurs).</summary>
     Public ReadOnly Property MessageJournal_session As String
         Get
-            Return ms
+            Return _MessageJournal_session
         End Get
     End Property
 
     ''' <summary>Dernière actualisation des codes consolidés (lue par Detecter_Modification_Codes_Consolides).</summary>
     Public ReadOnly Property Date_Derniere_Maj_Codes_Consolides As DateTime
         Get
-            Return mh
+            Return _Date_Derniere_Maj_Codes_Consolides
         End Get
     End Property
 
     ''' <summary>Dossier d'export XML des données du cube, et configuration d'environnement exportée / importée.</summary>
     Public Property RepertoireXML As String
         Get
-            Return lw
+            Return _RepertoireXML
         End Get
         Set(value As String)
-            lw = value
+            _RepertoireXML = value
         End Set
     End Property
 
     Public Property ds_Export_Config As DataSet
         Get
-            Return mm
+            Return _ds_Export_Config
         End Get
         Set(value As DataSet)
-            mm = value
+            _ds_Export_Config = value
         End Set
     End Property
 
