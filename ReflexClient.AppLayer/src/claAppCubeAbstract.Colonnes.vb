@@ -195,14 +195,14 @@ Partial Public MustInherit Class claAppCubeAbstract
         For Each clCubeChampCourant In _dsCubeSchema.dtCubeChamp
 
             If Not String.IsNullOrEmpty(clCubeChampCourant.CodColumn.Trim()) Then
-                clCubeChampCourant.Cube_DisplaySQLSelect = DirectCast(_oAppCache, claAppCache).Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.CodColumn, clCubeChampCourant.Cube_DisplayFieldName)
+                clCubeChampCourant.Cube_DisplaySQLSelect = _oAppCache.Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.CodColumn, clCubeChampCourant.Cube_DisplayFieldName)
             Else
-                clCubeChampCourant.Cube_DisplaySQLSelect = DirectCast(_oAppCache, claAppCache).Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.FieldName, clCubeChampCourant.Cube_DisplayFieldName)
+                clCubeChampCourant.Cube_DisplaySQLSelect = _oAppCache.Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.FieldName, clCubeChampCourant.Cube_DisplayFieldName)
 
             End If
 
             If clCubeChampCourant.List_InDisplayTable = False Then
-                clCubeChampCourant.List_SQLSelect = DirectCast(_oAppCache, claAppCache).Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.DisplayColumn, clCubeChampCourant.FieldName)
+                clCubeChampCourant.List_SQLSelect = _oAppCache.Get_SQL_LibFix(CType(clCubeChampCourant.DisplayTableId, eSchemaTableLibFix), clCubeChampCourant.DisplayColumn, clCubeChampCourant.FieldName)
             End If
 
         Next
