@@ -1,8 +1,8 @@
 Partial Public Class claAppCubeConso
     '-- Common
-    Private ov As ReflexClient.Common.claBag
-    Private ow As ReflexClient.DataLayer.claDataCubeConso
-    Private ox As String = ""
+    Private _oBag As ReflexClient.Common.claBag
+    Private _oDataCubeConso As ReflexClient.DataLayer.claDataCubeConso
+    Private _ErrorMsg As String = ""
 
     ''' <summary>
     ''' Constructeur de claAppCubeConso
@@ -10,9 +10,9 @@ Partial Public Class claAppCubeConso
     ''' <param name="p_oBag">Objet de Bag. Voir le Kernel</param>
     Public Sub New(ByVal p_oBag As ReflexClient.Common.claBag)
         '-- Récupération du Bag
-        ov = p_oBag
+        _oBag = p_oBag
         '-- Déclaration des classes d'acces données
-        ow = New ReflexClient.DataLayer.claDataCubeConso(oDataBase)
+        _oDataCubeConso = New ReflexClient.DataLayer.claDataCubeConso(oDataBase)
     End Sub
 
     ''' <summary>
@@ -22,7 +22,7 @@ Partial Public Class claAppCubeConso
     ''' <returns></returns>
     Public ReadOnly Property ErrorMsg() As String
         Get
-            Return ox
+            Return _ErrorMsg
         End Get
     End Property
 
@@ -44,7 +44,7 @@ Partial Public Class claAppCubeConso
     Public Sub Fill_Liste_Codes_Consolides(ByVal ds As DataSet, ByVal p_Id_Table As eSchemaTable)
         '-- Vidage prealable du DataSet
         ds.Clear()
-        ow.Fill_Liste_Codes_Consolides(ds, p_Id_Table)
+        _oDataCubeConso.Fill_Liste_Codes_Consolides(ds, p_Id_Table)
     End Sub
 
     ''' <summary>
@@ -54,9 +54,9 @@ Partial Public Class claAppCubeConso
         '-- Vidage prealable du DataSet
         ds.Clear()
         If p_SchemaTable.Id_Table_Parent > 0 Then
-            ow.Fill_Liste_Codes(ds, CType(p_SchemaTable.Id_Table, eSchemaTable), CType(p_SchemaTable.Id_Table_Parent, eSchemaTable))
+            _oDataCubeConso.Fill_Liste_Codes(ds, CType(p_SchemaTable.Id_Table, eSchemaTable), CType(p_SchemaTable.Id_Table_Parent, eSchemaTable))
         Else
-            ow.Fill_Liste_Codes(ds, CType(p_SchemaTable.Id_Table, eSchemaTable))
+            _oDataCubeConso.Fill_Liste_Codes(ds, CType(p_SchemaTable.Id_Table, eSchemaTable))
         End If
     End Sub
 
@@ -68,7 +68,7 @@ Partial Public Class claAppCubeConso
     Public Sub Fill_Liste_Conso_parEnv(ByVal ds As ReflexClient.Common.dsConsolidation0, ByVal p_Id_Env_Source As Integer)
         '-- Vidage prealable du DataSet
         ds.Clear()
-        ow.Fill_Liste_Conso_parEnv(ds, p_Id_Env_Source)
+        _oDataCubeConso.Fill_Liste_Conso_parEnv(ds, p_Id_Env_Source)
     End Sub
 
     ''' <summary>
@@ -79,7 +79,7 @@ Partial Public Class claAppCubeConso
     Public Sub Fill_Liste_Conso_parTable(ByVal ds As ReflexClient.Common.dsConsolidation0, ByVal p_Id_Table As eSchemaTable)
         '-- Vidage préalable du DataSet
         ds.Clear()
-        ow.Fill_Liste_Conso_parTable(ds, p_Id_Table)
+        _oDataCubeConso.Fill_Liste_Conso_parTable(ds, p_Id_Table)
     End Sub
 
     ''' <summary>
@@ -88,7 +88,7 @@ Partial Public Class claAppCubeConso
     ''' <param name="ds">Dataset de detail de consolidation</param>
     ''' <remarks></remarks>
     Public Sub Update_Detail_Conso(ByVal ds As ReflexClient.Common.dsConsolidation0)
-        ow.Update_Detail_Conso(ds.GetChanges())
+        _oDataCubeConso.Update_Detail_Conso(ds.GetChanges())
     End Sub
 
     ''' <summary>
@@ -101,7 +101,7 @@ Partial Public Class claAppCubeConso
     ''' <param name="p_Lib_Consolidation">Libelle de consolidation</param>
     Public Function Update_Liste_Conso(ByVal p_ds_Liste As ReflexClient.Common.dsConsolidation1, ByVal p_SchemaTable As ReflexClient.Common.claSchemaTable _
                                        , ByVal p_Cod_Parent_Consolidation As String, ByVal p_Cod_Consolidation As String, ByVal p_Lib_Consolidation As String) As Boolean
-        ox = ""
+        _ErrorMsg = ""
         Dim lrow_select As ReflexClient.Common.dsConsolidation1.crmks_consolidationRow
         Dim l_Id_Table_Parent As eSchemaTable
         '-- Cherche si la consolidation etait associee a une autre table, si c'est le cas, il faut supprimer le lien
@@ -122,7 +122,7 @@ Partial Public Class claAppCubeConso
         For Each lrow_select In p_ds_Liste.crmks_consolidation.Rows
             If l_Id_Table_Parent > 0 Then
                 If lrow_select.cod_consolidation <> p_Cod_Consolidation Then
-                    If Not ow.RAZ_Consolidation_Enfant(CShort(l_Id_Table_Parent), CShort(lrow_select.id_env_source), lrow_select.cod_source) Then
+                    If Not _oDataCubeConso.RAZ_Consolidation_Enfant(CShort(l_Id_Table_Parent), CShort(lrow_select.id_env_source), lrow_select.cod_source) Then
                         oDataBase.Rollback()
                         Return False
                     End If
@@ -131,7 +131,7 @@ Partial Public Class claAppCubeConso
             '-- Mise a jour de la nouvelle conso
             lrow_select.cod_consolidation = p_Cod_Consolidation
             lrow_select.lib_consolidation = p_Lib_Consolidation
-            If Not ow.Update_Consolidation(p_SchemaTable.Id_Table, lrow_select) Then
+            If Not _oDataCubeConso.Update_Consolidation(p_SchemaTable.Id_Table, lrow_select) Then
                 oDataBase.Rollback()
                 Return False
             End If
@@ -154,27 +154,27 @@ Partial Public Class claAppCubeConso
         Dim l_ds As New ReflexClient.Common.dsConsolidation0
         '-- Debut de la fonction
         If Dir(p_nom_fichier) = "" Then
-            ox = "" & p_nom_fichier
+            _ErrorMsg = "" & p_nom_fichier
             Return False
         End If
         Try
             l_ds.ReadXml(p_nom_fichier)
         Catch ex As Exception
-            ox = ex.Message
+            _ErrorMsg = ex.Message
             l_bln_Res = False
             Return l_bln_Res
         End Try
         '-- Suppression prealable des données existantes.
-        If Not ow.RAZ_TableConso_Entiere() Then
-            ox = ow.ErrorMsg
+        If Not _oDataCubeConso.RAZ_TableConso_Entiere() Then
+            _ErrorMsg = _oDataCubeConso.ErrorMsg
             l_bln_Res = False
             Return l_bln_Res
         End If
         '-- Parcours des données
-        If ow.Update_Detail_Conso(l_ds) Then
+        If _oDataCubeConso.Update_Detail_Conso(l_ds) Then
             l_bln_Res = True
         Else
-            ox = ow.ErrorMsg
+            _ErrorMsg = _oDataCubeConso.ErrorMsg
             l_bln_Res = False
         End If
         Return l_bln_Res
@@ -187,10 +187,10 @@ Partial Public Class claAppCubeConso
         '-- Variables de fonction
         Dim lb_Res As Boolean
         '-- Debut de la fonction
-        ox = ""
-        lb_Res = ow.RAZ_TableConso_Entiere
+        _ErrorMsg = ""
+        lb_Res = _oDataCubeConso.RAZ_TableConso_Entiere
         If Not lb_Res Then
-            ox = ow.ErrorMsg
+            _ErrorMsg = _oDataCubeConso.ErrorMsg
             Return False
         End If
         Return True
@@ -203,17 +203,17 @@ Partial Public Class claAppCubeConso
         '-- Variables de fonction
         Dim l_Id_Table_Enfant As eSchemaTable
         '-- Debut de la fonction
-        ox = ""
+        _ErrorMsg = ""
         l_Id_Table_Enfant = oDataBase.Schema.Get_Id_Table_Enfant(p_Id_Table)
         If l_Id_Table_Enfant > 0 Then
-            If Not ow.RAZ_TableConso_1_Table(l_Id_Table_Enfant) Then
-                ox = ow.ErrorMsg
+            If Not _oDataCubeConso.RAZ_TableConso_1_Table(l_Id_Table_Enfant) Then
+                _ErrorMsg = _oDataCubeConso.ErrorMsg
                 Return False
             End If
         End If
         '-- Suppression de la table de consolidation demandee
-        If Not ow.RAZ_TableConso_1_Table(p_Id_Table) Then
-            ox = ow.ErrorMsg
+        If Not _oDataCubeConso.RAZ_TableConso_1_Table(p_Id_Table) Then
+            _ErrorMsg = _oDataCubeConso.ErrorMsg
             Return False
         End If
         Return True
@@ -224,7 +224,7 @@ Partial Public Class claAppCubeConso
     ''' </summary>
     Private Function p_Verif_Conso_Parent(ByVal p_ds_Liste As ReflexClient.Common.dsConsolidation1, ByVal p_SchemaTable As ReflexClient.Common.claSchemaTable, ByVal p_Cod_Parent_Consolidation As String, ByVal p_Cod_Consolidation As String, ByVal p_Lib_Consolidation As String) As Boolean
         If String.IsNullOrWhiteSpace(p_Cod_Parent_Consolidation) Then
-            ox = Loc.GetText(Asy.IdRes, "ConsoParentAbsent", "Le code de consolidation parent est obligatoire.")
+            _ErrorMsg = Loc.GetText(Asy.IdRes, "ConsoParentAbsent", "Le code de consolidation parent est obligatoire.")
             Return False
         End If
         Return p_Verif_Lib_Conso_Unique(p_ds_Liste, p_SchemaTable.Id_SchemaTable, p_Cod_Consolidation, p_Lib_Consolidation)
@@ -240,10 +240,10 @@ Partial Public Class claAppCubeConso
         Dim lds_Res As New ReflexClient.Common.dsConsolidation0
         Dim lrow_Select As ReflexClient.Common.dsConsolidation0.crmks_consolidationRow
         '-- Debut de la fonction
-        lb_Res = ow.Fill_Liste_Conso_parCodeConso(lds_Res, p_Id_Table, p_Cod_Consolidation)
+        lb_Res = _oDataCubeConso.Fill_Liste_Conso_parCodeConso(lds_Res, p_Id_Table, p_Cod_Consolidation)
         For Each lrow_Select In lds_Res.crmks_consolidation.Rows
             If lrow_Select.lib_consolidation.ToLower <> p_Lib_Consolidation.ToLower AndAlso Not p_ds_Liste.crmks_consolidation.ExistsCode(lrow_Select.id_env_source, lrow_Select.cod_parent_source, lrow_Select.cod_source) Then
-                ox = Loc.GetText(Asy.IdRes, "", "")
+                _ErrorMsg = Loc.GetText(Asy.IdRes, "", "")
                 Return False
             End If
         Next
