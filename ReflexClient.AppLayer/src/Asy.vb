@@ -1,6 +1,6 @@
 Public Class Asy
 
-    Private Shared ce As Integer
+    Private Shared _IdRes As Integer
 
     Shared Sub New()
         ' Runs before the first access to Asy, so IdRes starts at 1.
@@ -9,10 +9,10 @@ Public Class Asy
 
     Public Shared Property IdRes() As Integer
         Set(value As Integer)
-            ce = value
+            _IdRes = value
         End Set
         Get
-            Return ce
+            Return _IdRes
         End Get
     End Property
 
