@@ -7,12 +7,12 @@ Public Class claAppOpportConfig
     Inherits claAppRoot
 
 
-    Dim cs As claDataOpportEtape
+    Dim _oDataOpportEtape As claDataOpportEtape
 
     Sub New(p_oBag As claBag, ByVal p_Id_env As Integer)
         MyBase.New(p_oBag)
         _Id_env = p_Id_env
-        cs = New claDataOpportEtape(_Id_env, oDataBase)
+        _oDataOpportEtape = New claDataOpportEtape(_Id_env, oDataBase)
 
     End Sub
 
@@ -22,7 +22,7 @@ Public Class claAppOpportConfig
         ' Clears the dataset first so rows from a previously loaded scenario are not left
         ' alongside the new ones.
         ds.Clear()
-        cs.Fill_Liste_ScenarioDet_ByScenario(ds, p_id_scenario_vente)
+        _oDataOpportEtape.Fill_Liste_ScenarioDet_ByScenario(ds, p_id_scenario_vente)
 
 
     End Sub
@@ -30,18 +30,18 @@ Public Class claAppOpportConfig
     Public Sub Fill_Liste_EtapeDispo_ByScenario(ByVal ds As dsEtapeVente0, ByVal p_id_scenario_vente As Byte, ByVal p_id_etape_origine As Integer)
 
         ds.Clear()
-        cs.Fill_Liste_EtapeDispo_ByScenario(ds, p_id_scenario_vente, p_id_etape_origine)
+        _oDataOpportEtape.Fill_Liste_EtapeDispo_ByScenario(ds, p_id_scenario_vente, p_id_etape_origine)
 
     End Sub
 
     Public Function Update_Liste_ScenarioDet(ByVal ds As dsScenarioDet1) As Boolean
 
-        If cs.Update_Liste_ScenarioDet(ds) Then
+        If _oDataOpportEtape.Update_Liste_ScenarioDet(ds) Then
             Return True
         Else
             ' On failure, the data layer's message is copied here so callers can read it from this
             ' object.
-            _ErrorMsg = cs.ErrorMsg
+            _ErrorMsg = _oDataOpportEtape.ErrorMsg
             Return False
         End If
 
