@@ -9,13 +9,13 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
     ''' Lecteur du fichier csv
     ''' </summary>
     ''' <remarks></remarks>
-    Dim sz As CalreVo.Kernel.claCsvStreamReader
+    Dim _LecteurCsv As CalreVo.Kernel.claCsvStreamReader
 
     ''' <summary>
     ''' Numéro de ligne courante
     ''' </summary>
     ''' <remarks></remarks>
-    Dim ta As Integer
+    Dim _NumeroLigne As Integer
 
 
     ''' <summary>
@@ -37,14 +37,14 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         _NomFichier = System.IO.Path.GetFileName(p_filepath)
         _ds_Source.Clear()
         Try
-            sz = New CalreVo.Kernel.claCsvStreamReader(p_filepath, If(String.IsNullOrEmpty(_FileSeparator), ";"c, _FileSeparator(0)))
+            _LecteurCsv = New CalreVo.Kernel.claCsvStreamReader(p_filepath, If(String.IsNullOrEmpty(_FileSeparator), ";"c, _FileSeparator(0)))
             Charger_oModule(p_filepath)
         Catch ex As Exception
             _ErrorMsg = ex.Message
             Return False
         Finally
-            If sz IsNot Nothing Then sz.Dispose()
-            sz = Nothing
+            If _LecteurCsv IsNot Nothing Then _LecteurCsv.Dispose()
+            _LecteurCsv = Nothing
         End Try
         Return True
     End Function
@@ -84,7 +84,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
 
         'Charger la ligne d'entête
         Ecrire_Phase(Loc.GetText(Asy.IdRes, "Chargement des colonnes d'entête", ""), 1)
-        ligneLue = sz.ReadLine()
+        ligneLue = _LecteurCsv.ReadLine()
 
         If ligneLue = False Then
             f_Generer_Exception(Loc.GetText(Asy.IdRes, "", ""))
@@ -95,17 +95,17 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         If _flag_Importer = True Then
 
             Ecrire_Phase(Loc.GetText(Asy.IdRes, "Chargement des données du fichier", ""), 1)
-            ligneLue = sz.ReadLine()
+            ligneLue = _LecteurCsv.ReadLine()
 
             While ligneLue
 
                 'Charger les données ligne par ligne 
                 Charger_Ligne_De_Donnees()
-                ligneLue = sz.ReadLine()
+                ligneLue = _LecteurCsv.ReadLine()
 
             End While
 
-            _AppBaseFichier.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, "Lignes de données chargées", "") & " : " & ta, 1)
+            _AppBaseFichier.Ecrire_Info_Journal_Parse(Loc.GetText(Asy.IdRes, "Lignes de données chargées", "") & " : " & _NumeroLigne, 1)
 
         End If
 
@@ -118,14 +118,14 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
     Private Sub Charger_Entete()
         Dim nbColonnes As Integer, colonne As Integer, nomColonne As String = String.Empty
 
-        ta = 1
+        _NumeroLigne = 1
         Definir_Position(1, 0)
         'On parcourt la première ligne de données
-        nbColonnes = sz.Row.Count
+        nbColonnes = _LecteurCsv.Row.Count
         For colonne = 1 To nbColonnes
-            Definir_Position(ta, colonne)
+            Definir_Position(_NumeroLigne, colonne)
 
-            nomColonne = sz.GetStringValue(colonne - 1).ToLower()
+            nomColonne = _LecteurCsv.GetStringValue(colonne - 1).ToLower()
 
             fa_Ajouter_Colonne(colonne, nomColonne)
         Next
@@ -141,26 +141,26 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
         Dim dr As DataRow
         Dim dc As DataColumn
 
-        ta += 1
-        Definir_Position(ta, 0)
+        _NumeroLigne += 1
+        Definir_Position(_NumeroLigne, 0)
         dr = fa_Initialiser_New_Datarow()
 
         For Each colonne As KeyValuePair(Of Integer, String) In _dic_columns
-            Definir_Position(ta, colonne.Key)
+            Definir_Position(_NumeroLigne, colonne.Key)
             dc = _dt_Source.Columns(colonne.Value)
             Select Case dc.DataType.ToString()
                 Case "System.String"
-                    dr.Item(dc) = Lire_Valeur_Chaine(ta, colonne.Key, dc.MaxLength)
+                    dr.Item(dc) = Lire_Valeur_Chaine(_NumeroLigne, colonne.Key, dc.MaxLength)
                 Case "System.Boolean"
-                    dr.Item(dc) = Lire_Valeur_Booleen(ta, colonne.Key)
+                    dr.Item(dc) = Lire_Valeur_Booleen(_NumeroLigne, colonne.Key)
                 Case "System.DateTime"
-                    dr.Item(dc) = CDate(Lire_Valeur_Chaine(ta, colonne.Key, 0))
+                    dr.Item(dc) = CDate(Lire_Valeur_Chaine(_NumeroLigne, colonne.Key, 0))
                 Case Else
-                    dr.Item(dc) = Lire_Valeur_Decimal(ta, colonne.Key)
+                    dr.Item(dc) = Lire_Valeur_Decimal(_NumeroLigne, colonne.Key)
             End Select
         Next
 
-        Definir_Position(ta, 0)
+        Definir_Position(_NumeroLigne, 0)
         fa_Ajouter_Enregistrement(dr, True)
     End Sub
 
@@ -193,7 +193,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
     Private Function Lire_Valeur_Chaine(ByVal p_Ligne As Integer, ByVal p_Colonne As Integer, ByVal p_Longueur As Integer) As String
         Dim valeur As String
         Try
-            valeur = sz.GetStringValue(p_Colonne - 1)
+            valeur = _LecteurCsv.GetStringValue(p_Colonne - 1)
         Catch ex As Exception
             valeur = String.Empty
         End Try
@@ -212,7 +212,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
     Private Function Lire_Valeur_Booleen(ByVal p_Ligne As Integer, ByVal p_Colonne As Integer) As Boolean
         Dim valeur As Boolean
         Try
-            valeur = sz.GetBooleanValue(p_Colonne - 1)
+            valeur = _LecteurCsv.GetBooleanValue(p_Colonne - 1)
         Catch ex As Exception
             valeur = False
         End Try
@@ -227,7 +227,7 @@ Partial Public Class claAppSourceCubeCSV : Inherits claAppSourceCube
     Private Function Lire_Valeur_Decimal(ByVal p_Ligne As Integer, ByVal p_Colonne As Integer) As Decimal
         Dim valeur As Decimal
         Try
-            valeur = sz.GetDecimalValue(p_Colonne - 1)
+            valeur = _LecteurCsv.GetDecimalValue(p_Colonne - 1)
         Catch ex As Exception
             f_Generer_Exception(Loc.GetText(Asy.IdRes, "", "") & " : " & ex.Message)
         End Try
