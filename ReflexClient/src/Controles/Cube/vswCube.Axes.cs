@@ -121,7 +121,7 @@ namespace ReflexClient.Controles.Cube
                 _AxisColumn.NbLevels = 1;
                 _AxisColumn.Complete_CubeTable();
 
-                ae(2);
+                AddRankingHeader(2);
 
                 if (!build_engineOneLevel(ref _AxisColumn, _ColLevels, false))
                     return false;
@@ -133,7 +133,7 @@ namespace ReflexClient.Controles.Cube
                 _AxisColumn.NbLevels = 2;
                 _AxisColumn.Complete_CubeTable();
 
-                ae(1);
+                AddRankingHeader(1);
 
                 if (!build_engine(ref _AxisColumn, _ColLevels, false))
                     return false;
@@ -145,7 +145,7 @@ namespace ReflexClient.Controles.Cube
                 _ColLevels[2].AppendSortString(ref _Text4);
                 _AxisColumn.NbLevels = 3;
                 _AxisColumn.Complete_CubeTable();
-                ae(0);
+                AddRankingHeader(0);
 
                 if (!build_engineWithoutCalcs(ref _AxisColumn, _ColLevels, false))
                     return false;
@@ -170,7 +170,7 @@ namespace ReflexClient.Controles.Cube
             SqlTools.addAnd(ref _Text3, GetMeasureFilter());
 
             _Text4 = "";
-            if (!bx(60, _AxesStepMessage, false))
+            if (!RaiseProcessingStep(60, _AxesStepMessage, false))
                 return false;
 
             _AxisRow = new vswCubeAxis(this, eCubeDimension.PositionX);
@@ -234,15 +234,15 @@ namespace ReflexClient.Controles.Cube
             if (_RowLevels[0].FieldName.Length == 0 && _RowLevels[1].FieldName.Length == 0)
             {
                 _AxisRow.NbLevels = 1;
-                ah();
+                AppendRowSort_Level2();
                 if (!build_engineOneLevel(ref _AxisRow, _RowLevels, true))
                     return false;
             }
             else if (_RowLevels[0].FieldName.Length == 0)
             {
                 _AxisRow.NbLevels = 2;
-                ag();
-                ah();
+                AppendRowSort_Level1();
+                AppendRowSort_Level2();
                 if (!build_engine(ref _AxisRow, _RowLevels, true))
                     return false;
             }
@@ -250,8 +250,8 @@ namespace ReflexClient.Controles.Cube
             {
                 _AxisRow.NbLevels = 3;
                 RefreshTopLevelFilter();
-                ag();
-                ah();
+                AppendRowSort_Level1();
+                AppendRowSort_Level2();
                 if (!build_engineWithoutCalcs(ref _AxisRow, _RowLevels, true))
                     return false;
             }

@@ -143,7 +143,7 @@ namespace ReflexClient.Controles.Cube
 
             foreach (DataRow r in this._CubeRawTable.Select(this._Text3, this._Text4))
             {
-                if (!bFirst && by(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
+                if (!bFirst && SameValue(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
                     continue;
                 if (!Engines[2].CanAddHeader())
                     break;
@@ -283,7 +283,7 @@ namespace ReflexClient.Controles.Cube
                         continue;
                     cumuls.Add(measure.CubeName, 0);
                     if (p_Percent)
-                        totals.Add(measure.CubeName, System.Convert.ToDouble(this._CubeTable.Compute(expression, ar.a("", 63707) + ca(measure.CubeName))));
+                        totals.Add(measure.CubeName, System.Convert.ToDouble(this._CubeTable.Compute(expression, ar.a("", 63707) + QuoteText(measure.CubeName))));
                 }
             }
             else
@@ -383,7 +383,7 @@ namespace ReflexClient.Controles.Cube
                 vswCubeHeader column = this._AxisColumn[c];
                 if (column.IsCalc && column.Calc.Operat != ar.a("", 59603))
                     continue;
-                string expression = bz(System.Convert.ToDecimal(totalRow[column.GetDataColumnKey()])) + ar.a("", 59550) + column.GetDataColumnKey_ForExpression() + ar.a("", 61700);
+                string expression = DecimalToText(System.Convert.ToDecimal(totalRow[column.GetDataColumnKey()])) + ar.a("", 59550) + column.GetDataColumnKey_ForExpression() + ar.a("", 61700);
                 row[column.GetDataColumnKey()] = this._ReportTable.Compute(expression, filter);
             }
             return true;
@@ -400,16 +400,16 @@ namespace ReflexClient.Controles.Cube
             {
                 case 1:
                     p_Filter = this._RowLevels[0].FieldName.Length == 0 ? "(1=1)"
-                        : "([" + this._RowLevels[0].FieldName + "]=" + ca(header.Group[0].Key.Code) + ")";
+                        : "([" + this._RowLevels[0].FieldName + "]=" + QuoteText(header.Group[0].Key.Code) + ")";
                     break;
                 case 2:
                     if (this._RowLevels[1].FieldName.Length == 0)
                         p_Filter = "(1=1)";
                     else if (this._RowLevels[0].FieldName.Length == 0)
-                        p_Filter = "([" + this._RowLevels[1].FieldName + "]=" + ca(header.Group[1].Key.Code) + ")";
+                        p_Filter = "([" + this._RowLevels[1].FieldName + "]=" + QuoteText(header.Group[1].Key.Code) + ")";
                     else
-                        p_Filter = "([" + this._RowLevels[0].FieldName + "]=" + ca(header.Group[0].Key.Code) + ") AND (["
-                            + this._RowLevels[1].FieldName + "]=" + ca(header.Group[1].Key.Code) + ")";
+                        p_Filter = "([" + this._RowLevels[0].FieldName + "]=" + QuoteText(header.Group[0].Key.Code) + ") AND (["
+                            + this._RowLevels[1].FieldName + "]=" + QuoteText(header.Group[1].Key.Code) + ")";
                     break;
                 default:
                     p_Filter = "(1=1)";
@@ -423,7 +423,7 @@ namespace ReflexClient.Controles.Cube
                     MessageBox.Show(ar.a("", 58269) + header.Calc.CalcName);
                     return false;
                 }
-                p_Filter += " AND ([CubeName]=" + ca(header.Calc.MeasureCubeName) + ")";
+                p_Filter += " AND ([CubeName]=" + QuoteText(header.Calc.MeasureCubeName) + ")";
             }
             return true;
         }

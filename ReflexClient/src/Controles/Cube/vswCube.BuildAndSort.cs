@@ -52,7 +52,7 @@ namespace ReflexClient.Controles.Cube
             return true;
         }
 
-        private void ShowStatus(string a)
+        private void ShowStatus(string p_Message)
         {
         }
         /// <summary>
@@ -160,12 +160,12 @@ namespace ReflexClient.Controles.Cube
             this._ErrorNumber = 1;
             this.ShowStatus(ar.a("", 59991));
             this.ShowStatus(ar.a("", 57994));
-            if (!this.bx(40, this._InitStepMessage, false))
+            if (!this.RaiseProcessingStep(40, this._InitStepMessage, false))
             {
                 return false;
             }
             this.Add_MeasureFieldColumn();
-            if (!this.bx(42, "", false))
+            if (!this.RaiseProcessingStep(42, "", false))
             {
                 return false;
             }
@@ -173,7 +173,7 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.bx(45, "", false))
+            if (!this.RaiseProcessingStep(45, "", false))
             {
                 return false;
             }
@@ -182,12 +182,12 @@ namespace ReflexClient.Controles.Cube
                 return false;
             }
             this.ExtractCalcDateParts();
-            if (!this.cb())
+            if (!this.CheckRawTable())
             {
                 return false;
             }
             this.RenvoiLargeurColScore();
-            if (!this.bx(50, this._AxesStepMessage, false))
+            if (!this.RaiseProcessingStep(50, this._AxesStepMessage, false))
             {
                 return false;
             }
@@ -195,7 +195,7 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.bw(0))
+            if (!this.ConfirmBuild(0))
             {
                 return false;
             }
@@ -207,7 +207,7 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.bx(70, this._CubeStepMessage, false))
+            if (!this.RaiseProcessingStep(70, this._CubeStepMessage, false))
             {
                 return false;
             }
@@ -215,7 +215,7 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.bx(75, "", false))
+            if (!this.RaiseProcessingStep(75, "", false))
             {
                 return false;
             }
@@ -228,7 +228,7 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.bx(77, this._CalcStepMessage, false))
+            if (!this.RaiseProcessingStep(77, this._CalcStepMessage, false))
             {
                 return false;
             }
@@ -236,11 +236,11 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.bx(80, "", false))
+            if (!this.RaiseProcessingStep(80, "", false))
             {
                 return false;
             }
-            if (!this.bj())
+            if (!this.ComputeHighlight())
             {
                 return false;
             }
@@ -278,19 +278,19 @@ namespace ReflexClient.Controles.Cube
                 return true;
             }
             this.ShowStatus(ar.a("", 58262));
-            if (!this.bx(82, this._SortStepMessage, false))
+            if (!this.RaiseProcessingStep(82, this._SortStepMessage, false))
             {
                 return false;
             }
             this._ReportOK = false;
             this._Option1 = false;
             this._Option2 = false;
-            this.ai();
+            this.SetSortKeyCodes();
             if (!this.CheckSortLevels())
             {
                 return false;
             }
-            if (!this.bx(85, "", false))
+            if (!this.RaiseProcessingStep(85, "", false))
             {
                 return false;
             }
@@ -307,7 +307,7 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            this.aj();
+            this.SetSortArrows();
             if (!this.CreateDataTable_Column())
             {
                 return false;
@@ -316,7 +316,7 @@ namespace ReflexClient.Controles.Cube
             {
                 return false;
             }
-            if (!this.bx(90, "", false))
+            if (!this.RaiseProcessingStep(90, "", false))
             {
                 return false;
             }
@@ -335,11 +335,11 @@ namespace ReflexClient.Controles.Cube
                     this.DeleteEmptyRows();
                 }
             }
-            if (!this.bk())
+            if (!this.ComputeCumulatedHighlight())
             {
                 return false;
             }
-            this.bg();
+            this.FillScoreColumn();
             this._ReportOK = true;
             this.ShowStatus(ar.a("", 62712));
             this._ErrorNumber = 0;

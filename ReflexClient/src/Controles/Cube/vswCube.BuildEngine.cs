@@ -34,9 +34,9 @@ namespace ReflexClient.Controles.Cube
             foreach (System.Data.DataRow r in this._CubeRawTable.Select(DataFilter, SortFilter))
             {
                 oParentHeader = null;
-                if (bFirst || !by(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]) || !by(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
+                if (bFirst || !SameValue(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]) || !SameValue(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
                 {
-                    if (!bFirst && by(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]))
+                    if (!bFirst && SameValue(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]))
                     {
                         if (Engines[2].CanAddHeader())
                         {
@@ -131,14 +131,14 @@ namespace ReflexClient.Controles.Cube
             foreach (System.Data.DataRow row in this._CubeRawTable.Select(DataFilter, SortFilter))
             {
                 oParentHeader = null;
-                if (bFirst || !by(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]) || !by(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]) || !by(Engines[2].Last_CodeValue, row[oLevels[2].FieldName]))
+                if (bFirst || !SameValue(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]) || !SameValue(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]) || !SameValue(Engines[2].Last_CodeValue, row[oLevels[2].FieldName]))
                 {
-                    if (!bFirst && by(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]))
+                    if (!bFirst && SameValue(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]))
                     {
                         if (!Engines[1].TopRows_atteint)
                         {
 
-                            if (by(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]))
+                            if (SameValue(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]))
                             {
                                 if (Engines[2].CanAddHeader())
                                 {
@@ -260,14 +260,14 @@ namespace ReflexClient.Controles.Cube
                 if (bHeaderLimitControl)
                 {
                     this._ErrorNumber = (oAxis.Dimension != ReflexClient.Common.eCubeDimension.Dimension2) ? 7 : 8;
-                    if (!bw(this._ErrorNumber))
+                    if (!ConfirmBuild(this._ErrorNumber))
                         return false;
                     this._ErrorNumber = 0;
                     bHeaderLimitControl = false;
                 }
                 else
                 {
-                    if (!bx(MaxRows, this._AxesStepMessage, true))
+                    if (!RaiseProcessingStep(MaxRows, this._AxesStepMessage, true))
                         return false;
                     AddRowCount = 0;
                 }
@@ -537,7 +537,7 @@ namespace ReflexClient.Controles.Cube
                 if (Calc.MustBeDuplicated)
                 {
                     foreach (int iHeader in oAxis.Get_HeaderIndexList_ToDuplicate(1))
-                        ac(ref oAxis, FieldName, Engines, Calc, oAxis[iHeader]);
+                        rupture_add_calc_duplicate(ref oAxis, FieldName, Engines, Calc, oAxis[iHeader]);
                 }
                 else
                 {
@@ -579,7 +579,7 @@ namespace ReflexClient.Controles.Cube
                 if ((Calc.Operat == "Sum" || Calc.Operat == "Calc") && bDeleteTopRows && !Engines[2].CanAddOtherRow())
                     continue;
 
-                ad(ref oAxis, FieldName, Engines, Calc);
+                rupture_add_calc_level2(ref oAxis, FieldName, Engines, Calc);
                 RowCount += 1;
             }
 

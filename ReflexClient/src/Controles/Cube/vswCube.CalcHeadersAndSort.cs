@@ -14,7 +14,7 @@ using ReflexClient;
 namespace ReflexClient.Controles.Cube {
     public partial class vswCube {
 
-        private void ac(ref vswCubeAxis axis, string prefix, VSCubeEngineController[] controllers, vswCubeCalc calc, vswCubeHeader source) {
+        private void rupture_add_calc_duplicate(ref vswCubeAxis axis, string prefix, VSCubeEngineController[] controllers, vswCubeCalc calc, vswCubeHeader source) {
             vswCubeMeasure measure;
             vswCubeKey firstKey;
             vswCubeKey lastKey;
@@ -72,7 +72,7 @@ namespace ReflexClient.Controles.Cube {
             }
         }
 
-        private void ad(ref vswCubeAxis axis, string prefix, VSCubeEngineController[] controllers, vswCubeCalc calc)
+        private void rupture_add_calc_level2(ref vswCubeAxis axis, string prefix, VSCubeEngineController[] controllers, vswCubeCalc calc)
         {
             vswCubeKey firstKey;
             vswCubeKey secondKey;
@@ -107,7 +107,7 @@ namespace ReflexClient.Controles.Cube {
             header.Group[2].ToolTipText = axis.Level[2].LongName + " : " + header.Group[2].Key.GetLabel(0, false);
         }
 
-        private int ae(int level)
+        private int AddRankingHeader(int level)
         {
 
             vswCubeCalc calc = null;
@@ -152,7 +152,7 @@ namespace ReflexClient.Controles.Cube {
             return count;
         }
 
-        private void ag() {
+        private void AppendRowSort_Level1() {
             DataRow row = null;
             decimal sortValue = 0;
             int index;
@@ -178,11 +178,11 @@ namespace ReflexClient.Controles.Cube {
             }
         }
 
-        private void ah() {
+        private void AppendRowSort_Level2() {
             this._RowLevels[2].AppendSortString(ref this._Text4);
         }
 
-        private bool ai()
+        private bool SetSortKeyCodes()
         {
             string datePart = "";
             for (int level = 0; level <= 2; level++)
@@ -199,7 +199,7 @@ namespace ReflexClient.Controles.Cube {
             return true;
         }
 
-        private void aj() {
+        private void SetSortArrows() {
             vswCubeHeader header = null;
             this._AxisColumn.Init_SortArrows();
             for (int level = 3 - this._AxisRow.NbLevels; level <= 2; level++) {

@@ -110,48 +110,48 @@ namespace ReflexClient.Controles.Cube
             return info;
         }
 
-        private bool bw(int a)
+        private bool ConfirmBuild(int p_ErrorNumber)
         {
             if (_AxisRow.ExistTopRows()) return true;
 
             if (_NoDraw) return true;
 
-            vswCubeBuildConfirmEventArgs args = new vswCubeBuildConfirmEventArgs(a, _AxisRow.Count * _AxisColumn.Count);
+            vswCubeBuildConfirmEventArgs args = new vswCubeBuildConfirmEventArgs(p_ErrorNumber, _AxisRow.Count * _AxisColumn.Count);
             if (BuildConfirm != null) BuildConfirm(this, ref args);
             _NoDraw = args.NoDrawing;
             return !args.Cancel;
         }
 
-        private bool bx(int a, string b = "", bool c = false)
+        private bool RaiseProcessingStep(int p_StepPourcent, string p_StepText = "", bool c = false)
         {
-            if (b.Length > 0) _Code = b;
+            if (p_StepText.Length > 0) _Code = p_StepText;
 
-            vswCubeProcessingStepEventArgs args = new vswCubeProcessingStepEventArgs(a, _Code);
+            vswCubeProcessingStepEventArgs args = new vswCubeProcessingStepEventArgs(p_StepPourcent, _Code);
             if (ProcessingStep != null) ProcessingStep(this, ref args);
             return !args.Cancel;
         }
 
         // comparer les valeurs, null ne vaut pas 0
-        private bool by(object a, object b)
+        private bool SameValue(object p_Value1, object p_Value2)
         {
-            if (Convert.IsDBNull(a) && Convert.IsDBNull(b)) return true;
-            if (Convert.IsDBNull(a) || Convert.IsDBNull(b)) return false;
-            return a.Equals(b);
+            if (Convert.IsDBNull(p_Value1) && Convert.IsDBNull(p_Value2)) return true;
+            if (Convert.IsDBNull(p_Value1) || Convert.IsDBNull(p_Value2)) return false;
+            return p_Value1.Equals(p_Value2);
         }
 
         // convertir en texte affichable sans risque
-        private string bz(Decimal a)
+        private string DecimalToText(Decimal p_Value)
         {
-            return a.ToString().Replace(",", ".");
+            return p_Value.ToString().Replace(",", ".");
         }
         
         // idem pour les textes, on peut avoir des simples quotes
-        private string ca(string a)
+        private string QuoteText(string p_Text)
         {
-            return "'" + a.Replace("'", "''") + "'";
+            return "'" + p_Text.Replace("'", "''") + "'";
         }
 
-        private bool cb()
+        private bool CheckRawTable()
         {
             if (_CubeRawTable == null)
             {

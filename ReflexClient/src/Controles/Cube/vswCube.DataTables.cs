@@ -196,7 +196,7 @@ namespace ReflexClient.Controles.Cube
                     // Nombre d'entrées en colonne tel que la largeur n'est pas dépassée
                     _AxisColumn.MaxCount = (32767 - _AxisRow.Width - _HorizontalMargin * 2) / _CellWidth;
 
-                    if (!bw(5))
+                    if (!ConfirmBuild(5))
                     {
                         _ErrorNumber = 5;
                         return false;
@@ -212,7 +212,7 @@ namespace ReflexClient.Controles.Cube
 
             _AxisRow.MaxCount = (32767 - _VerticalMargin - ColumnAxis.Height - _VerticalMargin) / _CellHeight;
 
-            if (!bw(6))
+            if (!ConfirmBuild(6))
             {
                 _ErrorNumber = 6;
                 return false;

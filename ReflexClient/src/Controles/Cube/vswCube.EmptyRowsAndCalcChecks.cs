@@ -270,7 +270,7 @@ namespace ReflexClient.Controles.Cube
                     }
                 }
 
-            bc();     // faire le total car toujours renommaé en haut à gauche
+            FillRankingColumn();     // faire le total car toujours renommaé en haut à gauche
             return true;
         }
 

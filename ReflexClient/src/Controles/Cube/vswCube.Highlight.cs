@@ -23,7 +23,7 @@ namespace ReflexClient.Controles.Cube
                 lastrow = _AxisRow.ReportSumFirstIndex - 1;
                 keys_headers = _AxisRow[_AxisRow.ReportSumFirstIndex].GetDataRowKey();
                 hdr_level = _AxisRow[_AxisRow.ReportSumFirstIndex].Calc.Level;
-                query_lines += "[" + _ReportTable.Columns[hdr_level].ColumnName + "] = " + ca(keys_headers[hdr_level]);
+                query_lines += "[" + _ReportTable.Columns[hdr_level].ColumnName + "] = " + QuoteText(keys_headers[hdr_level]);
             }
             else
             {
@@ -37,7 +37,7 @@ namespace ReflexClient.Controles.Cube
                     keys_headers = _AxisRow[i].GetDataRowKey();
                     hdr_level = _AxisRow[i].Calc.Level;
 
-                    logic_sign = "[" + _ReportTable.Columns[hdr_level].ColumnName + "] = " + ca(keys_headers[hdr_level]);
+                    logic_sign = "[" + _ReportTable.Columns[hdr_level].ColumnName + "] = " + QuoteText(keys_headers[hdr_level]);
                     if (!query_lines.Contains(logic_sign))
                     {
                         if (query_lines.Length > 0)
@@ -273,7 +273,7 @@ namespace ReflexClient.Controles.Cube
         /// <summary>Bornes d'une colonne pour une mesure.</summary>
         private float[] ComputeMeasureHighlightValues(vswCubeHeader header, string filter, int measureIndex)
         {
-            return ComputeHighlightValues(header, "[CubeName] = " + ca(_MeasureList[measureIndex].CubeName) + " AND ", filter);
+            return ComputeHighlightValues(header, "[CubeName] = " + QuoteText(_MeasureList[measureIndex].CubeName) + " AND ", filter);
         }
 
         private float[] ComputeHighlightValues(vswCubeHeader header, string prefix, string filter)

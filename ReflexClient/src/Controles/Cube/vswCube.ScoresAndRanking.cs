@@ -9,7 +9,7 @@ namespace ReflexClient.Controles.Cube
     public partial class vswCube
     {
         // Membre methods
-        private void bc()
+        private void FillRankingColumn()
         {
             string previousValue = "";
             int rankColumn = this._AxisColumn.RankingColumnIndex + 12;
@@ -60,7 +60,7 @@ namespace ReflexClient.Controles.Cube
             }
         }
 
-        private decimal bf(decimal previous, decimal current)
+        private decimal GetProgressionPercent(decimal previous, decimal current)
         {
             decimal result = default(decimal);
             if (previous == decimal.Zero)
@@ -103,7 +103,7 @@ namespace ReflexClient.Controles.Cube
             return result;
         }
 
-        private void bg()
+        private void FillScoreColumn()
         {
             string[] scores = null;
             bool scoreVisible = false;
@@ -164,11 +164,11 @@ namespace ReflexClient.Controles.Cube
                     {
                         if (this._ScoreDimension == eCubeDimension._1_DIME)
                         {
-                            imageIndex = this.bi(this._AxisRow[i], dataRow, j);
+                            imageIndex = this.GetRowScoreImageIndex(this._AxisRow[i], dataRow, j);
                         }
                         else
                         {
-                            imageIndex = this.bh(this._AxisColumn[j], dataRow);
+                            imageIndex = this.GetColumnScoreImageIndex(this._AxisColumn[j], dataRow);
                         }
                     }
 
@@ -286,7 +286,7 @@ namespace ReflexClient.Controles.Cube
             }
         }
 
-        private int bh(vswCubeHeader header, DataRow row)
+        private int GetColumnScoreImageIndex(vswCubeHeader header, DataRow row)
         {
             decimal previous = default(decimal);
             decimal current = default(decimal);
@@ -303,7 +303,7 @@ namespace ReflexClient.Controles.Cube
                     column = header.Index + 12;
                     previous = Convert.ToDecimal(row[12 + this.ColumnAxis[header.Index].ScoreProgressionIndex]);
                     current = Convert.ToDecimal(row[column]);
-                    imageIndex = header.Score.GetImageIndex(this.bf(previous, current));
+                    imageIndex = header.Score.GetImageIndex(this.GetProgressionPercent(previous, current));
                 }
             }
             else if (header.Score.ScoreType == eCubeScoreType.Base)
@@ -314,7 +314,7 @@ namespace ReflexClient.Controles.Cube
             return imageIndex;
         }
 
-        private int bi(vswCubeHeader header, DataRow row, int columnIndex)
+        private int GetRowScoreImageIndex(vswCubeHeader header, DataRow row, int columnIndex)
         {
             decimal previous = default(decimal);
             decimal current = default(decimal);
@@ -333,7 +333,7 @@ namespace ReflexClient.Controles.Cube
                 column = columnIndex + 12;
                 previous = Convert.ToDecimal(this._ReportTable.Rows[this._AxisRow[header.Index].ScoreProgressionIndex][column]);
                 current = Convert.ToDecimal(row[column]);
-                imageIndex = header.Score.GetImageIndex(this.bf(previous, current));
+                imageIndex = header.Score.GetImageIndex(this.GetProgressionPercent(previous, current));
             }
             else if (header.Score.ScoreType == eCubeScoreType.Base)
             {
@@ -343,7 +343,7 @@ namespace ReflexClient.Controles.Cube
             return imageIndex;
         }
 
-        private bool bj()
+        private bool ComputeHighlight()
         {
             string tt1 = this.GetHighlightRowsQuery();
             for (int i = 0; i < this._AxisColumn.Count; i++)
@@ -394,7 +394,7 @@ namespace ReflexClient.Controles.Cube
             return true;
         }
 
-        private bool bk()
+        private bool ComputeCumulatedHighlight()
         {
             string tt1 = this.GetHighlightRowsQuery();
             for (int i = 0; i < this._AxisColumn.Count; i++)

@@ -35,7 +35,7 @@ namespace ReflexClient.Controles.Cube
                 case 1:
                     if (_RowLevels[0].FieldName.Length != 0)
                     {
-                        sResult = "IIF(" + _RowLevels[0].FieldName + " = " + ca(_AxisRow[lIndex].Group[0].Key.Code);
+                        sResult = "IIF(" + _RowLevels[0].FieldName + " = " + QuoteText(_AxisRow[lIndex].Group[0].Key.Code);
                     }
                     else
                     {
@@ -49,11 +49,11 @@ namespace ReflexClient.Controles.Cube
                     }
                     else if (_RowLevels[0].FieldName.Length == 0)
                     {
-                        sResult = "IIF(" + _RowLevels[1].FieldName + " = " + ca(_AxisRow[lIndex].Group[1].Key.Code);
+                        sResult = "IIF(" + _RowLevels[1].FieldName + " = " + QuoteText(_AxisRow[lIndex].Group[1].Key.Code);
                     }
                     else
                     {
-                        sResult = "IIF(" + _RowLevels[0].FieldName + " = " + ca(_AxisRow[lIndex].Group[0].Key.Code) + " AND " + _RowLevels[1].FieldName + " = " + ca(_AxisRow[lIndex].Group[1].Key.Code);
+                        sResult = "IIF(" + _RowLevels[0].FieldName + " = " + QuoteText(_AxisRow[lIndex].Group[0].Key.Code) + " AND " + _RowLevels[1].FieldName + " = " + QuoteText(_AxisRow[lIndex].Group[1].Key.Code);
                     }
                     break;
             }
@@ -65,7 +65,7 @@ namespace ReflexClient.Controles.Cube
                     MessageBox.Show("Mesure du cube de calcul absente : " + _AxisRow[lIndex].Calc.CalcName);
                     return false;
                 }
-                sResult = sResult + ", " + ca(_AxisRow[lIndex].Calc.MeasureCubeName);
+                sResult = sResult + ", " + QuoteText(_AxisRow[lIndex].Calc.MeasureCubeName);
             }
             return true;
         }
@@ -95,12 +95,12 @@ namespace ReflexClient.Controles.Cube
                     else if (_RowLevels[2].IsMeasure)
                     {
                         sResult = "1=1";
-                        sResult = sResult + " AND " + _RowLevels[0].FieldName + " = " + ca(_AxisRow[lIndex].Group[0].Key.Code);
+                        sResult = sResult + " AND " + _RowLevels[0].FieldName + " = " + QuoteText(_AxisRow[lIndex].Group[0].Key.Code);
                     }
                     else
                     {
                         sResult = "1=1";
-                        sResult = sResult + " AND " + _RowLevels[0].FieldName + " = " + ca(_AxisRow[lIndex].Group[0].Key.Code);
+                        sResult = sResult + " AND " + _RowLevels[0].FieldName + " = " + QuoteText(_AxisRow[lIndex].Group[0].Key.Code);
                         sResult = sResult + " AND " + _RowLevels[2].FieldName + " IS NULL";
                     }
                     break;
@@ -111,11 +111,11 @@ namespace ReflexClient.Controles.Cube
                     }
                     else if (_RowLevels[0].FieldName.Length == 0)
                     {
-                        sResult = "IIF(" + _RowLevels[1].FieldName + " = " + ca(_AxisRow[lIndex].Group[1].Key.Code);
+                        sResult = "IIF(" + _RowLevels[1].FieldName + " = " + QuoteText(_AxisRow[lIndex].Group[1].Key.Code);
                     }
                     else
                     {
-                        sResult = "IIF(" + _RowLevels[0].FieldName + " = " + ca(_AxisRow[lIndex].Group[0].Key.Code) + " AND " + _RowLevels[1].FieldName + " = " + ca(_AxisRow[lIndex].Group[1].Key.Code);
+                        sResult = "IIF(" + _RowLevels[0].FieldName + " = " + QuoteText(_AxisRow[lIndex].Group[0].Key.Code) + " AND " + _RowLevels[1].FieldName + " = " + QuoteText(_AxisRow[lIndex].Group[1].Key.Code);
                     }
                     break;
             }
@@ -127,7 +127,7 @@ namespace ReflexClient.Controles.Cube
                     MessageBox.Show("Mesure du cube de calcul absente : " + _AxisRow[lIndex].Calc.CalcName);
                     return false;
                 }
-                sResult = sResult + " , " + ca(_AxisRow[lIndex].Calc.MeasureCubeName);
+                sResult = sResult + " , " + QuoteText(_AxisRow[lIndex].Calc.MeasureCubeName);
             }
             return true;
         }
@@ -286,7 +286,7 @@ namespace ReflexClient.Controles.Cube
                         continue;
                     }
                     sExpression = "[" + CalreVo.Kernel.DatasetTools.PrepareColumnName(sSourceColumn) + "]";
-                    sFilter = "[" + ca(_MeasureList[lMeasure].CubeName);
+                    sFilter = "[" + QuoteText(_MeasureList[lMeasure].CubeName);
                     totals.Add(_MeasureList[lMeasure].CubeName, Convert.ToDouble(_ReportTable.Compute(sExpression, sFilter)));
                 }
 
