@@ -16,42 +16,42 @@ namespace ReflexClient
 
         public void Application_Verifier_Maj_App_RFX_Effectuee(WindowBase p_winParent=null)
         {
-            int          li =0;
-            int          lr;
-            string       ls;
-            bool         lh=false;
+            int          l_NumVersionActuelle =0;
+            int          l_NumVersionAvant;
+            string       l_VersionAvantMaj;
+            bool         l_MajEffectuee=false;
 
             switch (0)
             {
                 default:
 
-                ls = _oBaseCliente.Registry_Version_App_Avant_Maj;
+                l_VersionAvantMaj = _oBaseCliente.Registry_Version_App_Avant_Maj;
 
                // premier run de l'app entière
-               if (string.IsNullOrEmpty( ls ))
+               if (string.IsNullOrEmpty( l_VersionAvantMaj ))
                {
-                   lh = true;
+                   l_MajEffectuee = true;
                    break;
                }
 
-               lr = F_Versionner( ls );
-               li = F_Versionner(claGlobalInfo.Version_Produit);
+               l_NumVersionAvant = F_Versionner( l_VersionAvantMaj );
+               l_NumVersionActuelle = F_Versionner(claGlobalInfo.Version_Produit);
 
                // on a des pbs de calcul de la version : on ne fait rien
-               if ((li == -1) || (lr == -1))
+               if ((l_NumVersionActuelle == -1) || (l_NumVersionAvant == -1))
                    break;
 
                // ok, la version d'avant est plus ancienne : c'est clair que l'utilisateur vient de mettre à jour
-               if (li > lr)
+               if (l_NumVersionActuelle > l_NumVersionAvant)
                {
-                   lh = true;
+                   l_MajEffectuee = true;
                    break;
                }
                break;
             }
                
             // si la version utilisateur est plus ancienne c'est qu'on n'a pas besoin de rafraichir
-            if (lh == false) goto FIN;
+            if (l_MajEffectuee == false) goto FIN;
 
             // on sauvegarde la version de l'application auquel correspond le cache utilisateur
             _oBaseCliente.SauvegarderDerniereVersionApp();
@@ -258,9 +258,9 @@ namespace ReflexClient
         /// </summary>
         private string F_TimeSpanToString(DateTime p_date, DateTime p_reference)
         {
-            int          li=0;
-            int          lh=0;
-            string       ls = _oLocal.GetText(Asy.IdRes, "Common.il-y-a", "Il y a {0}") + " ";
+            int          l_Duree=0;
+            int          l_Heures=0;
+            string       l_Texte = _oLocal.GetText(Asy.IdRes, "Common.il-y-a", "Il y a {0}") + " ";
 
             // si une date est 0 / vide
             if (p_date <= Constantes.ctDATE_MIN)
@@ -269,21 +269,21 @@ namespace ReflexClient
             // même jour
             if (p_date.Date == p_reference.Date)
             {
-                li = DateTimeTools.DateDiffInMinutes(p_date, p_reference);
-                lh = DateTimeTools.DateDiffInHours(p_date, p_reference);
+                l_Duree = DateTimeTools.DateDiffInMinutes(p_date, p_reference);
+                l_Heures = DateTimeTools.DateDiffInHours(p_date, p_reference);
 
                 // plusieurs heures et plusieurs minutes
-                if ((lh > 0) && (li > 1))
+                if ((l_Heures > 0) && (l_Duree > 1))
                 {
-                    li -= lh * 60;
-                    ls += _oLocal.GetText(Asy.IdRes,"Common.plusieurs-heures.Minutes", "{0}h et {1}m"   , lh.ToString(), li.ToString());
+                    l_Duree -= l_Heures * 60;
+                    l_Texte += _oLocal.GetText(Asy.IdRes,"Common.plusieurs-heures.Minutes", "{0}h et {1}m"   , l_Heures.ToString(), l_Duree.ToString());
                     goto FIN;
                 }
 
-                if (lh>0) ls += _oLocal.GetText(Asy.IdRes, "Common.plusieurs-heures" , "{0} heures"  , lh.ToString());
+                if (l_Heures>0) l_Texte += _oLocal.GetText(Asy.IdRes, "Common.plusieurs-heures" , "{0} heures"  , l_Heures.ToString());
                 else
-                if (li>1) ls += _oLocal.GetText(Asy.IdRes, "Common.plusieurs-minutes", "{0} minutes" , li.ToString());
-                else      ls  = _oLocal.GetText(Asy.IdRes, "Common.Instant"          , "Instant");
+                if (l_Duree>1) l_Texte += _oLocal.GetText(Asy.IdRes, "Common.plusieurs-minutes", "{0} minutes" , l_Duree.ToString());
+                else      l_Texte  = _oLocal.GetText(Asy.IdRes, "Common.Instant"          , "Instant");
 
                 goto FIN;
             }
@@ -291,16 +291,16 @@ namespace ReflexClient
             // jour d'avant : afficher l'heure
             if (p_date.Date == p_reference.Date.AddDays(-1))
             {
-                ls += _oLocal.GetText(Asy.IdRes, "Common.il-y-a.Date", "{0} h {1}", p_date.Hour.ToString(), p_date.Minute.ToString("00"));
+                l_Texte += _oLocal.GetText(Asy.IdRes, "Common.il-y-a.Date", "{0} h {1}", p_date.Hour.ToString(), p_date.Minute.ToString("00"));
                 goto FIN;
             }
 
             // plusieurs jours
-            li = DateTimeTools.DateDiffInDays(p_date, p_reference);
-            ls += _oLocal.GetText(Asy.IdRes, "Common.jours" , "{0} jours"  , li.ToString());
+            l_Duree = DateTimeTools.DateDiffInDays(p_date, p_reference);
+            l_Texte += _oLocal.GetText(Asy.IdRes, "Common.jours" , "{0} jours"  , l_Duree.ToString());
 
         FIN:;
-            return ls;
+            return l_Texte;
         }
    
     }

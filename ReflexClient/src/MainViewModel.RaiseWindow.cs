@@ -4,7 +4,7 @@ namespace ReflexClient
 {
     public partial class MainViewModel
     {
-        private void Raise_Window(ReflexClient.Common.ActionRequestEventArgs a)
+        private void Raise_Window(ReflexClient.Common.ActionRequestEventArgs p_Selection)
         {
             try
             {
@@ -13,14 +13,14 @@ namespace ReflexClient
                 // -- qui a demandé l'opération
                 // -----------------------------------
 
-                Window xfen = a.Parent_Window as Window;
-                if (xfen != null)
+                Window wpfFen = p_Selection.Parent_Window as Window;
+                if (wpfFen != null)
                 {
-                    xfen.Activate();
+                    wpfFen.Activate();
                     return;
                 }
 
-                System.Windows.Forms.Form fOldFen = a.Parent_Window as System.Windows.Forms.Form;
+                System.Windows.Forms.Form fOldFen = p_Selection.Parent_Window as System.Windows.Forms.Form;
                 if (fOldFen != null)
                     fOldFen.Activate();
                 else

@@ -18,13 +18,13 @@ namespace ReflexClient.ViewModels
         /// <summary>
         /// Indique si la catégorie est seule sur l'axe des colonnes ou sur l'axe des lignes
         /// </summary>
-        private bool Cube_COL_contient(string a)
+        private bool Cube_COL_contient(string p_FieldName)
         {
-            if (_Model.Doc.AxeCol.Cat[0].FieldName == a)
+            if (_Model.Doc.AxeCol.Cat[0].FieldName == p_FieldName)
                 return string.IsNullOrEmpty(_Model.Doc.AxeCol.Cat[1].FieldName) &&
                             string.IsNullOrEmpty(_Model.Doc.AxeCol.Cat[2].FieldName);
 
-            if (_Model.Doc.AxeRow.Cat[0].FieldName == a)
+            if (_Model.Doc.AxeRow.Cat[0].FieldName == p_FieldName)
                 return string.IsNullOrEmpty(_Model.Doc.AxeRow.Cat[1].FieldName) &&
                             string.IsNullOrEmpty(_Model.Doc.AxeRow.Cat[2].FieldName);
 
@@ -44,12 +44,12 @@ namespace ReflexClient.ViewModels
         /// <summary>
         /// Indique si la catégorie est réservée au graphique
         /// </summary>
-        private bool Est_categorie_graphique(string a)
+        private bool Est_categorie_graphique(string p_FieldName)
         {
-            return a == "PER" ||
-                   a.StartsWith("PRC") ||
-                   a.StartsWith("DEVT") ||
-                   a.StartsWith("GRAPH");
+            return p_FieldName == "PER" ||
+                   p_FieldName.StartsWith("PRC") ||
+                   p_FieldName.StartsWith("DEVT") ||
+                   p_FieldName.StartsWith("GRAPH");
         }
 
         private bool Existe_categorie()

@@ -18,11 +18,11 @@ namespace ReflexClient.ViewModels
             if (this._Model.Doc.AxeRow.Cat[1].FieldName.Length == 0)
             {
                 //'only one row axe
-                var vxa = _oCube.RowLevel2;
+                var rowLevel2 = _oCube.RowLevel2;
 
                 var cbo_SortName = _Model.Doc.AxeRow.Cat[0].cbo_SortName.Split(new char[] { ';' });
 
-                vxa.SortValue = cbo_SortName;
+                rowLevel2.SortValue = cbo_SortName;
                 _oCube.RowLevel2.DescendingSort = _Model.Doc.AxeRow.Cat[0].cbo_SortOrder == 1;
             }
             else if (_Model.Doc.AxeRow.Cat[2].FieldName.Length == 0)
