@@ -11,7 +11,7 @@ namespace ReflexClient
         public static int SurLaLigne { get; }
         public const string stESP = "stESP";
 
-        // Text keys of the synchronisation messages (MainViewModel.5): GetText shows the text given
+        // Text keys of the synchronisation messages (MainViewModel.SynchroEtapes): GetText shows the text given
         // beside the key while the resource has none.
         public const string XML_SU = "XML_SU";
         public const string XML_UoY = "XML_UoY";

@@ -1,8 +1,8 @@
 // Pieces of MainViewModel nothing in this program calls and that need classes or members that
 // exist nowhere here: another variant's synchronisation-server and session-start code (CSServeur,
 // CSSyncData, Actions.ActionModel, _oSynchro, claRfxSynchroAuto, Traitement_Executer...), a listing
-// of modified objects, and the removal of an opportunity. Moved here from MainViewModel.2, .3, .9,
-// .11 and _Opport; this file stays out of the build (README).
+// of modified objects, and the removal of an opportunity. Moved here from MainViewModel.Libelles,
+// .Application, .Erreurs, .Quitter and _Opport; this file stays out of the build (README).
 using System;
 using System.Threading.Tasks;
 using ReflexClient.Classes;
@@ -13,7 +13,7 @@ namespace ReflexClient
 {
     public partial class MainViewModel
     {
-        // From MainViewModel.2.cs
+        // From MainViewModel.Libelles.cs
         //-----------------------------------------------------------------
         private async void ExecuterSynchroForceeCRM()
         {
@@ -66,7 +66,7 @@ namespace ReflexClient
             }
         }
 
-        // From MainViewModel.9.cs
+        // From MainViewModel.Erreurs.cs
         #region Evenements
 
         /// <summary>
@@ -214,7 +214,7 @@ namespace ReflexClient
         }
         #endregion
 
-        // From MainViewModel.11.cs
+        // From MainViewModel.Quitter.cs
         #region Traitement verrouillé
 
         // Verrouille la saisie, contrôle les verrous CRM et Agenda puis lance le traitement en tâche de fond.
@@ -241,7 +241,7 @@ namespace ReflexClient
         #endregion
 
 
-        // From MainViewModel.3.cs
+        // From MainViewModel.Application.cs
         private async void Lancer_Refaire_Listing()
         {
             await System.Threading.Tasks.Task.Run(() =>
