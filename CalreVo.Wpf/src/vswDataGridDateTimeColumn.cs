@@ -10,19 +10,19 @@ namespace CalreVo.Wpf
         #region Déclarations
 
         #region Variables Privées
-        private string fs = "";
-        private string fu = "";
-        private vswFilter fr;
-        private string e = "";
-        private eVswDataType ft;
-        private bool f = true;
-        private string g = "";
-        private string k = "";
-        private DateTime l = DateTime.MinValue;
-        private DateTime m = new DateTime(9999, 12, 31);
-        private bool h;
-        private bool i = false;
-        private bool j = false;
+        private string m_FieldName = "";
+        private string m_Format_DateTime = "";
+        private vswFilter m_Filter;
+        private string m_Format_DateOnly = "";
+        private eVswDataType m_ColumnType;
+        private bool m_ExportVisible = true;
+        private string m_ExportFormat = "";
+        private string m_AllDayColumn = "";
+        private DateTime m_MinDate = DateTime.MinValue;
+        private DateTime m_MaxDate = new DateTime(9999, 12, 31);
+        private bool m_IsUtcTime;
+        private bool m_IsCalendarStart = false;
+        private bool m_IsCalendarEnd = false;
         #endregion
 
         #region Variables Publiques
@@ -39,11 +39,11 @@ namespace CalreVo.Wpf
         public vswDataGridDateTimeColumn(string p_FieldName)
         {
             this.FieldName = p_FieldName;
-            this.fr = new vswFilter();
-            this.fr.FieldName = p_FieldName;
-            this.ft = eVswDataType.DateTime;
-            this.fr.ColumnType = this.ft;
-            this.fr.DefaultOperator = eVswFilterOperator.Like;
+            this.m_Filter = new vswFilter();
+            this.m_Filter.FieldName = p_FieldName;
+            this.m_ColumnType = eVswDataType.DateTime;
+            this.m_Filter.ColumnType = this.m_ColumnType;
+            this.m_Filter.DefaultOperator = eVswFilterOperator.Like;
             this.MinWidth = 30;
         }
         #endregion
@@ -52,15 +52,15 @@ namespace CalreVo.Wpf
         #region IvswDataGridColumn
         public eVswDataType ColumnType
         {
-            get { return ft; }
+            get { return m_ColumnType; }
         }
         public string Format_DateTime
         {
-            get { return fu; }
+            get { return m_Format_DateTime; }
         }
         public string Format_DateOnly
         {
-            get { return this.e; }
+            get { return this.m_Format_DateOnly; }
         }
 
         public string HeaderText
@@ -85,62 +85,62 @@ namespace CalreVo.Wpf
 
         public vswFilter Filter
         {
-            get { return this.fr; }
-            set { this.fr = value; }
+            get { return this.m_Filter; }
+            set { this.m_Filter = value; }
         }
 
         public string FilterExpression
         {
-            get { return this.fr.FilterExpression; }
+            get { return this.m_Filter.FilterExpression; }
         }
 
         public string FieldName
         {
-            get { return this.fs; }
-            set { this.fs = value; }
+            get { return this.m_FieldName; }
+            set { this.m_FieldName = value; }
         }
 
         public bool ExportVisible
         {
-            get { return this.f; }
-            set { this.f = value; }
+            get { return this.m_ExportVisible; }
+            set { this.m_ExportVisible = value; }
         }
 
         public string ExportFormat
         {
-            get { return this.g; }
-            set { this.g = value; }
+            get { return this.m_ExportFormat; }
+            set { this.m_ExportFormat = value; }
         }
 
         /// <summary>Date minimale possible, tous les dates inferieures ou égales à cette valeur seront exportées vides.</summary>
         public DateTime MinDate
         {
-            get { return this.l; }
-            set { this.l = value; }
+            get { return this.m_MinDate; }
+            set { this.m_MinDate = value; }
         }
 
         public bool IsUtcTime
         {
-            get { return this.h; }
-            set { this.h = value; }
+            get { return this.m_IsUtcTime; }
+            set { this.m_IsUtcTime = value; }
         }
 
         public bool IsCalendarStart
         {
-            get { return this.i; }
-            set { this.i = value; }
+            get { return this.m_IsCalendarStart; }
+            set { this.m_IsCalendarStart = value; }
         }
 
         public bool IsCalendarEnd
         {
-            get { return this.j; }
-            set { this.j = value; }
+            get { return this.m_IsCalendarEnd; }
+            set { this.m_IsCalendarEnd = value; }
         }
 
         public string AllDayColumn
         {
-            get { return this.k; }
-            set { this.k = value; }
+            get { return this.m_AllDayColumn; }
+            set { this.m_AllDayColumn = value; }
         }
 
         /// <summary>Gets/Sets the string associated with the FilterProperty dependency property.</summary>
@@ -193,7 +193,7 @@ namespace CalreVo.Wpf
         public bool BuildFilter()
         {
             string s = this.FilterText;
-            var ret = this.fr.BuildFilter(ref s);
+            var ret = this.m_Filter.BuildFilter(ref s);
             this.FilterText = s;
             return ret;
         }
@@ -205,12 +205,12 @@ namespace CalreVo.Wpf
         /// </summary>
         public void SetFormat(eVswDataType p_Type, string p_Format_DateTime, string p_Format_DateOnly)
         {
-            this.ft = p_Type;
-            this.fr.ColumnType = p_Type;
-            this.fu = p_Format_DateTime ?? "";
-            this.e = p_Format_DateOnly ?? "";
+            this.m_ColumnType = p_Type;
+            this.m_Filter.ColumnType = p_Type;
+            this.m_Format_DateTime = p_Format_DateTime ?? "";
+            this.m_Format_DateOnly = p_Format_DateOnly ?? "";
 
-            if ((this.i || this.j) && !string.IsNullOrWhiteSpace(this.k))
+            if ((this.m_IsCalendarStart || this.m_IsCalendarEnd) && !string.IsNullOrWhiteSpace(this.m_AllDayColumn))
                 BuildBinding_Calendar();
             else if (p_Type == eVswDataType.Date)
                 BuildBinding();
@@ -220,48 +220,48 @@ namespace CalreVo.Wpf
 
         private void BuildBinding()
         {
-            this.Binding = new System.Windows.Data.Binding(this.fs);
+            this.Binding = new System.Windows.Data.Binding(this.m_FieldName);
             this.Binding.StringFormat = "";
 
-            if (string.IsNullOrWhiteSpace(this.fu))
+            if (string.IsNullOrWhiteSpace(this.m_Format_DateTime))
             {
-                this.fu = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern;
+                this.m_Format_DateTime = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern;
             }
-            ((System.Windows.Data.Binding)this.Binding).Converter = new vswDataGridDateTimeConverter(this.fu, l, m, h);
+            ((System.Windows.Data.Binding)this.Binding).Converter = new vswDataGridDateTimeConverter(this.m_Format_DateTime, m_MinDate, m_MaxDate, m_IsUtcTime);
         }
         private void BuildBinding_Date()
         {
-            this.Binding = new System.Windows.Data.Binding(this.fs);
+            this.Binding = new System.Windows.Data.Binding(this.m_FieldName);
             this.Binding.StringFormat = "";
 
-            if (string.IsNullOrWhiteSpace(this.fu))
+            if (string.IsNullOrWhiteSpace(this.m_Format_DateTime))
             {
-                this.fu = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern + " " + System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortTimePattern;
+                this.m_Format_DateTime = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern + " " + System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortTimePattern;
             }
-            ((System.Windows.Data.Binding)this.Binding).Converter = new vswDataGridDateTimeConverter(this.fu, l, m, h);
+            ((System.Windows.Data.Binding)this.Binding).Converter = new vswDataGridDateTimeConverter(this.m_Format_DateTime, m_MinDate, m_MaxDate, m_IsUtcTime);
         }
         private void BuildBinding_Calendar()
         {
             this.Binding = new System.Windows.Data.Binding();
 
-            if (string.IsNullOrWhiteSpace(this.fu))
+            if (string.IsNullOrWhiteSpace(this.m_Format_DateTime))
             {
-                this.fu = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern + " " + System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortTimePattern;
+                this.m_Format_DateTime = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern + " " + System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortTimePattern;
             }
 
-            if (string.IsNullOrWhiteSpace(this.e))
+            if (string.IsNullOrWhiteSpace(this.m_Format_DateOnly))
             {
-                this.e = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern;
+                this.m_Format_DateOnly = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern;
             }
 
             (this.Binding as System.Windows.Data.Binding).Converter = new vswDataGridCalendarDateTimeConverter()
             {
-                FieldName = this.fs,
-                Format_DateTime = this.fu,
-                Format_DateOnly = this.e,
-                MinDate = this.l,
-                IsCalendarEnd = this.j,
-                AllDayColumnName = this.k
+                FieldName = this.m_FieldName,
+                Format_DateTime = this.m_Format_DateTime,
+                Format_DateOnly = this.m_Format_DateOnly,
+                MinDate = this.m_MinDate,
+                IsCalendarEnd = this.m_IsCalendarEnd,
+                AllDayColumnName = this.m_AllDayColumn
             };
         }
 
@@ -290,12 +290,12 @@ namespace CalreVo.Wpf
                 return string.Empty;
             }
 
-            if (this.i == true || this.j == true)
+            if (this.m_IsCalendarStart == true || this.m_IsCalendarEnd == true)
             {
                 if (p_oValeur_AllDay is bool && (bool)p_oValeur_AllDay == true)
                 {
                     isAllDay = true;
-                    if (this.j == true)
+                    if (this.m_IsCalendarEnd == true)
                     {
                         da = da.Date.AddDays(-1);
                     }
@@ -306,13 +306,13 @@ namespace CalreVo.Wpf
                 }
             }
 
-            if (da <= this.l)
+            if (da <= this.m_MinDate)
             {
                 p_Forcer_FormatStandard = true;
                 return string.Empty;
             }
 
-            if (this.h == true || this.i == true || this.j == true)
+            if (this.m_IsUtcTime == true || this.m_IsCalendarStart == true || this.m_IsCalendarEnd == true)
             {
                 if (!isAllDay)
                 {
