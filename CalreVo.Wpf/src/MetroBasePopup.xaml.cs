@@ -182,22 +182,20 @@ namespace CalreVo.Wpf
             }
 
             Point p = WpfHelper.GetLocation(_btn, ParentWindow);
-            double td = _btn.ActualWidth / 2;
+            double demiLargeurBouton = _btn.ActualWidth / 2;
             double largeurDispo = ParentWindow.ActualWidth - this.ActualWidth;
-            double th = p.X;
-            if (largeurDispo > th)
+            double xBouton = p.X;
+            if (largeurDispo > xBouton)
             {
                 this.HorizontalAlignment = HorizontalAlignment.Left;
-                this.Margin = new Thickness(th, 0, 0, 0);
-                this.AnchorOffset = (int)td;
+                this.Margin = new Thickness(xBouton, 0, 0, 0);
+                this.AnchorOffset = (int)demiLargeurBouton;
             }
             else
             {
                 this.HorizontalAlignment = HorizontalAlignment.Right;
                 this.Margin = new Thickness(0);
-                Point pp = WpfHelper.GetLocation(this, ParentWindow);
-                double pl = pp.X;
-                this.AnchorOffset = (int)(th - pl + td);
+                this.AnchorOffset = (int)(xBouton - WpfHelper.GetLocation(this, ParentWindow).X + demiLargeurBouton);
             }
         }
 

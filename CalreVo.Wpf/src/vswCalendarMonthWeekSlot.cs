@@ -796,8 +796,8 @@ namespace CalreVo.Wpf
 
 
                     // Bloc the room for multi-days
-                    for (int invada = x; invada <= child.EndDayIndex; invada++)
-                        _week_slot_columns[invada][iColVisual].Id_Event = child.Event.id_Event;
+                    for (int iDay = x; iDay <= child.EndDayIndex; iDay++)
+                        _week_slot_columns[iDay][iColVisual].Id_Event = child.Event.id_Event;
                 }
             }
         }
