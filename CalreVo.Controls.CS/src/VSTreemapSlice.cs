@@ -196,7 +196,7 @@ namespace CalreVo.Controls
             }
             else
             {
-                p_HeaderRect = new Rectangle(_Rect.X, _Rect.Y, _Rect.Width, (int)(_Level.RegularHeaderHeight));
+                p_HeaderRect = new Rectangle(_Rect.X, _Rect.Y, _Rect.Width, _Level.RegularHeaderHeight);
             }
 
             p_BodyRect = new Rectangle(_Rect.X, _Rect.Y + p_HeaderRect.Height, _Rect.Width, _Rect.Height - p_HeaderRect.Height);

@@ -158,7 +158,7 @@ namespace CalreVo.Wpf
 
 
             // Taille des boxes
-            day_width = ((double)(p_finalSize.Width - oMonthView.RowHeaderWidth) / (double)oMonthView.NbDays);
+            day_width = ((p_finalSize.Width - oMonthView.RowHeaderWidth) / (double)oMonthView.NbDays);
 
 
             #region Week Col
