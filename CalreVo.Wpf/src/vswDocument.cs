@@ -15,7 +15,7 @@ namespace CalreVo.Wpf
 
         #region Définition des données-membres privées
 
-        private const int _dl = 2048;
+        private const int _limite_taille_defaut = 2048;
 
         private int _longueur_fenetre;
         private int _limite_taille_contenu;
@@ -67,7 +67,7 @@ namespace CalreVo.Wpf
 
         public vswDocument()
         {
-            _limite_taille_contenu = 2048;
+            _limite_taille_contenu = _limite_taille_defaut;
             _longueur_fenetre = _limite_taille_contenu + (1024);
             _termine = false;
             _md5 = new byte[0];
