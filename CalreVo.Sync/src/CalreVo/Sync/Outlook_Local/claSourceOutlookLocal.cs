@@ -375,8 +375,7 @@ namespace CalreVo.Sync.Outlook_Local
             catch (System.Exception v_ex)
             {
                 v_reussi = false;
-                string v_logErr = "[RecupererLevenementNonrecur->" + v_ex.Message;
-                this.mLog.Add(LogLevel.ErreurControleable, v_logErr);                
+                this.mLog.Add(LogLevel.ErreurControleable, "[RecupererLevenementNonrecur->" + v_ex.Message);                
             }
             return v_reussi;
         }
@@ -432,8 +431,7 @@ namespace CalreVo.Sync.Outlook_Local
             catch (System.Exception v_ex)
             {
                 v_reussi = false;
-                string v_log = "[RecupererEvtRecur->" + v_ex.Message;
-                this.mLog.Add(LogLevel.ErreurControleable, v_log);
+                this.mLog.Add(LogLevel.ErreurControleable, "[RecupererEvtRecur->" + v_ex.Message);
             }
             return v_reussi;
         }
@@ -531,8 +529,7 @@ namespace CalreVo.Sync.Outlook_Local
             // before any search.
             if (CalendarEvent.EstRecurrentParId(p_icalUIDOutlookEvt))
             {
-                string v_log2 = "[SupprimerEvt-Evt recurrent non suppr]";
-                this.mLog.Add(LogLevel.ErreurControleable, v_log2);
+                this.mLog.Add(LogLevel.ErreurControleable, "[SupprimerEvt-Evt recurrent non suppr]");
                 return v_reussi;
             }
             if (this.TryFindByIcalUid(p_icalUIDOutlookEvt, out v_evenement))
@@ -549,8 +546,7 @@ namespace CalreVo.Sync.Outlook_Local
                     }
                     catch (System.Exception v_ex)
                     {
-                        string v_log3 = "[SupprEvt-Préav annul Réu ctxt Exc]" + v_ex.Message;
-                        this.mLog.Add(LogLevel.ErreurControleable, v_log3);
+                        this.mLog.Add(LogLevel.ErreurControleable, "[SupprEvt-Préav annul Réu ctxt Exc]" + v_ex.Message);
                     }
                 }
                 try
@@ -623,8 +619,7 @@ namespace CalreVo.Sync.Outlook_Local
                         continue;
                     }
                    
-                    claCompteMailOutlook v_nwCompte = new claCompteMailOutlook(v_actImage.SmtpAddress, v_folder.EntryID);
-                    p_ret_listCompteMail.Add(v_nwCompte);
+                    p_ret_listCompteMail.Add(new claCompteMailOutlook(v_actImage.SmtpAddress, v_folder.EntryID));
                 }
                 if (!string.IsNullOrEmpty(this.DossiersRacineOutlookNonCompteEmail))
                 {
