@@ -40,8 +40,7 @@ namespace CalreVo.Wpf
     private void vswTreeView_SelectedItemChanged(object sender, RoutedPropertyChangedEventArgs<object> e)
     {
       if (!AllowMultiSelection) return;
-      object o = SelectedItem;
-      if (o == null) return;
+      if (SelectedItem == null) return;
 
       vswTreeviewItem pvswTreeviewItem = SelectedItem as vswTreeviewItem;
       if (pvswTreeviewItem != null) pvswTreeviewItem.IsSelected = false;
