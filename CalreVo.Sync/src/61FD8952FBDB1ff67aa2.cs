@@ -33,10 +33,8 @@ internal class AuthorizationBroker : GoogleWebAuthorizationBroker
         new LoginHintCodeFlow(initializer, srcEmail), new LocalServerCodeReceiver());
     // The e-mail doubles as the user key for stored tokens, so distinct addresses keep separate
     // credentials.
-    var ask = await installedApp.AuthorizeAsync(srcEmail, cancellationToken).
+    return await installedApp.AuthorizeAsync(srcEmail, cancellationToken).
         ConfigureAwait(false);
-
-    return ask;
   }
 }
 
