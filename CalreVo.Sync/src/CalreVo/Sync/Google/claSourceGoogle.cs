@@ -770,13 +770,13 @@ namespace CalreVo.Sync.Google
 
 		public bool RecupererListEvt(bool p_rechRecur, out List<CalendarEvent> p_ret_listEvt, out int p_ret_nbErrConv)
 		{
-			List<CalendarEvent> c_listEvtRecurrDev, c_myAdd;
+			List<CalendarEvent> c_listEvtRecurrDev, c_listEvtNorm;
 			int c_NbErrConv, c_NbErrConvRecurInst;
 			bool c_EvtsNormTrv, c_EvtsRecurInstTrv;
 
 			p_ret_nbErrConv = 0;
 			p_ret_listEvt = new List<CalendarEvent>();
-			c_myAdd = new List<CalendarEvent>();
+			c_listEvtNorm = new List<CalendarEvent>();
 			c_NbErrConv = c_NbErrConvRecurInst = 0;
 			c_EvtsNormTrv = c_EvtsRecurInstTrv = false;
 			c_listEvtRecurrDev = new List<CalendarEvent>();
@@ -791,7 +791,7 @@ namespace CalreVo.Sync.Google
 			PbVerifConnecte();
 			PbVerifCalendAssigne();
 
-			c_EvtsNormTrv = PbRecupererPlageEvt(m_dateDebHorizonUtcNonRecur, m_dateFinHorizonUtcNonRecur, false, out c_myAdd, out c_NbErrConv);
+			c_EvtsNormTrv = PbRecupererPlageEvt(m_dateDebHorizonUtcNonRecur, m_dateFinHorizonUtcNonRecur, false, out c_listEvtNorm, out c_NbErrConv);
 			if (c_EvtsNormTrv && p_rechRecur)
 				c_EvtsRecurInstTrv = PbRecupererPlageEvt(m_dateDebHorizonUtcRecur, m_dateFinHorizonUtcRecur, true, out c_listEvtRecurrDev, out c_NbErrConvRecurInst);
 
@@ -801,7 +801,7 @@ namespace CalreVo.Sync.Google
 			if (c_EvtsNormTrv && p_rechRecur && c_EvtsRecurInstTrv)
 			{
 				p_ret_listEvt.Clear();
-				p_ret_listEvt = System.Linq.Enumerable.ToList(System.Linq.Enumerable.Concat(System.Linq.Enumerable.Concat(p_ret_listEvt, c_myAdd), c_listEvtRecurrDev));
+				p_ret_listEvt = System.Linq.Enumerable.ToList(System.Linq.Enumerable.Concat(System.Linq.Enumerable.Concat(p_ret_listEvt, c_listEvtNorm), c_listEvtRecurrDev));
 				p_ret_nbErrConv = c_NbErrConv + c_NbErrConvRecurInst;
 				return true;
 			}
@@ -811,7 +811,7 @@ namespace CalreVo.Sync.Google
 			if (!c_EvtsNormTrv || p_rechRecur)
 				return false;
 
-			p_ret_listEvt = c_myAdd;
+			p_ret_listEvt = c_listEvtNorm;
 			p_ret_nbErrConv = c_NbErrConv;
 			return true;
 		}
