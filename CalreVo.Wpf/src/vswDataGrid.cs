@@ -1226,11 +1226,11 @@ namespace CalreVo.Wpf
         /// <summary>
         /// Préfixe la chaine par sa longueur.
         /// </summary>
-        /// <param name="a"></param>
+        /// <param name="p_Texte"></param>
         /// <returns></returns>
-        private string StringToBinary(string a)
+        private string StringToBinary(string p_Texte)
         {
-            uint length32 = (uint)(a.Length);
+            uint length32 = (uint)(p_Texte.Length);
             string ret = null;
 
             if (length32 > 255)
@@ -1242,24 +1242,24 @@ namespace CalreVo.Wpf
                 ret = DecToBin(length32, 2);
             }
 
-            ret += a;
+            ret += p_Texte;
             return ret;
         }
 
 
         /// <summary>
-        /// Conversion hexadécimale sur b caractères.
+        /// Conversion hexadécimale sur p_NbChiffres caractères.
         /// </summary>
-        /// <param name="a"></param>
-        /// <param name="b"></param>
+        /// <param name="p_Nombre"></param>
+        /// <param name="p_NbChiffres"></param>
         /// <returns></returns>
-        private string DecToBin(uint a, byte b)
+        private string DecToBin(uint p_Nombre, byte p_NbChiffres)
         {
-            if (a >= Math.Pow(16, b))
+            if (p_Nombre >= Math.Pow(16, p_NbChiffres))
             {
-                throw new Exception("DecToBin ne fonctionne pas avec ce nombre :" + a.ToString() + ".");
+                throw new Exception("DecToBin ne fonctionne pas avec ce nombre :" + p_Nombre.ToString() + ".");
             }
-            return a.ToString("X").PadLeft(b, '0');
+            return p_Nombre.ToString("X").PadLeft(p_NbChiffres, '0');
         }
 
         private List<IvswDataGridColumn> GetOrdoneddShowedColumns()
