@@ -256,18 +256,18 @@ namespace ReflexClient.AppLayer
 
 		protected bool f_Schema_Lire_Fichier_XML_Entite(eSchemaTable p_id_schema_table)
 		{
-			string _Nom_Fichier = "";
+			string Nom_Fichier = "";
 
 			switch (p_id_schema_table)
 			{
 				case eSchemaTable.Contact:
-					_Nom_Fichier = "cco_Contacts";
+					Nom_Fichier = "cco_Contacts";
 					break;
 				default:
 					return false;
 			}
 
-			string PathFichierXMLSchema = AppDomain.CurrentDomain.BaseDirectory + "/Config/" + _Nom_Fichier + _oBag.Local.Language + ".xml";
+			string PathFichierXMLSchema = AppDomain.CurrentDomain.BaseDirectory + "/Config/" + Nom_Fichier + _oBag.Local.Language + ".xml";
 
 			if (System.IO.File.Exists(PathFichierXMLSchema) == true)
 			{
@@ -293,13 +293,13 @@ namespace ReflexClient.AppLayer
 		/// <param name="p_feminin"></param>
 		protected void f_Completer_table_Champs_Dates_Users(Common.dsListeConfig.dtListeChampDataTable p_dtChamps, bool p_feminin)
 		{
-			Int32 t = (int)p_dtChamps.Compute("MAX(PickerPosition)", "");
+			Int32 iPosition = (int)p_dtChamps.Compute("MAX(PickerPosition)", "");
 
 			//-- Completion de la table --/
 			Common.dsListeConfig.dtListeChampRow oDr;
 
 
-			t = t + 1;
+			iPosition = iPosition + 1;
 
 			//-- __date_modif --/
 			oDr = p_dtChamps.AddNewRow("__date_modif");
@@ -315,22 +315,22 @@ namespace ReflexClient.AppLayer
 			oDr.id_Style = 2;
 			oDr.Width = 100;
 			oDr.GroupName = "Infos_Creation";
-			oDr.PickerPosition = t;
+			oDr.PickerPosition = iPosition;
 			oDr.GridEnabled = true;
 			oDr.FilterEnabled = true;
 
-			t = t + 1;
+			iPosition = iPosition + 1;
 
 			//-- __delta_modif --//
 			oDr = p_dtChamps.AddNewRow("__delta_modif");
 			oDr.LongName = _oLocal.GetText(Asy.IdRes, "1393", "Delta modif", new string[] { });
 			oDr.id_Style = 4;
 			oDr.GroupName = "Infos_Creation";
-			oDr.PickerPosition = t;
+			oDr.PickerPosition = iPosition;
 			oDr.FilterEnabled = true;
 			oDr.JoinTable = "TABLE_JOINTURE";
 
-			t = t + 1;
+			iPosition = iPosition + 1;
 
 			//-- __date_modif;__delta_modif --//
 			oDr = p_dtChamps.AddNewRow("__date_modif;__delta_modif");
@@ -344,11 +344,11 @@ namespace ReflexClient.AppLayer
 				oDr.HeaderText = _oLocal.GetText(Asy.IdRes, "1429", "Delta modification", new string[] { });
 			}
 			oDr.GroupName = "Infos_Creation";
-			oDr.PickerPosition = t;
+			oDr.PickerPosition = iPosition;
 			oDr.GridEnabled = true;
 			oDr.Width = 150;
 
-			t = t + 1;
+			iPosition = iPosition + 1;
 
 			//-- __date_creation --/
 			oDr = p_dtChamps.AddNewRow("__date_creation");
@@ -364,22 +364,22 @@ namespace ReflexClient.AppLayer
 			oDr.id_Style = 2;
 			oDr.Width = 100;
 			oDr.GroupName = "Infos_Creation";
-			oDr.PickerPosition = t;
+			oDr.PickerPosition = iPosition;
 			oDr.GridEnabled = true;
 			oDr.FilterEnabled = true;
 
-			t = t + 1;
+			iPosition = iPosition + 1;
 
 			//-- __delta_creation --//
 			oDr = p_dtChamps.AddNewRow("__delta_creation");
 			oDr.LongName = _oLocal.GetText(Asy.IdRes, "1427", "Delta création", new string[] { });
 			oDr.id_Style = 4;
 			oDr.GroupName = "Infos_Creation";
-			oDr.PickerPosition = t;
+			oDr.PickerPosition = iPosition;
 			oDr.FilterEnabled = true;
 			oDr.JoinTable = "TABLE_JOINTURE";
 
-			t = t + 1;
+			iPosition = iPosition + 1;
 
 			//-- FORMAT DEMANDE POUR QUE C'EST ANGLAIS EST BIEN CA TYPE DATE --//
 
@@ -394,10 +394,10 @@ namespace ReflexClient.AppLayer
 				oDr.HeaderText = _oLocal.GetText(Asy.IdRes, "1436", "Créée / Modifiée le", new string[] { });
 			}
 			oDr.GroupName = "Infos_Creation";
-			oDr.PickerPosition = t;
+			oDr.PickerPosition = iPosition;
 			oDr.GridEnabled = true;
 			oDr.Width = 150;
-			t = t + 1;
+			iPosition = iPosition + 1;
 
 			oDr = p_dtChamps.AddNewRow("__logusermodif;__logusercre");
 			oDr.LongName = _oLocal.GetText(Asy.IdRes, "1243", "Créé par", new string[] { });
@@ -411,7 +411,7 @@ namespace ReflexClient.AppLayer
 			}
 			oDr.id_Style = 2;
 			oDr.GroupName = "Infos_Creation";
-			oDr.PickerPosition = t;
+			oDr.PickerPosition = iPosition;
 			oDr.GridEnabled = true;
 			oDr.FilterEnabled = true;
 			oDr.Width = 100;
