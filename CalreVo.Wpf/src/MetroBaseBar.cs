@@ -161,12 +161,12 @@ namespace CalreVo.Wpf
 
 		protected Label f_FindLabel(object p_LabelKey)
 		{
-			Label l = f_FindLabel(p_LabelKey, LeftItems);
-			if (l != null)
-				return l;
-			Label c = f_FindLabel(p_LabelKey, RightItems);
-			if (c != null)
-				return c;
+			Label leftLabel = f_FindLabel(p_LabelKey, LeftItems);
+			if (leftLabel != null)
+				return leftLabel;
+			Label rightLabel = f_FindLabel(p_LabelKey, RightItems);
+			if (rightLabel != null)
+				return rightLabel;
 			return f_FindLabel(p_LabelKey, CenterItems);
 		}
 
