@@ -605,9 +605,7 @@ namespace CalreVo.Wpf
 
             DateTime d;
 
-            DateTime t = CalreVo.Kernel.DateTimeTools.GetFirstDayOfWeek(p_date, this.objet_Calendar.FirstDayOfWeek);
-
-            this.ViewStartDate = t;
+            this.ViewStartDate = CalreVo.Kernel.DateTimeTools.GetFirstDayOfWeek(p_date, this.objet_Calendar.FirstDayOfWeek);
 
             /// Initialize the row header
             if (this.mResourcesLoaded == false)
