@@ -362,13 +362,13 @@ namespace CalreVo.Sync.Outlook_Local
                 // The filter keeps only the items of the non-recurring horizon. Items are indexed
                 // from 1.
                 Items v_restrItems = this.mFolderCalendActuel.Items.Restrict(v_filtre);
-                Microsoft.Office.Interop.Outlook.AppointmentItem v_lInk;
+                Microsoft.Office.Interop.Outlook.AppointmentItem v_appointItem;
                 for (v_numDispLoc = 1; v_numDispLoc <= v_restrItems.Count; v_numDispLoc++)
                 {
-                    v_lInk = (Microsoft.Office.Interop.Outlook.AppointmentItem)v_restrItems[v_numDispLoc];
+                    v_appointItem = (Microsoft.Office.Interop.Outlook.AppointmentItem)v_restrItems[v_numDispLoc];
                     // A conversion failure only increments the error count. The item is skipped
                     // and the loop goes on.
-                    this.ConvOutClaEvtEtAjouterEvtOuListeErr(v_lInk, v_lInk.GlobalAppointmentID, ref p_ret_list, ref p_ret_nbErrConv);
+                    this.ConvOutClaEvtEtAjouterEvtOuListeErr(v_appointItem, v_appointItem.GlobalAppointmentID, ref p_ret_list, ref p_ret_nbErrConv);
                 }
                 v_reussi = true;
             }
@@ -397,10 +397,10 @@ namespace CalreVo.Sync.Outlook_Local
                 for (v_numDispLoc = 1; v_numDispLoc <= v_restrItems.Count; v_numDispLoc++)
                 {
                     
-                    Microsoft.Office.Interop.Outlook.AppointmentItem v_lInk = (Microsoft.Office.Interop.Outlook.AppointmentItem)v_restrItems[v_numDispLoc];
+                    Microsoft.Office.Interop.Outlook.AppointmentItem v_appointItem = (Microsoft.Office.Interop.Outlook.AppointmentItem)v_restrItems[v_numDispLoc];
                     // The horizon end is pushed one day forward so that the last day of the
                     // horizon is included in the occurrence calculation.
-                    this.RecupererOccurrencesDansHorizon(v_lInk, v_finHorizonLocal.AddDays(1.0), out List<Tuple<AppointmentItem, DateTime>> v_occurrences);
+                    this.RecupererOccurrencesDansHorizon(v_appointItem, v_finHorizonLocal.AddDays(1.0), out List<Tuple<AppointmentItem, DateTime>> v_occurrences);
                     foreach (Tuple<AppointmentItem, DateTime> v_tuple in v_occurrences)
                     {
                         AppointmentItem v_occur = v_tuple.Item1;
@@ -422,7 +422,7 @@ namespace CalreVo.Sync.Outlook_Local
                             // The converter receives the master's GlobalAppointmentID and the
                             // master's AllDayEvent flag, together with the UTC original date that
                             // identifies the occurrence.
-                            this.ConvOutClaEvtEtAjouterEvtOuListeErr(v_occur, v_lInk.GlobalAppointmentID, ref p_ret_list, ref p_ret_nbErrConv, v_tuple.Item2, v_lInk.AllDayEvent);
+                            this.ConvOutClaEvtEtAjouterEvtOuListeErr(v_occur, v_appointItem.GlobalAppointmentID, ref p_ret_list, ref p_ret_nbErrConv, v_tuple.Item2, v_appointItem.AllDayEvent);
                         }
                     }
                 }
