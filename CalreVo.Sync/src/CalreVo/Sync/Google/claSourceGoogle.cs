@@ -973,9 +973,9 @@ namespace CalreVo.Sync.Google
 		#region SuppEvt
 		public bool RecupererEvtByIcalUid(string p_icalUid, out CalendarEvent p_ret_claEvt)
 		{
-			Event c_ctGsEvent;
+			Event c_evtGoogle;
 
-			c_ctGsEvent = null;
+			c_evtGoogle = null;
 			p_ret_claEvt = null;
 			m_messageLog.Clear();
 			if (string.IsNullOrEmpty(p_icalUid))
@@ -985,13 +985,13 @@ namespace CalreVo.Sync.Google
 			if (!PbVerifDatesHorizon())
 				return false;
 
-			if (!PbRecupEvtFuturForUpdate(p_icalUid, out c_ctGsEvent))
+			if (!PbRecupEvtFuturForUpdate(p_icalUid, out c_evtGoogle))
 			{
 				return false;
 			}
 			else
 			{
-				if (m_objConvert.TryReadEvent(AdrEmailCalend, c_ctGsEvent, out p_ret_claEvt))
+				if (m_objConvert.TryReadEvent(AdrEmailCalend, c_evtGoogle, out p_ret_claEvt))
 				{
 					return true;
 				}
