@@ -52,7 +52,7 @@ namespace RecurrenceCalculator
             // Move to the first enabled day, starting at the start date.
             var current = recurrence.StartDate.Date;
             // Skip forward from the start date to the first day whose weekday flag is set.
-            while (IsExistWeeklyDay(recurrence) && !IsSafeDateScope(current, recurrence))
+            while (IsExistWeeklyDay(recurrence) && !IsDaySelected(current, recurrence))
                 current = current.AddDays(1);
 
             var i = 0;
@@ -65,7 +65,7 @@ namespace RecurrenceCalculator
 
                 // Only week day instances are needed in between
                 current =
-                    IsExistWeekdayDidnotDay(recurrence)
+                    IsWeekdaysOnly(recurrence)
                         ? current.AddDays(
                             current.DayOfWeek == DayOfWeek.Friday ? 3 : 1)
                         : current.AddDays(recurrence.Interval);
@@ -107,7 +107,7 @@ namespace RecurrenceCalculator
                         break;
 
                     // Is this day enabled, is it on or after the start date?
-                    if (evaluate >= recurrence.StartDate.Date && IsSafeDateScope(evaluate, recurrence))
+                    if (evaluate >= recurrence.StartDate.Date && IsDaySelected(evaluate, recurrence))
                     {
                         yield return evaluate.Add(recurrence.StartDate.TimeOfDay);
                         // The count limit is checked per day, so it can stop the series in the
@@ -256,7 +256,7 @@ namespace RecurrenceCalculator
         /// <summary>
         /// True only when all five weekdays are set and neither weekend day is set.
         /// </summary>
-        private bool IsExistWeekdayDidnotDay(IRecurrence recurrence)
+        private bool IsWeekdaysOnly(IRecurrence recurrence)
         {
             return (recurrence.Monday && recurrence.Tuesday && recurrence.Wednesday
                     && recurrence.Thursday && recurrence.Friday)
@@ -266,7 +266,7 @@ namespace RecurrenceCalculator
         /// <summary>
         /// True only when both weekend days are set and no weekday is set.
         /// </summary>
-        private bool IsExistWeekendDidnotWeekday(IRecurrence recurrence)
+        private bool IsWeekendOnly(IRecurrence recurrence)
         {
             return (recurrence.Saturday && recurrence.Sunday)
                 && !(recurrence.Monday || recurrence.Tuesday || recurrence.Wednesday
@@ -280,13 +280,13 @@ namespace RecurrenceCalculator
         /// </summary>
         private bool IsRightDay(IRecurrence recurrence, DateTime evaluate)
         {
-            if (IsDayOfWeekend(evaluate) && IsExistWeekendDidnotWeekday(recurrence))
+            if (IsDayOfWeekend(evaluate) && IsWeekendOnly(recurrence))
                 return true;
-            if (!IsDayOfWeekend(evaluate) && IsExistWeekdayDidnotDay(recurrence))
+            if (!IsDayOfWeekend(evaluate) && IsWeekdaysOnly(recurrence))
                 return true;
-            if (IsExistWeekdayDidnotDay(recurrence) || IsExistWeekendDidnotWeekday(recurrence))
+            if (IsWeekdaysOnly(recurrence) || IsWeekendOnly(recurrence))
                 return false;
-            return IsSafeDateScope(evaluate, recurrence);
+            return IsDaySelected(evaluate, recurrence);
         }
 
         /// <summary>
@@ -302,7 +302,7 @@ namespace RecurrenceCalculator
             return i >= recurrence.Occurrences;
         }
 
-        private bool IsSafeDateScope(DateTime evaluate, IRecurrence recurrence)
+        private bool IsDaySelected(DateTime evaluate, IRecurrence recurrence)
         {
             return (evaluate.DayOfWeek == DayOfWeek.Sunday && recurrence.Sunday) ||
                    (evaluate.DayOfWeek == DayOfWeek.Monday && recurrence.Monday) ||
@@ -372,7 +372,7 @@ namespace RecurrenceCalculator
             {
                 // Daily rules pass with either a positive interval or exactly Monday to Friday
                 // set.
-                if (recurrence.Interval < 1 && !IsExistWeekdayDidnotDay(recurrence))
+                if (recurrence.Interval < 1 && !IsWeekdaysOnly(recurrence))
                 {
                     return "Daily recurrence must have interval great than 0 or existing weekly on";
                 }
