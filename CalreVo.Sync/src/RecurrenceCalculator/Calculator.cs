@@ -82,7 +82,7 @@ namespace RecurrenceCalculator
             // match the spoecified rules.
 
             // Days in a week.
-            var weeklyInterval = 7;
+            var daysPerWeek = 7;
 
             // Start of the week: sunday.
             var current = recurrence.StartDate.Date;
@@ -97,7 +97,7 @@ namespace RecurrenceCalculator
             while (!IsOccurrenceEndDate(i, current, recurrence))
             {
                 // Evaluate each day in each week, starting with Sunday.
-                for (var dayOfWeek = 0; dayOfWeek < weeklyInterval; dayOfWeek++)
+                for (var dayOfWeek = 0; dayOfWeek < daysPerWeek; dayOfWeek++)
                 {
                     // Evaluate this day.
                     var evaluate = current.AddDays(dayOfWeek);
@@ -116,7 +116,7 @@ namespace RecurrenceCalculator
                     }
                 }
                 // Move to the next week.
-                current = current.AddDays(weeklyInterval * recurrence.Interval);
+                current = current.AddDays(daysPerWeek * recurrence.Interval);
             }
         }
 
