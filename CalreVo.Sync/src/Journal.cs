@@ -324,23 +324,23 @@ internal class Journal
 
   private string sDescriptionStatut(LogLevel p_statut)
   {
-    string _sOptions = String.Empty;
+    string _sDescription = String.Empty;
 
     // A status not listed here prints as "[] ".
     switch (p_statut)
     {
       case LogLevel.EffacerApresSync:
-        _sOptions = "Information";
+        _sDescription = "Information";
         break;
       case LogLevel.ErreurControleable:
-        _sOptions = "Erreur";
+        _sDescription = "Erreur";
         break;
       case LogLevel.ErreurFatale:
-        _sOptions = "Erreur fatale";
+        _sDescription = "Erreur fatale";
         break;
     }
 
-    _sOptions = "[" + _sOptions + "] ";
-    return _sOptions;
+    _sDescription = "[" + _sDescription + "] ";
+    return _sDescription;
   }
 }
