@@ -744,7 +744,7 @@ namespace CalreVo.Wpf
             int LigneExportMax2 = 0;
             int ColExportMax = 0;
             int OffsetLigne = 3;
-            int currentRow = 0;
+            int currentColumn = 0;
             string AdressRange = null;
             object CellValue = null;
             bool ExportIsText = false;
@@ -814,14 +814,14 @@ namespace CalreVo.Wpf
             oRng.Style.Border.SetOutsideBorder(XLBorderStyleValues.Medium);
             oRng.Style.Border.SetInsideBorder(XLBorderStyleValues.Medium);
 
-            currentRow = 0;
+            currentColumn = 0;
             foreach (IvswDataGridColumn dc in columns)
             {
-                currentRow++;
+                currentColumn++;
 
-                _ExportCurrentStep = "Export XLSX - Export des ligne de données - colonne=" + currentRow.ToString();
+                _ExportCurrentStep = "Export XLSX - Export des ligne de données - colonne=" + currentColumn.ToString();
 
-                AdressRange = ExcelTools.GetRangeText(3 + 1, currentRow, LigneExportMax, currentRow);
+                AdressRange = ExcelTools.GetRangeText(3 + 1, currentColumn, LigneExportMax, currentColumn);
 
                 oRng = p_WorkSheet.Range(AdressRange);
 
@@ -865,20 +865,20 @@ namespace CalreVo.Wpf
                     }
                 }
 
-                currentRow = 0;
+                currentColumn = 0;
                 foreach (IvswDataGridColumn dc in columns)
                 {
-                    currentRow++;
+                    currentColumn++;
 
-                    CellValue = GetCellContent(RowLocal, currentRow, dc, out ExportIsText);
+                    CellValue = GetCellContent(RowLocal, currentColumn, dc, out ExportIsText);
 
 
                     if (ExportIsText == true)
                     {
-                        p_WorkSheet.Cell(3 + RowLocal + 1, currentRow).Style.NumberFormat.SetFormat("@");
+                        p_WorkSheet.Cell(3 + RowLocal + 1, currentColumn).Style.NumberFormat.SetFormat("@");
                     }
 
-                    p_WorkSheet.Cell(3 + RowLocal + 1, currentRow).SetValue(CellValue);
+                    p_WorkSheet.Cell(3 + RowLocal + 1, currentColumn).SetValue(CellValue);
 
                     if (dc.GetType() == typeof(vswDataGridDateTimeColumn))
                     {
@@ -886,7 +886,7 @@ namespace CalreVo.Wpf
                         cellformatdate = ((vswDataGridDateTimeColumn)dc).GetFormat_Export(true);
                         if (string.IsNullOrWhiteSpace(cellformatdate) == false)
                         {
-                            p_WorkSheet.Cell(3 + RowLocal + 1, currentRow).Style.DateFormat.Format = cellformatdate;
+                            p_WorkSheet.Cell(3 + RowLocal + 1, currentColumn).Style.DateFormat.Format = cellformatdate;
                         }
 
                     }
@@ -913,11 +913,11 @@ namespace CalreVo.Wpf
                 {
                     if (LocalColExportMax2 > 1)
                     {
-                        currentRow = 0;
+                        currentColumn = 0;
                         for (int i = 0; i <= columns.Count - 2; i++)
                         {
-                            currentRow++;
-                            AdressRange = ExcelTools.GetRangeText(3 + 1, currentRow, LigneExportMax, currentRow);
+                            currentColumn++;
+                            AdressRange = ExcelTools.GetRangeText(3 + 1, currentColumn, LigneExportMax, currentColumn);
                             oRng = p_WorkSheet.Range(AdressRange);
 
                             oRng.Style.Border.SetRightBorder(XLBorderStyleValues.Thin);
@@ -934,26 +934,26 @@ namespace CalreVo.Wpf
             {
                 // Ligne header colonne du tableau
                 LigneExportMax2 = OffsetLigne + _ExportAutoFitRows - 1;
-                currentRow = 0;
+                currentColumn = 0;
 
                 foreach (IvswDataGridColumn dc in columns)
                 {
-                    currentRow++;
+                    currentColumn++;
 
-                    _ExportCurrentStep = "Export XLSX - Auto size of columns - colonne " + currentRow.ToString();
+                    _ExportCurrentStep = "Export XLSX - Auto size of columns - colonne " + currentColumn.ToString();
 
                     if (_ExportAutoFitRows == -1 || RowCount <= _ExportAutoFitRows)
                     {
-                        p_WorkSheet.Cell(1, currentRow).WorksheetColumn().AdjustToContents(OffsetLigne, LigneExportMax);
+                        p_WorkSheet.Cell(1, currentColumn).WorksheetColumn().AdjustToContents(OffsetLigne, LigneExportMax);
                     }
                     else
                     {
-                        p_WorkSheet.Cell(1, currentRow).WorksheetColumn().AdjustToContents(OffsetLigne, LigneExportMax2);
+                        p_WorkSheet.Cell(1, currentColumn).WorksheetColumn().AdjustToContents(OffsetLigne, LigneExportMax2);
                     }
 
-                    if (p_WorkSheet.Cell(1, currentRow).WorksheetColumn().Width > _ExportMaxColumnWidth)
+                    if (p_WorkSheet.Cell(1, currentColumn).WorksheetColumn().Width > _ExportMaxColumnWidth)
                     {
-                        p_WorkSheet.Cell(1, currentRow).WorksheetColumn().Width = _ExportMaxColumnWidth;
+                        p_WorkSheet.Cell(1, currentColumn).WorksheetColumn().Width = _ExportMaxColumnWidth;
                     }
                 }
             }
@@ -980,7 +980,7 @@ namespace CalreVo.Wpf
         private bool WriteInExportCsv(claCsvStreamWriter p_CsvWriter)
         {
             int RowCount = 0;
-            int currentRow = 0;
+            int currentColumn = 0;
             int LocalStepvalue = 0;
             object CellValue = null;
             string msgAvancement = null;
@@ -1018,12 +1018,12 @@ namespace CalreVo.Wpf
 
                 p_CsvWriter.NewLine();
 
-                currentRow = 0;
+                currentColumn = 0;
                 foreach (IvswDataGridColumn dc in columns)
                 {
-                    currentRow++;
+                    currentColumn++;
 
-                    CellValue = GetCellContent(RowLocal, currentRow, dc);
+                    CellValue = GetCellContent(RowLocal, currentColumn, dc);
 
                     p_CsvWriter.AddValue(CellValue);
                 }
@@ -1087,7 +1087,7 @@ namespace CalreVo.Wpf
             int CountLine = 0;
             DateTime vDateLocal = new DateTime();
             object CellValue = null;
-            int currentRow;
+            int currentColumn;
 
 
 
@@ -1098,12 +1098,12 @@ namespace CalreVo.Wpf
             for (int RowLocal = 0; RowLocal < CountLine; RowLocal++)
             {
                 LineString = "";
-                currentRow = 0;
+                currentColumn = 0;
                 foreach (IvswDataGridColumn dc in columns)
                 {
-                    currentRow++;
+                    currentColumn++;
 
-                    CellValue = GetCellContent(RowLocal, currentRow, dc);
+                    CellValue = GetCellContent(RowLocal, currentColumn, dc);
                     CellString = "";
 
                     if (Convert.IsDBNull(CellValue) == true)
@@ -1270,19 +1270,19 @@ namespace CalreVo.Wpf
                 ).OrderBy(o => o.DisplayIndex).ToList();
         }
 
-        private object GetCellContent(int p_Row, int p_CurrentRow, IvswDataGridColumn p_Column)
+        private object GetCellContent(int p_Row, int p_CurrentColumn, IvswDataGridColumn p_Column)
         {
             bool ExportIsText = false;
 
-            return GetCellContent(p_Row, p_CurrentRow, p_Column, out ExportIsText);
+            return GetCellContent(p_Row, p_CurrentColumn, p_Column, out ExportIsText);
         }
 
-        private object GetCellContent(int p_Row, int p_CurrentRow, IvswDataGridColumn p_Column, out bool p_OutIsExportText)
+        private object GetCellContent(int p_Row, int p_CurrentColumn, IvswDataGridColumn p_Column, out bool p_OutIsExportText)
         {
             object CellValue = null;
             p_OutIsExportText = false;
 
-            _ExportCurrentStep = "Export - ligne=" + p_Row.ToString() + " colonne=" + p_CurrentRow.ToString() + " champ=" + p_Column.FieldName + ".";
+            _ExportCurrentStep = "Export - ligne=" + p_Row.ToString() + " colonne=" + p_CurrentColumn.ToString() + " champ=" + p_Column.FieldName + ".";
 
             CellValue = GetCelValueFromDatasource(p_Row, p_Column.FieldName);
 
