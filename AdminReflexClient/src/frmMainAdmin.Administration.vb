@@ -124,7 +124,7 @@ Partial Public Class frmMainAdmin
 
     Private Function InitialiserBaseLocale(p_ModeExecution As _eModeExecution) As Boolean
         Dim bRes As Boolean
-        Dim sad As String = ""
+        Dim repModeles As String = ""
         Dim repReflexClient As String
 
         SetWaitCursor()
@@ -165,12 +165,12 @@ Partial Public Class frmMainAdmin
             ' The parent model's files are copied before the model's own. CopyDirectory
             ' overwrites, so on a name clash the model's file wins.
             If Not String.IsNullOrWhiteSpace(_ModeleBaseDemoParent) Then
-                sad = Application.StartupPath & "\DataInitServer\" & _ModeleBaseDemoParent & "\models"
-                Copier_Dossier_Mesures_Externes(sad, repReflexClient)
+                repModeles = Application.StartupPath & "\DataInitServer\" & _ModeleBaseDemoParent & "\models"
+                Copier_Dossier_Mesures_Externes(repModeles, repReflexClient)
             End If
 
-            sad = Application.StartupPath & "\DataInitServer\" & _ModeleBaseDemo & "\models"
-            Copier_Dossier_Mesures_Externes(sad, repReflexClient)
+            repModeles = Application.StartupPath & "\DataInitServer\" & _ModeleBaseDemo & "\models"
+            Copier_Dossier_Mesures_Externes(repModeles, repReflexClient)
 
         End If
 
