@@ -389,7 +389,7 @@ Partial Public Class frmListe
 
     Private Function Filtres_Construire_SQL_TextBox(ByVal p_FilterTextBox As CalreVo.Controls.VSFilterTextBox, _
                                                     ByVal p_ChampRef As dtListeChampRow) As Boolean
-        Dim cnd As String
+        Dim condition As String
 
         p_ChampRef.Required = True
 
@@ -407,20 +407,20 @@ Partial Public Class frmListe
             If p_ChampRef.TableAlias.Length > 0 Then
                 ' This uses the field's own TableAlias, not the alias placed on the text box by
                 ' the CUBE mapping.
-                cnd = p_ChampRef.TableAlias & "." & p_FilterTextBox.ColumnName & " IS NULL"
+                condition = p_ChampRef.TableAlias & "." & p_FilterTextBox.ColumnName & " IS NULL"
             Else
-                cnd = p_FilterTextBox.ColumnName & " IS NULL"
+                condition = p_FilterTextBox.ColumnName & " IS NULL"
             End If
         ElseIf p_FilterTextBox.BoxText.ToLower.Replace(" ", "") = "<>n_a" Then
             '__ajout des clauses <> N_A (Is not NULL)
             If p_ChampRef.TableAlias.Length > 0 Then
-                cnd = p_ChampRef.TableAlias & "." & p_FilterTextBox.ColumnName & " IS NOT NULL"
+                condition = p_ChampRef.TableAlias & "." & p_FilterTextBox.ColumnName & " IS NOT NULL"
             Else
-                cnd = p_FilterTextBox.ColumnName & " IS NOT NULL"
+                condition = p_FilterTextBox.ColumnName & " IS NOT NULL"
             End If
         Else
             If p_FilterTextBox.BuildFilter Then
-                cnd = p_FilterTextBox.Filter
+                condition = p_FilterTextBox.Filter
             Else
                 Return False
             End If
@@ -430,24 +430,24 @@ Partial Public Class frmListe
         ' text becomes ColumnName.
         If Not String.IsNullOrEmpty(p_ChampRef.ColumnName) Then
             '__Champ de requête
-            cnd = cnd.Replace(p_ChampRef.FieldName, p_ChampRef.ColumnName)
+            condition = condition.Replace(p_ChampRef.FieldName, p_ChampRef.ColumnName)
         End If
 
         ' This matches only when the condition names the column with the literal alias "cub.". Any
         ' other alias leaves the lookup unsubstituted.
         If Not String.IsNullOrEmpty(p_ChampRef.SQLSelect) Then
             '__Champ calculé sous forme de SELECT (lookup)
-            cnd = cnd.Replace("cub." & p_FilterTextBox.ColumnName, "(" & p_ChampRef.SQLSelect & ")")
+            condition = condition.Replace("cub." & p_FilterTextBox.ColumnName, "(" & p_ChampRef.SQLSelect & ")")
         End If
 
         ' Engine decides the target. Server clauses go to the database query, and client clauses
         ' go to the loaded dataset.
         If p_FilterTextBox.Engine = CalreVo.Controls.eFilterTextBoxEngine.SQLServer Then
             'Critère BASE
-            Call Switch_Add_Filter_DataBase(cnd)
+            Call Switch_Add_Filter_DataBase(condition)
         Else
             'Critère Client
-            Call Switch_Add_Filter_DataSet(cnd)
+            Call Switch_Add_Filter_DataSet(condition)
         End If
 
         Return True
@@ -578,8 +578,8 @@ Partial Public Class frmListe
         Dim filtre_checked As String = ""
         Dim filtre_du_ET_au_OU As String = ""
         Dim tblOppSer As String = "cub" 'Dans le cas d'une jointure, _Alias_Table
-        Dim tbl2 As String = "t8"
-        Dim tbl3 As String = "t33s"
+        Dim tblOpport As String = "t8"
+        Dim tblEtape As String = "t33s"
 
         '__Construction du filtre "is_checked"
         SqlTools.addCheckedFilter(filtre_du_ET_au_OU, filtre_checked, chk_FiltreOpport_Bas.Checked, tblOppSer & ".id_priorite", 0)
@@ -594,13 +594,13 @@ Partial Public Class frmListe
         If chk_FiltreOpport_Cloture.Checked Then SqlTools.addAnd(filtre_accumule, tblOppSer & ".id_etat_opport = 0")
         ' Date ranges are added as separate database filters, not into filtre_accumule.
         Filtres_Construire_SQL_Plage_Dates(tblOppSer & ".date_creation", dat_Opport_Creation_Du, dat_Opport_Creation_Au)
-        Filtres_Construire_SQL_Plage_Dates(tbl2 & ".date_sign_prevue", dat_Opport_Signature_Du, dat_Opport_Signature_Au)
+        Filtres_Construire_SQL_Plage_Dates(tblOpport & ".date_sign_prevue", dat_Opport_Signature_Du, dat_Opport_Signature_Au)
         ' Index 0 means no step chosen. Otherwise the opportunity must be at or beyond the chosen
         ' step's order.
-        If cbo_Opport_Etape.SelectedIndex > 0 Then SqlTools.addAnd(filtre_accumule, tbl3 & ".num_ordre >= " & cbo_Opport_Etape.SelectedValueMember.ToString)
+        If cbo_Opport_Etape.SelectedIndex > 0 Then SqlTools.addAnd(filtre_accumule, tblEtape & ".num_ordre >= " & cbo_Opport_Etape.SelectedValueMember.ToString)
         ' Probability is rounded down to a multiple of 5 by integer division, so a slider at 37
         ' filters on probabilite >= 35. A value of 0 adds nothing.
-        If trk_Opport_Probabilite.Value > 0 Then SqlTools.addAnd(filtre_accumule, tbl2 & ".probabilite >= " & ((trk_Opport_Probabilite.Value \ 5) * 5).ToString)
+        If trk_Opport_Probabilite.Value > 0 Then SqlTools.addAnd(filtre_accumule, tblOpport & ".probabilite >= " & ((trk_Opport_Probabilite.Value \ 5) * 5).ToString)
 
         '__Ajoute le filtre staique à la liste deroule
         Switch_Add_Filter_DataBase(filtre_accumule)
