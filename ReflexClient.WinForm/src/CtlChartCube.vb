@@ -548,19 +548,19 @@ Public Class CtlChartCube
     Public Function Ajouter_Annotation_Column(ByVal p_Serie As Series, ByVal p_Valeurs() As Double) As Boolean
         Dim rect_annot As RectangleAnnotation
         Dim i, j As Integer
-        Dim nul As Boolean
+        Dim annoter As Boolean
 
         ' p_Valeurs must have an entry for every point in the series. An annotation is added when
         ' its value is non-zero. It is also added when its value is zero and every Y value of the
         ' point is zero. It is skipped only when the value is zero but the point has a non-zero Y.
         For i = 0 To p_Serie.Points.Count - 1
-            nul = True
+            annoter = True
             If p_Valeurs(i) = 0 Then
                 For j = 0 To p_Serie.Points(i).YValues.GetUpperBound(0)
-                    If p_Serie.Points(i).YValues(j) <> 0 Then nul = False : Exit For
+                    If p_Serie.Points(i).YValues(j) <> 0 Then annoter = False : Exit For
                 Next
             End If
-            If nul Then
+            If annoter Then
                 rect_annot = New RectangleAnnotation
                 rect_annot.Text = p_Valeurs(i).ToString(GRADUATION_INTEGER)
                 rect_annot.BackColor = Color.Transparent

@@ -200,7 +200,7 @@ Public Class claWinMeta
     End Sub
     Public Sub Enregistrer_Donnees()
         Dim odr As dsMetaData0.crmd_meta_dataRow = Nothing
-        Dim oval As String
+        Dim valeur As String
 
         ' Saving is allowed only after a complete Charger_Donnees. Only slots reporting changes
         ' are written back.
@@ -215,9 +215,9 @@ Public Class claWinMeta
                                 Exit Sub
                             End If
                         End If
-                        oval = oslot.Get_Valeur_Champ()
+                        valeur = oslot.Get_Valeur_Champ()
 
-                        odr.Set_Valeur_Champ(oslot.Num_Champ, oval)
+                        odr.Set_Valeur_Champ(oslot.Num_Champ, valeur)
                     End If
                 Next
             Next

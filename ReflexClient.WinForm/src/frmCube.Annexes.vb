@@ -273,12 +273,12 @@ Partial Public Class frmCube
     ''' Every node's Tag is read as text.
     ''' </summary>
     Private Sub f_parcourir_nodes(ByVal p_nodes As TreeNodeCollection, ByVal sw As ClaCsvStreamWriter, ByVal p_groupe As String)
-        For Each Canard As TreeNode In p_nodes
-            If Canard.Tag.ToString = "groupe" Then
-                f_parcourir_nodes(Canard.Nodes, sw, Canard.Text)
+        For Each noeud As TreeNode In p_nodes
+            If noeud.Tag.ToString = "groupe" Then
+                f_parcourir_nodes(noeud.Nodes, sw, noeud.Text)
             Else
                 sw.AddValue(p_groupe)
-                sw.AddValue(Canard.Text)
+                sw.AddValue(noeud.Text)
                 sw.NewLine()
             End If
         Next
