@@ -187,9 +187,9 @@ Public Class frmCubeConfig
       .Add(22, "22")
       .Add(24, "24")
     End With
-    For Each titleFonst As KeyValuePair(Of Int16, String) In _dic_TitleFontSize
-      _dic_CellFontSize.Add(titleFonst.Key, titleFonst.Value)
-      _dic_ColumnAxisFontSize.Add(titleFonst.Key, titleFonst.Value)
+    For Each taillePolice As KeyValuePair(Of Int16, String) In _dic_TitleFontSize
+      _dic_CellFontSize.Add(taillePolice.Key, taillePolice.Value)
+      _dic_ColumnAxisFontSize.Add(taillePolice.Key, taillePolice.Value)
     Next
 
     ' Each combo binds through its own BindingSource, so a selection in one does not move the

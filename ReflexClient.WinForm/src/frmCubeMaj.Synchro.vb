@@ -13,10 +13,10 @@ Partial Public Class frmCubeMaj
     ''' </summary>
     Private Sub Sauver_Configuration_Cubes()
         If _App_cube Is Nothing = False Then
-            For Each sonctlPanelChkButon As CtlPanelChkButton In Me.flp_Synchro_Cubes.Controls
-                Dim lTypeCube As eTypeCube = CType(sonctlPanelChkButon.Id, eTypeCube)
+            For Each panelCube As CtlPanelChkButton In Me.flp_Synchro_Cubes.Controls
+                Dim lTypeCube As eTypeCube = CType(panelCube.Id, eTypeCube)
 
-                _App_cube.Registre_WriteKey_Env(lTypeCube.ToString & "Synchroniser", sonctlPanelChkButon.CheckBox.Checked.ToString, False)
+                _App_cube.Registre_WriteKey_Env(lTypeCube.ToString & "Synchroniser", panelCube.CheckBox.Checked.ToString, False)
             Next
             _App_cube.Registre_WriteKey_Env("DateConfigCube", DateTimeToISO(Now), False)
         End If

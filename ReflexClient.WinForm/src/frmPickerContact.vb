@@ -250,16 +250,16 @@ Public Class frmPickerContact
 
     Private Sub Contact_SelectLigneActuelle()
 
-        Dim ven_con As Common.dsContact1.crmd_contactRow
+        Dim ven_Contact As Common.dsContact1.crmd_contactRow
         Dim ven_idx As Integer
 
         '--- B. Sélectionner la ligne actuelle.
         If (_Id_Choisi > -1 And _Id_Societe > 0) Then
             '--- Renvoyer le row ayant pour id : _Id_Choisi
-            ven_con = ds_ListeContact.crmd_contact.FindByid_contact(_Id_Choisi)
-            If Not (ven_con Is Nothing) Then
+            ven_Contact = ds_ListeContact.crmd_contact.FindByid_contact(_Id_Choisi)
+            If Not (ven_Contact Is Nothing) Then
                 '--- Renvoyer le n° de row ayant pour lib : nom_prenom_contact
-                ven_idx = dv_ListeContact.Find(ven_con.nom_prenom_contact)
+                ven_idx = dv_ListeContact.Find(ven_Contact.nom_prenom_contact)
                 If ven_idx > -1 Then
                     '--- Sélectionner la ligne actuelle.
                     gri_ListeContact.Select(ven_idx)
@@ -373,17 +373,17 @@ Public Class frmPickerContact
 
         ' Without a current row nothing is returned and the dialog stays open.
         If gri_ListeContact.CurrentRowIndex <> -1 Then
-            Dim vps_con As Common.dsContact1.crmd_contactRow
-            vps_con = dv_ListeContact.Item(gri_ListeContact.CurrentRowIndex).Row
+            Dim rowContact As Common.dsContact1.crmd_contactRow
+            rowContact = dv_ListeContact.Item(gri_ListeContact.CurrentRowIndex).Row
 
-            _Id_Choisi = vps_con.id_contact
-            _Lib_Choisi = vps_con.nom_prenom_contact
+            _Id_Choisi = rowContact.id_contact
+            _Lib_Choisi = rowContact.nom_prenom_contact
 
             ' Overwrites the company filter value with the chosen contact's company.
-            _Id_Societe = vps_con.id_societe
-            _Lib_Societe = vps_con.lib_societe
-            _Id_Etablis = vps_con.id_etablissement
-            _Lib_Etablis = vps_con.lib_etablis
+            _Id_Societe = rowContact.id_societe
+            _Lib_Societe = rowContact.lib_societe
+            _Id_Etablis = rowContact.id_etablissement
+            _Lib_Etablis = rowContact.lib_etablis
 
             DialogResult = DialogResult.OK
         End If
@@ -393,16 +393,16 @@ Public Class frmPickerContact
     Private Sub btn_Email_Click(sender As System.Object, e As System.EventArgs) Handles btn_Email.Click
 
         If gri_ListeContact.CurrentRowIndex <> -1 Then
-            Dim vps_con As Common.dsContact1.crmd_contactRow
+            Dim rowContact As Common.dsContact1.crmd_contactRow
             Dim libTitre As String
 
-            vps_con = dv_ListeContact.Item(gri_ListeContact.CurrentRowIndex).Row
+            rowContact = dv_ListeContact.Item(gri_ListeContact.CurrentRowIndex).Row
 
             ' Without a professional email the dialog stays open and shows a message.
-            If vps_con.email_pro.Length > 0 Then
+            If rowContact.email_pro.Length > 0 Then
 
                 '--- Message
-                CalreVo.Kernel.claMailService.Nouveau_Message(vps_con.email_pro)
+                CalreVo.Kernel.claMailService.Nouveau_Message(rowContact.email_pro)
 
                 '--- Fermer me-même !
                 DialogResult = Windows.Forms.DialogResult.Abort
