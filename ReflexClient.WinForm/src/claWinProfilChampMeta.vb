@@ -62,8 +62,8 @@ Public Class claWinProfilChampMeta
         ' Tag must hold the tab id in a form CInt accepts, otherwise this throws.
         Dim id_Onglet As Integer = CInt(p_Onglet.Tag)
         Dim id_Hab As Integer = 0
-        Dim oc_invi As Boolean
-        Dim oc_RO As Boolean
+        Dim ongletVisible As Boolean
+        Dim ongletLectureSeule As Boolean
 
         'récupération de l'habilitation de l'onglet en fonction du type de relation
         'NOTA : s'il n'y a pas de type de relation, _dtHabilitation contient l'habilitation générique de l'onglet
@@ -76,18 +76,18 @@ Public Class claWinProfilChampMeta
         ' A value matching no case leaves both flags False, which hides the tab.
         Select Case id_Hab
             Case eAutorisationProfilChamp.modification
-                oc_invi = True
-                oc_RO = False
+                ongletVisible = True
+                ongletLectureSeule = False
             Case eAutorisationProfilChamp.consultation
-                oc_invi = True
-                oc_RO = True
+                ongletVisible = True
+                ongletLectureSeule = True
             Case eAutorisationProfilChamp.invisible
-                oc_invi = False
-                oc_RO = False
+                ongletVisible = False
+                ongletLectureSeule = False
         End Select
 
         'on met en place les propriétés "Enabled" / Readonly" de l'onglet
-        If oc_RO Then
+        If ongletLectureSeule Then
             If Not p_Onglet.ReadOnly Then
                 f_AjouteRestriction_LectureSeule(p_Onglet, id_Onglet, True)
             End If
@@ -98,8 +98,8 @@ Public Class claWinProfilChampMeta
         End If
 
         ' Returns True only when the tab's visibility actually changed.
-        If p_Onglet.Visible <> oc_invi Then
-            p_Onglet.Visible = oc_invi
+        If p_Onglet.Visible <> ongletVisible Then
+            p_Onglet.Visible = ongletVisible
             Return True
         Else
             Return False

@@ -459,9 +459,9 @@ Public Class frmDialogFiliale
         txt_Societe_Mere.BoxText = txt_Societe_Filiale.BoxText
         txt_Societe_Filiale.BoxText = l_Saveout
 
-        Dim l_Iddd As Integer = _Id_Societe_Mere
+        Dim l_Id_Saveout As Integer = _Id_Societe_Mere
         _Id_Societe_Mere = _Id_Societe_Filiale
-        _Id_Societe_Filiale = l_Iddd
+        _Id_Societe_Filiale = l_Id_Saveout
 
         ' Whichever box now holds the current company keeps its picker disabled; only the other
         ' side remains selectable.

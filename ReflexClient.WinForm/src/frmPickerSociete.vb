@@ -323,13 +323,13 @@ Public Class frmPickerSociete : Inherits System.Windows.Forms.Form
         Dim dbr_societe As dsSociete1.crmd_societeRow
         ' Set from InitSearchRank's result. It decides below whether ranks are computed and shown,
         ' or the list is just sorted by name.
-        Dim recherchedite As Boolean = False
+        Dim rechercheAvecRang As Boolean = False
 
         ' Clears old selections before the view content changes.
         gri_ListeSociete.UnSelectAllRows()
 
         ' Préparer les filtres
-        recherchedite = _oSoundex.InitSearchRank(txt_Rechercher.BoxText)
+        rechercheAvecRang = _oSoundex.InitSearchRank(txt_Rechercher.BoxText)
 
         CalreVo.Kernel.SqlTools.addLikeStartFilter(sFiltre,
                                                 _oSoundex.Ref_Exactly,
@@ -413,7 +413,7 @@ Public Class frmPickerSociete : Inherits System.Windows.Forms.Form
             MsgBox("Erreur interne !")
         End Try
 
-        If recherchedite Then
+        If rechercheAvecRang Then
             ' The rank column becomes as wide as one image (42 pixels) only when the search text
             ' produced a ranking. Otherwise it stays at width 0 and is hidden.
             gri_ListeSociete.TableStyles(0).GridColumnStyles(0).Width = ima_Liste.ImageSize.Width
@@ -450,15 +450,15 @@ Public Class frmPickerSociete : Inherits System.Windows.Forms.Form
 
     Private Sub btn_OK_Click(sender As Object, e As EventArgs) Handles btn_OK.Click
 
-        Dim dss As dsSociete1.crmd_societeRow
+        Dim rowSociete As dsSociete1.crmd_societeRow
 
         ' CurrentRowIndex is -1 when the list is empty, so nothing is chosen and the dialog stays
         ' open. The index is a position in dv_ListeSociete, which holds because the grid is bound
         ' directly to that view.
         If gri_ListeSociete.CurrentRowIndex <> -1 Then
-            dss = DirectCast(dv_ListeSociete(gri_ListeSociete.CurrentRowIndex).Row, dsSociete1.crmd_societeRow)
-            _Id_Choisi = dss.id_societe
-            _Lib_Choisi = dss.lib_societe
+            rowSociete = DirectCast(dv_ListeSociete(gri_ListeSociete.CurrentRowIndex).Row, dsSociete1.crmd_societeRow)
+            _Id_Choisi = rowSociete.id_societe
+            _Lib_Choisi = rowSociete.lib_societe
             Me.DialogResult = Windows.Forms.DialogResult.OK
         End If
 
