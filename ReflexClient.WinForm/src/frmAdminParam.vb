@@ -365,107 +365,107 @@ Partial Public Class frmAdminParam
 
             End If
 
-            Dim someDataRow2 As DataRow
-            someDataRow2 = .NewRow
-            someDataRow2.Item("id") = eSchemaTable.commercial
-            someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0239", "Commercial")
-            .Rows.Add(someDataRow2)
+            Dim dr_TableParam2 As DataRow
+            dr_TableParam2 = .NewRow
+            dr_TableParam2.Item("id") = eSchemaTable.commercial
+            dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0239", "Commercial")
+            .Rows.Add(dr_TableParam2)
 
-            someDataRow2 = .NewRow
-            someDataRow2.Item("id") = eSchemaTable.utilisat
-            someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0240", "Correspondant interne")
-            .Rows.Add(someDataRow2)
+            dr_TableParam2 = .NewRow
+            dr_TableParam2.Item("id") = eSchemaTable.utilisat
+            dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0240", "Correspondant interne")
+            .Rows.Add(dr_TableParam2)
 
             If g_WinUser.Option_CRM_Acceder_Admin_Uniquement Then
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.soccatjuridi
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0232", "Catégorie société")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.soccatjuridi
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0232", "Catégorie société")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.secteuractivite
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0236", "Secteur d'activité")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.secteuractivite
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0236", "Secteur d'activité")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.secteurGeo
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0241", "Secteur géographique")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.secteurGeo
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0241", "Secteur géographique")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.opportorigin
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0235", "Origine contact")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.opportorigin
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0235", "Origine contact")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.devisModeReglement
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#1094", "Mode de règlement")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.devisModeReglement
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#1094", "Mode de règlement")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.devisEcheance
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0362", "Echéance")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.devisEcheance
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0362", "Echéance")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.devisValidite
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#1095", "Validité")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.devisValidite
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#1095", "Validité")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.opportetat
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0233", "Dernier état société")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.opportetat
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0233", "Dernier état société")
+                .Rows.Add(dr_TableParam2)
 
             End If
 
-            someDataRow2 = .NewRow
-            someDataRow2.Item("id") = eSchemaTable.pense_bete_categorie
-            someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0303", "Catégorie mémo")
-            .Rows.Add(someDataRow2)
+            dr_TableParam2 = .NewRow
+            dr_TableParam2.Item("id") = eSchemaTable.pense_bete_categorie
+            dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0303", "Catégorie mémo")
+            .Rows.Add(dr_TableParam2)
 
             If g_WinUser.Option_CRM_Acceder_Admin_Uniquement Then
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.rdvtype
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0242", "Type de rendez-vous")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.rdvtype
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0242", "Type de rendez-vous")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.action_type_tache
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#2093", "Type de tâche")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.action_type_tache
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#2093", "Type de tâche")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.action_motif_absence
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#2094", "Motif d'absence")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.action_motif_absence
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#2094", "Motif d'absence")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.opportgamme
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0238", "Ligne de produits")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.opportgamme
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0238", "Ligne de produits")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.opport_famille
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0565", "Famille d'opportunité")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.opport_famille
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0565", "Famille d'opportunité")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.opportetape
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0128", "Etape de vente")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.opportetape
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0128", "Etape de vente")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.scenariovente
-                someDataRow2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0223", "Scénario de vente")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.scenariovente
+                dr_TableParam2.Item("libelle") = g_Local.GetText(Asy.IdRes, "_#0223", "Scénario de vente")
+                .Rows.Add(dr_TableParam2)
 
-                someDataRow2 = .NewRow
-                someDataRow2.Item("id") = eSchemaTable.scenariovente_det
-                someDataRow2.Item("libelle") = "> " & g_Local.GetText(Asy.IdRes, "_#0224", "Détail scénario de vente")
-                .Rows.Add(someDataRow2)
+                dr_TableParam2 = .NewRow
+                dr_TableParam2.Item("id") = eSchemaTable.scenariovente_det
+                dr_TableParam2.Item("libelle") = "> " & g_Local.GetText(Asy.IdRes, "_#0224", "Détail scénario de vente")
+                .Rows.Add(dr_TableParam2)
 
             End If
 
@@ -1283,17 +1283,17 @@ Partial Public Class frmAdminParam
 
             ' Vérifier si la suppression est possible
             If _Flag_Remplacer_par_Autre_Id Then
-                Dim nbMoi As Integer
+                Dim nbLignesMinimum As Integer
                 If _Flag_Remplacer_par_Id_0_Autorise Then
-                    nbMoi = 1
+                    nbLignesMinimum = 1
                 Else
                     If _Flag_Id_0_Existe Then
-                        nbMoi = 2
+                        nbLignesMinimum = 2
                     Else
-                        nbMoi = 1
+                        nbLignesMinimum = 1
                     End If
                 End If
-                If ds_ListeParam.Tables(0).Rows.Count <= nbMoi Then
+                If ds_ListeParam.Tables(0).Rows.Count <= nbLignesMinimum Then
                     MsgBox(g_Local.GetText(Asy.IdRes, "_#0501", "Cet élément ne peut pas être supprimé."), MsgBoxStyle.Exclamation, "")
                     Return False
                 End If
@@ -1430,17 +1430,17 @@ Partial Public Class frmAdminParam
     Public Sub Param_Deplacer_Ordre(p_Num_ordre_demande As Integer)
         Dim dr_Param As DataRow
         Dim num_Ordre As Integer
-        Dim bl_ensehaut As Boolean
+        Dim bl_VersLeHaut As Boolean
 
         If Not _Num_Ordre_Original = p_Num_ordre_demande Then
 
             If _Num_Ordre_Original < p_Num_ordre_demande Then
-                bl_ensehaut = False
+                bl_VersLeHaut = False
             Else
-                bl_ensehaut = True
+                bl_VersLeHaut = True
             End If
 
-            If bl_ensehaut Then
+            If bl_VersLeHaut Then
                 For Each dr_Param In ds_ListeParam.Tables(0).Rows
                     num_Ordre = dr_Param.Item("num_ordre")
                     If num_Ordre >= p_Num_ordre_demande And num_Ordre < _Num_Ordre_Original Then
