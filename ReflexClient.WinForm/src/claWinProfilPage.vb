@@ -118,11 +118,11 @@ Public MustInherit Class claWinProfilChamp
             If Habilitations_Restrictions <> 0 Then
                 For Each rCtrl As DataRow In Me.GetListeRestrictionControles(r_Habilitaiton.Item("id")).Rows
                     ctrl = Nothing
-                    Dim ap As Control = Nothing
+                    Dim ctrlDepart As Control = Nothing
                     strCtrl = rCtrl.Item("controle")
-                    ' ap is Nothing, so the search starts at the form. Because the argument is
-                    ' ByRef, ap is set to the form afterwards.
-                    ctrl = Me.f_TrouveControle(strCtrl, ap)
+                    ' ctrlDepart is Nothing, so the search starts at the form. Because the argument is
+                    ' ByRef, ctrlDepart is set to the form afterwards.
+                    ctrl = Me.f_TrouveControle(strCtrl, ctrlDepart)
                     ''APPLY THE RESTRICTION TO THE CONTROL
                     If ctrl Is Nothing Then
                     Else
@@ -246,8 +246,8 @@ Public MustInherit Class claWinProfilChamp
             Dim colH As List(Of Common.claElement) = Nothing
             ' DeclaredOnly means the public Liste_Habilitations property must be declared on the
             ' form's own runtime type. A property inherited from a base form is not found.
-            Dim map2 As Reflection.PropertyInfo = Me._frmParent.GetType().GetProperty("Liste_Habilitations", BindingFlags.DeclaredOnly Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.InvokeMethod Or BindingFlags.GetProperty)
-            If map2 Is Nothing Then
+            Dim propListeHabilitations As Reflection.PropertyInfo = Me._frmParent.GetType().GetProperty("Liste_Habilitations", BindingFlags.DeclaredOnly Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.InvokeMethod Or BindingFlags.GetProperty)
+            If propListeHabilitations Is Nothing Then
 
                 MsgBox("Internal Error - AppProfilChamp.Creation_Restriction_Control_Generique : Property Liste_Habilitations not found")
                 Return False
@@ -255,7 +255,7 @@ Public MustInherit Class claWinProfilChamp
 
             ' If the property returns Nothing, the loop throws, and the Catch below reports it and
             ' returns False.
-            colH = map2.GetValue(Me._frmParent, Nothing)
+            colH = propListeHabilitations.GetValue(Me._frmParent, Nothing)
 
             For Each o As Common.claElement In colH 'list of screen's control
                 r = Me._dtHabilitationsControles.NewRow

@@ -94,7 +94,7 @@ Partial Public Class frmCube
       Dim lArr As Boolean = False
       Dim lAskOui As Boolean = True
       Dim lResult As eMsgBoxResult
-      Dim ltmp As Integer = 0
+      Dim lPourcentage As Integer = 0
       Dim lEta As String = ""
       Select Case e.ErrorNumber
          Case 5 'ColumnAxis.VM.eErrors.MaxCountExceeded
@@ -147,7 +147,7 @@ Partial Public Class frmCube
          ' The progress text and percentage are kept before the wait window closes, so the
          ' window reopened at the end can resume at the same point.
          lEta = _frmAttente.EtatProgression
-         ltmp = _frmAttente.PourcentageProgression
+         lPourcentage = _frmAttente.PourcentageProgression
          Me.Formulaire_Fermer_Fenetre_Attente()
          Me.Show()
       End If
@@ -208,8 +208,8 @@ Partial Public Class frmCube
          ' invokes on _frmAttente, so that window must exist with its handle created by then.
          WaitHandle.WaitAny(_EventHandle)
          ' Restores the progress saved before the dialog. If no wait window was open, lEta is
-         ' "" and ltmp is 0.
-         _frmAttente.Invoke(_frmAttente.Delegate_Attente_Progression, lEta, ltmp)
+         ' "" and lPourcentage is 0.
+         _frmAttente.Invoke(_frmAttente.Delegate_Attente_Progression, lEta, lPourcentage)
       End If
 
    End Sub

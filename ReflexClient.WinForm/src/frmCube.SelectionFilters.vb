@@ -12,7 +12,7 @@ Partial Public Class frmCube
     ''' </summary>
     Public Sub Selection_Remplir_FilterTextBox(ByVal p_Index As Integer, ByVal p_FieldName As String, ByVal p_New_Filter As String)
         Dim dr_cat As ReflexClient.Common.dsCubeConfig.dtCubeCategorieRow = CType(_dt_CatRef.Rows.Find(p_FieldName), ReflexClient.Common.dsCubeConfig.dtCubeCategorieRow)
-        Dim tar_catgroupe As ReflexClient.Common.dsCubeConfig.dtCubeAxeTemporelRow
+        Dim rowAxeTemporel As ReflexClient.Common.dsCubeConfig.dtCubeAxeTemporelRow
         Dim flag_found As Boolean = False
         If dr_cat IsNot Nothing Then
             flag_found = True
@@ -49,13 +49,13 @@ Partial Public Class frmCube
             End With
         End If
         If Not flag_found Then
-            tar_catgroupe = CType(_dt_AxeTemporel.Rows.Find(p_FieldName), ReflexClient.Common.dsCubeConfig.dtCubeAxeTemporelRow)
-            If tar_catgroupe IsNot Nothing Then
+            rowAxeTemporel = CType(_dt_AxeTemporel.Rows.Find(p_FieldName), ReflexClient.Common.dsCubeConfig.dtCubeAxeTemporelRow)
+            If rowAxeTemporel IsNot Nothing Then
                 flag_found = True
                 With _tab_txt_Filtre(p_Index)
                     .Tag = p_FieldName
                     .ColumnType = eFilterTextBoxColumnType.Date
-                    .LabelText = tar_catgroupe.DisplayName
+                    .LabelText = rowAxeTemporel.DisplayName
                     .BoxText = ""
                     .SQLDateFormat = ""
                     .LbtnVisible = True
