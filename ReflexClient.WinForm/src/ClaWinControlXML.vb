@@ -114,7 +114,7 @@ Public Class claWinControlXML
 
     ' vsTextBox
     Public Sub Sauver(ByRef p_textbox As CalreVo.Controls.VSTextBox)
-        _oXmlManager.SetValue(_Section, p_textbox.Name, CStr(p_textbox.BoxText))
+        _oXmlManager.SetValue(_Section, p_textbox.Name, p_textbox.BoxText)
     End Sub
 
     ' numericUpDown
