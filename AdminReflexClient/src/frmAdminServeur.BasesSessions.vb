@@ -482,7 +482,7 @@ Partial Public Class frmAdminServeur
     Private Sub Session_Charger_liste()
         Dim dt As Date
         Dim df As Date
-        Dim nliste As Integer
+        Dim nbLignesMax As Integer
 
         dt = dat_FiltreSessionDebut.BoxDate
         ' An empty end date means up to today.
@@ -494,9 +494,9 @@ Partial Public Class frmAdminServeur
 
         ' -1 is passed when no row limit is requested.
         If chk_FiltreSessionLimite.Checked Then
-            nliste = txt_FiltreSessionLimite.GetIntegerValue
+            nbLignesMax = txt_FiltreSessionLimite.GetIntegerValue
         Else
-            nliste = -1
+            nbLignesMax = -1
         End If
 
         ' A fresh dataset is built on every load, so rows from an earlier load never remain.
@@ -505,7 +505,7 @@ Partial Public Class frmAdminServeur
         ' Val of an empty box gives 0 for the session id and base id filters.
         _App_Serveur.Fill_Liste_Session(ds_ListeSession, _
                                             CInt(Val(txt_FiltreSessionId.BoxText)), CInt(Val(txt_FiltreSessionBase.BoxText)), _
-                                            dt, df, nliste)
+                                            dt, df, nbLignesMax)
 
         ' The new view replaces the old one, so the filter bar must be re-attached and the filter
         ' reapplied.

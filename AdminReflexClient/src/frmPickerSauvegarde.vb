@@ -191,15 +191,15 @@ Partial Public Class frmPickerSauvegarde
 
     Private Sub Sauvegarde_Deconnecter_Evenements()
 
-        Dim i_ISS As IDisposable
+        Dim i_ColStyle As IDisposable
         Dim i_VSDGTC As CalreVo.Controls.VSDataGridTextBoxColumn
 
         ' Any error while detaching is ignored, so closing always goes on.
         Try
             If gri_Liste.TableStyles.Count > 0 Then
-                For Each i_ISS In gri_Liste.TableStyles(0).GridColumnStyles
-                    If TypeOf i_ISS Is CalreVo.Controls.VSDataGridTextBoxColumn Then
-                        i_VSDGTC = i_ISS
+                For Each i_ColStyle In gri_Liste.TableStyles(0).GridColumnStyles
+                    If TypeOf i_ColStyle Is CalreVo.Controls.VSDataGridTextBoxColumn Then
+                        i_VSDGTC = i_ColStyle
                         RemoveHandler i_VSDGTC.CellFormat, _
                             AddressOf Sauvegarde_FormatterCellules
                     End If
