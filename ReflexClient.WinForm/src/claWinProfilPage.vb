@@ -233,7 +233,7 @@ Public MustInherit Class claWinProfilChamp
     End Function
 
     Public Function Creation_Restriction_Control_Generique() As Boolean
-        Dim init As Integer
+        Dim idControle As Integer
 
         ' Without a form there is nothing to scan. No rows are added and the result still counts
         ' as success.
@@ -259,12 +259,12 @@ Public MustInherit Class claWinProfilChamp
 
             For Each o As Common.claElement In colH 'list of screen's control
                 r = Me._dtHabilitationsControles.NewRow
-                r.Item("id") = init
+                r.Item("id") = idControle
                 r.Item("id_restriction") = o.Id
                 r.Item("controle") = o.Libelle
 
                 Me._dtHabilitationsControles.Rows.Add(r)
-                init = init + 1
+                idControle = idControle + 1
             Next
 
         Catch ex As Exception

@@ -213,7 +213,7 @@ Partial Public Class frmCube
     ''' (p_Nouveau_Filtre). Returns False when the user has changed it since then.
     ''' </summary>
     Private Function Cube_Retirer_Filtre_Auto(ByVal p_FieldName As String, ByVal p_Ancien_Filtre As String, ByVal p_Nouveau_Filtre As String) As Boolean
-        Dim ss As String = ""
+        Dim filtreRemplace As String = ""
         Dim tmp As String = ""
         Dim b_Ok As Boolean = False
         Select Case p_FieldName
@@ -254,8 +254,8 @@ Partial Public Class frmCube
         'Si l'utilisateur a entre temps changé d'avis sur le positionnement de l'année dans les lignes ou colonnes
         'alors on ne fait plus rien
         If tmp = p_Nouveau_Filtre Then
-            ' ss receives the filter being replaced and is not used afterwards.
-            b_Ok = Cube_Filtrer_Donnees(p_FieldName, ss, p_Ancien_Filtre)
+            ' filtreRemplace receives the filter being replaced and is not used afterwards.
+            b_Ok = Cube_Filtrer_Donnees(p_FieldName, filtreRemplace, p_Ancien_Filtre)
         End If
         Return b_Ok
     End Function
