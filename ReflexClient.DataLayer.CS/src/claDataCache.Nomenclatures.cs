@@ -19,8 +19,8 @@ namespace ReflexClient.DataLayer
 
             f_Raz_Result();
             t = _oDataObjectProvider.NewFillAdapter();
-            t.SelectText = QIC0021 + _oDataObjectProvider.SQLvalue_String(p_cod_naf_division);
-            t.AddTableMappings(DIC00001);
+            t.SelectText = SELECT_NAF_PAR_DIVISION + _oDataObjectProvider.SQLvalue_String(p_cod_naf_division);
+            t.AddTableMappings(TABLE_NAF);
 
             if (t.Fill(ds) == false)
             {
@@ -36,7 +36,7 @@ namespace ReflexClient.DataLayer
             CalreVo.Data.claDataCommand t;
             f_Raz_Result();
             t = _oDataObjectProvider.NewDataCommand();
-            t.CommandText = QIC0023 + _oDataObjectProvider.SQLvalue_String(p_code);
+            t.CommandText = SELECT_LIB_NAF + _oDataObjectProvider.SQLvalue_String(p_code);
 
             if (t.ExecuteScalar() == true)
             {
@@ -55,12 +55,12 @@ namespace ReflexClient.DataLayer
             // initialisation
             {
                 //création du libelle 
-                t.SelectText = QIC0027;
+                t.SelectText = SELECT_COD_NAF_DIVISION;
                 {
                     //faire la concat avec le code
-                    t.SelectText += QIC0028;
+                    t.SelectText += LIB_NAF_DIVISION_FROM_NAF_DIVISION;
                 }
-                t.AddTableMappings(DIC00002);
+                t.AddTableMappings(TABLE_NAF_DIVISION);
             }
 
             if (t.Fill(ds) == false)
@@ -78,12 +78,12 @@ namespace ReflexClient.DataLayer
             // initialisation
             {
                 //création du libelle 
-                t.SelectText = QIC0053;
+                t.SelectText = SELECT_ID_FORME_JURIDIQUE;
                 {
                     //faire la concat avec le code
-                    t.SelectText += QIC0054;
+                    t.SelectText += LIB_FORME_JURIDI_FROM_FORME_JURIDI;
                 }
-                t.AddTableMappings(DIC00003);
+                t.AddTableMappings(TABLE_FORME_JURIDI);
             }
 
             if (t.Fill(ds) == false)
@@ -101,12 +101,12 @@ namespace ReflexClient.DataLayer
             // initialisation
             {
                 //libelle
-                t.SelectText = QIC0057;
+                t.SelectText = SELECT_ID_SCENARIO_VENTE;
                 {
                     //concat avec le code
-                    t.SelectText += QIC0058;
+                    t.SelectText += LIB_SCENARIO_VENTE_FROM_SCENARIO_VENT;
                 }
-                t.AddTableMappings(DIC00006);
+                t.AddTableMappings(TABLE_SCENARIO_VENT);
             }
 
             if (t.Fill(ds) == false)

@@ -17,71 +17,71 @@ namespace ReflexClient.DataLayer
         }
 
         // -- groupes d'utilisateurs et leurs membres
-        private const string PIC00555 = "crmp_groupe_user";
-        private const string PIC00208 = "SELECT g.id_groupe_user, g.lib_groupe_user";
-        private const string PIC00086 = " FROM crmp_groupe_user g";
-        private const string PIC00014 = " WHERE ";
-        private const string PIC00272 = "g.id_env = ";
-        private const string PIC00278 = " AND g.annule = 0";
-        private const string PIC00414 = " ORDER BY g.lib_groupe_user";
-        private const string PIC00036 = "crmp_groupe_user_det";
-        private const string PIC00035 = "SELECT id_groupe_user_det, id_groupe_user, id_user FROM crmp_groupe_user_det";
+        private const string TABLE_GROUPE_USER = "crmp_groupe_user";
+        private const string SELECT_GROUPE_USER = "SELECT g.id_groupe_user, g.lib_groupe_user";
+        private const string FROM_GROUPE_USER = " FROM crmp_groupe_user g";
+        private const string WHERE = " WHERE ";
+        private const string GROUPE_USER_ID_ENV = "g.id_env = ";
+        private const string AND_GROUPE_USER_NON_ANNULE = " AND g.annule = 0";
+        private const string ORDER_BY_LIB_GROUPE_USER = " ORDER BY g.lib_groupe_user";
+        private const string TABLE_GROUPE_USER_DET = "crmp_groupe_user_det";
+        private const string SELECT_GROUPE_USER_DET = "SELECT id_groupe_user_det, id_groupe_user, id_user FROM crmp_groupe_user_det";
 
         // -- personnes (dtPersonne) : id_enreg, id_table, nom_prenom, email, email2, filtre_mes_societes, id_societe,
         //    lib_societe, id_groupe_societe, Id_Mailbox, num_ordre, selected
-        private const string PIC00007 = "dtPersonne";
-        private const string PIC00040 = PIC00007;
-        private static readonly string PIC00037 = "SELECT grp.id_groupe AS id_enreg, " + (int)eSchemaTable.crmd_groupe +
+        private const string TABLE_PERSONNE = "dtPersonne";
+        private const string TABLE_PERSONNE_GROUPES = TABLE_PERSONNE;
+        private static readonly string SELECT_PERSONNE_GROUPE = "SELECT grp.id_groupe AS id_enreg, " + (int)eSchemaTable.crmd_groupe +
             " AS id_table, grp.lib_groupe AS nom_prenom, NULL AS email, NULL AS email2, NULL AS filtre_mes_societes,";
-        private const string PIC00038 = " 0 AS id_societe, '' AS lib_societe, grp.id_groupe AS id_groupe_societe, 0 AS Id_Mailbox," +
+        private const string SELECT_PERSONNE_GROUPE_FROM_GROUPE = " 0 AS id_societe, '' AS lib_societe, grp.id_groupe AS id_groupe_societe, 0 AS Id_Mailbox," +
             " 3 AS num_ordre, CAST(0 AS bit) AS selected FROM crmd_groupe grp LEFT JOIN crmd_societe Soc ON Soc.id_groupe = grp.id_groupe";
-        private const string PIC00500 = " WHERE ";
-        private const string PIC00303 = "grp.annule = 0 AND grp.id_env = ";
-        private const string PIC00039 = " GROUP BY grp.id_groupe, grp.lib_groupe";
+        private const string WHERE_GROUPE = " WHERE ";
+        private const string GROUPE_NON_ANNULE_ID_ENV = "grp.annule = 0 AND grp.id_env = ";
+        private const string GROUP_BY_GROUPE = " GROUP BY grp.id_groupe, grp.lib_groupe";
 
-        private static readonly string PIC00248 = "SELECT u.id_user AS id_enreg, " + (int)eSchemaTable.crmp_user +
+        private static readonly string SELECT_PERSONNE_USER = "SELECT u.id_user AS id_enreg, " + (int)eSchemaTable.crmp_user +
             " AS id_table, u.nom + ' ' + u.prenom AS nom_prenom,";
-        private const string PIC00190 = " u.email, NULL AS email2, NULL AS filtre_mes_societes,";
-        private const string PIC00222 = " 0 AS id_societe, '' AS lib_societe, 0 AS id_groupe_societe,";
-        private const string PIC00238 = " 0 AS Id_Mailbox, 1 AS num_ordre, CAST(0 AS bit) AS selected";
-        private const string PIC00489 = " FROM crmp_user u";
-        private const string PIC00155 = " INNER JOIN crmp_profil_regis pr";
-        private const string PIC00144 = " ON pr.id_profil = u.id_profil";
-        private const string PIC00095 = "u.actif = 1";
-        private const string PIC00611 = " AND pr.cle = '";
-        private const string PIC00079 = "'";
-        private const string PIC00582 = " AND u.id_env = ";
-        private const string PIC00547 = "";
-        private const string PIC00527 = " AND u.id_user = @id_user";
-        private const string PIC00476 = "id_user";
-        private const string PIC00197 = " UNION ALL ";
+        private const string COLONNES_EMAIL_USER = " u.email, NULL AS email2, NULL AS filtre_mes_societes,";
+        private const string COLONNES_SOCIETE_USER = " 0 AS id_societe, '' AS lib_societe, 0 AS id_groupe_societe,";
+        private const string COLONNES_ORDRE_USER = " 0 AS Id_Mailbox, 1 AS num_ordre, CAST(0 AS bit) AS selected";
+        private const string FROM_USER = " FROM crmp_user u";
+        private const string INNER_JOIN_PROFIL_REGIS = " INNER JOIN crmp_profil_regis pr";
+        private const string ON_PROFIL_USER = " ON pr.id_profil = u.id_profil";
+        private const string USER_ACTIF = "u.actif = 1";
+        private const string AND_CLE_PROFIL = " AND pr.cle = '";
+        private const string QUOTE = "'";
+        private const string AND_USER_ID_ENV = " AND u.id_env = ";
+        private const string FIN_WHERE_USER = "";
+        private const string AND_USER_ID_USER = " AND u.id_user = @id_user";
+        private const string PARAM_ID_USER = "id_user";
+        private const string UNION_ALL = " UNION ALL ";
 
-        private static readonly string PIC00265 = "SELECT c.id_contact AS id_enreg, " + (int)eSchemaTable.crmd_contact +
+        private static readonly string SELECT_PERSONNE_CONTACT = "SELECT c.id_contact AS id_enreg, " + (int)eSchemaTable.crmd_contact +
             " AS id_table, c.nom + ' ' + c.prenom AS nom_prenom,";
-        private const string PIC00261 = " c.email_pro AS email, c.email_perso AS email2, ";
-        private const string PIC00348 = "filtre_mes_societes";
-        private const string PIC00090 = " c.id_societe, Soc.lib_societe, Soc.id_groupe AS id_groupe_societe,";
-        private const string PIC00126 = " 0 AS Id_Mailbox, 2 AS num_ordre, CAST(0 AS bit) AS selected";
-        private const string PIC00157 = " FROM crmd_contact c";
-        private const string PIC00189 = " LEFT JOIN crmd_societe Soc ON Soc.id_societe = c.id_societe";
-        private const string PIC00305 = " WHERE c.annule = 0 AND c.id_env = ";
-        private const string PIC00521 = "";
-        private const string PIC00386 = " WHERE c.id_contact = @id_contact";
-        private const string PIC00317 = "id_contact";
+        private const string COLONNES_EMAIL_CONTACT = " c.email_pro AS email, c.email_perso AS email2, ";
+        private const string COLONNE_FILTRE_MES_SOCIETES = "filtre_mes_societes";
+        private const string COLONNES_SOCIETE_CONTACT = " c.id_societe, Soc.lib_societe, Soc.id_groupe AS id_groupe_societe,";
+        private const string COLONNES_ORDRE_CONTACT = " 0 AS Id_Mailbox, 2 AS num_ordre, CAST(0 AS bit) AS selected";
+        private const string FROM_CONTACT = " FROM crmd_contact c";
+        private const string LEFT_JOIN_SOCIETE_CONTACT = " LEFT JOIN crmd_societe Soc ON Soc.id_societe = c.id_societe";
+        private const string WHERE_CONTACT_ID_ENV = " WHERE c.annule = 0 AND c.id_env = ";
+        private const string FIN_WHERE_CONTACT = "";
+        private const string WHERE_ID_CONTACT = " WHERE c.id_contact = @id_contact";
+        private const string PARAM_ID_CONTACT = "id_contact";
 
         // -- tables de codes
-        private const string DIC00001 = "crmp_naf";
-        private const string QIC0021 = "SELECT * FROM crmp_naf WHERE cod_naf_division = ";
-        private const string QIC0023 = "SELECT lib_naf FROM crmp_naf WHERE cod_naf = ";
-        private const string DIC00002 = "crmp_naf_division";
-        private const string QIC0027 = "SELECT cod_naf_division, ";
-        private const string QIC0028 = "cod_naf_division + ' - ' + lib_naf_division AS lib_naf_division FROM crmp_naf_division ORDER BY cod_naf_division";
-        private const string DIC00003 = "crmp_forme_juridi";
-        private const string QIC0053 = "SELECT id_forme_juridique, ";
-        private const string QIC0054 = "lib_forme_juridi FROM crmp_forme_juridi ORDER BY lib_forme_juridi";
-        private const string DIC00006 = "crmp_scenario_vent";
-        private const string QIC0057 = "SELECT id_scenario_vente, ";
-        private const string QIC0058 = "lib_scenario_vente FROM crmp_scenario_vent ORDER BY lib_scenario_vente";
+        private const string TABLE_NAF = "crmp_naf";
+        private const string SELECT_NAF_PAR_DIVISION = "SELECT * FROM crmp_naf WHERE cod_naf_division = ";
+        private const string SELECT_LIB_NAF = "SELECT lib_naf FROM crmp_naf WHERE cod_naf = ";
+        private const string TABLE_NAF_DIVISION = "crmp_naf_division";
+        private const string SELECT_COD_NAF_DIVISION = "SELECT cod_naf_division, ";
+        private const string LIB_NAF_DIVISION_FROM_NAF_DIVISION = "cod_naf_division + ' - ' + lib_naf_division AS lib_naf_division FROM crmp_naf_division ORDER BY cod_naf_division";
+        private const string TABLE_FORME_JURIDI = "crmp_forme_juridi";
+        private const string SELECT_ID_FORME_JURIDIQUE = "SELECT id_forme_juridique, ";
+        private const string LIB_FORME_JURIDI_FROM_FORME_JURIDI = "lib_forme_juridi FROM crmp_forme_juridi ORDER BY lib_forme_juridi";
+        private const string TABLE_SCENARIO_VENT = "crmp_scenario_vent";
+        private const string SELECT_ID_SCENARIO_VENTE = "SELECT id_scenario_vente, ";
+        private const string LIB_SCENARIO_VENTE_FROM_SCENARIO_VENT = "lib_scenario_vente FROM crmp_scenario_vent ORDER BY lib_scenario_vente";
 
         /// <summary>
         /// Sociétés de l'environnement visibles par l'utilisateur (puis la société 0, non renseignée), groupes et pays

@@ -51,60 +51,60 @@ namespace ReflexClient.DataLayer
             //construction des options de filtrage par groupe
             fa_Construire_SQL_Restriction_Mes_Groupes(ref p_EnveloppeColonneSelection);
 
-            _daPersonnes1.SelectText = PIC00208;
-            _daPersonnes1.SelectText += PIC00086;
-            _daPersonnes1.SelectText += PIC00014;
-            _daPersonnes1.SelectText += PIC00272 + _Id_env.ToString() + PIC00278;
-            _daPersonnes1.SelectText += PIC00414;
-            _daPersonnes1.AddTableMappings(PIC00555);
+            _daPersonnes1.SelectText = SELECT_GROUPE_USER;
+            _daPersonnes1.SelectText += FROM_GROUPE_USER;
+            _daPersonnes1.SelectText += WHERE;
+            _daPersonnes1.SelectText += GROUPE_USER_ID_ENV + _Id_env.ToString() + AND_GROUPE_USER_NON_ANNULE;
+            _daPersonnes1.SelectText += ORDER_BY_LIB_GROUPE_USER;
+            _daPersonnes1.AddTableMappings(TABLE_GROUPE_USER);
 
-            _daPersonnes2.SelectText = PIC00035;
-            _daPersonnes2.AddTableMappings(PIC00036);
+            _daPersonnes2.SelectText = SELECT_GROUPE_USER_DET;
+            _daPersonnes2.AddTableMappings(TABLE_GROUPE_USER_DET);
 
-            _daPersonnes3.SelectText = PIC00037;
-            _daPersonnes3.SelectText += PIC00038;
+            _daPersonnes3.SelectText = SELECT_PERSONNE_GROUPE;
+            _daPersonnes3.SelectText += SELECT_PERSONNE_GROUPE_FROM_GROUPE;
             // filtre env
-            where_Groupe = PIC00303 + _Id_env.ToString();
+            where_Groupe = GROUPE_NON_ANNULE_ID_ENV + _Id_env.ToString();
             if (!string.IsNullOrWhiteSpace(p_EnveloppeColonneSelection))
             {
                 CalreVo.Kernel.SqlTools.addAnd(ref where_Groupe, p_EnveloppeColonneSelection);
             }
-            _daPersonnes3.SelectText += PIC00500 + where_Groupe;
-            _daPersonnes3.SelectText += PIC00039;
-            _daPersonnes3.AddTableMappings(PIC00040);
+            _daPersonnes3.SelectText += WHERE_GROUPE + where_Groupe;
+            _daPersonnes3.SelectText += GROUP_BY_GROUPE;
+            _daPersonnes3.AddTableMappings(TABLE_PERSONNE_GROUPES);
 
             //INNER JOIN de la jointure GROUPE
-            sqlCommand = string.Format(PIC00248, id_SchemaColonneGESTIONGROUPE);
-            sqlCommand += PIC00190;
-            sqlCommand += PIC00222;
-            sqlCommand += PIC00238;
-            sqlCommand += PIC00489;
-            sqlCommand += PIC00155;
-            sqlCommand += PIC00144;
-            sqlCommand += PIC00014;
-            sqlCommand += PIC00095;
-            sqlCommand = sqlCommand + PIC00611 + nomPrivilege + PIC00079;
+            sqlCommand = string.Format(SELECT_PERSONNE_USER, id_SchemaColonneGESTIONGROUPE);
+            sqlCommand += COLONNES_EMAIL_USER;
+            sqlCommand += COLONNES_SOCIETE_USER;
+            sqlCommand += COLONNES_ORDRE_USER;
+            sqlCommand += FROM_USER;
+            sqlCommand += INNER_JOIN_PROFIL_REGIS;
+            sqlCommand += ON_PROFIL_USER;
+            sqlCommand += WHERE;
+            sqlCommand += USER_ACTIF;
+            sqlCommand = sqlCommand + AND_CLE_PROFIL + nomPrivilege + QUOTE;
 
-            _daPersonnes4.SelectText = sqlCommand + PIC00582 + _Id_env.ToString() + PIC00547;
-            _daDetailUser.SelectText = sqlCommand + PIC00527;
-            _daDetailUser.AddSelectParameter(PIC00476, eDataType.Smallint, false);
-            _daDetailUser.AddTableMappings(PIC00007);
+            _daPersonnes4.SelectText = sqlCommand + AND_USER_ID_ENV + _Id_env.ToString() + FIN_WHERE_USER;
+            _daDetailUser.SelectText = sqlCommand + AND_USER_ID_USER;
+            _daDetailUser.AddSelectParameter(PARAM_ID_USER, eDataType.Smallint, false);
+            _daDetailUser.AddTableMappings(TABLE_PERSONNE);
 
             //INNER JOIN de la jointure TIERSGROUPE
-            InnerJoinGroupe = string.Format(PIC00265, id_SchemaColonneTIERSGROUPE) + PIC00261;
+            InnerJoinGroupe = string.Format(SELECT_PERSONNE_CONTACT, id_SchemaColonneTIERSGROUPE) + COLONNES_EMAIL_CONTACT;
             //INNER JOIN de la colonne virtuelle GROUPE à la table TIERS
-            fa_Construire_SQL_Colonne_Mes_Societes(ref InnerJoinGroupe, PIC00348);
-            InnerJoinGroupe += PIC00090;
-            InnerJoinGroupe += PIC00126;
-            InnerJoinGroupe += PIC00157;
-            InnerJoinGroupe += PIC00189;
+            fa_Construire_SQL_Colonne_Mes_Societes(ref InnerJoinGroupe, COLONNE_FILTRE_MES_SOCIETES);
+            InnerJoinGroupe += COLONNES_SOCIETE_CONTACT;
+            InnerJoinGroupe += COLONNES_ORDRE_CONTACT;
+            InnerJoinGroupe += FROM_CONTACT;
+            InnerJoinGroupe += LEFT_JOIN_SOCIETE_CONTACT;
 
-            _daPersonnes4.SelectText += PIC00197 + InnerJoinGroupe + PIC00305 + _Id_env.ToString() + PIC00521;
-            _daPersonnes4.AddTableMappings(PIC00007);
+            _daPersonnes4.SelectText += UNION_ALL + InnerJoinGroupe + WHERE_CONTACT_ID_ENV + _Id_env.ToString() + FIN_WHERE_CONTACT;
+            _daPersonnes4.AddTableMappings(TABLE_PERSONNE);
 
-            _daDetailContact.SelectText = InnerJoinGroupe + PIC00386;
-            _daDetailContact.AddSelectParameter(PIC00317, eDataType.Integer, false);
-            _daDetailContact.AddTableMappings(PIC00007);
+            _daDetailContact.SelectText = InnerJoinGroupe + WHERE_ID_CONTACT;
+            _daDetailContact.AddSelectParameter(PARAM_ID_CONTACT, eDataType.Integer, false);
+            _daDetailContact.AddTableMappings(TABLE_PERSONNE);
         }
 
         ///<summary>récupérer la liste des personnes.</summary>
