@@ -30,12 +30,10 @@ namespace ReflexClient.DataLayer
         // -- personnes (dtPersonne) : id_enreg, id_table, nom_prenom, email, email2, filtre_mes_societes, id_societe,
         //    lib_societe, id_groupe_societe, Id_Mailbox, num_ordre, selected
         private const string TABLE_PERSONNE = "dtPersonne";
-        private const string TABLE_PERSONNE_GROUPES = TABLE_PERSONNE;
         private static readonly string SELECT_PERSONNE_GROUPE = "SELECT grp.id_groupe AS id_enreg, " + (int)eSchemaTable.crmd_groupe +
             " AS id_table, grp.lib_groupe AS nom_prenom, NULL AS email, NULL AS email2, NULL AS filtre_mes_societes,";
         private const string SELECT_PERSONNE_GROUPE_FROM_GROUPE = " 0 AS id_societe, '' AS lib_societe, grp.id_groupe AS id_groupe_societe, 0 AS Id_Mailbox," +
             " 3 AS num_ordre, CAST(0 AS bit) AS selected FROM crmd_groupe grp LEFT JOIN crmd_societe Soc ON Soc.id_groupe = grp.id_groupe";
-        private const string WHERE_GROUPE = " WHERE ";
         private const string GROUPE_NON_ANNULE_ID_ENV = "grp.annule = 0 AND grp.id_env = ";
         private const string GROUP_BY_GROUPE = " GROUP BY grp.id_groupe, grp.lib_groupe";
 
@@ -51,7 +49,6 @@ namespace ReflexClient.DataLayer
         private const string AND_CLE_PROFIL = " AND pr.cle = '";
         private const string QUOTE = "'";
         private const string AND_USER_ID_ENV = " AND u.id_env = ";
-        private const string FIN_WHERE_USER = "";
         private const string AND_USER_ID_USER = " AND u.id_user = @id_user";
         private const string PARAM_ID_USER = "id_user";
         private const string UNION_ALL = " UNION ALL ";
@@ -65,7 +62,6 @@ namespace ReflexClient.DataLayer
         private const string FROM_CONTACT = " FROM crmd_contact c";
         private const string LEFT_JOIN_SOCIETE_CONTACT = " LEFT JOIN crmd_societe Soc ON Soc.id_societe = c.id_societe";
         private const string WHERE_CONTACT_ID_ENV = " WHERE c.annule = 0 AND c.id_env = ";
-        private const string FIN_WHERE_CONTACT = "";
         private const string WHERE_ID_CONTACT = " WHERE c.id_contact = @id_contact";
         private const string PARAM_ID_CONTACT = "id_contact";
 

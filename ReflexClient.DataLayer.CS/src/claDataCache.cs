@@ -69,9 +69,9 @@ namespace ReflexClient.DataLayer
             {
                 CalreVo.Kernel.SqlTools.addAnd(ref where_Groupe, p_EnveloppeColonneSelection);
             }
-            _daPersonnes3.SelectText += WHERE_GROUPE + where_Groupe;
+            _daPersonnes3.SelectText += WHERE + where_Groupe;
             _daPersonnes3.SelectText += GROUP_BY_GROUPE;
-            _daPersonnes3.AddTableMappings(TABLE_PERSONNE_GROUPES);
+            _daPersonnes3.AddTableMappings(TABLE_PERSONNE);
 
             //INNER JOIN de la jointure GROUPE
             sqlCommand = string.Format(SELECT_PERSONNE_USER, id_SchemaColonneGESTIONGROUPE);
@@ -85,7 +85,7 @@ namespace ReflexClient.DataLayer
             sqlCommand += USER_ACTIF;
             sqlCommand = sqlCommand + AND_CLE_PROFIL + nomPrivilege + QUOTE;
 
-            _daPersonnes4.SelectText = sqlCommand + AND_USER_ID_ENV + _Id_env.ToString() + FIN_WHERE_USER;
+            _daPersonnes4.SelectText = sqlCommand + AND_USER_ID_ENV + _Id_env.ToString();
             _daDetailUser.SelectText = sqlCommand + AND_USER_ID_USER;
             _daDetailUser.AddSelectParameter(PARAM_ID_USER, eDataType.Smallint, false);
             _daDetailUser.AddTableMappings(TABLE_PERSONNE);
@@ -99,7 +99,7 @@ namespace ReflexClient.DataLayer
             InnerJoinGroupe += FROM_CONTACT;
             InnerJoinGroupe += LEFT_JOIN_SOCIETE_CONTACT;
 
-            _daPersonnes4.SelectText += UNION_ALL + InnerJoinGroupe + WHERE_CONTACT_ID_ENV + _Id_env.ToString() + FIN_WHERE_CONTACT;
+            _daPersonnes4.SelectText += UNION_ALL + InnerJoinGroupe + WHERE_CONTACT_ID_ENV + _Id_env.ToString();
             _daPersonnes4.AddTableMappings(TABLE_PERSONNE);
 
             _daDetailContact.SelectText = InnerJoinGroupe + WHERE_ID_CONTACT;
