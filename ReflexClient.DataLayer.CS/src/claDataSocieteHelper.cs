@@ -179,8 +179,8 @@ namespace ReflexClient.DataLayer
 	    public static void Construire_Requete_Champs_Complement_Adresse(dsListeConfig.dtListeChampDataTable p_dt_Champs, ref claRequeteSQL p_requete, String p_alias_table)
         {
             bool bl_adresse = p_dt_Champs.FieldChecked("000_l_champ_0031");
-            bool has0032 = p_dt_Champs.FieldChecked("000_l_champ_0032");
-            bool has0033 = p_dt_Champs.FieldChecked("000_l_champ_0033");
+            bool bl_compl_adresse = p_dt_Champs.FieldChecked("000_l_champ_0032");
+            bool bl_code_postal = p_dt_Champs.FieldChecked("000_l_champ_0033");
 
             if (bl_adresse == true)
             {
@@ -188,13 +188,13 @@ namespace ReflexClient.DataLayer
                 p_requete.AddJoin("LEFT JOIN crmd_societe_adresses " + p_alias_table + " WITH (NOLOCK) ON (" + "T4.PKID = " + p_alias_table + ".crmd_societe_0000)");
             }
 
-            if (has0032 == true)
+            if (bl_compl_adresse == true)
             {
                 p_requete.AddSelect("COMPL_ADRESSE_0032");
                 p_requete.AddJoin("LEFT JOIN crmd_adresse " + p_alias_table + "_COMPL WITH (NOLOCK) ON (" + p_alias_table + "_COMPL.crmd_adresse_0000 = " + p_alias_table + ".PKID_CRMD_ADRESSE_0000)");
             }
 
-            if (has0033 == true)
+            if (bl_code_postal == true)
             {
                 p_requete.AddSelect("CP_ADRESSE_0033");
                 p_requete.AddJoin("LEFT JOIN cpmm_cp " + p_alias_table + "_CODPOST WITH (NOLOCK) ON " + "(" + p_alias_table + "_CODPOST.cpmm_cp_0001=" + p_alias_table + ".CRMD_SOCIETE_0019)");
