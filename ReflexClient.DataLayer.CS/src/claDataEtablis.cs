@@ -373,7 +373,7 @@ public partial class claDataEtablis : claDataEntity
          return false;
       }
 
-      this._Result_Count = (int)(object)cmd.Result;
+      this._Result_Count = (int)cmd.Result;
       return true;
    }
 
@@ -399,7 +399,7 @@ public partial class claDataEtablis : claDataEntity
 
       if (cmd.NotFound == true) return true;
 
-      _Result_Id = (int)(object)cmd.Result;
+      _Result_Id = (int)cmd.Result;
       return true;
    }
 

@@ -62,7 +62,7 @@ namespace ReflexClient.DataLayer
 		//************************************************************
 		private void Init_DataReader()
 		{
-			_oReaderDepartement  = (claDataReader) _oDataObjectProvider.NewDataReader();
+			_oReaderDepartement  = _oDataObjectProvider.NewDataReader();
 			_oReaderDepartement.CommandText = @"
 select
  commune_fr.cod_departement_fr
@@ -185,7 +185,7 @@ from commune_fr with (readpast)
 
 			f_Raz_Result();
 			
-			da = (claDataAdapter)_oDataObjectProvider.NewDataAdapter();
+			da = _oDataObjectProvider.NewDataAdapter();
 			da.SelectText  = @"
 select distinct cod_departement ,libelle_departement
 from departements
@@ -207,7 +207,7 @@ order by cod_departement";
 
 			f_Raz_Result();
 
-			cmd =(claDataCommand)_oDataObjectProvider.NewDataCommand();
+			cmd =_oDataObjectProvider.NewDataCommand();
 			cmd.CommandText = "select libelle_Region " +
 				"from REGIONS " +
 				"where cod_region = " + _oDataObjectProvider.SQLvalue_String(p_code);

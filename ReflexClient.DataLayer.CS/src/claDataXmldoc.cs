@@ -226,7 +226,7 @@ namespace ReflexClient.DataLayer
             _oDataAdapter.AddTableMappings(ds.dtDoc.TableName);
 
             bool checkResult;
-            if (!(bool)(_oDataAdapter.Fill(ds)))
+            if (!_oDataAdapter.Fill(ds))
             {
                 checkResult = false;
             }
@@ -289,7 +289,7 @@ namespace ReflexClient.DataLayer
             _oDataAdapter.SelectText += " ORDER BY crmd_xmldoc.date_visibilite DESC";
             
             _oDataAdapter.AddTableMappings(ds.dtDoc.TableName);
-            if (!(bool)(_oDataAdapter.Fill(ds)))
+            if (!_oDataAdapter.Fill(ds))
             {
                 f_Throw_Error(_oDataAdapter.ErrorMsg,_oDataAdapter.SelectText ,"Fill_Liste_Xmldoc_User","");
             }                 
@@ -322,7 +322,7 @@ namespace ReflexClient.DataLayer
 			claDataAdapter _oDataAdapter= _oDataObjectProvider.NewFillAdapter();
             _oDataAdapter.SelectText = "SELECT * FROM crmd_xmldoc where (id_env=" + _Id_env + " and id_xmldoc IN ( " + mSelect + "))";
 			_oDataAdapter.AddTableMappings(ds.crmd_xmldoc.TableName);
-			if (!(bool)(_oDataAdapter.Fill(ds)))
+			if (!_oDataAdapter.Fill(ds))
 			{
                 f_Catch_Error(_oDataAdapter.ErrorMsg, _oDataAdapter.SelectText, "Fill_List_Detail_Xmldoc_et_Liste_part", mSelect);
 				return false;
