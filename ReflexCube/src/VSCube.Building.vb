@@ -260,15 +260,15 @@ Partial Public Class VSCube
 
     End Function
 
-    Private Function FillTwoLevels(ByRef vax As VSCubeAxis, ByVal lev() As VSCubeAxisLevel, ByVal bRl As Boolean) As Boolean
+    Private Function FillTwoLevels(ByRef oAxis As VSCubeAxis, ByVal axisLevels() As VSCubeAxisLevel, ByVal bPrintOtherRow As Boolean) As Boolean
 
         Dim rowData As DataRow
         Dim header As VSCubeHeader = Nothing
         Dim engineController(2) As VSCubeEngineController
         Dim bFirst As Boolean = True
         Dim bLimitMessage As Boolean = True
-        Dim chid As Integer = 0
-        Dim nr As Integer
+        Dim nHeaderPosition As Integer = 0
+        Dim nAddedRows As Integer
         Dim nFieldNumber As Integer
         Dim axis_max As Integer
         Dim i As Integer
@@ -281,12 +281,12 @@ Partial Public Class VSCube
         If _axisLevels(1).TopRows > 0 Then
             bLimitMessage = False
         End If
-        nFieldNumber = CInt(IIf(vax.Dimension = Common.eCubeDimension.Row, _columnAxis.Count, 1))
-        axis_max = CInt(IIf(vax.Dimension = Common.eCubeDimension.Row, 65, 55))
-        If bRl Then
+        nFieldNumber = CInt(IIf(oAxis.Dimension = Common.eCubeDimension.Row, _columnAxis.Count, 1))
+        axis_max = CInt(IIf(oAxis.Dimension = Common.eCubeDimension.Row, 65, 55))
+        If bPrintOtherRow Then
             For i = 0 To 2
-                If lev(i).TopRows > 0 Then
-                    engineController(i).HeaderMax = lev(i).TopRows
+                If axisLevels(i).TopRows > 0 Then
+                    engineController(i).HeaderMax = axisLevels(i).TopRows
                 End If
             Next
         End If
@@ -294,39 +294,39 @@ Partial Public Class VSCube
         'lecture - boucle sur le log
         For Each rowData In _dataTable.Select(SortText, _sortExpression)
             header = Nothing
-            If Not bFirst AndAlso IsSameValue(engineController(1).Last_CodeValue, rowData(lev(1).FieldName)) AndAlso IsSameValue(engineController(2).Last_CodeValue, rowData(lev(2).FieldName)) Then
+            If Not bFirst AndAlso IsSameValue(engineController(1).Last_CodeValue, rowData(axisLevels(1).FieldName)) AndAlso IsSameValue(engineController(2).Last_CodeValue, rowData(axisLevels(2).FieldName)) Then
                 Continue For
             End If
 
-            If Not bFirst AndAlso IsSameValue(engineController(1).Last_CodeValue, rowData(lev(1).FieldName)) Then
+            If Not bFirst AndAlso IsSameValue(engineController(1).Last_CodeValue, rowData(axisLevels(1).FieldName)) Then
                 'rupture niveau 2
                 If engineController(2).CanAddHeader() Then
-                    If Not CheckHeaderLimit(vax, chid, bLimitMessage, axis_max) Then
+                    If Not CheckHeaderLimit(oAxis, nHeaderPosition, bLimitMessage, axis_max) Then
                         Return False
                     End If
-                    header = CreateHeader(vax, lev, rowData)
-                    vax.ApplyRowSpansWithOther(header, engineController(0).Index, engineController(1).Index)
+                    header = CreateHeader(oAxis, axisLevels, rowData)
+                    oAxis.ApplyRowSpansWithOther(header, engineController(0).Index, engineController(1).Index)
                     engineController(1).calculs_rupture_faits = False
                     If header.Visible Then
                         engineController(2).HeaderCount += 1
                     End If
-                    chid += nFieldNumber
+                    nHeaderPosition += nFieldNumber
                 End If
             Else
                 'rupture niveau 1
                 If Not bFirst Then
-                    nr = AddLevelOneRows(vax, lev(1).FieldName, engineController, bRl)
+                    nAddedRows = AddLevelOneRows(oAxis, axisLevels(1).FieldName, engineController, bPrintOtherRow)
                     engineController(1).calculs_rupture_faits = True
-                    chid += nFieldNumber * nr
+                    nHeaderPosition += nFieldNumber * nAddedRows
                 End If
                 If Not engineController(1).CanAddHeader() Then
                     Exit For
                 End If
-                If Not CheckHeaderLimit(vax, chid, bLimitMessage, axis_max) Then
+                If Not CheckHeaderLimit(oAxis, nHeaderPosition, bLimitMessage, axis_max) Then
                     Return False
                 End If
-                header = CreateHeader(vax, lev, rowData)
-                engineController(1).Index = vax.ApplyRowSpans(header, engineController(0).Index, False)
+                header = CreateHeader(oAxis, axisLevels, rowData)
+                engineController(1).Index = oAxis.ApplyRowSpans(header, engineController(0).Index, False)
                 engineController(1).calculs_rupture_faits = False
                 If header.Visible Then
                     engineController(1).HeaderCount += 1
@@ -334,16 +334,16 @@ Partial Public Class VSCube
                 Else
                     engineController(2).HeaderCount = 0
                 End If
-                chid += nFieldNumber
+                nHeaderPosition += nFieldNumber
             End If
 
             'Memorisation des valeurs precedentes
-            engineController(1).Last_CodeValue = rowData(lev(1).FieldName)
-            engineController(2).Last_CodeValue = rowData(lev(2).FieldName)
+            engineController(1).Last_CodeValue = rowData(axisLevels(1).FieldName)
+            engineController(2).Last_CodeValue = rowData(axisLevels(2).FieldName)
             If header IsNot Nothing Then
                 engineController(1).Last_TextValue = header.Group(1).Key.Text
             Else
-                engineController(1).Last_TextValue = GetDisplayTextFromRow(rowData, lev(1))
+                engineController(1).Last_TextValue = GetDisplayTextFromRow(rowData, axisLevels(1))
             End If
 
             bFirst = False
@@ -351,9 +351,9 @@ Partial Public Class VSCube
 
         If Not bFirst Then
             If Not engineController(1).calculs_rupture_faits Then
-                nr = AddLevelOneRows(vax, lev(1).FieldName, engineController, bRl)
+                nAddedRows = AddLevelOneRows(oAxis, axisLevels(1).FieldName, engineController, bPrintOtherRow)
             End If
-            AddLevelZeroRows(vax, vax.ReportFieldName, engineController, bRl)
+            AddLevelZeroRows(oAxis, oAxis.ReportFieldName, engineController, bPrintOtherRow)
         End If
 
         Return True

@@ -126,12 +126,12 @@ Partial Public Class VSCube
 #Region " Construction des en-têtes "
 
     ''' <summary>Axe sur un seul niveau (le niveau 2) : un en-tête par valeur, puis les totaux du rapport.</summary>
-    Private Function FillOneLevel(ByRef vax As VSCubeAxis, ByVal lev() As VSCubeAxisLevel, ByVal bRl As Boolean) As Boolean
+    Private Function FillOneLevel(ByRef oAxis As VSCubeAxis, ByVal axisLevels() As VSCubeAxisLevel, ByVal bPrintOtherRow As Boolean) As Boolean
         Dim header As VSCubeHeader
         Dim engineController(2) As VSCubeEngineController
         Dim bFirst As Boolean = True
         Dim bLimitMessage As Boolean = True
-        Dim chid As Integer = 0
+        Dim nHeaderPosition As Integer = 0
         Dim nFieldNumber As Integer
         Dim axis_max As Integer
 
@@ -142,34 +142,34 @@ Partial Public Class VSCube
         If _axisLevels(2).TopRows > 0 Then
             bLimitMessage = False
         End If
-        nFieldNumber = CInt(IIf(vax.Dimension = eCubeDimension.Row, _columnAxis.Count, 1))
-        axis_max = CInt(IIf(vax.Dimension = eCubeDimension.Row, 65, 55))
-        If bRl AndAlso lev(2).TopRows > 0 Then
-            engineController(2).HeaderMax = lev(2).TopRows
+        nFieldNumber = CInt(IIf(oAxis.Dimension = eCubeDimension.Row, _columnAxis.Count, 1))
+        axis_max = CInt(IIf(oAxis.Dimension = eCubeDimension.Row, 65, 55))
+        If bPrintOtherRow AndAlso axisLevels(2).TopRows > 0 Then
+            engineController(2).HeaderMax = axisLevels(2).TopRows
         End If
 
         For Each rowData As DataRow In _dataTable.Select(SortText, _sortExpression)
-            If Not bFirst AndAlso IsSameValue(engineController(2).Last_CodeValue, rowData(lev(2).FieldName)) Then
+            If Not bFirst AndAlso IsSameValue(engineController(2).Last_CodeValue, rowData(axisLevels(2).FieldName)) Then
                 Continue For
             End If
             If Not engineController(2).CanAddHeader() Then
                 Exit For
             End If
-            If Not CheckHeaderLimit(vax, chid, bLimitMessage, axis_max) Then
+            If Not CheckHeaderLimit(oAxis, nHeaderPosition, bLimitMessage, axis_max) Then
                 Return False
             End If
-            header = CreateHeader(vax, lev, rowData)
-            vax.ApplyRowSpansWithOther(header, -1, -1)
+            header = CreateHeader(oAxis, axisLevels, rowData)
+            oAxis.ApplyRowSpansWithOther(header, -1, -1)
             If header.Visible Then
                 engineController(2).HeaderCount += 1
             End If
-            chid += nFieldNumber
-            engineController(2).Last_CodeValue = rowData(lev(2).FieldName)
+            nHeaderPosition += nFieldNumber
+            engineController(2).Last_CodeValue = rowData(axisLevels(2).FieldName)
             bFirst = False
         Next
 
         If Not bFirst Then
-            AddLevelOneRows(vax, vax.ReportFieldName, engineController, bRl)
+            AddLevelOneRows(oAxis, oAxis.ReportFieldName, engineController, bPrintOtherRow)
         End If
 
         Return True
