@@ -27,7 +27,7 @@ Partial Public Class VSCube
 		Dim dimName As String
 		Dim MaxIndex As Integer
 		Dim HgrType As ReflexClient.Common.eCubeHighlightType
-		Dim hri As Integer
+		Dim highlightIntensity As Integer
 		Dim dimScoreProg As Integer
 
 		For value = 0 To _rowAxis.Count - 1
@@ -59,7 +59,7 @@ Partial Public Class VSCube
 
 						HighlightProgr = False
 						scoreIndex = -1
-						hri = -1
+						highlightIntensity = -1
 
 						If IsCalc Then
 							If DefaultDimension = ReflexClient.Common.eCubeDimension.eCubeDimension_column Then
@@ -132,19 +132,19 @@ Partial Public Class VSCube
 #End Region
 
 								If ctIntensity <= 0 Then
-									hri = 0
+									highlightIntensity = 0
 								ElseIf ctIntensity < 2 Then
-									hri = 2
+									highlightIntensity = 2
 								ElseIf ctIntensity > 100 Then
-									hri = 100
+									highlightIntensity = 100
 								Else
-									hri = CInt(Math.Floor(ctIntensity))
+									highlightIntensity = CInt(Math.Floor(ctIntensity))
 								End If
 
 							End If
 						End If
 
-						headerIndexes(colIndex) = scoreIndex.ToString(StringCipher.Decode("", 60395)) & Chr(2) & hri.ToString(StringCipher.Decode("", 60395))
+						headerIndexes(colIndex) = scoreIndex.ToString(StringCipher.Decode("", 60395)) & Chr(2) & highlightIntensity.ToString(StringCipher.Decode("", 60395))
 					Next
 
 					row.Item(StringCipher.Decode("JaDtVszGH", 58913)) = String.Join(StringCipher.Decode("yUcaKdSUK", 59671), headerIndexes)
