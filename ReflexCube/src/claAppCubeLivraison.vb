@@ -17,12 +17,10 @@ Partial Public Class claAppCubeLivraison
     Private Const _Nombre_Champ_Libre_Client As Integer = 3
     Private Const _Nombre_Champ_Libre_LigneCommande As Integer = 3
     ' Filtres SQL : livraisons non annulées, et restriction sur le vendeur (cube puis liste)
-    Private Const str1 As String = "X_ANNULE = 0"
-    Private Const str2 As String = "X_CODE_VENDEUR"
-    Private Const str3 As String = str1
-    Private Const str4 As String = str2
-    Private Const msg002 As String = "Erreur lors de la préparation des colonnes du cube des livraisons."
-    Private Const msg004 As String = "Erreur lors de la lecture des paramètres du cube des livraisons."
+    Private Const cst_SQL_Filtre_Non_Annulees As String = "X_ANNULE = 0"
+    Private Const cst_Champ_Code_Vendeur As String = "X_CODE_VENDEUR"
+    Private Const cst_Msg_Erreur_Colonnes As String = "Erreur lors de la préparation des colonnes du cube des livraisons."
+    Private Const cst_Msg_Erreur_Parametres As String = "Erreur lors de la lecture des paramètres du cube des livraisons."
 
     Private Sub InitialiserInstance()
         _TypeCube = eTypeCube.cubeLivraison
@@ -60,7 +58,7 @@ Partial Public Class claAppCubeLivraison
 
 #If Not DEBUG Then
         Catch ex As Exception
-            MsgBox(msg004, MsgBoxStyle.Critical, "Désolé, une erreur est survenue..")
+            MsgBox(cst_Msg_Erreur_Parametres, MsgBoxStyle.Critical, "Désolé, une erreur est survenue..")
             Return False
         End Try
 #End If
@@ -92,7 +90,7 @@ Partial Public Class claAppCubeLivraison
 
 #If Not DEBUG Then
         Catch ex As Exception
-            MsgBox(msg004, MsgBoxStyle.Critical, "Désolé, une erreur est survenue...")
+            MsgBox(cst_Msg_Erreur_Parametres, MsgBoxStyle.Critical, "Désolé, une erreur est survenue...")
         End Try
 #End If
 
@@ -147,7 +145,7 @@ Partial Public Class claAppCubeLivraison
 
 #If Not DEBUG Then
         Catch ex As Exception
-            MsgBox(msg002, MsgBoxStyle.Critical, Application.ProductName)
+            MsgBox(cst_Msg_Erreur_Colonnes, MsgBoxStyle.Critical, Application.ProductName)
         End Try
 #End If
     End Sub
@@ -162,12 +160,12 @@ Partial Public Class claAppCubeLivraison
 
         If FiltreInclureAnnules Then
         Else
-            Filtre_Specifique = str1
+            Filtre_Specifique = cst_SQL_Filtre_Non_Annulees
         End If
 
         If String.IsNullOrEmpty(Filtre_Commerciaux_ou_Acheteurs) Then
         Else
-            Filtre_Specifique &= MyBase.f_Construire_SQL_Where_Commerciaux_ou_Acheteurs(str2)
+            Filtre_Specifique &= MyBase.f_Construire_SQL_Where_Commerciaux_ou_Acheteurs(cst_Champ_Code_Vendeur)
         End If
 
         MyBase.Fill_Cube(ds, p_demande_requete)
@@ -186,12 +184,12 @@ Partial Public Class claAppCubeLivraison
 
         If FiltreInclureAnnules Then
         Else
-            Filtre_Specifique = str3
+            Filtre_Specifique = cst_SQL_Filtre_Non_Annulees
         End If
 
         If String.IsNullOrEmpty(Filtre_Commerciaux_ou_Acheteurs) Then
         Else
-            Filtre_Specifique &= MyBase.f_Construire_SQL_Where_Commerciaux_ou_Acheteurs(str4)
+            Filtre_Specifique &= MyBase.f_Construire_SQL_Where_Commerciaux_ou_Acheteurs(cst_Champ_Code_Vendeur)
         End If
 
         MyBase.ListeParam_Fill_Liste(ds_Liste, dt_Champs, p_Demande_Requete)
