@@ -127,7 +127,7 @@ Partial Public Class VSCubeFormat
     End Property
 
     Public Sub Set_FormatString()
-        Dim v_FCN As String = New String(CType("", String).PadRight(m_DecimalDigits + 4, Chr(CInt("&H30"))).ToCharArray())
+        Dim v_FCN As String = New String("".PadRight(m_DecimalDigits + 4, Chr(CInt("&H30"))).ToCharArray())
         m_FormatString = v_FCN
 
         '--- gère ici les unités

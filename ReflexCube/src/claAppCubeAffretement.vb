@@ -30,7 +30,7 @@ Partial Public Class claAppCubeAffretement : Inherits claAppCubeAbstract
         w_Sql_Delete_Affret_Affectes = "DELETE FROM CODESTAT where idcodestat = " & p_datarow("IDCODESTAT")
 
         If Me._oDataCube.Delete_Record_TableCube(w_Sql_Delete_Affret_Affectes, False) Then
-            _Result_Count = CType(_oDataCube, claDataAccess4).Result_Count
+            _Result_Count = _oDataCube.Result_Count
             Delete_Record_TableCube = True
         Else
             _Result_Count = -1

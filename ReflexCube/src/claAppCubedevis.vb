@@ -43,7 +43,7 @@ Public Class claAppCubedevis
             _Result_Count = -1
             Return loSuccess
         End If
-        _Result_Count = CType(_oDataCube, claDataAccess4).Result_Count
+        _Result_Count = _oDataCube.Result_Count
         Return loSuccess
     End Function
 
