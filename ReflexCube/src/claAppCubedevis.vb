@@ -16,10 +16,10 @@ Public Class claAppCubedevis
     Public Sub New(ByVal p_oBag As claBag, ByVal p_Id_env As Integer, ByVal p_DepuisSynchro As Boolean,
                    ByVal p_DepuisFicheSociete As Boolean, ByVal p_Lite As Boolean)
         MyBase.New(p_oBag, p_Id_env, p_DepuisSynchro, p_DepuisFicheSociete, p_Lite)
-        bl()
+        InitialiserInstance()
         MyBase.Initialiser_Cube()
     End Sub
-    Private Sub bl()
+    Private Sub InitialiserInstance()
         _TypeCube = eTypeCube.cubeDevis
         _NomTableCube = "CubeDevis"
         _Abreviation = "DEV"
