@@ -6,7 +6,7 @@ Imports CalreVo.Tools
 Public Class claSQLBulkCopy
     Inherits claDataBulkCopy
 
-    Dim msbc As System.Data.SqlClient.SqlBulkCopy
+    Dim _SqlBulkCopy As System.Data.SqlClient.SqlBulkCopy
 
     Sub New(Connection As claSQLConnection)
         MyBase.New(Connection)
@@ -15,9 +15,9 @@ Public Class claSQLBulkCopy
         _TimeOut = 0
         _BatchSize = 0
         If _Connection.TransactionStarted Then
-            msbc = New System.Data.SqlClient.SqlBulkCopy(Connection.SQLConnection, SqlBulkCopyOptions.Default, CType(_Connection, claSQLConnection).SQLTransaction)
+            _SqlBulkCopy = New System.Data.SqlClient.SqlBulkCopy(Connection.SQLConnection, SqlBulkCopyOptions.Default, CType(_Connection, claSQLConnection).SQLTransaction)
         Else
-            msbc = New System.Data.SqlClient.SqlBulkCopy(Connection.SQLConnection)
+            _SqlBulkCopy = New System.Data.SqlClient.SqlBulkCopy(Connection.SQLConnection)
         End If
     End Sub
 
@@ -38,7 +38,7 @@ Public Class claSQLBulkCopy
 
         For Each dc As System.Data.DataColumn In p_DataTable.Columns
             If d_Column.ContainsKey(dc.ColumnName.ToUpper()) = True Then
-                msbc.ColumnMappings.Add(dc.ColumnName, d_Column(dc.ColumnName.ToUpper()))
+                _SqlBulkCopy.ColumnMappings.Add(dc.ColumnName, d_Column(dc.ColumnName.ToUpper()))
             End If
         Next
 
@@ -47,7 +47,7 @@ Public Class claSQLBulkCopy
     Public Overrides Sub Add_ColumnMapping(p_ColumnName As String)
         _ErrorMsg = ""
 
-        msbc.ColumnMappings.Add(p_ColumnName, p_ColumnName)
+        _SqlBulkCopy.ColumnMappings.Add(p_ColumnName, p_ColumnName)
         Return
 
     End Sub
@@ -55,7 +55,7 @@ Public Class claSQLBulkCopy
 
         _ErrorMsg = ""
 
-        msbc.ColumnMappings.Add(p_ColumnName_Datatable, p_ColumnName_db)
+        _SqlBulkCopy.ColumnMappings.Add(p_ColumnName_Datatable, p_ColumnName_db)
         Return
     End Sub
 
@@ -64,12 +64,12 @@ Public Class claSQLBulkCopy
 
         Try
 
-            msbc.DestinationTableName = "[" & p_DestinationTableName.Trim().Replace("]", "]]") & "]"
+            _SqlBulkCopy.DestinationTableName = "[" & p_DestinationTableName.Trim().Replace("]", "]]") & "]"
 
-            msbc.BulkCopyTimeout = _TimeOut
-            msbc.BatchSize = _BatchSize
+            _SqlBulkCopy.BulkCopyTimeout = _TimeOut
+            _SqlBulkCopy.BatchSize = _BatchSize
 
-            msbc.WriteToServer(p_Datatable)
+            _SqlBulkCopy.WriteToServer(p_Datatable)
 
             Return True
 
