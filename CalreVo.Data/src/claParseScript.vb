@@ -88,7 +88,7 @@ Public Class claCollectionBasesSQLSERVER
     <System.Runtime.InteropServices.ComVisible(False)> _
     Private ReadOnly Property Strconnexion() As String
         Get
-            If CType(_strNom, String) = String.Empty Then
+            If _strNom = String.Empty Then
                 _strNom = "nomutil"
                 _strPassword = "pass"
             End If
