@@ -162,8 +162,8 @@ Partial Public Class VSDataGrid
         For rowIdx = 0 To GetRowCount() - 1
             Dim objColumn As VSDataGridTextBoxColumn
             Dim rowStr As String = ""
-            Dim num1 As Object
-            Dim cga As String = ""
+            Dim cellValue As Object
+            Dim fieldText As String = ""
             Dim colIdx As Integer
             Dim nb As Integer = _tableStyle.GridColumnStyles.Count - 1
             ' Fields follow the same GetExportableColumn order as ExportVMCColumns, so row
@@ -171,44 +171,44 @@ Partial Public Class VSDataGrid
             For colIdx = 0 To nb
                 objColumn = GetExportableColumn(colIdx)
                 If Not objColumn Is Nothing Then
-                    num1 = _dataTable.Rows(rowIdx)(_tableStyle.GridColumnStyles(colIdx).MappingName)
-                    If IsDBNull(num1) Then
-                        cga = ""
+                    cellValue = _dataTable.Rows(rowIdx)(_tableStyle.GridColumnStyles(colIdx).MappingName)
+                    If IsDBNull(cellValue) Then
+                        fieldText = ""
                     Else
                         If objColumn.ColumnType = eTextBoxColumnType.Integer Then
-                            Dim nbValue As Integer = CType(num1, Integer)
-                            cga = nbValue.ToString(StringTable.cmj(41309))
+                            Dim nbValue As Integer = CType(cellValue, Integer)
+                            fieldText = nbValue.ToString(StringTable.cmj(41309))
                         Else
                             If objColumn.ColumnType = eTextBoxColumnType.Decimal Then
-                                Dim dblValue As Double = CType(num1, Double)
+                                Dim dblValue As Double = CType(cellValue, Double)
                                 ' Invariant culture keeps the decimal separator independent of
                                 ' the user's locale. DecimalDigits extra zeros fix the
                                 ' fraction width.
-                                cga = dblValue.ToString(StringTable.cmj(41307) + StrDup(objColumn.DecimalDigits, "0"c), CultureInfo.InvariantCulture)
+                                fieldText = dblValue.ToString(StringTable.cmj(41307) + StrDup(objColumn.DecimalDigits, "0"c), CultureInfo.InvariantCulture)
                             Else
                                 If objColumn.ColumnType = eTextBoxColumnType.Date Then
-                                    If IsDate(num1) Then
-                                        Dim dToComp As Date = CType(num1, Date)
+                                    If IsDate(cellValue) Then
+                                        Dim dToComp As Date = CType(cellValue, Date)
                                         If dToComp = objColumn.MinDate Then
-                                            cga = ""
+                                            fieldText = ""
                                         Else
-                                            cga = Format(dToComp, StringTable.cmj(41304))
+                                            fieldText = Format(dToComp, StringTable.cmj(41304))
                                         End If
                                     Else
-                                        cga = ""
+                                        fieldText = ""
                                     End If
                                 Else
                                     If objColumn.ColumnType = eTextBoxColumnType.Pourcent Then
                                         ' Percent values are stored scaled by 100, so 25 is
                                         ' exported as 0.25.
-                                        num1 = num1 / 100
-                                        cga = CType(num1, Double).ToString(StringTable.cmj(41252), CultureInfo.InvariantCulture)
+                                        cellValue = cellValue / 100
+                                        fieldText = CType(cellValue, Double).ToString(StringTable.cmj(41252), CultureInfo.InvariantCulture)
                                     Else
                                         If objColumn.ColumnType = eTextBoxColumnType.Boolean Then
-                                            Dim bCheck As Boolean = CType(num1, Boolean)
-                                            cga = bCheck.ToString()
+                                            Dim bCheck As Boolean = CType(cellValue, Boolean)
+                                            fieldText = bCheck.ToString()
                                         Else
-                                            cga = num1.ToString()
+                                            fieldText = cellValue.ToString()
                                         End If
                                     End If
                                 End If
@@ -218,7 +218,7 @@ Partial Public Class VSDataGrid
 
                     ' Fields are joined with no separator, so the length prefix alone marks
                     ' where each value ends.
-                    rowStr = String.Concat(rowStr, EncodeLengthPrefixed(cga))
+                    rowStr = String.Concat(rowStr, EncodeLengthPrefixed(fieldText))
                 End If
             Next
             resList.Add(rowStr)
