@@ -152,26 +152,26 @@ Partial Public Class VSDateTimeBox
             ' Scrolling needs at least three items. Smaller menus ignore the wheel.
             Select Case cm.Items.Count
                 Case Is >= 3
-                    Dim v As Boolean = (e.Delta > 0)
+                    Dim scrollUp As Boolean = (e.Delta > 0)
                     ' The items at the top and bottom edges of the visible area decide whether
                     ' there is room to scroll.
-                    Dim mni1 As ToolStripItem = cm.GetItemAt(cm.DisplayRectangle.Left, cm.DisplayRectangle.Top + cm.Padding.Top)
-                    Dim mni2 As ToolStripItem = cm.GetItemAt(cm.DisplayRectangle.Left, cm.DisplayRectangle.Bottom + cm.Padding.Bottom)
+                    Dim mniTop As ToolStripItem = cm.GetItemAt(cm.DisplayRectangle.Left, cm.DisplayRectangle.Top + cm.Padding.Top)
+                    Dim mniBottom As ToolStripItem = cm.GetItemAt(cm.DisplayRectangle.Left, cm.DisplayRectangle.Bottom + cm.Padding.Bottom)
                     cm.Select()
-                    Select Case v
+                    Select Case scrollUp
                         Case True
                             ' Scrolling up stops once _previousMenuItem is at the top, and
                             ' scrolling down stops once _clearMenuItem is at the bottom.
-                            If mni1 Is _previousMenuItem Then
+                            If mniTop Is _previousMenuItem Then
                             Else
-                                mni1.Select()
+                                mniTop.Select()
                                 SendKeys.SendWait(StringTable.cmj(35597))
                                 SendKeys.Flush()
                             End If
                         Case Else
-                            If mni2 Is _clearMenuItem Then
+                            If mniBottom Is _clearMenuItem Then
                             Else
-                                mni2.Select()
+                                mniBottom.Select()
                                 SendKeys.SendWait(StringTable.cmj(35592))
                                 SendKeys.Flush()
                             End If
