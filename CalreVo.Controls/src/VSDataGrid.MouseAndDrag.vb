@@ -347,11 +347,11 @@ Partial Public Class VSDataGrid
         End Select
     End Sub
 
-    Private Sub HandleCellEvent(ByVal gct As Object, ByVal cp As VSCellPositionEventArgs)
+    Private Sub HandleCellEvent(ByVal sender As Object, ByVal cp As VSCellPositionEventArgs)
         ResetColumnStyles()
     End Sub
 
-    Private Sub HandleDataChanged(ByVal gct As Object, ByVal e As EventArgs)
+    Private Sub HandleDataChanged(ByVal sender As Object, ByVal e As EventArgs)
         ResetColumnStyles()
     End Sub
 

@@ -398,8 +398,8 @@ Public Class VsDataGridViewCell
                 With OwningColumn
                     Dim val As String = .RelationName
                     Dim colR As String = .ColumnRelationName
-                    Dim ro1 As Object = row.DataBoundItem.GetChildRows(val)
-                    GetValeurRelation = ro1(colR)
+                    Dim childRows As Object = row.DataBoundItem.GetChildRows(val)
+                    GetValeurRelation = childRows(colR)
 
                 End With
             End If
