@@ -12,7 +12,7 @@ Public Class VSPickerCalendar
     ''' <summary>
     ''' Quick-choice dates for the eight buttons, indexed by button Tag.
     ''' </summary>
-    Private ff() As DateTime
+    Private m_quickdates() As DateTime
 
     Private m_currentdate As DateTime
     Private m_mindate As DateTime
@@ -52,7 +52,7 @@ Public Class VSPickerCalendar
         Me.m_titleforecolor = Color.Black
         Me.m_trailingforecolor = Color.PaleGoldenrod
         ' Upper bound 7, so eight elements, indexes 0..7.
-        Me.ff = New DateTime(7) {}
+        Me.m_quickdates = New DateTime(7) {}
         Me.m_location = New Point(0, 0)
     End Sub
 
@@ -332,16 +332,16 @@ Public Class VSPickerCalendar
 
     ''' <summary>
     ''' Builds eight quick-choice buttons, 120 by 19, stacked at x = left with a 3 px gap after
-    ''' the fourth. Their tops are 0, 19, 38, 57, 79, 98, 117, 136. Tag holds the index into ff.
+    ''' the fourth. Their tops are 0, 19, 38, 57, 79, 98, 117, 136. Tag holds the index into m_quickdates.
     ''' </summary>
     Private Sub DTpicker(ByVal left As Integer)
-        Dim tempw As DateTime
-        Dim tempt(7) As Button
+        Dim tomorrow As DateTime
+        Dim quickButtons(7) As Button
 
         Dim top As Integer = 0
         For x As Integer = 0 To 7
-            tempt(x) = New Button
-            With tempt(x)
+            quickButtons(x) = New Button
+            With quickButtons(x)
                 .Tag = x
                 .BackColor = Me.TitleBackColor
                 .TextAlign = ContentAlignment.MiddleCenter
@@ -354,35 +354,35 @@ Public Class VSPickerCalendar
             If x = 3 Then
                 top = top + 3
             End If
-            AddHandler tempt(x).Click, AddressOf CalendarButtonClicked
+            AddHandler quickButtons(x).Click, AddressOf CalendarButtonClicked
         Next
-        ' ff(0..3) are successive business days after today, each one searched from the day
-        ' after the previous. ff(4..7) are today plus 7, 14 and 21 days and plus one month,
+        ' m_quickdates(0..3) are successive business days after today, each one searched from the day
+        ' after the previous. m_quickdates(4..7) are today plus 7, 14 and 21 days and plus one month,
         ' each moved off a non-business day.
-        tempw = Today.AddDays(1)
-        Me.ff(0) = Me.Computedays(tempw)
-        Me.ff(1) = Me.Computedays(Me.ff(0).AddDays(1))
-        Me.ff(2) = Me.Computedays(Me.ff(1).AddDays(1))
-        Me.ff(3) = Me.Computedays(Me.ff(2).AddDays(1))
-        Me.ff(4) = Me.Computedays(Today.AddDays(7))
-        Me.ff(5) = Me.Computedays(Today.AddDays(14))
-        Me.ff(6) = Me.Computedays(Today.AddDays(21))
-        Me.ff(7) = Me.Computedays(Today.AddMonths(1))
+        tomorrow = Today.AddDays(1)
+        Me.m_quickdates(0) = Me.Computedays(tomorrow)
+        Me.m_quickdates(1) = Me.Computedays(Me.m_quickdates(0).AddDays(1))
+        Me.m_quickdates(2) = Me.Computedays(Me.m_quickdates(1).AddDays(1))
+        Me.m_quickdates(3) = Me.Computedays(Me.m_quickdates(2).AddDays(1))
+        Me.m_quickdates(4) = Me.Computedays(Today.AddDays(7))
+        Me.m_quickdates(5) = Me.Computedays(Today.AddDays(14))
+        Me.m_quickdates(6) = Me.Computedays(Today.AddDays(21))
+        Me.m_quickdates(7) = Me.Computedays(Today.AddMonths(1))
         ' Shows "None" when tomorrow needed no shift; otherwise shows the shifted date.
-        If DateTime.Compare(Me.ff(0), tempw) = 0 Then
-            tempt(0).Text = "None"
+        If DateTime.Compare(Me.m_quickdates(0), tomorrow) = 0 Then
+            quickButtons(0).Text = "None"
         Else
-            tempt(0).Text = Me.ff(0).ToString("dddd,  MMM dd, yyyy")
+            quickButtons(0).Text = Me.m_quickdates(0).ToString("dddd,  MMM dd, yyyy")
         End If
         Dim i As Integer
         For i = 1 To 3
-            tempt(i).Text = Me.ff(i).ToString("dddd,  MMM dd, yyyy")
+            quickButtons(i).Text = Me.m_quickdates(i).ToString("dddd,  MMM dd, yyyy")
         Next
-        tempt(4).Text = "Until eternity"
-        tempt(5).Text = "End of semester"
-        tempt(6).Text = "End of month"
-        tempt(7).Text = "End of year"
-        Me.frmDropCalendar.Controls.AddRange(tempt)
+        quickButtons(4).Text = "Until eternity"
+        quickButtons(5).Text = "End of semester"
+        quickButtons(6).Text = "End of month"
+        quickButtons(7).Text = "End of year"
+        Me.frmDropCalendar.Controls.AddRange(quickButtons)
     End Sub
 
     ''' <summary>
@@ -392,12 +392,12 @@ Public Class VSPickerCalendar
     ''' </summary>
     Private Function Computedays(ByVal [when] As DateTime) As DateTime
         Dim mdate As DateTime
-        Dim tempw = [when].DayOfWeek
-        If (tempw = DayOfWeek.Saturday) Then
+        Dim weekDay = [when].DayOfWeek
+        If (weekDay = DayOfWeek.Saturday) Then
             mdate = [when].AddDays(2)
         Else
-            tempw = [when].DayOfWeek
-            If (tempw = DayOfWeek.Sunday) Then
+            weekDay = [when].DayOfWeek
+            If (weekDay = DayOfWeek.Sunday) Then
                 mdate = [when].AddDays(1)
             Else
                 If ([when].Day = 25 And [when].Month = 12) Then
@@ -433,9 +433,9 @@ Public Class VSPickerCalendar
     End Sub
 
     Private Sub CalendarButtonClicked(ByVal sender As Object, ByVal e As EventArgs)
-        ' Tag is the button index 0..7, converted back to an integer to pick the matching ff
+        ' Tag is the button index 0..7, converted back to an integer to pick the matching m_quickdates
         ' date.
-        Me.mcaltemp.SelectionStart = Me.ff(CInt(Val(CType(sender, Button).Tag)))
+        Me.mcaltemp.SelectionStart = Me.m_quickdates(CInt(Val(CType(sender, Button).Tag)))
         Me.frmDropCalendar.DialogResult = DialogResult.OK
         RaiseEvent DateSelected(Me, New DateRangeEventArgs(Me.m_currentdate, Me.m_currentdate))
     End Sub
