@@ -221,7 +221,7 @@ Partial Public Class VSDataGridViewLiteLiteFilterBar
     ' METHOD: f_DrawTextBox
     '   Draw a single textbox based on a column
     '
-    Private Sub f_DrawTextBox(ByVal fl As Integer, ByVal dgc As VSDataGridViewLiteTextBoxColumn, ByVal rgx As Integer)
+    Private Sub f_DrawTextBox(ByVal fl As Integer, ByVal dgc As VSDataGridViewLiteTextBoxColumn, ByVal headerLeft As Integer)
 
         m_TextBoxes(fl) = New VSFilterTextBox
 
@@ -230,7 +230,7 @@ Partial Public Class VSDataGridViewLiteLiteFilterBar
             .ColumnType = CType(dgc.ColumnType, eFilterTextBoxColumnType)
             ' The box starts 2 pixels right of the header content's left edge and is one pixel
             ' narrower than the column.
-            .Left = rgx + 2
+            .Left = headerLeft + 2
             .Top = 2
             .Width = dgc.Width - 1
             .Height = Me.Height
@@ -263,7 +263,6 @@ Partial Public Class VSDataGridViewLiteLiteFilterBar
 
         filterTextBox = TryCast(sender, VSFilterTextBox)
         If filterTextBox IsNot Nothing Then
-            filterTextBox = CType(sender, VSFilterTextBox)
             ' Only boxes whose ColumnType is 0 are validated here. For any other type, a key-up
             ' never rebuilds the filter.
             If filterTextBox.ColumnType = 0 Then
