@@ -174,18 +174,18 @@ Partial Public Class VsDataGridViewColumnHeaderCell
     ''' </summary>
     Protected Overrides Sub OnClick(ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
 
-        Dim _mcp As System.Drawing.Point = VSDataGridView.CurrentClickPosition()
+        Dim clickPosition As System.Drawing.Point = VSDataGridView.CurrentClickPosition()
 #Region "Click logic"
         ' A click on the add button raises ButtonAddClick and skips the base click, sorting and
         ' column selection.
-        If IsInsideRectangle(_mcp, m_CurrentBounds) Then
+        If IsInsideRectangle(clickPosition, m_CurrentBounds) Then
             RaiseEvent ButtonAddClick(Me, e)
             Exit Sub
         End If
 
         ' A click on the group band raises GroupClick and may change the column selection, but
         ' never sorts.
-        If IsInsideGroupRectangle(_mcp, m_CurrentBounds) Then
+        If IsInsideGroupRectangle(clickPosition, m_CurrentBounds) Then
 
             RaiseEvent GroupClick(Me, e)
             MyBase.OnClick(e)
@@ -291,13 +291,13 @@ Partial Public Class VsDataGridViewColumnHeaderCell
     ''' band is also kept from the base handler.
     ''' </summary>
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs)
-        Dim _mcp As System.Drawing.Point = VSDataGridView.CurrentClickPosition()
-        If IsInsideRectangle(_mcp, m_CurrentBounds) Then
+        Dim clickPosition As System.Drawing.Point = VSDataGridView.CurrentClickPosition()
+        If IsInsideRectangle(clickPosition, m_CurrentBounds) Then
             m_ButtonPressed = True
             Exit Sub
         End If
 
-        If IsInsideGroupRectangle(_mcp, m_CurrentBounds) Then
+        If IsInsideGroupRectangle(clickPosition, m_CurrentBounds) Then
         Else
             MyBase.OnMouseDown(e)
         End If
