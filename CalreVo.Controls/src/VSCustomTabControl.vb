@@ -364,7 +364,7 @@ Partial Public Class VSCustomTabControl
             If (CType(TabPages(index), VSCustomTabPage).CouleurSpecifique = System.Drawing.Color.FromArgb(-1)) Then
 
                 ' Pages of any other type keep the ControlLight to ControlLightLight colours.
-                Select Case CType(CType(TabPages(index), VSCustomTabPage).TabState, VSCustomTabPage.eTabState)
+                Select Case CType(TabPages(index), VSCustomTabPage).TabState
                     Case VSCustomTabPage.eTabState.Default
                         c2 = SystemColors.ControlLightLight
                         c = SystemColors.ControlLight
