@@ -275,10 +275,10 @@ namespace ReflexClient.DataLayer
 
         public bool Get_Contact_Principal(int p_id_Societe)
         {
-            const string prt_0 = "SELECT crmd_contact.id_contact, crmd_contact.prenom, crmd_contact.nom FROM crmd_contact ";
-            const string prt_01 = "JOIN crmd_contact_societe ON crmd_contact.id_contact = crmd_contact_societe.id_contact ";
-            const string prt_02 = "WHERE crmd_contact_societe.principal=1 AND crmd_contact_societe.annule=0 AND id_societe=";
-            const string prt_03 = " ORDER BY date_consultation DESC, nom ASC";
+            const string SELECT_CONTACT_PRENOM_NOM = "SELECT crmd_contact.id_contact, crmd_contact.prenom, crmd_contact.nom FROM crmd_contact ";
+            const string JOIN_CONTACT_SOCIETE = "JOIN crmd_contact_societe ON crmd_contact.id_contact = crmd_contact_societe.id_contact ";
+            const string WHERE_PRINCIPAL_SOCIETE = "WHERE crmd_contact_societe.principal=1 AND crmd_contact_societe.annule=0 AND id_societe=";
+            const string ORDER_BY_CONSULTATION = " ORDER BY date_consultation DESC, nom ASC";
 
             bool isOk = false;
 
@@ -290,7 +290,7 @@ namespace ReflexClient.DataLayer
             _Result_Nom_Prenom = "";
 
             oDataReader = _oDataObjectProvider.NewDataReader();
-            oDataReader.CommandText = prt_0 + prt_01 + prt_02 + p_id_Societe + prt_03;
+            oDataReader.CommandText = SELECT_CONTACT_PRENOM_NOM + JOIN_CONTACT_SOCIETE + WHERE_PRINCIPAL_SOCIETE + p_id_Societe + ORDER_BY_CONSULTATION;
 
             if (oDataReader.ExecuteReader() == false)
             {
@@ -324,10 +324,10 @@ namespace ReflexClient.DataLayer
 
         public List<int> Get_List_Contact_Principal(int p_id_Societe)
         {
-            const string prt_0 = "SELECT crmd_contact.id_contact FROM crmd_contact ";
-            const string prt_02 = "JOIN crmd_contact_etablissement ON crmd_contact.id_contact = crmd_contact_etablissement.id_contact ";
-            const string prt_03 = "WHERE crmd_contact_etablissement.principal=1 AND crmd_contact_etablissement.annule=0 AND crmd_contact_etablissement.id_societe=";
-            const string prt_04 = " ORDER BY date_consultation DESC, nom ASC";
+            const string SELECT_ID_CONTACT = "SELECT crmd_contact.id_contact FROM crmd_contact ";
+            const string JOIN_CONTACT_ETABLISSEMENT = "JOIN crmd_contact_etablissement ON crmd_contact.id_contact = crmd_contact_etablissement.id_contact ";
+            const string WHERE_PRINCIPAL_SOCIETE = "WHERE crmd_contact_etablissement.principal=1 AND crmd_contact_etablissement.annule=0 AND crmd_contact_etablissement.id_societe=";
+            const string ORDER_BY_CONSULTATION = " ORDER BY date_consultation DESC, nom ASC";
 
             claDataReader oDataReader = null;
             int item;
@@ -337,7 +337,7 @@ namespace ReflexClient.DataLayer
             f_Raz_Result();
 
             oDataReader = _oDataObjectProvider.NewDataReader();
-            oDataReader.CommandText = prt_0 + prt_02 + prt_03 + p_id_Societe + prt_04;
+            oDataReader.CommandText = SELECT_ID_CONTACT + JOIN_CONTACT_ETABLISSEMENT + WHERE_PRINCIPAL_SOCIETE + p_id_Societe + ORDER_BY_CONSULTATION;
 
             if (oDataReader.ExecuteReader() == false)
             {
@@ -360,10 +360,10 @@ namespace ReflexClient.DataLayer
 
         public List<int> Get_List_Contact_Principal_Etablis(int p_id_Etablissement)
         {
-            const string prt_0 = "SELECT crmd_contact.id_contact FROM crmd_contact ";
-            const string prt_02 = "JOIN crmd_contact_etablissement ON crmd_contact.id_contact = crmd_contact_etablissement.id_contact ";
-            const string prt_03 = "WHERE crmd_contact_etablissement.principal_etablis=1 AND crmd_contact_etablissement.annule=0 AND crmd_contact_etablissement.id_etablissement=";
-            const string prt_04 = " ORDER BY date_consultation DESC, nom ASC";
+            const string SELECT_ID_CONTACT = "SELECT crmd_contact.id_contact FROM crmd_contact ";
+            const string JOIN_CONTACT_ETABLISSEMENT = "JOIN crmd_contact_etablissement ON crmd_contact.id_contact = crmd_contact_etablissement.id_contact ";
+            const string WHERE_PRINCIPAL_ETABLISSEMENT = "WHERE crmd_contact_etablissement.principal_etablis=1 AND crmd_contact_etablissement.annule=0 AND crmd_contact_etablissement.id_etablissement=";
+            const string ORDER_BY_CONSULTATION = " ORDER BY date_consultation DESC, nom ASC";
 
             claDataReader oDataReader = null;
             int item;
@@ -373,7 +373,7 @@ namespace ReflexClient.DataLayer
             f_Raz_Result();
 
             oDataReader = _oDataObjectProvider.NewDataReader();
-            oDataReader.CommandText = prt_0 + prt_02 + prt_03 + p_id_Etablissement + prt_04;
+            oDataReader.CommandText = SELECT_ID_CONTACT + JOIN_CONTACT_ETABLISSEMENT + WHERE_PRINCIPAL_ETABLISSEMENT + p_id_Etablissement + ORDER_BY_CONSULTATION;
 
             if (oDataReader.ExecuteReader() == false)
             {
