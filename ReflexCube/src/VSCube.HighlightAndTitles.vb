@@ -154,27 +154,27 @@ Partial Public Class VSCube
     End Sub 'LayoutControl
 
     Private Sub CalculateTitleSizes(ByVal g As Graphics)
-        Dim f As Single = 4.0#
-        Dim single_1, single_2, single_3 As Single
-        single_1 = 20.0#
+        Dim titleSpacing As Single = 4.0#
+        Dim titlePadding, titlesHeight, titlesWidth As Single
+        titlePadding = 20.0#
         Me.MainTitle.CalculateSize(g)
         Me.ColumnTitle.CalculateSize(g)
         Me.LabelTitle.CalculateSize(g)
         Me.DataTitle.CalculateSize(g)
-        single_3 = Me.MainTitle.Width + single_1
-        single_2 = Me.MainTitle.Height
-        single_3 = Math.Max(single_3, Me.ColumnTitle.Width + single_1)
-        single_3 = Math.Max(single_3, Me.LabelTitle.Width + single_1)
-        single_3 = Math.Max(single_3, Me.DataTitle.Width + single_1)
-        If Me.LabelTitle.Height > 0.0# Then single_2 = single_2 + (f + Me.LabelTitle.Height)
-        If Me.ColumnTitle.Height > 0.0# Then single_2 = single_2 + (f + Me.ColumnTitle.Height)
-        If Me.DataTitle.Height > 0.0# Then single_2 = single_2 + (f + Me.DataTitle.Height)
+        titlesWidth = Me.MainTitle.Width + titlePadding
+        titlesHeight = Me.MainTitle.Height
+        titlesWidth = Math.Max(titlesWidth, Me.ColumnTitle.Width + titlePadding)
+        titlesWidth = Math.Max(titlesWidth, Me.LabelTitle.Width + titlePadding)
+        titlesWidth = Math.Max(titlesWidth, Me.DataTitle.Width + titlePadding)
+        If Me.LabelTitle.Height > 0.0# Then titlesHeight = titlesHeight + (titleSpacing + Me.LabelTitle.Height)
+        If Me.ColumnTitle.Height > 0.0# Then titlesHeight = titlesHeight + (titleSpacing + Me.ColumnTitle.Height)
+        If Me.DataTitle.Height > 0.0# Then titlesHeight = titlesHeight + (titleSpacing + Me.DataTitle.Height)
         Me.TitleBounds = New Rectangle
         With Me.TitleBounds
             .X = 0
             .Y = 0
-            .Width = Convert.ToInt32(Math.Ceiling(single_3))
-            .Height = Convert.ToInt32(Math.Ceiling(single_2))
+            .Width = Convert.ToInt32(Math.Ceiling(titlesWidth))
+            .Height = Convert.ToInt32(Math.Ceiling(titlesHeight))
         End With
         Me.AxisTop = Me._verticalMargin + Me.TitleBounds.Height
         If Me.HasChanges Then
@@ -202,7 +202,7 @@ Partial Public Class VSCube
         Dim rect As Rectangle
         Dim sf As New StringFormat
         Dim i_AxisWidth As Integer = Me._columnAxis.Width + Me._rowAxis.Width
-        Dim single_0 As Single = 4.0#
+        Dim titleSpacing As Single = 4.0#
         Me.MainTitle.CalculateSize(g)
         Me.ColumnTitle.CalculateSize(g)
         Me.LabelTitle.CalculateSize(g)
@@ -220,8 +220,8 @@ Partial Public Class VSCube
         g.DrawString(Me.MainTitle.Text, Me.MainTitle.TextFont, New SolidBrush(Me.ForeColor), Me.TitleBounds, sf)
         rect = Me.TitleBounds
         rect.X = Me.TitleBounds.X + (Me.TitleBounds.Width - Me.LabelTitle.Width) \ 2
-        rect.Y = rect.Y + (Me.MainTitle.Height + single_0)
-        rect.Height = rect.Height - (Me.MainTitle.Height + single_0)
+        rect.Y = rect.Y + (Me.MainTitle.Height + titleSpacing)
+        rect.Height = rect.Height - (Me.MainTitle.Height + titleSpacing)
         g.DrawString(Me.LabelTitle.Label1 & ": ", Me.LabelTitle.LabelFont, New SolidBrush(Me.ForeColor), rect.Location)
         rect.X = rect.X + Me.LabelTitle.Label1Width
         If Me.LabelTitle.Text.Length > 0 Then
@@ -236,16 +236,16 @@ Partial Public Class VSCube
             g.DrawString(Me.AxisTitle.Text2, Me.AxisTitle.TextFont, New SolidBrush(Me.ForeColor), rect.Location)
         End If
         rect.X = Me.TitleBounds.X
-        rect.Y = rect.Y + (Me.LabelTitle.Height + single_0)
-        rect.Height = rect.Height - (Me.LabelTitle.Height + single_0)
+        rect.Y = rect.Y + (Me.LabelTitle.Height + titleSpacing)
+        rect.Height = rect.Height - (Me.LabelTitle.Height + titleSpacing)
         If Me.ColumnTitle.Text.Length > 0 Then
             sf.Alignment = StringAlignment.Center
             sf.LineAlignment = StringAlignment.Near
             sf.Trimming = StringTrimming.EllipsisCharacter
             sf.FormatFlags = StringFormatFlags.NoWrap
             g.DrawString(Me.ColumnTitle.Text, Me.ColumnTitle.TextFont, New SolidBrush(Me.ForeColor), rect, sf)
-            rect.Y = rect.Y + (Me.ColumnTitle.Height + single_0)
-            rect.Height = rect.Height - (Me.ColumnTitle.Height + single_0)
+            rect.Y = rect.Y + (Me.ColumnTitle.Height + titleSpacing)
+            rect.Height = rect.Height - (Me.ColumnTitle.Height + titleSpacing)
         End If
         If Me.HasChanges Then
             sf.Alignment = StringAlignment.Center
