@@ -196,7 +196,7 @@ Partial Public Class VSCube
         Dim lMeasure As VSCubeMeasure
         Dim lLine As VSCubeHeader
         Dim lCol As VSCubeHeader
-        Dim lCpt3 As Integer
+        Dim lLevel As Integer
         Dim lCpt As Integer
 
         lResult += vbCrLf + vbCrLf + vbCrLf + StrDup(50, "*") + "*" + vbCrLf + "*** Measures ***" + vbCrLf + vbCrLf + vbCrLf
@@ -207,8 +207,8 @@ Partial Public Class VSCube
 
         lResult += vbCrLf + vbCrLf + vbCrLf + StrDup(50, "*") + "*" + vbCrLf + "*** Columns Axis Headers ***" + vbCrLf + vbCrLf + vbCrLf
 
-        For lCpt3 = 3 - _columnAxis.NbLevels To 2
-            lResult += _columnAxis.Level(lCpt3).BuildSortDescriptor()
+        For lLevel = 3 - _columnAxis.NbLevels To 2
+            lResult += _columnAxis.Level(lLevel).BuildSortDescriptor()
         Next
 
         For Each lCol In _columnAxis.Headers
@@ -217,8 +217,8 @@ Partial Public Class VSCube
 
         lResult += vbCrLf + vbCrLf + vbCrLf + StrDup(50, "*") + "*" + vbCrLf + "*** Line Axis Headers ***" + vbCrLf + vbCrLf + vbCrLf
 
-        For lCpt3 = 3 - _rowAxis.NbLevels To 2
-            lResult += _rowAxis.Level(lCpt3).BuildSortDescriptor()
+        For lLevel = 3 - _rowAxis.NbLevels To 2
+            lResult += _rowAxis.Level(lLevel).BuildSortDescriptor()
         Next
 
         lCpt = 0
