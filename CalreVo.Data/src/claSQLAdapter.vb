@@ -214,7 +214,7 @@ Public Class claSQLAdapter
                 If (Not _ErrorMsg.Contains("(SELECT permission denied on object " & Chr(39))) Then
                     If (Not _ErrorMsg.Contains(" is not empty.) (UPDATE permission denied on object " & Chr(39))) Then
                         Threading.Thread.Sleep(100)
-                        GoTo sk1
+                        GoTo NextAttempt
                     End If
                 End If
 
@@ -226,7 +226,7 @@ Public Class claSQLAdapter
 
             End Try
 
-sk1:
+NextAttempt:
             l_NumAttempts += 1
         End While
 
