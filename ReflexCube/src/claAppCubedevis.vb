@@ -16,10 +16,10 @@ Public Class claAppCubedevis
     Public Sub New(ByVal p_oBag As claBag, ByVal p_Id_env As Integer, ByVal p_DepuisSynchro As Boolean,
                    ByVal p_DepuisFicheSociete As Boolean, ByVal p_Lite As Boolean)
         MyBase.New(p_oBag, p_Id_env, p_DepuisSynchro, p_DepuisFicheSociete, p_Lite)
-        bl()
+        InitialiserInstance()
         MyBase.Initialiser_Cube()
     End Sub
-    Private Sub bl()
+    Private Sub InitialiserInstance()
         _TypeCube = eTypeCube.cubeDevis
         _NomTableCube = "CubeDevis"
         _Abreviation = "DEV"
@@ -43,7 +43,7 @@ Public Class claAppCubedevis
             _Result_Count = -1
             Return loSuccess
         End If
-        _Result_Count = CType(_oDataCube, claDataAccess4).Result_Count
+        _Result_Count = _oDataCube.Result_Count
         Return loSuccess
     End Function
 
