@@ -28,8 +28,8 @@ Partial Public Class claAppSynchroCRM
         iId_action = p_iId_Action
         riseProgress(iId_action, "")
 
-        If Not avx.Fill_Detail_Doc_Body(oDS_Doc, p_iId_Ligne) Then
-            _ErrorMsg = avx.ErrorMsg
+        If Not m_oDataDocClient.Fill_Detail_Doc_Body(oDS_Doc, p_iId_Ligne) Then
+            _ErrorMsg = m_oDataDocClient.ErrorMsg
             Return False
         End If
 
@@ -38,8 +38,8 @@ Partial Public Class claAppSynchroCRM
         iId_action += p_iIncrement_Action
         riseProgress(iId_action, "")
 
-        If Not avy.Fill_Detail_Doc_Body(oDS_Doc, p_iId_Ligne) Then
-            _ErrorMsg = avy.ErrorMsg
+        If Not m_oDataDocServeur.Fill_Detail_Doc_Body(oDS_Doc, p_iId_Ligne) Then
+            _ErrorMsg = m_oDataDocServeur.ErrorMsg
             Return False
         End If
 
@@ -53,8 +53,8 @@ Partial Public Class claAppSynchroCRM
         iId_action += p_iIncrement_Action
         riseProgress(iId_action, "")
 
-        If Not avx.Update_Detail_Doc_Body(oDS_Doc) Then
-            _ErrorMsg = avx.ErrorMsg
+        If Not m_oDataDocClient.Update_Detail_Doc_Body(oDS_Doc) Then
+            _ErrorMsg = m_oDataDocClient.ErrorMsg
             Return False
         End If
 
@@ -72,16 +72,16 @@ Partial Public Class claAppSynchroCRM
 
         If m_Flag_DocHeader_Annulation_Client Then
             riseProgress(10, Loc.GetText(Asy.IdRes, "", "", New String() {}))
-            If Not avx.Delete_Doc_Bodys_Annules() Then
-                _ErrorMsg = avx.ErrorMsg
+            If Not m_oDataDocClient.Delete_Doc_Bodys_Annules() Then
+                _ErrorMsg = m_oDataDocClient.ErrorMsg
                 Return False
             End If
         End If
 
         If m_Flag_DocHeader_Annulation_Serveur Then
             riseProgress(15, Loc.GetText(Asy.IdRes, "", "", New String() {}))
-            If Not avy.Delete_Doc_Bodys_Annules() Then
-                _ErrorMsg = avy.ErrorMsg
+            If Not m_oDataDocServeur.Delete_Doc_Bodys_Annules() Then
+                _ErrorMsg = m_oDataDocServeur.ErrorMsg
                 Return False
             End If
         End If

@@ -33,8 +33,8 @@ Partial Public Class claAppSynchroCRM
         End If
         riseProgress(20, Loc.GetText(Asy.IdRes, "SYNCHRO_DOC_VERIF_INTEGRITE", "Vérification de l'intégrité des exports des documents..."))
         m_oReflexDbServeur.UseBaseCRM()
-        If Not avy.Fill_Liste_Id_Body_Manquant_Serveur(odsIdBodyManquants) Then
-            _ErrorMsg = avy.ErrorMsg
+        If Not m_oDataDocServeur.Fill_Liste_Id_Body_Manquant_Serveur(odsIdBodyManquants) Then
+            _ErrorMsg = m_oDataDocServeur.ErrorMsg
             Return False
         End If
 
@@ -58,8 +58,8 @@ Partial Public Class claAppSynchroCRM
             iRowCount = 0
             For Each dr In odsIdBodyManquants.Tables(0).Rows
                 dsBody = New dsDocBody0
-                If Not avx.Fill_Detail_Doc_Body(dsBody, dr("id_doc")) Then
-                    _ErrorMsg = avx.ErrorMsg
+                If Not m_oDataDocClient.Fill_Detail_Doc_Body(dsBody, dr("id_doc")) Then
+                    _ErrorMsg = m_oDataDocClient.ErrorMsg
                     Return False
                 Else
 
@@ -102,8 +102,8 @@ Partial Public Class claAppSynchroCRM
                         '      et fin de la synchro pour CE document
                         ' ------------------------------------------------------------------------------------
                         drBody.SetAdded()
-                        If Not avy.Update_Detail_Doc_Body(dsBody) Then
-                            _ErrorMsg = avy.ErrorMsg
+                        If Not m_oDataDocServeur.Update_Detail_Doc_Body(dsBody) Then
+                            _ErrorMsg = m_oDataDocServeur.ErrorMsg
                             Return False
                         Else
                             m_oReflexDbServeur.UseBaseCRM()
@@ -184,8 +184,8 @@ Partial Public Class claAppSynchroCRM
         ' ------------------------------------------------------
         m_oReflexDbClientLocale.UseBaseCRM()
         m_oAppPJ = New claAppPJ(_oBag, x)
-        If Not avx.Fill_Liste_Id_Body_Manquant_Client(x, dsHeader) Then
-            _ErrorMsg = avx.ErrorMsg
+        If Not m_oDataDocClient.Fill_Liste_Id_Body_Manquant_Client(x, dsHeader) Then
+            _ErrorMsg = m_oDataDocClient.ErrorMsg
             Return False
         End If
 
@@ -224,14 +224,14 @@ Partial Public Class claAppSynchroCRM
                 SynchronizeActionDOFresh_SensCliinetCRM_NormalCRM()
                 m_oReflexDbClientLocale.UseBaseDoc()
             End If
-            If Not avy.Fill_Detail_Doc_Body(dsBody, drHeader.id_doc) Then
-                _ErrorMsg = avy.ErrorMsg
+            If Not m_oDataDocServeur.Fill_Detail_Doc_Body(dsBody, drHeader.id_doc) Then
+                _ErrorMsg = m_oDataDocServeur.ErrorMsg
                 Return False
             End If
             If dsBody.crmd_doc_body.Rows.Count = 1 Then
                 CType(dsBody.crmd_doc_body.Rows(0), dsDocBody0.crmd_doc_bodyRow).SetAdded()
-                If Not avx.Update_Detail_Doc_Body(dsBody) Then
-                    _ErrorMsg = avx.ErrorMsg
+                If Not m_oDataDocClient.Update_Detail_Doc_Body(dsBody) Then
+                    _ErrorMsg = m_oDataDocClient.ErrorMsg
                     Return False
                 End If
                 _tbRowsInserted += 1

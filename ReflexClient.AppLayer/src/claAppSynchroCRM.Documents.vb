@@ -1,8 +1,8 @@
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 #Region "Attributes"
-    Private avx As DataLayer.claDataDoc
-    Private avy As DataLayer.claDataDoc
+    Private m_oDataDocClient As DataLayer.claDataDoc
+    Private m_oDataDocServeur As DataLayer.claDataDoc
 #End Region
 #Region "méthodes publiques"
     Public Function Effectue_Session_Synchro_Documents_Ponctuelle(p_Tab_Id_Doc As List(Of Integer)) As Boolean
@@ -23,9 +23,9 @@ Partial Public Class claAppSynchroCRM
 
         If Verifier_Connexion_Serveur() = False Then Nb_Erreurs += 1 : m_CompteRendu_Session = _ErrorMsg : solRetour = False : Return solRetour
 
-        avx = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
+        m_oDataDocClient = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
 
-        avy = New DataLayer.claDataDoc(0, 0, m_oReflexDbServeur)
+        m_oDataDocServeur = New DataLayer.claDataDoc(0, 0, m_oReflexDbServeur)
 
         solIncrementationProgress = 60 \ p_Tab_Id_Doc.Count
 
@@ -78,9 +78,9 @@ Partial Public Class claAppSynchroCRM
             solRetour = False : Return solRetour
         End If
 
-        avx = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
+        m_oDataDocClient = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
 
-        avy = New DataLayer.claDataDoc(0, 0, m_oReflexDbServeur)
+        m_oDataDocServeur = New DataLayer.claDataDoc(0, 0, m_oReflexDbServeur)
 
         If m_Flag_DocHeader_Annulation_Client OrElse m_Flag_DocHeader_Annulation_Serveur Then
             If Epurer_Doc_Bodys_Annules() = False Then
@@ -144,13 +144,13 @@ Partial Public Class claAppSynchroCRM
 
         Call InitIndicateursSession()
 
-        avx = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
+        m_oDataDocClient = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
 
         m_oReflexDbClientLocale.UseBaseDoc()
 
         Call riseProgress(30, Loc.GetText(Asy.IdRes, t.bdy("", 58971), t.bdy("", 59167), New String() {}))
 
-        If avx.Delete_Doc_Bodys_Annules() = False Then
+        If m_oDataDocClient.Delete_Doc_Bodys_Annules() = False Then
             m_CompteRendu_Session = Loc.GetText(Asy.IdRes, t.bdy("", 62964), t.bdy("", 59623), New String() {})
             m_CompteRendu_Session &= Environment.NewLine & _ErrorMsg
             m_oReflexDbClientLocale.UseBaseCRM()
@@ -182,8 +182,8 @@ Partial Public Class claAppSynchroCRM
     ' Les pièces jointes et les documents du poste et du serveur
     Private Function Init_PJ() As Boolean
         m_oAppPJ = New claAppPJ(_oBag, eSchemaTable.Defaut)
-        avx = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
-        avy = New DataLayer.claDataDoc(0, 0, m_oReflexDbServeur)
+        m_oDataDocClient = New DataLayer.claDataDoc(0, 0, m_oReflexDbClientLocale)
+        m_oDataDocServeur = New DataLayer.claDataDoc(0, 0, m_oReflexDbServeur)
         Return True
     End Function
 
