@@ -5,10 +5,10 @@ Imports ReflexClient.DataLayer
 Partial Public Class claAppSynchroCRM
     Inherits claAppRoot
 
-    Private asp As Object
-    Private asq As Object
-    Private asr As Object
-    Private ass As Integer
+    Private m_ValEntiereApres As Object
+    Private m_ValTextApres As Object
+    Private m_ValDatetimeApres As Object
+    Private m_NumModifSession As Integer
 
     Private Function Test_Create_Liste_Field_For_Attributes(ByVal ligne_modif As dsModif0.crms_modifRow) As String
         Dim resultat As String
@@ -41,7 +41,7 @@ Partial Public Class claAppSynchroCRM
 
         If Not m_oReflexDbServeur.Get_Modif_Histo Then Exit Function
 
-        ass += 1
+        m_NumModifSession += 1
 
         ds_histo = New dsModifHisto0()
         rw = ds_histo.crmx_modif_histo.Newcrmx_modif_histoRow
@@ -55,7 +55,7 @@ Partial Public Class claAppSynchroCRM
             .id_session = m_oReflexDbServeur.Id_Session
             .date_modif = ligne_modif.date_modif
 
-            .num_modif_session = ass
+            .num_modif_session = m_NumModifSession
 
             .id_colonne = ligne_modif.id_colonne
 
@@ -65,10 +65,10 @@ Partial Public Class claAppSynchroCRM
                 .val_entiere_avant = ligne_modif.val_entiere
             End If
 
-            If IsDBNull(asp) Then
+            If IsDBNull(m_ValEntiereApres) Then
                 .Setval_entiere_apresNull()
             Else
-                .val_entiere_apres = asp
+                .val_entiere_apres = m_ValEntiereApres
             End If
 
             If ligne_modif.Isval_textNull Then
@@ -77,10 +77,10 @@ Partial Public Class claAppSynchroCRM
                 .val_text_avant = ligne_modif.val_text
             End If
 
-            If IsDBNull(asq) Then
+            If IsDBNull(m_ValTextApres) Then
                 .Setval_text_apresNull()
             Else
-                .val_text_apres = asq
+                .val_text_apres = m_ValTextApres
             End If
 
             If ligne_modif.Isval_datetimeNull Then
@@ -89,10 +89,10 @@ Partial Public Class claAppSynchroCRM
                 .val_datetime_avant = ligne_modif.val_datetime
             End If
 
-            If IsDBNull(asr) Then
+            If IsDBNull(m_ValDatetimeApres) Then
                 .Setval_datetime_apresNull()
             Else
-                .val_datetime_apres = asr
+                .val_datetime_apres = m_ValDatetimeApres
             End If
 
         End With
@@ -124,7 +124,7 @@ Partial Public Class claAppSynchroCRM
         ds_histo = New dsModifHisto0()
         rw = ds_histo.crmx_modif_histo.Newcrmx_modif_histoRow
 
-        ass += 1
+        m_NumModifSession += 1
 
         With rw
             .id_table = id_table
@@ -135,7 +135,7 @@ Partial Public Class claAppSynchroCRM
             .id_cle_table = id_cle_table
             .id_colonne = 252
 
-            .num_modif_session = ass
+            .num_modif_session = m_NumModifSession
 
             .Setval_entiere_avantNull()
             .Setval_entiere_apresNull()
@@ -171,12 +171,12 @@ Partial Public Class claAppSynchroCRM
         ds_histo = New dsModifHisto0()
         rw = ds_histo.crmx_modif_histo.Newcrmx_modif_histoRow
 
-        ass += 1
+        m_NumModifSession += 1
 
         With rw
             .id_modif_histo = m_oReflexDbServeur.Id_Modif_Histo
             .id_session = m_oReflexDbServeur.Id_Session
-            .num_modif_session = ass
+            .num_modif_session = m_NumModifSession
             .id_modif = id_modif
             .id_table = id_table
             .id_cle_table = id_cle_table
@@ -227,7 +227,7 @@ Partial Public Class claAppSynchroCRM
 
         If Not m_oReflexDbServeur.Get_Modif_Histo Then Exit Function
 
-        ass += 1
+        m_NumModifSession += 1
 
         ' Ajout de la modification ds crmx_modif_histo
         W_Doc_Body = New dsModifHisto0
@@ -236,7 +236,7 @@ Partial Public Class claAppSynchroCRM
         With rw_mh
             .id_modif_histo = m_oReflexDbServeur.Id_Modif_Histo
             .id_session = m_oReflexDbServeur.Id_Session
-            .num_modif_session = ass
+            .num_modif_session = m_NumModifSession
             .id_modif = 0
             .id_table = 107
             .id_cle_table = ligne_doc_body.id_doc
