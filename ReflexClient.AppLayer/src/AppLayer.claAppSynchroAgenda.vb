@@ -106,12 +106,12 @@ Partial Public Class claAppSynchroAgenda
     End Function
 
     Private Function evt_Find(ByVal x As String) As dsAgendaEvt2.dtEvenementRow
-        Dim xxx() As dsAgendaEvt2.dtEvenementRow
+        Dim lignes() As dsAgendaEvt2.dtEvenementRow
         Dim r As dsAgendaEvt2.dtEvenementRow
 
-        xxx = CType(m_synchroEvtArray.dtEvenement.Select(String.Format("agenda_uid='{0}'", x)), dsAgendaEvt2.dtEvenementRow())
-        If xxx.Length > 0 Then
-            r = xxx(0)
+        lignes = CType(m_synchroEvtArray.dtEvenement.Select(String.Format("agenda_uid='{0}'", x)), dsAgendaEvt2.dtEvenementRow())
+        If lignes.Length > 0 Then
+            r = lignes(0)
         Else
             r = Nothing
         End If
@@ -119,12 +119,12 @@ Partial Public Class claAppSynchroAgenda
     End Function
 
     Private Function evtSynchro_Find(ByVal x As String) As dsAgendaEvt2.dtEvtSynchroniseRow
-        Dim xxx() As dsAgendaEvt2.dtEvtSynchroniseRow
+        Dim lignes() As dsAgendaEvt2.dtEvtSynchroniseRow
         Dim r As dsAgendaEvt2.dtEvtSynchroniseRow
 
-        xxx = CType(m_synchroEvtArray.dtEvtSynchronise.Select(String.Format("id_synchro='{0}'", x)), dsAgendaEvt2.dtEvtSynchroniseRow())
-        If xxx.Length > 0 Then
-            r = xxx(0)
+        lignes = CType(m_synchroEvtArray.dtEvtSynchronise.Select(String.Format("id_synchro='{0}'", x)), dsAgendaEvt2.dtEvtSynchroniseRow())
+        If lignes.Length > 0 Then
+            r = lignes(0)
         Else
             r = Nothing
         End If
@@ -132,19 +132,19 @@ Partial Public Class claAppSynchroAgenda
     End Function
 #Region "Evénement"
     Private Function Evt_SansImportSansExport(ByVal x As Int16, ByVal reflexEvt As CalendarEvent) As Boolean
-        Dim xxx() As dsAgendaEvt2.dtEvenementRow
+        Dim lignes() As dsAgendaEvt2.dtEvenementRow
         Dim i As Integer
         Dim evt As dsAgendaEvt2.dtEvenementRow
 
         '1) pas de d'import et pas d'export
         'et synchro possible
 
-        xxx = CType(m_synchroEvtArray.dtEvenement.Select(String.Format("id_etat<>{1} and date_debut_utc='{0}'",
+        lignes = CType(m_synchroEvtArray.dtEvenement.Select(String.Format("id_etat<>{1} and date_debut_utc='{0}'",
             SqlTools.PrepareDateTime(reflexEvt.DateDebUtc), x)), dsAgendaEvt2.dtEvenementRow())
-        If xxx.Length > 0 Then
+        If lignes.Length > 0 Then
             i = 0
-            Do While i < xxx.Length
-                evt = xxx(i)
+            Do While i < lignes.Length
+                evt = lignes(i)
                 'Test si le titre est identique
                 If Me.evt_txtSujet(evt) = reflexEvt.Titre Then
                     'On regarde s'il contient un Uid dejà utilisé dans la synchro en cours
