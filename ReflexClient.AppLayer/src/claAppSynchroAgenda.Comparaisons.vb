@@ -38,25 +38,25 @@ Partial Public Class claAppSynchroAgenda
 
 	Private Function ComparerLieuSync(ByVal x As dtEvenementRow) As Boolean
 
-		Dim meme As Boolean
+		Dim identique As Boolean
 
 		If CType(x.id_table, eSchemaTable) = eSchemaTable.AgendaRdv Then
 
 			If x.Issync_lieuNull Then
-				meme = String.IsNullOrWhiteSpace(x.lieu)
+				identique = String.IsNullOrWhiteSpace(x.lieu)
 			ElseIf x.lieu = x.sync_lieu Then
-				meme = True
+				identique = True
 			Else
-				meme = False
+				identique = False
 			End If
 
 		Else
 
-			meme = True
+			identique = True
 
 		End If
 
-		Return meme
+		Return identique
 
 	End Function
 
@@ -105,7 +105,7 @@ Partial Public Class claAppSynchroAgenda
 
 	Private Function ComparerHrsDateDebut(ByVal x As dtEvenementRow) As Boolean
 
-		Dim meme As Boolean = True
+		Dim identique As Boolean = True
 
 		If x.Issync_date_debutNull OrElse
 			x.Issync_date_finNull OrElse
@@ -113,13 +113,13 @@ Partial Public Class claAppSynchroAgenda
 		   x.date_fin <> x.sync_date_fin OrElse
 		   x.journee_entiere <> x.sync_journee_entiere Then
 
-			meme = False
+			identique = False
 
 			'remarque : il n'y a pas d'action
 
 		End If
 
-		Return meme
+		Return identique
 
 	End Function
 #End Region
@@ -127,7 +127,7 @@ Partial Public Class claAppSynchroAgenda
 #Region ""
 	Private Function ComparerPlageRdv(ByVal x As dtEvenementRow, ByVal evt As CalendarEvent) As Boolean
 
-		Dim meme As Boolean
+		Dim identique As Boolean
 
 		If CType(x.id_table, eSchemaTable) = eSchemaTable.AgendaTache Then
 
@@ -142,12 +142,12 @@ Partial Public Class claAppSynchroAgenda
 		If x.date_debut <> evt.DateDebUtc OrElse
 		   x.date_fin <> evt.DateFinUtc OrElse
 		   x.journee_entiere <> evt.TouteJournee Then
-			meme = False
+			identique = False
 		Else
-			meme = True
+			identique = True
 		End If
 
-		Return meme
+		Return identique
 
 	End Function
 #End Region
