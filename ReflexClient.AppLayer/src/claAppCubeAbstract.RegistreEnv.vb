@@ -17,7 +17,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
 #Region "Variables en lecture"
 
-    Private lz As String
+    Private _Valeur_MotCle_App As String
 
     Private _Date_Derniere_Maj_Codes_Consolides As DateTime
 
@@ -403,7 +403,7 @@ Partial Public MustInherit Class claAppCubeAbstract
     Public Function Debug_Remplacer_MotsCles_SQL(ByVal p_ChaineSQL As String) As String
 
         Dim indderniervirgule As Integer
-        Dim lol As Integer
+        Dim indespace As Integer
 
         Dim oldesttype As String
         Dim soldecode As String = ""
@@ -412,20 +412,20 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         p_ChaineSQL = p_ChaineSQL.Replace(EDUC_MOTCLE_RES_AXETEMPOREL, "'" & Me._oDataExtractor.DateFactory.NomSQL_AxeTemporel & "'")
 
-        p_ChaineSQL = p_ChaineSQL.Replace(EDUC_MOTCLE_APP_CAMPUS, "'" & Me.lz & "'")
+        p_ChaineSQL = p_ChaineSQL.Replace(EDUC_MOTCLE_APP_CAMPUS, "'" & Me._Valeur_MotCle_App & "'")
 
-        p_ChaineSQL = p_ChaineSQL.Replace(EDUC_MOTCLE_APP_MODULE, "'" & Me.lz & "'")
+        p_ChaineSQL = p_ChaineSQL.Replace(EDUC_MOTCLE_APP_MODULE, "'" & Me._Valeur_MotCle_App & "'")
 
         indderniervirgule = p_ChaineSQL.IndexOf(EDUC_MOTCLE_CODE_OLDEST)
 
         'Ok dans le cas où il y a plusieurs mots clés OLDEST sur une ligne
         Do While indderniervirgule > -1
 
-            lol = p_ChaineSQL.IndexOf(" ", indderniervirgule)
+            indespace = p_ChaineSQL.IndexOf(" ", indderniervirgule)
 
-            If lol > -1 Then
+            If indespace > -1 Then
 
-                oldesttype = p_ChaineSQL.Substring(indderniervirgule, lol - indderniervirgule + 1)
+                oldesttype = p_ChaineSQL.Substring(indderniervirgule, indespace - indderniervirgule + 1)
 
                 soldecode = Me._oDataExtractor.Debug_SQL_ExecuteScalar("select " & oldesttype, Me._Date_Reference).ToString()
 
