@@ -124,17 +124,17 @@ Partial Public Class claAppSynchroCRM
     ''' <param name="p_i">l'index de l'action</param>
     ''' <param name="p_tot">le total d'action</param>
     Private Sub f_SetProgress(ByVal p_i As Integer, ByVal p_tot As Integer)
-        Dim thrs As Short = 1
+        Dim intervalle As Short = 1
         If p_tot < 20 Then
-            thrs = 1
+            intervalle = 1
         ElseIf p_tot < 100 Then
-            thrs = 5
+            intervalle = 5
         ElseIf p_tot < 200 Then
-            thrs = 10
+            intervalle = 10
         Else
-            thrs = 20
+            intervalle = 20
         End If
-        If p_i Mod thrs = 0 Then
+        If p_i Mod intervalle = 0 Then
             m_currentActionMessageProgress = p_i & "" & p_tot
             RaiseEvent ev_RafraichirFenetreProgression(Me, New ProcessingStepEventArgs(m_currentStepIndexProgress, m_currentActionCodeProgress, m_currentActionMessageProgress))
         End If
