@@ -146,7 +146,7 @@ Partial Public Class claAppSynchroCRM
     End Sub
 
     'Script de modification de la base serveur
-    Private Function bac() As Boolean
+    Private Function Recuperer_Tables_Parametres_Serveur() As Boolean
         Dim l_top_all_ok As Boolean
         Dim l_has_error As Boolean
         l_top_all_ok = False
@@ -185,7 +185,7 @@ Partial Public Class claAppSynchroCRM
                 End If
             End If
         End If
-        bac = l_top_all_ok
+        Recuperer_Tables_Parametres_Serveur = l_top_all_ok
     End Function
 
 End Class
