@@ -78,28 +78,28 @@ Partial Public Class claAppSynchroAgenda
     Private Function Annuler_Une_Abs_Presente(x As Common.dsAgendaEvt2.dtEvenementRow) As Boolean
 
         Dim trouve As Boolean = False
-        Dim te As eSchemaTable
-        Dim sm As String = ""
+        Dim typeTable As eSchemaTable
+        Dim msgErreur As String = ""
         Dim d_annule As Boolean = False
 
-        te = x.id_table
+        typeTable = x.id_table
 
-        Select Case te
+        Select Case typeTable
             Case eSchemaTable.crmd_rendezvous
                 d_annule = m_AppRDV.Remove_Rendezvous(x.id_enreg, True)
-                sm = m_AppRDV.ErrorMsg
+                msgErreur = m_AppRDV.ErrorMsg
             Case eSchemaTable.crmd_tache
                 d_annule = m_claApptache.Remove_Tache(x.id_enreg, True)
-                sm = m_claApptache.ErrorMsg
+                msgErreur = m_claApptache.ErrorMsg
             Case eSchemaTable.crmd_absence
                 d_annule = m_appAbsence.Remove_Absence(x.id_enreg, True)
-                sm = m_appAbsence.ErrorMsg
+                msgErreur = m_appAbsence.ErrorMsg
             Case eSchemaTable.crmd_annonce
                 d_annule = m_AppAnnonce.Remove_Annonce(x.id_enreg, True)
-                sm = m_AppAnnonce.ErrorMsg
+                msgErreur = m_AppAnnonce.ErrorMsg
             Case Else
                 d_annule = False
-                sm = t.bdy("", 61634)
+                msgErreur = t.bdy("", 61634)
         End Select
 
         If d_annule Then
@@ -110,7 +110,7 @@ Partial Public Class claAppSynchroAgenda
             trouve = True
         Else
             m_Journal.AjouterInfo(t.bdy("", 58463) & String.Format(t.bdy("", 63364), x.titre))
-            m_Journal.AjouterInfo(sm)
+            m_Journal.AjouterInfo(msgErreur)
         End If
 
         Return trouve
@@ -118,28 +118,28 @@ Partial Public Class claAppSynchroAgenda
 
     Private Function Reactiver_Une_Abs_Presente(x As Common.dsAgendaEvt2.dtEvenementRow) As Boolean
         Dim trouve As Boolean = False
-        Dim te As eSchemaTable
-        Dim sm As String = ""
+        Dim typeTable As eSchemaTable
+        Dim msgErreur As String = ""
         Dim d_annule As Boolean = False
 
-        te = x.id_table
+        typeTable = x.id_table
 
-        Select Case te
+        Select Case typeTable
             Case eSchemaTable.crmd_rendezvous
                 d_annule = m_AppRDV.Reactivate_Rendezvous(x.id_enreg, True)
-                sm = m_AppRDV.ErrorMsg
+                msgErreur = m_AppRDV.ErrorMsg
             Case eSchemaTable.crmd_tache
                 d_annule = m_claApptache.Reactivate_Tache(x.id_enreg, True)
-                sm = m_claApptache.ErrorMsg
+                msgErreur = m_claApptache.ErrorMsg
             Case eSchemaTable.crmd_absence
                 d_annule = m_appAbsence.Reactivate_Absence(x.id_enreg, True)
-                sm = m_appAbsence.ErrorMsg
+                msgErreur = m_appAbsence.ErrorMsg
             Case eSchemaTable.crmd_annonce
                 d_annule = m_AppAnnonce.Reactivate_Annonce(x.id_enreg, True)
-                sm = m_AppAnnonce.ErrorMsg
+                msgErreur = m_AppAnnonce.ErrorMsg
             Case Else
                 d_annule = False
-                sm = t.bdy("", 59497)
+                msgErreur = t.bdy("", 59497)
         End Select
 
         If d_annule Then
@@ -148,7 +148,7 @@ Partial Public Class claAppSynchroAgenda
             trouve = True
         Else
             m_Journal.AjouterInfo(t.bdy("", 62499) & String.Format(t.bdy("", 62091), x.titre))
-            m_Journal.AjouterInfo(sm)
+            m_Journal.AjouterInfo(msgErreur)
         End If
         Return trouve
     End Function
@@ -157,19 +157,19 @@ Partial Public Class claAppSynchroAgenda
     Private Function Modifier_Un_Rdv_Lieu(x As Common.dsAgendaEvt2.dtEvenementRow) As Boolean
 
         Dim d_fait As Boolean = False
-        Dim te As eSchemaTable
-        Dim sm As String
+        Dim typeTable As eSchemaTable
+        Dim msgErreur As String
 
-        sm = ""
-        te = x.id_table
+        msgErreur = ""
+        typeTable = x.id_table
 
-        Select Case te
+        Select Case typeTable
             Case eSchemaTable.crmd_rendezvous
                 d_fait = m_AppRDV.Update_Lieu_Rendezvous(x.id_enreg, x.lieu)
-                sm = m_AppRDV.ErrorMsg
+                msgErreur = m_AppRDV.ErrorMsg
             Case Else
                 d_fait = False
-                sm = t.bdy("", 57425)
+                msgErreur = t.bdy("", 57425)
         End Select
 
         If d_fait Then
@@ -177,7 +177,7 @@ Partial Public Class claAppSynchroAgenda
             m_list_Messenger(x.id_table).ItemList.Add(x.id_enreg, "", False)
         Else
             m_Journal.AjouterInfo(t.bdy("", 58990) & String.Format(t.bdy("", 63200), x.id_enreg))
-            m_Journal.AjouterInfo(sm)
+            m_Journal.AjouterInfo(msgErreur)
         End If
 
         Return d_fait
