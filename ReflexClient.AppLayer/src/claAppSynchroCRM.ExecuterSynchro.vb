@@ -142,7 +142,7 @@ Partial Public Class claAppSynchroCRM
 
 	End Function
 
-	Private Sub test(ByRef sValeur As String)
+	Private Sub Supprimer_Espaces_Fin(ByRef sValeur As String)
 
 
 		If sValeur.TrimEnd() <> sValeur Then
