@@ -162,10 +162,10 @@ Partial Public MustInherit Class claAppCubeAbstract
             Dim lreponse As Boolean = _oDataCube.Fill_Table(oDs, p_TableName, "", True)
             Dim s = f_Dump_Dataset(oDs, p_TableName + " -------Database----------")
         End If
-        Dim ss = f_Dump_Dataset(p_Dataset, p_TableName + " -------DATASHEET----------")
+        Dim sDumpDatasheet = f_Dump_Dataset(p_Dataset, p_TableName + " -------DATASHEET----------")
         sMsg = Loc.GetText(Asy.IdRes, "", "", New String() {p_TableName})
         sMsg = sMsg & "" & p_LibelleElement
-        sMsg = sMsg & "" & Loc.GetText(Asy.IdRes, "", "", New String() {ss})
+        sMsg = sMsg & "" & Loc.GetText(Asy.IdRes, "", "", New String() {sDumpDatasheet})
         f_Set_ErrorMsg(sMsg)
     End Sub
 
