@@ -18,10 +18,10 @@ Partial Public Class claAppSynchroAgenda
             Exit Sub
         End If
 
-        Dim tp As String = NettoyerTitreEvt(x)
+        Dim titrePrive As String = NettoyerTitreEvt(x)
 
         'verif sur la creation
-        Dim ok = If(m_appAbsence.Can_Add_Absence(tp, x.DateDebUtc), 1, 0)
+        Dim ok = If(m_appAbsence.Can_Add_Absence(titrePrive, x.DateDebUtc), 1, 0)
         If ok = 0 Then
             m_Journal.AjouterInfo(t.bdy("", 61235) & m_appAbsence.ErrorMsg)
 
@@ -43,7 +43,7 @@ Partial Public Class claAppSynchroAgenda
             .date_fin = x.DateFinUtc
             .journee_entiere = x.TouteJournee
             .agenda_uid = x.ICalUid
-            .titre_prive = tp
+            .titre_prive = titrePrive
             .complement_public = ""
             .id_origine_creation = as_origine
             .sync_titre = claAppAbsence.Construire_Texte_Evenement(True, m_bd.Cache.Get_Lib_Motif_Absence(.id_motif_absence), .complement_public, .titre_prive)
