@@ -136,20 +136,20 @@ namespace ReflexClient.Common
 
         private string Construire_SQL_Users_Partage(List<short> p_liste_users)
         {
-            string w = "";
+            string clauseWhere = "";
             if (p_liste_users.Count > 0)
             {
                 if (p_liste_users.Count == 1)
                 {
-                    w = "t.userid=" + p_liste_users[0].ToString();
+                    clauseWhere = "t.userid=" + p_liste_users[0].ToString();
                 }
                 else
                 {
-                    w = "t.userid in(" + string.Join(",", p_liste_users.ToArray()) + ")";
+                    clauseWhere = "t.userid in(" + string.Join(",", p_liste_users.ToArray()) + ")";
                 }
             }
 
-            return w;
+            return clauseWhere;
         }
     }
     #endregion
