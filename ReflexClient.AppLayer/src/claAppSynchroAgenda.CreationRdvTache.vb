@@ -113,10 +113,10 @@ Partial Public Class claAppSynchroAgenda
         Dim user As dsPersonne.dtPersonneRow
         Dim Id_user1 As Short = 0
         user = m_bd.Cache.Get_Personne_par_email(x.AdresseEmail)
-        Dim eT As eSchemaTable
+        Dim typeTable As eSchemaTable
         If Not user Is Nothing Then
-            eT = user.id_table
-            Select Case eT
+            typeTable = user.id_table
+            Select Case typeTable
                 Case eSchemaTable.Contact
                     Id_user1 = 0
                     m_Journal.AjouterInfo(Utf8ToStr(57153) + String.Format(Utf8ToStr(61149), x.AdresseEmail, user.id_enreg))
