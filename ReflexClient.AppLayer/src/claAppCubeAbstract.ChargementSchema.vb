@@ -81,7 +81,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         Dim cKeyBase As String
         Dim rowGrp As dsCubeSchema.dtCubeGroupeRow
         Dim i As Integer
-        Dim cKa As String, cles As String
+        Dim cleRacineGroupe As String, cles As String
         Dim n As Integer
 
         Dim rowReg() As dsRegistre0.crms_registreRow
@@ -99,9 +99,9 @@ Partial Public MustInherit Class claAppCubeAbstract
         If rowReg.Length > 0 Then
             n = rowReg.Length - 1
             For i = 0 To n
-                cKa = rowReg(i).cle.Substring(0, rowReg(i).cle.Length - 3)
+                cleRacineGroupe = rowReg(i).cle.Substring(0, rowReg(i).cle.Length - 3)
 
-                cles = cKa & ""
+                cles = cleRacineGroupe & ""
 
                 cFkey = cKeyBase & "" & x.ReadKey(cles, cst_REGISTRE_REF_CodeDefaut)
 
@@ -110,15 +110,15 @@ Partial Public MustInherit Class claAppCubeAbstract
                 If Not rowGrp Is Nothing Then
                     rowGrp.Standard = False
 
-                    cles = cKa & cst_REGISTRE_CONFIG_Group_ParentName
+                    cles = cleRacineGroupe & cst_REGISTRE_CONFIG_Group_ParentName
 
                     rowGrp.ParentName = x.ReadKey(cles, cst_REGISTRE_REF_CodeDefaut)
 
-                    cles = cKa & cst_REGISTRE_CONFIG_Group_Position
+                    cles = cleRacineGroupe & cst_REGISTRE_CONFIG_Group_Position
 
                     rowGrp.Position = CInt(x.ReadKey(cles, cst_REGISTRE_REF_CodeDefaut))
 
-                    cles = cKa & cst_REGISTRE_CONFIG_Group_LongName
+                    cles = cleRacineGroupe & cst_REGISTRE_CONFIG_Group_LongName
 
                     rowGrp.LongName = x.ReadKey(cles, "")
                 End If
