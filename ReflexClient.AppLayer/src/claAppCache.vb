@@ -631,7 +631,7 @@ Public Class claAppCache
 #Region "Privé"
 
     Private Function f_DataCache() As claDataCache
-        Return New claDataCache(CByte(_Id_env), _UserInfo, CType(oDataBase, claDataBaseReflex))
+        Return New claDataCache(CByte(_Id_env), _UserInfo, oDataBase)
     End Function
 
     Private Function f_DataGenerique() As claDataGenerique

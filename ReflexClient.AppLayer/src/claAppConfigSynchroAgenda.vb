@@ -212,46 +212,46 @@ Public Class claAppConfigSynchroAgenda
 	''' </summary>
 	Public Sub Charger_Preferences_Base()			
 
-		Id_User = Convert.ToInt16(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 59204), t.bdy("", 58485)))
+		Id_User = Convert.ToInt16(oDataBase.Registre.ReadKey(t.bdy("", 59204), t.bdy("", 58485)))
 
            'Chargement de la source de l'agenda
            Dim p_src_codeFix As Byte = 0
            Dim p_retour As Boolean
-           p_retour = Byte.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 59607), t.bdy("", 59226)), p_src_codeFix)
+           p_retour = Byte.TryParse(oDataBase.Registre.ReadKey(t.bdy("", 59607), t.bdy("", 59226)), p_src_codeFix)
            If p_retour = False Then p_src_codeFix = 0
            If System.Enum.IsDefined(GetType(eAgendaSource), p_src_codeFix) = False Then p_src_codeFix = 0
            Source = p_src_codeFix
 
-           m_sId_Mailbox = CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 63718), "")
-		Me.Email = CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 62246), "")
-		Me.Id_Calend = CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 63255), "")
-		Me.Nom_Calend = CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 59038), "")
+           m_sId_Mailbox = oDataBase.Registre.ReadKey(t.bdy("", 63718), "")
+		Me.Email = oDataBase.Registre.ReadKey(t.bdy("", 62246), "")
+		Me.Id_Calend = oDataBase.Registre.ReadKey(t.bdy("", 63255), "")
+		Me.Nom_Calend = oDataBase.Registre.ReadKey(t.bdy("", 59038), "")
 
-		If Boolean.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 57510), t.bdy("", 62424)), Me.est_Principal) = False Then Me.est_Principal = False
+		If Boolean.TryParse(oDataBase.Registre.ReadKey(t.bdy("", 57510), t.bdy("", 62424)), Me.est_Principal) = False Then Me.est_Principal = False
            'Lecture du type d'évènement, valeur par défaut si la valeur lue n'est pas un eTypeEvt
-           If System.Enum.TryParse(Of eTypeEvt)(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 59314), t.bdy("", 62144)), Me.TypeEvt) = False Then Me.TypeEvt = eTypeEvt.Rdv
-           If Boolean.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 58817), t.bdy("", 63462)), Me.Synchroniser_Rdv_Rec) = False Then Me.Synchroniser_Rdv_Rec = False
-           If Short.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 59331), t.bdy("", 61062)), Me.Nb_Jours_Passe) = False Then Me.Nb_Jours_Passe = 0
-           If Short.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 59115), t.bdy("", 61062)), Me.Nb_Jours_Futur) = False Then Me.Nb_Jours_Futur = 0
-           If Boolean.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(t.bdy("", 59756), t.bdy("", 62424)), Me.Est_Premiere) = False Then Me.Est_Premiere = False
+           If System.Enum.TryParse(Of eTypeEvt)(oDataBase.Registre.ReadKey(t.bdy("", 59314), t.bdy("", 62144)), Me.TypeEvt) = False Then Me.TypeEvt = eTypeEvt.Rdv
+           If Boolean.TryParse(oDataBase.Registre.ReadKey(t.bdy("", 58817), t.bdy("", 63462)), Me.Synchroniser_Rdv_Rec) = False Then Me.Synchroniser_Rdv_Rec = False
+           If Short.TryParse(oDataBase.Registre.ReadKey(t.bdy("", 59331), t.bdy("", 61062)), Me.Nb_Jours_Passe) = False Then Me.Nb_Jours_Passe = 0
+           If Short.TryParse(oDataBase.Registre.ReadKey(t.bdy("", 59115), t.bdy("", 61062)), Me.Nb_Jours_Futur) = False Then Me.Nb_Jours_Futur = 0
+           If Boolean.TryParse(oDataBase.Registre.ReadKey(t.bdy("", 59756), t.bdy("", 62424)), Me.Est_Premiere) = False Then Me.Est_Premiere = False
        End Sub
 
 	''' <summary>
 	''' Sauvegarde les données du compte utilisateur lié à la synchronisation.
 	''' </summary>
 	Public Sub Sauvegarder_Preferences_Synchro_Agenda()
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 62983), Me.Id_User.ToString)
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 63596), CByte(Me.Source).ToString)
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 63293), Me.Id_Mailbox)
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 58900), Me.Email)
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 58356), Me.Id_Calend)
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 63333), Me.Nom_Calend)
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 61074), Me.est_Principal.ToString)
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 63721), CInt(Me.TypeEvt).ToString)
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 63731), Me.Synchroniser_Rdv_Rec.ToString)
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 57763), Me.Nb_Jours_Passe.ToString)
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 62751), Me.Nb_Jours_Futur.ToString)
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 59527), Me.Est_Premiere.ToString)
+           oDataBase.Registre.WriteKey(t.bdy("", 62983), Me.Id_User.ToString)
+           oDataBase.Registre.WriteKey(t.bdy("", 63596), CByte(Me.Source).ToString)
+           oDataBase.Registre.WriteKey(t.bdy("", 63293), Me.Id_Mailbox)
+           oDataBase.Registre.WriteKey(t.bdy("", 58900), Me.Email)
+           oDataBase.Registre.WriteKey(t.bdy("", 58356), Me.Id_Calend)
+           oDataBase.Registre.WriteKey(t.bdy("", 63333), Me.Nom_Calend)
+           oDataBase.Registre.WriteKey(t.bdy("", 61074), Me.est_Principal.ToString)
+           oDataBase.Registre.WriteKey(t.bdy("", 63721), CInt(Me.TypeEvt).ToString)
+           oDataBase.Registre.WriteKey(t.bdy("", 63731), Me.Synchroniser_Rdv_Rec.ToString)
+           oDataBase.Registre.WriteKey(t.bdy("", 57763), Me.Nb_Jours_Passe.ToString)
+           oDataBase.Registre.WriteKey(t.bdy("", 62751), Me.Nb_Jours_Futur.ToString)
+           oDataBase.Registre.WriteKey(t.bdy("", 59527), Me.Est_Premiere.ToString)
        End Sub
 
 	''' <summary>
@@ -259,7 +259,7 @@ Public Class claAppConfigSynchroAgenda
 	''' </summary>
 	Public Sub Retirer_Indicateur_Premiere_Synchro_Agenda()
            Me.Est_Premiere = False
-           CType(oDataBase, claDataBaseReflex).Registre.WriteKey(t.bdy("", 60898), Me.Est_Premiere.ToString)
+           oDataBase.Registre.WriteKey(t.bdy("", 60898), Me.Est_Premiere.ToString)
        End Sub
 
 #End Region

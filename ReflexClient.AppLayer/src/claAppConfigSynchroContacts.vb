@@ -105,43 +105,43 @@ Public Class claAppConfigSynchroContacts
 
     Public Sub Charger_Preferences_Base()
         REM - Récuperation du code utilisateur à qui appartient la configuration:
-        Dim l_iCode_User As Short = Convert.ToInt16(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_CODE_USER, claKeyRefAppSpe.SYNC_PREF_CODE_USER_DEFAULT))
+        Dim l_iCode_User As Short = Convert.ToInt16(oDataBase.Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_CODE_USER, claKeyRefAppSpe.SYNC_PREF_CODE_USER_DEFAULT))
         Me.Id_User = l_iCode_User
 
         REM - Récupération de la source utilisée pour la synchro des contacts:
         Dim l_bSuccess As Boolean
         Dim l_bByteTmp As Byte
-        l_bSuccess = Byte.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_SOURCE, claKeyRefAppSpe.SYNC_PREF_SOURCE_DEFAULT), l_bByteTmp)
+        l_bSuccess = Byte.TryParse(oDataBase.Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_SOURCE, claKeyRefAppSpe.SYNC_PREF_SOURCE_DEFAULT), l_bByteTmp)
         If l_bSuccess = False Then l_bByteTmp = 0
         If [Enum].IsDefined(GetType(eContactSource), l_bByteTmp) = False Then Me.Source = eContactSource.eUnknown Else Me.Source = l_bByteTmp
 
         REM - MAILBOX: Récupération de la boîte mail choisie par l'utilisateur pour la synchro:
-        Me.Id_Mailbox = CType(oDataBase, claDataBaseReflex).Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_MAILBOX, "")
+        Me.Id_Mailbox = oDataBase.Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_MAILBOX, "")
 
         REM - EMAIL: Récupération de l'adresse email concernée par la configuration:
-        Me.Email = CType(oDataBase, claDataBaseReflex).Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_EMAIL, "")
+        Me.Email = oDataBase.Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_EMAIL, "")
 
-        Me.Id_Groupe = CType(oDataBase, claDataBaseReflex).Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_ID_GROUPE, "")
-        Me.Id_XmlDoc = CInt(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_ID_XMLDOC, claKeyRefAppSpe.SYNC_PREF_ID_XMLDOC_DEFAULT))
-        Me.Nom_Groupe = CType(oDataBase, claDataBaseReflex).Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_NOM_GROUPE, "")
+        Me.Id_Groupe = oDataBase.Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_ID_GROUPE, "")
+        Me.Id_XmlDoc = CInt(oDataBase.Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_ID_XMLDOC, claKeyRefAppSpe.SYNC_PREF_ID_XMLDOC_DEFAULT))
+        Me.Nom_Groupe = oDataBase.Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_NOM_GROUPE, "")
         ' Lecture de la clé de base de registre permettant d'indiquer si c'est la première synchro de contact ou non
-        If Boolean.TryParse(CType(oDataBase, claDataBaseReflex).Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_PREMIERE, claKeyRefAppSpe.SYNC_PREF_PREMIERE_DEFAULT), Me.Est_Premiere) = False Then Me.Est_Premiere = False
+        If Boolean.TryParse(oDataBase.Registre.ReadKey(claKeyRefAppSpe.SYNC_PREF_PREMIERE, claKeyRefAppSpe.SYNC_PREF_PREMIERE_DEFAULT), Me.Est_Premiere) = False Then Me.Est_Premiere = False
     End Sub
 
     Public Sub Sauvegarder_Preferences_Synchro_Contact()
-        CType(oDataBase, claDataBaseReflex).Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_CODE_USER, Me.Id_User.ToString)
-        CType(oDataBase, claDataBaseReflex).Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_SOURCE, CByte(Me.Source).ToString)
-        CType(oDataBase, claDataBaseReflex).Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_MAILBOX, Me.Id_Mailbox)
-        CType(oDataBase, claDataBaseReflex).Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_EMAIL, Me.Email)
-        CType(oDataBase, claDataBaseReflex).Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_ID_GROUPE, Me.Id_Groupe)
-        CType(oDataBase, claDataBaseReflex).Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_ID_XMLDOC, Me.Id_XmlDoc.ToString)
-        CType(oDataBase, claDataBaseReflex).Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_NOM_GROUPE, Me.Nom_Groupe)
-        CType(oDataBase, claDataBaseReflex).Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_PREMIERE, Me.Est_Premiere.ToString)
+        oDataBase.Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_CODE_USER, Me.Id_User.ToString)
+        oDataBase.Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_SOURCE, CByte(Me.Source).ToString)
+        oDataBase.Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_MAILBOX, Me.Id_Mailbox)
+        oDataBase.Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_EMAIL, Me.Email)
+        oDataBase.Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_ID_GROUPE, Me.Id_Groupe)
+        oDataBase.Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_ID_XMLDOC, Me.Id_XmlDoc.ToString)
+        oDataBase.Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_NOM_GROUPE, Me.Nom_Groupe)
+        oDataBase.Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_PREMIERE, Me.Est_Premiere.ToString)
     End Sub
 
     Public Sub Retirer_Indicateur_Premiere_Synchro_Contacts()
         Me.Est_Premiere = False
-        CType(oDataBase, claDataBaseReflex).Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_PREMIERE, Me.Est_Premiere.ToString)
+        oDataBase.Registre.WriteKey(claKeyRefAppSpe.SYNC_PREF_PREMIERE, Me.Est_Premiere.ToString)
     End Sub
 End Class
 

@@ -21,14 +21,14 @@ Partial Public MustInherit Class claAppCubeAbstract
         Dim Fkey_Cube As String
 
         Fkey_Cube = cst_REGISTRE_CONFIG_Cube_All & _Id_env.ToString.Trim & ";"
-        CType(oDataBase, claDataBaseReflex).Registre.Fill_Liste_Registre(ds_registre, Fkey_Cube)
+        oDataBase.Registre.Fill_Liste_Registre(ds_registre, Fkey_Cube)
 
         Charge_RegistreCube()
         Charge_RegistreGroupes(ds_registre, True)
         Charge_RegistreGroupes(ds_registre, False)
 
         Fkey_Cube = cst_REGISTRE_CONFIG_Cube_All & _Id_env.ToString.Trim & ""
-        CType(oDataBase, claDataBaseReflex).Registre.Fill_Liste_Registre(ds_registre, Fkey_Cube)
+        oDataBase.Registre.Fill_Liste_Registre(ds_registre, Fkey_Cube)
 
         LoadListeGroupes()
         CreateNewChampSchema(ds_registre, True, False)

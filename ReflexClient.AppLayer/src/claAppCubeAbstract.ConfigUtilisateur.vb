@@ -107,7 +107,7 @@ Partial Public MustInherit Class claAppCubeAbstract : Inherits claAppRoot
     ''' <summary>Recharger les groupes du schéma (standard, puis ceux du registre) après leur enregistrement.</summary>
     Private Sub Refresh_Groupes()
         Dim ds_registre As New dsRegistre0
-        CType(oDataBase, claDataBaseReflex).Registre.Fill_Liste_Registre(ds_registre, cst_REGISTRE_CONFIG_Cube_All & _Id_env.ToString.Trim & ";")
+        oDataBase.Registre.Fill_Liste_Registre(ds_registre, cst_REGISTRE_CONFIG_Cube_All & _Id_env.ToString.Trim & ";")
         _dsCubeSchema.dtCubeGroupe.Clear()
         LoadListeGroupes()
         Charge_RegistreGroupes(ds_registre, True)

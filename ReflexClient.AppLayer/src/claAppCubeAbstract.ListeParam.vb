@@ -123,7 +123,7 @@ next_column:
             End If
             If level = False Then
                 If ListColRow.DisplayTableId > 0 Then
-                    new_Champ.JoinTable = CType(oDataBase, claDataBaseReflex).Schema.Get_NomTable(ListColRow.DisplayTableId)
+                    new_Champ.JoinTable = oDataBase.Schema.Get_NomTable(ListColRow.DisplayTableId)
                 Else
                     new_Champ.JoinTable = ""
                 End If
@@ -134,11 +134,11 @@ next_column:
                 new_Champ.IsCubeTableField = False
             Else
                 If ListColRow.DisplayTableId > 0 Then
-                    new_Champ.JoinTable = CType(oDataBase, claDataBaseReflex).Schema.Get_NomTable(ListColRow.DisplayTableId)
+                    new_Champ.JoinTable = oDataBase.Schema.Get_NomTable(ListColRow.DisplayTableId)
                     new_Champ.TableAlias = ListColRow.JoinAlias
                 Else
                     If ListColRow.JoinTableId > 0 Then
-                        new_Champ.JoinTable = CType(oDataBase, claDataBaseReflex).Schema.Get_NomTable(ListColRow.JoinTableId)
+                        new_Champ.JoinTable = oDataBase.Schema.Get_NomTable(ListColRow.JoinTableId)
                         new_Champ.TableAlias = ListColRow.JoinAlias
                     Else
                         new_Champ.TableAlias = ListColRow.JoinAlias

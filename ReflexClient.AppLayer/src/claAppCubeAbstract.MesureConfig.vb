@@ -52,7 +52,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         Dim w_NbRecords As Integer
         Dim w_i As Integer
 
-        Call CType(oDataBase, claDataBaseReflex).Registre.Fill_Liste_Registre(dsRegistre0, p_RacineMesure)
+        Call oDataBase.Registre.Fill_Liste_Registre(dsRegistre0, p_RacineMesure)
         w_Rows = dsRegistre0.crms_registre.Select("")
 
         If w_Rows.Length > 0 Then

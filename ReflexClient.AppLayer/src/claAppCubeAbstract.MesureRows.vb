@@ -26,7 +26,7 @@ Partial Public MustInherit Class claAppCubeAbstract
                 strCle = "CLG" & _Id_env & "\" & _rowCubeInfo.Abreviation
         End Select
 
-        CType(oDataBase, claDataBaseReflex).Registre.Fill_Liste_Registre(ldsRegistre, strCle)
+        oDataBase.Registre.Fill_Liste_Registre(ldsRegistre, strCle)
 
         Rows = ldsRegistre.crms_registre.Select("cle like '%_Field'")
 
@@ -145,7 +145,7 @@ Partial Public MustInherit Class claAppCubeAbstract
             Exit Sub
         End If
 
-        CType(oDataBase, claDataBaseReflex).Registre.DeleteKeysLike(p_Row.RacineCle & "*")
+        oDataBase.Registre.DeleteKeysLike(p_Row.RacineCle & "*")
 
         ' Historique
         Registre_WriteKey_Env("DHC", DateTimeTools.DateTimeToISO(Now), False)
@@ -159,7 +159,7 @@ Partial Public MustInherit Class claAppCubeAbstract
             Exit Sub
         End If
 
-        CType(oDataBase, claDataBaseReflex).Registre.DeleteKeysLike(p_Row.RacineCle & "\*")
+        oDataBase.Registre.DeleteKeysLike(p_Row.RacineCle & "\*")
 
         ' Historique
         Registre_WriteKey_Env("DHG", DateTimeTools.DateTimeToISO(Now), False)

@@ -25,7 +25,7 @@ Partial Public Class claAppOpport
 
     Public Sub New(ByVal p_oBag As claBag)
         MyBase.New(p_oBag)
-        _oDataOpport = New claDataOpport(CType(Me._Id_env, Byte), p_oBag.UserInfo, CType(oDataBase, claDataBaseReflex))
+        _oDataOpport = New claDataOpport(CType(Me._Id_env, Byte), p_oBag.UserInfo, oDataBase)
         '... initialise date récente pour les listes récentes
         CType(Me._oDataOpport, claDataOpport).Date_Recent = Me._oBag.UserGlobalSettings.Date_Recent
         '... initialise date nouveau pour les listes nouvelles

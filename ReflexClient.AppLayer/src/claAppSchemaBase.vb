@@ -46,7 +46,7 @@ Public Class claAppSchemaBase
 
         Me.tTablesCube = New Dictionary(Of Short, String)
 
-        For Each taSchemaTable As claSchemaTable In CType(oDataBase, claDataBaseReflex).Schema.Tables.Values
+        For Each taSchemaTable As claSchemaTable In oDataBase.Schema.Tables.Values
             Select Case taSchemaTable.Domaine
                 Case eSchemaDomaineBase.CUBE_Principal, eSchemaDomaineBase.CUBE_Annexe
                     Me.tTablesCube.Add(taSchemaTable.Id_Table, taSchemaTable.Nom_Table)
@@ -64,7 +64,7 @@ Public Class claAppSchemaBase
 
         Dim taSchemaTable As claSchemaTable
 
-        For Each taSchemaTable In CType(oDataBase, claDataBaseReflex).Schema.Tables.Values
+        For Each taSchemaTable In oDataBase.Schema.Tables.Values
 
             Select Case taSchemaTable.Domaine  'tous sauf fact et autres
 
@@ -87,7 +87,7 @@ Public Class claAppSchemaBase
 
         Me.tTablesCube = New Dictionary(Of Short, String)
 
-        For Each taSchemaTable In CType(oDataBase, claDataBaseReflex).Schema.Tables.Values
+        For Each taSchemaTable In oDataBase.Schema.Tables.Values
 
             Select Case taSchemaTable.Domaine
 
@@ -110,7 +110,7 @@ Public Class claAppSchemaBase
 
         Me.tTablesCube = New Dictionary(Of Short, String)
 
-        For Each taSchemaTable In CType(oDataBase, claDataBaseReflex).Schema.Tables.Values
+        For Each taSchemaTable In oDataBase.Schema.Tables.Values
 
             Select Case taSchemaTable.Domaine
 

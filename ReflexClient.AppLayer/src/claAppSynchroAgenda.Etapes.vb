@@ -319,7 +319,7 @@ Partial Public Class claAppSynchroAgenda
     End Function
 
     Private Function Donnees_Agenda(ByVal x As dsAgendaEvt2.dtEvenementRow) As claDataAgenda
-        Return New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, CType(oDataBase, claDataBaseReflex), CType(x.id_table, eSchemaTable))
+        Return New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, oDataBase, CType(x.id_table, eSchemaTable))
     End Function
 
     ''' <summary>L'identifiant que la source a donné à un événement créé depuis Reflex est enregistré dans Reflex.</summary>

@@ -128,7 +128,7 @@ Partial Public Class claAppSynchroAgenda
             End If
 
             Dim returnValue As Boolean = True
-            m_dataAgenda = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, CType(oDataBase, claDataBaseReflex), eSchemaTable.Agenda_Evenement)
+            m_dataAgenda = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, oDataBase, eSchemaTable.Agenda_Evenement)
             m_Journal.AjouterInfo(t.bdy("", 57758))
             Dim vDataviewIcalToReflex As New DataView(m_synchroEvtArray.dtEvenement)
             vDataviewIcalToReflex.RowFilter = String.Format(t.bdy("", 62668), m_synchroEvtArray.dtEvenement.id_tableColumn.ColumnName, CShort(eSchemaTable.Agenda_Evenement))
@@ -163,7 +163,7 @@ Partial Public Class claAppSynchroAgenda
         If m_config_synchro.TypeEvt.HasFlag(eTypeEvt.Tache) Then
 
             Dim returnValue As Boolean = True
-            m_dataAgenda = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, CType(oDataBase, claDataBaseReflex), eSchemaTable.Agenda_Evenement_Travail)
+            m_dataAgenda = New claDataAgenda(CByte(_Id_env), _oBag.UserInfo, oDataBase, eSchemaTable.Agenda_Evenement_Travail)
             m_Journal.AjouterInfo(t.bdy("", 59263))
             Dim vDataviewIcalToReflex As New DataView(m_synchroEvtArray.dtEvenement)
             vDataviewIcalToReflex.RowFilter = String.Format(t.bdy("", 63681), m_synchroEvtArray.dtEvenement.id_tableColumn.ColumnName, CShort(eSchemaTable.Agenda_Evenement_Travail))
