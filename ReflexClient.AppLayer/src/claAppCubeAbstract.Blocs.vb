@@ -223,7 +223,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         End Try
 
 
-        DirectCast(oDataBase, claDataBaseReflex).Registre.WriteKey(Gcl_Registre_Reshape, DateTimeToISO(Now))
+        oDataBase.Registre.WriteKey(Gcl_Registre_Reshape, DateTimeToISO(Now))
         Return True
     End Function
 #End Region

@@ -258,7 +258,7 @@ Partial Public MustInherit Class claAppCubeAbstract
             clCubeCategorieCourante.FieldName = clCubeChamp.FieldName
             clCubeCategorieCourante.CodColumn = clCubeChamp.CodColumn
             clCubeCategorieCourante.LongName = clCubeChamp.Cube_LongName
-            clCubeCategorieCourante.DisplayTable = DirectCast(oDataBase, claDataBaseReflex).Schema.Get_NomTable(clCubeChamp.DisplayTableId)
+            clCubeCategorieCourante.DisplayTable = oDataBase.Schema.Get_NomTable(clCubeChamp.DisplayTableId)
             clCubeCategorieCourante.DisplayAlias = clCubeChamp.DisplayAlias
 
             clCubeCategorieCourante.JoinParent = clCubeChamp.DisplayParent
