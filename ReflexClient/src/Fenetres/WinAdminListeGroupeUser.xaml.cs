@@ -12,7 +12,7 @@ namespace ReflexClient.Fenetres
     {
         private CalreVo.Wpf.vswDataGrid _Grid;
 
-        VM_AdminListeGroupeUser zg;
+        VM_AdminListeGroupeUser _oVM;
 
         public bool Flag_Recharger_User;
 
@@ -25,9 +25,9 @@ namespace ReflexClient.Fenetres
             //-----------------------------
             Pan_Liste_Controle();
 
-            zg = new VM_AdminListeGroupeUser(_oBag, p_oBaseCliente);
-            DialogService_Abonner(zg);
-            DataContext = zg;
+            _oVM = new VM_AdminListeGroupeUser(_oBag, p_oBaseCliente);
+            DialogService_Abonner(_oVM);
+            DataContext = _oVM;
 
             pan_ListeStandard.Initialiser(_oBag, p_oBaseCliente, eSchemaTable.GroupeUtilisateur, null);
             pan_ListeStandard.Demande_Action_Liste += new ActionRequestEventHandler(pan_ListeStandard_Demande_Action_Liste);
@@ -82,7 +82,7 @@ namespace ReflexClient.Fenetres
             //----------------
             // Afficher la fenêtre de modification de la vue
             //----------------
-            WinAdminDetailGroupeUser v_oWin = new WinAdminDetailGroupeUser(_oBag, zg.BaseCliente, ((dsEnv0.crmp_envRow)v_oEnv.Row).id_env, ((dsEnv0.crmp_envRow)v_oEnv.Row).lib_env)
+            WinAdminDetailGroupeUser v_oWin = new WinAdminDetailGroupeUser(_oBag, _oVM.BaseCliente, ((dsEnv0.crmp_envRow)v_oEnv.Row).id_env, ((dsEnv0.crmp_envRow)v_oEnv.Row).lib_env)
             {
                 Top = this.Top + 32,
                 Left = this.Left + 32,
@@ -95,7 +95,7 @@ namespace ReflexClient.Fenetres
             if (v_DialogResult == true)
             {
                 // Recharger la liste et sélectionner le nouveau "collègue"
-                zg.Charger_vue();
+                _oVM.Charger_vue();
 
                 Flag_Recharger_User = true;
             }
@@ -106,10 +106,10 @@ namespace ReflexClient.Fenetres
         private void Action_Supprimer(ActionRequestEventArgs e)
         {
             // Supprimer le tempogrp sélectionné après confirmation
-            var v_result = zg.Action_Supprimer_Groupe(e.Id_Selected, e.Name_Selected);
+            var v_result = _oVM.Action_Supprimer_Groupe(e.Id_Selected, e.Name_Selected);
             if (v_result == true)
             {
-                zg.Charger_vue();
+                _oVM.Charger_vue();
 
                 Flag_Recharger_User = true;
             }
@@ -125,18 +125,18 @@ namespace ReflexClient.Fenetres
             // Charger les Donnees
             //-----------------------------
             //ligne simple sans filtrage:
-            zg.Charger_vue();
+            _oVM.Charger_vue();
 
             Initialiser_Grille();
 
             //-----------------------------
             // Renvoyer la liste chargée à la grille
             //-----------------------------
-            cbo_Env.ItemsSource = zg.dv_ListeEnv;
+            cbo_Env.ItemsSource = _oVM.dv_ListeEnv;
 
             cbo_Env.SelectedIndex = 0;
 
-            ((System.Windows.Controls.ItemsControl)_Grid).ItemsSource = zg.dv_Liste;
+            ((System.Windows.Controls.ItemsControl)_Grid).ItemsSource = _oVM.dv_Liste;
 
             Grille_Filtrer_Liste();
         }
@@ -162,7 +162,7 @@ namespace ReflexClient.Fenetres
         private string Grille_Filtre_Recherche()
         {
             _flag_Afficher_rang = _oSoundex.InitSearchRank(txt_Rechercher.Text);
-            return zg.Construire_Filtre_soundex(_oSoundex, txt_Rechercher.Text);
+            return _oVM.Construire_Filtre_soundex(_oSoundex, txt_Rechercher.Text);
         }
 
         protected override void Grille_Filtrer_Liste()
@@ -175,11 +175,11 @@ namespace ReflexClient.Fenetres
             Boolean v_oRetour = true;
 
             // Controler que les données minimum en liste sont présentes pour filtrer la vue
-            ReflexClient.Common.dsGroupeUser1 oDs = zg.ds_Liste;
+            ReflexClient.Common.dsGroupeUser1 oDs = _oVM.ds_Liste;
             if (oDs == null) return;
-            if (zg.ds_Liste.Tables.Count == 0) return;
-            if (zg.ds_Liste.Tables[0].Columns.Count == 0) return;
-            if (zg.ds_Liste.Tables[0].Rows.Count == 0) return;
+            if (_oVM.ds_Liste.Tables.Count == 0) return;
+            if (_oVM.ds_Liste.Tables[0].Columns.Count == 0) return;
+            if (_oVM.ds_Liste.Tables[0].Rows.Count == 0) return;
 
             // préparer le début de la requête en fonction du filtre de recherche
             // Recherche avec Débute par (TextSearchMask = "D")
@@ -194,7 +194,7 @@ namespace ReflexClient.Fenetres
                 if (_Grid.SyntaxError)
                 {
                     v_oRetour = false;
-                    zg.dv_Liste.RowFilter = "";
+                    _oVM.dv_Liste.RowFilter = "";
                 }
                 else
                 {
@@ -206,12 +206,12 @@ namespace ReflexClient.Fenetres
             {
                 try
                 {
-                    zg.dv_Liste.Table.CaseSensitive = false;
-                    zg.dv_Liste.RowFilter = v_SQL;
+                    _oVM.dv_Liste.Table.CaseSensitive = false;
+                    _oVM.dv_Liste.RowFilter = v_SQL;
                 }
                 catch
                 {
-                    zg.dv_Liste.RowFilter = "";
+                    _oVM.dv_Liste.RowFilter = "";
                 }
             }
         }

@@ -20,7 +20,7 @@ namespace ReflexClient.Fenetres
     {
 
         private CalreVo.Wpf.vswDataGrid _Grid;
-        VM_AdminListeProfil zn;
+        VM_AdminListeProfil _oVM;
         public bool Flag_Recharger_Profil;
         
         public WinAdminListeProfil(claBag p_oBag, AppLayer.ClaAppLayer p_oBaseCliente) : base(p_oBag, p_oBaseCliente)
@@ -36,9 +36,9 @@ namespace ReflexClient.Fenetres
             chk_voir_annules.Visibility = System.Windows.Visibility.Visible;
             bar_boutons.btn_OK_est_Visible = false;
             
-            zn = new VM_AdminListeProfil(this._oBag, this._oBaseCliente);
-            DialogService_Abonner(zn);
-            DataContext = zn;
+            _oVM = new VM_AdminListeProfil(this._oBag, this._oBaseCliente);
+            DialogService_Abonner(_oVM);
+            DataContext = _oVM;
 
             pan_ListeStandard.Nom_col_Libelle = "";
             pan_ListeStandard.Initialiser(this._oBag, this._oBaseCliente, eSchemaTable.PROFIL, null);
@@ -66,7 +66,7 @@ namespace ReflexClient.Fenetres
         }
         private void ActionEditer(ActionRequestEventArgs a)
         {
-            WinAdminDetailProfil l_win = new WinAdminDetailProfil(this._oBag, this.zn.BaseCliente);
+            WinAdminDetailProfil l_win = new WinAdminDetailProfil(this._oBag, this._oVM.BaseCliente);
             l_win.Top = this.Top + 32;
             l_win.Left = this.Left + 32;
             l_win.Owner = this.Owner;
@@ -79,7 +79,7 @@ namespace ReflexClient.Fenetres
             switch (l_retour)
             {
                 case true:
-                    this.zn.Charger_vue();
+                    this._oVM.Charger_vue();
                     Grille_Positionner((short)a.Id_Selected);
                     this.Flag_Recharger_Profil = true;
                     break;
@@ -88,12 +88,12 @@ namespace ReflexClient.Fenetres
         }
         private void ActionSupprimer(ActionRequestEventArgs a)
         {
-            bool l_retour = zn.Action_Desactiver_Profil(a.Id_Selected, a.Name_Selected);
+            bool l_retour = _oVM.Action_Desactiver_Profil(a.Id_Selected, a.Name_Selected);
             
             
             if (l_retour)
             {
-                this.zn.Charger_vue();
+                this._oVM.Charger_vue();
                 this.Flag_Recharger_Profil = true;
             }
 
@@ -102,9 +102,9 @@ namespace ReflexClient.Fenetres
         //recharger le contenu
         public void Charger()
         {
-            this.zn.Charger_vue();
+            this._oVM.Charger_vue();
             Configurer_Grille();
-            _Grid.ItemsSource = this.zn.dv_Liste;
+            _Grid.ItemsSource = this._oVM.dv_Liste;
             Grille_Filtrer_Liste();
 
 
@@ -115,13 +115,13 @@ namespace ReflexClient.Fenetres
         
             String l_filtre = "";
             
-            if(this.zn.ds_Liste==null)
+            if(this._oVM.ds_Liste==null)
             {
                 return;
             }
 
 
-            if (this.zn.ds_Liste.Tables.Count == 0 || this.zn.ds_Liste.Tables[0].Columns.Count == 0 || this.zn.ds_Liste.Tables[0].Rows.Count == 0)
+            if (this._oVM.ds_Liste.Tables.Count == 0 || this._oVM.ds_Liste.Tables[0].Columns.Count == 0 || this._oVM.ds_Liste.Tables[0].Rows.Count == 0)
             {
                 return;
             }
@@ -131,19 +131,19 @@ namespace ReflexClient.Fenetres
             _Grid.BuildFilter();
             if (_Grid.SyntaxError)
             {
-                this.zn.dv_Liste.RowFilter = "";
+                this._oVM.dv_Liste.RowFilter = "";
                 return;
             }
             SqlTools.addAnd(ref l_filtre, _Grid.FilterExpression);
 
             try
             {
-                this.zn.dv_Liste.Table.CaseSensitive = false;
-                this.zn.dv_Liste.RowFilter = l_filtre;
+                this._oVM.dv_Liste.Table.CaseSensitive = false;
+                this._oVM.dv_Liste.RowFilter = l_filtre;
             }
             catch
             {
-                this.zn.dv_Liste.RowFilter = "";
+                this._oVM.dv_Liste.RowFilter = "";
             }
 
         }
@@ -176,7 +176,7 @@ namespace ReflexClient.Fenetres
             string l_filtre = "";
 
             _flag_Afficher_rang = _oSoundex.InitSearchRank(txt_Rechercher.Text);
-            SqlTools.addAnd(ref l_filtre, this.zn.Construire_Filtre_soundex(_oSoundex, txt_Rechercher.Text));
+            SqlTools.addAnd(ref l_filtre, this._oVM.Construire_Filtre_soundex(_oSoundex, txt_Rechercher.Text));
 
             if (chk_voir_annules.IsChecked != true)
                 SqlTools.addAnd(ref l_filtre, "actif = true");
@@ -190,7 +190,7 @@ namespace ReflexClient.Fenetres
             try
             {
 
-                DataRowView drFound = this.zn.dv_Liste.Cast<DataRowView>().FirstOrDefault(a => a.Row.Field<int>("id_profil") == p_id_profil);
+                DataRowView drFound = this._oVM.dv_Liste.Cast<DataRowView>().FirstOrDefault(a => a.Row.Field<int>("id_profil") == p_id_profil);
                 _Grid.SelectedItem = drFound;
             }
             catch

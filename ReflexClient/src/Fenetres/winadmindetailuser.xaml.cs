@@ -17,7 +17,7 @@ namespace ReflexClient.Fenetres
 
     public partial class WinAdminDetailUser : WindowBase
     {
-        private VM_AdminDetailUser ze;
+        private VM_AdminDetailUser _oVM;
 
         protected claSoundex _oSoundex;
         protected bool _flag_Afficher_rang;
@@ -33,14 +33,14 @@ namespace ReflexClient.Fenetres
             InitializeComponent();
 
             _oSoundex = new claSoundex();
-            ze = new VM_AdminDetailUser(_oBag, _oBaseCliente);
-            this.DialogService_Abonner(ze);
-            ze.Demande_Listes_Partage += new CalreVo.Wpf.RequestEventHandler(ze_Demande_Listes_Partage);
-            ze.Model_Charge += new EventHandler(ze_Model_Charge);
-            ze.Model_ReAffiche += new EventHandler(ze_Model_ReAffiche);
-            ze.Initialiser();
+            _oVM = new VM_AdminDetailUser(_oBag, _oBaseCliente);
+            this.DialogService_Abonner(_oVM);
+            _oVM.Demande_Listes_Partage += new CalreVo.Wpf.RequestEventHandler(_oVM_Demande_Listes_Partage);
+            _oVM.Model_Charge += new EventHandler(_oVM_Model_Charge);
+            _oVM.Model_ReAffiche += new EventHandler(_oVM_Model_ReAffiche);
+            _oVM.Initialiser();
 
-            DataContext = ze;
+            DataContext = _oVM;
 
             Initialiser_shortcuts();
             Initialiser_aff_liens();
@@ -51,11 +51,11 @@ namespace ReflexClient.Fenetres
         // ===============================================================================
         private void Initialiser_shortcuts()
         {
-            txt_Login.MaxLength = ze.ds_DetailUser.crmp_user.loginColumn.MaxLength;
-            txt_Nom.MaxLength = ze.ds_DetailUser.crmp_user.nomColumn.MaxLength;
-            txt_Prenom.MaxLength = ze.ds_DetailUser.crmp_user.prenomColumn.MaxLength;
-            txt_Email.MaxLength = ze.ds_DetailUser.crmp_user.emailColumn.MaxLength;
-            txt_Telephone.MaxLength = ze.ds_DetailUser.crmp_user.telephoneColumn.MaxLength;
+            txt_Login.MaxLength = _oVM.ds_DetailUser.crmp_user.loginColumn.MaxLength;
+            txt_Nom.MaxLength = _oVM.ds_DetailUser.crmp_user.nomColumn.MaxLength;
+            txt_Prenom.MaxLength = _oVM.ds_DetailUser.crmp_user.prenomColumn.MaxLength;
+            txt_Email.MaxLength = _oVM.ds_DetailUser.crmp_user.emailColumn.MaxLength;
+            txt_Telephone.MaxLength = _oVM.ds_DetailUser.crmp_user.telephoneColumn.MaxLength;
         }
 
         // ===============================================================================
@@ -115,26 +115,26 @@ namespace ReflexClient.Fenetres
         {
             Initialiser_Grid();
 
-            lst_slots_Voir_Agenda.Initialiser(_oBag, true, ze.ds_ListeGroupeUser_Agenda);
-            lst_slots_Voir_Opport.Initialiser(_oBag, true, ze.ds_ListeGroupeUser_Opport);
+            lst_slots_Voir_Agenda.Initialiser(_oBag, true, _oVM.ds_ListeGroupeUser_Agenda);
+            lst_slots_Voir_Opport.Initialiser(_oBag, true, _oVM.ds_ListeGroupeUser_Opport);
             lst_slots_Voir_Agenda.User_NR_Visible = false;
             lst_slots_Voir_Opport.User_NR_Visible = true;
 
-            _Grid.ItemsSource = ze.dv_ListeCube;
+            _Grid.ItemsSource = _oVM.dv_ListeCube;
 
             switch (e.Action)
             {
                 case eActionRequest.NouveauUser:
-                    ze.Action_Nouveau_Utilisateur();
+                    _oVM.Action_Nouveau_Utilisateur();
                     break;
 
                 case eActionRequest.OuvrirUser:
-                    ze.Action_Ouvrir_Utilisateur(e.Id_Selected);
+                    _oVM.Action_Ouvrir_Utilisateur(e.Id_Selected);
                     this.txt_Password.Password = c_xxxxx;
                     break;
 
                 case eActionRequest.DupliquerUser:
-                    ze.Action_Dupliquer_Utilisateur(e.Id_Selected);
+                    _oVM.Action_Dupliquer_Utilisateur(e.Id_Selected);
                     break;
             }
         }
@@ -164,24 +164,24 @@ namespace ReflexClient.Fenetres
 
         #endregion Initialiser_Grid
 
-        private void ze_Model_ReAffiche(object sender, EventArgs e)
+        private void _oVM_Model_ReAffiche(object sender, EventArgs e)
         {
-            lst_slots_Voir_Agenda.Initialiser(_oBag, true, ze.ds_ListeGroupeUser_Agenda);
-            lst_slots_Voir_Opport.Initialiser(_oBag, true, ze.ds_ListeGroupeUser_Opport);
-            lst_slots_Voir_Agenda.Charger(ze.Model.id_user, ze.list_users_agenda);
-            lst_slots_Voir_Opport.Charger(ze.Model.id_user, ze.list_users_opport);
+            lst_slots_Voir_Agenda.Initialiser(_oBag, true, _oVM.ds_ListeGroupeUser_Agenda);
+            lst_slots_Voir_Opport.Initialiser(_oBag, true, _oVM.ds_ListeGroupeUser_Opport);
+            lst_slots_Voir_Agenda.Charger(_oVM.Model.id_user, _oVM.list_users_agenda);
+            lst_slots_Voir_Opport.Charger(_oVM.Model.id_user, _oVM.list_users_opport);
         }
 
-        private void ze_Model_Charge(object sender, EventArgs e)
+        private void _oVM_Model_Charge(object sender, EventArgs e)
         {
-            lst_slots_Voir_Agenda.Charger(ze.Model.id_user, ze.list_users_agenda);
-            lst_slots_Voir_Opport.Charger(ze.Model.id_user, ze.list_users_opport);
+            lst_slots_Voir_Agenda.Charger(_oVM.Model.id_user, _oVM.list_users_agenda);
+            lst_slots_Voir_Opport.Charger(_oVM.Model.id_user, _oVM.list_users_opport);
         }
 
-        private void ze_Demande_Listes_Partage(object sender, CalreVo.Wpf.RequestEventArgs e)
+        private void _oVM_Demande_Listes_Partage(object sender, CalreVo.Wpf.RequestEventArgs e)
         {
-            ze.list_users_agenda = lst_slots_Voir_Agenda.Decharger();
-            ze.list_users_opport = lst_slots_Voir_Opport.Decharger();
+            _oVM.list_users_agenda = lst_slots_Voir_Agenda.Decharger();
+            _oVM.list_users_opport = lst_slots_Voir_Opport.Decharger();
             e.Completed = true;
         }
 
@@ -195,7 +195,7 @@ namespace ReflexClient.Fenetres
             if (this._Fenetre_est_Initialisee == false)
                 return;
 
-            ze.Action_Changer_Environnement();
+            _oVM.Action_Changer_Environnement();
         }
 
         private void cbo_Profil_SelectionChanged(object sender, SelectionChangedEventArgs e)
@@ -203,7 +203,7 @@ namespace ReflexClient.Fenetres
             if (this._Fenetre_est_Initialisee == false)
                 return;
 
-            ze.Action_Changer_Profil();
+            _oVM.Action_Changer_Profil();
         }
 
         private void cbo_Commercial_SelectionChanged(object sender, SelectionChangedEventArgs e)
@@ -211,7 +211,7 @@ namespace ReflexClient.Fenetres
             if (this._Fenetre_est_Initialisee == false)
                 return;
 
-            ze.Action_Changer_Commercial();
+            _oVM.Action_Changer_Commercial();
         }
 
         private void btn_OK_Click(object sender, RoutedEventArgs e)
@@ -222,7 +222,7 @@ namespace ReflexClient.Fenetres
             if (See_Courriel() == false)
                 return;
 
-            if (ze.Saisie_Enregistrer(false))
+            if (_oVM.Saisie_Enregistrer(false))
             {
                 this.DialogResult = true;
                 this.Close();
@@ -237,12 +237,12 @@ namespace ReflexClient.Fenetres
             //   Si pas de saisie chez l'utilisateur, on retient "xxxxx" comme étant 
             //   aucun changement.
             ////////////////////////////////////////////////////////////////////////
-            if (this.ze.ModeSaisie == eModeSaisie.Modification)
+            if (this._oVM.ModeSaisie == eModeSaisie.Modification)
             {
                 if ((txt_Password.Password == c_xxxxx || txt_Password.Password.Length == 0) && txt_Password_Confirm.Password.Length == 0)
                     return true;
             }
-            else if (this.ze.ModeSaisie != eModeSaisie.Creation)
+            else if (this._oVM.ModeSaisie != eModeSaisie.Creation)
             {
                 return true;
             }
@@ -269,7 +269,7 @@ namespace ReflexClient.Fenetres
 
                 return false;
             }
-            ze.Model.Password = txt_Password.Password;
+            _oVM.Model.Password = txt_Password.Password;
 
             return true;
         }
