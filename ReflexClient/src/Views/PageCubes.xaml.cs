@@ -19,7 +19,7 @@ namespace ReflexClient.Views
         #region Declarations
 
         #region Propriétés / forçage
-        VM_PageCubes xv;
+        VM_PageCubes _vmPage_Cubes;
         #endregion
 
         #endregion
@@ -39,35 +39,35 @@ namespace ReflexClient.Views
 
         private void UserControl_Loaded(object sender, RoutedEventArgs e)
         {
-            xv = (VM_PageCubes)DataContext;
-            _oBag = xv.Bag;
+            _vmPage_Cubes = (VM_PageCubes)DataContext;
+            _oBag = _vmPage_Cubes.Bag;
             _oLocal = _oBag.Local;
-            _oBaseCliente = xv.BaseCliente;
+            _oBaseCliente = _vmPage_Cubes.BaseCliente;
 
-            DialogService_Abonner(xv);
-            xv.ListeCubes_Actualisation += ListeCubes_Actualisation;
-            xv.ListeCubes_est_Actualisee += ListeCubes_est_Actualisee;
+            DialogService_Abonner(_vmPage_Cubes);
+            _vmPage_Cubes.ListeCubes_Actualisation += ListeCubes_Actualisation;
+            _vmPage_Cubes.ListeCubes_est_Actualisee += ListeCubes_est_Actualisee;
 
-            xv.Charger_vue();
+            _vmPage_Cubes.Charger_vue();
         }
 
         private void UserControl_Unloaded(object sender, RoutedEventArgs e)
         {
             try
             {
-                DialogService_Desabonner(xv);
+                DialogService_Desabonner(_vmPage_Cubes);
 
-                xv.ListeCubes_Actualisation -= ListeCubes_Actualisation;
-                xv.ListeCubes_est_Actualisee -= ListeCubes_est_Actualisee;
+                _vmPage_Cubes.ListeCubes_Actualisation -= ListeCubes_Actualisation;
+                _vmPage_Cubes.ListeCubes_est_Actualisee -= ListeCubes_est_Actualisee;
             }
             catch { }
         }
 
         #endregion
 
-        #region xv
+        #region _vmPage_Cubes
 
-        void xv_TerminerTraitement()
+        void _vmPage_Cubes_TerminerTraitement()
         {
             
         }
@@ -94,8 +94,8 @@ namespace ReflexClient.Views
             }
 
             _Mise_A_Jour_colonnes();
-            _Grid.ItemsSource = xv.dv_ListeCubes;
-            _Grid.SelectedItem = xv.SelectedItem;
+            _Grid.ItemsSource = _vmPage_Cubes.dv_ListeCubes;
+            _Grid.SelectedItem = _vmPage_Cubes.SelectedItem;
         }
         #endregion
 
@@ -128,9 +128,9 @@ namespace ReflexClient.Views
             if (l_lignedt == null)
                 return;
 
-            if (xv.cmd_Charger_Liste_Modeles.CanExecute((int)l_lignedt[dsListeDoc_Const.strColId_doc]))
+            if (_vmPage_Cubes.cmd_Charger_Liste_Modeles.CanExecute((int)l_lignedt[dsListeDoc_Const.strColId_doc]))
             {
-                xv.cmd_Charger_Liste_Modeles.Execute((int)l_lignedt[dsListeDoc_Const.strColId_doc]);
+                _vmPage_Cubes.cmd_Charger_Liste_Modeles.Execute((int)l_lignedt[dsListeDoc_Const.strColId_doc]);
             }
         }
 
@@ -145,10 +145,10 @@ namespace ReflexClient.Views
         ///</summary> 
         private void _Mise_A_Jour_colonnes()
         {
-            Common.dsListeDoc l_dscubes = xv.ds_ListeCubes;
+            Common.dsListeDoc l_dscubes = _vmPage_Cubes.ds_ListeCubes;
             if (l_dscubes == null)
                 return;
-            if (xv.ds_ListeCubes.Tables.Count == 0)
+            if (_vmPage_Cubes.ds_ListeCubes.Tables.Count == 0)
                 return;
 
             CalreVo.Wpf.vswDataGridTextColumn dgtcol_code;
