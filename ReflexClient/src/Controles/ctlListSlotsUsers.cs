@@ -220,10 +220,10 @@ namespace ReflexClient.Controles
             op.User_NR_Visible = User_NR_Visible;
 
             op.Charger();
-            var mq = op.ShowDialog();
+            var v_DialogResult = op.ShowDialog();
 
 
-            if (mq == true)
+            if (v_DialogResult == true)
             {
                 // maintenant opération inverse : on vas enlever les slots users désélectionnés dans le picker
                 foreach (var u in liste_id_users_existants)

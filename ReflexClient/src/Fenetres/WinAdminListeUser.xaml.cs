@@ -178,10 +178,10 @@ namespace ReflexClient.Fenetres
         {
             try
             {
-                var uv = (from v in this.vm.dv_Liste.Cast<DataRowView>()
+                var drFound = (from v in this.vm.dv_Liste.Cast<DataRowView>()
                           where v.Row.Field<Int16>("ID_USER") == p_id_user
                           select v).FirstOrDefault();
-                _Grid.SelectedItem = uv;
+                _Grid.SelectedItem = drFound;
             }
             catch
             {

@@ -113,13 +113,13 @@ namespace ReflexClient.Controles.Cube
                 {
                     string Expr = null;
 
-                    DataColumn oxi = _ReportTable.Columns[_AxisColumn.Headers[i].GetDataColumnKey()];
+                    DataColumn calcColumn = _ReportTable.Columns[_AxisColumn.Headers[i].GetDataColumnKey()];
 
                     Expr = GetCalcExpression(_AxisColumn.Headers[i]);
 
                     try
                     {
-                        oxi.Expression = Expr;
+                        calcColumn.Expression = Expr;
                     }
                     catch (Exception err)
                     {
@@ -127,7 +127,7 @@ namespace ReflexClient.Controles.Cube
                         return false;
                     }
 
-                    _AxisColumn.Headers[i].Expression = oxi.Expression;
+                    _AxisColumn.Headers[i].Expression = calcColumn.Expression;
                 }
             }
 
