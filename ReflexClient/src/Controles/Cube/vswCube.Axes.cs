@@ -107,17 +107,17 @@ namespace ReflexClient.Controles.Cube
             ShowStatus(tag);
 
             _CubeRawTable.CaseSensitive = true;
-            _Text3 = ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.None).ToString();
-            if (_Text1.Length > 0) SqlTools.addAnd(ref _Text3, _Text1);
-            SqlTools.addOr(ref _Text3, ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.PositionY).ToString());
+            _DataFilter = ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.None).ToString();
+            if (_DateAxisFilter.Length > 0) SqlTools.addAnd(ref _DataFilter, _DateAxisFilter);
+            SqlTools.addOr(ref _DataFilter, ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.PositionY).ToString());
 
-            _Text4 = "";
+            _SortString = "";
             _AxisColumn = new vswCubeAxis(this, eCubeDimension.PositionY);
             _AxisColumn.Level = _ColLevels;
 
             if (_ColLevels[0].FieldName.Length == 0 && _ColLevels[1].FieldName.Length == 0)
             {
-                _ColLevels[2].AppendSortString(ref _Text4);
+                _ColLevels[2].AppendSortString(ref _SortString);
                 _AxisColumn.NbLevels = 1;
                 _AxisColumn.Complete_CubeTable();
 
@@ -128,8 +128,8 @@ namespace ReflexClient.Controles.Cube
             }
             else if (_ColLevels[0].FieldName.Length == 0)
             {
-                _ColLevels[1].AppendSortString(ref _Text4);
-                _ColLevels[2].AppendSortString(ref _Text4);
+                _ColLevels[1].AppendSortString(ref _SortString);
+                _ColLevels[2].AppendSortString(ref _SortString);
                 _AxisColumn.NbLevels = 2;
                 _AxisColumn.Complete_CubeTable();
 
@@ -140,9 +140,9 @@ namespace ReflexClient.Controles.Cube
             }
             else
             {
-                _ColLevels[0].AppendSortString(ref _Text4);
-                _ColLevels[1].AppendSortString(ref _Text4);
-                _ColLevels[2].AppendSortString(ref _Text4);
+                _ColLevels[0].AppendSortString(ref _SortString);
+                _ColLevels[1].AppendSortString(ref _SortString);
+                _ColLevels[2].AppendSortString(ref _SortString);
                 _AxisColumn.NbLevels = 3;
                 _AxisColumn.Complete_CubeTable();
                 AddRankingHeader(0);
@@ -161,15 +161,15 @@ namespace ReflexClient.Controles.Cube
                 return false;
             }
 
-            _Text3 = ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.None).ToString();
-            if (_Text1.Length > 0) SqlTools.addAnd(ref _Text3, _Text1);
+            _DataFilter = ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.None).ToString();
+            if (_DateAxisFilter.Length > 0) SqlTools.addAnd(ref _DataFilter, _DateAxisFilter);
 
-            SqlTools.addOr(ref _Text3, ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.PositionX).ToString());
+            SqlTools.addOr(ref _DataFilter, ct_MeasureFieldName + " = " + Convert.ToInt32(eCubeDimension.PositionX).ToString());
 
-            SqlTools.addParentheses(ref _Text3);
-            SqlTools.addAnd(ref _Text3, GetMeasureFilter());
+            SqlTools.addParentheses(ref _DataFilter);
+            SqlTools.addAnd(ref _DataFilter, GetMeasureFilter());
 
-            _Text4 = "";
+            _SortString = "";
             if (!RaiseProcessingStep(60, _AxesStepMessage, false))
                 return false;
 
@@ -178,7 +178,7 @@ namespace ReflexClient.Controles.Cube
 
             if (_RowLevels[0].FieldName.Length == 0 && _RowLevels[1].FieldName.Length == 0)
             {
-                _Text4 = _RowLevels[2].FieldName;
+                _SortString = _RowLevels[2].FieldName;
                 _AxisRow.NbLevels = 1;
                 _AxisRow.Complete_CubeTable();
 
@@ -187,7 +187,7 @@ namespace ReflexClient.Controles.Cube
             }
             else if (_RowLevels[0].FieldName.Length == 0)
             {
-                _Text4 = _RowLevels[1].FieldName + ", " + _RowLevels[2].FieldName;
+                _SortString = _RowLevels[1].FieldName + ", " + _RowLevels[2].FieldName;
                 _AxisRow.NbLevels = 2;
                 _AxisRow.Complete_CubeTable();
 
@@ -196,7 +196,7 @@ namespace ReflexClient.Controles.Cube
             }
             else
             {
-                _Text4 = _RowLevels[0].FieldName + ", " + _RowLevels[1].FieldName + ", " + _RowLevels[2].FieldName;
+                _SortString = _RowLevels[0].FieldName + ", " + _RowLevels[1].FieldName + ", " + _RowLevels[2].FieldName;
                 _AxisRow.NbLevels = 3;
                 _AxisRow.Complete_CubeTable();
 
@@ -224,10 +224,10 @@ namespace ReflexClient.Controles.Cube
         }
         private bool BuildXAxis()
         {
-            _Text3 = ar.a("", 59737);
+            _DataFilter = ar.a("", 59737);
 
             #region axe des X
-            _Text4 = "";
+            _SortString = "";
 
             _AxisRow = new vswCubeAxis(this, eCubeDimension.PositionX);
             _AxisRow.Level = _RowLevels;

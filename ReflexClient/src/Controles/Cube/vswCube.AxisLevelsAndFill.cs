@@ -15,7 +15,7 @@ namespace ReflexClient.Controles.Cube
         /// </summary>
         private bool ValidateAxisLevels()
         {
-            this._Text1 = "";
+            this._DateAxisFilter = "";
             for (int i = 0; i <= 2; i++)
             {
                 if (this.IsDateLevel(this._ColLevels[i]) && !this.mfln_BuildCol(ref this._ColLevels[i]))
@@ -141,7 +141,7 @@ namespace ReflexClient.Controles.Cube
             if (bDeleteTopRows && oLevels[2].TopRows > 0)
                 Engines[2].HeaderMax = oLevels[2].TopRows;
 
-            foreach (DataRow r in this._CubeRawTable.Select(this._Text3, this._Text4))
+            foreach (DataRow r in this._CubeRawTable.Select(this._DataFilter, this._SortString))
             {
                 if (!bFirst && SameValue(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
                     continue;
@@ -173,7 +173,7 @@ namespace ReflexClient.Controles.Cube
             vswCubeAxisLevel level = this._RowLevels[0];
             if (level.SortDataColumnKey.Length == 0)
             {
-                level.AppendSortString(ref this._Text4);
+                level.AppendSortString(ref this._SortString);
                 return;
             }
 
@@ -188,12 +188,12 @@ namespace ReflexClient.Controles.Cube
                 }
                 row[9] = sortValue;
             }
-            if (this._Text4.Length > 0)
-                this._Text4 += ", ";
-            this._Text4 += this._CubeRawTable.Columns[9].ColumnName;
+            if (this._SortString.Length > 0)
+                this._SortString += ", ";
+            this._SortString += this._CubeRawTable.Columns[9].ColumnName;
             if (level.DescendingSort)
-                this._Text4 += " DESC";
-            this._Text4 += ", " + level.FieldName;
+                this._SortString += " DESC";
+            this._SortString += ", " + level.FieldName;
         }
 
         /// <summary>Palettes de la mise en évidence par couleur, du blanc au plus foncé par dizaine de pour cent.</summary>

@@ -60,10 +60,10 @@ namespace ReflexClient.Controles.Cube
         /// </summary>
         public void Clear()
         {
-            this._Text1 = "";
+            this._DateAxisFilter = "";
             this._Text2 = "";
-            this._Text3 = "";
-            this._Text4 = "";
+            this._DataFilter = "";
+            this._SortString = "";
             this._CubeDate.BaseYearDate = DateTime.Today;
             this._DateFieldName = ar.a("", 59833);
             this._SumBackColor = (Color)ColorConverter.ConvertFromString(ar.a("", 59346));

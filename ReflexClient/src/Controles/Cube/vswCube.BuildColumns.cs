@@ -188,9 +188,9 @@ namespace ReflexClient.Controles.Cube
                 }
             }
 
-            if (_Text1.Length > 0)
-                _Text1 += TheApp.a(58165);
-            _Text1 = _Text1 + TheApp.a(61206) + aAxeD.FieldName + TheApp.a(60876);
+            if (_DateAxisFilter.Length > 0)
+                _DateAxisFilter += TheApp.a(58165);
+            _DateAxisFilter = _DateAxisFilter + TheApp.a(61206) + aAxeD.FieldName + TheApp.a(60876);
 
             return true;
         }

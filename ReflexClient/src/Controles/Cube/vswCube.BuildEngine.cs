@@ -29,8 +29,8 @@ namespace ReflexClient.Controles.Cube
                 }
             }
 
-            string DataFilter = this._Text3;
-            string SortFilter = this._Text4;
+            string DataFilter = this._DataFilter;
+            string SortFilter = this._SortString;
             foreach (System.Data.DataRow r in this._CubeRawTable.Select(DataFilter, SortFilter))
             {
                 oParentHeader = null;
@@ -126,8 +126,8 @@ namespace ReflexClient.Controles.Cube
                 }
             }
 
-            string DataFilter = this._Text3;
-            string SortFilter = this._Text4;
+            string DataFilter = this._DataFilter;
+            string SortFilter = this._SortString;
             foreach (System.Data.DataRow row in this._CubeRawTable.Select(DataFilter, SortFilter))
             {
                 oParentHeader = null;

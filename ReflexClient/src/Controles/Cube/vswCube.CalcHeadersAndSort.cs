@@ -165,21 +165,21 @@ namespace ReflexClient.Controles.Cube {
                     }
                     row["FZ.DEFAUT_TRI"] = sortValue;
                 }
-                if (this._Text4.Length > 0) {
-                    this._Text4 += ", ";
+                if (this._SortString.Length > 0) {
+                    this._SortString += ", ";
                 }
-                this._Text4 += "FZ.DEFAUT_TRI";
+                this._SortString += "FZ.DEFAUT_TRI";
                 if (this._RowLevels[1].DescendingSort) {
-                    this._Text4 += " DESC";
+                    this._SortString += " DESC";
                 }
-                this._Text4 = this._Text4 + ", " + this._RowLevels[1].FieldName;
+                this._SortString = this._SortString + ", " + this._RowLevels[1].FieldName;
             } else {
-                this._RowLevels[1].AppendSortString(ref this._Text4);
+                this._RowLevels[1].AppendSortString(ref this._SortString);
             }
         }
 
         private void AppendRowSort_Level2() {
-            this._RowLevels[2].AppendSortString(ref this._Text4);
+            this._RowLevels[2].AppendSortString(ref this._SortString);
         }
 
         private bool SetSortKeyCodes()

@@ -124,9 +124,9 @@ namespace ReflexClient.Controles.Cube
 
         private bool RaiseProcessingStep(int p_StepPourcent, string p_StepText = "", bool c = false)
         {
-            if (p_StepText.Length > 0) _Code = p_StepText;
+            if (p_StepText.Length > 0) _LastStepText = p_StepText;
 
-            vswCubeProcessingStepEventArgs args = new vswCubeProcessingStepEventArgs(p_StepPourcent, _Code);
+            vswCubeProcessingStepEventArgs args = new vswCubeProcessingStepEventArgs(p_StepPourcent, _LastStepText);
             if (ProcessingStep != null) ProcessingStep(this, ref args);
             return !args.Cancel;
         }

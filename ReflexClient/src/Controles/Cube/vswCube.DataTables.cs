@@ -231,14 +231,14 @@ namespace ReflexClient.Controles.Cube
             string[] aKey = new string[3];
             string measureName = "";
 
-            if (_Text1.Length > 0)
-                this._Text3 = ct_MeasureFieldName + "=" + Convert.ToInt32(eCubeDimension.None).ToString() + " and " + _Text1;
+            if (_DateAxisFilter.Length > 0)
+                this._DataFilter = ct_MeasureFieldName + "=" + Convert.ToInt32(eCubeDimension.None).ToString() + " and " + _DateAxisFilter;
             else
-                this._Text3 = ct_MeasureFieldName + "=" + Convert.ToInt32(eCubeDimension.None).ToString();
+                this._DataFilter = ct_MeasureFieldName + "=" + Convert.ToInt32(eCubeDimension.None).ToString();
 
-            this._Text4 = "";
+            this._SortString = "";
 
-            foreach (DataRow dt_cubeRow in _CubeRawTable.Select(_Text3, ""))
+            foreach (DataRow dt_cubeRow in _CubeRawTable.Select(_DataFilter, ""))
             {
                 for (int i = 0; i < _MeasureList.Count; i++)
                 {

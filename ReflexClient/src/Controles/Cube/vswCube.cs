@@ -136,7 +136,7 @@ namespace ReflexClient.Controles.Cube
 		private Typeface _Typeface;
 		private double _FontSize;
 		private string _DateFieldName;
-		private string _Code = "";
+		private string _LastStepText = "";
 		private vswCubeDate _CubeDate;
 		/// <summary>
 		/// Dimension pour les scores.
@@ -172,10 +172,10 @@ namespace ReflexClient.Controles.Cube
 		private string _CubeStepMessage;
 		private string _CalcStepMessage;
 		private string _SortStepMessage;
-		private string _Text1;
+		private string _DateAxisFilter;
 		private string _Text2;
-		private string _Text3;
-		private string _Text4;
+		private string _DataFilter;
+		private string _SortString;
 		/// <summary>
 		/// ReportOK est vrai si le report n'a pas vide.
 		/// </summary>
