@@ -29,9 +29,7 @@ namespace ReflexClient.Controles.Cube
                 }
             }
 
-            string DataFilter = this._DataFilter;
-            string SortFilter = this._SortString;
-            foreach (System.Data.DataRow r in this._CubeRawTable.Select(DataFilter, SortFilter))
+            foreach (System.Data.DataRow r in this._CubeRawTable.Select(this._DataFilter, this._SortString))
             {
                 oParentHeader = null;
                 if (bFirst || !SameValue(Engines[1].Last_CodeValue, r[oLevels[1].FieldName]) || !SameValue(Engines[2].Last_CodeValue, r[oLevels[2].FieldName]))
@@ -126,9 +124,7 @@ namespace ReflexClient.Controles.Cube
                 }
             }
 
-            string DataFilter = this._DataFilter;
-            string SortFilter = this._SortString;
-            foreach (System.Data.DataRow row in this._CubeRawTable.Select(DataFilter, SortFilter))
+            foreach (System.Data.DataRow row in this._CubeRawTable.Select(this._DataFilter, this._SortString))
             {
                 oParentHeader = null;
                 if (bFirst || !SameValue(Engines[0].Last_CodeValue, row[oLevels[0].FieldName]) || !SameValue(Engines[1].Last_CodeValue, row[oLevels[1].FieldName]) || !SameValue(Engines[2].Last_CodeValue, row[oLevels[2].FieldName]))
