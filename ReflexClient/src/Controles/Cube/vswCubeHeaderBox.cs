@@ -2,39 +2,39 @@ namespace ReflexClient.Controles.Cube
 {
 	public class vswCubeHeaderBox : vswCubeBox
 	{
-		private string c;
-		private string ad;
-		private System.Windows.Media.Typeface d;
-		private double e;
-		private System.Windows.Media.Color q;
-		private System.Windows.Media.AlignmentX f;
-		private System.Windows.Media.AlignmentY g;
-		private System.Windows.Media.SolidColorBrush u;
-		private int ae;
-		private vswCubeHeaderGroup af;
-		private vswCubeSortArrows ag;
-		private int ah;
-		private System.Windows.Media.SolidColorBrush p;
+		private string m_Text;
+		private string m_ToolTipText;
+		private System.Windows.Media.Typeface m_Typeface;
+		private double m_FontSize;
+		private System.Windows.Media.Color m_ForeColor;
+		private System.Windows.Media.AlignmentX m_AlignmentX;
+		private System.Windows.Media.AlignmentY m_AlignmentY;
+		private System.Windows.Media.SolidColorBrush m_TextBrush;
+		private int m_Padding_Bottom;
+		private vswCubeHeaderGroup m_Group;
+		private vswCubeSortArrows m_SortArrows;
+		private int m_AcrossLevels_Span;
+		private System.Windows.Media.SolidColorBrush m_ForeBrush;
 
 		public vswCubeHeaderBox(vswCubeHeaderGroup p_HeaderGroup)
 		{
-			this.af = p_HeaderGroup;
-			this.c = "";
-			this.ad = "";
-			this.q = System.Windows.Media.Colors.Black;
-			this.d = new System.Windows.Media.Typeface(new System.Windows.Media.FontFamily(""), System.Windows.FontStyles.Normal, System.Windows.FontWeights.Regular, System.Windows.FontStretches.Normal);
-			this.e = 11;
-			this.p = new System.Windows.Media.SolidColorBrush(System.Windows.Media.Colors.Black);
-			this.u = this.p;
-			this.ae = 0;
-			this.ah = 1;
-			this.f = System.Windows.Media.AlignmentX.Left;
-			this.g = System.Windows.Media.AlignmentY.Top;
+			this.m_Group = p_HeaderGroup;
+			this.m_Text = "";
+			this.m_ToolTipText = "";
+			this.m_ForeColor = System.Windows.Media.Colors.Black;
+			this.m_Typeface = new System.Windows.Media.Typeface(new System.Windows.Media.FontFamily(""), System.Windows.FontStyles.Normal, System.Windows.FontWeights.Regular, System.Windows.FontStretches.Normal);
+			this.m_FontSize = 11;
+			this.m_ForeBrush = new System.Windows.Media.SolidColorBrush(System.Windows.Media.Colors.Black);
+			this.m_TextBrush = this.m_ForeBrush;
+			this.m_Padding_Bottom = 0;
+			this.m_AcrossLevels_Span = 1;
+			this.m_AlignmentX = System.Windows.Media.AlignmentX.Left;
+			this.m_AlignmentY = System.Windows.Media.AlignmentY.Top;
 		}
 
 		public override object Clone()
 		{
-			vswCubeHeaderBox vswCubeHeaderBox = new vswCubeHeaderBox(this.af);
+			vswCubeHeaderBox vswCubeHeaderBox = new vswCubeHeaderBox(this.m_Group);
 			vswCubeHeaderBox.Copy(this);
 			return vswCubeHeaderBox;
 		}
@@ -43,7 +43,7 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.af.Header;
+				return this.m_Group.Header;
 			}
 		}
 
@@ -51,7 +51,7 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.af;
+				return this.m_Group;
 			}
 		}
 
@@ -59,7 +59,7 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.af.LevelIndex;
+				return this.m_Group.LevelIndex;
 			}
 		}
 
@@ -67,11 +67,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.c;
+				return this.m_Text;
 			}
 			set
 			{
-				this.c = value;
+				this.m_Text = value;
 			}
 		}
 
@@ -79,11 +79,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.ad;
+				return this.m_ToolTipText;
 			}
 			set
 			{
-				this.ad = value;
+				this.m_ToolTipText = value;
 			}
 		}
 
@@ -91,11 +91,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.d;
+				return this.m_Typeface;
 			}
 			set
 			{
-				this.d = value;
+				this.m_Typeface = value;
 			}
 		}
 
@@ -103,11 +103,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.e;
+				return this.m_FontSize;
 			}
 			set
 			{
-				this.e = value;
+				this.m_FontSize = value;
 			}
 		}
 
@@ -115,11 +115,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.f;
+				return this.m_AlignmentX;
 			}
 			set
 			{
-				this.f = value;
+				this.m_AlignmentX = value;
 			}
 		}
 
@@ -127,11 +127,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.g;
+				return this.m_AlignmentY;
 			}
 			set
 			{
-				this.g = value;
+				this.m_AlignmentY = value;
 			}
 		}
 
@@ -139,12 +139,12 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.q;
+				return this.m_ForeColor;
 			}
 			set
 			{
-				this.q = value;
-				this.p = new System.Windows.Media.SolidColorBrush(value);
+				this.m_ForeColor = value;
+				this.m_ForeBrush = new System.Windows.Media.SolidColorBrush(value);
 			}
 		}
 
@@ -152,11 +152,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.u;
+				return this.m_TextBrush;
 			}
 			set
 			{
-				this.u = value;
+				this.m_TextBrush = value;
 			}
 		}
 
@@ -164,11 +164,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.ae;
+				return this.m_Padding_Bottom;
 			}
 			set
 			{
-				this.ae = value;
+				this.m_Padding_Bottom = value;
 			}
 		}
 
@@ -176,11 +176,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.ag;
+				return this.m_SortArrows;
 			}
 			set
 			{
-				this.ag = value;
+				this.m_SortArrows = value;
 			}
 		}
 
@@ -188,11 +188,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.ah;
+				return this.m_AcrossLevels_Span;
 			}
 			set
 			{
-				this.ah = value;
+				this.m_AcrossLevels_Span = value;
 			}
 		}
 
@@ -202,16 +202,16 @@ namespace ReflexClient.Controles.Cube
 
 		public void Init_SortArrows()
 		{
-			if (this.af.Header.Axis.Dimension == ReflexClient.Common.eCubeDimension.Column)
+			if (this.m_Group.Header.Axis.Dimension == ReflexClient.Common.eCubeDimension.Column)
 			{
-				this.ag = new vswCubeSortArrows();
-				this.ag.NbLevels = this.af.Header.Axis.Cube.RowAxis.NbLevels;
+				this.m_SortArrows = new vswCubeSortArrows();
+				this.m_SortArrows.NbLevels = this.m_Group.Header.Axis.Cube.RowAxis.NbLevels;
 			}
 		}
 
 		public string FormatText(string p_Text)
 		{
-			this.u = this.p;
+			this.m_TextBrush = this.m_ForeBrush;
 			return p_Text;
 		}
 	}
