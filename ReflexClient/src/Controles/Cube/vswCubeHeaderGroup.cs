@@ -5,70 +5,70 @@ namespace ReflexClient.Controles.Cube
 {
 	public class vswCubeHeaderGroup
 	{
-		private vswCubeHeader akg;
-		private vswCubeHeaderGroup b;
-		private int c;
-		private int d;
-		private bool e;
-		private vswCubeKey f;
-		private vswCubeHeaderBox g;
-		private int h;
-		private int i;
-		private int j;
-		private int k;
-		private string l;
-		private string m;
-		private int n;
-		private vswCubeHeaderBox o;
-		private List<vswCubeHeaderGroup> p;
+		private vswCubeHeader m_Header;
+		private vswCubeHeaderGroup m_GroupParent;
+		private int m_Index;
+		private int m_LevelIndex;
+		private bool m_IsSubGroup;
+		private vswCubeKey m_Key;
+		private vswCubeHeaderBox m_Box;
+		private int m_Span;
+		private int m_Span_AcrossLevels;
+		private int m_SplitLevelIndex;
+		private int m_StyleLevelIndex;
+		private string m_Text;
+		private string m_ToolTipText;
+		private int m_NbLines;
+		private vswCubeHeaderBox m_LastSubGroupBox;
+		private List<vswCubeHeaderGroup> m_SubGroup;
 
 		public vswCubeHeaderGroup(vswCubeHeader p_Header, int p_Index)
 		{
-			this.akg = p_Header;
-			this.b = null;
-			this.d = p_Index;
-			this.c = p_Index;
-			this.e = false;
-			this.f = new vswCubeKey(this);
-			this.h = 0;
-			this.i = 0;
-			this.j = -1;
-			this.k = -1;
-			this.l = "";
-			this.m = "";
-			this.n = 0;
-			this.o = null;
-			this.p = new List<vswCubeHeaderGroup>();
+			this.m_Header = p_Header;
+			this.m_GroupParent = null;
+			this.m_LevelIndex = p_Index;
+			this.m_Index = p_Index;
+			this.m_IsSubGroup = false;
+			this.m_Key = new vswCubeKey(this);
+			this.m_Span = 0;
+			this.m_Span_AcrossLevels = 0;
+			this.m_SplitLevelIndex = -1;
+			this.m_StyleLevelIndex = -1;
+			this.m_Text = "";
+			this.m_ToolTipText = "";
+			this.m_NbLines = 0;
+			this.m_LastSubGroupBox = null;
+			this.m_SubGroup = new List<vswCubeHeaderGroup>();
 		}
 
 		public vswCubeHeaderGroup(vswCubeHeaderGroup p_GroupParent, int p_Index)
 		{
-			this.akg = p_GroupParent.Header;
-			this.b = p_GroupParent;
-			this.d = p_GroupParent.LevelIndex;
-			this.c = p_Index;
-			this.e = true;
-			this.f = new vswCubeKey(this);
-			this.h = 0;
-			this.i = 0;
-			this.j = -1;
-			this.k = -1;
-			this.l = "";
-			this.m = "";
-			this.n = 0;
-			this.o = null;
-			this.p = new List<vswCubeHeaderGroup>();
+			this.m_Header = p_GroupParent.Header;
+			this.m_GroupParent = p_GroupParent;
+			this.m_LevelIndex = p_GroupParent.LevelIndex;
+			this.m_Index = p_Index;
+			this.m_IsSubGroup = true;
+			this.m_Key = new vswCubeKey(this);
+			this.m_Span = 0;
+			this.m_Span_AcrossLevels = 0;
+			this.m_SplitLevelIndex = -1;
+			this.m_StyleLevelIndex = -1;
+			this.m_Text = "";
+			this.m_ToolTipText = "";
+			this.m_NbLines = 0;
+			this.m_LastSubGroupBox = null;
+			this.m_SubGroup = new List<vswCubeHeaderGroup>();
 		}
 
 		public vswCubeHeader Header
 		{
 			get
 			{
-				return this.akg;
+				return this.m_Header;
 			}
 			set
 			{
-				this.akg = value;
+				this.m_Header = value;
 			}
 		}
 
@@ -76,7 +76,7 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.c;
+				return this.m_Index;
 			}
 		}
 
@@ -84,7 +84,7 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.d;
+				return this.m_LevelIndex;
 			}
 		}
 
@@ -92,7 +92,7 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.e;
+				return this.m_IsSubGroup;
 			}
 		}
 
@@ -100,7 +100,7 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.b;
+				return this.m_GroupParent;
 			}
 		}
 
@@ -108,11 +108,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.f;
+				return this.m_Key;
 			}
 			set
 			{
-				this.f = value;
+				this.m_Key = value;
 			}
 		}
 
@@ -120,11 +120,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.h;
+				return this.m_Span;
 			}
 			set
 			{
-				this.h = value;
+				this.m_Span = value;
 			}
 		}
 
@@ -132,11 +132,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.i;
+				return this.m_Span_AcrossLevels;
 			}
 			set
 			{
-				this.i = value;
+				this.m_Span_AcrossLevels = value;
 			}
 		}
 
@@ -144,11 +144,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.j;
+				return this.m_SplitLevelIndex;
 			}
 			set
 			{
-				this.j = value;
+				this.m_SplitLevelIndex = value;
 			}
 		}
 
@@ -156,11 +156,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.k;
+				return this.m_StyleLevelIndex;
 			}
 			set
 			{
-				this.k = value;
+				this.m_StyleLevelIndex = value;
 			}
 		}
 
@@ -168,11 +168,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.g;
+				return this.m_Box;
 			}
 			set
 			{
-				this.g = value;
+				this.m_Box = value;
 			}
 		}
 
@@ -180,11 +180,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.l;
+				return this.m_Text;
 			}
 			set
 			{
-				this.l = value;
+				this.m_Text = value;
 			}
 		}
 
@@ -192,11 +192,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.m;
+				return this.m_ToolTipText;
 			}
 			set
 			{
-				this.m = value;
+				this.m_ToolTipText = value;
 			}
 		}
 
@@ -204,11 +204,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.n;
+				return this.m_NbLines;
 			}
 			set
 			{
-				this.n = value;
+				this.m_NbLines = value;
 			}
 		}
 
@@ -216,11 +216,11 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.o;
+				return this.m_LastSubGroupBox;
 			}
 			set
 			{
-				this.o = value;
+				this.m_LastSubGroupBox = value;
 			}
 		}
 
@@ -228,38 +228,38 @@ namespace ReflexClient.Controles.Cube
 		{
 			get
 			{
-				return this.p;
+				return this.m_SubGroup;
 			}
 			set
 			{
-				this.p = value;
+				this.m_SubGroup = value;
 			}
 		}
 
 		public void SetNewKey(vswCubeKey p_Key)
 		{
-			this.f = (vswCubeKey)p_Key.Clone();
-			this.f.Group = this;
+			this.m_Key = (vswCubeKey)p_Key.Clone();
+			this.m_Key.Group = this;
 		}
 
 		public void CreateSubGroups()
 		{
-			int lastIndex = this.akg.Axis.Level[this.d].SubLevel.Count - 1;
+			int lastIndex = this.m_Header.Axis.Level[this.m_LevelIndex].SubLevel.Count - 1;
 			for (int index = 0; index <= lastIndex; index++)
 			{
-				this.p.Add(new vswCubeHeaderGroup(this, index));
+				this.m_SubGroup.Add(new vswCubeHeaderGroup(this, index));
 			}
 
-			if (this.akg.IsCalc && this.akg.Calc.IsRanking && this.akg.Axis.NbLevels > 1)
+			if (this.m_Header.IsCalc && this.m_Header.Calc.IsRanking && this.m_Header.Axis.NbLevels > 1)
 			{
 				return;
 			}
 
-			this.p[0].SetNewKey(this.f);
-			if (this.akg.Visible)
+			this.m_SubGroup[0].SetNewKey(this.m_Key);
+			if (this.m_Header.Visible)
 			{
-				this.p[0].Span = 1;
-				this.p[0].Span_AcrossLevels = this.akg.Axis.Level[this.d].SubLevel.Count;
+				this.m_SubGroup[0].Span = 1;
+				this.m_SubGroup[0].Span_AcrossLevels = this.m_Header.Axis.Level[this.m_LevelIndex].SubLevel.Count;
 			}
 		}
 
@@ -269,40 +269,40 @@ namespace ReflexClient.Controles.Cube
 		/// </summary>
 		public void Calculate_NbLines()
 		{
-			string text = this.l;
-			if (this.akg.Axis.Dimension == ReflexClient.Common.eCubeDimension.Column
-				&& this.WrapText(ref text, this.akg.CellWidth * System.Math.Max(1, this.h)))
+			string text = this.m_Text;
+			if (this.m_Header.Axis.Dimension == ReflexClient.Common.eCubeDimension.Column
+				&& this.WrapText(ref text, this.m_Header.CellWidth * System.Math.Max(1, this.m_Span)))
 			{
-				this.l = text;
+				this.m_Text = text;
 			}
-			this.n = text.Split(new string[] { System.Environment.NewLine, "\n" }, System.StringSplitOptions.None).Length;
+			this.m_NbLines = text.Split(new string[] { System.Environment.NewLine, "\n" }, System.StringSplitOptions.None).Length;
 		}
 
 		/// <summary>Nombre de lignes du sous-niveau auquel appartient ce sous-groupe.</summary>
 		public void Calculate_NbLines_Level_SubGroup()
 		{
-			vswCubeAxisLevel level = this.akg.Axis.Level[this.d];
-			if (!(this.c == level.NbSubLevels - 1 || (this.c < level.NbSubLevels - 1 && this.b.SubGroup[this.c + 1].Span > 0)))
+			vswCubeAxisLevel level = this.m_Header.Axis.Level[this.m_LevelIndex];
+			if (!(this.m_Index == level.NbSubLevels - 1 || (this.m_Index < level.NbSubLevels - 1 && this.m_GroupParent.SubGroup[this.m_Index + 1].Span > 0)))
 			{
 				return;
 			}
-			if (this.h > 0)
+			if (this.m_Span > 0)
 			{
-				if (this.n > level.SubLevel[this.c].NbLines)
+				if (this.m_NbLines > level.SubLevel[this.m_Index].NbLines)
 				{
-					level.SubLevel[this.c].NbLines = this.n;
+					level.SubLevel[this.m_Index].NbLines = this.m_NbLines;
 				}
 				return;
 			}
 			int accumulated = 0;
-			for (int index = this.c - 1; index >= 0; index--)
+			for (int index = this.m_Index - 1; index >= 0; index--)
 			{
-				accumulated += this.b.SubGroup[index].NbLines - level.SubLevel[index].NbLines;
-				if (this.akg.Group[this.d].SubGroup[index].Span_AcrossLevels > 0)
+				accumulated += this.m_GroupParent.SubGroup[index].NbLines - level.SubLevel[index].NbLines;
+				if (this.m_Header.Group[this.m_LevelIndex].SubGroup[index].Span_AcrossLevels > 0)
 				{
-					if (accumulated > level.SubLevel[this.c].NbLines)
+					if (accumulated > level.SubLevel[this.m_Index].NbLines)
 					{
-						level.SubLevel[this.c].NbLines = accumulated;
+						level.SubLevel[this.m_Index].NbLines = accumulated;
 					}
 					return;
 				}
@@ -311,32 +311,32 @@ namespace ReflexClient.Controles.Cube
 
 		public void Calculate_NbLines_Level_Group()
 		{
-			vswCubeAxisLevel level = this.akg.Axis.Level[this.d];
-			if (this.d != 2)
+			vswCubeAxisLevel level = this.m_Header.Axis.Level[this.m_LevelIndex];
+			if (this.m_LevelIndex != 2)
 			{
-				if (this.d >= 2)
+				if (this.m_LevelIndex >= 2)
 				{
 					return;
 				}
-				if (this.akg.Group[this.d + 1].Span <= 0)
+				if (this.m_Header.Group[this.m_LevelIndex + 1].Span <= 0)
 				{
 					return;
 				}
 			}
 
-			if (this.h > 0)
+			if (this.m_Span > 0)
 			{
-				if (this.n > level.NbLines)
+				if (this.m_NbLines > level.NbLines)
 				{
-					level.NbLines = this.n;
+					level.NbLines = this.m_NbLines;
 				}
 				return;
 			}
 
-			for (int index = this.c - 1; index >= 0; index--)
+			for (int index = this.m_Index - 1; index >= 0; index--)
 			{
-				int nbLines = this.akg.Group[index].NbLines - this.akg.Axis.Level[index].NbLines;
-				if (this.akg.Group[index].Span_AcrossLevels > 0)
+				int nbLines = this.m_Header.Group[index].NbLines - this.m_Header.Axis.Level[index].NbLines;
+				if (this.m_Header.Group[index].Span_AcrossLevels > 0)
 				{
 					if (nbLines > level.NbLines)
 					{
@@ -349,9 +349,9 @@ namespace ReflexClient.Controles.Cube
 
 		public vswCubeHeaderBox FindBox(int X, int Y)
 		{
-			if (this.p.Count > 0)
+			if (this.m_SubGroup.Count > 0)
 			{
-				foreach (vswCubeHeaderGroup subGroup in this.p)
+				foreach (vswCubeHeaderGroup subGroup in this.m_SubGroup)
 				{
 					vswCubeHeaderBox box = subGroup.FindBox(X, Y);
 					if (box != null)
@@ -362,43 +362,43 @@ namespace ReflexClient.Controles.Cube
 				return null;
 			}
 
-			if (this.g == null)
+			if (this.m_Box == null)
 			{
 				return null;
 			}
 
-			Rect rect = this.g.Rect;
+			Rect rect = this.m_Box.Rect;
 			if (rect.Contains((double)X, (double)Y))
 			{
-				return this.g;
+				return this.m_Box;
 			}
 			return null;
 		}
 
 		public vswCubeHeaderGroup GetFirstGroupOfBox()
 		{
-			if (this.e)
+			if (this.m_IsSubGroup)
 			{
-				for (int headerIndex = this.akg.Index; headerIndex >= 0; headerIndex--)
+				for (int headerIndex = this.m_Header.Index; headerIndex >= 0; headerIndex--)
 				{
-					if (this.akg.Axis[headerIndex].Group[this.b.Index].SubGroup[this.c].Span > 0)
+					if (this.m_Header.Axis[headerIndex].Group[this.m_GroupParent.Index].SubGroup[this.m_Index].Span > 0)
 					{
-						return this.akg.Axis[headerIndex].Group[this.b.Index].SubGroup[this.c];
+						return this.m_Header.Axis[headerIndex].Group[this.m_GroupParent.Index].SubGroup[this.m_Index];
 					}
 				}
 				return null;
 			}
 
-			if (this.akg.IsCalc && this.akg.Calc.Level == 0 && this.d == 1)
+			if (this.m_Header.IsCalc && this.m_Header.Calc.Level == 0 && this.m_LevelIndex == 1)
 			{
 				return null;
 			}
 
-			for (int headerIndex = this.akg.Index; headerIndex >= 0; headerIndex--)
+			for (int headerIndex = this.m_Header.Index; headerIndex >= 0; headerIndex--)
 			{
-				if (this.akg.Axis[headerIndex].Group[this.c].Span > 0)
+				if (this.m_Header.Axis[headerIndex].Group[this.m_Index].Span > 0)
 				{
-					return this.akg.Axis[headerIndex].Group[this.c];
+					return this.m_Header.Axis[headerIndex].Group[this.m_Index];
 				}
 			}
 			return null;
@@ -417,16 +417,16 @@ namespace ReflexClient.Controles.Cube
 				int tailWidth = int.MaxValue;
 				for (int spaceIndex = splitIndex; spaceIndex > -1 && tailWidth > p_MaxWidth; spaceIndex = text.IndexOf(' ', spaceIndex + 1))
 				{
-					tailWidth = vswCube.GetTextWidth(text.Substring(spaceIndex + 1), this.akg.Axis.Level[this.d].Style.Typeface, this.akg.Axis.Level[this.d].Style.FontSize);
-					tailWidth += this.akg.Axis.Cube.LevelMargin;
+					tailWidth = vswCube.GetTextWidth(text.Substring(spaceIndex + 1), this.m_Header.Axis.Level[this.m_LevelIndex].Style.Typeface, this.m_Header.Axis.Level[this.m_LevelIndex].Style.FontSize);
+					tailWidth += this.m_Header.Axis.Cube.LevelMargin;
 					splitIndex = spaceIndex;
 				}
 
 				text = text.Substring(0, splitIndex);
 				result = text + System.Environment.NewLine + result.Substring(splitIndex + 1);
 				wrapped = true;
-				width = vswCube.GetTextWidth(text, this.akg.Axis.Level[this.d].Style.Typeface, this.akg.Axis.Level[this.d].Style.FontSize);
-				width += this.akg.Axis.Cube.LevelMargin;
+				width = vswCube.GetTextWidth(text, this.m_Header.Axis.Level[this.m_LevelIndex].Style.Typeface, this.m_Header.Axis.Level[this.m_LevelIndex].Style.FontSize);
+				width += this.m_Header.Axis.Cube.LevelMargin;
 				splitIndex = text.IndexOf(' ');
 			}
 
