@@ -15,11 +15,11 @@ namespace ReflexClient.Controles.Cube {
         /// <summary>
         /// Objet vswCube, cube affiché
         /// </summary>
-        private vswCube afc;
+        private vswCube m_Cube;
         /// <summary>
         /// Objet vswCubeCell correspondant à la cellule courante du cube
         /// </summary>
-        private vswCubeCell afd;
+        private vswCubeCell m_Cell;
 
         #endregion
 
@@ -30,8 +30,8 @@ namespace ReflexClient.Controles.Cube {
         /// </summary>
         /// <param name="p_Cube">Le cube auquel ce renderer est applqué</param>
         public vswCubeRenderer(vswCube p_Cube) {
-            afc = p_Cube;
-            afd = GetNewCell();
+            m_Cube = p_Cube;
+            m_Cell = GetNewCell();
         }
         #endregion
 
@@ -39,14 +39,14 @@ namespace ReflexClient.Controles.Cube {
 
         public vswCubeCell GetNewCell() {
             return new vswCubeCell {
-                Width = afc.CellWidth,
-                Height = afc.CellHeight,
+                Width = m_Cube.CellWidth,
+                Height = m_Cube.CellHeight,
                 X = 0,
                 Y = 0,
                 AlignmentX = AlignmentX.Right,
                 AlignmentY = AlignmentY.Center,
-                Typeface = afc.Typeface,
-                FontSize = afc.FontSize,
+                Typeface = m_Cube.Typeface,
+                FontSize = m_Cube.FontSize,
                 BorderVisible = ReflexClient.Common.eCubeSide.None
             };
         }
@@ -60,21 +60,21 @@ namespace ReflexClient.Controles.Cube {
             vswCubeBox vl_CornerBox = new vswCubeBox();
             vl_CornerBox.BackColor = Colors.White;
             vl_CornerBox.BorderColor = Colors.Black;
-            vl_CornerBox.Rect = new Rect(p_Origin.X, p_Origin.Y, afc.RowAxis.Width, afc.ColumnAxis.Height);
+            vl_CornerBox.Rect = new Rect(p_Origin.X, p_Origin.Y, m_Cube.RowAxis.Width, m_Cube.ColumnAxis.Height);
             Draw_Box(dc, vl_CornerBox);
-            int y = (int)p_Origin.Y + afc.ColumnAxis.Y;
-            int x = (int)p_Origin.X + afc.RowAxis.X;
+            int y = (int)p_Origin.Y + m_Cube.ColumnAxis.Y;
+            int x = (int)p_Origin.X + m_Cube.RowAxis.X;
             int vl_Offset = 0;
-            for(int i = 3 - afc.RowAxis.NbLevels; i < 3; i++) {
+            for(int i = 3 - m_Cube.RowAxis.NbLevels; i < 3; i++) {
                 var sortArrows = default(vswCubeSortArrows);
-                if(String.IsNullOrEmpty(afc.RowAxisLevel[i].SortValue[0]) && String.IsNullOrEmpty(afc.RowAxisLevel[i].SortValue[1]) && String.IsNullOrEmpty(afc.RowAxisLevel[i].SortValue[2])) {
+                if(String.IsNullOrEmpty(m_Cube.RowAxisLevel[i].SortValue[0]) && String.IsNullOrEmpty(m_Cube.RowAxisLevel[i].SortValue[1]) && String.IsNullOrEmpty(m_Cube.RowAxisLevel[i].SortValue[2])) {
                     sortArrows = new vswCubeSortArrows();
-                    sortArrows.LevelSort[i] = (sbyte)(afc.RowAxisLevel[i].DescendingSort ? -1 : 1);
-                    sortArrows.Rect = new Rect(x, y, afc.RowAxis.Level[i].Width + vl_Offset, afc.ColumnAxis.Height);
+                    sortArrows.LevelSort[i] = (sbyte)(m_Cube.RowAxisLevel[i].DescendingSort ? -1 : 1);
+                    sortArrows.Rect = new Rect(x, y, m_Cube.RowAxis.Level[i].Width + vl_Offset, m_Cube.ColumnAxis.Height);
                     sortArrows.NbLevels = 1;
                     Draw_SortArrow(dc, sortArrows);
                 }
-                x += afc.RowAxis.Level[i].Width + vl_Offset;
+                x += m_Cube.RowAxis.Level[i].Width + vl_Offset;
             }
         }
 
@@ -147,7 +147,7 @@ namespace ReflexClient.Controles.Cube {
         /// <param name="dc">Drawing Context</param>
         /// <param name="p_Origin">Position d'origine des données</param>
         public void Draw_DataCells(DrawingContext dc, Point p_Origin) {
-            Draw_DataCells(dc, p_Origin, 0, afc.ReportTable.Rows.Count - 1);
+            Draw_DataCells(dc, p_Origin, 0, m_Cube.ReportTable.Rows.Count - 1);
 
         }
 
@@ -166,21 +166,21 @@ namespace ReflexClient.Controles.Cube {
             string[] vl_ImagesList = new string[] {};
             int vl_LastImageIndex;
             int col, rowindex, valindex = -1;
-            int vl_X = (int)p_Origin.X + afc.ColumnAxis.X;
-            int vl_Y = (int)p_Origin.Y + afc.RowAxis.Y, vl_MaxX = vl_X + afc.ColumnAxis.Width, vl_MaxY;
+            int vl_X = (int)p_Origin.X + m_Cube.ColumnAxis.X;
+            int vl_Y = (int)p_Origin.Y + m_Cube.RowAxis.Y, vl_MaxX = vl_X + m_Cube.ColumnAxis.Width, vl_MaxY;
             int vl_Value;
             string[] l_Tab2;
 
             Pen vl_BlackPen = new Pen(new SolidColorBrush(Colors.Black), 1);
 
-            for(rowindex = p_StartIndex; rowindex <= Math.Min(p_EndIndex, afc.ReportTable.Rows.Count - 1); rowindex++){
-                if(afc.RowAxis[rowindex].Visible) {
+            for(rowindex = p_StartIndex; rowindex <= Math.Min(p_EndIndex, m_Cube.ReportTable.Rows.Count - 1); rowindex++){
+                if(m_Cube.RowAxis[rowindex].Visible) {
                     vl_LastRowIndex++;
 
                     /* récupération des images pour les données de la ligne */
-                    l_DataRow = afc.ReportTable.Rows[rowindex];
-                    afd.Y = vl_Y;
-                    afd.Height = afc.RowAxis[rowindex].Height;
+                    l_DataRow = m_Cube.ReportTable.Rows[rowindex];
+                    m_Cell.Y = vl_Y;
+                    m_Cell.Height = m_Cube.RowAxis[rowindex].Height;
                     vl_Images = (string)l_DataRow["__IMAGES"];
                     if(vl_Images == null || vl_Images.Length == 0) {
                         vl_ImagesList = new string[] { }; ;
@@ -191,62 +191,62 @@ namespace ReflexClient.Controles.Cube {
                         vl_LastImageIndex = vl_ImagesList.GetUpperBound(0);
                     }
                     /* Affichage des données d'une ligne sauf __Images */
-                    for(col = 12; col < afc.ReportTable.Columns.Count; col++) {
+                    for(col = 12; col < m_Cube.ReportTable.Columns.Count; col++) {
                         valindex = col - 12;
-                        if(afc.ColumnAxis[valindex].Visible) {
-                            afd.X = vl_X + afc.ColumnAxis[valindex].X;
-                            afd.Width = afc.ColumnAxis[valindex].Width;
+                        if(m_Cube.ColumnAxis[valindex].Visible) {
+                            m_Cell.X = vl_X + m_Cube.ColumnAxis[valindex].X;
+                            m_Cell.Width = m_Cube.ColumnAxis[valindex].Width;
                             if(Convert.IsDBNull(l_DataRow[col])) {
-                                afd.Text = "";
+                                m_Cell.Text = "";
                             }
                             else {
-                                afd.Text = l_DataRow[col].ToString();
+                                m_Cell.Text = l_DataRow[col].ToString();
                             }
-                            afc.Set_Format_Cell(ref afd, rowindex, valindex);
-                            afc.Set_Style_Cell(ref afd, rowindex, valindex);
+                            m_Cube.Set_Format_Cell(ref m_Cell, rowindex, valindex);
+                            m_Cube.Set_Style_Cell(ref m_Cell, rowindex, valindex);
                             /* Gestion des Images et barres de progression */
                             if(valindex <= vl_LastImageIndex) {
                                 l_Tab2 = vl_ImagesList[valindex].Split(':');
-                                afd.LeftImageIndex = int.Parse(l_Tab2[0]);
+                                m_Cell.LeftImageIndex = int.Parse(l_Tab2[0]);
                                 vl_Value = int.Parse(l_Tab2[1]);
                                 if(vl_Value > -1) {
-                                    switch(afc.HighlightType) {
+                                    switch(m_Cube.HighlightType) {
                                         case eCubeHighlightType.Progression:
-                                            afd.BarValue = vl_Value;
+                                            m_Cell.BarValue = vl_Value;
                                             break;
                                         case eCubeHighlightType.Colorisation:
-                                            afc.Set_Colorisation_Cell(ref afd, rowindex, col, vl_Value);
+                                            m_Cube.Set_Colorisation_Cell(ref m_Cell, rowindex, col, vl_Value);
                                             break;
                                     }
                                 }
                             }
                             else {
-                                afd.LeftImageIndex = -1;
-                                afd.BarValue = -1;
+                                m_Cell.LeftImageIndex = -1;
+                                m_Cell.BarValue = -1;
                             }
-                            Draw_Cell(dc, afd);
+                            Draw_Cell(dc, m_Cell);
                         }
                     }
                     if(vl_LastRowIndex > 0) {
                         dc.DrawLine(vl_BlackPen, new Point(vl_X, vl_Y), new Point(vl_MaxX, vl_Y));
                     }
-                    vl_Y += afc.RowAxis[rowindex].Height;
+                    vl_Y += m_Cube.RowAxis[rowindex].Height;
                 }
             }
             dc.DrawLine(vl_BlackPen, new Point(vl_X, vl_Y), new Point(vl_MaxX, vl_Y));
             /* Affichage des dernières lignes verticales clôture à droite */
-            vl_X = (int)p_Origin.X + afc.ColumnAxis.X;
-            vl_Y = (int)p_Origin.Y + afc.RowAxis.Y;
-            vl_MaxY = vl_Y + afc.RowAxis.Height;
+            vl_X = (int)p_Origin.X + m_Cube.ColumnAxis.X;
+            vl_Y = (int)p_Origin.Y + m_Cube.RowAxis.Y;
+            vl_MaxY = vl_Y + m_Cube.RowAxis.Height;
             vl_LastImageIndex = -1;
-            for(col = 12; col < afc.ReportTable.Columns.Count; col++) {
+            for(col = 12; col < m_Cube.ReportTable.Columns.Count; col++) {
                 valindex = col - 12;
-                if(afc.ColumnAxis[valindex].Visible) {
+                if(m_Cube.ColumnAxis[valindex].Visible) {
                     vl_LastImageIndex++;
                     if(vl_LastImageIndex > 0) {
                         dc.DrawLine(vl_BlackPen, new Point(vl_X, vl_Y), new Point(vl_X, vl_MaxY));
                     }
-                    vl_X += afc.ColumnAxis[valindex].Width;
+                    vl_X += m_Cube.ColumnAxis[valindex].Width;
                 }
             }
             dc.DrawLine(vl_BlackPen, new Point(vl_X, vl_Y), new Point(vl_X, vl_MaxY));
