@@ -41,7 +41,7 @@ namespace ReflexClient.ViewModels
             public const string Prefixe_Privilege_Defaut = "Priv_Suppr";
         }
 
-        private WinForm.claWinUser tm;
+        private WinForm.claWinUser _winUser;
         private AppLayer.claAppProfil appAdmProfil;
 
         protected modelAdminDetailProfil _Model;
@@ -54,9 +54,9 @@ namespace ReflexClient.ViewModels
         public VM_AdminDetailProfil(Common.claBag p_oBag, ReflexClient.AppLayer.ClaAppLayer p_oBaseCliente = null)
             : base(p_oBag, p_oBaseCliente)
         {
-            tm = new ReflexClient.WinForm.claWinUser(_oBag     , _oBaseCliente);
+            _winUser = new ReflexClient.WinForm.claWinUser(_oBag     , _oBaseCliente);
             appAdmProfil = new AppLayer.claAppProfil(_oBag);
-            tm.Definir_Options();
+            _winUser.Definir_Options();
             this.cmp_iIndexCle = -1;
 
         }

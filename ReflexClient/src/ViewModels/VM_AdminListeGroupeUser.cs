@@ -14,7 +14,7 @@ namespace ReflexClient.ViewModels
     /// </summary>
     public class VM_AdminListeGroupeUser : ViewModelBase
     {
-        private claAppUser ap;
+        private claAppUser _oAppUser;
         private dsGroupeUser1 _ds_Liste;
         private DataView _dv_Liste;
         private dsEnv0 _ds_Liste_Env;
@@ -24,7 +24,7 @@ namespace ReflexClient.ViewModels
 
         public VM_AdminListeGroupeUser(claBag p_oBag, ClaAppLayer p_oBaseCliente) : base(p_oBag, p_oBaseCliente)
         {
-            ap = new claAppUser(_oBag);
+            _oAppUser = new claAppUser(_oBag);
             Set_Combos();
         }
 
@@ -36,7 +36,7 @@ namespace ReflexClient.ViewModels
 
                 ds_Liste = new dsGroupeUser1();
 
-                this.ap.Fill_Liste_Groupe_User(ds_Liste);
+                this._oAppUser.Fill_Liste_Groupe_User(ds_Liste);
 
                 this._dv_Liste = new DataView(ds_Liste.crmp_groupe_user);
 
@@ -47,7 +47,7 @@ namespace ReflexClient.ViewModels
 
             }
             else
-                this.ap.Fill_Liste_Groupe_User(ds_Liste); 
+                this._oAppUser.Fill_Liste_Groupe_User(ds_Liste); 
         }
 
         public dsGroupeUser1 ds_Liste
@@ -92,10 +92,10 @@ namespace ReflexClient.ViewModels
             // méth
             String l_titre = _oLocal.GetText(Asy.IdRes, "ReflexRes.SuppGrpTitre", "Suppression du groupe");
 
-            if (ap.Validate_Remove_Groupe_User(p_id_groupe_user) == false)
+            if (_oAppUser.Validate_Remove_Groupe_User(p_id_groupe_user) == false)
             {
                 MessageBox_Show_Stop(_oLocal.GetText(Asy.IdRes, "ReflexRes.Refl0080", "Impossible de supprimer le groupe.")
-                     + "\n" + ap.ErrorMsg, l_titre);
+                     + "\n" + _oAppUser.ErrorMsg, l_titre);
                 return false;
             }
 
@@ -113,9 +113,9 @@ namespace ReflexClient.ViewModels
         {
             // méth
             String l_sMessage;
-            if (ap.Remove_Groupe_User(p_id_groupe_user) == false)
+            if (_oAppUser.Remove_Groupe_User(p_id_groupe_user) == false)
             {
-                l_sMessage = _oLocal.GetText(Asy.IdRes, "ReflexRes.Msg_Erreur_Service_Message", "Erreur service") + "\n" + ap.ErrorMsg;
+                l_sMessage = _oLocal.GetText(Asy.IdRes, "ReflexRes.Msg_Erreur_Service_Message", "Erreur service") + "\n" + _oAppUser.ErrorMsg;
                 MessageBox_Show_Error(l_sMessage, _oLocal.GetText(Asy.IdRes, "ReflexRes.Msg_Erreur_Service_Titre", "Relationnelle SELLARO"));
                 return false;
             }
