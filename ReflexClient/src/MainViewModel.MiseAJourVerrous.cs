@@ -77,22 +77,22 @@ namespace ReflexClient
         /// <returns></returns>
         private int F_Versionner(string p_version)
         {
-            int          li = -1, lj=0;
-            string[]     lk;
+            int          l_NumVersion = -1, l_Erreur=0;
+            string[]     l_Parties;
 
-            if (!string.IsNullOrEmpty(p_version)) lk = p_version.Split('.');
+            if (!string.IsNullOrEmpty(p_version)) l_Parties = p_version.Split('.');
             else goto FIN;
 
             // version X.X.X.X
-            if ((lk!=null) && (lk.Length == 4))
+            if ((l_Parties!=null) && (l_Parties.Length == 4))
             {
-                if (int.TryParse(lk[3], out li) == false) lj=-1;
+                if (int.TryParse(l_Parties[3], out l_NumVersion) == false) l_Erreur=-1;
             }
 
-            if (lj == -1) li = -1;
+            if (l_Erreur == -1) l_NumVersion = -1;
 
         FIN:;
-            return li;
+            return l_NumVersion;
         }
 
         #endregion
@@ -106,14 +106,14 @@ namespace ReflexClient
         /// <returns></returns>
         public bool Synchronisation_Controler_Verrou_CRM(bool p_envoyer_toast = false)
         {
-            string       ls="";
+            string       l_Message="";
 
             // synchro en cours
             if (_synchroCRM.Flag_Synchronisation_en_cours == true)
             {
-                ls = _oLocal.GetText(Asy.IdRes, "WinCRM.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
-                ls += Environment.NewLine + _synchroCRM.Message_statut_en_cours;
-                if (p_envoyer_toast==true) this.Toaster_Send_Information(ls, "");
+                l_Message = _oLocal.GetText(Asy.IdRes, "WinCRM.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
+                l_Message += Environment.NewLine + _synchroCRM.Message_statut_en_cours;
+                if (p_envoyer_toast==true) this.Toaster_Send_Information(l_Message, "");
                 goto FIN;
             }
 
@@ -129,14 +129,14 @@ namespace ReflexClient
         /// <returns></returns>
         public bool Synchronisation_Controler_Verrou_Agenda(bool p_envoyer_toast = false)
         {
-            string ls = "";
+            string l_Message = "";
 
             // synchro en cours
             if ((_synchroAgenda.Flag_Synchronisation_en_cours == true) || (_synchroAgenda.Flag_Operation_en_cours == true) )
             {
-                ls = _oLocal.GetText(Asy.IdRes, "WinAgenda.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
-                ls += Environment.NewLine + _synchroAgenda.Message_statut_en_cours;
-                if (p_envoyer_toast == true) this.Toaster_Send_Information(ls, "");
+                l_Message = _oLocal.GetText(Asy.IdRes, "WinAgenda.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
+                l_Message += Environment.NewLine + _synchroAgenda.Message_statut_en_cours;
+                if (p_envoyer_toast == true) this.Toaster_Send_Information(l_Message, "");
                 goto FIN;
             }
 
@@ -152,14 +152,14 @@ namespace ReflexClient
         /// <returns></returns>
         public bool Synchronisation_Controler_Verrou_Contact(bool p_envoyer_toast = false)
         {
-            string ls = "";
+            string l_Message = "";
 
             // synchro en cours
             if ((_synchroContact.Flag_Synchronisation_en_cours == true) || (_synchroContact.Flag_Operation_en_cours == true))
             {
-                ls = _oLocal.GetText(Asy.IdRes, "WinContact.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
-                ls += Environment.NewLine + _synchroContact.Message_statut_en_cours;
-                if (p_envoyer_toast == true) this.Toaster_Send_Information(ls, "");
+                l_Message = _oLocal.GetText(Asy.IdRes, "WinContact.Important.SynchEnCours.Mesg", "Vous êtes moins rapide que la synchronisation en cours de {0}");
+                l_Message += Environment.NewLine + _synchroContact.Message_statut_en_cours;
+                if (p_envoyer_toast == true) this.Toaster_Send_Information(l_Message, "");
                 goto FIN;
             }
 
