@@ -26,7 +26,7 @@ namespace ReflexClient.Controles
             set { SetValue(DocVisibilityProperty, value); }
         }
 
-        private static void DocVisibilityPropertyChangedCallback(DependencyObject d, DependencyPropertyChangedEventArgs ag)
+        private static void DocVisibilityPropertyChangedCallback(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
 
         }
@@ -46,7 +46,7 @@ namespace ReflexClient.Controles
             set { SetValue(ThemesVisibilityProperty, value); }
         }
 
-        private static void ThemesVisibilityPropertyChangedCallback(DependencyObject d, DependencyPropertyChangedEventArgs ag)
+        private static void ThemesVisibilityPropertyChangedCallback(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
 
         }
@@ -66,7 +66,7 @@ namespace ReflexClient.Controles
             set { SetValue(AccentColorsVisibilityProperty, value); }
         }
 
-        private static void AccentColorsVisibilityPropertyChangedCallback(DependencyObject d, DependencyPropertyChangedEventArgs ag)
+        private static void AccentColorsVisibilityPropertyChangedCallback(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
 
         }

@@ -108,7 +108,7 @@ namespace ReflexClient.Views
             set { SetValue(FavorisCommandProperty, value); }
         }
 
-        private static void vswToolTipPropertyChangedCallback(DependencyObject dpo, DependencyPropertyChangedEventArgs e)
+        private static void vswToolTipPropertyChangedCallback(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
         }
         #endregion propriétés
