@@ -506,11 +506,11 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
 
             tmpReflexCubeRow["cube"] = rCube;
 
-            var cr = ReflexCube.claAppCubeProvider.dt_CubeInfoLicence.FindByTypeCube((Int16)rCube);
+            var cubeInfo = ReflexCube.claAppCubeProvider.dt_CubeInfoLicence.FindByTypeCube((Int16)rCube);
 
-            if (cr != null)
+            if (cubeInfo != null)
             {
-                tmpReflexCubeRow["cubeLabel"] = "Cube " + cr.NomCube;
+                tmpReflexCubeRow["cubeLabel"] = "Cube " + cubeInfo.NomCube;
             }
 
             tmpReflexCubeRow["v"]         = false;

@@ -1131,12 +1131,12 @@ namespace ReflexClient.ViewModels
 
 
             //——— 2 ——— Confirmation de suppression 
-            string er = this._oLocal.GetText(Asy.IdRes, "3089", "Suppression impossible");
-            string me = this._oLocal.GetText(Asy.IdRes, "3175", "Souhaitez-vous vraiment supprimer le rendez-vous ''{0}'' ?", this._rowRdv.titre);
+            string titre = this._oLocal.GetText(Asy.IdRes, "3089", "Suppression impossible");
+            string message = this._oLocal.GetText(Asy.IdRes, "3175", "Souhaitez-vous vraiment supprimer le rendez-vous ''{0}'' ?", this._rowRdv.titre);
 
-            me += System.Environment.NewLine + this._oLocal.GetText(Asy.IdRes, "8802", "Si ce rendez-vous est associé à un Opportunité, \nil ne sera plus associé.");
+            message += System.Environment.NewLine + this._oLocal.GetText(Asy.IdRes, "8802", "Si ce rendez-vous est associé à un Opportunité, \nil ne sera plus associé.");
 
-            if (this.MessageBox_Show(me, er, MessageBoxImage.Exclamation, MessageBoxButton.YesNo, MessageBoxResult.No, MessageBoxOptions.None) == MessageBoxResult.No)
+            if (this.MessageBox_Show(message, titre, MessageBoxImage.Exclamation, MessageBoxButton.YesNo, MessageBoxResult.No, MessageBoxOptions.None) == MessageBoxResult.No)
                 return false;
 
             //——— 3 ——— Suppression 
@@ -1160,11 +1160,11 @@ namespace ReflexClient.ViewModels
             }
 
             //——— 2 ——— Confirmation de réactivation 
-            string er = this._oLocal.GetText(Asy.IdRes, "6916", "Réactivation impossible");
-            string me = this._oLocal.GetText(Asy.IdRes, "7115", "Souhaitez-vous vraiment réactiver le rendez-vous ''{0}'' ?", this._rowRdv.titre);
-            me += System.Environment.NewLine + this._oLocal.GetText(Asy.IdRes, "5322", "Il ne sera plus associé à une Opportunité.");
+            string titre = this._oLocal.GetText(Asy.IdRes, "6916", "Réactivation impossible");
+            string message = this._oLocal.GetText(Asy.IdRes, "7115", "Souhaitez-vous vraiment réactiver le rendez-vous ''{0}'' ?", this._rowRdv.titre);
+            message += System.Environment.NewLine + this._oLocal.GetText(Asy.IdRes, "5322", "Il ne sera plus associé à une Opportunité.");
 
-            if (this.MessageBox_Show(me, er, MessageBoxImage.Exclamation, MessageBoxButton.YesNo, MessageBoxResult.No, MessageBoxOptions.None) == MessageBoxResult.No)
+            if (this.MessageBox_Show(message, titre, MessageBoxImage.Exclamation, MessageBoxButton.YesNo, MessageBoxResult.No, MessageBoxOptions.None) == MessageBoxResult.No)
                 return false;
 
             //——— 3 ——— Réactivation 

@@ -148,10 +148,10 @@ namespace ReflexClient.Views
 
 			if (_Grid.ItemsSource != null)
             {
-				ICollectionView cvt = System.Windows.Data.CollectionViewSource.GetDefaultView(_Grid.ItemsSource);
+				ICollectionView collectionView = System.Windows.Data.CollectionViewSource.GetDefaultView(_Grid.ItemsSource);
 
-				if (cvt != null  )
-					cvt.GroupDescriptions.Clear();
+				if (collectionView != null  )
+					collectionView.GroupDescriptions.Clear();
 				
 				_Grid.ItemsSource = null;
             }
