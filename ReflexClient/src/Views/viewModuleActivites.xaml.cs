@@ -110,8 +110,8 @@ namespace ReflexClient.Views
         Point startPoint;
         private void listBoxA_PreviewMouseLeftButtonDown(object sender, MouseButtonEventArgs e)
         {
-            ListViewItem rd = sender as ListViewItem;
-            if (rd != null && rd.IsSelected)
+            ListViewItem item = sender as ListViewItem;
+            if (item != null && item.IsSelected)
             {
                 startPoint = e.GetPosition(null);
             }

@@ -345,19 +345,19 @@ namespace ReflexClient.Controles.Cube
 
         private bool ComputeHighlight()
         {
-            string tt1 = this.GetHighlightRowsQuery();
+            string highlightRowsQuery = this.GetHighlightRowsQuery();
             for (int i = 0; i < this._AxisColumn.Count; i++)
             {
                 if (this._AxisColumn[i].IsCalc)
                 {
                     if (this._AxisColumn[i].Calc.HighlightVisible)
                     {
-                        this.SetHeaderHighlightValues(this._AxisColumn[i], tt1);
+                        this.SetHeaderHighlightValues(this._AxisColumn[i], highlightRowsQuery);
                     }
                 }
                 else
                 {
-                    this.SetHeaderHighlightValues(this._AxisColumn[i], tt1);
+                    this.SetHeaderHighlightValues(this._AxisColumn[i], highlightRowsQuery);
                 }
             }
 
@@ -396,13 +396,13 @@ namespace ReflexClient.Controles.Cube
 
         private bool ComputeCumulatedHighlight()
         {
-            string tt1 = this.GetHighlightRowsQuery();
+            string highlightRowsQuery = this.GetHighlightRowsQuery();
             for (int i = 0; i < this._AxisColumn.Count; i++)
             {
                 if (this._AxisColumn[i].IsCalc && this._AxisColumn[i].Calc.OperandCumExists && this._AxisColumn[i].Calc.HighlightVisible)
                 {
                     this._AxisColumn[i].f_AppendHighlightToCache();
-                    this.SetHeaderHighlightValues(this._AxisColumn[i], tt1);
+                    this.SetHeaderHighlightValues(this._AxisColumn[i], highlightRowsQuery);
                 }
             }
             return true;
