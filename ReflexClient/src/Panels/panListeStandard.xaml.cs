@@ -209,36 +209,36 @@ public partial class panListeStandard : PanelBase
 
   protected void Raise_Demande_Action_Liste(ActionRequestEventArgs e)
   {
-    var v1 = Demande_Action_Liste;
-    if (v1 == null) return;
-    v1(this, e);
+    var handler = Demande_Action_Liste;
+    if (handler == null) return;
+    handler(this, e);
   }
 
   public event EventHandler Filter_Changed;
 
   protected void Raise_Filter_Changed(EventArgs e) 
   {
-    var v1 = Filter_Changed;
-    if (v1 == null) return;
-    v1(this, e);
+    var handler = Filter_Changed;
+    if (handler == null) return;
+    handler(this, e);
   }
 
   public event EventHandler Selection_Changed;
 
   protected void Raise_Selection_Changed(EventArgs e) 
   {
-    var v1 = Selection_Changed;
-    if (v1 == null) return;
-    v1(this, e);
+    var handler = Selection_Changed;
+    if (handler == null) return;
+    handler(this, e);
   }
 
   public event GenericLocationEventHandler OpenPickerButtonClick;
 
   protected void Raise_OpenPickerButtonClick(GenericEventArgs<Point> e)
   {
-    var av = OpenPickerButtonClick;
-    if (av == null) return;
-    av(this, e);
+    var handler = OpenPickerButtonClick;
+    if (handler == null) return;
+    handler(this, e);
   }
   #endregion  
 
