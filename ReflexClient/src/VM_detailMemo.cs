@@ -223,7 +223,7 @@ partial class VM_detailMemo : ViewModelBase
 
 		if (!this._oAppMemo_Detail.Fill_Detail_Memo(this.dsMemo_Detail, aIdMemo) || this.dsMemo_Detail.crmd_memo.Count == 0)
 		{
-			this.MessageBox_Show_Error(this._oAppMemo_Detail.ErrorMsg, (string)General.Msg257);
+			this.MessageBox_Show_Error(this._oAppMemo_Detail.ErrorMsg, General.Msg257);
 			return;
 		}
 

@@ -167,7 +167,7 @@ namespace ReflexClient.Classes
 
             if (p_ModeSynchro == eModeSynchro.eSynchroAcceptFull)
             {
-              ReflexClient.Common.claMessengerSelection oFilteringDate = new ReflexClient.Common.claMessengerSelection(0, (int)-1);
+              ReflexClient.Common.claMessengerSelection oFilteringDate = new ReflexClient.Common.claMessengerSelection(0, -1);
               oFilteringDate.Checked = true;
               Messenger.Default.Send(oFilteringDate, ReflexClient.Common.eMessengerContext.eMessage_OpenFilteringDateTime);
             }
@@ -198,7 +198,7 @@ namespace ReflexClient.Classes
 
             if (p_ModeSynchro == eModeSynchro.eSynchroAcceptFull)
             {
-                ReflexClient.Common.claMessengerSelection oFilteringDate = new ReflexClient.Common.claMessengerSelection(0, (int)-1);
+                ReflexClient.Common.claMessengerSelection oFilteringDate = new ReflexClient.Common.claMessengerSelection(0, -1);
                 oFilteringDate.Checked = false;
                 Messenger.Default.Send(oFilteringDate, ReflexClient.Common.eMessengerContext.eMessage_OpenFilteringDateTime);
             }

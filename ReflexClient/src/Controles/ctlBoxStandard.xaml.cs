@@ -28,7 +28,7 @@ namespace ReflexClient.Controles
         [System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Visible)]
         public object Contenu
         {
-            get { return (object)GetValue(ContenuProperty); }
+            get { return GetValue(ContenuProperty); }
             set { SetValue(ContenuProperty, value); }
         }
         [System.ComponentModel.Description("btn_Ajouter_est_Visible")]
@@ -46,7 +46,7 @@ namespace ReflexClient.Controles
         [System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Visible)]
         public object AddIcon
         {
-            get { return (object)GetValue(AddIconProperty); }
+            get { return GetValue(AddIconProperty); }
             set { SetValue(AddIconProperty, value); }
         }
 

@@ -195,7 +195,7 @@ namespace ReflexClient.Controles
         private void ev_AddButtonClick(object a, GenericEventArgs<bool> p_or)
         {
             // On récupère les valeurs choisies
-            ctlSlotFiltre _slot = this.PickerDisplay((Boolean)p_or.value);
+            ctlSlotFiltre _slot = this.PickerDisplay(p_or.value);
             if (_slot == null) return;
 
             // Resize due to adding bug :

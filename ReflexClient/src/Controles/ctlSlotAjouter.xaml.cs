@@ -18,7 +18,7 @@ namespace ReflexClient.Controles
         public static readonly DependencyProperty OrButtonIsVisibleProperty =
          DependencyProperty.Register("OrButtonIsVisible",
          typeof(bool), typeof(ctlSlotAjouter),
-         new FrameworkPropertyMetadata((bool)false,
+         new FrameworkPropertyMetadata(false,
          FrameworkPropertyMetadataOptions.AffectsRender |
          FrameworkPropertyMetadataOptions.BindsTwoWayByDefault,
          new PropertyChangedCallback(OnOrButtonIsVisiblePropertyChanged)));

@@ -99,7 +99,7 @@ namespace ReflexClient.Fenetres
         /// </summary>
         /// <returns>The identifier for the Mode_Checklist dependency property.</returns>
         public static readonly DependencyProperty Mode_ChecklistProperty =
-            DependencyProperty.Register("Mode_Checklist", typeof(bool), typeof(WinPickerChamp), new FrameworkPropertyMetadata((bool)false, (FrameworkPropertyMetadataOptions.AffectsRender | FrameworkPropertyMetadataOptions.BindsTwoWayByDefault), null));
+            DependencyProperty.Register("Mode_Checklist", typeof(bool), typeof(WinPickerChamp), new FrameworkPropertyMetadata(false, (FrameworkPropertyMetadataOptions.AffectsRender | FrameworkPropertyMetadataOptions.BindsTwoWayByDefault), null));
 
         #endregion
 
@@ -122,7 +122,7 @@ namespace ReflexClient.Fenetres
         /// </summary>
         /// <returns>The identifier for the Mode_CheckNode dependency property.</returns>
         public static readonly DependencyProperty Mode_CheckNodeProperty =
-            DependencyProperty.Register("Mode_CheckNode", typeof(bool), typeof(WinPickerChamp), new FrameworkPropertyMetadata((bool)false, FrameworkPropertyMetadataOptions.AffectsRender, null));
+            DependencyProperty.Register("Mode_CheckNode", typeof(bool), typeof(WinPickerChamp), new FrameworkPropertyMetadata(false, FrameworkPropertyMetadataOptions.AffectsRender, null));
 
         #endregion
         private void Item_MouseDoubleClick(object sender, MouseButtonEventArgs e)

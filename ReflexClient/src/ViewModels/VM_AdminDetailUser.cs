@@ -621,7 +621,7 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
 
         var drP = this._dsProfil.crmp_profil.FindByid_profil(this.drUser.id_profil);
 
-        if (drP == null || (bool)!drP.actif )
+        if (drP == null || !drP.actif )
         {
             this.Model.id_profil		= 0;
         }
@@ -731,7 +731,7 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
         this.drUser.login             = this.Model.Login;
         
         this.drUser.email             = this.Model.Email;
-        this.drUser.actif             = (bool)this.Model.chk_actif;
+        this.drUser.actif             = this.Model.chk_actif;
 
         if (string.IsNullOrWhiteSpace(this.Model.Password) == false)
         {

@@ -256,7 +256,7 @@ namespace ReflexClient.ViewModels
                 // On converti le "Stream" (récupéré) en fichier
                 System.IO.Stream streamText = (System.IO.Stream)p_data.GetData("DragImageBits");
                 byte[] bytes = new byte[512];
-                streamText.Read(bytes, 0, (int)512);
+                streamText.Read(bytes, 0, 512);
                 int i = 76;
                 System.Text.StringBuilder tSubjectMail = new System.Text.StringBuilder("");
                 while ((bytes[i] != (byte)0))

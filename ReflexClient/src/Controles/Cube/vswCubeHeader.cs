@@ -378,19 +378,19 @@ namespace ReflexClient.Controles.Cube
 					{
 						if (p_BoxIndex == 1)
 						{
-							p_Box.X = (int)(p_Box.X + m_Axis.Cube.RowAxisLevel[1].Width);
+							p_Box.X = p_Box.X + m_Axis.Cube.RowAxisLevel[1].Width;
 						}
 						else if (p_BoxIndex == 2)
 						{
-							p_Box.X = (int)(p_Box.X + m_Axis.Cube.RowAxisLevel[0].Width);
-							p_Box.X = (int)(p_Box.X + m_Axis.Cube.RowAxisLevel[1].Width);
+							p_Box.X = p_Box.X + m_Axis.Cube.RowAxisLevel[0].Width;
+							p_Box.X = p_Box.X + m_Axis.Cube.RowAxisLevel[1].Width;
 						}
 					}
 					else if (p_LevelIndex == 1)
 					{
 						if (p_BoxIndex == 1)
 						{
-							p_Box.X = (int)(p_Box.X + m_Axis.Cube.RowAxisLevel[0].Width);
+							p_Box.X = p_Box.X + m_Axis.Cube.RowAxisLevel[0].Width;
 						}
 					}
 					p_Box.Y = m_Axis.Y + m_Y;
@@ -402,19 +402,19 @@ namespace ReflexClient.Controles.Cube
 					{
 						if (p_BoxIndex == 1)
 						{
-							p_Box.Y = (int)(p_Box.Y + m_Axis.Cube.ColumnAxisLevel[0].Height);
+							p_Box.Y = p_Box.Y + m_Axis.Cube.ColumnAxisLevel[0].Height;
 						}
 					}
 					else if (p_LevelIndex == 2)
 					{
 						if (p_BoxIndex == 1)
 						{
-							p_Box.Y = (int)(p_Box.Y + m_Axis.Cube.ColumnAxisLevel[1].Height);
+							p_Box.Y = p_Box.Y + m_Axis.Cube.ColumnAxisLevel[1].Height;
 						}
 						else if (p_BoxIndex == 2)
 						{
-							p_Box.Y = (int)(p_Box.Y + m_Axis.Cube.ColumnAxisLevel[0].Height);
-							p_Box.Y = (int)(p_Box.Y + m_Axis.Cube.ColumnAxisLevel[1].Height);
+							p_Box.Y = p_Box.Y + m_Axis.Cube.ColumnAxisLevel[0].Height;
+							p_Box.Y = p_Box.Y + m_Axis.Cube.ColumnAxisLevel[1].Height;
 						}
 					}
 					break;
