@@ -1699,7 +1699,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.SetFormat(v_Type, "");
         }
         break;
@@ -1708,7 +1708,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = _oBaseCliente.Pref_Serveur.Symb_Devise;
           oColTexte.SetFormat(v_Type, "");
         }
@@ -1728,7 +1728,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = "m²";
           oColTexte.SetFormat(v_Type, "");
         }
@@ -1738,7 +1738,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = "km";
           oColTexte.SetFormat(v_Type, "");
         }
@@ -1748,7 +1748,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = "kg";
           oColTexte.SetFormat(v_Type, "");
         }
@@ -1757,7 +1757,7 @@ public partial class panListeStandard : PanelBase
         {
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = "%";
           oColTexte.SetFormat(v_Type, "");
         }
@@ -1774,7 +1774,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = "h";
           oColTexte.ExportRightUnit = oColTexte.RightUnit;
           oColTexte.SetFormat(v_Type, "");
@@ -1785,7 +1785,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = _oBag.Local.GetText(Asy.IdRes, "Unites", "Unites.Jours");
           oColTexte.ExportRightUnit = oColTexte.RightUnit;
           oColTexte.SetFormat(v_Type, "");
