@@ -209,36 +209,36 @@ public partial class panListeStandard : PanelBase
 
   protected void Raise_Demande_Action_Liste(ActionRequestEventArgs e)
   {
-    var v1 = Demande_Action_Liste;
-    if (v1 == null) return;
-    v1(this, e);
+    var handler = Demande_Action_Liste;
+    if (handler == null) return;
+    handler(this, e);
   }
 
   public event EventHandler Filter_Changed;
 
   protected void Raise_Filter_Changed(EventArgs e) 
   {
-    var v1 = Filter_Changed;
-    if (v1 == null) return;
-    v1(this, e);
+    var handler = Filter_Changed;
+    if (handler == null) return;
+    handler(this, e);
   }
 
   public event EventHandler Selection_Changed;
 
   protected void Raise_Selection_Changed(EventArgs e) 
   {
-    var v1 = Selection_Changed;
-    if (v1 == null) return;
-    v1(this, e);
+    var handler = Selection_Changed;
+    if (handler == null) return;
+    handler(this, e);
   }
 
   public event GenericLocationEventHandler OpenPickerButtonClick;
 
   protected void Raise_OpenPickerButtonClick(GenericEventArgs<Point> e)
   {
-    var av = OpenPickerButtonClick;
-    if (av == null) return;
-    av(this, e);
+    var handler = OpenPickerButtonClick;
+    if (handler == null) return;
+    handler(this, e);
   }
   #endregion  
 
@@ -1699,7 +1699,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.SetFormat(v_Type, "");
         }
         break;
@@ -1708,7 +1708,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = _oBaseCliente.Pref_Serveur.Symb_Devise;
           oColTexte.SetFormat(v_Type, "");
         }
@@ -1728,7 +1728,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = "m²";
           oColTexte.SetFormat(v_Type, "");
         }
@@ -1738,7 +1738,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = "km";
           oColTexte.SetFormat(v_Type, "");
         }
@@ -1748,7 +1748,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = "kg";
           oColTexte.SetFormat(v_Type, "");
         }
@@ -1757,7 +1757,7 @@ public partial class panListeStandard : PanelBase
         {
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = "%";
           oColTexte.SetFormat(v_Type, "");
         }
@@ -1774,7 +1774,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = "h";
           oColTexte.ExportRightUnit = oColTexte.RightUnit;
           oColTexte.SetFormat(v_Type, "");
@@ -1785,7 +1785,7 @@ public partial class panListeStandard : PanelBase
           oCol = Grid.AddTextColumn(p_Champ.FieldName);
           var oColTexte = (vswDataGridTextColumn)oCol;
           oColTexte.ThousandsVisible = true;
-          oColTexte.DecimalDigits = (int)p_Champ.DecimalDigits;
+          oColTexte.DecimalDigits = p_Champ.DecimalDigits;
           oColTexte.RightUnit = _oBag.Local.GetText(Asy.IdRes, "Unites", "Unites.Jours");
           oColTexte.ExportRightUnit = oColTexte.RightUnit;
           oColTexte.SetFormat(v_Type, "");
