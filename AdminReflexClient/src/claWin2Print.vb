@@ -144,12 +144,12 @@ Public Class claWin2Print
 			.Dispose()
 		End With
 
-		' Print errors are swallowed, so the user sees no message when printing fails.
+		' Print errors are reported to the user in a message box.
 		If result = DialogResult.OK Then
 			Try
 				_PrintDocument.Print()
 			Catch ex As Exception
-				'no print
+				MsgBox(ex.Message, MsgBoxStyle.Information)
 			End Try
 		End If
 	End Sub
@@ -164,9 +164,10 @@ Public Class claWin2Print
 
 		Try
 			If oFrmPageSetup.ShowDialog = Windows.Forms.DialogResult.OK Then
-				' Only OK replaces the settings. Unlike the property setter, this does not
-				' reset the cursor.
+				' Only OK replaces the settings. Unlike the property setter, this only moves
+				' _X to the new left margin and leaves _Y.
 				_PageSettings = oFrmPageSetup.PageSettings.Clone
+				_X = _PageSettings.Margins.Left
 			End If
 		Catch ex As Exception
 			MsgBox(ex.Message, MsgBoxStyle.Information)
@@ -196,6 +197,8 @@ Public Class claWin2Print
 		' The title is drawn centred at the top of MarginBounds, independent of _Y. It lands
 		' in the same place on every page and does not move the cursor.
 		e.Graphics.DrawString(p_Titre, newFont, newBrush, e.MarginBounds, _StringFormat)
+		newFont.Dispose()
+		newBrush.Dispose()
 
 	End Sub
 
@@ -219,6 +222,8 @@ Public Class claWin2Print
 		End With
 
 		e.Graphics.DrawString(strText, newFont, newBrush, newRectangle, _StringFormat)
+		newFont.Dispose()
+		newBrush.Dispose()
 	End Sub
 
 	'<summary>Imprime un trait horizontal à la position _Y de e.MarginBounds
@@ -229,6 +234,7 @@ Public Class claWin2Print
 
 		e.Graphics.DrawLine(newPen, e.MarginBounds.Left, _Y, e.MarginBounds.Right, _Y)
 		_Y += 5
+		newPen.Dispose()
 	End Sub
 
 	'<summary>Ecrit le bas de page du document.a lamême position sur toutes les pages
@@ -259,6 +265,8 @@ Public Class claWin2Print
 		' date on the right of one line.
 		strText = Today.ToShortDateString()
 		e.Graphics.DrawString(strText, newFont, newBrush, newRectangle, _StringFormat)
+		newFont.Dispose()
+		newBrush.Dispose()
 
 	End Sub
 
@@ -275,6 +283,8 @@ Public Class claWin2Print
 			'Initialise le premier parragraphe de la nouvelle page
 			_Y = e.MarginBounds.Top
 
+			newFont.Dispose()
+			newBrush.Dispose()
 			Exit Sub
 		End If
 
@@ -286,15 +296,17 @@ Public Class claWin2Print
 		newRectangle.X = _X
 		newRectangle.Y = _Y
 		newRectangle.Width = e.MarginBounds.Width
-		' The height runs down to the bottom margin, so long text may wrap onto several lines
-		' while _Y still advances by only one font height.
+		' The height runs down to the bottom margin, so long text may wrap onto several lines;
+		' _Y advances by the height the wrapped text takes.
 		newRectangle.Height = e.MarginBounds.Bottom - newRectangle.Y
 
 		e.Graphics.DrawString(p_Texte, newFont, newBrush, newRectangle, _StringFormat)
 
-		_Y += newFont.Height
+		_Y += Math.Max(newFont.Height, CInt(Math.Ceiling(e.Graphics.MeasureString(p_Texte, newFont, New SizeF(newRectangle.Width, newRectangle.Height), _StringFormat).Height)))
 		' _Paragraph advances only for lines actually drawn.
 		_Paragraph += 1
+		newFont.Dispose()
+		newBrush.Dispose()
 
 	End Sub
 
@@ -302,6 +314,7 @@ Public Class claWin2Print
 	'------------------------------------------------------------------------------------------------
 	Public Sub Nouveau_Texte(Optional ByVal p_Texte As String = "")
 
+		If _oRichTextBox IsNot Nothing Then _oRichTextBox.Dispose()
 		_oRichTextBox = New VSRichTextBox
 		' Each call replaces the previous rich text box, so any earlier text is discarded.
 		_oRichTextBox.Text &= p_Texte
