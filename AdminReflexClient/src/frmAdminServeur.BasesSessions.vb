@@ -546,7 +546,6 @@ Partial Public Class frmAdminServeur
             dv_ListeSession.RowFilter = sFiltre
         Catch
             dv_ListeSession.RowFilter = ""
-            dv_ListeBase.RowFilter = ""
         End Try
 
         ' Sorted by descending id, so selecting index 0 picks the highest id among the visible
