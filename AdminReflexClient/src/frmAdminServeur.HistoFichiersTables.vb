@@ -162,7 +162,7 @@ Partial Public Class frmAdminServeur
 
     End Sub
     ''' <summary>
-    ''' Only the column styles of TableStyles(0) are walked. Any error raised while detaching is
+    ''' The column styles of every table style are walked. Any error raised while detaching is
     ''' swallowed.
     ''' </summary>
     Private Sub ModifHisto_Deconnecter_Evenements()
@@ -171,10 +171,13 @@ Partial Public Class frmAdminServeur
 
             If gri_ListeModifHisto.TableStyles.Count > 0 Then
                 Dim col As DataGridColumnStyle
-                For Each col In gri_ListeModifHisto.TableStyles(0).GridColumnStyles
-                    If TypeOf col Is CalreVo.Controls.VSDataGridTextBoxColumn Then
-                        RemoveHandler CType(col, CalreVo.Controls.VSDataGridTextBoxColumn).CellFormat, AddressOf ModifHisto_FormatterCellules
-                    End If
+                Dim ts As DataGridTableStyle
+                For Each ts In gri_ListeModifHisto.TableStyles
+                    For Each col In ts.GridColumnStyles
+                        If TypeOf col Is CalreVo.Controls.VSDataGridTextBoxColumn Then
+                            RemoveHandler CType(col, CalreVo.Controls.VSDataGridTextBoxColumn).CellFormat, AddressOf ModifHisto_FormatterCellules
+                        End If
+                    Next
                 Next
             End If
 
