@@ -497,7 +497,11 @@ Partial Public Class frmAdminServeur
     Private Sub txt_filtrebasemachine_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_FiltreBaseMachine.KeyPress, txt_FiltreSessionId.KeyPress
         ' ChrW(13) is the Enter key.
         If e.KeyChar.Equals(ChrW(13)) Then
-            Base_Filtrer_Liste()
+            If sender Is txt_FiltreSessionId Then
+                Session_Charger_liste()
+            Else
+                Base_Filtrer_Liste()
+            End If
         End If
     End Sub
 
