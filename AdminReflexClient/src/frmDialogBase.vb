@@ -103,9 +103,11 @@ Public Class frmDialogBase
 	End Sub
 	Public Function Formulaire_Configurer(ByVal p_Mode As eModeSaisie) As Boolean
 		m_SaisieEnregistree = False
+		m_ModeSaisie = p_Mode
 		If p_Mode <> eModeSaisie.Creation Then
 			Return Base_Saisie_Charger()
 		End If
+		Return True
 	End Function
 	Private Sub Formulaire_Plug_Champs()
 		Me.txt_Nom_machine.BindData(ds_DetailBase, "crmx_base.nom_machine")
