@@ -594,6 +594,9 @@ Public Class frmDialogBaseERP
                 End If
             Else
                 MsgBox([Global].g_AppLayer.ErrorMsg, MsgBoxStyle.Exclamation, vCaption)
+                If [Global].g_AppLayer.ReConnexion_Admin_User_ReflexClient = False Then
+                    MsgBox([Global].g_AppLayer.ErrorMsg, MsgBoxStyle.Critical, vCaption)
+                End If
             End If
             ds_DetailBase.AcceptChanges()
             _SaisieEnregistree = True
