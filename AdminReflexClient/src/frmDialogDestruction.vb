@@ -54,7 +54,7 @@ Public Class frmDialogDestruction
         Formulaire_Localiser()
         Me.Text = ""
         lbl_NomBase.Text = p_Nom_Base
-        btn_Annuler.Focus()
+        Me.ActiveControl = btn_Annuler
 
     End Sub
 
