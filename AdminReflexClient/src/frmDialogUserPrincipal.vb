@@ -68,7 +68,6 @@ Public Class frmDialogUserPrincipal
 #Region "Formulaire"
 #Region "Initialisation"
     Private Sub Formulaire_Initialiser()
-        _App_User = New claAppUser(_oBag)
         ds_DetailUser = New dsUser0
         _ToolTip.AutomaticDelay = 300 'Délai de 300 millisecondes
         _ToolTip.ShowAlways = True
@@ -95,6 +94,7 @@ Public Class frmDialogUserPrincipal
     ''' </summary>
     Public Function Formulaire_Configurer(ByVal p_Bag As claBag) As Boolean
         _oBag = p_Bag
+        _App_User = New claAppUser(_oBag)
 
         _SaisieEnregistree = False
 
