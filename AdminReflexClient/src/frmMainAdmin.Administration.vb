@@ -660,6 +660,7 @@ Partial Public Class frmMainAdmin
             .SelectedPath = oBaseAppServeur.Srv_Sauvegarde_Dossier
             If .ShowDialog <> Windows.Forms.DialogResult.OK Then
                 .Dispose()
+                oBaseAppServeur.Terminate()
                 AfficherInfoBase_Serveur()
                 SetDefaultCursor()
                 Exit Sub
