@@ -540,8 +540,10 @@ Partial Public Class frmMainAdmin
         appCubeTemp = ReflexCube.claAppCubeProvider.NewCube(_oBag, 1, eTypeCube.Synthese, False, False)
         appCubeTemp.Update_Colonnes_Configurables(Nothing)
 
-        _frmSynchro.Close()
-        _frmSynchro.Dispose()
+        If Not execution_automatique Then
+            _frmSynchro.Close()
+            _frmSynchro.Dispose()
+        End If
         ActualiserListeBases(eConnexion.AdminUser)
 
         SetDefaultCursor()
@@ -554,6 +556,8 @@ Partial Public Class frmMainAdmin
             _frmSynchro.ModifieEtatProgression1(100, g_Local.GetText(IdRes, "_#0107", "La création de la base de DEMONSTRATION est terminée."))
 
             System.Threading.Thread.Sleep(2000)
+            _frmSynchro.Close()
+            _frmSynchro.Dispose()
 
             Formulaire_Lancer_ReflexClient()
 
