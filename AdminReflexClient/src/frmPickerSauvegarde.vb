@@ -37,6 +37,9 @@ Partial Public Class frmPickerSauvegarde
 
     Private Sub Formulaire_Initialiser()
 
+        ' The form sees keys first, so Escape reaches OnKeyDown whatever control has focus.
+        Me.KeyPreview = True
+
         ' Times in milliseconds.
         _ToolTip.AutoPopDelay = 2000
         _ToolTip.InitialDelay = 1000
