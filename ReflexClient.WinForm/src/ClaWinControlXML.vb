@@ -303,8 +303,9 @@ Public Class claWinControlXML
         Dim strValeur As String
         strValeur = _oXmlManager.GetValue(_Section, p_trk.Name, "")
         If strValeur.Length = 0 Then
-            ' TrackBar.Value throws if 0 or the stored number lies outside Minimum..Maximum.
-            p_trk.Value = 0
+            ' A missing value gives 0, brought within Minimum..Maximum. TrackBar.Value throws if
+            ' the stored number lies outside Minimum..Maximum.
+            p_trk.Value = Math.Max(p_trk.Minimum, Math.Min(p_trk.Maximum, 0))
         Else
             p_trk.Value = CInt(Val(strValeur))
         End If
