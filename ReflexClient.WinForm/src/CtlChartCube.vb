@@ -818,6 +818,8 @@ Public Class CtlChartCube
                 Image.Save(saveImageDialog.FileName)
             Catch ex As Exception
                 MsgBox(g_Local.GetText(Asy.IdRes, "_#1032", "Echec à l'enregistrement du fichier") & " :" & Chr(13) & Chr(10) & ex.Message, MsgBoxStyle.Critical, saveImageDialog.Title)
+            Finally
+                Image.Dispose()
             End Try
         End If
     End Sub
