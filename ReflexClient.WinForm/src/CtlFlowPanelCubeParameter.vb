@@ -37,6 +37,9 @@ Public Class CtlFlowPanelCubeParameter
     ''' <summary>Efface la liste des parametres</summary>
     ''' <remarks>Added 14/12/2017</remarks>
     Public Sub Clear()
+        For i As Integer = Me.Controls.Count - 1 To 0 Step -1
+            Me.Controls(i).Dispose()
+        Next
         Me.Controls.Clear()
     End Sub
 
