@@ -183,7 +183,7 @@ Public Class CtlGrilleConfigMesures
         Me.gri_Mesure.UnSelectAllRows()
 
 
-        sWh = Construire_Filtre_Mesures(Me.chk_Filtre_Standard.Checked, Me.chk_Filtre_Specifique.Checked)
+        If Me._Option_Specifique Then sWh = Construire_Filtre_Mesures(Me.chk_Filtre_Standard.Checked, Me.chk_Filtre_Specifique.Checked)
 
 
         ' The filter bar's expression is ANDed in only when it parses. Otherwise only the checkbox
