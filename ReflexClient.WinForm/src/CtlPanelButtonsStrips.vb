@@ -42,7 +42,14 @@ Public Class CtlPanelButtonsStrips
       End Try
     Next
 
+    Dim l_Strips(Me.Controls.Count - 1) As Control
+    Me.Controls.CopyTo(l_Strips, 0)
+
     Me.Controls.Clear()
+
+    For Each l_Strip As Control In l_Strips
+      l_Strip.Dispose()
+    Next
 
   End Sub
 
