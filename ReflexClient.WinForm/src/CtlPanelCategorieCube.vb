@@ -182,7 +182,7 @@ Public Class CtlPanelCategorieCube
 
         ' Saved before the items are cleared so the same key can be found again by its text. If it
         ' is gone, the first entry is selected and the order is left as it is.
-        Dim SelectedItem As String = cbo_SortName.SelectedItem
+        Dim SelectedItem As String = TryCast(cbo_SortName.SelectedItem, String)
         Dim SelectedIndex = cbo_SortOrder.SelectedIndex
 
         ' Items cannot be cleared while a DataSource is bound, so the binding left by
