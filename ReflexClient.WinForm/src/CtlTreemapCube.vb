@@ -246,12 +246,13 @@ Public Class CtlTreemapCube
     End Function
     
     Public Sub Imprimer(ByVal e As System.Drawing.Printing.PrintPageEventArgs, ByVal p_rectangle As Rectangle) Implements IChartCube.Imprimer
-        Dim img As Bitmap = New Bitmap(p_rectangle.Width, p_rectangle.Height)
+        Using img As Bitmap = New Bitmap(p_rectangle.Width, p_rectangle.Height)
         ' Only the size of p_rectangle is used, not its position. A zero width or height makes the
         ' Bitmap constructor throw.
         Me.DrawToBitmap(img, New Rectangle(0, 0, p_rectangle.Width, p_rectangle.Height))
         ' Shifting by MapPadding pulls the empty padding band into the page margin.
         e.Graphics.DrawImage(img, e.MarginBounds.Left - MyBase.MapPadding, e.MarginBounds.Top - MyBase.MapPadding)
+        End Using
     End Sub
 
     Public Event LeftClick As MouseEventHandler Implements IChartCube.LeftClick
