@@ -759,18 +759,18 @@ Public Class CtlTreeviewMesures : Inherits CalreVo.Controls.VSTreeView
 
         Dim l_Node As TreeNode
         Dim l_Tab As New List(Of String)
-        ' Keys are Val(Tag), so the roots come out in ascending Tag order with one node per Tag
-        ' value.
-        Dim l_SelectedRootTab As New SortedList(Of Integer, TreeNode)
+        ' Nodes are kept in ascending Val(Tag) order, each selected node once.
+        Dim l_SelectedRootTab As New List(Of TreeNode)
 
         For Each l_Node In Me.SelectedNodesList
             'careful here that the treeview control may select twice a same node
-            If Not l_SelectedRootTab.ContainsKey(CInt(Val(l_Node.Tag))) Then
-                l_SelectedRootTab.Add(CInt(Val(l_Node.Tag)), l_Node)
+            If Not l_SelectedRootTab.Contains(l_Node) Then
+                Dim l_Pos As Integer = l_SelectedRootTab.FindLastIndex(Function(n As TreeNode) CInt(Val(n.Tag)) <= CInt(Val(l_Node.Tag))) + 1
+                l_SelectedRootTab.Insert(l_Pos, l_Node)
             End If
         Next
 
-        For Each l_Node In l_SelectedRootTab.Values
+        For Each l_Node In l_SelectedRootTab
             Me.f_Ajouter_Node_Table_Selection(l_Tab, l_Node)
         Next
 
