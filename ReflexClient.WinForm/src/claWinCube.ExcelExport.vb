@@ -79,6 +79,13 @@ Partial Public Class claWinCube
 
         If _frmAttente.ArretDemande Then
             bClosedExcel = True
+            Try
+                If bStartedExcel Then oApp.quit()
+            Catch
+                'skip
+            End Try
+            Runtime.InteropServices.Marshal.ReleaseComObject(oApp)
+            oApp = Nothing
             _frmCube.Formulaire_Fermer_Fenetre_Attente()
             Exit Sub
         End If
