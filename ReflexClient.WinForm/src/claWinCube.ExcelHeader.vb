@@ -57,8 +57,8 @@ Partial Public Class claWinCube
         objExcelCubeBox.HorizontalAlignment = -4108
         objExcelCubeBox.Merge()
         If MsCube.BorderVisible.HasFlag(eCubeSide.eRight) Then
-            objExcelCubeBox.Borders(8).linestyle = 1
-            objExcelCubeBox.Borders(8).weight = 2
+            objExcelCubeBox.Borders(10).linestyle = 1
+            objExcelCubeBox.Borders(10).weight = 2
         End If
 
     End Sub
