@@ -23,6 +23,7 @@ Partial Public Class claWinCube
 
         Dim SaveFileDialog_001 As New SaveFileDialog()
         Dim b_confirm As Boolean
+        Dim b_Classeur_Pret As Boolean = False
 
         Dim tblObjTableur(,) As String
         Dim o_Style As VSCubeStyle
@@ -403,13 +404,18 @@ Partial Public Class claWinCube
                 .Style.Alignment.SetWrapText(False)
             End With
 
+            b_Classeur_Pret = True
+
         Catch ex As Exception
 
             _frmCube.Formulaire_Fermer_Fenetre_Attente()
             Cursor.Current = Cursors.Default
 
             f_Message_Erreur_Exception_Export(ex, idxRowCube, idxColCube, Valeur_Aff, "")
+            Exit Sub
 
+        Finally
+            If Not b_Classeur_Pret AndAlso objWorkbook IsNot Nothing Then objWorkbook.Dispose()
         End Try
 
         Try
@@ -437,6 +443,8 @@ Partial Public Class claWinCube
 
             MessageBox.Show(_oLocal.GetText(Asy.IdRes, "_#1032", "Echec à l'enregistrement du fichier") & " :" & vbCrLf & ex.Message, "ReflexClient", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
+        Finally
+            objWorkbook.Dispose()
         End Try
 
 
