@@ -556,7 +556,7 @@ Partial Public Class claWinCube
 
             .Formulaire_Configurer(True, p_Renommer, Me._oDoc.Nom_Doc, Me._oAppXmldoc)
 
-            ' A name already in the list turns the result into Cancel, so the dialog is shown
+            ' A name already in the list turns the result into Retry, so the dialog is shown
             ' again with the duplicate-name warning.
             Do
                 .ShowDialog()
@@ -564,10 +564,10 @@ Partial Public Class claWinCube
                 If ret = DialogResult.OK Then
                     If .Liste_Contient_Nom() Then
                         MsgBox(Me._oLocal.GetText(Asy.IdRes, "_#0627", "Le modèle '%1' existe déjà.", {.Nom}), MsgBoxStyle.Exclamation, oFrm.Titre)
-                        ret = DialogResult.Cancel
+                        ret = DialogResult.Retry
                     End If
                 End If
-            Loop While ret = DialogResult.Cancel
+            Loop While ret = DialogResult.Retry
         End With
 
         ' Nom_Doc is changed only when OK is confirmed. The dialog is disposed on both paths.
