@@ -565,8 +565,8 @@ Public Class claWinCubeConso
 
         f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#1484", "Ecriture de %2 enregistrements dans le bloc '%1' du cube consolidé ...", _CodeBloc, CType(lNb_Rows_Consolides, String)))
 
-        If Not _App_Cube.Ecriture_Bloc(_ds_BlocERP, p_Flag_TableJumelleAGerer, "") Then
-            f_AffMsg(_App_Cube.ErrorMsg, MsgBoxStyle.Critical)
+        If Not _App_Cube_Env1.Ecriture_Bloc(_ds_BlocERP, p_Flag_TableJumelleAGerer, "") Then
+            f_AffMsg(_App_Cube_Env1.ErrorMsg, MsgBoxStyle.Critical)
             Return False
         End If
 
