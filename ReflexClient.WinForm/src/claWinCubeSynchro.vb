@@ -283,7 +283,9 @@ Public Partial Class claWinCubeSynchro
 
         ' Reorganisation des index
         If _Type_Synchro <> eTypeSynchroCube.Phase1_Consolidation Then
-            Reorganiser_Index()
+            If Not Reorganiser_Index() Then
+                Return False
+            End If
         End If
 
         ' Progression
