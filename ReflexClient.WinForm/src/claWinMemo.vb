@@ -505,7 +505,7 @@ liSortir:
 
       Dim t_dv As DataView
 
-      t_dv = _oCache.ds_User_CodeLibelle.Tables(0).DefaultView
+      t_dv = New DataView(_oCache.ds_User_CodeLibelle.Tables(0))
       t_dv.RowFilter = "code <> '0'"
       _dt_UserCreation = t_dv.ToTable
 
