@@ -151,10 +151,11 @@ Public Class claWinPrint
             ' The document gets a clone, so changes made in the preview reach these settings only
             ' through the two lines copied back after ShowDialog.
             _PrintDocument.DefaultPageSettings = _PageSettings.Clone
-            ' The counters restart so that the print handlers begin from the first paragraph and
-            ' page.
+            ' The counters and the vertical cursor restart so that the print handlers begin from
+            ' the first paragraph and page.
             _Paragraph = 0
             _PageNum = 0
+            _Y = _PageSettings.Margins.Top
 
             .AdjustmentVisible = _AdjustmentVisible
             .PrintAdjustment = _PrintAdjustment
@@ -194,6 +195,7 @@ Public Class claWinPrint
       ' tout le document depuis le début
       _Paragraph = 0
       _PageNum = 0
+      _Y = _PageSettings.Margins.Top
       _PrintAdjustment = _frmPreview.PrintAdjustment
    End Sub
 
@@ -226,6 +228,7 @@ Public Class claWinPrint
             _PrintDocument.DefaultPageSettings = _PageSettings.Clone
             _Paragraph = 0
             _PageNum = 0
+            _Y = _PageSettings.Margins.Top
 
             .Document = _PrintDocument
             Result = .ShowDialog
@@ -241,6 +244,7 @@ Public Class claWinPrint
          Try
             _PrintDocument.Print()
          Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Information, "")
          End Try
       End If
 
@@ -292,10 +296,12 @@ Public Class claWinPrint
             g_WinUser.Pref_Impression_Ajustement = _PrintAdjustment
 
             _PrintDocument.DefaultPageSettings = _PageSettings.Clone
+            _Y = _PageSettings.Margins.Top
 
             Try
                _PrintDocument.Print()
             Catch ex As Exception
+               MsgBox(ex.Message, MsgBoxStyle.Information, "")
             End Try
          End If
       End With
@@ -428,8 +434,12 @@ Public Class claWinPrint
 
    Public Sub Imprimer_Trait(ByRef e As PrintPageEventArgs)
       Dim oPen As New Pen(Color.Black, 2)
+      If _MarginBounds.Width = 0 Then
+         _MarginBounds = e.MarginBounds
+      End If
       ' The rule spans the margin width at the current Y. The cursor then moves down 5 units.
       e.Graphics.DrawLine(oPen, _MarginBounds.Left, _Y, _MarginBounds.Right, _Y)
+      oPen.Dispose()
       _Y += 5
    End Sub
 
@@ -531,6 +541,8 @@ Public Class claWinPrint
       If _Y + oFont.Height > _MarginBounds.Bottom Then
          e.HasMorePages = True
          _Y = _MarginBounds.Top
+         oFont.Dispose()
+         oBrush.Dispose()
          Exit Sub
       End If
 
@@ -549,6 +561,9 @@ Public Class claWinPrint
 
       _Y += oFont.Height
       _Paragraph += 1
+
+      oFont.Dispose()
+      oBrush.Dispose()
 
    End Sub
 
