@@ -216,7 +216,7 @@ Public Class claWinUser
 		' accepts "0", "1", "True" and "False". Any other text throws.
 		_Pref_Detail_ImpNotes = CType(_AppUser.LireRegistre("pref_detail_impnotes", "1"), Boolean)
 		_Pref_Impression_Paysage = CType(_AppUser.LireRegistre("pref_impression_paysage", "0"), Boolean)
-		_Pref_Impression_Ajustement = Val(_AppUser.LireRegistre("pref_impression_ajustement", "1"))
+		_Pref_Impression_Ajustement = CType([Enum].Parse(GetType(ePrintAdjustment), _AppUser.LireRegistre("pref_impression_ajustement", "1")), ePrintAdjustment)
 	End Sub
 	Private Sub f_Definir_Options_Cube()
 		'Stocker la liste des cubes licencies par l'utilisateur
@@ -265,7 +265,7 @@ Public Class claWinUser
 			Dim p_sMsg As String = p_sMsgIntro & vbCrLf & g_Local.GetText(Asy.IdRes, "_#1332", "Si vous êtes connecté au réseau d'entreprise vous devriez le faire dès maintenant.")
 			p_sMsg = p_sMsg & vbCrLf & vbCrLf & g_Local.GetText(Asy.IdRes, "_#1333", "Voulez-vous modifier votre mot de passe maintenant ?")
 
-			Dim p_Reponse As MsgBoxResult = MsgBox(p_sMsg, MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, p_sMsgTitle)
+			Dim p_Reponse As MsgBoxResult = MsgBox(p_sMsg, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, p_sMsgTitle)
 			If p_Reponse = MsgBoxResult.Yes Then
 				Dim c As New frmDialogPassword
 
@@ -530,6 +530,7 @@ Public Class claWinUser
 				p_XmlBlocFiltre = CType(p_XmlBloc, claXMLBlocFiltres)
 			Catch ex As Exception
 				MsgBox(ex.Message, , "Internal Error - Deserialisation XmlStream Restriction " & p_Restriction.Id.ToString)
+				p_Restriction.SQL = "1=2"
 				Exit Sub
 			End Try
 
