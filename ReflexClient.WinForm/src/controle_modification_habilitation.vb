@@ -53,7 +53,7 @@ Public Class Controle_Modification_Habilitation
                 Case "Enabled"
                     _ctrlControl.Enabled = CBool(_objValeur)
                 Case Else
-                    Dim myclassForModifValue As PropertyInfo = _ctrlControl.GetType.GetProperty(_strFonction, BindingFlags.DeclaredOnly Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.GetProperty Or BindingFlags.InvokeMethod)
+                    Dim myclassForModifValue As PropertyInfo = _ctrlControl.GetType.GetProperty(_strFonction, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.InvokeMethod Or BindingFlags.GetProperty Or BindingFlags.SetProperty)
                     myclassForModifValue.SetValue(_ctrlControl, _objValeur, Nothing)
             End Select
         Catch ex As Exception
