@@ -757,7 +757,7 @@ Partial Public Class frmAdminParam
         ' Rechercher la présence de la ligne "0 - Aucun XX" 
         _Flag_Id_0_Existe = False
         For Each dtr_Row As DataRow In dtb_TableData.Rows
-            If dtr_Row.Item(0) = 0 Then
+            If dtr_Row.Item(0).ToString() = "0" Then
                 _Flag_Id_0_Existe = True
                 Exit For
             End If
@@ -1174,6 +1174,7 @@ Partial Public Class frmAdminParam
                     ds_ListeParam.AcceptChanges()
                     Me._Flag_Modification_Effectuee = True
                 Else
+                    ds_ListeParam.RejectChanges()
                     msgSupp = g_Local.GetText(Asy.IdRes, "_#0212", "Suppression d'un paramétre")
                     MsgBox(g_Local.GetText(Asy.IdRes, "_#0051", "Suppression impossible") & " : " _
                            & _App_OpportConfig.ErrorMsg _
@@ -1301,7 +1302,7 @@ Partial Public Class frmAdminParam
 
             ' Sur la base de l'Id de l'élément à supprimer, ouvrir le Picker de remplacement
             If _Flag_Remplacer_par_Autre_Id Then
-                If Not Param_Ouvrir_Picker_Remplacement(IdAnnule, CType(dr_Row.Item(_ColumnName_Libelle), String), IdRemplacement, libRemplacement) Then
+                If Param_Ouvrir_Picker_Remplacement(IdAnnule, CType(dr_Row.Item(_ColumnName_Libelle), String), IdRemplacement, libRemplacement) <> SelectionPiker.Valider Then
                     MsgBox(g_Local.GetText(Asy.IdRes, "_#1384", "La suppression du paramètre est annulée."), MsgBoxStyle.Exclamation, "")
                     Return False
                 Else
@@ -1755,7 +1756,7 @@ Partial Public Class frmAdminParam
         gri_Param.SetRowBrushes(e)
         ' Les traitements de la session courante sont affichés en bleu
         If gri_Param.Item(e.Row, 0) = _AppSynchro.Id_Session Then
-            e.ForeBrush = New SolidBrush(Color.Blue)
+            e.ForeBrush = Brushes.Blue
         End If
 
     End Sub
@@ -1943,6 +1944,8 @@ Partial Public Class frmAdminParam
         Me.Refresh()
 
         If Not Debute_Administration_Parametres Then
+            _frmSynchro.Close()
+            _frmSynchro.Dispose()
             MsgBox(g_Local.GetText(Asy.IdRes, "_#2088", "L'initialisation de l'administration des paramètres s'est terminée en erreur !") _
                     & System.Environment.NewLine & _AppSynchro.CompteRendu_Session, MsgBoxStyle.Exclamation, "")
         End If
