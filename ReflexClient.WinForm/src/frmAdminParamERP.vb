@@ -446,6 +446,7 @@ Public Class frmAdminParamERP
         If Not _oBaseERP.Test_Table_Importable(_Id_Table_Param) Then
             _msg = g_Local.GetText(IdRes, "_#0507", "Import depuis une base ERP")
             MsgBox(g_Local.GetText(IdRes, "_#0509", "La table '%1' ne peut pas être importé depuis un ERP %2", _Nom_Table_Param, _oBaseERP.Type_Client), MsgBoxStyle.Critical, _msg)
+            _oBaseERP.Terminate()
             Return False
         End If
 
@@ -453,6 +454,7 @@ Public Class frmAdminParamERP
         If Not _oBaseERP.Fill_Liste_Param(ds_ListeParam1, _Id_Table_Param) Then
             _msg = g_Local.GetText(IdRes, "_#0507", "Import depuis une base ERP")
             MsgBox(g_Local.GetText(IdRes, "_#0569", "L'import de la table '%1' a échoué :%/%2", _Nom_Table_Param, _oBaseERP.ErrorMsg), MsgBoxStyle.Critical, _msg)
+            _oBaseERP.Terminate()
             Return False
         End If
 
@@ -521,12 +523,12 @@ Public Class frmAdminParamERP
         Dim _row As dsParamERP0.param_erpRow
         Dim _rowref As DataRow
 
-        ' Purge matches on the column named exactly cod_erp, not on _ColumnName_Cod_ERP. Local
+        ' Purge matches on the column found in _ColumnName_Cod_ERP. Local
         ' rows whose code is DBNull are ignored. FindBycod_param_erp looks up by key, so each ERP
         ' code appears at most once on the left.
         For Each _rowref In ds_ListeParam2.Tables(0).Rows
-            If Not IsDBNull(_rowref("cod_erp")) Then
-                _row = ds_ListeParam1.param_erp.FindBycod_param_erp(CStr(_rowref("cod_erp")))
+            If Not IsDBNull(_rowref(_ColumnName_Cod_ERP)) Then
+                _row = ds_ListeParam1.param_erp.FindBycod_param_erp(CStr(_rowref(_ColumnName_Cod_ERP)))
                 If Not _row Is Nothing Then
                     ds_ListeParam1.param_erp.Removeparam_erpRow(_row)
                 End If
@@ -617,7 +619,7 @@ Public Class frmAdminParamERP
 
             ' Returns the result of the update. False keeps the dialog open through OnClosing.
             Param_Saisie_Enregistrer = _App_Generique.Update_Liste_Generique(ds_ListeParam2)
-            _SaisieEnregistree = True
+            _SaisieEnregistree = Param_Saisie_Enregistrer
 
         Else
             ' Without changes nothing is saved and _SaisieEnregistree stays False, so the dialog
