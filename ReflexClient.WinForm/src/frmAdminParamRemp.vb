@@ -43,8 +43,8 @@ Public Class frmAdminParamRemp
 
         ' Moves the form back when its right or bottom edge passes the working area.
         wa = System.Windows.Forms.Screen.GetWorkingArea(Me.Location)
-        If Me.Left + Me.Width > wa.Width Then Me.Left = wa.Width - Me.Width
-        If Me.Top + Me.Height > wa.Height Then Me.Top = wa.Height - Me.Height
+        If Me.Left + Me.Width > wa.Right Then Me.Left = wa.Right - Me.Width
+        If Me.Top + Me.Height > wa.Bottom Then Me.Top = wa.Bottom - Me.Height
 
         Me.Text = g_Local.GetText(Asy.IdRes, "_#1335", "Suppression du paramètre") & " : " & Me._Libelle_Annule & " (id=" & Me._Id_Annule & ")"
 
