@@ -257,7 +257,9 @@ Public Class frmAdminParamSaisie
                     End If
                 Case "cod_env_consolidation"
                     If g_AppLayer.Registry_Srv_Option_Consolidation Then
-                        idx_Add -= 1
+                        If _ModeSaisie <> eModeSaisie.MODE_CREATION AndAlso ds_Table.Rows(_Idx_Param)("id_env") <= 1 Then
+                            idx_Add -= 1
+                        End If
                     End If
                 Case "annule"
                     'Un VSCheckbox
@@ -1291,6 +1293,10 @@ Public Class frmAdminParamSaisie
         'Sauvegarde sans demande de confirmation de l'utilisateur
         If Me.Param_Saisie_Enregistrer(False) Then
             Me.Param_Saisie_Initialiser()
+            If _Flag_Mots_Cles Then
+                _dic_MotsCles_Agenda.Clear()
+                f_Preparer_Mots_Cles_Agenda()
+            End If
         End If
 
     End Sub
