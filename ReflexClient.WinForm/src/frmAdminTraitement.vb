@@ -173,9 +173,9 @@ Public Class frmAdminTraitement
             Me.btn_TesterSyntaxe.Visible = False
             Me.btn_Annuler.Text = g_Local.GetText(Asy.IdRes, "_#0367", "Fermer")
 
-            ' Integer division centres the box on the outer width. For example, a width of 622
-            ' gives (622 - 445) \ 2 = 88.
-            Me.txt_ComplementSelect.Left = (Me.Width - Me.txt_ComplementSelect.Width) \ 2
+            ' Integer division centres the box on the client width. For example, a client width of 606
+            ' gives (606 - 445) \ 2 = 80.
+            Me.txt_ComplementSelect.Left = (Me.ClientSize.Width - Me.txt_ComplementSelect.Width) \ 2
             Me.txt_ComplementSelect.ReadOnly = True
 
         Else
