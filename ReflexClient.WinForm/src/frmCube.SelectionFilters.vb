@@ -325,7 +325,7 @@ Partial Public Class frmCube
             lRectangle = p_TextBox.RectangleToScreen(p_TextBox.ClientRectangle)
             lRectangle.X += (p_TextBox.Width - 16)
             .Location = lRectangle.Location
-            If Me.txt_Filtre0.Text.Length = 0 Then
+            If p_TextBox.Text.Length = 0 Then
                 .CurrentDate = _oBaseCliente.UserBaseSettings.Date_jour_base
             Else
                 ' Unparsable text falls back to the base's current date.
