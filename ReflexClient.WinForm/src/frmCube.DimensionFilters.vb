@@ -167,7 +167,11 @@ Partial Public Class frmCube
                         tmp = p_New_Filter.Split(";")
                         ' Convert.ToDateTime parses with the current culture and throws
                         ' FormatException on text it cannot read.
-                        dat_FiltreDateDu.BoxDate = Convert.ToDateTime(tmp(0))
+                        If tmp(0).Length = 0 Then
+                            dat_FiltreDateDu.SetNullDate()
+                        Else
+                            dat_FiltreDateDu.BoxDate = Convert.ToDateTime(tmp(0))
+                        End If
                         dat_FiltreDateAu.BoxDate = Convert.ToDateTime(tmp(1))
                     Else
                         dat_FiltreDateDu.BoxDate = Convert.ToDateTime(p_New_Filter)
