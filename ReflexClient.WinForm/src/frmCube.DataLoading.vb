@@ -406,6 +406,9 @@ Partial Public Class frmCube
                         ' value of 3 starts the year on the 1st of month 4.
                         If _WinCube.Doc.ConfigTableau.Exercice_Mois <> 0 Then
                             Annee_Deb = Annee_Deb.AddMonths(_WinCube.Doc.ConfigTableau.Exercice_Mois)
+                            If Annee_Deb > Je_Date_Ref Then
+                                Annee_Deb = Annee_Deb.AddYears(-1)
+                            End If
                         End If
                         Annee_Deb = Annee_Deb.AddYears(-upd_FiltreNbPeriodes.Value)
                     Case 1    ' Trimestre(s)
@@ -437,6 +440,9 @@ Partial Public Class frmCube
                             Annee_Deb = CalreVo.Kernel.DateTimeTools.GetFirstDayOfYear(Je_Date_Ref)
                             If _WinCube.Doc.ConfigTableau.Exercice_Mois <> 0 Then
                                 Annee_Deb = Annee_Deb.AddMonths(_WinCube.Doc.ConfigTableau.Exercice_Mois)
+                                If Annee_Deb > Je_Date_Ref Then
+                                    Annee_Deb = Annee_Deb.AddYears(-1)
+                                End If
                             End If
                         Case 1    ' Trimestre(s)
                             Annee_Deb = CalreVo.Kernel.DateTimeTools.GetFirstDayOfQuarter(Je_Date_Ref)
