@@ -116,7 +116,8 @@ Partial Public Class frmCube
                     p_row_mesure_select.id_Style = Me.Cube_Parametrer_Style_Mesure_Calculee_Typee(v_row_mesure, v_calc)
                 End If
 
-                .HighlightVisible = True
+                .ScoreVisible = p_flag_AvecScore
+                .HighlightVisible = p_flag_AvecHighlight
                 If p_UpFieldName = "REPORT-COLUMNAXIS" OrElse p_UpFieldName = "REPORT-ROWAXIS" Then
                     ' This is set after Operat, so the highlight group follows the operation
                     ' chosen just above.
