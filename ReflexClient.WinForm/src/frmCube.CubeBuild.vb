@@ -400,12 +400,20 @@ Partial Public Class frmCube
                 End If
                 If _AxeRow.Cat(1).chk_Sum.Checked Then
                     If Not _AxeRow.Cat(0).IsMeasureField Then
+                        If _AxeRow.Cat(2).IsMeasureField Then
+                            Call Cube_Parametrer_SousTotal_RowAxis_Liste(_AxeRow.Cat(1).FieldName, _AxeRow.Cat(1).chk_Score.Checked, _AxeRow.Cat(1).chk_Highlight.Checked)
+                        Else
                             Call Cube_Parametrer_SousTotal_RowAxis_Defaut(_AxeRow.Cat(1).FieldName, _AxeRow.Cat(1).chk_Score.Checked, _AxeRow.Cat(1).chk_Highlight.Checked)
+                        End If
                     End If
                 Else
                     If _flag_Calcul_Forcer_Sum_R1 Then
                         If Not _AxeRow.Cat(0).IsMeasureField Then
-                            Call Cube_Parametrer_SousTotal_RowAxis_Defaut_Invisible(_AxeRow.Cat(1).FieldName)
+                            If _AxeRow.Cat(2).IsMeasureField Then
+                                Call Cube_Parametrer_SousTotal_RowAxis_Liste_Invisible(_AxeRow.Cat(1).FieldName)
+                            Else
+                                Call Cube_Parametrer_SousTotal_RowAxis_Defaut_Invisible(_AxeRow.Cat(1).FieldName)
+                            End If
                         End If
                     End If
                 End If
