@@ -299,7 +299,7 @@ Partial Public Class frmCube
             tb_Col0 = _AxeCol.Cat(0).Get_SortValues
             'Si la valeur du premier level est nulle alors prendre le second (meme cas que precedement syndrome default en pie tu possibles insolubles)
             If tb_Col0(0).Length > 0 Then
-                If _AxeCol.Cat(0).IsMeasureField Then
+                If _AxeCol.Cat(1).IsMeasureField Then
                     tb_Col1.Add("")
                 Else
                     tb_Col1 = _AxeCol.Cat(1).Get_SortValues
