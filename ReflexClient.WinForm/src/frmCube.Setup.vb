@@ -478,6 +478,7 @@ Partial Public Class frmCube
         Formulaire_Geler(eJetonGelFormulaire.Fichier_Lire)
 
         If Not _WinCube.Base_Lire_Document(p_Id_xmldoc) Then
+            Formulaire_Degeler(eJetonGelFormulaire.Fichier_Lire)
             Return False
         End If
 
