@@ -25,7 +25,9 @@ Partial Public Class frmCube
         Formulaire_Gerer_Affichage_Panels_Tableau()
         Formulaire_Gerer_Affichage_Panels_Graphique()
 
-        Me.WindowState = System.Windows.Forms.FormWindowState.Maximized
+        If p_Maximiser Then
+            Me.WindowState = System.Windows.Forms.FormWindowState.Maximized
+        End If
         MyBase.Show()
         Me.BringToFront()
 
@@ -69,7 +71,8 @@ Partial Public Class frmCube
 
             Construction_Deplier_Treeview_Categories()
 
-        Catch
+        Catch ex As Exception
+            _WinBox.AffMsg_Erreur(ex.Message, "")
         End Try
     End Sub
 
@@ -470,14 +473,16 @@ Partial Public Class frmCube
     Private Sub Graph_Agencer()
         Formulaire_Geler(eJetonGelFormulaire.Graph_Agencer)
 
-        Graph_Agencer_Axes_et_Mesures()
-        Graph_Agencer_Options()
+        Try
+            Graph_Agencer_Axes_et_Mesures()
+            Graph_Agencer_Options()
 
-        ' Overrides the True set while arranging axes. A graph must be chosen and the row axis
-        ' must report OtherRowIndex above -1.
-        grp_Graph_Valeurs.Visible = (_dic_Graph.SelectedItem.Id <> dicGraphCube.eGraphCube.Aucun AndAlso _oCube.RowAxis.OtherRowIndex > -1)
-
-        Formulaire_Degeler(eJetonGelFormulaire.Graph_Agencer)
+            ' Overrides the True set while arranging axes. A graph must be chosen and the row axis
+            ' must report OtherRowIndex above -1.
+            grp_Graph_Valeurs.Visible = (_dic_Graph.SelectedItem.Id <> dicGraphCube.eGraphCube.Aucun AndAlso _oCube.RowAxis.OtherRowIndex > -1)
+        Finally
+            Formulaire_Degeler(eJetonGelFormulaire.Graph_Agencer)
+        End Try
 
         Windows.Forms.Application.DoEvents()
     End Sub
