@@ -69,6 +69,7 @@ Partial Public Class frmCube
             Next
         End If
 
+        l_Filtre_Auto_old = ""
         If Cube_Filtrer_LevelName(l_CatRef.FieldName, l_LevelName, p_Exclure, l_Filtre_Auto_old, l_Filtre_Auto_new) Then
             l_CatRef.AutoFilterOld = l_Filtre_Auto_old
             l_CatRef.AutoFilterNew = l_Filtre_Auto_new
