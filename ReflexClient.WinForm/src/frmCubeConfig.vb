@@ -250,7 +250,7 @@ Public Class frmCubeConfig
         ' A stored value out of range falls back to month numbering.
         Me.cbo_NumJours.SelectedIndex = 1
       End Try
-      If Me.cbo_NumJours.SelectedValue Is Nothing Then
+      If Me.cbo_NumJours.SelectedIndex = -1 Then
         Me.cbo_NumJours.SelectedIndex = 1
       End If
 
@@ -474,9 +474,9 @@ Public Class frmCubeConfig
       .Score_CompAnnee = Me.rad_Score_CompAnnee.Checked
       ' The box shows a positive magnitude and the stored value is its negation, so "5" becomes
       ' -5. Loading reverses this with Math.Abs.
-      .Score_Progression2 = CInt(-CDbl(Me.txt_Score2.Text))
-      .Score_Progression3 = CInt(-CDbl(Me.txt_Score3.Text))
-      .Score_Progression4 = Me.txt_Score4.Text
+      .Score_Progression2 = CInt(-If(String.IsNullOrWhiteSpace(Me.txt_Score2.Text), 0, CDbl(Me.txt_Score2.Text)))
+      .Score_Progression3 = CInt(-If(String.IsNullOrWhiteSpace(Me.txt_Score3.Text), 0, CDbl(Me.txt_Score3.Text)))
+      .Score_Progression4 = CInt(If(String.IsNullOrWhiteSpace(Me.txt_Score4.Text), 0, CDbl(Me.txt_Score4.Text)))
       .Score_Progression5 = Me.txt_Score5.Text
     End With
 
@@ -649,6 +649,7 @@ Public Class frmCubeConfig
         h_Process.StartInfo.CreateNoWindow = True
         h_Process.Start()
       End If
+      h_Process.Dispose()
 
     End If
   End Sub
@@ -793,6 +794,7 @@ Public Class frmCubeConfig
       h_Process.StartInfo.CreateNoWindow = True
       h_Process.Start()
     End If
+    h_Process.Dispose()
   End Sub
 
   Private Sub Source_Agencer()
