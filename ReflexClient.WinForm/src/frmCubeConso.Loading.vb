@@ -92,6 +92,10 @@ Partial Public Class frmCubeConso
         ' The flag stays raised over the whole loop and over Formulaire_Forcer_Cubes_Parent, which
         ' sets Checked after the handlers are attached.
         _Flag_Chargement_Liste_Cubes_EnCours = True
+        _ToolTip_Panneaux_Cubes.RemoveAll()
+        While flp_Consolidation_Cubes.Controls.Count > 0
+            flp_Consolidation_Cubes.Controls(0).Dispose()
+        End While
         For Each v As eTypeCube In g_WinUser.Liste_Cube_User
             ' Multicube never gets a panel.
             If v = eTypeCube.Multicube Then Continue For
