@@ -315,6 +315,7 @@ Partial Public Class frmCubeConso
                 ' chrono covers both phases. For example, with 3 environments and phase 2
                 ' unchecked, the third call gets True.
                 If Not Synchroniser_par_Env_Interactif(l_row_env, l_Premier_env_a_consolider, Not chk_Consolidation_Phase_2.Checked AndAlso l_Cpt_Env_Source = l_Cpt_Env_Source_Total) Then
+                    Call f_StopChrono()
                     Enabled = True
                     Cursor.Current = Cursors.Default
                     Exit Sub
@@ -355,6 +356,9 @@ Partial Public Class frmCubeConso
                 ' Same first/last rule as in batch. Any failing environment stops the whole run
                 ' before the later environments.
                 If Not Consolider_par_Env_Interactif(l_row_env, l_Cpt_Env_Source = 1, l_Cpt_Env_Source = l_Cpt_Env_Source_Total) Then
+                    If l_Cpt_Env_Source < l_Cpt_Env_Source_Total Then
+                        Call f_StopChrono()
+                    End If
                     Enabled = True
                     Cursor.Current = Cursors.Default
                     Exit Sub
@@ -453,14 +457,16 @@ Partial Public Class frmCubeConso
         Dim l_Resultat As Boolean
         Dim l_Err_Msg As String = ""
         Dim l_Request As String = ""
-        ' Byte holds 0–255. An identifier outside that range raises an OverflowException on
-        ' assignment.
+        ' Byte holds 0–255. An identifier outside that range is left at 0 and reported as an
+        ' empty field.
         Dim l_Id_Env_Local As Byte
 
         f_Afficher_Action_en_cours("")
 
         If g_AppLayer.Type_Base_Consolidation = eTypeBaseConsolidation.Passerelle_Directe_SQL Then
-            l_Id_Env_Local = txt_Id_Env_Source_Distant.GetIntegerValue
+            If txt_Id_Env_Source_Distant.GetIntegerValue >= 0 AndAlso txt_Id_Env_Source_Distant.GetIntegerValue <= Byte.MaxValue Then
+                l_Id_Env_Local = txt_Id_Env_Source_Distant.GetIntegerValue
+            End If
         Else
             ' Outside direct SQL mode the local environment is always 1.
             l_Id_Env_Local = 1
