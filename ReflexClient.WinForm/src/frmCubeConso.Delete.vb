@@ -53,9 +53,13 @@ Partial Public Class frmCubeConso
 
         If g_AppLayer.Type_Base_Consolidation = eTypeBaseConsolidation.Cube_Separe Then
             Charger_Infos_Env_Consolidation()
-            ' The chrono is stopped and the success message shown only from this call. Its result
+            ' The chrono is stopped and the success message shown from this call. Its result
             ' is not checked because nothing follows it.
             Delete_Cube_Interactif_Demarrage(False, False, True)
+        Else
+            f_StopChrono()
+            f_Afficher_Action_en_cours(g_Local.GetText(Asy.IdRes, "_#0586", "Suppression des données du cube terminée."))
+            f_AffMsg(g_Local.GetText(Asy.IdRes, "_#0587", "La suppression de toutes les données du cube a été réalisée avec succès."), MsgBoxStyle.Information, g_Local.GetText(Asy.IdRes, "_#2072", "Suppression des données"))
         End If
 
         Me.Enabled = True
@@ -267,9 +271,8 @@ Partial Public Class frmCubeConso
     End Sub
 
     Private Function f_getChronoTime() As String
-        ' Once the chrono is stopped this returns 00:00:00, even though Elapsed still holds the
-        ' measured time.
-        If Not _Chrono Is Nothing AndAlso _Chrono.IsRunning Then
+        ' Once the chrono is stopped this returns the measured time still held in Elapsed.
+        If Not _Chrono Is Nothing Then
             Dim l_ts As TimeSpan = _Chrono.Elapsed
             ' Days are not shown. For example, 1 day 2 h 3 min 4 s displays as 02:03:04.
             Return String.Format("{0:00}:{1:00}:{2:00}  ", l_ts.Hours, l_ts.Minutes, l_ts.Seconds)
