@@ -1399,21 +1399,25 @@ Public Class frmCubeConsoTable
         ' the export. This thread blocks until _EventHandle(0) is set, and the window receives
         ' that handle through EventHandle. WaitAny takes an array, hence the one-element field. A
         ' new AutoReset handle is made for each export.
+        If _EventHandle(0) IsNot Nothing Then _EventHandle(0).Close()
         _EventHandle(0) = New System.Threading.EventWaitHandle(False, System.Threading.EventResetMode.AutoReset)
         Dim _thread As New System.Threading.Thread(AddressOf Thread_Fenetre_Attente)
         _thread.Start(_Titre)
         System.Threading.WaitHandle.WaitAny(_EventHandle)
 
-        If _oBag.UserGlobalSettings.Tableur.Logiciel = eVSLogicielTableur.Microsoft_Excel Then
-            gri_ListeCodes.ExportExcel()
-        Else
-            gri_ListeCodes.ExportOpenOffice()
-        End If
         Try
-            ' The window is closed on its own thread through Invoke. Errors are ignored because
-            ' Thread_Fenetre_Attente sets _frmAttente to Nothing once its dialog has returned.
-            _frmAttente.Invoke(_frmAttente.Delegate_Attente_Fermer)
-        Catch
+            If _oBag.UserGlobalSettings.Tableur.Logiciel = eVSLogicielTableur.Microsoft_Excel Then
+                gri_ListeCodes.ExportExcel()
+            Else
+                gri_ListeCodes.ExportOpenOffice()
+            End If
+        Finally
+            Try
+                ' The window is closed on its own thread through Invoke. Errors are ignored because
+                ' Thread_Fenetre_Attente sets _frmAttente to Nothing once its dialog has returned.
+                _frmAttente.Invoke(_frmAttente.Delegate_Attente_Fermer)
+            Catch
+            End Try
         End Try
 
     End Sub
@@ -1445,6 +1449,7 @@ Public Class frmCubeConsoTable
         oDlg = Nothing
 
         ' Same waiting-window handshake as in Grille_Exporter_Tableur.
+        If _EventHandle(0) IsNot Nothing Then _EventHandle(0).Close()
         _EventHandle(0) = New System.Threading.EventWaitHandle(False, System.Threading.EventResetMode.AutoReset)
         Dim _thread As New System.Threading.Thread(AddressOf Thread_Fenetre_Attente)
         _thread.Start(g_Local.GetText(Asy.IdRes, "_#1727", "Exporter dans un fichier"))
