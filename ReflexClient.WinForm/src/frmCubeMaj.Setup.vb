@@ -99,6 +99,7 @@ Partial Public Class frmCubeMaj
     Private Sub frm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         If _FormulaireGele Then
             e.Cancel = True
+            _Btn_Escape_clic = False
         Else
             If Not _Btn_Escape_clic Then
                 ' Moving focus makes the control being edited lose focus, so its pending value is
@@ -194,6 +195,9 @@ Partial Public Class frmCubeMaj
 
 
     Private Sub frmCube_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If e.Cancel Then
+            Exit Sub
+        End If
         'il faut supprimer les collapsible existant ...
         Formulaire_Deconnecter_Evenements_Panneaux_Cubes()
         ' Errors are swallowed so cleanup never blocks the close.
