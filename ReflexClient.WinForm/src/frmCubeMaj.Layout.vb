@@ -213,6 +213,10 @@ Partial Public Class frmCubeMaj
     Public Sub Formulaire_Charger_Panneaux_Cubes()
 
         Me.Formulaire_Deconnecter_Evenements_Panneaux_Cubes()
+        _ToolTip_Panneaux_Cubes.RemoveAll()
+        Do While flp_Synchro_Cubes.Controls.Count > 0
+            flp_Synchro_Cubes.Controls(0).Dispose()
+        Loop
         flp_Synchro_Cubes.Controls.Clear()
 
         Dim l_Panneau As CtlPanelChkButton
@@ -246,6 +250,10 @@ Partial Public Class frmCubeMaj
     Public Sub Formulaire_Charger_Panneaux_Cubes_Base_Consolidee()
 
         Me.Formulaire_Deconnecter_Evenements_Panneaux_Cubes()
+        _ToolTip_Panneaux_Cubes.RemoveAll()
+        Do While flp_Synchro_Cubes.Controls.Count > 0
+            flp_Synchro_Cubes.Controls(0).Dispose()
+        Loop
         flp_Synchro_Cubes.Controls.Clear()
 
         Dim l_Panneau As CtlPanelChkButton
@@ -277,10 +285,13 @@ Partial Public Class frmCubeMaj
         Dim l_CubeInfoLigne As dsCubeSchema.dtCubeInfoRow
 
         For Each l_Pan_SuperCube In flp_Synchro_Cubes.Controls
+            If l_Pan_SuperCube.CheckBox_Active Then l_Pan_SuperCube.CheckBox.ReadOnly = False
+        Next
+
+        For Each l_Pan_SuperCube In flp_Synchro_Cubes.Controls
             ' Panels whose checkbox is inactive are skipped as sources, but they can still be
             ' forced below as another cube's parent.
             If l_Pan_SuperCube.CheckBox_Active Then
-                l_Pan_SuperCube.CheckBox.ReadOnly = False
                 If l_Pan_SuperCube.CheckBox.Checked Then
                     l_TypeCube = CType(l_Pan_SuperCube.Id, eTypeCube)
                     l_CubeInfoLigne = ReflexCube.claAppCubeProvider.dt_CubeInfoLicence.FindByTypeCube(l_TypeCube)
