@@ -248,7 +248,7 @@ Partial Public Class frmCubeMaj
         bar_progress.Maximum = e.MaxValue
         ' Holds the bar at most 5 units below the maximum while steps run, so it never shows full
         ' before the import returns; e.g. maximum 100 and step 100 shows 95.
-        bar_progress.Value = Math.Min(e.StepValue, e.MaxValue - 5)
+        bar_progress.Value = Math.Max(bar_progress.Minimum, Math.Min(e.StepValue, e.MaxValue - 5))
 
         lbl_ActionEnCours.Text = e.StepText
         txt_TempsEcoule.BoxText = f_getChronoTime()
