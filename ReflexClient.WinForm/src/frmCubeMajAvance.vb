@@ -421,14 +421,15 @@ Public Class frmCubeMajAvance
             _ColonneConfigCubeHeritage = ""
         End If
 
-        ' Every root built below carries the environment number. Example: Id_Env 3 and
-        ' abbreviation "VT" give "env_3_axe_conf_VT". Generic measure roots have no cube suffix
+        ' Every measure root built below carries the environment number. Example: Id_Env 3 and
+        ' abbreviation "VT" give "env_3_mesure_conf_VT". Axe roots carry none, like the keys the
+        ' axe dialog writes. Generic measure roots have no cube suffix
         ' because they are shared by all cubes of the environment.
         Dim PrefixeRacineRegistre = "env_" & _oBag.UserInfo.Id_Env & "_"
 
-        _RacineAxeConf = PrefixeRacineRegistre & "axe_conf" & _ColonneConfigCube
+        _RacineAxeConf = "axe_conf" & _ColonneConfigCube
         If Not String.IsNullOrWhiteSpace(_ColonneConfigCubeHeritage) Then
-            _RacineAxeConfHeritage = PrefixeRacineRegistre & "axe_conf" & _ColonneConfigCubeHeritage
+            _RacineAxeConfHeritage = "axe_conf" & _ColonneConfigCubeHeritage
         Else
             _RacineAxeConfHeritage = String.Empty
         End If
@@ -692,7 +693,7 @@ Public Class frmCubeMajAvance
 
     ''' <summary>
     ''' Shows the unavailable label, colours the box and hides its button. The width shrinks by 19
-    ''' px, the space of the hidden button; each call subtracts it again.
+    ''' px, the space of the hidden button, only when the button was still visible.
     ''' </summary>
     Private Sub Formulaire_Desactiver_TextBox(ByVal p_TextBox As VSTextBox)
 
@@ -700,10 +701,12 @@ Public Class frmCubeMajAvance
             .BoxText = "< " + g_Local.GetText(Asy.IdRes, "_#0985", "Indisponible") + " >"
             .BoxBackColor = Color.LemonChiffon
             .BoxRoBackColor = Color.LemonChiffon
-            .RbtnVisible = False
             With p_TextBox
-                .Width = .Width - 19
+                If .RbtnVisible Then
+                    .Width = .Width - 19
+                End If
             End With
+            .RbtnVisible = False
 
         End With
 
@@ -1071,6 +1074,8 @@ Public Class frmCubeMajAvance
                                                 _App_cube.Info.AbreviationTableCube,
                                                 _App_cube.Info.Abreviation) Then
             MsgBox(g_Local.GetText(Asy.IdRes, "_#0814", "Une anomalie a été rencontrée lors de la lecture de la table '%1' depuis PrileZa ", "par02note"), MsgBoxStyle.Critical, "")
+            Deconnexion_Base_ERP()
+            Cursor.Current = Cursors.Default
             Exit Sub
         End If
 
@@ -2339,6 +2344,10 @@ Public Class frmCubeMajAvance
             End Select
             ' Recharger la saisie
             Formulaire_Saisie_Charger()
+            If _ColonneConfigCubeHeritage.Length > 0 Then
+                Formulaire_Agencer_Cube_Heritage()
+            End If
+            Formulaire_Saisie_Agencer()
 
         End If
 
@@ -2364,6 +2373,7 @@ Public Class frmCubeMajAvance
 
             _App_cube.Registre_DeleteKey_Env(p_RacineCol & "style")
             _App_cube.Registre_DeleteKey_Env(p_RacineCol & "vcube")
+            _App_cube.Registre_DeleteKey_Env(p_RacineCol & "deccube")
             _App_cube.Registre_DeleteKey_Env(p_RacineCol & "vlist")
 
             _App_cube.Registre_DeleteKey_Env(p_RacineCol & "color")
@@ -2837,7 +2847,7 @@ Public Class frmCubeMajAvance
             NomRegKey = p_Racine & i.ToString & "nom"
             NomCol = _App_cube.Registre_ReadKey_Env(NomRegKey, "", False)
 
-            If String.IsNullOrEmpty(NomCol) Then
+            If String.IsNullOrEmpty(NomCol) OrElse p_dt.Rows.Contains(i) Then
                 Continue For
             End If
 
