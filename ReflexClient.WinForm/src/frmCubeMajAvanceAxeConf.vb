@@ -379,8 +379,8 @@ Public Class frmCubeMajAvanceAxeConf
                 ' table unchanged.
                 _dtReq.Rows.Add(l_newRow)
             End If
-            l_frmSaisieReq.Dispose()
         End If
+        l_frmSaisieReq.Dispose()
     End Sub
     '-------------------------------------------------------------------------------------------------------------'
     Private Sub Action_Modifier_Requete()
@@ -400,8 +400,8 @@ Public Class frmCubeMajAvanceAxeConf
                     l_Row("l1_val") = StringTools.Get_1stLine(l_Row("val"), True)
                     l_Row("l1_cond") = StringTools.Get_1stLine(l_Row("cond"), True)
                 End If
-                l_frmSaisieReq.Dispose()
             End If
+            l_frmSaisieReq.Dispose()
         End If
     End Sub
     '-------------------------------------------------------------------------------------------------------------'
@@ -425,8 +425,8 @@ Public Class frmCubeMajAvanceAxeConf
                     l_Row("l1_cond") = StringTools.Get_1stLine(l_Row("cond"), True)
                     _dtReq.Rows.Add(l_Row)
                 End If
-                l_frmSaisieReq.Dispose()
             End If
+            l_frmSaisieReq.Dispose()
         End If
     End Sub
     '-------------------------------------------------------------------------------------------------------------
@@ -467,6 +467,7 @@ Public Class frmCubeMajAvanceAxeConf
                 lRow2.Item("num_ordre") = lTempOrdre
                 ' After the re-sort, the moved row sits at iRow2, so the selection follows it
                 ' there.
+                gri_Req.CurrentRowIndex = iRow2
                 gri_Req.Select(iRow2)
             End If
         End If
