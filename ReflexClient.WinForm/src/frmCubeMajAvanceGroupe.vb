@@ -146,11 +146,11 @@ Partial Public Class frmCubeMajAvanceGroupe
         ' Typed group roots also carry the cube abbreviation, so typed groups are per cube while
         ' generic ones are shared across cubes.
         Me._RacineGroupe_Typee = RacineEnv & "groupe_typ_spe_" & Me._App_cube.Info.Abreviation
-        Me._RacineMesuERP = RacineEnv & "mesure_erp" & Me._ColonneConfigCube
         '
         Me._dt_Groupe = New dtGroupeDataTable
         '
         Me._ColonneConfigCube = "_" & Me._App_cube.Info.Abreviation
+        Me._RacineMesuERP = RacineEnv & "mesure_erp" & Me._ColonneConfigCube
         Me._RacineMesu_Generique = RacineEnv & "mesure_gen_spe"
         Me._RacineMesuCalc_Generique = RacineEnv & "mesure_calc_gen_spe"
         Me._RacineMesu_Typee = RacineEnv & "mesure_typ_spe" & Me._ColonneConfigCube
@@ -756,10 +756,12 @@ Partial Public Class frmCubeMajAvanceGroupe
         If rowMesure.Standard Then
             ' If configuration fails, the dialog is not shown.
             If Not FSaisieMesuCalc.Formulaire_Configurer(Me._oBag, Me._App_cube, eModeSaisie.Consultation) Then
+                FSaisieMesuCalc.Dispose()
                 Exit Sub
             End If
         Else
             If Not FSaisieMesuCalc.Formulaire_Configurer(Me._oBag, Me._App_cube, eModeSaisie.MiseAjour) Then
+                FSaisieMesuCalc.Dispose()
                 Exit Sub
             End If
         End If
@@ -841,6 +843,8 @@ Partial Public Class frmCubeMajAvanceGroupe
                 End If
 
             End If
+        Else
+            FSaisieMesuCalc.Dispose()
         End If
     End Sub
     Private Function Mesure_Calculee_SetNewIndex(ByRef p_rowMesure As dtMesureRow) As Boolean
@@ -901,6 +905,7 @@ Partial Public Class frmCubeMajAvanceGroupe
                 If GroupNameNew = GroupNameOld Then
                     p_TreeNode.Text = Me._App_cube.Mesure_Remplacer_MotsCles_Nom(rowMesure.CondensedLongName)
                 Else
+                    p_TreeNode.Remove()
                     NewTreeNode = Me.tvw_Groupe.Ajouter_Node(rowMesure)
                     If NewTreeNode IsNot Nothing Then
                         NewTreeNode.Text = Me._App_cube.Mesure_Remplacer_MotsCles_Nom(NewTreeNode.Text)
@@ -1126,7 +1131,10 @@ Partial Public Class frmCubeMajAvanceGroupe
     End Sub
     Private Sub tvw_Groupe_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles tvw_Groupe.AfterLabelEdit
         ' Label is Nothing when the edit was cancelled, and the node then keeps its text.
-        If e.Label Is Nothing Then Exit Sub
+        If e.Label Is Nothing Then
+            Me.tvw_Groupe.LabelEdit = False
+            Exit Sub
+        End If
         If e.Label.Length > 0 Then
             e.Node.EndEdit(False)
             Me.tvw_Groupe.LabelEdit = False
