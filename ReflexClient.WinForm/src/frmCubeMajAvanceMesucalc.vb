@@ -739,7 +739,7 @@ Public Class frmCubeMajAvanceMesucalc
 
         Select Case _RowMesure.Colorization
             Case 0
-                pan_ConfigMesure.rad_ColorNormal.Checked = True
+                pan_ConfigMesure.rad_NoColor.Checked = True
             Case -1
                 pan_ConfigMesure.rad_ColorInverted.Checked = True
             Case 1
@@ -1347,7 +1347,7 @@ Public Class frmCubeMajAvanceMesucalc
             Action_Inserer_Texte(txt_OperB, lbl_OperB, tvw_mesures_typ.SelectedMesure)
         End If
 
-        btn_OperA.Focus()
+        btn_OperB.Focus()
     End Sub
 
 #End Region
