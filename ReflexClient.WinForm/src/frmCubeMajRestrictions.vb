@@ -483,10 +483,10 @@ Public Class frmCubeMajRestrictions
 
             rectEcran = Screen.GetWorkingArea(rectFenetreParent)
 
-            ' Shifted so the lookup's right and bottom edges stay within the working area's width
-            ' and height.
-            If (rectFenetreParent.X + .Width) > rectEcran.Width Then rectFenetreParent.X = (rectEcran.Width - .Width)
-            If (rectFenetreParent.Y + .Height) > rectEcran.Height Then rectFenetreParent.Y = (rectEcran.Height - .Height)
+            ' Shifted so the lookup's right and bottom edges stay within the working area's right
+            ' and bottom edges.
+            If (rectFenetreParent.X + .Width) > rectEcran.Right Then rectFenetreParent.X = (rectEcran.Right - .Width)
+            If (rectFenetreParent.Y + .Height) > rectEcran.Bottom Then rectFenetreParent.Y = (rectEcran.Bottom - .Height)
 
             .Location = rectFenetreParent.Location
 
