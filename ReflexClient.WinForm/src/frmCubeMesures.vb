@@ -153,6 +153,7 @@ Public Class frmCubeMesures
     ''' closing is never blocked.
     ''' </summary>
     Private Sub frm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If e.Cancel Then Exit Sub
         Formulaire_Deconnecter_Evenements()
         Try
             Me._frmPopUp.Dispose()
