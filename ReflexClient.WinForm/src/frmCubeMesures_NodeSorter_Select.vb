@@ -9,8 +9,8 @@ Public Class frmCubeMesures_NodeSorter_Select : Implements IComparer
         Dim _node2 As ListViewItem = CType(y, ListViewItem)
 
 
-        ' Val reads each Tag as a number; equal values return 1, never 0.
-        Return IIf(Val(_node1.Tag) < Val(_node2.Tag), -1, 1)
+        ' Val reads each Tag as a number; equal values return 0.
+        Return Val(_node1.Tag).CompareTo(Val(_node2.Tag))
 
     End Function
 End Class
