@@ -299,6 +299,7 @@ Partial Public Class frmCube
         ' DialogResult was already set.
         If _Btn_Escape_clic Then
             Me.DialogResult = System.Windows.Forms.DialogResult.Abort
+            _Btn_Escape_clic = False
         End If
     End Sub
 
