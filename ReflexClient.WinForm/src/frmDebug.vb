@@ -33,7 +33,7 @@ Public Class frmDebug
         ' handled here.
         If e.Control AndAlso e.KeyCode = Keys.A Then
             Me.txt_Console.SelectAll()
-        ElseIf e.Control AndAlso e.KeyCode = Keys.C Then
+        ElseIf e.Control AndAlso e.KeyCode = Keys.C AndAlso Me.txt_Console.SelectionLength > 0 Then
             ' Copier le contenu sélectionné
             My.Computer.Clipboard.Clear()
             My.Computer.Clipboard.SetText(Me.txt_Console.SelectedText)
