@@ -585,6 +585,7 @@ Partial Public Class frmDetailContact
         If v_ds_DetailContact.crmd_contact.Rows.Count > 0 Then
             v_oRow_DetailContact = v_ds_DetailContact.crmd_contact.Rows(0)
         Else
+            _FormulaireCharge = True
             Return False
         End If
 
