@@ -516,7 +516,7 @@ Partial Public Class frmDetailEtablis
             Else
                 f_Communes_Charger_par_Code_Postal(True)
             End If
-            f_Communes_Chercher_Ville()
+            If txt_Ville.Text.Length > 0 Then f_Communes_Chercher_Ville()
         End If
     End Sub
 
