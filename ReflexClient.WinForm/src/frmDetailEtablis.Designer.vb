@@ -1215,6 +1215,7 @@ Partial Class frmDetailEtablis
         resources.ApplyResources(Me.gri_ListeAction, "gri_ListeAction")
         Me.gri_ListeAction.CaptionForeColor = System.Drawing.SystemColors.WindowText
         Me.gri_ListeAction.CaptionVisible = False
+        Me.gri_ListeAction.ContextMenuStrip = Me.popr_ts_ListeAction
         Me.gri_ListeAction.DataMember = ""
         Me.gri_ListeAction.ExportBusyMessage = "Excel is busy. Please try later after closing Excel application."
         Me.gri_ListeAction.ExportColumnHeaders = True
@@ -2150,7 +2151,6 @@ Partial Class frmDetailEtablis
         '
         resources.ApplyResources(Me, "$this")
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ContextMenuStrip = Me.popr_ts_ListeAction
         Me.Controls.Add(Me.ongr_Etablis)
         Me.Controls.Add(Me.Pan_bar_Outlook)
         Me.Controls.Add(Me.ts_Outils)
