@@ -379,7 +379,7 @@ Partial Public Class frmDetailGroupe
 
         If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
-            If dv_ListeSociete.Find(frm._Id_Choisi) = -1 Then
+            If New DataView(dv_ListeSociete.Table, dv_ListeSociete.RowFilter, "id_societe", DataViewRowState.CurrentRows).Find(frm._Id_Choisi) = -1 Then
                 ' The database is updated first; local rows, the filter and the opportunity lists
                 ' are refreshed only on success.
                 If _App_Societe.Update_Groupe(frm._Id_Choisi, Me.row_DetailGroupe.id_groupe) Then
