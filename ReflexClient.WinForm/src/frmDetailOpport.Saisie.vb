@@ -1066,6 +1066,8 @@ Partial Public Class frmDetailOpport
             If Not Me.Opport_Data_Lire_Etape_courante() Then
                 '----------------------------------------
                 'MECANISME DE SORTIE PAR LA TANGETE ROUGE
+                Me.Opport_Saisie_Basculer_Creation_Modif()
+                Me._FormulaireCharge = True
                 Return False
             End If
 
