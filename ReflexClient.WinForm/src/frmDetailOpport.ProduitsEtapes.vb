@@ -553,7 +553,7 @@ Partial Public Class frmDetailOpport
 				End If
 		End Select
 		' Rows with a null order number are drawn in gray, or light gray when selected.
-		If IsDBNull(gri_ListeOpportEtape.Item(e.Row, eTableOpportEtape.NumeroOrdre)) Then
+		If IsDBNull(gri_ListeOpportEtape.Item(e.Row, eTableOpportEtape.NumeroOrdre - 1)) Then
 			e.ForeBrush = DirectCast(IIf(e.RowState = CalreVo.Controls.eDataGridRowState.Selected, New SolidBrush(Color.LightGray), New SolidBrush(Color.Gray)), Brush)
 		End If
 	End Sub
