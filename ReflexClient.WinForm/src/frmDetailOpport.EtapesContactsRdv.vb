@@ -185,6 +185,7 @@ Partial Public Class frmDetailOpport
                                 gri_ListeOpportEtape.Select(intRowIndex)
                             Else
                                 'L'opportunité a été supprimé par un autre utilisateur
+                                .Dispose()
                                 Exit Sub
                             End If
                         End If
