@@ -643,12 +643,13 @@ Partial Public Class frmDetailOpport
     Private Sub Formulaire_Zoom_Contact(ByVal p_Id_contact As Integer)
         Dim p_frm As frmDetailContact
 
+        Contact_plug_formulaire_detail()
         p_frm = frmDetailContact.DefInstance
 
         p_frm._oNavigation.Reset(0)
         p_frm._oNavigation.Add(p_Id_contact)
         If p_frm.Formulaire_Configurer(eModeSaisie.Modification, False) Then
-
+            Contact_show_formulaire_detail()
         End If
 
     End Sub
