@@ -922,6 +922,7 @@ Partial Public Class frmDetailOpport
             Opport_Rafraichir_Liste_Update_WPF(row_DetailOpport.id_opport)
             Opport_Rafraichir_Liste_Update()
           Else
+            .Dispose()
             Exit Sub
           End If
         End If
