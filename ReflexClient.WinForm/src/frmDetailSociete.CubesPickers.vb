@@ -723,9 +723,9 @@ Partial Public Class frmDetailSociete
         ' #2516 MEP 84a
         Dim l_Valeur_Convertie As String
 
-        ' Only Ctrl+V or Ctrl+X with text on the clipboard takes this path. Every other key is
+        ' Only Ctrl+V with text on the clipboard takes this path. Every other key is
         ' left to the box.
-        If e.Control AndAlso ((e.KeyCode = Keys.V) Or (e.KeyCode = Keys.X)) AndAlso My.Computer.Clipboard.ContainsText Then
+        If e.Control AndAlso (e.KeyCode = Keys.V) AndAlso My.Computer.Clipboard.ContainsText Then
 
             ' Récupération de la valeur du clipboard
             l_Valeur_Convertie = My.Computer.Clipboard.GetText
