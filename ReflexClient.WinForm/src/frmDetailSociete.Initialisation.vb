@@ -214,9 +214,9 @@ Partial Public Class frmDetailSociete
         Opport_Deconnecter_Evenements()
         Opport_part_Deconnecter_Evenements()
         Opport_conc_Deconnecter_Evenements()
-        ' _WinMeta is created only in Formulaire_Initialiser, so this line relies on that method
-        ' having run first.
-        _WinMeta.Deconnecter_Evenements()
+        ' _WinMeta is created only in Formulaire_Initialiser, so it is skipped when that method
+        ' has not run.
+        If _WinMeta IsNot Nothing Then _WinMeta.Deconnecter_Evenements()
         Rdv_Deconnecter_Evenements()
         Tache_Deconnecter_Evenements()
         ' The Messenger unregister is the last step and is guarded, so a failure there cannot stop
