@@ -573,7 +573,7 @@ Partial Public Class frmDetailSociete
 			' The relation type is taken from the loaded row, so this must follow
 			' Societe_Saisie_Charger or Societe_Saisie_Initialiser.
 			Me._Formulaire_Type_Relation = Me.Row_DetailSociete.id_type_relation
-			Me.Formulaire_Charger_Table_Type_Relation(p_Type_Relation)
+			Me.Formulaire_Charger_Table_Type_Relation(Me._Formulaire_Type_Relation)
 		End If
 
 		' Rustine !entre l'initialisation et le chargement des donnees 
