@@ -84,9 +84,9 @@ Partial Public Class frmDetailSociete
            ' The refresh message is only sent when the company has at least one active contact.
            If v_MessengerSelection.ItemList.Count > 0 Then
                CalreVo.Wpf.Messenger.Default.Send(v_MessengerSelection, eMessengerContext.RefreshList)
-               TopMost = False
-               Me.BringToFront()
            End If
+           TopMost = False
+           Me.BringToFront()
        End Sub
        ''' <summary>
        ''' Copies company name, group and relation type into each active contact row of the list.
