@@ -567,8 +567,11 @@ Public Class frmDialogCopieCubeListe
         '--Lecture de la graine de l'objet
         Try
             _sr = New StreamReader(p_Path_Fichier_Doc)
-            _serial = _sr.ReadToEnd()
-            _sr.Close()
+            Try
+                _serial = _sr.ReadToEnd()
+            Finally
+                _sr.Close()
+            End Try
         Catch ex As Exception
             MsgBox(g_Local.GetText(Asy.IdRes, "_#1430", "Echec à l'ouverture du fichier : ") & vbCrLf & ex.Message, MsgBoxStyle.Critical, "")
             Return False
@@ -665,8 +668,11 @@ Public Class frmDialogCopieCubeListe
 
         Try
             _sw = New StreamWriter(p_Path_Fichier_Doc)
-            _sw.Write(row_DetailDoc.serial)
-            _sw.Close()
+            Try
+                _sw.Write(row_DetailDoc.serial)
+            Finally
+                _sw.Close()
+            End Try
         Catch ex As Exception
             MsgBox(g_Local.GetText(Asy.IdRes, "_#0648", "Echec à l'écriture du fichier : ") & vbCrLf & ex.Message, MsgBoxStyle.Critical, "")
             Return False
