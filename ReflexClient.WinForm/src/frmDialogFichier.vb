@@ -88,7 +88,6 @@ Public Class frmDialogFichier
             Return False
         End If
 
-        Dim fi As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(p_Chemin)
         ' Existence must be tested before fi.Length is read, because Length throws on a missing
         ' file.
         If Not My.Computer.FileSystem.FileExists(txt_Chemin.BoxText) Then
@@ -96,8 +95,10 @@ Public Class frmDialogFichier
                     MsgBoxStyle.Critical, _
                         "")
             Return False
+        End If
 
-        ElseIf fi.Length = 0 Then
+        Dim fi As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(p_Chemin)
+        If fi.Length = 0 Then
             MsgBox(g_Local.GetText(Asy.IdRes, "_#1134", "Le fichier ne peut pas être vide"), _
                        MsgBoxStyle.Critical, _
                            "")
@@ -112,7 +113,7 @@ Public Class frmDialogFichier
 
         Else
             _Path_Fichier = txt_Chemin.BoxText
-            _Taille_Fichier_Ko = fi.Length
+            _Taille_Fichier_Ko = CInt(fi.Length \ 1024)
             Return True
 
         End If
