@@ -52,7 +52,7 @@ Public Class frmDialogFiliale
         '----- Fermeture sans OK en création, sans société choisie : on quitte sans enregistrer
         If _Btn_OK_clic = False _
         AndAlso (_ModeSaisie = eModeSaisie.en_creation _
-        And _Id_Societe_Filiale = 0) Then
+        And (_Id_Societe_Filiale = 0 Or _Id_Societe_Mere = 0)) Then
             Me.DialogResult = DialogResult.Abort
             Exit Sub
         End If
