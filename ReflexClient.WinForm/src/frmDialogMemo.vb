@@ -852,7 +852,6 @@ Public Class frmDialogMemo
 
     Private Sub PJ_Nouveau()
         ' permet d'ajouter une piece jointe
-        Dim frm As New frmDialogFichier
 
         ' _ActionEnCours blocks re-entry while a dialog, message box or DoEvents lets another
         ' click or drop arrive during the action. Every exit path must reset it.
@@ -891,6 +890,7 @@ Public Class frmDialogMemo
         End If
 
         ' call the "Open File" dialog 
+        Dim frm As New frmDialogFichier
         With frm
             .Formulaire_Configurer(sCaption, sText, sRepertoire)
             ' Megabytes become kilobytes for the file dialog. For example, 5 Mo gives 5120 Ko.
@@ -1047,6 +1047,7 @@ Public Class frmDialogMemo
         _frmProg.ModifierProgression1(10, "")
         ' Progress events from the synchronisation layer update this window through
         ' PJ_Synchro_Rafraichir_Fenetre_Progression.
+        RemoveHandler _AppSynchro.ev_RafraichirFenetreProgression, AddressOf PJ_Synchro_Rafraichir_Fenetre_Progression
         AddHandler _AppSynchro.ev_RafraichirFenetreProgression, AddressOf PJ_Synchro_Rafraichir_Fenetre_Progression
         Application.DoEvents()
 
@@ -1182,6 +1183,7 @@ Public Class frmDialogMemo
     Public Sub PJ_DropEvent(ByVal sender As Object, ByVal p_path_fichier As String, ByVal p_buffer() As Byte)
         Dim sRetour As String
         Dim sCaption As String
+        If _ModeSaisie = eModeSaisie.Consultation Then Exit Sub
         If _ActionEnCours = True Then Exit Sub
         _ActionEnCours = True
 
