@@ -32,8 +32,10 @@ Public Class frmDialogNomCubeListe
                 Me.Close()
             ' KeyPreview is on, so Enter here acts as OK even while the text box has focus.
             Case Keys.Enter  'Validation
-                btn_OK.Focus()
-                btn_OK_Click(Me, e)
+                If btn_OK.Enabled Then
+                    btn_OK.Focus()
+                    btn_OK_Click(Me, e)
+                End If
         End Select
     End Sub
 
@@ -203,6 +205,9 @@ Public Class frmDialogNomCubeListe
                 _Aff_General = chk_General.Checked
                 _Aff_Detail_Societe = chk_Detail_Societe.Checked
             Else
+                If lis_Noms.SelectedIndex < 0 Then
+                    Exit Sub
+                End If
                 _Nom = CStr(lis_Noms.SelectedItem)
                 If Contexte_Fichier Then
                     _Fichier = ""
