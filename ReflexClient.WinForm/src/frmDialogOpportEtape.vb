@@ -541,7 +541,7 @@ Public Class frmDialogOpportEtape
         ' The indicator box is not bound, so its scaled value is written to the row here. This
         ' must happen before the HasChanges test below so that an indicator edit counts as a
         ' change.
-        row_DetailOpportEtape.indicateur = CInt(Val(txt_Indicateur.BoxText) * _Multiplicateur_Indicateur)
+        row_DetailOpportEtape.indicateur = CInt(txt_Indicateur.GetDoubleValue * _Multiplicateur_Indicateur)
 
         If _ModeSaisie = eModeSaisie.Creation Then
 
