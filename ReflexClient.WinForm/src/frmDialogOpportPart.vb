@@ -93,6 +93,8 @@ Public Class frmDialogOpportPart
             ' If validation or the save failed, the form stays open. The OK flag is cleared so a
             ' later close by the window button asks for confirmation again.
             _Btn_OK_clic = False
+            _Id_Societe_Zoom = 0
+            _Id_Contact_Zoom = 0
             e.Cancel = True
         End If
     End Sub
@@ -128,6 +130,7 @@ Public Class frmDialogOpportPart
         ' again.
         _oBag = p_oBag
         _SaisieEnregistree = False
+        _Btn_Escape_clic = False
         _Id_Societe_Zoom = 0                      ' Renseigne si zoom demander sur les action
         _Id_Contact_Zoom = 0
 
