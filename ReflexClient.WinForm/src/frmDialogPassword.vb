@@ -285,6 +285,8 @@ Public Class frmDialogPassword
 
     ' En cas d'erreur
     If Not _Synchro_Debute_Ok Then
+      _frmSynchro.Close()
+      _frmSynchro.Dispose()
       MsgBox(g_Local.GetText(Asy.IdRes, "_#2125", "L'initialisation du changement de mot de passe s'est terminée en erreur !") & _
              System.Environment.NewLine & _AppSynchro.CompteRendu_Session, _
              MsgBoxStyle.Exclamation, "")
