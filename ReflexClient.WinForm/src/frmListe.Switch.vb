@@ -142,7 +142,6 @@ Partial Public Class frmListe
 		' Page BreakUps
 		'######################################################################################################################
 		_dt_PageBreak = _dt_Sort(0).Copy()
-		_dt_PageBreak.Rows.RemoveAt(0)
 
 		With cbo_PageBreak
 			.DataSource = _dt_PageBreak
@@ -849,11 +848,12 @@ Partial Public Class frmListe
 
 	Public Sub Document_Renommer()
 		If Document_Saisie_Nom() Then
-			' A save failure is silently ignored. The form is brought to front only when the
+			' A save failure is reported to the user. The form is brought to front only when the
 			' save succeeds.
 			Try
 				Base_Sauvegarder_Document()
-			Catch
+			Catch ex As Exception
+				MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
 				Exit Sub
 			End Try
 			Me.BringToFront()
