@@ -28,7 +28,7 @@ Partial Public Class frmListe
     ' Formulaire_Agencer, which goes on to Grille_Remplir.
     _ChargementListeEnCours = True
 
-    Switch_Definir_ModeSaisie_Modification()
+    If p_Id_xmldoc <> -1 Then Switch_Definir_ModeSaisie_Modification()
 
     ' An id of -1 means a new, empty document rather than a stored one.
     If p_Id_xmldoc = -1 Then
