@@ -122,6 +122,7 @@ Partial Public Class frmListe
                 Grille_Reorganiser()
                 Formulaire_Demande_Recalcul()
             End If
+            .Dispose()
 
         End With
 
@@ -148,6 +149,7 @@ Partial Public Class frmListe
                     Formulaire_Demande_Recalcul()
                 End If
             End If
+            .Dispose()
 
         End With
 
@@ -415,7 +417,7 @@ Partial Public Class frmListe
                 sMessage = _oLocal.GetText(Asy.IdRes, "_#0700", "%1 lignes seront extraites, continuer ?",
                                         iNbRows.ToString("#,###"))
                 sCaption = _oLocal.GetText(Asy.IdRes, "_#0701", "Extraction des données")
-                If MsgBox(sMessage, (MsgBoxStyle.Critical + MsgBoxStyle.OkCancel + MsgBoxStyle.Question), sCaption) _
+                If MsgBox(sMessage, (MsgBoxStyle.OkCancel Or MsgBoxStyle.Question), sCaption) _
                     = MsgBoxResult.Cancel Then
 
                     Switch_Clear_Filter()
