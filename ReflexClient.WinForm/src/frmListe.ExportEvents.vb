@@ -318,6 +318,7 @@ Partial Public Class frmListe
                 System.Windows.Forms.Cursor.Current = Cursors.Default
                 sExcept = _oLocal.GetText(Asy.IdRes, "_#1406", "Communication impossible avec Volume Media Center.") & vbCrLf & _
                           _oLocal.GetText(Asy.IdRes, "_#1407", "Veuillez réessayer dans quelques instants.")
+                MsgBox(sExcept, MsgBoxStyle.Critical, sNomExport)
                 Exit Sub
             End If
 
