@@ -65,6 +65,7 @@ Public Class frmPickerChamp
                 Me.DialogResult = IIf(_Liste_Modifiee, DialogResult.OK, DialogResult.Abort)
             Else
                 e.Cancel = True
+                _Btn_OK_clic = False
             End If
         Else
             Me.DialogResult = Windows.Forms.DialogResult.Abort
