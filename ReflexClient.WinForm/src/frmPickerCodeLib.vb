@@ -70,11 +70,11 @@ Public Class frmPickerCodeLib
 
         ' Mise à jour de la position du formulaire
         Dim WorkingArea As Rectangle = Screen.GetWorkingArea(Me.Location)
-        If Me.Left + Me.Width > WorkingArea.Width Then
-            Me.Left = WorkingArea.Width - Me.Width
+        If Me.Left + Me.Width > WorkingArea.Right Then
+            Me.Left = WorkingArea.Right - Me.Width
         End If
-        If Me.Top + Me.Height > WorkingArea.Height Then
-            Me.Top = WorkingArea.Height - Me.Height
+        If Me.Top + Me.Height > WorkingArea.Bottom Then
+            Me.Top = WorkingArea.Bottom - Me.Height
         End If
 
         ' Libellé du formulaire
@@ -333,7 +333,7 @@ Public Class frmPickerCodeLib
                 If Not _SelectionMultiplePermise Then
 
                     If _CurrentRowSelected > -1 Then
-                        drw_Liste = dv_ListeCodes(_CurrentRowSelected).Row
+                        drw_Liste = ds_ListeCodes.Tables(0).Rows(_CurrentRowSelected)
                         drw_Liste("select") = False
                     Else
 
@@ -348,8 +348,8 @@ Public Class frmPickerCodeLib
 
                 drw_Liste = dv_ListeCodes(gri_ListeCodes.CurrentRowIndex).Row
                 drw_Liste("select") = Not drw_Liste("select")
-                ' This is a position in the filtered view, not in the table.
-                _CurrentRowSelected = gri_ListeCodes.CurrentRowIndex
+                ' This is a position in the table, not in the filtered view.
+                _CurrentRowSelected = ds_ListeCodes.Tables(0).Rows.IndexOf(drw_Liste)
 
             End If
         End If
@@ -370,6 +370,7 @@ Public Class frmPickerCodeLib
     End Sub
     Private Sub Codes_Filtrer_Liste()
         Dim S_FiltreFinal As String
+        Dim S_FiltreBase As String
 
         S_FiltreFinal = _FiltreGrille
 
@@ -381,6 +382,8 @@ Public Class frmPickerCodeLib
                 SqlTools.addAnd(S_FiltreFinal, Naf_Construire_Filtre_Revision)
         End Select
 
+        S_FiltreBase = S_FiltreFinal
+
         ' Selection indexes refer to view positions, so they are dropped before the view changes.
         gri_ListeCodes.UnSelectAllRows()
 
@@ -391,9 +394,9 @@ Public Class frmPickerCodeLib
         Try
             dv_ListeCodes.RowFilter = S_FiltreFinal
         Catch
-            ' If the combined expression is rejected, all rows are shown, which also drops
-            ' _FiltreGrille and the revision clause.
-            dv_ListeCodes.RowFilter = ""
+            ' If the combined expression is rejected, the filter bar part is dropped and
+            ' _FiltreGrille and the revision clause are kept.
+            dv_ListeCodes.RowFilter = S_FiltreBase
         End Try
 
         dv_ListeCodes.Sort = ""
