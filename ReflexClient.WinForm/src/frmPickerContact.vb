@@ -275,7 +275,7 @@ Public Class frmPickerContact
         gri_ListeContact.SetRowBrushes(e)
 
         '--- Requis lorsque le style des colonnes n'est pas redéfini.
-        If e.Column = 1 Then
+        If e.Column = 0 Then
             ' Column 0 holds rang, which is used here directly as the index into ima_Rang, so it
             ' must stay within 0 to 8.
             e.ImageIndex = CInt(gri_ListeContact.Item(e.Row, 0))
