@@ -18,6 +18,10 @@ Public Class frmPickerNaf
 
     Private _ToolTip As New ToolTip()
 
+    Private Sub frm_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        _ToolTip.Dispose()
+    End Sub
+
     Private Sub frm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Naf_Deconnecter_Evenements()
     End Sub
