@@ -48,6 +48,7 @@ Public Class frmPickerStandard
     Private _FormulaireCharge As Boolean = False
     Private _Table As eSchemaTable
     Private _ToolTip As New ToolTip
+    Private _TableNonGeree As Boolean = False
 
 #End Region
 
@@ -69,6 +70,13 @@ Public Class frmPickerStandard
     Private Sub frm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Unhooks the CellFormat handlers that the *_InitGrille methods attached.
         Grille_Deconnecter_Evenements()
+    End Sub
+
+    Private Sub frm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' ShowDialog clears the result set in Formulaire_Configurer, so it is set again here.
+        If _TableNonGeree Then
+            DialogResult = Windows.Forms.DialogResult.Abort
+        End If
     End Sub
 
 #End Region
@@ -127,6 +135,7 @@ Public Class frmPickerStandard
             Case Else
                 ' No grid is built for other tables, and the result is marked Abort.
                 DialogResult = Windows.Forms.DialogResult.Abort
+                _TableNonGeree = True
 
         End Select
 
@@ -980,6 +989,8 @@ Public Class frmPickerStandard
                 .Dispose()
 
             End With
+        Else
+            oForm.Dispose()
         End If
 
     End Sub
