@@ -29,7 +29,7 @@ Public Class frmPopUp
 
         lbl_Titre.Text = ""
 
-        lbl_Titre.Text = ""
+        lbl_Texte.Text = ""
     End Sub
 #End Region
 
