@@ -116,6 +116,7 @@ Public Class frmSynchro
             txt_ChaineCompteurProgressionSynchro.Text = ""
             ' Each new run starts with no stop requested.
             ArretDemande = False
+            btn_Annuler.Enabled = True
 
             If Not AfficherBoutonAnnuler Then
                 ' The height is derived from the button position. At design size this is 150 + 23
