@@ -6,11 +6,11 @@ Friend Class ControlPlacement
         Dim screenArea As Rectangle = Screen.GetWorkingArea(control)
         Dim workArea As Rectangle = SystemInformation.WorkingArea
 
-        ' This reduces to Left + Width > 0, so a partly visible control goes fully left: Left -50,
-        ' Width 200 gives -200.
+        ' This reduces to Left + Width > 0, so a partly visible control moves to the left edge: Left -50,
+        ' Width 200 gives 0.
         If control.Left < 0 Then
             If screenArea.Width + control.Left + control.Width > screenArea.Width Then
-                control.Left = 0 - control.Width
+                control.Left = 0
             End If
         ElseIf control.Left > workArea.Width Then
             If control.Left + control.Width > workArea.Width + screenArea.Width Then
@@ -21,11 +21,8 @@ Friend Class ControlPlacement
         End If
 
         If control.Top < 0 Then
-            ' This reduces to Top + Height <= 0, so a control fully above stays put.
-            If screenArea.Height + control.Top + control.Height <= screenArea.Height Then
-                Return
-            End If
-            control.Top = 0 - control.Height
+            ' A control partly or fully above the screen is moved to the top edge.
+            control.Top = 0
             Return
         End If
 
