@@ -15,6 +15,7 @@ Public Class MessageFilterHost
     Private Shared m_dnRetryCount As Integer
     Private Shared m_dnRetryCountMax As Integer
     Private Shared m_dnRetryDelayMs As Integer
+    Private Shared m_dnLastTickCount As Integer
 
     Private Declare Function CoRegisterMessageFilter Lib "Ole32.dll" Alias "CoRegisterMessageFilter" (ByVal filter As IComMessageFilter, ByRef oldFilter As IComMessageFilter) As Integer
 
@@ -53,12 +54,13 @@ Public Class MessageFilterHost
                 Dim newFilter As New MessageFilterHost
                 Dim oldFilter As IComMessageFilter = Nothing
 
-                CoRegisterMessageFilter(newFilter, oldFilter)
-
-                m_bInitialized = True
-                ' The counter is reset only here, so MaxRetries limits all retries since
-                ' registration, not retries per call.
+                If CoRegisterMessageFilter(newFilter, oldFilter) >= 0 Then
+                    m_bInitialized = True
+                End If
+                ' The counter is also reset when a new call is rejected, so MaxRetries limits
+                ' retries per call.
                 m_dnRetryCount = 0
+                m_dnLastTickCount = 0
             Catch
             End Try
         End If
@@ -86,11 +88,17 @@ Public Class MessageFilterHost
     ''' retries of 500 ms, about 5 seconds. Other rejection types cancel at once.
     ''' </summary>
     Public Function RetryRejectedCall(htaskCallee As IntPtr, dwTickCount As Integer, dwRejectType As Integer) As Integer Implements IComMessageFilter.RetryRejectedCall
+        If dwTickCount < m_dnLastTickCount Then
+            m_dnRetryCount = 0
+        End If
+        m_dnLastTickCount = dwTickCount
         If dwRejectType = SERVERCALL_RETRYLATER Then
             If m_dnRetryCount < m_dnRetryCountMax Then
                 m_dnRetryCount = m_dnRetryCount + 1
                 Return m_dnRetryDelayMs
             Else
+                m_dnRetryCount = 0
+                m_dnLastTickCount = 0
                 Return -1
             End If
         Else
