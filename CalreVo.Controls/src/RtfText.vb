@@ -35,10 +35,10 @@ Friend Class RtfText
         If IsRtf(value) Then
             Dim result As String = String.Empty
             Try
-                Dim box As System.Windows.Forms.RichTextBox = New System.Windows.Forms.RichTextBox()
-                box.Rtf = value
-                result = box.Text
-                box.Dispose()
+                Using box As System.Windows.Forms.RichTextBox = New System.Windows.Forms.RichTextBox()
+                    box.Rtf = value
+                    result = box.Text
+                End Using
             Catch
                 result = value
             End Try
