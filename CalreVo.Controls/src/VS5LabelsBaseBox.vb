@@ -45,7 +45,7 @@ Public Class VS5LabelsBaseBox
         ' Any error while disposing is ignored, including when TextBrush is still Nothing because
         ' nothing has been drawn yet.
         Try
-            Me._TextBrush.Dispose()
+            If Me._TextBrush IsNot Nothing Then Me._TextBrush.Dispose()
             Me._tackTextBrush.Dispose()
 
         Catch
@@ -65,7 +65,7 @@ Public Class VS5LabelsBaseBox
         Me._font = p_Source.Font
         With p_Source
             Me._textalignment = .TextAlignment
-            Me._TextBrush = .TextBrush
+            If .TextBrush Is ._tackTextBrush Then Me._TextBrush = Me._tackTextBrush Else Me._TextBrush = .TextBrush
             Me._forecolor = .ForeColor
 
         End With
