@@ -516,8 +516,8 @@ Partial Public Class VsCodeLibellePicker
         End Get
         Set(ByVal value As String)
             CodeTextBox.SelectedText = value
-            ' Only the inserted fragment is validated, not the whole resulting text.
-            f_Valider_Saisie(value)
+            ' The whole resulting text is validated, not only the inserted fragment.
+            f_Valider_Saisie(CodeTextBox.Text)
         End Set
     End Property
     ''' <summary>Retourne ou définit l'alignement horizontal du texte.</summary>
