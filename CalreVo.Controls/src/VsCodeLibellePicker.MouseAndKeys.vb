@@ -373,7 +373,7 @@ Partial Public Class VsCodeLibellePicker
                         ValidatingEvent.Invoke(Me, e)
                     End If
                 Else
-                    e.Cancel = True
+                    e.Cancel = False
                 End If
             Else
                 ' Invalid text cancels Validating, so focus stays in the code box.
@@ -424,9 +424,14 @@ Partial Public Class VsCodeLibellePicker
         If e.DesiredType Is GetType(String) Then
             Exit Sub
         End If
-        ' Val reads only the leading number and always uses "." for decimals. For example, "12.5"
-        ' gives 12.5, "12,5" gives 12 and "1 234" gives 1234.
-        e.Value = Val(e.Value)
+        ' The text is read with the box's number format first. If that fails, Val reads only the
+        ' leading number and always uses "." for decimals, so "1 234" still gives 1234.
+        Dim parsed As Double
+        If Double.TryParse(CStr(e.Value), System.Globalization.NumberStyles.Number, nfi, parsed) Then
+            e.Value = parsed
+        Else
+            e.Value = Val(e.Value)
+        End If
     End Sub
 
     Private Sub ParseBoundValue(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
@@ -438,7 +443,12 @@ Partial Public Class VsCodeLibellePicker
         If e.DesiredType Is GetType(String) Then
             Exit Sub
         End If
-        e.Value = Val(e.Value)
+        Dim parsed As Double
+        If Double.TryParse(CStr(e.Value), System.Globalization.NumberStyles.Number, nfi, parsed) Then
+            e.Value = parsed
+        Else
+            e.Value = Val(e.Value)
+        End If
     End Sub
 
 #End Region
