@@ -34,15 +34,15 @@ Public Class VSColorPad
     Public Delegate Sub ColorChangedEventHandler(sender As Object, e As EventArgs)
 
     Public Overloads Sub Dispose()
-        ' The handler is detached only while the control reports Disposing, and any failure to
+        ' The handler is detached only while the control is not yet disposed, and any failure to
         ' detach is ignored.
-        If Me.Disposing Then
+        If Not Me.IsDisposed Then
             Try
                 RemoveHandler tcp.ColorClick, AddressOf tcp_ColorClick
             Catch ex As Exception
             End Try
         End If
-        MyBase.Dispose(Me.Disposing)
+        MyBase.Dispose()
     End Sub
 
   <Category("Libellé")>
@@ -148,7 +148,9 @@ Public Class VSColorPad
     End Get
     Set(value As Integer)
       argb = value
+      Dim oldImage As Image = tcp.Image
       tcp.Image = CreateColorImage(Color.FromArgb(argb))
+      If oldImage IsNot Nothing Then oldImage.Dispose()
       Me.Refresh()
     End Set
   End Property
@@ -277,6 +279,7 @@ Public Class VSColorPad
       '-------------------------------------------
       ' Dessine le texte de l'étiquette (labeltext)        
       g.DrawString(_LabelText, Me.Font, fc, r, sf)
+      fc.Dispose()
 
       If underline Then
         Dim p1 As Point
@@ -289,6 +292,7 @@ Public Class VSColorPad
         pn = New Pen(_lineColor)
 
         g.DrawLine(pn, p1, p2)
+        pn.Dispose()
       End If
 
     End With
@@ -340,9 +344,11 @@ Public Class VSColorPad
     ' This must run before DrawLabelText, which uses the toolbar's new Left as the label width.
     AdjustComponentsLocation()
         DrawLabelText(pe.Graphics)
+        MyBase.OnPaint(pe)
   End Sub
 
     Protected Overrides Sub OnResize(e As EventArgs)
+        MyBase.OnResize(e)
         Me.Invalidate()
     End Sub
 
