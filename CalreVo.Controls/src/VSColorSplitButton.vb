@@ -98,7 +98,7 @@ Partial Public Class VSColorSplitButton
             Me.SelectedColorARGB = value.ToArgb()
         End Set
     End Property
-    <CategoryAttribute("Appearance"), Bindable(True), DefaultValue(16777215), _
+    <CategoryAttribute("Appearance"), Bindable(True), DefaultValue(-1), _
      DescriptionAttribute("Obtient ou définit la couleur sélectionnée (sous forme d'entier")> _
     Public Property SelectedColorARGB() As Integer
         Get
@@ -108,11 +108,13 @@ Partial Public Class VSColorSplitButton
             Me._SelectedColor = value
             ' An ARGB value of 0 (transparent black, also Color.Empty) stands for "no color
             ' chosen", so the swatch shows DefaultColor instead.
+            Dim oldImage As Image = Me.Image
             If value = 0 Then
                 Me.Image = CreatePictureColor(_DefaultColor)
             Else
                 Me.Image = CreatePictureColor(Color.FromArgb(Me._SelectedColor))
             End If
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             Me.Refresh()
             ' The menu is rebuilt so that the check mark follows the new value.
             BuildDropDownList()
@@ -263,7 +265,9 @@ Partial Public Class VSColorSplitButton
         ' The field is set directly rather than through SelectedColorARGB, so the swatch and menu
         ' are refreshed here by hand.
         Me._SelectedColor = 0
+        Dim oldImage As Image = Me.Image
         Me.Image = CreatePictureColor(Me._DefaultColor)
+        If oldImage IsNot Nothing Then oldImage.Dispose()
         Me.Refresh()
         BuildDropDownList()
         RaiseEvent ColorClick(Me, New VSColorSplitButtonEventArgs(_DefaultColor, True))
