@@ -113,9 +113,9 @@ Public Class VSCtlCSVStreamWriter
     End Sub
 
     Public Sub AddValue(ByVal Value As String)
-        ' Value must not be Nothing. Text is quoted only when it contains the separator or starts
-        ' with a quote, and inner quotes are doubled, so a"b stays a"b but "x becomes """x".
-        If Value.Contains(m_Separator) OrElse Value.StartsWith("""") Then
+        ' Value must not be Nothing. Text is quoted only when it contains the separator or a line
+        ' break, or starts with a quote, and inner quotes are doubled, so a"b stays a"b but "x becomes """x".
+        If Value.Contains(m_Separator) OrElse Value.Contains(vbCr) OrElse Value.Contains(vbLf) OrElse Value.StartsWith("""") Then
             m_ContentLine.Add("""" & Value.Replace("""", """""") & """")
             Return
         End If
