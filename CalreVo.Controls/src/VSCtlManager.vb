@@ -179,6 +179,7 @@ Public Class VSCtlManager
                     If iDistance > 0 Then
                         evtArgs.Graphics.DrawLine(XBoxPen, XBoxPoint, XBoxPoint2)
                     End If
+                    XBoxPen.Dispose()
 
                 End If
 
@@ -235,7 +236,7 @@ Public Class VSCtlManager
 
                 Dim strFormat = New StringFormat
 
-                RectNotePad.X = p_Origine.X
+                RectNotePad.X = p_Origine.X + p_NotePad.Left
                 RectNotePad.Width = p_NotePad.BoxWidth + 20
                 strFormat.Alignment = StringAlignment.Near
                 strFormat.Trimming = StringTrimming.None
@@ -290,6 +291,7 @@ Public Class VSCtlManager
                         evtArgs.Graphics.DrawLine(XBoxPen, XBoxPoint, XBoxPoint2)
 
                     End If
+                    XBoxPen.Dispose()
 
                 End If
 
@@ -388,6 +390,7 @@ Public Class VSCtlManager
                     If iDistance > 0 Then
                         evtArgs.Graphics.DrawLine(XBoxPen, XBoxPoint, XBoxPoint2)
                     End If
+                    XBoxPen.Dispose()
                 End If
 
 
@@ -468,6 +471,7 @@ Public Class VSCtlManager
                     Dim XBoxPoint2 = New Point(XBoxPoint.X + LabelTexte.Width, XBoxPoint.Y)
 
                     evtArgs.Graphics.DrawLine(XBoxPen, XBoxPoint, XBoxPoint2)
+                    XBoxPen.Dispose()
 
                 End If
             End Using
