@@ -13,6 +13,10 @@ Partial Public Class VSCustomTabControl
         Public Shared Function SendMessage(ByVal h As IntPtr, _
         ByVal msg As Integer, ByVal wp As IntPtr, ByVal lp As IntPtr) As IntPtr
         End Function
+
+        <DllImport("gdi32.dll", EntryPoint:="DeleteObject")> _
+        Public Shared Function DeleteObject(ByVal hObject As IntPtr) As Boolean
+        End Function
     End Class
 
 #End Region
@@ -426,6 +430,7 @@ Partial Public Class VSCustomTabControl
 
         myBrush = New LinearGradientBrush(tabrect, SystemColors.ControlLightLight, SystemColors.ControlLight, LinearGradientMode.Vertical)
         If index = Me.SelectedIndex Then
+            myBrush.Dispose()
             myBrush = New SolidBrush(SystemColors.ControlLightLight)
         End If
 
@@ -439,6 +444,7 @@ Partial Public Class VSCustomTabControl
         If index = Me.SelectedIndex Then
             ' The selected tab uses the same colour as the page border, so the two read as one
             ' outline.
+            myPen.Dispose()
             myPen = New Pen(VSThemedColors.ToolBorder)
         End If
 
@@ -509,6 +515,7 @@ Partial Public Class VSCustomTabControl
         End If
         ' Draw string.
         g.DrawString(tmpname, tabfont, textBrush, layoutRectangle, sf)
+        If index = Me.SelectedIndex Then tabfont.Dispose()
     End Sub
 
 #End Region
@@ -593,8 +600,12 @@ Partial Public Class VSCustomTabControl
         Dim hFont As IntPtr = Me.Font.ToHfont()
         NativeMethods.SendMessage(Me.Handle, &H30, hFont, CType(-1, IntPtr))
         NativeMethods.SendMessage(Me.Handle, &H1D, IntPtr.Zero, IntPtr.Zero)
+        If m_hFont <> IntPtr.Zero Then NativeMethods.DeleteObject(m_hFont)
+        m_hFont = hFont
         Me.UpdateStyles()
     End Sub
+
+    Private m_hFont As IntPtr = IntPtr.Zero
 
 #End Region
 
@@ -633,16 +644,23 @@ Partial Public Class VSCustomTabControl
     ''' </summary>
     Public Function Find_Tab_By_Tag(ByVal p_oTag As Object) As VSCustomTabPage
         For Each _tab As VSCustomTabPage In Me.TabPages
-            If _tab.Tag = p_oTag Then
+            If TagMatches(_tab.Tag, p_oTag) Then
                 Return _tab
             End If
         Next
         For Each _tab As VSCustomTabPage In Me.tabPagesTabCustomControl
-            If _tab.Tag = p_oTag Then
+            If TagMatches(_tab.Tag, p_oTag) Then
                 Return _tab
             End If
         Next
         Return Nothing
+    End Function
+
+    Private Shared Function TagMatches(ByVal a As Object, ByVal b As Object) As Boolean
+        If (a Is Nothing OrElse TypeOf a Is IConvertible) AndAlso (b Is Nothing OrElse TypeOf b Is IConvertible) Then
+            Return CBool(a = b)
+        End If
+        Return Object.Equals(a, b)
     End Function
 
     ''' <summary>
