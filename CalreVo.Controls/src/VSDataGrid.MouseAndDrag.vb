@@ -322,7 +322,7 @@ Partial Public Class VSDataGrid
 
                 If ct.Type = DataGrid.HitTestType.Cell Then
                     If IsDBNull(MyBase.Item(ct.Row, ct.Column)) = False Then
-                        cs = CStr(MyBase.Item(ct.Row, ct.Column))
+                        cs = MyBase.Item(ct.Row, ct.Column).ToString
                     Else
                         cs = ""
                     End If
