@@ -301,7 +301,9 @@ Partial Public Class VSDataGrid
                 ' width found up to that row is still applied.
                 Try
                     For i = 0 To rows - 1
-                        myPrefSize = c.GetPrefSize(_graphics, CStr(MyBase.Item(i, c.ColumnPosition)))
+                        Dim myValue As Object = MyBase.Item(i, c.ColumnPosition)
+                        If IsDBNull(myValue) Then Continue For
+                        myPrefSize = c.GetPrefSize(_graphics, CStr(myValue))
                         If myPrefSize.Width > myWidth Then myWidth = myPrefSize.Width
                     Next
                 Catch
