@@ -388,6 +388,7 @@ Partial Public Class VSDataGrid
         Try
             prmColumnHeadersPen.Dispose()
             prmCaptionBackBrush.Dispose()
+            sfrStringFormat.Dispose()
         Catch ex As Exception
         End Try
 
@@ -399,6 +400,7 @@ Partial Public Class VSDataGrid
         columnHeadersPen = New Pen(Color.Black)
 
         PrintArgs.Graphics.DrawLine(columnHeadersPen, ColumnStartX, RowY, _printColumnIndex, RowY)
+        columnHeadersPen.Dispose()
         ' Leaves a 3-unit gap between each line and the next text.
         RowY += 3
 
