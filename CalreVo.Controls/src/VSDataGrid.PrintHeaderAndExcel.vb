@@ -54,7 +54,7 @@ Partial Public Class VSDataGrid
         End If
 
         cellBounds.X = ColumnStartX
-        cellBounds.Y = RowY
+        cellBounds.Y = RowY + rowHeight
         cellBounds.Width = 0
         cellBounds.Height = 0
 
@@ -389,10 +389,15 @@ Partial Public Class VSDataGrid
                 Else
 
                     ' Mode 1 and failures discard the workbook without saving.
-                    oBooks.Close(False)
+                    If oBooks IsNot Nothing Then
+                        oBooks.Close(False)
+                    End If
 
                     If c_AppExcelExiste Then
                         oApp.Quit()
+                    Else
+                        oApp.Visible = True
+                        oApp.ScreenUpdating = True
                     End If
 
                 End If
