@@ -63,7 +63,7 @@ Partial Public Class VSDataGrid
         ' VB RGB packs red in the low byte, which is the order the late-bound Color property
         ' takes.
         l_Range.Interior.Color = RGB(l_Rgb_Color.R, l_Rgb_Color.G, l_Rgb_Color.B)
-        l_Range.Pattern = "xlGray12"
+        l_Range.Interior.Pattern = 17
         '------ Format/Cells/Borders/style/Around
         For l_IdxDvtCol As Integer = 7 To 10
             l_Range.Borders(l_IdxDvtCol).LineStyle = 1
