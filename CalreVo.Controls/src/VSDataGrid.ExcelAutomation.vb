@@ -107,24 +107,25 @@ Partial Public Class VSDataGrid
                             sheet.Close()
                             If appCreated = True Then
                                 workbooks.Close()
+                                excelApp.Quit()
                             Else
                                 sheet.Parent.Application.Workbooks.Close(True)
                                 sheet.Quit()
                             End If
                         ElseIf openResult = True Then
                             CurrentStep = "Opening file"
-                            sheet.Parent.Application.Workbooks.Close(True)
-                            sheet.Quit()
+                            excelApp.Visible = True
                         Else
                             sheet.Close()
                             If appCreated = True Then
                                 workbooks.Close()
+                                excelApp.Quit()
                             End If
                         End If
                     Catch
                     End Try
-                    ' Objects are released in reverse order of creation: row, sheet, workbooks,
-                    ' then the application.
+                    ' Objects are released in reverse order of creation: row, sheet, styles,
+                    ' workbooks, then the application.
                     If Not (headerRow Is Nothing) Then
                         Runtime.InteropServices.Marshal.ReleaseComObject(headerRow)
                         headerRow = Nothing
@@ -132,6 +133,10 @@ Partial Public Class VSDataGrid
                     If Not (sheet Is Nothing) Then
                         Runtime.InteropServices.Marshal.ReleaseComObject(sheet)
                         sheet = Nothing
+                    End If
+                    If Not (headerStyles Is Nothing) AndAlso Not (headerStyles(0) Is Nothing) Then
+                        Runtime.InteropServices.Marshal.ReleaseComObject(headerStyles(0))
+                        headerStyles(0) = Nothing
                     End If
                     If Not (workbooks Is Nothing) Then
                         Runtime.InteropServices.Marshal.ReleaseComObject(workbooks)
