@@ -34,6 +34,7 @@ Partial Public Class VSDataGrid
         Dim headerBorder As Object = Nothing
         Dim cellValue As Object
         Dim parsedValue As Integer
+        Dim percentValue As Double
         Dim formatText, decimalsText As String
         Dim dateValue As Date
         Dim textFormat As Integer = -1
@@ -284,11 +285,11 @@ Partial Public Class VSDataGrid
 
                         CallByName(cell, StringTable.cmj(42847), CallType.Let, CBool(cellValue))
                     ElseIf column.ColumnType = eTextBoxColumnType.Pourcent Then
-                        If Integer.TryParse(CStr(cellValue), parsedValue) Then
-                            ' Whole percents become fractions for the percent format, for example
+                        If Double.TryParse(CStr(cellValue), percentValue) Then
+                            ' Percents become fractions for the percent format, for example
                             ' 25 becomes 0.25. A value that does not parse leaves the cell
                             ' unwritten.
-                            CallByName(cell, StringTable.cmj(42847), CallType.Let, parsedValue / 100)
+                            CallByName(cell, StringTable.cmj(42847), CallType.Let, percentValue / 100)
                         End If
                     ElseIf column.ColumnType = eTextBoxColumnType.String Then
 
