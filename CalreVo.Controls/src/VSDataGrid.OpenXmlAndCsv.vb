@@ -7,20 +7,22 @@ Partial Public Class VSDataGrid
     ' table style for the applied columns and/or column arrangements
 
     ''' <summary>
-    ''' Static locals keep the last name and index across calls and across instances. A repeat
-    ''' call with the same name returns the cached index without reading p_Object. IndexOf is
+    ''' Static locals keep the last name, object and index across calls and across instances. A repeat
+    ''' call with the same name and the same p_Object returns the cached index without reading p_Object. IndexOf is
     ''' tried first and Find second, and any exception from Find gives -1.
     ''' </summary>
     Private Function FindColumnIndex(ByVal p_Object As Object, ByVal p_sColumnName As String) As Integer
 
         Static _staticRowCount As Integer = -1
         Static _staticLabel As String = ""
+        Static _staticObject As Object = Nothing
 
-        If (p_sColumnName = _staticLabel) Then
+        If (p_sColumnName = _staticLabel AndAlso p_Object Is _staticObject) Then
             Return _staticRowCount
         End If
 
         _staticLabel = p_sColumnName
+        _staticObject = p_Object
         _staticRowCount = CInt(p_Object.ColumnNames.IndexOf(p_sColumnName, p_Object.Columns, False))
 
         If (_staticRowCount = -1) Then
@@ -304,7 +306,9 @@ Partial Public Class VSDataGrid
                         nCol += 1
                         sRange = f_Excel_GetRangeText(nRow + 1, nCol, nLastRow, nCol)
                         xlThisRange = objXLApp.Range(sRange)
-                        xlThisRange.Style.Border.SetRightBorder(XLBorderStyleValues.Thin)
+                        If (nCol < nColCount) Then
+                            xlThisRange.Style.Border.SetRightBorder(XLBorderStyleValues.Thin)
+                        End If
 
                     End If
 
@@ -385,10 +389,12 @@ Partial Public Class VSDataGrid
         Dim sMessageError As String = "Export to CSV"
 
         If Not RaiseProcessingStep(5, ExportFolder) Then
+            oStreamWriterCSV.Close()
             Return True
         End If
 
         If Not TryLoadTable() Then
+            oStreamWriterCSV.Close()
             Return False
         End If
 
@@ -405,7 +411,7 @@ Partial Public Class VSDataGrid
                 Return True
             End If
 
-            ' The writer is closed here only on the success path, after the last progress
+            ' On the success path the writer is closed here, after the last progress
             ' step.
             oStreamWriterCSV.Close()
             bResult = True
@@ -420,6 +426,10 @@ Partial Public Class VSDataGrid
                 )
 
         Finally
+
+            If Not bResult Then
+                oStreamWriterCSV.Close()
+            End If
 
             Windows.Forms.Cursor.Current = Cursors.Default
 
