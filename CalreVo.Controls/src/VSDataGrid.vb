@@ -216,8 +216,12 @@ Partial Public Class VSDataGrid
         Me.SetLastColumn(-1)
     End Sub
 
-    Public Overloads Sub Dispose(ByVal disposing As Boolean)
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
+            If Not Me._graphics Is Nothing Then
+                Me._graphics.Dispose()
+                Me._graphics = Nothing
+            End If
             ' Brushes are only released when they were created, and each one is checked for
             ' Nothing. Any exception is swallowed so that MyBase.Dispose always runs.
             Try
