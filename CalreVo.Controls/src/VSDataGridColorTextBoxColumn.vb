@@ -67,6 +67,7 @@ Public Class VSDataGridColorTextBoxColumn
                                 ByVal forebrush As System.Drawing.Brush, _
                                 ByVal alignToRight As Boolean)
         '
+        If mp_Private_BackBrush IsNot Nothing Then mp_Private_BackBrush.Dispose()
         mp_Private_BackBrush = CType(forebrush.Clone, Drawing.Brush)
         '
         ' ### Last Edit:  2011-10-19
@@ -131,6 +132,8 @@ Public Class VSDataGridColorTextBoxColumn
             ' colour wins and the cell is drawn plain, with no red or green marking.
             If objForeBrush.Color <> objBackBrush.Color Then
                 g.DrawString(varNewText, e.TextFont, e.ForeBrush, bounds, _StringFormat)
+                objForeBrush.Dispose()
+                objBackBrush.Dispose()
                 Exit Sub
             End If
 
@@ -152,10 +155,6 @@ Public Class VSDataGridColorTextBoxColumn
             ' split into words the same way.
             arrWords = varNewText.Replace(StringTable.cmj(33789), StringTable.cmj(33787)).Split(" "c)
 
-            For Each strWord In arrWords
-                strWord = strWord.Trim()
-            Next
-
             For Each strWord In mp_Private_NextRowFieldVal.Replace(StringTable.cmj(33789), StringTable.cmj(33787)).Split(" "c)
                 ' Neighbour words of one character or fewer are skipped, so single letters and the
                 ' empty parts left by doubled spaces never mark a word green.
@@ -173,7 +172,7 @@ Public Class VSDataGridColorTextBoxColumn
             ' This pass only finds out whether any word is shared. If none is, the text is drawn
             ' once in the normal colour.
             For Each strWord In arrWords
-                If lstRowWords.Contains(strWord.ToLower()) Then
+                If lstRowWords.Contains(strWord.Trim().ToLower()) Then
                     boolContainsDiff = True
                     If boolContainsDiff Then Exit For
                 End If
@@ -206,7 +205,7 @@ Public Class VSDataGridColorTextBoxColumn
                 End If
 
                 ' Shared words are drawn green and the rest use the cell's own fore colour.
-                If lstRowWords.Contains(arrWords(intIndex).ToLower()) Then
+                If lstRowWords.Contains(arrWords(intIndex).Trim().ToLower()) Then
                     g.DrawString(strWord, e.TextFont, mp_Private_HighlightBackBrush, bounds, _StringFormat)
                 Else
                     g.DrawString(strWord, e.TextFont, e.ForeBrush, bounds, _StringFormat)
