@@ -45,6 +45,19 @@ Partial Public Class VSDataGridFilterBar
       Return mvwDataGrid
     End Get
     Set(ByVal Value As VSDataGrid)
+      If Not mvwDataGrid Is Nothing Then
+        RemoveHandler mvwDataGrid.Resize, AddressOf DataGrid_Resized
+        RemoveHandler mvwDataGrid.ColumnMoved, AddressOf f_OnDataGridColumnMoved
+        If ValidGrid() Then
+          For Each vwOldColumn As DataGridColumnStyle In mvwDataGrid.TableStyles(0).GridColumnStyles
+            Dim vwOldText As VSDataGridTextBoxColumn = TryCast(vwOldColumn, VSDataGridTextBoxColumn)
+            If Not vwOldText Is Nothing Then
+              RemoveHandler vwOldText.LocationChanged, AddressOf f_OnColumnLocationChanged
+              RemoveHandler vwOldText.WidthChanged, AddressOf f_OnColumnWidthChanged
+            End If
+          Next
+        End If
+      End If
       mvwDataGrid = Value
       If Value Is Nothing Then
         ClearTextBoxes()
@@ -142,7 +155,7 @@ Partial Public Class VSDataGridFilterBar
       Catch
       End Try
       Me.Controls.Remove(marrFilterTextBoxes(intTB))
-      marrFilterTextBoxes(intTB).Dispose()
+      If Not marrFilterTextBoxes(intTB) Is Nothing Then marrFilterTextBoxes(intTB).Dispose()
       marrFilterTextBoxes(intTB) = Nothing
     Next intTB
     ' An empty array has upper bound -1, so the loops and index checks skip it.
@@ -424,7 +437,7 @@ NextColumn:
 
       For vintColumn = 0 To maxNdx
         ' TabIndex is renumbered so that Tab follows the new left-to-right order.
-        arrVSFilterTextBox(vintColumn).TabIndex = vintColumn
+        If Not arrVSFilterTextBox(vintColumn) Is Nothing Then arrVSFilterTextBox(vintColumn).TabIndex = vintColumn
       Next vintColumn
 
       marrFilterTextBoxes = arrVSFilterTextBox
@@ -506,9 +519,16 @@ NextColumn:
 
     If ValidGrid() Then
       atableStyle = mvwDataGrid.TableStyles.Item(0)
-      ' The first column style must be a VSDataGridTextBoxColumn for this cast. Its Left is the
-      ' starting offset for all boxes.
-      intCurLeft = CType(atableStyle.GridColumnStyles.Item(0), VSDataGridTextBoxColumn).Left
+      ' The first VSDataGridTextBoxColumn's Left, less the widths of the columns before it, is
+      ' the starting offset for all boxes.
+      intCurLeft = 0
+      For intColumn = 0 To atableStyle.GridColumnStyles.Count - 1
+        If TypeOf atableStyle.GridColumnStyles.Item(intColumn) Is VSDataGridTextBoxColumn Then
+          intCurLeft += CType(atableStyle.GridColumnStyles.Item(intColumn), VSDataGridTextBoxColumn).Left
+          Exit For
+        End If
+        intCurLeft -= atableStyle.GridColumnStyles.Item(intColumn).Width
+      Next intColumn
       vintLastColumn = atableStyle.GridColumnStyles.Count - 1
       For intColumn = 0 To vintLastColumn
 
@@ -521,7 +541,7 @@ NextColumn:
         atextBox.Left = intCurLeft + 2
         atextBox.Width = vcolCurStyle.Width - 1
         atextBox.BoxWidth = atextBox.Width
-        atextBox.Height += 1
+        atextBox.Height = Me.Height
 
 NextColumn:
         intCurLeft = intCurLeft + vcolCurStyle.Width
