@@ -30,6 +30,7 @@ Public Class VSDataGridJoinTextBoxColumn
         End Get
         Set(ByVal value As String)
             m_RelationName = value
+            m_Values.Clear()
         End Set
     End Property
     Public Property ParentField() As DataColumn
@@ -38,6 +39,7 @@ Public Class VSDataGridJoinTextBoxColumn
         End Get
         Set(ByVal value As DataColumn)
             m_ParentField = value
+            m_Values.Clear()
         End Set
     End Property
     Protected Overrides Function GetColumnValueAtRow(ByVal cm As System.Windows.Forms.CurrencyManager, ByVal RowNum As Integer) As Object
