@@ -59,6 +59,16 @@ Public Class VSDataGridTextBoxColumn
         m_ZeroBrush = New SolidBrush(Color.Gray)
     End Sub
 
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            Try
+                m_ZeroBrush.Dispose()
+            Catch
+            End Try
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
     Public Overloads Sub Dispose()
         MyBase.Dispose()
 
@@ -117,6 +127,7 @@ Public Class VSDataGridTextBoxColumn
         End Get
         Set(ByVal Value As eTextBoxColumnType)
             m_ColumnType = Value
+            m_FormatReady = False
         End Set
     End Property
 
@@ -172,6 +183,7 @@ Public Class VSDataGridTextBoxColumn
             Else
                 m_DecimalDigits = 0
             End If
+            m_FormatReady = False
         End Set
     End Property
 
@@ -668,7 +680,7 @@ Public Class VSDataGridTextBoxColumn
             Case eTextBoxZero.ZeroYesHide
                 Select Case (IsNumeric(p_Value) = False)
                     Case 0
-                        Select Case (CInt(p_Value) <> 0)
+                        Select Case (Math.Round(CDbl(p_Value)) <> 0)
                             Case 0
                                 Return m_ZeroBrush
                             Case Else
@@ -834,8 +846,6 @@ Public Class VSDataGridTextBoxColumn
 
         l_ForeBrush = New SolidBrush(Color.Black)
         Dim l_CellFormatEventArgs As New VSFormatCellEventArgs(VSDataGrid, m_Table, m_ColumnIndex, p_RowNum, DataGridTableStyle.DataGrid.Font, l_BackBrush, l_ForeBrush)
-        l_BackBrush.Dispose()
-        l_ForeBrush.Dispose()
         RaiseEvent CellFormat(Me, l_CellFormatEventArgs)
         ' The ByRef bounds hand the row height from the chosen font back to the caller.
         p_CellBounds.Height = CInt(l_CellFormatEventArgs.TextFont.GetHeight(g))
@@ -849,6 +859,9 @@ Public Class VSDataGridTextBoxColumn
             l_ImageBounds = New Rectangle(p_CellBounds.X, p_CellBounds.Y, l_Image.Size.Width, p_CellBounds.Height)
             g.DrawImage(l_Image, l_ImageBounds)
         End If
+
+        l_BackBrush.Dispose()
+        l_ForeBrush.Dispose()
 
         ' A font supplied by a handler is disposed after drawing, so handlers must pass a new
         ' font each time and never one they keep. The grid's own font is left alone.
