@@ -138,13 +138,19 @@ Public Class VSDataGridViewColumn
     End Sub
 
     ''' <summary>
-    ''' Releases only the designer container here before handing off to the base column.
+    ''' Releases the designer container and the image lists here before handing off to the base column.
     ''' </summary>
     <DebuggerNonUserCode()> _
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
             If Not (components Is Nothing) Then
                 components.Dispose()
+            End If
+            If Not (liImageNormale Is Nothing) Then
+                liImageNormale.Dispose()
+            End If
+            If Not (liImageSelection Is Nothing) Then
+                liImageSelection.Dispose()
             End If
         End If
         MyBase.Dispose(disposing)
@@ -214,8 +220,8 @@ Public Class VSDataGridViewColumn
     End Sub
 
     ''' <summary>
-    ''' Unlike Dispose(Boolean), this overload only releases the header cell and the cell
-    ''' template. Afterwards CellTemplate is Nothing, so DefaultBackColor falls back to its
+    ''' This overload releases the header cell and the cell template, then runs the base
+    ''' disposal. Afterwards CellTemplate is Nothing, so DefaultBackColor falls back to its
     ''' fixed grey, and ColumnType and Format cannot be used.
     ''' </summary>
     Public Overloads Sub Dispose()
@@ -227,6 +233,7 @@ Public Class VSDataGridViewColumn
             Me.CellTemplate.Dispose()
             Me.CellTemplate = Nothing
         End If
+        MyBase.Dispose()
     End Sub
 
 
@@ -306,11 +313,11 @@ Public Class VSDataGridViewColumn
                     Return
                 Case eTextBoxColumnType.Integer
                     Me.DataColumnType = System.Type.GetType("System.Int32")
-                    Me.CellTemplate.Style.Format = "yes;No"
+                    Me.CellTemplate.Style.Format = "D"
                     Return
                 Case eTextBoxColumnType.Decimal
                     Me.DataColumnType = System.Type.GetType("System.Decimal")
-                    Me.CellTemplate.Style.Format = "{0:N}"
+                    Me.CellTemplate.Style.Format = "N"
                     Return
                 Case eTextBoxColumnType.Date
                     Me.DataColumnType = System.Type.GetType("System.DateTime")
@@ -326,7 +333,7 @@ Public Class VSDataGridViewColumn
                     Return
                 Case eTextBoxColumnType.IntTimeSpan
                     Me.DataColumnType = System.Type.GetType("System.Int32")
-                    Me.CellTemplate.Style.Format = "HH:mm"
+                    Me.CellTemplate.Style.Format = ""
                     Return
                 Case eTextBoxColumnType.Pourcent, eTextBoxColumnType.Text
                     Me.DataColumnType = System.Type.GetType("System.String")
@@ -823,7 +830,7 @@ Public Class VSDataGridViewColumn
                         Return ""
                     End If
             End Select
-            Return (String.Format(CStr(tempint), strFormat))
+            Return (tempint.ToString(strFormat))
         Else
             Return ("")
         End If
@@ -843,7 +850,7 @@ Public Class VSDataGridViewColumn
                         Return ""
                     End If
             End Select
-            Return (String.Format(CStr(tempdec), strFormat))
+            Return (tempdec.ToString(strFormat))
         Else
             Return ("")
         End If
@@ -857,7 +864,7 @@ Public Class VSDataGridViewColumn
             ' A date equal to MinDate shows as empty text. MinDate defaults to the default
             ' Date value, so that value is hidden unless MinDate is changed.
             If (tempdate <> dtMinDate) Then
-                Return (String.Format(CStr(tempdate), strFormat))
+                Return (tempdate.ToString(strFormat))
             Else
                 Return ("")
             End If
@@ -915,32 +922,34 @@ Public Class VSDataGridViewColumn
                 If bolAfficherMillier Then
                     strFormat = New String(CType("#,##0", Char()))
                 Else
-                    ' PadRight only lengthens the string past the 5 characters of "#,##0".
-                    ' DecimalDigits 4 gives "#,##00", and 0 to 3 leave it unchanged.
-                    strFormat = New String(CType("#,##0", Char())).PadRight(intNbDecimal + 2, "0"c)
+                    strFormat = New String(CType("0", Char()))
                 End If
                 If strLeftUnit.Length > 0 Then
-                    ' The left unit goes in front and the right unit at the end, each joined
-                    ' with the MyMod constants. An empty unit adds nothing.
-                    strFormat = MyMod.cstrGuillemet + strLeftUnit + MyMod.cstrPointVirgule + strFormat
+                    ' The left unit goes in front and the right unit at the end, each quoted
+                    ' with MyMod.cstrGuillemet so it prints as literal text. An empty unit adds
+                    ' nothing.
+                    strFormat = MyMod.cstrGuillemet + strLeftUnit + MyMod.cstrGuillemet + strFormat
                 End If
                 If strRightUnit.Length > 0 Then
-                    strFormat += MyMod.cstrPointVirgule + strRightUnit + MyMod.cstrGuillemet
+                    strFormat += MyMod.cstrGuillemet + strRightUnit + MyMod.cstrGuillemet
                 End If
             Case eTextBoxColumnType.Decimal
                 'Affiche les millers (icm: cache les millers)
                 If bolAfficherMillier Then
-                    strFormat = New String(CType("0", Char()))
+                    strFormat = New String(CType("#,##0", Char()))
                 Else
-                    ' "0" is padded to DecimalDigits + 4 characters. For example, 2 digits
-                    ' give "000000" and 0 digits give "0000".
-                    strFormat = New String(CType("0", Char())).PadRight(intNbDecimal + 4, "0"c)
+                    ' "0" is followed by a decimal point and DecimalDigits zeros. For example, 2
+                    ' digits give "0.00" and 0 digits give "0".
+                    strFormat = New String(CType("0", Char()))
+                End If
+                If intNbDecimal > 0 Then
+                    strFormat += "." + New String("0"c, intNbDecimal)
                 End If
                 If strLeftUnit.Length > 0 Then
-                    strFormat = MyMod.cstrGuillemet + strLeftUnit + MyMod.cstrPointVirgule + strFormat
+                    strFormat = MyMod.cstrGuillemet + strLeftUnit + MyMod.cstrGuillemet + strFormat
                 End If
                 If strRightUnit.Length > 0 Then
-                    strFormat += MyMod.cstrPointVirgule + strRightUnit + MyMod.cstrGuillemet
+                    strFormat += MyMod.cstrGuillemet + strRightUnit + MyMod.cstrGuillemet
                 End If
             Case eTextBoxColumnType.Date
                 strFormat = "dd/MM/yyyy"
