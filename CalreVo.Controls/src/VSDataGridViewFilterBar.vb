@@ -40,6 +40,7 @@ Partial Public Class VSDataGridViewFilterBar
             Return m_DataGridView
         End Get
         Set(ByVal Value As VSDataGridView)
+            RemoveDataGridEventHandlers()
             m_DataGridView = Value
             If Value Is Nothing Then
                 RemoveDataGridEventHandlers()
@@ -58,7 +59,7 @@ Partial Public Class VSDataGridViewFilterBar
     Default Public ReadOnly Property FilterText(ByVal Index As Integer) As String
         Get
             ' An out-of-range index returns an empty string instead of throwing.
-            If Index >= 0 And Index <= m_arrFilterTextBoxes.GetUpperBound(0) Then
+            If Index >= 0 And Index <= m_arrFilterTextBoxes.GetUpperBound(0) AndAlso Not m_arrFilterTextBoxes(Index) Is Nothing Then
                 Return m_arrFilterTextBoxes(Index).BoxText
             Else
                 Return ""
@@ -69,7 +70,7 @@ Partial Public Class VSDataGridViewFilterBar
     Public Sub SetFilterText(ByVal index As Integer, ByVal Text As String)
         ' Hidden boxes are skipped, so Clear and the Filters setter leave their text unchanged.
         If index >= 0 And index <= m_arrFilterTextBoxes.GetUpperBound(0) Then
-            If m_arrFilterTextBoxes(index).Visible = False Then Exit Sub
+            If m_arrFilterTextBoxes(index) Is Nothing OrElse m_arrFilterTextBoxes(index).Visible = False Then Exit Sub
             ' m_setting_text stops OnValidated from running a filter while text is set from code.
             ' Clearing the keystroke flag means a later validation with no typing does not
             ' refilter.
@@ -118,6 +119,7 @@ Partial Public Class VSDataGridViewFilterBar
     End Property
 
     Private Function CheckGridColumns() As Boolean
+        If m_DataGridView Is Nothing Then Return False
         With m_DataGridView
             Return .Columns.Count > 0
         End With
