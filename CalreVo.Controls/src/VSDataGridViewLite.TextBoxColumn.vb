@@ -78,6 +78,7 @@ Public Class VSDataGridViewLiteTextBoxColumn
 		End Get
 		Set(ByVal Value As eTextBoxColumnType)
 			mv_columnType = Value
+			mv_inicializado = False
 		End Set
 	End Property
 
@@ -176,8 +177,8 @@ Public Class VSDataGridViewLiteTextBoxColumn
     Public Function FormatCell(ByRef p_value As Object) As String 'OK
         Dim l_value As String
 
-        ' The format is built once and cached. Only ThousandsVisible, LeftUnit and RightUnit clear
-        ' this flag, so other setters take effect only while it is still False.
+        ' The format is built once and cached. Only ColumnType, ThousandsVisible, LeftUnit and
+        ' RightUnit clear this flag, so other setters take effect only while it is still False.
         If Not mv_inicializado Then ' esto evita hacer el formateo en cada Format
             Call setFormato()
         End If
@@ -235,9 +236,9 @@ Public Class VSDataGridViewLiteTextBoxColumn
                 End If
             Case eTextBoxColumnType.Decimal
                 If mv_boolThousandsVisible Then
-                    mv_strInternalFormat = ("#,##0").PadRight((mv_intDecimalDigits + 4), "0")
+                    mv_strInternalFormat = ("#,##0.").PadRight((mv_intDecimalDigits + 6), "0")
                 Else
-                    mv_strInternalFormat = ("0").PadRight((mv_intDecimalDigits + 2), "0")
+                    mv_strInternalFormat = ("0.").PadRight((mv_intDecimalDigits + 2), "0")
                 End If
                 If mv_strLeftUnit.Length > 0 Then
                     mv_strInternalFormat = "" & mv_strLeftUnit & "#" & mv_strInternalFormat
