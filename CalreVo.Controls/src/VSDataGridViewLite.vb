@@ -385,6 +385,17 @@ Partial Public Class VSDataGridViewLite
     End Function
 
     ''' <summary>
+    ''' Reads a formatted number with the current culture; text it cannot read goes through Val.
+    ''' </summary>
+    Private Function f_ParseSum(ByVal p_Value As Object) As Double
+        Dim vl_Result As Double
+        If Double.TryParse(Convert.ToString(p_Value), Globalization.NumberStyles.Number, Globalization.CultureInfo.CurrentCulture, vl_Result) Then
+            Return vl_Result
+        End If
+        Return Val(p_Value)
+    End Function
+
+    ''' <summary>
     ''' Draws one page and keeps its state in fields between calls. m_PrintRowIndex is the next row
     ''' to draw, and 0 means a new job, so totals and break values are reset only then. A page ends
     ''' on a break, when m_PrintTop passes the bottom margin, or in frame mode at row index
@@ -457,11 +468,11 @@ Partial Public Class VSDataGridViewLite
                 'Vérifie si on sort sur rupture
                 If m_BreakEnabled Then
                     Dim vl_Value As Object
-                    vl_Value = Me.Rows(vl_IndexRow).Cells(m_BreakMappingName).Value
-                    ' The row just drawn is compared with the current break value, so the page
-                    ' ends after the first row whose value differs and the next page resumes on
-                    ' the row after it. m_LastBreakValue keeps the value that was current before
-                    ' this break, for the subtotal label. Every break starts a new page.
+                    vl_Value = Me.Rows(vl_IndexRow + 1).Cells(m_BreakMappingName).Value
+                    ' The next row is compared with the current break value, so the page ends
+                    ' after the last row of the current group and the next page resumes on the
+                    ' first row of the new group. m_LastBreakValue keeps the value that was current
+                    ' before this break, for the subtotal label. Every break starts a new page.
                     If Not f_CompareValue(m_BreakValue, vl_Value) Then
                         m_BreakReached = True
                         m_LastBreakValue = m_BreakValue
@@ -491,6 +502,7 @@ Partial Public Class VSDataGridViewLite
         'Dessine le total
         If Not e.HasMorePages Then
             If m_BreakSumPrinted Then
+                m_LastBreakValue = m_BreakValue
                 f_DrawBreakSum()
             End If
             If m_ReportSumPrinted Then
@@ -655,15 +667,15 @@ Partial Public Class VSDataGridViewLite
                         If m_ReportSumPrinted Then
                             ' The total arrays are indexed by display position, not by column
                             ' index. f_DrawBreakSum and f_DrawReportSum read them the same way, so
-                            ' both sides must change together. Val reads the formatted text up to
-                            ' the first character it cannot parse and accepts only "." as decimal
-                            ' point; for example "12.5 kg" adds 12.5.
-                            m_ReportSums(vl_DisplayIndexCol) += Val(vl_CellValue)
+                            ' both sides must change together. f_ParseSum reads the formatted text
+                            ' with the current culture, else Val reads it up to the first character
+                            ' it cannot parse; for example "12.5 kg" adds 12.5.
+                            m_ReportSums(vl_DisplayIndexCol) += f_ParseSum(vl_CellValue)
                         End If
 
                         'Ajoute aux sous-totaux
                         If m_BreakSumPrinted Then
-                            m_BreakSums(vl_DisplayIndexCol) += Val(vl_CellValue)
+                            m_BreakSums(vl_DisplayIndexCol) += f_ParseSum(vl_CellValue)
                         End If
                     End If
                 ElseIf TypeOf (vl_Column) Is DataGridViewTextBoxColumn OrElse TypeOf (vl_Column) Is DataGridViewLinkColumn Then
@@ -678,17 +690,23 @@ Partial Public Class VSDataGridViewLite
                     Dim vl_ButtonBit As New Bitmap(vl_Button.Width, vl_Button.Height)
                     vl_Button.DrawToBitmap(vl_ButtonBit, New Rectangle(0, 0, vl_ButtonBit.Width, vl_ButtonBit.Height))
                     m_PrintEventArgs.Graphics.DrawImage(vl_ButtonBit, New Point(vl_Rect.X, vl_Rect.Y))
+                    vl_ButtonBit.Dispose()
+                    vl_Button.Dispose()
                 ElseIf TypeOf (vl_Column) Is DataGridViewCheckBoxColumn Then
                     Dim vl_CheckBox As New CheckBox
                     Dim vl_CheckBoxBit As Bitmap
                     vl_CheckBox.Size = New Size(14, 14)
                     vl_CheckBox.Checked = CBool(vl_CellValue)
                     vl_CheckBoxBit = New Bitmap(vl_Rect.Width, vl_Rect.Height)
-                    Graphics.FromImage(vl_CheckBoxBit).FillRectangle(Brushes.White, New Rectangle(0, 0, vl_CheckBoxBit.Width, vl_CheckBoxBit.Height))
+                    Dim vl_CheckBoxGraphics As Graphics = Graphics.FromImage(vl_CheckBoxBit)
+                    vl_CheckBoxGraphics.FillRectangle(Brushes.White, New Rectangle(0, 0, vl_CheckBoxBit.Width, vl_CheckBoxBit.Height))
+                    vl_CheckBoxGraphics.Dispose()
                     ' The 14 by 14 box is centered on a white cell; for example, a 100 by 20 cell
                     ' puts it at 43, 3.
                     vl_CheckBox.DrawToBitmap(vl_CheckBoxBit, New Rectangle(CInt((vl_CheckBoxBit.Width - vl_CheckBox.Width) / 2), CInt((vl_CheckBoxBit.Height - vl_CheckBox.Height) / 2), vl_CheckBox.Width, vl_CheckBox.Height))
                     m_PrintEventArgs.Graphics.DrawImage(vl_CheckBoxBit, New Point(vl_Rect.X, vl_Rect.Y))
+                    vl_CheckBoxBit.Dispose()
+                    vl_CheckBox.Dispose()
                 ElseIf TypeOf (vl_Column) Is DataGridViewComboBoxColumn Then
                     Dim vl_ComboBox As New ComboBox
                     Dim vl_ComboBoxBit As Bitmap
@@ -696,6 +714,8 @@ Partial Public Class VSDataGridViewLite
                     vl_ComboBoxBit = New Bitmap(vl_ComboBox.Width, vl_ComboBox.Height)
                     vl_ComboBox.DrawToBitmap(vl_ComboBoxBit, New Rectangle(0, 0, vl_ComboBoxBit.Width, vl_ComboBoxBit.Height))
                     m_PrintEventArgs.Graphics.DrawImage(vl_ComboBoxBit, New Point(vl_Rect.X, vl_Rect.Y))
+                    vl_ComboBoxBit.Dispose()
+                    vl_ComboBox.Dispose()
                     ' The text is narrowed by 16 so it ends before the right edge, where the
                     ' rendered combo box draws its drop-down button.
                     m_PrintEventArgs.Graphics.DrawString(vl_CellValue.ToString, vl_CellStyle.Font, Brushes.Black, New RectangleF(vl_Rect.X + 1, vl_Rect.Y, vl_Rect.Width - 16, vl_Rect.Height), vl_StringFormat)
@@ -951,7 +971,7 @@ Partial Public Class VSDataGridViewLite
     ''' <summary>
     ''' Display layout: an optional title on row 1, headers on row 3, data from row 4. vl_RowsCount
     ''' is the last data row; for example, 10 rows put data on rows 4 to 13. Only cells of text box,
-    ''' link, combo box and check box columns are written, and each written cell takes the next
+    ''' link, combo box and check box columns are written, and each visible column takes the next
     ''' Excel column.
     ''' </summary>
     Private Sub f_ExportPrintHandler(ByVal p_Excel_Worksheet As Object)
@@ -1041,6 +1061,8 @@ Partial Public Class VSDataGridViewLite
                                 OrElse TypeOf (vl_Column) Is DataGridViewComboBoxColumn OrElse TypeOf (vl_Column) Is DataGridViewCheckBoxColumn Then
                         vl_Excel_ColumnIndex += 1
                         p_Excel_Worksheet.Cells((vl_FirstLine_Column + vl_RowIndex + 1), vl_Excel_ColumnIndex).Value = vl_Value
+                    Else
+                        vl_Excel_ColumnIndex += 1
                     End If
                 End If
             Next vl_ColumnIndex
@@ -1074,9 +1096,9 @@ Partial Public Class VSDataGridViewLite
                     vl_Range = f_Excel_GetRangeText((vl_FirstLine_Column + 1), vl_Excel_ColumnIndex, vl_RowsCount, vl_Excel_ColumnIndex)
                     vl_Excel_Range = p_Excel_Worksheet.Range(vl_Range)
                     Select Case vl_TextBoxColumn.ColumnType
-                        Case VSDataGridViewLiteTextBoxColumn.eTextBoxColumnType.Decimal
-                            vl_Excel_Range.NumberFormat = vl_Integer_Format
                         Case VSDataGridViewLiteTextBoxColumn.eTextBoxColumnType.Date
+                            ' Excel keeps the date format it gives to date values.
+                        Case VSDataGridViewLiteTextBoxColumn.eTextBoxColumnType.Decimal
                             If vl_TextBoxColumn.DecimalDigits > 0 Then
                                 vl_Float_Decimals = vl_DecimalSeparator & StrDup(vl_TextBoxColumn.DecimalDigits, "0")
                                 vl_Float_Format = "#" & vl_GroupSeparator & "##0" & vl_Float_Decimals & _
@@ -1162,6 +1184,8 @@ Partial Public Class VSDataGridViewLite
                         OrElse TypeOf (vl_Column) Is DataGridViewComboBoxColumn OrElse TypeOf (vl_Column) Is DataGridViewCheckBoxColumn Then
                         vl_Excel_ColumnIndex += 1
                         p_Excel_Worksheet.Cells((vl_FirstLine_Column + vl_RowIndex + 1), vl_Excel_ColumnIndex).Value = vl_CellValue
+                    Else
+                        vl_Excel_ColumnIndex += 1
                     End If
                 End If
             Next vl_ColumnIndex
@@ -1178,9 +1202,9 @@ Partial Public Class VSDataGridViewLite
                     vl_Range = f_Excel_GetRangeText((vl_FirstLine_Column + 1), vl_Excel_ColumnIndex, vl_RowsCount, vl_Excel_ColumnIndex)
                     vl_Excel_Range = p_Excel_Worksheet.Cells(vl_Range)
                     Select Case vl_TextBoxColumn.ColumnType
-                        Case VSDataGridViewLiteTextBoxColumn.eTextBoxColumnType.Decimal
-                            vl_Excel_Range.NumberFormat = vl_Integer_Format
                         Case VSDataGridViewLiteTextBoxColumn.eTextBoxColumnType.Date
+                            ' Excel keeps the date format it gives to date values.
+                        Case VSDataGridViewLiteTextBoxColumn.eTextBoxColumnType.Decimal
                             If vl_TextBoxColumn.DecimalDigits > 0 Then
                                 vl_Float_Format1 = vl_DecimalSeparator & StrDup(vl_TextBoxColumn.DecimalDigits, "0")
                                 vl_Float_Format = "#" & vl_GroupSeparator & "##0" & vl_Float_Format1 & _
@@ -1346,6 +1370,7 @@ Partial Public Class VSDataGridViewLite
             Else
                 'Callback multi-lignes Shift pressé
                 f_SpaceHandler(p_EventArgs.RowIndex, m_SelectionStartIndex, m_SelectionEndIndex)
+                m_SelectionEndIndex = p_EventArgs.RowIndex
             End If
             MyBase.OnCellMouseDown(p_EventArgs)
         ElseIf Control.ModifierKeys = Keys.Control Then
@@ -1366,9 +1391,11 @@ Partial Public Class VSDataGridViewLite
         Else
             'Selection de ligne
             ClearSelection()
-            ' A plain click replaces the selection with the clicked row, makes it current and sets
-            ' it as the anchor before the base handler runs.
-            CurrentCell = Rows(p_EventArgs.RowIndex).Cells(p_EventArgs.ColumnIndex)
+            ' A plain click replaces the selection with the clicked row, makes the clicked cell
+            ' current and sets the row as the anchor before the base handler runs.
+            If p_EventArgs.ColumnIndex >= 0 Then
+                CurrentCell = Rows(p_EventArgs.RowIndex).Cells(p_EventArgs.ColumnIndex)
+            End If
             Rows(p_EventArgs.RowIndex).Selected = True
             m_SelectionStartIndex = p_EventArgs.RowIndex
             m_SelectionEndIndex = p_EventArgs.RowIndex
