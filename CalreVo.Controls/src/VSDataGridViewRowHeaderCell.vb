@@ -244,15 +244,16 @@ Public Class VSDataGridViewRowHeaderCell
         ' Any failure, such as a value that cannot be measured or drawn, skips that column's text
         ' instead of breaking the paint.
         Try
-            Dim Sz As SizeF = g.MeasureString(DataGridView.Rows(RowIndex).Cells(Col.Index).Value, New Font("Arial", 8))
+            Dim Sz As SizeF = g.MeasureString(DataGridView.Rows(RowIndex).Cells(Col.Index).Value, style.Font)
 
             g.DrawLine(Pens.LightGray, New Point(cellBounds.X + x, cellBounds.Y), New Point(cellBounds.X + x, cellBounds.Bottom))
 
             'Dentro de la cabecera
             g.DrawString(DataGridView.Rows(RowIndex).Cells(Col.Index).Value, style.Font, Brush, New Point(cellBounds.X + x, cellBounds.Y + ((cellBounds.Height - Sz.Height) / 2)))
-            Brush.Dispose()
         Catch ex As Exception
 
+        Finally
+            Brush.Dispose()
         End Try
     End Sub
 
