@@ -139,7 +139,7 @@ Public Class VSDataGridViewUndoRedo
         ' ValueAfter stays empty here; Valider fills it from the grid.
         Me.m_oModifications.Add(New VSDataGridViewUndoRedoModification(p_Cell.ColumnIndex, p_Cell.RowIndex, p_Cell.Value))
 
-        Return (False)
+        Return (True)
 
     End Function
 
