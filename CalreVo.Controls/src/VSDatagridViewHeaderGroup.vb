@@ -47,7 +47,7 @@ Public Class VSDatagridViewHeaderGroup
 
     Public Sub Dispose()
         Me._ColumnsHeader.Clear()
-        Me._GroupCollection.Clear()
+        Me._GroupCollection = Nothing
         Me._ColLastColumn = Nothing
         Me._ColFirstColumn = Nothing
     End Sub
@@ -155,9 +155,9 @@ Public Class VSDatagridViewHeaderGroup
         End If
         Me._ColLastColumn = Me.getLastColumn
         If Me._ColFirstColumn IsNot Nothing AndAlso Me._ColLastColumn IsNot Nothing Then
-            ' Width runs from the first column's X to the last column's right edge, e.g. X 100 and
+            ' Width runs from the band's X to the last column's right edge, e.g. X 100 and
             ' Right 340 give 240.
-            cellBounds.Width = Me._ColLastColumn.CurrentBounds.Right - Me._ColFirstColumn.CurrentBounds.X
+            cellBounds.Width = Me._ColLastColumn.CurrentBounds.Right - cellBounds.X
         End If
 
         ' With no visible displayed columns the width stays as passed in; zero or negative returns
