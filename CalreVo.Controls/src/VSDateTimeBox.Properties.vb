@@ -63,7 +63,7 @@ Partial Public Class VSDateTimeBox
         End Set
     End Property
 
-    <Category("Couleurs"), DefaultValue(GetType(Color), "LemonChiffon"), Description("Indique la couleur d'arrière-plan de la boite de saisie lorsque le controle est en lecture seule.")> _
+    <Category("Couleurs"), DefaultValue(GetType(Color), "248, 248, 248"), Description("Indique la couleur d'arrière-plan de la boite de saisie lorsque le controle est en lecture seule.")> _
     Public Property BoxRoBackColor() As Color
         Get
             ' This property is backed by _borderColor, which the ReadOnly setter uses as the
@@ -386,10 +386,9 @@ Partial Public Class VSDateTimeBox
                     If _otherBox IsNot Nothing Then
                         RemoveHandler _otherBox.Validated, AddressOf SyncWithReference
                     End If
+                    ' The handler is added only when the box differs from the current one.
+                    AddHandler value.Validated, AddressOf SyncWithReference
                 End If
-                ' The handler is added whenever the value is not Nothing, including when the same
-                ' box is assigned again.
-                AddHandler value.Validated, AddressOf SyncWithReference
                 _isSameDay = True
             Else
                 If _otherBox IsNot Nothing Then
@@ -495,12 +494,11 @@ Partial Public Class VSDateTimeBox
         ' Init des variables
         _otherBox = Nothing
         Creneau = 30
-        ' These four are Shared, so constructing any instance resets them to these texts for every
-        ' box already on screen.
-        Txt_Minute_Singulier = "Minute"
-        Txt_Minute_Pluriel = "Minutes"
-        Txt_Heure_Singulier = "Heure"
-        Txt_Heure_Pluriel = "Heures"
+        ' These four are Shared, so they only get these texts when no value has been set yet.
+        Txt_Minute_Singulier = If(Txt_Minute_Singulier, "Minute")
+        Txt_Minute_Pluriel = If(Txt_Minute_Pluriel, "Minutes")
+        Txt_Heure_Singulier = If(Txt_Heure_Singulier, "Heure")
+        Txt_Heure_Pluriel = If(Txt_Heure_Pluriel, "Heures")
 
         ' The colours, type and value must be set first, because these two calls work from them.
         ApplyBoxDataType()
