@@ -42,10 +42,10 @@ Partial Public Class VSDateTimeBox
         Dim ei As VSCancelEventArgs
         Dim eh As VSCancelEventHandler
         Dim v As Object = Nothing
-        ' Focus moving to the sibling time box still checks the value. The outside handlers run
-        ' only when focus leaves both boxes.
+        ' Focus moving to the sibling time box still checks the value, but not yet its range. The
+        ' range and the outside handlers are checked only when focus leaves both boxes.
         Dim bActive As Boolean = Me.ActiveControl Is TimeTextBox
-        If TryValidateValue(bActive, v) = False Then
+        If TryValidateValue(Not bActive, v) = False Then
             e.Cancel = True
         ElseIf bActive Then
         Else
@@ -75,7 +75,7 @@ Partial Public Class VSDateTimeBox
         Dim v As Object = Nothing
         ' Same rule as the date box, with the roles of the two boxes swapped.
         Dim bActive As Boolean = Me.ActiveControl Is DateTextBox
-        If TryValidateValue(bActive, v) = False Then
+        If TryValidateValue(Not bActive, v) = False Then
             e.Cancel = True
         ElseIf bActive Then
         Else

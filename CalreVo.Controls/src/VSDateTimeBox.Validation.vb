@@ -119,8 +119,8 @@ Partial Public Class VSDateTimeBox
             End If
 
             ' The range check against _minDate and _maxDate runs only when validateMinMax is
-            ' False.
-            If validateMinMax = True Then
+            ' True.
+            If validateMinMax = False Then
             ElseIf newDate >= _minDate And newDate <= _maxDate Then
             Else
                 Me.DateTextBox.Select(0, Me.DateTextBox.Text.Length)
@@ -288,18 +288,18 @@ Partial Public Class VSDateTimeBox
         Dim location As Point
         Dim buttonRect As Rectangle
 
-        buttonRect = Me.RectangleToScreen(_buttonBounds)
+        buttonRect = Me.RectangleToScreen(BtnBounds)
         workingArea = SystemInformation.WorkingArea
         location = New Point
         ' Shifts the pop-up left or up so it stays within the working area instead of running past
         ' its right or bottom edge.
-        If buttonRect.Left + FormSize.Width > workingArea.Width Then
-            location.X = workingArea.Width - FormSize.Width
+        If buttonRect.Left + FormSize.Width > workingArea.Right Then
+            location.X = workingArea.Right - FormSize.Width
         Else
             location.X = buttonRect.Left
         End If
-        If buttonRect.Top + FormSize.Height > workingArea.Height Then
-            location.Y = workingArea.Height - FormSize.Height
+        If buttonRect.Top + FormSize.Height > workingArea.Bottom Then
+            location.Y = workingArea.Bottom - FormSize.Height
         Else
             location.Y = buttonRect.Top
         End If
