@@ -73,7 +73,8 @@ Partial Public Class VSDateTimeBox
 
 #Region "Redimensionnement"
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
-        ' Resizing only invalidates; layout is recomputed in OnPaint.
+        MyBase.OnResize(e)
+        ' Beyond the base handling, resizing only invalidates; layout is recomputed in OnPaint.
         Invalidate()
     End Sub
 #End Region
