@@ -982,6 +982,7 @@ Public Class VSDiagram1
         Set(ByVal _ArrowHeight As Integer)
 
             DX_ArrowHeight = _ArrowHeight
+            Draw_Painted = False
 
         End Set
     End Property
@@ -996,6 +997,7 @@ Public Class VSDiagram1
         Set(ByVal _StackSpacing As Integer)
 
             FX_StackSpacing = _StackSpacing
+            Draw_Painted = False
 
         End Set
     End Property
