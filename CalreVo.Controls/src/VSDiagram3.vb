@@ -559,7 +559,6 @@ Partial Public Class VSDiagramLink
 
     Private Sub DrawLink(ByVal g As Graphics)
 
-        Dim AdjArrowCap As New System.Drawing.Drawing2D.AdjustableArrowCap(4, 5)
         Dim r As Rectangle
 
         Using MyPen As Pen = New Pen(_LinkColor, 1)
