@@ -359,6 +359,7 @@ Public Class VSDurationBox
         End Get
         Set(ByVal Value As eDurationBoxUnit)
             _boxUnit = Value
+            ApplyInternalData()
         End Set
     End Property
 
@@ -594,6 +595,7 @@ Public Class VSDurationBox
         End Get
         Set(ByVal Value As Color)
             Me._lineColor = Value
+            Me.Invalidate()
         End Set
     End Property
 
@@ -710,6 +712,7 @@ Public Class VSDurationBox
     End Sub
 
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
+        MyBase.OnResize(e)
         ' Layout is recomputed only in OnPaint through UpdateControlSize, so a resize just
         ' requests a repaint.
         Invalidate()
