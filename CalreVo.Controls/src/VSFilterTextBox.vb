@@ -523,6 +523,7 @@ Partial Public Class VSFilterTextBox
         Dim strResult As String
         Dim lintIndex As Integer
         Dim lintMaxIndex As Integer
+        Dim lintLength As Integer
 
         strResult = p_strExpression
 
@@ -530,6 +531,8 @@ Partial Public Class VSFilterTextBox
         lintMaxIndex = strResult.Length - 2
 
         Do While lintIndex > -1 AndAlso lintIndex < lintMaxIndex
+
+            lintLength = strResult.Length
 
             If lintIndex > 2 Then
 
@@ -569,7 +572,8 @@ Partial Public Class VSFilterTextBox
 
             End If
 
-            lintIndex = p_strExpression.IndexOf(StringTable.cmj(46433), lintIndex + 1)
+            lintIndex = strResult.IndexOf(StringTable.cmj(46433), lintIndex + 1 + strResult.Length - lintLength)
+            lintMaxIndex = strResult.Length - 2
 
         Loop
 
