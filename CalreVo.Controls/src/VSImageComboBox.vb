@@ -64,7 +64,7 @@ Public Class VSImageComboBox
     End Property
 
     <System.ComponentModel.Category("Box"), _
-    System.ComponentModel.DefaultValue(False), _
+    System.ComponentModel.DefaultValue(""), _
     System.ComponentModel.Description("Indique le texte forcé de l'élément dont ValueMember='0'.")> _
      Public Property Item0Text() As String
         Get
@@ -96,7 +96,7 @@ Public Class VSImageComboBox
     Private Function DrawImageItem(ByVal gr As Graphics, ByVal rc As Rectangle, ByVal itemindex As Integer) As Integer
         Dim r As New Rectangle()
         ' Items with no matching image get the same 2-pixel margin as when images are hidden.
-        If itemindex < 0 Or itemindex >= m_Images.Images.Count Then
+        If m_Images Is Nothing OrElse (itemindex < 0 Or itemindex >= m_Images.Images.Count) Then
             Return 2
         End If
         Dim img As Image = m_Images.Images(itemindex)
@@ -204,6 +204,7 @@ Public Class VSImageComboBox
 
 #Region "Méthodes de gestion de la taille, et du dessin"
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
+        MyBase.OnResize(e)
         Me.Invalidate()
     End Sub
 
