@@ -27,7 +27,7 @@ Imports System.ComponentModel
 
     'Properties
 
-    <DefaultValue(10)> Public Property ButtonSpacing() As Integer
+    <DefaultValue(1)> Public Property ButtonSpacing() As Integer
         Get
             Return mButtonSpacing
         End Get
