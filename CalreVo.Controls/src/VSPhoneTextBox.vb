@@ -477,7 +477,7 @@ FindLangageInfos_Exit:
             Next
             If _PhoneFormatDigits.Trim = ("x") Then
                 If nationalNum.StartsWith("x") Then
-                    nationalNum = nationalNum.Substring(3).Trim
+                    nationalNum = nationalNum.Substring(1).Trim
                 ElseIf nationalNum.StartsWith(" ") Then
                     nationalNum = nationalNum.Substring(1).Trim
                 End If
