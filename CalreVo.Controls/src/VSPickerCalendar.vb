@@ -57,8 +57,7 @@ Public Class VSPickerCalendar
     End Sub
 
     ''' <summary>
-    ''' Unhooks each handler before disposing its object. Only objects created by an earlier
-    ''' show call are released.
+    ''' Unhooks each handler before disposing its object. Objects not yet created are skipped.
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         If Me.mcalhost IsNot Nothing Then
@@ -78,6 +77,10 @@ Public Class VSPickerCalendar
             RemoveHandler Me.frmDropCalendar.FormClosing, AddressOf Me.FrmModClosing
             RemoveHandler Me.frmDropCalendar.KeyDown, AddressOf Me.FrmEsc
             Me.frmDropCalendar.Dispose()
+        End If
+        If Me.toolDropCalendar IsNot Nothing Then
+            RemoveHandler Me.toolDropCalendar.Closing, AddressOf Me.DropClosing
+            Me.toolDropCalendar.Dispose()
         End If
     End Sub
 
@@ -229,7 +232,6 @@ Public Class VSPickerCalendar
                 .MaxDate = Me.m_maxdate
                 .BackColor = Me.m_backcolor
                 .ForeColor = Me.m_forecolor
-                .BackColor = SystemColors.Info
                 .Culture = CType(CultureInfo.CurrentCulture.Clone(), CultureInfo)
                 .CultureCalendar = .Culture.DateTimeFormat.Calendar
                 .SelectionMode = CType(0, MonthCalendarSelectionMode)
@@ -239,6 +241,7 @@ Public Class VSPickerCalendar
             AddHandler Me.mcaltemp.DateChanged, AddressOf Me.CalDateChanged
             AddHandler Me.mcaltemp.GotFocus, AddressOf Me.GotFocus
             AddHandler Me.mcaltemp.LostFocus, AddressOf Me.GotFocus
+            AddHandler Me.mcaltemp.DblClicked, AddressOf Me.DblDateClicked
             Me.mcalhost = Me.mcaltemp.getCalendarHost()
             AddHandler Me.mcalhost.LostFocus, AddressOf Me.DroppedOut
             AddHandler Me.mcalhost.GotFocus, AddressOf Me.GotFocus
@@ -252,6 +255,8 @@ Public Class VSPickerCalendar
         ' to the current one.
         If Me.toolDropCalendar IsNot Nothing Then
             RemoveHandler Me.toolDropCalendar.Closing, AddressOf Me.DropClosing
+            Me.toolDropCalendar.Items.Remove(Me.mcalhost)
+            Me.toolDropCalendar.Dispose()
         End If
         Me.toolDropCalendar = New ToolStripDropDown
         Me.toolDropCalendar.Padding = New Padding(0, 0, 0, -2)
@@ -294,7 +299,6 @@ Public Class VSPickerCalendar
                 .MaxDate = Me.m_maxdate
                 .BackColor = Me.m_backcolor
                 .ForeColor = Me.m_forecolor
-                .BackColor = SystemColors.Info
                 .Culture = CType(CultureInfo.CurrentCulture.Clone(), CultureInfo)
                 .CultureCalendar = .Culture.DateTimeFormat.Calendar
                 .SelectionMode = CType(0, MonthCalendarSelectionMode)
@@ -304,7 +308,7 @@ Public Class VSPickerCalendar
             AddHandler Me.mcaltemp.DateChanged, AddressOf Me.CalDateChanged
             AddHandler Me.mcaltemp.GotFocus, AddressOf Me.GotFocus
             AddHandler Me.mcaltemp.LostFocus, AddressOf Me.GotFocus
-            ' DblClicked is hooked only if the calendar is first created by ShowModal.
+            ' DblClicked is hooked by whichever show method first creates the calendar.
             AddHandler Me.mcaltemp.DblClicked, AddressOf Me.DblDateClicked
             Me.mcalhost = Me.mcaltemp.getCalendarHost()
             AddHandler Me.mcalhost.LostFocus, AddressOf Me.DroppedOut
@@ -502,6 +506,7 @@ Public Class VSPickerCalendar
             Return
         End If
         Me.toolDropCalendar.Close(ToolStripDropDownCloseReason.ItemClicked)
+        RaiseEvent DateSelected(Me, New DateRangeEventArgs(Me.m_currentdate, Me.m_currentdate))
     End Sub
 
     Private Sub DayClicked(ByVal sender As Object, ByVal e As DateEventArgs)
