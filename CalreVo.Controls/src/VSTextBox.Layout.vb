@@ -261,6 +261,7 @@ Partial Public Class VSTextBox
             Else
                 e = New Pen(Color.Black, 1)
                 c.DrawRectangle(e, _leftButtonBounds)
+                e.Dispose()
             End If
         End If
         If (_hasSecondaryButton = True) Then
@@ -276,6 +277,7 @@ Partial Public Class VSTextBox
             Else ' No default button image
                 e = New Pen(Color.Black, 1)
                 c.DrawRectangle(e, _clientBounds)
+                e.Dispose()
             End If
         End If
         If (_hasTertiaryButton = True) Then
@@ -292,6 +294,7 @@ Partial Public Class VSTextBox
             Else
                 e = New Pen(Color.Black, 1)
                 c.DrawRectangle(e, _cellBounds)
+                e.Dispose()
             End If
         End If
     End Sub
@@ -357,9 +360,13 @@ Partial Public Class VSTextBox
 
     Private Function TextToLong(c As String) As Long
         ' The text is rounded at _decimalPlaces first, then Convert.ToInt64 rounds half to
-        ' even: 2.5 gives 2 and 3.5 gives 4. A value beyond the Long range throws
-        ' OverflowException here, outside TextToDouble's catch.
-        Return Convert.ToInt64(TextToDouble(c))
+        ' even: 2.5 gives 2 and 3.5 gives 4. A value beyond the Long range gives 0, as
+        ' rejected text does in TextToDouble.
+        Try
+            Return Convert.ToInt64(TextToDouble(c))
+        Catch ex As OverflowException
+            Return 0
+        End Try
     End Function
 
     ''' <summary>
