@@ -104,6 +104,7 @@ Partial Public Class VSTextBox
             Case True
                 InnerBox.BackColor = _boxRoBackColor
                 InnerBox.ForeColor = _borderColor
+                If _contextMenu IsNot Nothing Then _contextMenu.Dispose()
                 _contextMenu = New ContextMenuStrip
                 ' _contextMenuItemText is shared by all instances and must not be Nothing here. An
                 ' empty string falls back to the StringTable label.
@@ -359,8 +360,9 @@ Partial Public Class VSTextBox
             Return InnerBox.Text
         End Get
         Set(ByVal Value As String)
-            f_Valider_Saisie(Value)
-            ParseText(Value)
+            If f_Valider_Saisie(Value) Then
+                ParseText(Value)
+            End If
         End Set
     End Property
 
