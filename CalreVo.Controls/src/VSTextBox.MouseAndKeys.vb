@@ -44,6 +44,7 @@ Partial Public Class VSTextBox
     End Sub
 
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
+        MyBase.OnResize(e)
         ' Redessin du contrôle
         Me.Invalidate()
     End Sub
@@ -253,7 +254,7 @@ Partial Public Class VSTextBox
             Else
                 ' Sinon, on déclenche la routine traitant l'événement Validating 
                 '   associé au contrôle d'origine
-                RaiseEvent Validating(c, e)
+                RaiseEvent Validating(Me, e)
 
                 If e.Cancel Then Exit Sub
 
@@ -298,15 +299,20 @@ Partial Public Class VSTextBox
 
     Private Sub ParseValue(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
         ' Empty text becomes 0 even when DesiredType is String, because this test runs before the
-        ' type check. Otherwise Val reads a leading number and always uses a period as the decimal
-        ' point, so Val("12.5abc") gives 12.5 and Val("1,5") gives 1.
+        ' type check. Otherwise the text is read with the control's number format; when that fails,
+        ' Val reads a leading number with a period as the decimal point, so "12.5abc" gives 12.5.
         If e.Value = "" Then
             e.Value = 0
             Exit Sub
         End If
 
         If e.DesiredType IsNot GetType(String) Then
-            e.Value = Val(e.Value)
+            Dim d As Double
+            If Double.TryParse(CStr(e.Value), System.Globalization.NumberStyles.Number, _numberFormat, d) Then
+                e.Value = d
+            Else
+                e.Value = Val(e.Value)
+            End If
         End If
 
     End Sub
