@@ -113,6 +113,16 @@ Partial Public Class VSTextBox
         If disposing AndAlso _components IsNot Nothing Then
             _components.Dispose()
         End If
+        If disposing Then
+            If _stringFormat IsNot Nothing Then _stringFormat.Dispose()
+            If _backImage IsNot Nothing Then _backImage.Dispose()
+            If _disabledImage IsNot Nothing Then _disabledImage.Dispose()
+            If _iconImage IsNot Nothing Then _iconImage.Dispose()
+            _stringFormat = Nothing
+            _backImage = Nothing
+            _disabledImage = Nothing
+            _iconImage = Nothing
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
@@ -175,18 +185,18 @@ Partial Public Class VSTextBox
         Dim workArea As Rectangle = SystemInformation.WorkingArea
         Dim result As New Point()
 
-        ' This compares against the working area's width and height, not its Right and Bottom,
-        ' so it assumes the working area starts at 0,0.
-        If screenBounds.Left + popupSize.Width <= workArea.Width Then
+        ' This compares against the working area's Right and Bottom, so it also holds when the
+        ' working area does not start at 0,0.
+        If screenBounds.Left + popupSize.Width <= workArea.Right Then
             result.X = screenBounds.Left
         Else
-            result.X = workArea.Width - popupSize.Width
+            result.X = workArea.Right - popupSize.Width
         End If
 
         ' When the pop-up would run past the bottom, it is lifted so its bottom edge meets the
-        ' working area's height.
-        If screenBounds.Top + popupSize.Height > workArea.Height Then
-            result.Y = workArea.Height - popupSize.Height
+        ' working area's bottom.
+        If screenBounds.Top + popupSize.Height > workArea.Bottom Then
+            result.Y = workArea.Bottom - popupSize.Height
         Else
             result.Y = screenBounds.Top
         End If
