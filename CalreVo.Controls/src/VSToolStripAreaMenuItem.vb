@@ -111,7 +111,7 @@ Public Class VSToolStripAreaMenuItem
 
         For i = 0 To c
             'BEGIN
-            v_sf = pe.Graphics.MeasureString(Me.m_Area(i).Text, Font)
+            v_sf = pe.Graphics.MeasureString(Me.m_Area(i).Text, Me.m_Area(i).Font)
 
             ' The Single width is rounded to Integer on assignment. For example, 57.6 becomes 58.
             Me.m_altLeftCtrl = Math.Max(Me.m_altLeftCtrl, v_sf.Width)
