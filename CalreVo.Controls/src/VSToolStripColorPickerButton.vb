@@ -84,6 +84,7 @@ Class VSToolStripColorPickerButton : Inherits ToolStripDropDownButton
     Public Sub InitializeColorPicker()
         ' Layout, sizes and items are read only here, so later changes to Colors or the layout
         ' properties show only after another call, which builds a new drop-down.
+        Dim previousDropDown As ToolStripDropDown = ColorDropDown
         ColorDropDown = New ToolStripDropDown
 
         If Not Me.IsHorizontal Then
@@ -126,6 +127,7 @@ Class VSToolStripColorPickerButton : Inherits ToolStripDropDownButton
         Next
 
         Me.DropDown = ColorDropDown
+        If previousDropDown IsNot Nothing AndAlso previousDropDown IsNot ColorDropDown Then previousDropDown.Dispose()
 
     End Sub
     ''' <summary>
