@@ -24,6 +24,7 @@ Public Class VSTreeView
     Private m_SelectedNodesList As List(Of TreeNode)
     Private m_EnableMultiSelection As Boolean
     Private m_LastSelectedNode As TreeNode
+    Private m_InSelectedNodeSetter As Boolean
 
     'Dictionnaire contenant les couleurs de backcolor initiales des nodes sélectionnés
     ' Cela per^pet, lors de la diselection, de restaurer les propriétés initiales des nodes
@@ -94,8 +95,14 @@ Public Class VSTreeView
         End Get
         Set(ByVal value As TreeNode)
 
-            'Donne d'abord le focus à la nouvelle sélection, c'est à dire remplacement l'ancienne.
-            MyBase.SelectedNode = value
+            'Donne d'abord le focus à la nouvelle sélection.
+            Me.m_InSelectedNodeSetter = True
+            Try
+                MyBase.SelectedNode = value
+            Finally
+                Me.m_InSelectedNodeSetter = False
+            End Try
+            Me.m_LastSelectedNode = value
 
             'Boleéne adonnance nos tests ( pour éviter un affreux chainon sous Vs )
             Dim ValueExistInSelectedNodesList As Boolean = Me.m_SelectedNodesList.Contains(value)
@@ -223,6 +230,7 @@ Public Class VSTreeView
 
     Protected Overrides Sub OnAfterSelect(ByVal e As TreeViewEventArgs)
         MyBase.OnAfterSelect(e)
+        If Me.m_InSelectedNodeSetter Then Return
 
         'Récupération des status CTRL / SHIFT des touches.
         Dim CtrlDown As Boolean = (Control.ModifierKeys = Keys.Control)
