@@ -530,12 +530,14 @@ Public Class frmAdminClient
     Try
       If _
           Me.gri_ListeModif.TableStyles.Count > 0 Then
-        For Each ogridColumn As DataGridColumnStyle In _
-            Me.gri_ListeModif.TableStyles(0).GridColumnStyles
-          If _
-              TypeOf ogridColumn Is VSDataGridTextBoxColumn Then
-            RemoveHandler CType(ogridColumn, VSDataGridTextBoxColumn).CellFormat, AddressOf Me.Modif_FormatterCellules
-          End If
+        For Each oTableStyle As DataGridTableStyle In Me.gri_ListeModif.TableStyles
+          For Each ogridColumn As DataGridColumnStyle In _
+              oTableStyle.GridColumnStyles
+            If _
+                TypeOf ogridColumn Is VSDataGridTextBoxColumn Then
+              RemoveHandler CType(ogridColumn, VSDataGridTextBoxColumn).CellFormat, AddressOf Me.Modif_FormatterCellules
+            End If
+          Next
         Next
       End If
     Catch
