@@ -96,4 +96,21 @@ Public Class MainWindowTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub TheDestructionDialogOpensOnAnnulerSoEnterKeepsTheBase()
+        ' The user presses Enter as soon as it opens: the button that has the focus is clicked.
+        Dim lBouton As String = ""
+        Dim lResultat As DialogResult
+        Using lDialogue As New frmDialogDestruction
+            lDialogue.Formulaire_Configurer("ReflexClient_Essai", False)
+            Fenetres(Sub() lResultat = lDialogue.ShowDialog(),
+                     p_Pilote:=Sub(f)
+                                   lBouton = If(f.ActiveControl Is Nothing, "", f.ActiveControl.Name)
+                                   If TypeOf f.ActiveControl Is Button Then CType(f.ActiveControl, Button).PerformClick() Else f.Close()
+                               End Sub)
+        End Using
+        Assert.Equal("btn_Annuler", lBouton)
+        Assert.Equal(DialogResult.Cancel, lResultat)
+    End Sub
+
 End Class
