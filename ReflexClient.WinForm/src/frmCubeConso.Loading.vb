@@ -500,8 +500,10 @@ Partial Public Class frmCubeConso
 
         Dim myTestEnv As Byte
         If g_AppLayer.Type_Base_Consolidation = eTypeBaseConsolidation.ERP Then
-            ' CByte throws an OverflowException above 255. A value of 0 counts as not filled in.
-            myTestEnv = CByte(txt_Id_Env_Source_Distant.GetIntegerValue)
+            ' An identifier outside 0 to 255 is left at 0. A value of 0 counts as not filled in.
+            If txt_Id_Env_Source_Distant.GetIntegerValue >= 0 AndAlso txt_Id_Env_Source_Distant.GetIntegerValue <= Byte.MaxValue Then
+                myTestEnv = CByte(txt_Id_Env_Source_Distant.GetIntegerValue)
+            End If
         Else
             myTestEnv = 1
         End If
