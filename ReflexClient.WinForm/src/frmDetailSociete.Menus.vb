@@ -1036,7 +1036,7 @@ Partial Public Class frmDetailSociete
                         f_Communes_Charger_par_Code_Postal(True)
                     End If
                 End If
-                f_Communes_Chercher_Ville()
+                If txt_Ville.Text.Length > 0 Then f_Communes_Chercher_Ville()
             End If
         End If
 
