@@ -111,6 +111,8 @@ Public Class frmDialogOpportConc
                 'Erreur dans Saisie , on ne ferme pas le formulaire
                 '-------------------------------------------------
                 Me._Btn_OK_clic = False
+                Me._Id_Societe_Zoom = 0
+                Me._Id_Contact_Zoom = 0
                 ' Keeps the dialog open so the user can correct the input shown by validation or
                 ' by the save error.
                 e.Cancel = True
@@ -155,6 +157,7 @@ Public Class frmDialogOpportConc
         'Déclaration de la couche Application
         '------------------------------------
         Me._SaisieEnregistree = False
+        Me._Btn_Escape_clic = False
         ' Zoom ids are reset on every configuration, so a reused dialog does not hand back an old
         ' request.
         Me._Id_Societe_Zoom = 0
