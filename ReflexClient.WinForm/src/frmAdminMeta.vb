@@ -1131,6 +1131,8 @@ Public Class frmAdminMeta
 
 		' ___3 Terminaison
 		If Not blnOK Then
+			_frmSynchro.Close()
+			_frmSynchro.Dispose()
 			MsgBox(g_Local.GetText(Asy.IdRes, "_#2088", "L'initialisation de l'administration des paramètres s'est terminée en erreur !") & Environment.NewLine & _AppSynchro.CompteRendu_Session, MsgBoxStyle.Exclamation, "")
 		End If
 
