@@ -658,7 +658,7 @@ Partial Public Class frmListe
             End If
         Next
         ' The page-break field is required only when a break column is chosen.
-        If cbo_PageBreak.SelectedIndex > 0 Then
+        If cbo_PageBreak.SelectedIndex > -1 Then
             'Requiert le champ pour la rupture
             _dt_ChampRef.RequireField(cbo_PageBreak.SelectedValueMember)
         End If
