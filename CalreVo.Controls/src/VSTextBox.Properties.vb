@@ -15,12 +15,12 @@ Partial Public Class VSTextBox
             Return InnerBox.SelectedText
         End Get
         Set(ByVal Value As String)
-            ' The selection is replaced first, then f_Valider_Saisie receives only the inserted
-            ' fragment, not the full resulting text.
+            ' The selection is replaced first, then f_Valider_Saisie receives the full resulting
+            ' text, not only the inserted fragment.
             InnerBox.SelectedText = Value
             ' Validation runs even when the control is read-only, since this setter does not check
             ' _readOnly.
-            f_Valider_Saisie(Value)
+            f_Valider_Saisie(InnerBox.Text)
         End Set
     End Property
 
