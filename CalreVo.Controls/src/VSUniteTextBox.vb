@@ -384,7 +384,7 @@ Partial Public Class VSUniteTextBox
         End Get
         Set(ByVal Value As String)
             InnerTextBox.SelectedText = Value
-            f_Valider_Saisie(Value)
+            f_Valider_Saisie(InnerTextBox.Text)
         End Set
     End Property
     ''' <summary>
