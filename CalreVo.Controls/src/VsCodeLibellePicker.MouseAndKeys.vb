@@ -31,10 +31,12 @@ Partial Public Class VsCodeLibellePicker
         Call LayoutNormalImageRect()
         Call AffichageDetail(pe.Graphics)
         Call PaintControl(pe.Graphics)
+        MyBase.OnPaint(pe)
     End Sub
 
     ' Evénement de resize
     Protected Overrides Sub OnResize(ByVal e As EventArgs)
+        MyBase.OnResize(e)
         Me.Invalidate()
     End Sub
 
