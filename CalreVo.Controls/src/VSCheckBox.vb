@@ -499,9 +499,11 @@ Public Property [ReadOnly]() As Boolean
         ResizeChildControls()
         OnPaintChkBx(pe.Graphics)
         OnPaintActiveButtons(pe.Graphics)
+        MyBase.OnPaint(pe)
     End Sub
 
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
+        MyBase.OnResize(e)
         ' The layout is recalculated in OnPaint, so a resize only has to request a repaint.
         Me.Invalidate()
     End Sub
