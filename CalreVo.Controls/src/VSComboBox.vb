@@ -1061,12 +1061,14 @@ Public Class VSComboBox
         Build_Libelle(pe.Graphics)
         Build_BoutonsRect()
         Build_Boutons(pe.Graphics)
+        MyBase.OnPaint(pe)
     End Sub
 
     ''' <summary>
     ''' Every resize repaints, and the layout is recomputed in OnPaint.
     ''' </summary>
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
+        MyBase.OnResize(e)
         Invalidate()
     End Sub
 
