@@ -2012,6 +2012,7 @@ LabelError:
         Call f_CheckBox()
         Call f_DrawLabel(pe.Graphics)
         Call f_DrawUnitText(pe.Graphics)
+        MyBase.OnPaint(pe)
     End Sub
     ''' <summary>
     ''' Gere la notification de tous les controles pour lesquels un redimensionnement doit être effectué
@@ -2019,6 +2020,7 @@ LabelError:
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Protected Overrides Sub OnResize(ByVal e As EventArgs)
+        MyBase.OnResize(e)
         ' Layout is worked out in OnPaint, so a resize only needs a repaint.
         Invalidate()
     End Sub
