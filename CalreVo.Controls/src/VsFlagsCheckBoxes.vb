@@ -330,9 +330,11 @@ ComponentModel.Description("Fonte du libellé.")> _
         Me.ResizeBasedOnParentsScale()
         Me.OrganiseControls()
         Me.DrawLabel(pe.Graphics)
+        MyBase.OnPaint(pe)
     End Sub
 
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
+        MyBase.OnResize(e)
         ' Only repaints here, because positions are recomputed in OnPaint.
         Invalidate()
     End Sub
