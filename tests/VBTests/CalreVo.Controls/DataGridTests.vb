@@ -85,4 +85,19 @@ Public Class DataGridTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CsvWriterQuotesATextThatHoldsALineBreak()
+        Dim lFichier = IO.Path.GetTempFileName()
+        Try
+            Dim lCsv As New VSCtlCSVStreamWriter(lFichier, ";")
+            lCsv.AddValue("Durand")
+            lCsv.AddValue("12 rue Haute" & vbCrLf & "Lyon")
+            lCsv.NewLine()
+            lCsv.Close()
+            Assert.Equal("Durand;""12 rue Haute" & vbCrLf & "Lyon""" & Environment.NewLine, IO.File.ReadAllText(lFichier))
+        Finally
+            IO.File.Delete(lFichier)
+        End Try
+    End Sub
+
 End Class
