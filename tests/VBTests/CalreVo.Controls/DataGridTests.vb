@@ -100,4 +100,17 @@ Public Class DataGridTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PrintCellDrawsTheValueWithLiveBrushes()
+        Using f As New Form()
+            Dim lGrid = Grille(f, New DataView(Clients()))
+            Dim lCol = CType(lGrid.TableStyles(0).GridColumnStyles(0), VSDataGridTextBoxColumn)
+            Using bmp As New Bitmap(200, 40), g = Graphics.FromImage(bmp)
+                Dim lCellule As New Rectangle(0, 0, 150, 0)
+                lCol.PrintCell(g, lCellule, "Durand", 0)
+                Assert.True(lCellule.Height > 0)
+            End Using
+        End Using
+    End Sub
+
 End Class
