@@ -113,4 +113,19 @@ Public Class DataGridTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FilterBarLetsGoOfAGridWithACheckBoxColumn()
+        Using f As New Form()
+            Dim t = Clients()
+            t.Columns.Add("actif", GetType(Boolean))
+            Dim lGrid = Grille(f, New DataView(t))
+            lGrid.TableStyles(0).GridColumnStyles.Add(New DataGridBoolColumn With {.MappingName = "actif"})
+            Dim lBarre As New VSDataGridFilterBar()
+            f.Controls.Add(lBarre)
+            lBarre.DataGrid = lGrid
+            lBarre.DataGrid = Nothing
+            Assert.Null(lBarre.DataGrid)
+        End Using
+    End Sub
+
 End Class
