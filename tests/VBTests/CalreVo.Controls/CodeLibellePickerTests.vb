@@ -29,4 +29,24 @@ Public Class CodeLibellePickerTests
         Assert.Equal(Color.Salmon, p.BoxBackColor)
     End Sub
 
+    <Fact>
+    Public Sub DecimalBoxWritesTheFractionTypedWithAComma()
+        EnFrancais(Sub()
+                       Dim t As New DataTable("tarifs")
+                       t.Columns.Add("prix", GetType(Double))
+                       t.Rows.Add(0.0)
+                       Using f As New Form()
+                           Dim p As New VsCodeLibellePicker With {.BoxDataType = eTextBoxDataType.Decimal}
+                           f.Controls.Add(p)
+                           p.BindData(t, "prix")
+                           f.Show()
+                           ' The box the user types the value into.
+                           Dim lSaisie = CType(GetType(VsCodeLibellePicker).GetProperty("CodeTextBox", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(p), TextBox)
+                           lSaisie.Text = "12,5"
+                           p.DataBindings(0).WriteValue()
+                           Assert.Equal(12.5, CDbl(t.Rows(0)("prix")))
+                       End Using
+                   End Sub)
+    End Sub
+
 End Class
