@@ -58,6 +58,16 @@ Public Class TextBoxTests
                    End Sub)
     End Sub
 
+    <Fact>
+    Public Sub RefusedTextSetFromCodeLeavesTheValueAsItWas()
+        EnFrancais(Sub()
+                       Dim lBox As New NumberBox With {.BoxDataType = eTextBoxDataType.Integer, .MinValue = 1, .MaxValue = 100}
+                       Dim lAvant = lBox.BoxText
+                       Assert.Single(MessagesFermes(Sub() lBox.Text = "500"))
+                       Assert.Equal(lAvant, lBox.BoxText)
+                   End Sub)
+    End Sub
+
     Private Shared Function Pays() As DataTable
         Dim t As New DataTable("pays")
         For Each c In {"code", "name", "callingCode", "phoneFormat"}
