@@ -68,6 +68,13 @@ Public Class TextBoxTests
                    End Sub)
     End Sub
 
+    <Fact>
+    Public Sub IntegerBoxTakesANumberBeyondTheLongRangeWithoutThrowing()
+        Dim lBox As New NumberBox With {.BoxDataType = eTextBoxDataType.Integer}
+        lBox.BoxText = "99999999999999999999"
+        Assert.Equal(0, lBox.GetIntegerValue())
+    End Sub
+
     Private Shared Function Pays() As DataTable
         Dim t As New DataTable("pays")
         For Each c In {"code", "name", "callingCode", "phoneFormat"}
