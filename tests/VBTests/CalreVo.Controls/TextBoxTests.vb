@@ -108,6 +108,18 @@ Public Class TextBoxTests
     End Sub
 
     <Fact>
+    Public Sub PhoneNumberInThePlainXPatternKeepsItsDigitsWhenFormattedAgain()
+        Dim lPays = Pays()
+        lPays.Rows.Add("LU", "Luxembourg", "352", "x", 0, 0)
+        Dim lBox As New PhoneBox With {.CountryTable = lPays, .DefaultCountryCode = "FR"}
+        lBox.BoxText = "+352 123456"
+        lBox.Format()
+        Assert.Equal("(+352 x123456", lBox.BoxText)
+        lBox.Format()
+        Assert.Equal("(+352 x123456", lBox.BoxText)
+    End Sub
+
+    <Fact>
     Public Sub PhoneNumberTooShortForItsCountryIsShownInRed()
         Dim lBox As New PhoneBox With {.CountryTable = Pays(), .DefaultCountryCode = "FR"}
         lBox.BoxText = "06 12"
