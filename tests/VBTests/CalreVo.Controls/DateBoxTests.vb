@@ -8,6 +8,9 @@ Public Class DateBoxTests
         Public Function Valide() As Boolean
             Return f_Valider_Saisie(False)
         End Function
+        Public Function ValideDansLesBornes() As Boolean
+            Return f_Valider_Saisie()
+        End Function
     End Class
 
     <Fact>
@@ -20,6 +23,20 @@ Public Class DateBoxTests
                        Assert.True(lBox.Valide())
                        Assert.Equal(New Date(Today.Year, 12, 3), lBox.BoxDate)
                        Assert.Equal("03/12/" & Today.Year, lBox.Text)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DateBeyondTheLastAllowedDateIsRefused()
+        EnFrancais(Sub()
+                       ' The session sets this shared text at start; the refusal message is built from it.
+                       VSDateTimeBox.Msg_MinMax = "La date doit être comprise entre {0} et {1}"
+                       Dim lBox As New DateBox With {.BoxDate = New Date(2024, 7, 14)}
+                       lBox.Controls.OfType(Of TextBox).First(Function(t) t.Text = lBox.Text).Text = "01/01/3000"
+                       Dim lValide As Boolean
+                       Assert.Single(MessagesFermes(Sub() lValide = lBox.ValideDansLesBornes()))
+                       Assert.False(lValide)
+                       Assert.Equal(New Date(2024, 7, 14), lBox.BoxDate)
                    End Sub)
     End Sub
 
