@@ -128,4 +128,12 @@ Public Class DataGridTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub LiteDecimalColumnShowsItsDecimalDigits()
+        EnFrancais(Sub()
+                       Dim lCol As New VSDataGridViewLiteTextBoxColumn With {.ColumnType = VSDataGridViewLiteTextBoxColumn.eTextBoxColumnType.Decimal, .DecimalDigits = 2}
+                       Assert.Equal("3,14", lCol.FormatCell(CObj(3.14159D)))
+                   End Sub)
+    End Sub
+
 End Class
