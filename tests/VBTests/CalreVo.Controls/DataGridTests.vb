@@ -136,4 +136,11 @@ Public Class DataGridTests
                    End Sub)
     End Sub
 
+    <Fact>
+    Public Sub GridViewFilterBarRefreshedBeforeAnyGridStaysEmpty()
+        Dim lBarre As New VSDataGridViewFilterBar()
+        lBarre.Refresh()
+        Assert.Equal("", lBarre(0))
+    End Sub
+
 End Class
