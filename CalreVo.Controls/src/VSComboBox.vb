@@ -260,6 +260,7 @@ Public Class VSComboBox
             If _ButtonLeft_image Is Nothing Then
                 p = New Pen(Color.Black, 1)
                 g.DrawRectangle(p, ButtonLeft_Rect)
+                p.Dispose()
             Else
                 If _ButtonLeft_Pushed Then
                     ColorManager.DrawButtonHighlight(g, ButtonLeft_Rect, False, VSColorManager.HighlightMode.Pushed)
@@ -275,6 +276,7 @@ Public Class VSComboBox
             If _ButtonRight_image Is Nothing Then
                 p = New Pen(Color.Black, 1)
                 g.DrawRectangle(p, ButtonRight_Rect)
+                p.Dispose()
             Else
                 If _ButtonRight_Pushed Then
                     ColorManager.DrawButtonHighlight(g, ButtonRight_Rect, False, VSColorManager.HighlightMode.Pushed)
