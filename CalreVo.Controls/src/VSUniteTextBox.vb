@@ -202,8 +202,8 @@ Partial Public Class VSUniteTextBox
 #End Region
 #Region "PROPRIETES SPECIFIQUES DU CONTROLE"
     ''' <summary>
-    ''' Setting Text validates first, which may show the message box. The text is then normalized
-    ''' and stored whatever the validation result.
+    ''' Setting Text validates first, which may show the message box. Only accepted text is then
+    ''' normalized and stored.
     ''' </summary>
     <System.ComponentModel.Browsable(False), System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)>
     Public Shadows Property Text() As String
@@ -213,8 +213,9 @@ Partial Public Class VSUniteTextBox
             Return InnerTextBox.Text
         End Get
         Set(ByVal Value As String)
-            f_Valider_Saisie(Value)
-            f_ValueSetFromBoxtext(Value)
+            If f_Valider_Saisie(Value) Then
+                f_ValueSetFromBoxtext(Value)
+            End If
         End Set
     End Property
     ''' <summary>
