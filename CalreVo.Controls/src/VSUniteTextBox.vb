@@ -2165,7 +2165,7 @@ LabelError:
             If f_Valider_Saisie(InnerTextBox.Text, _BoxContenuValeurControl) Then
                 ' External Validating runs only for text that passed the built-in check.
                 ' Cancelling there skips ValidatingValue.
-                RaiseEvent Validating(sender, e)
+                RaiseEvent Validating(Me, e)
                 If e.Cancel Then
                     Exit Sub
                 End If
