@@ -996,6 +996,7 @@ Partial Public Class VSUniteTextBox
             Me.SetStyle(ControlStyles.Selectable, False)
             InnerTextBox.BackColor = _BoxReadOnlyBackColor
             InnerTextBox.ForeColor = _BoxReadOnlyForeColor
+            If _boxContextMenu IsNot Nothing Then _boxContextMenu.Dispose()
             _boxContextMenu = New ContextMenuStrip
             ' A non-empty shared label replaces the built-in copy caption.
             If _Msg_Copy.Length > 0 Then
