@@ -109,8 +109,9 @@ Partial Public Class VsCodeLibellePicker
                 CodeTextBox.BackColor = _boxRoBackColor
                 CodeTextBox.ForeColor = _boxRoForeColor
 
-                ' A new menu is built on every switch to read-only, replacing the one the text
-                ' box held. Switching back detaches it from the text box.
+                ' A new menu is built on every switch to read-only, replacing and releasing the
+                ' one the text box held. Switching back detaches it from the text box.
+                If _contextMenu IsNot Nothing Then _contextMenu.Dispose()
                 _contextMenu = New ContextMenuStrip
                 ' Msg_Copy is shared by every instance. When it is non-empty it overrides the
                 ' sCopy caption for the copy entry.
