@@ -827,8 +827,8 @@ Public Class VSComboBox
         Dim screenBounds As Rectangle = Me.RectangleToScreen(BtnBounds)
         Dim workingArea As Rectangle = SystemInformation.WorkingArea
         Dim location As Point
-        location.X = If(screenBounds.Left + FormSize.Width > workingArea.Width, workingArea.Width - FormSize.Width, screenBounds.Left)
-        location.Y = If(screenBounds.Top + FormSize.Height > workingArea.Height, workingArea.Height - FormSize.Height, screenBounds.Top)
+        location.X = If(screenBounds.Left + FormSize.Width > workingArea.Right, workingArea.Right - FormSize.Width, screenBounds.Left)
+        location.Y = If(screenBounds.Top + FormSize.Height > workingArea.Bottom, workingArea.Bottom - FormSize.Height, screenBounds.Top)
         Return location
     End Function
 
