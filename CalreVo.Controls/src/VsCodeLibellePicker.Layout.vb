@@ -28,15 +28,15 @@ Partial Public Class VsCodeLibellePicker
 		popupLocation = New Point()
 
 		' Prise en compte de la position horizontale
-		If screenBounds.Left + popupSize.Width <= workingArea.Width Then
+		If screenBounds.Left + popupSize.Width <= workingArea.Right Then
 			popupLocation.X = screenBounds.Left
 		Else
-			popupLocation.X = workingArea.Width - popupSize.Width
+			popupLocation.X = workingArea.Right - popupSize.Width
 		End If
 
 		' Prise en compte de la position verticale
-		If screenBounds.Top + popupSize.Height > workingArea.Height Then
-			popupLocation.Y = workingArea.Height - popupSize.Height
+		If screenBounds.Top + popupSize.Height > workingArea.Bottom Then
+			popupLocation.Y = workingArea.Bottom - popupSize.Height
 		Else
 			popupLocation.Y = screenBounds.Top
 		End If
