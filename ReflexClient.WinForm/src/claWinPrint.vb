@@ -559,7 +559,7 @@ Public Class claWinPrint
 
       e.Graphics.DrawString(p_Texte, oFont, oBrush, rt, _StringFormat)
 
-      _Y += oFont.Height
+      _Y += Math.Max(oFont.Height, CInt(Math.Ceiling(e.Graphics.MeasureString(p_Texte, oFont, New SizeF(rt.Width, rt.Height), _StringFormat).Height)))
       _Paragraph += 1
 
       oFont.Dispose()
