@@ -814,8 +814,8 @@ Public Class CtlTreeviewMesures : Inherits CalreVo.Controls.VSTreeView
                 Return 1
             Else
                 ' Val turns the root Tags "1" and "2" into numbers, so "mes" sorts before
-                ' "mesgen". A non-numeric Tag counts as 0.
-                Return IIf(Val(objNodeX.Tag) < Val(objNodeY.Tag), -1, 1)
+                ' "mesgen". A non-numeric Tag counts as 0; equal values return 0.
+                Return Val(objNodeX.Tag).CompareTo(Val(objNodeY.Tag))
             End If
         End Function
 
