@@ -437,20 +437,8 @@ Partial Public Class VsCodeLibellePicker
     End Sub
 
     Private Sub ParseBoundValue(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
-
-        If e.Value = "" Then
-            e.Value = 0
-            Exit Sub
-        End If
-        If e.DesiredType Is GetType(String) Then
-            Exit Sub
-        End If
-        Dim parsed As Double
-        If Double.TryParse(CStr(e.Value), System.Globalization.NumberStyles.Number, nfi, parsed) Then
-            e.Value = parsed
-        Else
-            e.Value = Val(e.Value)
-        End If
+        ' Decimal boxes parse exactly as Integer boxes do.
+        ParseFormattedValue(c, e)
     End Sub
 
 #End Region
