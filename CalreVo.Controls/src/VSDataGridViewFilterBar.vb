@@ -42,9 +42,7 @@ Partial Public Class VSDataGridViewFilterBar
         Set(ByVal Value As VSDataGridView)
             RemoveDataGridEventHandlers()
             m_DataGridView = Value
-            If Value Is Nothing Then
-                RemoveDataGridEventHandlers()
-            Else
+            If Value IsNot Nothing Then
                 ReplicateDataGridState()
             End If
         End Set
