@@ -759,18 +759,10 @@ Public Class CtlTreeviewMesures : Inherits CalreVo.Controls.VSTreeView
 
         Dim l_Node As TreeNode
         Dim l_Tab As New List(Of String)
-        ' Nodes are kept in ascending Val(Tag) order, each selected node once.
-        Dim l_SelectedRootTab As New List(Of TreeNode)
-
-        For Each l_Node In Me.SelectedNodesList
-            'careful here that the treeview control may select twice a same node
-            If Not l_SelectedRootTab.Contains(l_Node) Then
-                Dim l_Pos As Integer = l_SelectedRootTab.FindLastIndex(Function(n As TreeNode) CInt(Val(n.Tag)) <= CInt(Val(l_Node.Tag))) + 1
-                l_SelectedRootTab.Insert(l_Pos, l_Node)
-            End If
-        Next
-
-        For Each l_Node In l_SelectedRootTab
+        ' Nodes are taken in ascending Val(Tag) order, each selected node once; equal positions
+        ' keep their selection order.
+        'careful here that the treeview control may select twice a same node
+        For Each l_Node In Me.SelectedNodesList.Distinct().OrderBy(Function(n As TreeNode) CInt(Val(n.Tag)))
             Me.f_Ajouter_Node_Table_Selection(l_Tab, l_Node)
         Next
 
