@@ -67,7 +67,7 @@ Public Class VSctlGradientPanel
     End Property
 
     Protected Overrides Sub OnPaint(e As System.Windows.Forms.PaintEventArgs)
-        If _ShowGradientColor Then
+        If _ShowGradientColor AndAlso Me.ClientRectangle.Width > 0 AndAlso Me.ClientRectangle.Height > 0 Then
             Dim br As LinearGradientBrush
             ' Covers the background already painted by OnPaintBackground with the gradient.
             br = New LinearGradientBrush(Me.ClientRectangle, _GradientColorStart, _GradientColorEnd, _GradientAlpha)
