@@ -266,9 +266,12 @@ Partial Public Class VsCodeLibellePicker
 
         Select Case True
 
-            ' CDec throws above Decimal.MaxValue, so larger doubles are capped first.
+            ' CDec throws outside the Decimal range, so such doubles are capped first.
             Case d > Decimal.MaxValue
                 Return Decimal.MaxValue
+
+            Case d < Decimal.MinValue
+                Return Decimal.MinValue
 
             Case Else
 
@@ -459,7 +462,7 @@ Partial Public Class VsCodeLibellePicker
                     If Me._labelColumnName.Trim.Length > 0 Then
 
                         'le libelle
-                        Me._labelText = CStr(dtrRowSelect(0).Item(_labelColumnName))
+                        Me._labelText = Convert.ToString(dtrRowSelect(0).Item(_labelColumnName))
 
                         LabelTextBox.Text = Me._labelText
 
