@@ -148,6 +148,12 @@ Partial Public Class VsCodeLibellePicker
 
     <DebuggerNonUserCode()>
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        ' While the caches are still set, the public Dispose has not run yet; it clears them
+        ' and then comes back here through the base Dispose.
+        If disposing AndAlso _codeOptions IsNot Nothing Then
+            Dispose()
+            Return
+        End If
         ' The Finally block makes the base Dispose run even when disposing the component
         ' container throws.
         Try
@@ -248,8 +254,8 @@ Partial Public Class VsCodeLibellePicker
     End Sub
 
     ''' <summary>
-    ''' Clears the caches, the color manager and the binding handlers. It does not call the base
-    ''' Dispose, so the control itself still has to be disposed on its own.
+    ''' Clears the caches, the color manager and the binding handlers, then calls the base
+    ''' Dispose, so the control itself is disposed as well.
     ''' </summary>
     Public Overloads Sub Dispose()
         ' The caches are set to Nothing after clearing, so any use of them after this call
@@ -289,6 +295,7 @@ Partial Public Class VsCodeLibellePicker
             Catch ex As Exception
             End Try
         End If
+        MyBase.Dispose()
     End Sub
 
 #End Region
