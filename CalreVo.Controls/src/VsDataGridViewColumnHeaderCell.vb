@@ -473,7 +473,9 @@ Partial Public Class VsDataGridViewColumnHeaderCell
             _CellStyle.BackColor = OwningColumn.HeaderCell.Style.BackColor
         End If
 
-        graphics.FillRectangle(New System.Drawing.SolidBrush(_CellStyle.BackColor), cellBounds)
+        Using _BackBrush As New System.Drawing.SolidBrush(_CellStyle.BackColor)
+            graphics.FillRectangle(_BackBrush, cellBounds)
+        End Using
 
         Dim _FontSize As SizeF
         Dim _SortDirection As SortOrder
@@ -500,7 +502,9 @@ Partial Public Class VsDataGridViewColumnHeaderCell
             graphics.TranslateTransform(m_CurrentBounds.X, m_CurrentBounds.Y + (m_CurrentBounds.Height - _RowHeaderHeight) - 5, MatrixOrder.Append) 'Traduit Vers (0,0)
 
             'Text into a rotated system
-            graphics.DrawString(CType(value, String), cellStyle.Font, Brushes.Black, New Point, New StringFormat(StringFormatFlags.NoClip))
+            Using _TextFormat As New StringFormat(StringFormatFlags.NoClip)
+                graphics.DrawString(CType(value, String), cellStyle.Font, Brushes.Black, New Point, _TextFormat)
+            End Using
             ' Needed so the button, arrow and group band are drawn unrotated; it also drops any
             ' transform the caller had set.
             graphics.ResetTransform()
@@ -511,7 +515,9 @@ Partial Public Class VsDataGridViewColumnHeaderCell
             _FontSize = MeasureTextSize(graphics, CType(Me.Value, String), cellStyle.Font, TextFormatFlags.Default)
             ' Centres the text vertically below the offset; e.g. clip height 55, offset 30, text
             ' height 15 gives Y = 30 + (55 - 45) / 2 = 35.
-            graphics.DrawString(CType(value, String), cellStyle.Font, Brushes.Black, New Rectangle(cellBounds.Left + 3, CInt(_RowHeaderHeight + (clipBounds.Height - (_RowHeaderHeight + _FontSize.Height)) / 2), cellBounds.Width - 1, cellBounds.Height - 1), New StringFormat(StringFormatFlags.NoWrap))
+            Using _TextFormat As New StringFormat(StringFormatFlags.NoWrap)
+                graphics.DrawString(CType(value, String), cellStyle.Font, Brushes.Black, New Rectangle(cellBounds.Left + 3, CInt(_RowHeaderHeight + (clipBounds.Height - (_RowHeaderHeight + _FontSize.Height)) / 2), cellBounds.Width - 1, cellBounds.Height - 1), _TextFormat)
+            End Using
         End If
 
 
@@ -759,6 +765,7 @@ Partial Public Class VsDataGridViewColumnHeaderCell
                     g.SetClip(ClipCenter.GetBounds(g))
                     g.FillPath(pathAttitudeBrush, pathAttitude)
                     g.Clip = oldClip
+                    oldClip.Dispose()
                     ClipCenter.Dispose()
 
                 End Using
@@ -897,7 +904,7 @@ Partial Public Class VsDataGridViewColumnHeaderCell
         ' Auto-size modes other than Fill, None, NotSet and AllCellsExceptHeader also widen the
         ' column to fit the group label.
         If OwningColumn.AutoSizeWidth AndAlso OwningColumn.AutoSizeMode <> DataGridViewAutoSizeColumnMode.Fill AndAlso OwningColumn.AutoSizeMode <> DataGridViewAutoSizeColumnMode.None Then
-            If OwningColumn.AutoSizeMode <> DataGridViewAutoSizeColumnMode.NotSet AndAlso OwningColumn.AutoSizeMode <> DataGridViewAutoSizeColumnMode.AllCellsExceptHeader Then
+            If Groupe IsNot Nothing AndAlso OwningColumn.AutoSizeMode <> DataGridViewAutoSizeColumnMode.NotSet AndAlso OwningColumn.AutoSizeMode <> DataGridViewAutoSizeColumnMode.AllCellsExceptHeader Then
                 _Size.Width = Math.Max(_Size.Width, MeasureTextSize(graphics, Groupe.Libelle, cellStyle.Font, TextFormatFlags.Default).Width)
             End If
         End If
