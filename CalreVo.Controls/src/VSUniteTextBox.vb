@@ -972,7 +972,7 @@ Partial Public Class VSUniteTextBox
             CheckBox1.Text = String.Empty
             CheckBox1.Width = CInt(15 * _ratioX)
             CheckBox1.Top = CInt(InnerTextBox.Top + (InnerTextBox.Height - CheckBox1.Height) / 2)
-            CheckBox1.Left = CInt(InnerTextBox.Left - 2 - CheckBox1.Width * _ratioX)
+            CheckBox1.Left = InnerTextBox.Left - 2 - CheckBox1.Width
             CheckBox1.Visible = True
         Else
             'Pas de checkbox pour ce controle
@@ -1108,8 +1108,8 @@ Partial Public Class VSUniteTextBox
         g.DrawString(_UnitLabelText, Font, _SolidBrush, _Rect, _LabelStringFormat)
         'Gestion de la ligne dessous le texte
         If _LabelUnderLine = True Then
-            Dim _StartP As New Point(0, Me.Height - 1)
-            Dim _endP As New Point(_Rect.Width, Me.Height - 1)
+            Dim _StartP As New Point(_Rect.X, Me.Height - 1)
+            Dim _endP As New Point(_Rect.Right, Me.Height - 1)
             Dim _Pen As New Pen(_LineColor)
             g.DrawLine(_Pen, _StartP, _endP)
             _Pen.Dispose()
