@@ -11,8 +11,8 @@ Partial Public Class VsCodeLibellePicker
 #End Region
 
 	''' <summary>
-	''' The popup is anchored to the button's screen rectangle, not to ownerBounds. Working-area
-	''' width and height act as the right and bottom limits. With the button at 900,700, a
+	''' The popup is anchored to the button's screen rectangle, not to ownerBounds. The right and
+	''' bottom of the working area of the screen holding the button act as the limits. With the button at 900,700, a
 	''' 200x150 popup and a 1024x768 area, 1100 &gt; 1024 gives X = 824, and 850 &gt; 768 gives
 	''' Y = 618.
 	''' </summary>
@@ -24,7 +24,7 @@ Partial Public Class VsCodeLibellePicker
 		Dim screenBounds As Rectangle = Me.RectangleToScreen(_buttonBounds)
 
 		' Récupération des dimensions de l'écran
-		workingArea = SystemInformation.WorkingArea
+		workingArea = Screen.FromRectangle(screenBounds).WorkingArea
 		popupLocation = New Point()
 
 		' Prise en compte de la position horizontale
@@ -252,10 +252,9 @@ Partial Public Class VsCodeLibellePicker
 				buttonSize.Height = CInt(buttonSize.Height * _scaleY)
 				iconSize.Width = CInt(iconSize.Width * _scaleX)
 				iconSize.Height = CInt(iconSize.Height * _scaleY)
-				' CodeTextBox.Width was already scaled in LayoutControls and is multiplied by
-				' _scaleX again here, so label widths differ from LayoutControls whenever the
-				' scale is not 1.
-				codeWidth = CInt(CodeTextBox.Width * _scaleX)
+				' CodeTextBox.Width was already scaled in LayoutControls and is used as is
+				' here, so label widths match LayoutControls whatever the scale.
+				codeWidth = CodeTextBox.Width
 				spacing = CInt(_buttonSpacing * _scaleX)
 				If _leftInset > -1 Then
 					codeLeft = CInt(_leftInset * _scaleX)
@@ -290,7 +289,7 @@ Partial Public Class VsCodeLibellePicker
 			End If
 			buttonSize.Width = CInt(buttonSize.Width * _scaleX)
 			buttonSize.Height = CInt(buttonSize.Height * _scaleY)
-			codeWidth = CInt(CodeTextBox.Width * _scaleX)
+			codeWidth = CodeTextBox.Width
 			If _leftInset > -1 Then
 				codeLeft = CInt(_leftInset * _scaleX)
 				reserved = buttonSize.Width + 3
@@ -405,7 +404,9 @@ Partial Public Class VsCodeLibellePicker
 					New Rectangle(0, 0, _iconImage.Width, _iconImage.Height), GraphicsUnit.Pixel)
 			End If
 		ElseIf _isEditable Then
-			canvas.FillRectangle(New SolidBrush(_colorValue), _clientBounds)
+			Using swatchBrush As New SolidBrush(_colorValue)
+				canvas.FillRectangle(swatchBrush, _clientBounds)
+			End Using
 			canvas.DrawRectangle(Pens.Gray, _clientBounds)
 		End If
 
