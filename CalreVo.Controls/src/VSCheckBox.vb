@@ -251,8 +251,8 @@ Public Class VSCheckBox
         Dim iWorkingHeight As Integer
 
         'test control & form all on screen
-        iWorkingWidth = System.Windows.Forms.SystemInformation.WorkingArea.Right
-        iWorkingHeight = System.Windows.Forms.SystemInformation.WorkingArea.Bottom
+        iWorkingWidth = Screen.FromRectangle(Local_BtnBounds).WorkingArea.Right
+        iWorkingHeight = Screen.FromRectangle(Local_BtnBounds).WorkingArea.Bottom
 
         'Only need to coded for below and default bottom right
         'Default Bottom Right aligned

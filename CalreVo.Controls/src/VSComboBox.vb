@@ -825,7 +825,7 @@ Public Class VSComboBox
     ''' </summary>
     Private Function f_Calculer_PopUp_Location(ByVal FormSize As Size, ByVal BtnBounds As Rectangle) As Point
         Dim screenBounds As Rectangle = Me.RectangleToScreen(BtnBounds)
-        Dim workingArea As Rectangle = SystemInformation.WorkingArea
+        Dim workingArea As Rectangle = Screen.FromRectangle(screenBounds).WorkingArea
         Dim location As Point
         location.X = If(screenBounds.Left + FormSize.Width > workingArea.Right, workingArea.Right - FormSize.Width, screenBounds.Left)
         location.Y = If(screenBounds.Top + FormSize.Height > workingArea.Bottom, workingArea.Bottom - FormSize.Height, screenBounds.Top)

@@ -289,7 +289,7 @@ Partial Public Class VSDateTimeBox
         Dim buttonRect As Rectangle
 
         buttonRect = Me.RectangleToScreen(BtnBounds)
-        workingArea = SystemInformation.WorkingArea
+        workingArea = Screen.FromRectangle(buttonRect).WorkingArea
         location = New Point
         ' Shifts the pop-up left or up so it stays within the working area instead of running past
         ' its right or bottom edge.

@@ -176,13 +176,13 @@ Partial Public Class VSTextBox
 
     ''' <summary>
     ''' Returns the screen point for the pop-up's top-left corner. It starts at the control's
-    ''' client area and shifts left or up so the pop-up stays inside the primary working area.
+    ''' client area and shifts left or up so the pop-up stays inside the working area of its screen.
     ''' Example: working width 1920, pop-up 300 wide, control left at 1700 gives 2000 &gt; 1920,
     ''' so X = 1620.
     ''' </summary>
     Private Function ClampToScreen(ByVal popupSize As Size, ByVal area As Rectangle) As Point
         Dim screenBounds As Rectangle = Me.RectangleToScreen(_clientBounds)
-        Dim workArea As Rectangle = SystemInformation.WorkingArea
+        Dim workArea As Rectangle = Screen.FromRectangle(screenBounds).WorkingArea
         Dim result As New Point()
 
         ' This compares against the working area's Right and Bottom, so it also holds when the
