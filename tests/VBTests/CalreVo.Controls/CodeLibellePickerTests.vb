@@ -7,7 +7,7 @@ Public Class CodeLibellePickerTests
         Dim ds As New DataSet()
         Dim t = ds.Tables.Add("pays")
         t.Columns.Add("code") : t.Columns.Add("libelle")
-        t.Rows.Add("FR", "France") : t.Rows.Add("DE", "Allemagne")
+        t.Rows.Add("FR", "France") : t.Rows.Add("DE", "Allemagne") : t.Rows.Add("XK", DBNull.Value)
         Return New VsCodeLibellePicker With {.Source = ds, .Table = "pays", .Colonne_Code = "code", .Colonne_Libelle = "libelle"}
     End Function
 
@@ -18,6 +18,21 @@ Public Class CodeLibellePickerTests
         Assert.Equal("Allemagne", p.GetLibelle())
         Assert.Equal("DE", p.GetCode())
         Assert.Equal(Color.White, p.BoxBackColor)
+    End Sub
+
+    <Fact>
+    Public Sub KnownCodeWithoutALabelIsAcceptedWithAnEmptyLabel()
+        Dim p = Picker()
+        p.Text = "XK"
+        Assert.Equal("", p.GetLibelle())
+        Assert.Equal(Color.White, p.BoxBackColor)
+    End Sub
+
+    <Fact>
+    Public Sub DisposingThePickerDisposesTheControl()
+        Dim p = Picker()
+        p.Dispose()
+        Assert.True(p.IsDisposed)
     End Sub
 
     <Fact>
