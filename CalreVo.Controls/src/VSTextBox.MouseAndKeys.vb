@@ -299,20 +299,14 @@ Partial Public Class VSTextBox
 
     Private Sub ParseValue(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
         ' Empty text becomes 0 even when DesiredType is String, because this test runs before the
-        ' type check. Otherwise the text is read with the control's number format; when that fails,
-        ' Val reads a leading number with a period as the decimal point, so "12.5abc" gives 12.5.
+        ' type check. Otherwise the text is read as ParseNumber reads it.
         If e.Value = "" Then
             e.Value = 0
             Exit Sub
         End If
 
         If e.DesiredType IsNot GetType(String) Then
-            Dim d As Double
-            If Double.TryParse(CStr(e.Value), System.Globalization.NumberStyles.Number, _numberFormat, d) Then
-                e.Value = d
-            Else
-                e.Value = Val(e.Value)
-            End If
+            e.Value = ParseNumber(CStr(e.Value), _numberFormat)
         End If
 
     End Sub

@@ -426,14 +426,9 @@ Partial Public Class VsCodeLibellePicker
         If e.DesiredType Is GetType(String) Then
             Exit Sub
         End If
-        ' The text is read with the box's number format first. If that fails, Val reads only the
-        ' leading number and always uses "." for decimals, so "1 234" still gives 1234.
-        Dim parsed As Double
-        If Double.TryParse(CStr(e.Value), System.Globalization.NumberStyles.Number, nfi, parsed) Then
-            e.Value = parsed
-        Else
-            e.Value = Val(e.Value)
-        End If
+        ' The text is read with the box's number format first, then by Val, so "1 234" still
+        ' gives 1234.
+        e.Value = ParseNumber(CStr(e.Value), nfi)
     End Sub
 
     Private Sub ParseBoundValue(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
