@@ -251,8 +251,9 @@ Public Class VSCheckBox
         Dim iWorkingHeight As Integer
 
         'test control & form all on screen
-        iWorkingWidth = Screen.FromRectangle(Local_BtnBounds).WorkingArea.Right
-        iWorkingHeight = Screen.FromRectangle(Local_BtnBounds).WorkingArea.Bottom
+        Dim workingArea As Rectangle = Screen.FromRectangle(Local_BtnBounds).WorkingArea
+        iWorkingWidth = workingArea.Right
+        iWorkingHeight = workingArea.Bottom
 
         'Only need to coded for below and default bottom right
         'Default Bottom Right aligned
