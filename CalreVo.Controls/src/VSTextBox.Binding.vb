@@ -59,14 +59,14 @@ Partial Public Class VSTextBox
 #Region " Events "
 
     Protected Overridable Sub TextBox1_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles InnerBox.Enter
-        If _isSpellCheck Then
+        If _selectOnFocus Then
             SelectAll()
         End If
     End Sub
 
     Protected Overridable Sub TextBox1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles InnerBox.Click
         ' While selecting all, the click is not forwarded to the control's own Click event.
-        If _isSpellCheck Then
+        If _selectOnFocus Then
             SelectAll()
         Else
             Me.OnClick(e)

@@ -39,18 +39,18 @@ Partial Public Class VSTextBox
                 .Width = InnerBox.Left
             End If
             .Height = Height
-            _stringFormat.Alignment = _textAlignment
+            _stringFormat.Alignment = _labelAlignment
             If (InnerBox.Multiline = True) Then
                 _stringFormat.LineAlignment = StringAlignment.Near
             Else
                 _stringFormat.LineAlignment = StringAlignment.Center
             End If
-            c.DrawString(_displayText, _textFont, g, e, _stringFormat)
+            c.DrawString(_labelText, _labelFont, g, e, _stringFormat)
             ' The underline runs along the bottom pixel row and only spans the label area.
             If (_labelUnderLine = True) Then
                 r = New Point(0, Height - 1)
                 x = New Point(.Width, Height - 1)
-                m = New Pen(_disabledBackColor)
+                m = New Pen(_lineColor)
                 c.DrawLine(m, r, x)
                 m.Dispose()
             End If
@@ -59,7 +59,7 @@ Partial Public Class VSTextBox
     End Sub
 
     ''' <summary>
-    ''' The reserved width c reads _clientBounds and _cellBounds, so LayoutButtons must run
+    ''' The reserved width c reads _secondaryButtonBounds and _tertiaryButtonBounds, so LayoutButtons must run
     ''' first. Otherwise the box is sized against the previous button widths.
     ''' </summary>
     Private Sub LayoutTextBox()
@@ -71,14 +71,14 @@ Partial Public Class VSTextBox
         g = CInt(_boxWidth * _scaleFactor)
         m = CInt(_buttonSpacing * _scaleFactor)
         If (_hasTertiaryButton = True) Then
-            If (_hasSecondaryButton = True OrElse _isScrollable = True) Then
-                c = _clientBounds.Width + 3 + _cellBounds.Width + m
+            If (_hasSecondaryButton = True OrElse _keepSecondaryButtonSpace = True) Then
+                c = _secondaryButtonBounds.Width + 3 + _tertiaryButtonBounds.Width + m
             Else
-                c = _cellBounds.Width + 3
+                c = _tertiaryButtonBounds.Width + 3
             End If
         Else
             If (_hasSecondaryButton = True) Then
-                c = _clientBounds.Width + 3
+                c = _secondaryButtonBounds.Width + 3
             Else
                 c = 0
             End If
@@ -108,12 +108,12 @@ Partial Public Class VSTextBox
         With _leftButtonBounds
             If (_hasPrimaryButton = True) Then
                 Dim e As Size
-                If (_backImage Is Nothing = True) Then
+                If (_primaryButtonImage Is Nothing = True) Then
                     ' With no image the button is a square one pixel short of the control's
                     ' height on each side.
                     e = New Size(Height - 2, Height - 2)
                 Else
-                    e = _backImage.Size
+                    e = _primaryButtonImage.Size
                 End If
                 ' Widths scale with _scaleFactor and heights with _scaleHeight.
                 e = New Size(CInt(e.Width * _scaleFactor), CInt(e.Height * _scaleHeight))
@@ -135,7 +135,7 @@ Partial Public Class VSTextBox
 
 
     Private Sub LayoutButtons()
-        With _clientBounds
+        With _secondaryButtonBounds
             Dim g As Size
             Dim m As Size
             Dim x As Integer
@@ -146,16 +146,16 @@ Partial Public Class VSTextBox
                 ' A scrollable box reserves the secondary slot even without a secondary
                 ' button. The slot is laid out but only painted when _hasSecondaryButton is
                 ' set.
-                If (_hasSecondaryButton = True OrElse _isScrollable = True) Then
-                    If (_disabledImage Is Nothing = True) Then
+                If (_hasSecondaryButton = True OrElse _keepSecondaryButtonSpace = True) Then
+                    If (_secondaryButtonImage Is Nothing = True) Then
                         g = New Size(Height - 2, Height - 2)
                     Else
-                        g = _disabledImage.Size
+                        g = _secondaryButtonImage.Size
                     End If
-                    If (_iconImage Is Nothing = True) Then
+                    If (_tertiaryButtonImage Is Nothing = True) Then
                         m = New Size(Height - 2, Height - 2)
                     Else
-                        m = _iconImage.Size
+                        m = _tertiaryButtonImage.Size
                     End If
                     g = New Size(CInt(g.Width * _scaleFactor), CInt(g.Height * _scaleHeight))
                     m = New Size(CInt(m.Width * _scaleFactor), CInt(m.Height * _scaleHeight))
@@ -168,56 +168,56 @@ Partial Public Class VSTextBox
                         n = CInt(Math.Min(_boxWidth * _scaleFactor, Width - x - y))
                         ' Update the lefts
                         .X = x + n + 3
-                        _cellBounds.X = .X + g.Width + bm
+                        _tertiaryButtonBounds.X = .X + g.Width + bm
                     Else
                         ' With a right-anchored box the buttons hug the right edge with a 1 px
                         ' margin. The tertiary button is rightmost, and the secondary sits
                         ' _buttonSpacing to its left.
                         .X = Width - g.Width - m.Width - 1 - bm
-                        _cellBounds.X = Width - m.Width - 1
+                        _tertiaryButtonBounds.X = Width - m.Width - 1
                     End If
                     If (InnerBox.Multiline = True) Then
                         .Y = 2
-                        _cellBounds.Y = 2
+                        _tertiaryButtonBounds.Y = 2
                     Else
                         .Y = (Height - g.Height) \ 2 - 1
-                        _cellBounds.Y = (Height - m.Height) \ 2 - 1
+                        _tertiaryButtonBounds.Y = (Height - m.Height) \ 2 - 1
                     End If
                     .Width = g.Width
                     .Height = g.Height
-                    _cellBounds.Width = m.Width
-                    _cellBounds.Height = m.Height
+                    _tertiaryButtonBounds.Width = m.Width
+                    _tertiaryButtonBounds.Height = m.Height
                     Return
                 Else
-                    If (_iconImage Is Nothing = True) Then
+                    If (_tertiaryButtonImage Is Nothing = True) Then
                         g = New Size(Height - 2, Height - 2)
                     Else
-                        g = _iconImage.Size
+                        g = _tertiaryButtonImage.Size
                     End If
                     g = New Size(CInt(g.Width * _scaleFactor), CInt(g.Height * _scaleHeight))
                     If (_boxLeft > -1) Then
                         x = CInt(_boxLeft * _scaleFactor)
                         y = g.Width + 3
                         bm = CInt(Math.Min(_boxWidth * _scaleFactor, Width - x - y))
-                        _cellBounds.X = x + bm + 3
+                        _tertiaryButtonBounds.X = x + bm + 3
                     Else
-                        _cellBounds.X = Width - g.Width - 1
+                        _tertiaryButtonBounds.X = Width - g.Width - 1
                     End If
                     If (InnerBox.Multiline = True) Then
-                        _cellBounds.Y = 2
+                        _tertiaryButtonBounds.Y = 2
                     Else
-                        _cellBounds.Y = (Height - g.Height) \ 2 - 1
+                        _tertiaryButtonBounds.Y = (Height - g.Height) \ 2 - 1
                     End If
-                    _cellBounds.Width = g.Width
-                    _cellBounds.Height = g.Height
+                    _tertiaryButtonBounds.Width = g.Width
+                    _tertiaryButtonBounds.Height = g.Height
                     Return
                 End If
             End If
             If (_hasSecondaryButton = True) Then
-                If (_disabledImage Is Nothing = True) Then
+                If (_secondaryButtonImage Is Nothing = True) Then
                     g = New Size(Height - 2, Height - 2)
                 Else
-                    g = _disabledImage.Size
+                    g = _secondaryButtonImage.Size
                 End If
                 g = New Size(CInt(g.Width * _scaleFactor), CInt(g.Height * _scaleHeight))
                 If (_boxLeft > -1) Then
@@ -238,25 +238,25 @@ Partial Public Class VSTextBox
                 Return
             End If
             ' No button at all
-            _clientBounds = New Rectangle(0, 0, 0, 0)
-            _cellBounds = New Rectangle(0, 0, 0, 0)
+            _secondaryButtonBounds = New Rectangle(0, 0, 0, 0)
+            _tertiaryButtonBounds = New Rectangle(0, 0, 0, 0)
         End With
     End Sub
 
     Private Sub PaintButtons(c As Graphics)
         Dim e As Pen
         If (_hasPrimaryButton = True) Then
-            If (_backImage Is Nothing = False) Then
+            If (_primaryButtonImage Is Nothing = False) Then
                 ' The highlight is drawn first so the image paints over it.
-                If (_isDirty = True) Then
+                If (_primaryButtonPressed = True) Then
                     _colorManager.DrawButtonHighlight(c, _leftButtonBounds, False, VSColorManager.HighlightMode.Pushed)
                 End If
                 ' The image is greyed when either the button's own flag is off or the whole
                 ' control is disabled.
-                If (_isNumeric = True AndAlso Enabled = True) Then
-                    c.DrawImage(_backImage, _leftButtonBounds, New Rectangle(0, 0, _backImage.Width, _backImage.Height), GraphicsUnit.Pixel)
+                If (_primaryButtonEnabled = True AndAlso Enabled = True) Then
+                    c.DrawImage(_primaryButtonImage, _leftButtonBounds, New Rectangle(0, 0, _primaryButtonImage.Width, _primaryButtonImage.Height), GraphicsUnit.Pixel)
                 Else
-                    _colorManager.DrawImageDisabled(c, _backImage, _leftButtonBounds, BackColor)
+                    _colorManager.DrawImageDisabled(c, _primaryButtonImage, _leftButtonBounds, BackColor)
                 End If
             Else
                 e = New Pen(Color.Black, 1)
@@ -265,35 +265,35 @@ Partial Public Class VSTextBox
             End If
         End If
         If (_hasSecondaryButton = True) Then
-            If (_disabledImage Is Nothing = False) Then
-                If (_isFocused = True) Then
-                    _colorManager.DrawButtonHighlight(c, _clientBounds, False, VSColorManager.HighlightMode.Pushed)
+            If (_secondaryButtonImage Is Nothing = False) Then
+                If (_secondaryButtonPressed = True) Then
+                    _colorManager.DrawButtonHighlight(c, _secondaryButtonBounds, False, VSColorManager.HighlightMode.Pushed)
                 End If
-                If (_fourthButtonVisible = True AndAlso Enabled = True) Then
-                    c.DrawImage(_disabledImage, _clientBounds, New Rectangle(0, 0, _disabledImage.Width, _disabledImage.Height), GraphicsUnit.Pixel)
+                If (_secondaryButtonEnabled = True AndAlso Enabled = True) Then
+                    c.DrawImage(_secondaryButtonImage, _secondaryButtonBounds, New Rectangle(0, 0, _secondaryButtonImage.Width, _secondaryButtonImage.Height), GraphicsUnit.Pixel)
                 Else
-                    _colorManager.DrawImageDisabled(c, _disabledImage, _clientBounds, BackColor)
+                    _colorManager.DrawImageDisabled(c, _secondaryButtonImage, _secondaryButtonBounds, BackColor)
                 End If
             Else ' No default button image
                 e = New Pen(Color.Black, 1)
-                c.DrawRectangle(e, _clientBounds)
+                c.DrawRectangle(e, _secondaryButtonBounds)
                 e.Dispose()
             End If
         End If
         If (_hasTertiaryButton = True) Then
-            If (_iconImage Is Nothing = False) Then
-                If (_isAutoFocus = True) Then
-                    _colorManager.DrawButtonHighlight(c, _cellBounds, False, VSColorManager.HighlightMode.Pushed)
+            If (_tertiaryButtonImage Is Nothing = False) Then
+                If (_tertiaryButtonPressed = True) Then
+                    _colorManager.DrawButtonHighlight(c, _tertiaryButtonBounds, False, VSColorManager.HighlightMode.Pushed)
                 End If
-                If (_isThirdEnabled = True AndAlso Enabled = True) Then
-                    c.DrawImage(_iconImage, _cellBounds)
-                    c.DrawImage(_iconImage, _cellBounds, New Rectangle(0, 0, _iconImage.Width, _iconImage.Height), GraphicsUnit.Pixel)
+                If (_tertiaryButtonEnabled = True AndAlso Enabled = True) Then
+                    c.DrawImage(_tertiaryButtonImage, _tertiaryButtonBounds)
+                    c.DrawImage(_tertiaryButtonImage, _tertiaryButtonBounds, New Rectangle(0, 0, _tertiaryButtonImage.Width, _tertiaryButtonImage.Height), GraphicsUnit.Pixel)
                 Else
-                    _colorManager.DrawImageDisabled(c, _iconImage, _cellBounds, BackColor)
+                    _colorManager.DrawImageDisabled(c, _tertiaryButtonImage, _tertiaryButtonBounds, BackColor)
                 End If
             Else
                 e = New Pen(Color.Black, 1)
-                c.DrawRectangle(e, _cellBounds)
+                c.DrawRectangle(e, _tertiaryButtonBounds)
                 e.Dispose()
             End If
         End If
@@ -304,7 +304,7 @@ Partial Public Class VSTextBox
             Select Case _dataType
                 Case eTextBoxDataType.Integer
                     _validationRegex = Nothing
-                    If (_isDecimalEnabled = True) Then
+                    If (_thousandsVisible = True) Then
                         _displayFormat = New String(CType(StringTable.cmj(45704), Char()))
                     Else
                         _displayFormat = New String(CType(StringTable.cmj(45700), Char()))
@@ -320,7 +320,7 @@ Partial Public Class VSTextBox
                     _displayFormat &= StringTable.cmj(45722)
                 Case eTextBoxDataType.Decimal
                     _validationRegex = Nothing
-                    If (_isDecimalEnabled = True) Then
+                    If (_thousandsVisible = True) Then
                         ' PadRight pads to a total length, not by a count. The number of zeros
                         ' added therefore depends on the base pattern's length, and a base
                         ' pattern longer than the target gets none.

@@ -15,15 +15,15 @@ Partial Public Class VSTextBox
     Public Shadows Event TextChanged As System.EventHandler
 
     Private Sub ResetRedrawFlag(ByVal c As Object, ByVal e As EventArgs)
-        _buttonPressed = False
+        _imagesLoaded = False
         Me.Invalidate()
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal pe As System.Windows.Forms.PaintEventArgs)
         UpdateAutoScale()
 
-        ' LoadImages is skipped while _buttonPressed is set; ResetRedrawFlag clears it.
-        If Not _buttonPressed Then
+        ' LoadImages is skipped while _imagesLoaded is set; ResetRedrawFlag clears it.
+        If Not _imagesLoaded Then
             LoadImages()
         End If
 
@@ -54,12 +54,12 @@ Partial Public Class VSTextBox
 
         If Not Me.DesignMode Then
             If Me.ActiveControl IsNot Nothing Then
-                ' Only one button is armed per press, in the order left, client, cell. A press
+                ' Only one button is armed per press, in the order left, right, second right. A press
                 ' registers only while ActiveControl is set, and the armed action fires on mouse
                 ' up.
-                If _leftButtonBounds.Contains(e.X, e.Y) AndAlso _hasPrimaryButton AndAlso _isNumeric Then _isDirty = True : Me.Invalidate(_leftButtonBounds) : Exit Sub
-                If _clientBounds.Contains(e.X, e.Y) AndAlso _hasSecondaryButton AndAlso _fourthButtonVisible Then _isFocused = True : Me.Invalidate(_clientBounds) : Exit Sub
-                If _cellBounds.Contains(e.X, e.Y) AndAlso _hasTertiaryButton AndAlso _isThirdEnabled Then _isAutoFocus = True : Me.Invalidate(_cellBounds)
+                If _leftButtonBounds.Contains(e.X, e.Y) AndAlso _hasPrimaryButton AndAlso _primaryButtonEnabled Then _primaryButtonPressed = True : Me.Invalidate(_leftButtonBounds) : Exit Sub
+                If _secondaryButtonBounds.Contains(e.X, e.Y) AndAlso _hasSecondaryButton AndAlso _secondaryButtonEnabled Then _secondaryButtonPressed = True : Me.Invalidate(_secondaryButtonBounds) : Exit Sub
+                If _tertiaryButtonBounds.Contains(e.X, e.Y) AndAlso _hasTertiaryButton AndAlso _tertiaryButtonEnabled Then _tertiaryButtonPressed = True : Me.Invalidate(_tertiaryButtonBounds)
             End If
         End If
     End Sub
@@ -70,17 +70,17 @@ Partial Public Class VSTextBox
         If Not Me.DesignMode Then
             ' The flag is cleared before the action is called, and the same priority order as
             ' OnMouseDown is used, so one release fires at most one action.
-            If _isDirty Then
-                _isDirty = False
+            If _primaryButtonPressed Then
+                _primaryButtonPressed = False
                 Me.Invalidate(_leftButtonBounds)
                 Me.f_Action_LbtnClic()
-            ElseIf _isFocused Then
-                _isFocused = False
-                Me.Invalidate(_clientBounds)
+            ElseIf _secondaryButtonPressed Then
+                _secondaryButtonPressed = False
+                Me.Invalidate(_secondaryButtonBounds)
                 Me.f_Action_RbtnClic()
-            ElseIf _isAutoFocus Then
-                _isAutoFocus = False
-                Me.Invalidate(_cellBounds)
+            ElseIf _tertiaryButtonPressed Then
+                _tertiaryButtonPressed = False
+                Me.Invalidate(_tertiaryButtonBounds)
                 Me.f_Action_Rbtn2Clic()
             End If
         End If
@@ -89,7 +89,7 @@ Partial Public Class VSTextBox
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
         MyBase.OnMouseMove(e)
 
-        If _hasPrimaryButton AndAlso _isNumeric Then
+        If _hasPrimaryButton AndAlso _primaryButtonEnabled Then
             If _leftButtonBounds.Contains(e.X, e.Y) Then
                 Me.Cursor = Cursors.Hand
                 Exit Sub
@@ -97,15 +97,15 @@ Partial Public Class VSTextBox
         End If
 
         ' On affiche la main si l'on est sur l'image
-        If _hasSecondaryButton AndAlso _fourthButtonVisible Then
-            If _clientBounds.Contains(e.X, e.Y) Then
+        If _hasSecondaryButton AndAlso _secondaryButtonEnabled Then
+            If _secondaryButtonBounds.Contains(e.X, e.Y) Then
                 Me.Cursor = Cursors.Hand
                 Exit Sub
             End If
         End If
 
-        If _hasTertiaryButton AndAlso _isThirdEnabled Then
-            If _cellBounds.Contains(e.X, e.Y) Then
+        If _hasTertiaryButton AndAlso _tertiaryButtonEnabled Then
+            If _tertiaryButtonBounds.Contains(e.X, e.Y) Then
                 Me.Cursor = Cursors.Hand
                 Exit Sub
             End If
@@ -244,7 +244,7 @@ Partial Public Class VSTextBox
         Dim r As VSCancelEventArgs
         Dim message As Object = Nothing
 
-        _autoSize = False
+        _dataEntryValidated = False
 
         ' In read-only mode no check runs and neither Validating event is raised.
         If Not _readOnly Then
@@ -268,7 +268,7 @@ Partial Public Class VSTextBox
     End Sub
 
     Private Sub RaiseValidated(ByVal c As Object, ByVal e As System.EventArgs) Handles InnerBox.Validated
-        _autoSize = True
+        _dataEntryValidated = True
 
         ' ParseText runs even in read-only mode, and before Validated is raised.
         Call ParseText(InnerBox.Text)

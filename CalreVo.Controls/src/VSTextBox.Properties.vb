@@ -160,10 +160,10 @@ Partial Public Class VSTextBox
     System.ComponentModel.Description("Indique s'il faut afficher le caractère de séparation des milliers (Type décimal ou entier).")> _
     Public Property ThousandsVisible() As Boolean
         Get
-            Return _isDecimalEnabled
+            Return _thousandsVisible
         End Get
         Set(ByVal Value As Boolean)
-            _isDecimalEnabled = Value
+            _thousandsVisible = Value
 
             ' Thousands separators change the formatted text, so the cached format is dropped.
             _formatInitialized = False
@@ -271,11 +271,11 @@ Partial Public Class VSTextBox
     System.ComponentModel.Description("Texte du libellé devant la boite de saisie de la valeur.")> _
     Public Property LabelText() As String
         Get
-            Return _displayText
+            Return _labelText
         End Get
         Set(ByVal Value As String)
 
-            _displayText = Value
+            _labelText = Value
 
             Me.Invalidate()
         End Set
@@ -300,10 +300,10 @@ Partial Public Class VSTextBox
     System.ComponentModel.Description("Alignement horizontal du libellé.")> _
     Public Property LabelAlignment() As StringAlignment
         Get
-            Return _textAlignment
+            Return _labelAlignment
         End Get
         Set(ByVal Value As StringAlignment)
-            _textAlignment = Value
+            _labelAlignment = Value
             Me.Invalidate()
 
         End Set
@@ -314,10 +314,10 @@ Partial Public Class VSTextBox
     System.ComponentModel.Description("Fonte du libellé.")> _
     Public Property LabelFont() As Font
         Get
-            Return _textFont
+            Return _labelFont
         End Get
         Set(ByVal Value As Font)
-            _textFont = Value
+            _labelFont = Value
             Me.Invalidate()
         End Set
     End Property
@@ -394,12 +394,11 @@ System.ComponentModel.Description("Indique la couleur du texte de la valeur dans
     System.ComponentModel.Description("Indique la couleur du texte de la valeur dans la boite de saisie lorsque le controle est en lecture seule.")> _
     Public Property BoxRoForeColor() As System.Drawing.Color
         Get
-            ' BoxRoForeColor is kept in _borderColor.
-            Return _borderColor
+            Return _boxRoForeColor
         End Get
         Set(ByVal Value As System.Drawing.Color)
 
-            _borderColor = Value
+            _boxRoForeColor = Value
 
             ' si on est en lecture seule, afficher la couleur
             If (Me._readOnly) Then
@@ -417,13 +416,12 @@ System.ComponentModel.Description("Indique la couleur du texte de la valeur dans
     System.ComponentModel.Description("Indique la couleur de la ligne sous le libellé.")> _
     Public Property LineColor() As System.Drawing.Color
         Get
-            ' LineColor is kept in _disabledBackColor. Unlike the label properties, setting it
-            ' does not call Invalidate.
-            Return _disabledBackColor
+            ' Unlike the label properties, setting LineColor does not call Invalidate.
+            Return _lineColor
         End Get
         Set(ByVal Value As System.Drawing.Color)
 
-            _disabledBackColor = Value
+            _lineColor = Value
 
         End Set
 
@@ -437,13 +435,13 @@ System.ComponentModel.Description("Indique la couleur du texte de la valeur dans
     System.ComponentModel.Description("Image du bouton gauche.")> _
     Public Property LbtnImage() As System.Drawing.Image
         Get
-            Return _backImage
+            Return _primaryButtonImage
         End Get
         Set(ByVal Value As System.Drawing.Image)
-            _backImage = Value
+            _primaryButtonImage = Value
             ' Any pressed state is reset whenever a button's image, visibility, enabled state or
             ' kept space changes, and the control is then repainted.
-            _buttonPressed = False
+            _imagesLoaded = False
 
             Me.Invalidate()
         End Set
@@ -454,12 +452,12 @@ System.ComponentModel.Description("Indique la couleur du texte de la valeur dans
     System.ComponentModel.Description("Image du bouton droit.")> _
     Public Property RbtnImage() As System.Drawing.Image
         Get
-            Return _disabledImage
+            Return _secondaryButtonImage
         End Get
         Set(ByVal Value As System.Drawing.Image)
 
-            _disabledImage = Value
-            _buttonPressed = False
+            _secondaryButtonImage = Value
+            _imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
@@ -469,11 +467,11 @@ System.ComponentModel.Description("Indique la couleur du texte de la valeur dans
     System.ComponentModel.Description("Image du deuxième bouton droit.")> _
     Public Property Rbtn2Image() As System.Drawing.Image
         Get
-            Return _iconImage
+            Return _tertiaryButtonImage
         End Get
         Set(ByVal Value As System.Drawing.Image)
-            _iconImage = Value
-            Me._buttonPressed = False
+            _tertiaryButtonImage = Value
+            Me._imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
@@ -487,7 +485,7 @@ System.ComponentModel.Description("Indique la couleur du texte de la valeur dans
         End Get
         Set(ByVal Value As Boolean)
             Me._hasPrimaryButton = Value
-            Me._buttonPressed = False
+            Me._imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
@@ -501,7 +499,7 @@ System.ComponentModel.Description("Indique la couleur du texte de la valeur dans
         End Get
         Set(ByVal Value As Boolean)
             Me._hasSecondaryButton = Value
-            Me._buttonPressed = False
+            Me._imagesLoaded = False
             Me.Invalidate()
         End Set
 
@@ -516,7 +514,7 @@ System.ComponentModel.Description("Indique si le deuxième bouton droit doit êt
         End Get
         Set(ByVal Value As Boolean)
             Me._hasTertiaryButton = Value
-            Me._buttonPressed = False
+            Me._imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
@@ -540,14 +538,13 @@ System.ComponentModel.Description("Indique si le deuxième bouton droit doit êt
     System.ComponentModel.Description("Indique si l'espace du premier bouton droit est conservé.")> _
     Public Property KeepRbtnSpace() As Boolean
         Get
-            ' KeepRbtnSpace is kept in _isScrollable.
-            Return Me._isScrollable
+            Return Me._keepSecondaryButtonSpace
 
         End Get
         Set(ByVal Value As Boolean)
 
-            Me._isScrollable = Value
-            Me._buttonPressed = False
+            Me._keepSecondaryButtonSpace = Value
+            Me._imagesLoaded = False
             Me.Invalidate()
         End Set
 
@@ -558,13 +555,12 @@ System.ComponentModel.Description("Indique si le deuxième bouton droit doit êt
     System.ComponentModel.Description("Indique si le bouton gauche doit etre Enabled.")> _
     Public Property LbtnEnabled() As Boolean
         Get
-            ' LbtnEnabled is kept in _isNumeric.
-            Return Me._isNumeric
+            Return Me._primaryButtonEnabled
 
         End Get
         Set(ByVal Value As Boolean)
-            Me._isNumeric = Value
-            Me._buttonPressed = False
+            Me._primaryButtonEnabled = Value
+            Me._imagesLoaded = False
             Me.Invalidate()
         End Set
 
@@ -575,13 +571,12 @@ System.ComponentModel.Description("Indique si le deuxième bouton droit doit êt
     System.ComponentModel.Description("Indique si le bouton droit doit etre Enabled.")> _
     Public Property RbtnEnabled() As Boolean
         Get
-            ' RbtnEnabled is kept in _fourthButtonVisible.
-            Return Me._fourthButtonVisible
+            Return Me._secondaryButtonEnabled
 
         End Get
         Set(ByVal Value As Boolean)
-            Me._fourthButtonVisible = Value
-            Me._buttonPressed = False
+            Me._secondaryButtonEnabled = Value
+            Me._imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
@@ -591,11 +586,11 @@ system.ComponentModel.DefaultValue(True), _
 system.ComponentModel.Description("Indique si le deuxième bouton droit doit être Enabled.")> _
     Public Property Rbtn2Enabled() As Boolean
         Get
-            Return Me._isThirdEnabled
+            Return Me._tertiaryButtonEnabled
         End Get
         Set(ByVal Value As Boolean)
-            Me._isThirdEnabled = Value
-            Me._buttonPressed = False
+            Me._tertiaryButtonEnabled = Value
+            Me._imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
@@ -616,9 +611,9 @@ system.ComponentModel.Description("Indique si le deuxième bouton droit doit êt
     System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
     Public ReadOnly Property DataEntryValidated() As Boolean
         Get
-            ' Reports _autoSize. There is no setter, and the field is private, so only code inside
+            ' Reports _dataEntryValidated. There is no setter, and the field is private, so only code inside
             ' the class changes it.
-            Return Me._autoSize
+            Return Me._dataEntryValidated
         End Get
     End Property
 
@@ -630,10 +625,10 @@ system.ComponentModel.Description("Indique si le deuxième bouton droit doit êt
         System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
     Public Shared Property Msg_IncorrectValue() As String
         Get
-            Return _emptyValue
+            Return _msgIncorrectValue
         End Get
         Set(ByVal Value As String)
-            _emptyValue = Value
+            _msgIncorrectValue = Value
         End Set
     End Property
 
@@ -674,12 +669,11 @@ system.ComponentModel.Description("Indique si le deuxième bouton droit doit êt
     System.ComponentModel.Description("Flag permettant de selectionner la cellule lorsqu'elle possède le focus.")> _
     Public Property SelectOnFocus() As Boolean
         Get
-            ' SelectOnFocus is kept in _isSpellCheck.
-            Return Me._isSpellCheck
+            Return Me._selectOnFocus
         End Get
         Set(ByVal Value As Boolean)
 
-            Me._isSpellCheck = Value
+            Me._selectOnFocus = Value
 
         End Set
     End Property
@@ -777,7 +771,7 @@ system.ComponentModel.Description("Indique si le deuxième bouton droit doit êt
     ' retourne le point en haut à gauche exact ou doit s'afficher le form automatique 
     ' dans les boutons gauche et droit en fonction du location du parent
     Public Function Get_RightPopUp_Location(ByVal FormSize As Size) As Point
-        Return ClampToScreen(FormSize, _clientBounds)
+        Return ClampToScreen(FormSize, _secondaryButtonBounds)
 
     End Function
 

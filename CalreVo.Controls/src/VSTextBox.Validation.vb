@@ -103,7 +103,7 @@ Partial Public Class VSTextBox
         Select Case _readOnly
             Case True
                 InnerBox.BackColor = _boxRoBackColor
-                InnerBox.ForeColor = _borderColor
+                InnerBox.ForeColor = _boxRoForeColor
                 If _contextMenu IsNot Nothing Then _contextMenu.Dispose()
                 _contextMenu = New ContextMenuStrip
                 ' _contextMenuItemText is shared by all instances and must not be Nothing here. An
@@ -261,8 +261,8 @@ Partial Public Class VSTextBox
                     message = StringTable.cmj(45594) & _minValue.ToString(_displayFormat) & StringTable.cmj(46069) & _maxValue.ToString(_displayFormat) & StringTable.cmj(46064)
                 End If
             Case Else
-                If _emptyValue.Length > 0 Then
-                    message = _emptyValue
+                If _msgIncorrectValue.Length > 0 Then
+                    message = _msgIncorrectValue
                 Else
                     message = StringTable.cmj(46030)
                 End If
@@ -282,7 +282,7 @@ Partial Public Class VSTextBox
         ' handlers see the committed value; on failure, focus goes back to the box and nothing is
         ' raised.
         If _hasPrimaryButton = True Then
-            If _isNumeric = True Then
+            If _primaryButtonEnabled = True Then
                 If _readOnly = True Then
                     ' The handler is copied to a local before the Nothing test so the test and the
                     ' call use the same delegate.
@@ -306,7 +306,7 @@ Partial Public Class VSTextBox
     'Simulation de l'évènement clic pour le second bouton.
     Protected Sub f_Action_RbtnClic()
         If _hasSecondaryButton = True Then
-            If _fourthButtonVisible = True Then
+            If _secondaryButtonEnabled = True Then
                 If _readOnly = True Then
                     Dim handler As EventHandler = RightButtonClickEvent
                     If handler Is Nothing Then Exit Sub
@@ -328,7 +328,7 @@ Partial Public Class VSTextBox
     'Simulation de l'évènement clic pour le troisième bouton.
     Protected Sub f_Action_Rbtn2Clic()
         If _hasTertiaryButton = True Then
-            If _isThirdEnabled = True Then
+            If _tertiaryButtonEnabled = True Then
                 If _readOnly = True Then
                     Dim handler As EventHandler = RightButton2ClickEvent
                     If handler Is Nothing Then Exit Sub

@@ -18,56 +18,56 @@ Partial Public Class VSTextBox
     Private _boxWidth As Integer = 100
     Private _displayFormat As String = ""
     Private _validationRegex As Regex
-    Private _autoSize As Boolean = True
+    Private _dataEntryValidated As Boolean = True
 
     Protected _BoxText As String = ""
 
-    Private _displayText As String = ""
-    Private _textAlignment As StringAlignment        ' Text Alignment
+    Private _labelText As String = ""
+    Private _labelAlignment As StringAlignment        ' Text Alignment
     Private _stringFormat As StringFormat            ' Display String Format
     Private _labelUnderLine As Boolean = True
-    Private _textFont As Font
+    Private _labelFont As Font
     Private _backgroundColor As Color
     Private _boxForeColor As Color
     Private _boxRoBackColor As Color
-    Private _borderColor As Color
-    Private _disabledBackColor As Color
+    Private _boxRoForeColor As Color
+    Private _lineColor As Color
     Private _leftUnit As String = ""
     Private _rightUnit As String = ""
-    Private _buttonPressed As Boolean = False
-    Private _backImage As Image = Nothing
-    Private _disabledImage As Image = Nothing
+    Private _imagesLoaded As Boolean = False
+    Private _primaryButtonImage As Image = Nothing
+    Private _secondaryButtonImage As Image = Nothing
     Private _hasPrimaryButton As Boolean = False
     Private _hasSecondaryButton As Boolean = False
-    Private _isNumeric As Boolean = True
-    Private _fourthButtonVisible As Boolean = True
+    Private _primaryButtonEnabled As Boolean = True
+    Private _secondaryButtonEnabled As Boolean = True
     Private _leftButtonBounds As Rectangle
-    Private _clientBounds As Rectangle
-    Private _isDirty As Boolean = False
-    Private _isFocused As Boolean = False
+    Private _secondaryButtonBounds As Rectangle
+    Private _primaryButtonPressed As Boolean = False
+    Private _secondaryButtonPressed As Boolean = False
     Private _dataType As eTextBoxDataType            ' Data type for validation
     Private _decimalPlaces As Integer
     Private _formatInitialized As Boolean = False
     Private _minValue As Integer
     Private _maxValue As Integer
     Private _zeroBehavior As eTextBoxZero            ' Zero attribute
-    Private _isDecimalEnabled As Boolean = False
+    Private _thousandsVisible As Boolean = False
     Private _toolTip As ToolTip                      ' Tool tip object
     Private _decimalPointPressed As Boolean = False
     Private _autoscaling As Boolean = True
     Private _readOnly As Boolean = False
-    Private Shared _emptyValue As String = ""
+    Private Shared _msgIncorrectValue As String = ""
     Private Shared _msgMinMax As String = ""
     Private Shared _contextMenuItemText As String = ""
     Private _dataBinding As Binding
-    Private _cellBounds As Rectangle
-    Private _iconImage As Image
+    Private _tertiaryButtonBounds As Rectangle
+    Private _tertiaryButtonImage As Image
     Private _hasTertiaryButton As Boolean = False
-    Private _isThirdEnabled As Boolean = True
-    Private _isAutoFocus As Boolean = False
+    Private _tertiaryButtonEnabled As Boolean = True
+    Private _tertiaryButtonPressed As Boolean = False
     Private _buttonSpacing As Integer = 6
-    Private _isScrollable As Boolean = True
-    Private _isSpellCheck As Boolean = False
+    Private _keepSecondaryButtonSpace As Boolean = True
+    Private _selectOnFocus As Boolean = False
     Private _scaleFactor As Single = 1.0F
     Private _scaleHeight As Single = 1.0F
     Private _contextMenu As ContextMenuStrip         ' Short cut menu
@@ -115,13 +115,13 @@ Partial Public Class VSTextBox
         End If
         If disposing Then
             If _stringFormat IsNot Nothing Then _stringFormat.Dispose()
-            If _backImage IsNot Nothing Then _backImage.Dispose()
-            If _disabledImage IsNot Nothing Then _disabledImage.Dispose()
-            If _iconImage IsNot Nothing Then _iconImage.Dispose()
+            If _primaryButtonImage IsNot Nothing Then _primaryButtonImage.Dispose()
+            If _secondaryButtonImage IsNot Nothing Then _secondaryButtonImage.Dispose()
+            If _tertiaryButtonImage IsNot Nothing Then _tertiaryButtonImage.Dispose()
             _stringFormat = Nothing
-            _backImage = Nothing
-            _disabledImage = Nothing
-            _iconImage = Nothing
+            _primaryButtonImage = Nothing
+            _secondaryButtonImage = Nothing
+            _tertiaryButtonImage = Nothing
         End If
         MyBase.Dispose(disposing)
     End Sub
@@ -137,9 +137,9 @@ Partial Public Class VSTextBox
         Me.SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer, True)
 
         _stringFormat = New StringFormat()
-        _textAlignment = StringAlignment.Near
+        _labelAlignment = StringAlignment.Near
         ' This copies the control's font as it is at construction time.
-        _textFont = Me.Font
+        _labelFont = Me.Font
         With _stringFormat
             .Alignment = StringAlignment.Near
             .LineAlignment = StringAlignment.Center
@@ -148,14 +148,14 @@ Partial Public Class VSTextBox
         End With
 
         _leftButtonBounds = New Rectangle(0, 0, 0, 0)
-        _clientBounds = New Rectangle(0, 0, 0, 0)
-        _cellBounds = New Rectangle(0, 0, 0, 0)
+        _secondaryButtonBounds = New Rectangle(0, 0, 0, 0)
+        _tertiaryButtonBounds = New Rectangle(0, 0, 0, 0)
 
         _backgroundColor = SystemColors.Window
         _boxForeColor = SystemColors.WindowText
         _boxRoBackColor = Color.FromArgb(248, 248, 248)
-        _borderColor = Color.Black
-        _disabledBackColor = SystemColors.Window
+        _boxRoForeColor = Color.Black
+        _lineColor = SystemColors.Window
         InnerBox.BackColor = _backgroundColor
         InnerBox.ForeColor = _boxForeColor
 
@@ -181,7 +181,7 @@ Partial Public Class VSTextBox
     ''' so X = 1620.
     ''' </summary>
     Private Function ClampToScreen(ByVal popupSize As Size, ByVal area As Rectangle) As Point
-        Dim screenBounds As Rectangle = Me.RectangleToScreen(_clientBounds)
+        Dim screenBounds As Rectangle = Me.RectangleToScreen(_secondaryButtonBounds)
         Dim workArea As Rectangle = Screen.FromRectangle(screenBounds).WorkingArea
         Dim result As New Point()
 
@@ -247,50 +247,50 @@ Partial Public Class VSTextBox
         Dim resources As ResourceManager = Nothing
 
         If _hasPrimaryButton Then
-            If _backImage Is Nothing Then
+            If _primaryButtonImage Is Nothing Then
                 resources = New ResourceManager(StringTable.cmj(45771), Me.GetType().Assembly)
                 icon = CType(resources.GetObject(StringTable.cmj(45743)), Icon)
                 ' A missing resource leaves the image as Nothing instead of failing.
                 If icon IsNot Nothing Then
-                    _backImage = icon.ToBitmap()
+                    _primaryButtonImage = icon.ToBitmap()
                 Else
-                    _backImage = Nothing
+                    _primaryButtonImage = Nothing
                 End If
             End If
         Else
-            _backImage = Nothing
+            _primaryButtonImage = Nothing
         End If
 
-        ' The disabled image is needed both for the secondary button and for the tertiary
-        ' button when scrolling is on.
-        If _hasSecondaryButton OrElse (_hasTertiaryButton AndAlso _isScrollable) Then
-            If _disabledImage Is Nothing Then
+        ' The secondary button's image is needed both for that button and for the tertiary
+        ' button when the secondary button's space is kept.
+        If _hasSecondaryButton OrElse (_hasTertiaryButton AndAlso _keepSecondaryButtonSpace) Then
+            If _secondaryButtonImage Is Nothing Then
                 If resources Is Nothing Then
                     resources = New ResourceManager(StringTable.cmj(45771), Me.GetType().Assembly)
                 End If
-                _disabledImage = CType(resources.GetObject(StringTable.cmj(45728)), Image)
+                _secondaryButtonImage = CType(resources.GetObject(StringTable.cmj(45728)), Image)
             End If
         Else
-            _disabledImage = Nothing
+            _secondaryButtonImage = Nothing
         End If
 
         If _hasTertiaryButton Then
-            If _iconImage Is Nothing Then
+            If _tertiaryButtonImage Is Nothing Then
                 If resources Is Nothing Then
                     resources = New ResourceManager(StringTable.cmj(45771), Me.GetType().Assembly)
                 End If
                 icon = CType(resources.GetObject(StringTable.cmj(45753)), Icon)
                 If icon IsNot Nothing Then
-                    _iconImage = icon.ToBitmap()
+                    _tertiaryButtonImage = icon.ToBitmap()
                 Else
-                    _iconImage = Nothing
+                    _tertiaryButtonImage = Nothing
                 End If
             End If
         Else
-            _iconImage = Nothing
+            _tertiaryButtonImage = Nothing
         End If
 
-        _buttonPressed = True
+        _imagesLoaded = True
     End Sub
 
 #End Region ' Methods Define
