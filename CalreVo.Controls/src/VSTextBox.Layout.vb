@@ -11,17 +11,17 @@ Imports System.Windows.Forms
 Partial Public Class VSTextBox
     Inherits System.Windows.Forms.UserControl
 
-    Private Sub PaintContent(c As Graphics)
-        Dim e As Rectangle
-        Dim g As SolidBrush
-        Dim m As Pen
+    Private Sub PaintContent(g As Graphics)
+        Dim labelBounds As Rectangle
+        Dim textBrush As SolidBrush
+        Dim linePen As Pen
         Dim r As Point
         Dim x As Point
-        With e
+        With labelBounds
             If Enabled Then
-                g = New SolidBrush(ForeColor)
+                textBrush = New SolidBrush(ForeColor)
             Else
-                g = New SolidBrush(SystemColors.GrayText)
+                textBrush = New SolidBrush(SystemColors.GrayText)
             End If
             .X = 0
             ' Multiline boxes draw the label from the top at Y = 2, matching the Y = 2 the
@@ -45,42 +45,42 @@ Partial Public Class VSTextBox
             Else
                 _stringFormat.LineAlignment = StringAlignment.Center
             End If
-            c.DrawString(_labelText, _labelFont, g, e, _stringFormat)
+            g.DrawString(_labelText, _labelFont, textBrush, labelBounds, _stringFormat)
             ' The underline runs along the bottom pixel row and only spans the label area.
             If (_labelUnderLine = True) Then
                 r = New Point(0, Height - 1)
                 x = New Point(.Width, Height - 1)
-                m = New Pen(_lineColor)
-                c.DrawLine(m, r, x)
-                m.Dispose()
+                linePen = New Pen(_lineColor)
+                g.DrawLine(linePen, r, x)
+                linePen.Dispose()
             End If
-            g.Dispose()
+            textBrush.Dispose()
         End With
     End Sub
 
     ''' <summary>
-    ''' The reserved width c reads _secondaryButtonBounds and _tertiaryButtonBounds, so LayoutButtons must run
+    ''' The reserved width reads _secondaryButtonBounds and _tertiaryButtonBounds, so LayoutButtons must run
     ''' first. Otherwise the box is sized against the previous button widths.
     ''' </summary>
     Private Sub LayoutTextBox()
-        Dim c As Integer
-        Dim e As Integer
-        Dim g As Integer
-        Dim m As Integer
-        e = CInt(_boxLeft * _scaleFactor)
-        g = CInt(_boxWidth * _scaleFactor)
-        m = CInt(_buttonSpacing * _scaleFactor)
+        Dim reservedWidth As Integer
+        Dim scaledLeft As Integer
+        Dim scaledWidth As Integer
+        Dim scaledSpacing As Integer
+        scaledLeft = CInt(_boxLeft * _scaleFactor)
+        scaledWidth = CInt(_boxWidth * _scaleFactor)
+        scaledSpacing = CInt(_buttonSpacing * _scaleFactor)
         If (_hasTertiaryButton = True) Then
             If (_hasSecondaryButton = True OrElse _keepSecondaryButtonSpace = True) Then
-                c = _secondaryButtonBounds.Width + 3 + _tertiaryButtonBounds.Width + m
+                reservedWidth = _secondaryButtonBounds.Width + 3 + _tertiaryButtonBounds.Width + scaledSpacing
             Else
-                c = _tertiaryButtonBounds.Width + 3
+                reservedWidth = _tertiaryButtonBounds.Width + 3
             End If
         Else
             If (_hasSecondaryButton = True) Then
-                c = _secondaryButtonBounds.Width + 3
+                reservedWidth = _secondaryButtonBounds.Width + 3
             Else
-                c = 0
+                reservedWidth = 0
             End If
         End If
         With InnerBox
@@ -89,13 +89,13 @@ Partial Public Class VSTextBox
             ' A negative _boxLeft anchors the box to the right edge. With Width 200, box width
             ' 100 and no buttons, Left is 100.
             If (_boxLeft <= -1) Then
-                .Left = Width - g - c
-                .Width = g
+                .Left = Width - scaledWidth - reservedWidth
+                .Width = scaledWidth
             Else
-                .Left = e
+                .Left = scaledLeft
                 ' The width is capped so the buttons to the right still fit. With Left 80,
-                ' Width 200 and c 27, the box gets at most 93.
-                .Width = Math.Min(g, Width - e - c)
+                ' Width 200 and a reserved width of 27, the box gets at most 93.
+                .Width = Math.Min(scaledWidth, Width - scaledLeft - reservedWidth)
             End If
         End With
     End Sub
@@ -107,26 +107,26 @@ Partial Public Class VSTextBox
     Private Sub LayoutPrimaryButton()
         With _leftButtonBounds
             If (_hasPrimaryButton = True) Then
-                Dim e As Size
+                Dim buttonSize As Size
                 If (_primaryButtonImage Is Nothing = True) Then
                     ' With no image the button is a square one pixel short of the control's
                     ' height on each side.
-                    e = New Size(Height - 2, Height - 2)
+                    buttonSize = New Size(Height - 2, Height - 2)
                 Else
-                    e = _primaryButtonImage.Size
+                    buttonSize = _primaryButtonImage.Size
                 End If
                 ' Widths scale with _scaleFactor and heights with _scaleHeight.
-                e = New Size(CInt(e.Width * _scaleFactor), CInt(e.Height * _scaleHeight))
-                .X = InnerBox.Left - e.Width - 3
+                buttonSize = New Size(CInt(buttonSize.Width * _scaleFactor), CInt(buttonSize.Height * _scaleHeight))
+                .X = InnerBox.Left - buttonSize.Width - 3
                 If (InnerBox.Multiline = True) Then
                     .Y = 2
                 Else
                     ' Vertical centering with a one-pixel lift: Height 24 and a 16-pixel image
                     ' give Y = 3.
-                    .Y = (Height - e.Height) \ 2 - 1
+                    .Y = (Height - buttonSize.Height) \ 2 - 1
                 End If
-                .Width = e.Width
-                .Height = e.Height
+                .Width = buttonSize.Width
+                .Height = buttonSize.Height
             Else
                 _leftButtonBounds = New Rectangle(0, 0, 0, 0)
             End If
@@ -136,11 +136,11 @@ Partial Public Class VSTextBox
 
     Private Sub LayoutButtons()
         With _secondaryButtonBounds
-            Dim g As Size
-            Dim m As Size
+            Dim buttonSize As Size
+            Dim tertiarySize As Size
             Dim x As Integer
             Dim y As Integer
-            Dim n As Integer
+            Dim scaledBoxWidth As Integer
             Dim bm As Integer
             If (_hasTertiaryButton = True) Then
                 ' A scrollable box reserves the secondary slot even without a secondary
@@ -148,93 +148,93 @@ Partial Public Class VSTextBox
                 ' set.
                 If (_hasSecondaryButton = True OrElse _keepSecondaryButtonSpace = True) Then
                     If (_secondaryButtonImage Is Nothing = True) Then
-                        g = New Size(Height - 2, Height - 2)
+                        buttonSize = New Size(Height - 2, Height - 2)
                     Else
-                        g = _secondaryButtonImage.Size
+                        buttonSize = _secondaryButtonImage.Size
                     End If
                     If (_tertiaryButtonImage Is Nothing = True) Then
-                        m = New Size(Height - 2, Height - 2)
+                        tertiarySize = New Size(Height - 2, Height - 2)
                     Else
-                        m = _tertiaryButtonImage.Size
+                        tertiarySize = _tertiaryButtonImage.Size
                     End If
-                    g = New Size(CInt(g.Width * _scaleFactor), CInt(g.Height * _scaleHeight))
-                    m = New Size(CInt(m.Width * _scaleFactor), CInt(m.Height * _scaleHeight))
+                    buttonSize = New Size(CInt(buttonSize.Width * _scaleFactor), CInt(buttonSize.Height * _scaleHeight))
+                    tertiarySize = New Size(CInt(tertiarySize.Width * _scaleFactor), CInt(tertiarySize.Height * _scaleHeight))
                     bm = CInt(_buttonSpacing * _scaleFactor)
                     If (_boxLeft > -1) Then
                         x = CInt(_boxLeft * _scaleFactor)
-                        y = g.Width + 3 + m.Width + bm
+                        y = buttonSize.Width + 3 + tertiarySize.Width + bm
                         ' This repeats LayoutTextBox's width cap, so the buttons sit 3 px
                         ' after the box's right edge. The two formulas must change together.
-                        n = CInt(Math.Min(_boxWidth * _scaleFactor, Width - x - y))
+                        scaledBoxWidth = CInt(Math.Min(_boxWidth * _scaleFactor, Width - x - y))
                         ' Update the lefts
-                        .X = x + n + 3
-                        _tertiaryButtonBounds.X = .X + g.Width + bm
+                        .X = x + scaledBoxWidth + 3
+                        _tertiaryButtonBounds.X = .X + buttonSize.Width + bm
                     Else
                         ' With a right-anchored box the buttons hug the right edge with a 1 px
                         ' margin. The tertiary button is rightmost, and the secondary sits
                         ' _buttonSpacing to its left.
-                        .X = Width - g.Width - m.Width - 1 - bm
-                        _tertiaryButtonBounds.X = Width - m.Width - 1
+                        .X = Width - buttonSize.Width - tertiarySize.Width - 1 - bm
+                        _tertiaryButtonBounds.X = Width - tertiarySize.Width - 1
                     End If
                     If (InnerBox.Multiline = True) Then
                         .Y = 2
                         _tertiaryButtonBounds.Y = 2
                     Else
-                        .Y = (Height - g.Height) \ 2 - 1
-                        _tertiaryButtonBounds.Y = (Height - m.Height) \ 2 - 1
+                        .Y = (Height - buttonSize.Height) \ 2 - 1
+                        _tertiaryButtonBounds.Y = (Height - tertiarySize.Height) \ 2 - 1
                     End If
-                    .Width = g.Width
-                    .Height = g.Height
-                    _tertiaryButtonBounds.Width = m.Width
-                    _tertiaryButtonBounds.Height = m.Height
+                    .Width = buttonSize.Width
+                    .Height = buttonSize.Height
+                    _tertiaryButtonBounds.Width = tertiarySize.Width
+                    _tertiaryButtonBounds.Height = tertiarySize.Height
                     Return
                 Else
                     If (_tertiaryButtonImage Is Nothing = True) Then
-                        g = New Size(Height - 2, Height - 2)
+                        buttonSize = New Size(Height - 2, Height - 2)
                     Else
-                        g = _tertiaryButtonImage.Size
+                        buttonSize = _tertiaryButtonImage.Size
                     End If
-                    g = New Size(CInt(g.Width * _scaleFactor), CInt(g.Height * _scaleHeight))
+                    buttonSize = New Size(CInt(buttonSize.Width * _scaleFactor), CInt(buttonSize.Height * _scaleHeight))
                     If (_boxLeft > -1) Then
                         x = CInt(_boxLeft * _scaleFactor)
-                        y = g.Width + 3
+                        y = buttonSize.Width + 3
                         bm = CInt(Math.Min(_boxWidth * _scaleFactor, Width - x - y))
                         _tertiaryButtonBounds.X = x + bm + 3
                     Else
-                        _tertiaryButtonBounds.X = Width - g.Width - 1
+                        _tertiaryButtonBounds.X = Width - buttonSize.Width - 1
                     End If
                     If (InnerBox.Multiline = True) Then
                         _tertiaryButtonBounds.Y = 2
                     Else
-                        _tertiaryButtonBounds.Y = (Height - g.Height) \ 2 - 1
+                        _tertiaryButtonBounds.Y = (Height - buttonSize.Height) \ 2 - 1
                     End If
-                    _tertiaryButtonBounds.Width = g.Width
-                    _tertiaryButtonBounds.Height = g.Height
+                    _tertiaryButtonBounds.Width = buttonSize.Width
+                    _tertiaryButtonBounds.Height = buttonSize.Height
                     Return
                 End If
             End If
             If (_hasSecondaryButton = True) Then
                 If (_secondaryButtonImage Is Nothing = True) Then
-                    g = New Size(Height - 2, Height - 2)
+                    buttonSize = New Size(Height - 2, Height - 2)
                 Else
-                    g = _secondaryButtonImage.Size
+                    buttonSize = _secondaryButtonImage.Size
                 End If
-                g = New Size(CInt(g.Width * _scaleFactor), CInt(g.Height * _scaleHeight))
+                buttonSize = New Size(CInt(buttonSize.Width * _scaleFactor), CInt(buttonSize.Height * _scaleHeight))
                 If (_boxLeft > -1) Then
                     x = CInt(_boxLeft * _scaleFactor)
-                    y = g.Width + 3
+                    y = buttonSize.Width + 3
                     bm = CInt(Math.Min(_boxWidth * _scaleFactor, Width - x - y))
                     .X = x + bm + 3
                 Else
-                    .X = Width - g.Width - 1
+                    .X = Width - buttonSize.Width - 1
                 End If
                 If (InnerBox.Multiline = True) Then
                     .Y = 2
                 Else
-                    .Y = (Height - g.Height) \ 2 - 1
+                    .Y = (Height - buttonSize.Height) \ 2 - 1
                 End If
-                .Width = g.Width
-                .Height = g.Height
+                .Width = buttonSize.Width
+                .Height = buttonSize.Height
                 Return
             End If
             ' No button at all
@@ -243,58 +243,58 @@ Partial Public Class VSTextBox
         End With
     End Sub
 
-    Private Sub PaintButtons(c As Graphics)
-        Dim e As Pen
+    Private Sub PaintButtons(g As Graphics)
+        Dim framePen As Pen
         If (_hasPrimaryButton = True) Then
             If (_primaryButtonImage Is Nothing = False) Then
                 ' The highlight is drawn first so the image paints over it.
                 If (_primaryButtonPressed = True) Then
-                    _colorManager.DrawButtonHighlight(c, _leftButtonBounds, False, VSColorManager.HighlightMode.Pushed)
+                    _colorManager.DrawButtonHighlight(g, _leftButtonBounds, False, VSColorManager.HighlightMode.Pushed)
                 End If
                 ' The image is greyed when either the button's own flag is off or the whole
                 ' control is disabled.
                 If (_primaryButtonEnabled = True AndAlso Enabled = True) Then
-                    c.DrawImage(_primaryButtonImage, _leftButtonBounds, New Rectangle(0, 0, _primaryButtonImage.Width, _primaryButtonImage.Height), GraphicsUnit.Pixel)
+                    g.DrawImage(_primaryButtonImage, _leftButtonBounds, New Rectangle(0, 0, _primaryButtonImage.Width, _primaryButtonImage.Height), GraphicsUnit.Pixel)
                 Else
-                    _colorManager.DrawImageDisabled(c, _primaryButtonImage, _leftButtonBounds, BackColor)
+                    _colorManager.DrawImageDisabled(g, _primaryButtonImage, _leftButtonBounds, BackColor)
                 End If
             Else
-                e = New Pen(Color.Black, 1)
-                c.DrawRectangle(e, _leftButtonBounds)
-                e.Dispose()
+                framePen = New Pen(Color.Black, 1)
+                g.DrawRectangle(framePen, _leftButtonBounds)
+                framePen.Dispose()
             End If
         End If
         If (_hasSecondaryButton = True) Then
             If (_secondaryButtonImage Is Nothing = False) Then
                 If (_secondaryButtonPressed = True) Then
-                    _colorManager.DrawButtonHighlight(c, _secondaryButtonBounds, False, VSColorManager.HighlightMode.Pushed)
+                    _colorManager.DrawButtonHighlight(g, _secondaryButtonBounds, False, VSColorManager.HighlightMode.Pushed)
                 End If
                 If (_secondaryButtonEnabled = True AndAlso Enabled = True) Then
-                    c.DrawImage(_secondaryButtonImage, _secondaryButtonBounds, New Rectangle(0, 0, _secondaryButtonImage.Width, _secondaryButtonImage.Height), GraphicsUnit.Pixel)
+                    g.DrawImage(_secondaryButtonImage, _secondaryButtonBounds, New Rectangle(0, 0, _secondaryButtonImage.Width, _secondaryButtonImage.Height), GraphicsUnit.Pixel)
                 Else
-                    _colorManager.DrawImageDisabled(c, _secondaryButtonImage, _secondaryButtonBounds, BackColor)
+                    _colorManager.DrawImageDisabled(g, _secondaryButtonImage, _secondaryButtonBounds, BackColor)
                 End If
             Else ' No default button image
-                e = New Pen(Color.Black, 1)
-                c.DrawRectangle(e, _secondaryButtonBounds)
-                e.Dispose()
+                framePen = New Pen(Color.Black, 1)
+                g.DrawRectangle(framePen, _secondaryButtonBounds)
+                framePen.Dispose()
             End If
         End If
         If (_hasTertiaryButton = True) Then
             If (_tertiaryButtonImage Is Nothing = False) Then
                 If (_tertiaryButtonPressed = True) Then
-                    _colorManager.DrawButtonHighlight(c, _tertiaryButtonBounds, False, VSColorManager.HighlightMode.Pushed)
+                    _colorManager.DrawButtonHighlight(g, _tertiaryButtonBounds, False, VSColorManager.HighlightMode.Pushed)
                 End If
                 If (_tertiaryButtonEnabled = True AndAlso Enabled = True) Then
-                    c.DrawImage(_tertiaryButtonImage, _tertiaryButtonBounds)
-                    c.DrawImage(_tertiaryButtonImage, _tertiaryButtonBounds, New Rectangle(0, 0, _tertiaryButtonImage.Width, _tertiaryButtonImage.Height), GraphicsUnit.Pixel)
+                    g.DrawImage(_tertiaryButtonImage, _tertiaryButtonBounds)
+                    g.DrawImage(_tertiaryButtonImage, _tertiaryButtonBounds, New Rectangle(0, 0, _tertiaryButtonImage.Width, _tertiaryButtonImage.Height), GraphicsUnit.Pixel)
                 Else
-                    _colorManager.DrawImageDisabled(c, _tertiaryButtonImage, _tertiaryButtonBounds, BackColor)
+                    _colorManager.DrawImageDisabled(g, _tertiaryButtonImage, _tertiaryButtonBounds, BackColor)
                 End If
             Else
-                e = New Pen(Color.Black, 1)
-                c.DrawRectangle(e, _tertiaryButtonBounds)
-                e.Dispose()
+                framePen = New Pen(Color.Black, 1)
+                g.DrawRectangle(framePen, _tertiaryButtonBounds)
+                framePen.Dispose()
             End If
         End If
     End Sub
@@ -350,20 +350,20 @@ Partial Public Class VSTextBox
             _formatInitialized = True
         End With
     End Sub
-    Private Function LongToText(c As Long) As String
-        Return c.ToString(StringTable.cmj(45656))
+    Private Function LongToText(number As Long) As String
+        Return number.ToString(StringTable.cmj(45656))
     End Function
 
-    Private Function DoubleToText(c As Double) As String
-        Return c.ToString(StringTable.cmj(45654)).Replace(StringTable.cmj(45609), StringTable.cmj(45607))
+    Private Function DoubleToText(number As Double) As String
+        Return number.ToString(StringTable.cmj(45654)).Replace(StringTable.cmj(45609), StringTable.cmj(45607))
     End Function
 
-    Private Function TextToLong(c As String) As Long
+    Private Function TextToLong(numberText As String) As Long
         ' The text is rounded at _decimalPlaces first, then Convert.ToInt64 rounds half to
         ' even: 2.5 gives 2 and 3.5 gives 4. A value beyond the Long range gives 0, as
         ' rejected text does in TextToDouble.
         Try
-            Return Convert.ToInt64(TextToDouble(c))
+            Return Convert.ToInt64(TextToDouble(numberText))
         Catch ex As OverflowException
             Return 0
         End Try
@@ -373,107 +373,103 @@ Partial Public Class VSTextBox
     ''' Null or empty text gives 0. So does any text Double.Parse rejects, because the catch
     ''' covers both the parse and the rounding.
     ''' </summary>
-    Private Function TextToDouble(c As String) As Double
-        Dim e As Double
-        If (c Is Nothing = True OrElse c.Length = 0) Then
-            e = 0.0
+    Private Function TextToDouble(numberText As String) As Double
+        Dim number As Double
+        If (numberText Is Nothing = True OrElse numberText.Length = 0) Then
+            number = 0.0
         Else
             ' The text is normalised to _numberFormat's decimal separator before parsing.
-            c = c.Replace(StringTable.cmj(45605), _numberFormat.NumberDecimalSeparator)
+            numberText = numberText.Replace(StringTable.cmj(45605), _numberFormat.NumberDecimalSeparator)
             Try
-                e = Double.Parse(c, NumberStyles.AllowLeadingSign _
+                number = Double.Parse(numberText, NumberStyles.AllowLeadingSign _
                     Or NumberStyles.AllowDecimalPoint _
                         Or NumberStyles.AllowThousands)
                 ' Round before sending back
-                e = Math.Round(e, _decimalPlaces)
+                number = Math.Round(number, _decimalPlaces)
             Catch
-                e = 0.0
+                number = 0.0
             End Try
         End If
-        Return e
+        Return number
     End Function
-    Private Sub ParseText(c As String)
+    Private Sub ParseText(enteredText As String)
         Select Case _dataType
             Case eTextBoxDataType.Integer
-                SetIntegerText(StripUnits(c))
+                SetIntegerText(StripUnits(enteredText))
             Case eTextBoxDataType.Decimal
-                SetDecimalText(StripUnits(c))
+                SetDecimalText(StripUnits(enteredText))
             Case Else
-                SetPlainText(c)
+                SetPlainText(enteredText)
         End Select
     End Sub
 
-    Private Sub SetIntegerText(c As String)
+    Private Sub SetIntegerText(enteredText As String)
         With Me
-            Dim e As Long
-            Dim g As String
+            Dim number As Long
+            Dim formattedText As String
             ' Under ZeroYesHide an empty entry stays empty. Every other mode turns empty text
             ' into the formatted zero.
             Select Case _zeroBehavior
                 Case eTextBoxZero.ZeroYesHide
-                    If (c.Length = 0) Then
-                        g = ""
+                    If (enteredText.Length = 0) Then
+                        formattedText = ""
                     Else
-                        e = TextToLong(c)
-                        g = LongToText(e)
+                        number = TextToLong(enteredText)
+                        formattedText = LongToText(number)
                     End If
                 Case Else
-                    e = TextToLong(c)
-                    g = LongToText(e)
+                    number = TextToLong(enteredText)
+                    formattedText = LongToText(number)
             End Select
             ' Update the text if different
-            If (_BoxText <> g) Then
-                BoxText = g
+            If (_BoxText <> formattedText) Then
+                BoxText = formattedText
             End If
         End With
     End Sub
 
-    Private Sub SetDecimalText(c As String)
+    Private Sub SetDecimalText(enteredText As String)
         With Me
-            Dim e As Double
-            Dim g As String
+            Dim number As Double
+            Dim formattedText As String
             Select Case _zeroBehavior
                 Case eTextBoxZero.ZeroYesHide
-                    If (c.Length = 0) Then
-                        g = ""
+                    If (enteredText.Length = 0) Then
+                        formattedText = ""
                     Else
-                        e = TextToDouble(c)
-                        g = DoubleToText(e)
+                        number = TextToDouble(enteredText)
+                        formattedText = DoubleToText(number)
                     End If
                 Case Else
-                    e = TextToDouble(c)
-                    g = DoubleToText(e)
+                    number = TextToDouble(enteredText)
+                    formattedText = DoubleToText(number)
             End Select
             ' Update the text if different
-            If (_BoxText <> g) Then
-                BoxText = g
+            If (_BoxText <> formattedText) Then
+                BoxText = formattedText
             End If
         End With
     End Sub
-    Private Sub SetPlainText(c As String)
-        If (_BoxText <> c) Then
-            BoxText = c
+    Private Sub SetPlainText(enteredText As String)
+        If (_BoxText <> enteredText) Then
+            BoxText = enteredText
         End If
     End Sub
     ''' <summary>
     ''' Every occurrence of a unit is removed, not only a leading or trailing one. With LeftUnit
     ''' "$", "1$2" becomes "12".
     ''' </summary>
-    Private Function StripUnits(c As String) As String
+    Private Function StripUnits(enteredText As String) As String
 
-        Dim e As Integer = LeftUnit.Length
-        Dim g As Integer = 0
-
-        If (e > g) Then
-            Dim m As String = c.Replace(LeftUnit, "")
-            c = m
+        If (LeftUnit.Length > 0) Then
+            enteredText = enteredText.Replace(LeftUnit, "")
         End If
         If (RightUnit.Length > 0) Then
-            c = c.Replace(RightUnit, "")
+            enteredText = enteredText.Replace(RightUnit, "")
         End If
         ' Trim the spaces at left and right
-        c = c.Trim()
-        Return c
+        enteredText = enteredText.Trim()
+        Return enteredText
     End Function
     Protected Overridable Sub f_Afficher_Valeur()
         ' Missing text clears the box and skips all formatting.
@@ -503,20 +499,20 @@ Partial Public Class VSTextBox
                     End If
                 Case Else
             End Select
-            Dim c As Long = TextToLong(_BoxText)
+            Dim number As Long = TextToLong(_BoxText)
             ' The format is built on first use, in case no data type was applied yet.
             If (_formatInitialized = False) Then
                 ApplyDataType()
             End If
             ' Under ZeroYesHide a value of 0 shows blank as well as empty text, so "0"
             ' displays as nothing.
-            If (c <> 0) Then
-                InnerBox.Text = c.ToString(_displayFormat)
+            If (number <> 0) Then
+                InnerBox.Text = number.ToString(_displayFormat)
             Else
                 If (_zeroBehavior = eTextBoxZero.ZeroYesHide) Then
                     InnerBox.Text = ""
                 Else
-                    InnerBox.Text = c.ToString(_displayFormat)
+                    InnerBox.Text = number.ToString(_displayFormat)
                 End If
             End If
         End With
