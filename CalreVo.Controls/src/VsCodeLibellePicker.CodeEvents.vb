@@ -17,7 +17,7 @@ Partial Public Class VsCodeLibellePicker
     ''' Invalidate queues an asynchronous repaint.
     ''' </summary>
     Private Sub ResetAndRepaint(ByVal c As Object, ByVal e As EventArgs)
-        _dirty = False
+        _imagesLoaded = False
         Me.Invalidate()
     End Sub
 #End Region

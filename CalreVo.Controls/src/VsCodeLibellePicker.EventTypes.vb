@@ -132,31 +132,31 @@ Partial Public Class VsCodeLibellePicker
     ' Evènement exécuté quand le focus entre dans le contrôle 
 
     Protected Overridable Sub txt_Code_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles CodeTextBox.Enter
-        ' With _isTabStop set, entering the code box selects the whole text so typing replaces it.
-        If Me._isTabStop Then
+        ' With _selectOnFocus set, entering the code box selects the whole text so typing replaces it.
+        If Me._selectOnFocus Then
             Me.SelectAll()
         End If
         Me._codeTextFocused = True
         If Me._autoCheck Then
             ' The flag is raised before Checked is set, so it is already true when the radio
             ' button's change handlers run.
-            Me._checkedOnFocus = True
+            Me._isSelected = True
             Me.SelectRadioButton.Checked = True
         End If
 
     End Sub
 
     Protected Overridable Sub txt_Code_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CodeTextBox.Click
-        If Me._isTabStop Then
+        If Me._selectOnFocus Then
             Me.SelectAll()
         Else
-            ' Without _isTabStop, the click is raised as the control's own Click for the form to
+            ' Without _selectOnFocus, the click is raised as the control's own Click for the form to
             ' handle.
             Me.OnClick(e)
         End If
         Me._codeTextFocused = True
         If Me._autoCheck Then
-            Me._checkedOnFocus = True
+            Me._isSelected = True
             Me.SelectRadioButton.Checked = True
         End If
 
@@ -211,7 +211,7 @@ Partial Public Class VsCodeLibellePicker
         ' flag.
         Me._isCodeChanged = True
         If Me._autoCheck Then
-            Me._checkedOnFocus = True
+            Me._isSelected = True
             Me.SelectRadioButton.Checked = True
         End If
     End Sub
@@ -219,7 +219,7 @@ Partial Public Class VsCodeLibellePicker
     Private Sub ActivateLibelleMode(ByVal c As Object, ByVal e As EventArgs) Handles LabelTextBox.Click
         Me._isCodeChanged = True
         If Me._autoCheck Then
-            Me._checkedOnFocus = True
+            Me._isSelected = True
             Me.SelectRadioButton.Checked = True
         End If
     End Sub
@@ -246,10 +246,10 @@ Partial Public Class VsCodeLibellePicker
     End Sub
 
     Protected Sub f_Action_LbtnClic()
-        ' F8 does nothing unless both _imageVisible and _isDirty2 are set. The event then carries
+        ' F8 does nothing unless both _leftButtonVisible and _leftButtonEnabled are set. The event then carries
         ' the current code and label.
-        If Me._imageVisible Then
-            If Me._isDirty2 Then
+        If Me._leftButtonVisible Then
+            If Me._leftButtonEnabled Then
                 ' Same local-copy pattern as the text-changed notification.
                 Dim MonHandler As Affiche_CodeEventHandler = Me.Affiche_CodeEvent
                 If MonHandler IsNot Nothing Then
@@ -260,28 +260,28 @@ Partial Public Class VsCodeLibellePicker
     End Sub
 
     Protected Sub f_Action_RbtnClic()
-        ' F7 opens the picker only when both _isDirty and _isAutoSize are true; otherwise the key
+        ' F7 opens the picker only when both _rightButtonVisible and _rightButtonEnabled are true; otherwise the key
         ' is still swallowed.
-        If Me._isDirty Then
-            If Me._isAutoSize Then
+        If Me._rightButtonVisible Then
+            If Me._rightButtonEnabled Then
                 Me.ShowPicker()
             End If
         End If
     End Sub
 
     Private Sub HandleMouseDown(ByVal c As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        ' A press arms the check only when _isChecked is set and the control is not loading.
-        If Me._isChecked Then
+        ' A press arms the check only when _selectionnable is set and the control is not loading.
+        If Me._selectionnable Then
             If Not Me._isLoading Then
-                Me._isEnabledState = True
+                Me._selectionPressed = True
             End If
         End If
     End Sub
 
     Private Sub HandleMouseUp(ByVal c As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        If Me._isEnabledState Then
+        If Me._selectionPressed Then
             ' The flag is cleared first, so each armed press checks the radio button at most once.
-            Me._isEnabledState = False
+            Me._selectionPressed = False
             Me.SelectRadioButton.Checked = True
         End If
     End Sub

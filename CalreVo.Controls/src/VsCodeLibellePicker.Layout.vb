@@ -21,7 +21,7 @@ Partial Public Class VsCodeLibellePicker
 		' Déclaration des variables
 		Dim workingArea As Rectangle
 		Dim popupLocation As Point
-		Dim screenBounds As Rectangle = Me.RectangleToScreen(_buttonBounds)
+		Dim screenBounds As Rectangle = Me.RectangleToScreen(_rightButtonBounds)
 
 		' Récupération des dimensions de l'écran
 		workingArea = Screen.FromRectangle(screenBounds).WorkingArea
@@ -48,7 +48,7 @@ Partial Public Class VsCodeLibellePicker
 	Private Sub UpdateScaleFactors()
 
 		' Non autorisé
-		If Not _isSelectable Then
+		If Not _autoscaling Then
 			_scaleX = 1.0F
 			_scaleY = 1.0F
 			Return
@@ -88,52 +88,52 @@ Partial Public Class VsCodeLibellePicker
 		Dim resources As ResourceManager = Nothing
 
 		' Image de gauche
-		If _imageVisible Then
-			If _imageNormal Is Nothing Then
+		If _leftButtonVisible Then
+			If _leftButtonImage Is Nothing Then
 				resources = New ResourceManager(StringTable.cmj(36421), Me.GetType().Assembly)
 				' A missing resource gives Nothing and leaves no left image. A resource of
 				' another type makes CType throw.
 				resourceIcon = CType(resources.GetObject(StringTable.cmj(36393)), Icon)
 				If resourceIcon Is Nothing Then
-					_imageNormal = Nothing
+					_leftButtonImage = Nothing
 				Else
-					_imageNormal = resourceIcon.ToBitmap()
+					_leftButtonImage = resourceIcon.ToBitmap()
 				End If
 			End If
 		Else
-			_imageNormal = Nothing
+			_leftButtonImage = Nothing
 		End If
 
 		' Image du bouton
-		If _isDirty OrElse (_isEditable AndAlso _isAutoFill) Then
-			If _disabledImage Is Nothing Then
+		If _rightButtonVisible OrElse (_afficheCouleur AndAlso _keepRightButtonSpace) Then
+			If _rightButtonImage Is Nothing Then
 				If resources Is Nothing Then
 					resources = New ResourceManager(StringTable.cmj(36421), Me.GetType().Assembly)
 				End If
-				_disabledImage = CType(resources.GetObject(StringTable.cmj(36410)), Image)
+				_rightButtonImage = CType(resources.GetObject(StringTable.cmj(36410)), Image)
 			End If
 		Else
-			_disabledImage = Nothing
+			_rightButtonImage = Nothing
 		End If
 
 		' Icône
-		If _isChecked Then
-			If _iconImage Is Nothing Then
+		If _selectionnable Then
+			If _rightButton2Image Is Nothing Then
 				If resources Is Nothing Then
 					resources = New ResourceManager(StringTable.cmj(36421), Me.GetType().Assembly)
 				End If
-				_iconImage = CType(resources.GetObject(StringTable.cmj(36403)), Image)
+				_rightButton2Image = CType(resources.GetObject(StringTable.cmj(36403)), Image)
 			End If
 		Else
-			_iconImage = Nothing
+			_rightButton2Image = Nothing
 		End If
 
-		_dirty = True
+		_imagesLoaded = True
 
 	End Sub
 
 	''' <summary>
-	''' Reserved width comes from _buttonBounds and _clientBounds as left by the last
+	''' Reserved width comes from _rightButtonBounds and _rightButton2Bounds as left by the last
 	''' LayoutButtonRects. That method in turn reads the CodeTextBox.Width set here, so the two
 	''' must run in a consistent order or the label box and buttons will overlap.
 	''' </summary>
@@ -144,14 +144,14 @@ Partial Public Class VsCodeLibellePicker
 		Dim reserved As Integer
 
 		SelectRadioButton.Top = 0
-		SelectRadioButton.Visible = _isChecked
+		SelectRadioButton.Visible = _selectionnable
 
 		' Sélection verrouillée
-		If _isSelectionLocked Then
+		If _libelleSeul Then
 			SelectRadioButton.Text = _defaultText
 			CodeTextBox.Visible = False
 			LabelTextBox.Visible = False
-			_buttonBounds = Rectangle.Empty
+			_rightButtonBounds = Rectangle.Empty
 			Return
 		End If
 
@@ -161,33 +161,33 @@ Partial Public Class VsCodeLibellePicker
 		CodeTextBox.Font = Me.Font
 		CodeTextBox.Top = 0
 		LabelTextBox.Top = 0
-		codeLeft = CInt(_leftInset * _scaleX)
-		codeWidth = CInt(_fixedWidth * _scaleX)
-		labelWidth = CInt(_dropDownWidth * _scaleX)
+		codeLeft = CInt(_boxLeft * _scaleX)
+		codeWidth = CInt(_boxWidth * _scaleX)
+		labelWidth = CInt(_libelleBoxWidth * _scaleX)
 		spacing = CInt(_buttonSpacing * _scaleX)
 		gap = CInt(12.0F * _scaleX)
 
 		' Place réservée aux boutons
-		If _isEditable OrElse _isChecked Then
-			If _isDirty OrElse _isAutoFill Then
-				reserved = _buttonBounds.Width + 3 + _clientBounds.Width + spacing
+		If _afficheCouleur OrElse _selectionnable Then
+			If _rightButtonVisible OrElse _keepRightButtonSpace Then
+				reserved = _rightButtonBounds.Width + 3 + _rightButton2Bounds.Width + spacing
 			Else
-				reserved = _clientBounds.Width + 3
+				reserved = _rightButton2Bounds.Width + 3
 			End If
-		ElseIf _isDirty Then
-			reserved = _buttonBounds.Width + 3
+		ElseIf _rightButtonVisible Then
+			reserved = _rightButtonBounds.Width + 3
 		Else
 			reserved = 0
 		End If
 
 		CodeTextBox.Width = codeWidth
-		' A _leftInset of -1 or less anchors the boxes to the right. With Width 300, label 150
+		' A _boxLeft of -1 or less anchors the boxes to the right. With Width 300, label 150
 		' and reserved 40, the label starts at 110 and the code box ends gap pixels before it.
-		If _leftInset > -1 Then
+		If _boxLeft > -1 Then
 			CodeTextBox.Left = codeLeft
 			LabelTextBox.Left = CodeTextBox.Right + gap
 			' The label box shrinks so the reserved button area stays inside the control. It
-			' never widens beyond the scaled _dropDownWidth.
+			' never widens beyond the scaled _libelleBoxWidth.
 			LabelTextBox.Width = Math.Min(labelWidth, Me.Width - LabelTextBox.Left - reserved)
 		Else
 			LabelTextBox.Width = labelWidth
@@ -204,11 +204,11 @@ Partial Public Class VsCodeLibellePicker
 
 		' This reads CodeTextBox.Left, so it must run after LayoutControls has placed the code
 		' box. Without an image, a square of Height - 2 is reserved.
-		If _imageVisible Then
-			If _imageNormal Is Nothing Then
+		If _leftButtonVisible Then
+			If _leftButtonImage Is Nothing Then
 				imageSize = New Size(Me.Height - 2, Me.Height - 2)
 			Else
-				imageSize = _imageNormal.Size
+				imageSize = _leftButtonImage.Size
 			End If
 			imageSize.Width = CInt(imageSize.Width * _scaleX)
 			imageSize.Height = CInt(imageSize.Height * _scaleY)
@@ -236,17 +236,17 @@ Partial Public Class VsCodeLibellePicker
 		Dim gap As Integer = CInt(12.0F * _scaleX)
 		Dim reserved As Integer
 
-		If _isEditable OrElse _isChecked Then
-			If _isDirty OrElse _isAutoFill Then
-				If _disabledImage Is Nothing Then
+		If _afficheCouleur OrElse _selectionnable Then
+			If _rightButtonVisible OrElse _keepRightButtonSpace Then
+				If _rightButtonImage Is Nothing Then
 					buttonSize = New Size(Me.Height - 2, Me.Height - 2)
 				Else
-					buttonSize = _disabledImage.Size
+					buttonSize = _rightButtonImage.Size
 				End If
-				If Not _isChecked OrElse _iconImage Is Nothing Then
+				If Not _selectionnable OrElse _rightButton2Image Is Nothing Then
 					iconSize = New Size(Me.Height - 2, Me.Height - 2)
 				Else
-					iconSize = _iconImage.Size
+					iconSize = _rightButton2Image.Size
 				End If
 				buttonSize.Width = CInt(buttonSize.Width * _scaleX)
 				buttonSize.Height = CInt(buttonSize.Height * _scaleY)
@@ -256,90 +256,90 @@ Partial Public Class VsCodeLibellePicker
 				' here, so label widths match LayoutControls whatever the scale.
 				codeWidth = CodeTextBox.Width
 				spacing = CInt(_buttonSpacing * _scaleX)
-				If _leftInset > -1 Then
-					codeLeft = CInt(_leftInset * _scaleX)
+				If _boxLeft > -1 Then
+					codeLeft = CInt(_boxLeft * _scaleX)
 					reserved = buttonSize.Width + 3 + iconSize.Width + spacing
-					labelWidth = CInt(Math.Min(_dropDownWidth * _scaleX, Me.Width - codeLeft - reserved - gap - codeWidth))
-					_buttonBounds.X = codeLeft + codeWidth + gap + labelWidth + 3
-					_clientBounds.X = _buttonBounds.X + buttonSize.Width + spacing
+					labelWidth = CInt(Math.Min(_libelleBoxWidth * _scaleX, Me.Width - codeLeft - reserved - gap - codeWidth))
+					_rightButtonBounds.X = codeLeft + codeWidth + gap + labelWidth + 3
+					_rightButton2Bounds.X = _rightButtonBounds.X + buttonSize.Width + spacing
 				Else
 					' Right-aligned, the button sits left of the icon with spacing between
 					' them. With Width 300, both 20 wide and spacing 4, the button is at 255
 					' and the icon at 279, ending 1 px before the right edge.
-					_buttonBounds.X = Me.Width - buttonSize.Width - iconSize.Width - 1 - spacing
-					_clientBounds.X = Me.Width - iconSize.Width - 1
+					_rightButtonBounds.X = Me.Width - buttonSize.Width - iconSize.Width - 1 - spacing
+					_rightButton2Bounds.X = Me.Width - iconSize.Width - 1
 				End If
 				If CodeTextBox.Multiline Then
-					_buttonBounds.Y = 2
-					_clientBounds.Y = 2
+					_rightButtonBounds.Y = 2
+					_rightButton2Bounds.Y = 2
 				Else
-					_buttonBounds.Y = (Me.Height - buttonSize.Height) \ 2 - 1
-					_clientBounds.Y = (Me.Height - iconSize.Height) \ 2 - 1
+					_rightButtonBounds.Y = (Me.Height - buttonSize.Height) \ 2 - 1
+					_rightButton2Bounds.Y = (Me.Height - iconSize.Height) \ 2 - 1
 				End If
-				_buttonBounds.Width = buttonSize.Width
-				_buttonBounds.Height = buttonSize.Height
-				_clientBounds.Width = iconSize.Width
-				_clientBounds.Height = iconSize.Height
+				_rightButtonBounds.Width = buttonSize.Width
+				_rightButtonBounds.Height = buttonSize.Height
+				_rightButton2Bounds.Width = iconSize.Width
+				_rightButton2Bounds.Height = iconSize.Height
 				Return
 			End If
-			If Not _isChecked OrElse _iconImage Is Nothing Then
+			If Not _selectionnable OrElse _rightButton2Image Is Nothing Then
 				buttonSize = New Size(Me.Height - 2, Me.Height - 2)
 			Else
-				buttonSize = _iconImage.Size
+				buttonSize = _rightButton2Image.Size
 			End If
 			buttonSize.Width = CInt(buttonSize.Width * _scaleX)
 			buttonSize.Height = CInt(buttonSize.Height * _scaleY)
 			codeWidth = CodeTextBox.Width
-			If _leftInset > -1 Then
-				codeLeft = CInt(_leftInset * _scaleX)
+			If _boxLeft > -1 Then
+				codeLeft = CInt(_boxLeft * _scaleX)
 				reserved = buttonSize.Width + 3
-				labelWidth = CInt(Math.Min(_dropDownWidth * _scaleX, Me.Width - codeLeft - reserved - gap - codeWidth))
-				_clientBounds.X = codeLeft + codeWidth + gap + labelWidth + 3
+				labelWidth = CInt(Math.Min(_libelleBoxWidth * _scaleX, Me.Width - codeLeft - reserved - gap - codeWidth))
+				_rightButton2Bounds.X = codeLeft + codeWidth + gap + labelWidth + 3
 			Else
-				_clientBounds.X = Me.Width - buttonSize.Width - 1
+				_rightButton2Bounds.X = Me.Width - buttonSize.Width - 1
 			End If
 			If CodeTextBox.Multiline Then
-				_clientBounds.Y = 2
+				_rightButton2Bounds.Y = 2
 			Else
-				_clientBounds.Y = (Me.Height - buttonSize.Height) \ 2 - 1
+				_rightButton2Bounds.Y = (Me.Height - buttonSize.Height) \ 2 - 1
 			End If
-			_clientBounds.Width = buttonSize.Width
-			_clientBounds.Height = buttonSize.Height
+			_rightButton2Bounds.Width = buttonSize.Width
+			_rightButton2Bounds.Height = buttonSize.Height
 			Return
 		End If
 
-		If _isDirty Then
-			If _disabledImage Is Nothing Then
+		If _rightButtonVisible Then
+			If _rightButtonImage Is Nothing Then
 				buttonSize = New Size(Me.Height - 2, Me.Height - 2)
 			Else
-				buttonSize = _disabledImage.Size
+				buttonSize = _rightButtonImage.Size
 			End If
 			buttonSize.Width = CInt(buttonSize.Width * _scaleX)
 			buttonSize.Height = CInt(buttonSize.Height * _scaleY)
-			If _leftInset > -1 Then
-				codeLeft = CInt(_leftInset * _scaleX)
+			If _boxLeft > -1 Then
+				codeLeft = CInt(_boxLeft * _scaleX)
 				reserved = buttonSize.Width + 3
-				codeWidth = CInt(Math.Min(_fixedWidth * _scaleX, Me.Width - codeLeft - reserved))
+				codeWidth = CInt(Math.Min(_boxWidth * _scaleX, Me.Width - codeLeft - reserved))
 				reserved = buttonSize.Width + 3
-				labelWidth = CInt(Math.Min(_dropDownWidth * _scaleX, Me.Width - codeLeft - reserved - gap - codeWidth))
-				_buttonBounds.X = codeLeft + codeWidth + gap + labelWidth + 3
+				labelWidth = CInt(Math.Min(_libelleBoxWidth * _scaleX, Me.Width - codeLeft - reserved - gap - codeWidth))
+				_rightButtonBounds.X = codeLeft + codeWidth + gap + labelWidth + 3
 			Else
-				_buttonBounds.X = Me.Width - buttonSize.Width - 1
+				_rightButtonBounds.X = Me.Width - buttonSize.Width - 1
 			End If
 			If CodeTextBox.Multiline Then
-				_buttonBounds.Y = 2
+				_rightButtonBounds.Y = 2
 			Else
-				_buttonBounds.Y = (Me.Height - buttonSize.Height) \ 2 - 1
+				_rightButtonBounds.Y = (Me.Height - buttonSize.Height) \ 2 - 1
 			End If
-			_buttonBounds.Width = buttonSize.Width
-			_buttonBounds.Height = buttonSize.Height
+			_rightButtonBounds.Width = buttonSize.Width
+			_rightButtonBounds.Height = buttonSize.Height
 			Return
 		End If
 
 		' No button and no icon or swatch, so both rectangles are empty and nothing reserves
 		' width.
-		_buttonBounds = New Rectangle(0, 0, 0, 0)
-		_clientBounds = New Rectangle(0, 0, 0, 0)
+		_rightButtonBounds = New Rectangle(0, 0, 0, 0)
+		_rightButton2Bounds = New Rectangle(0, 0, 0, 0)
 
 	End Sub
 
@@ -350,64 +350,64 @@ Partial Public Class VsCodeLibellePicker
 		Dim borderPen As Pen
 
 		' Image de gauche
-		If _imageVisible Then
+		If _leftButtonVisible Then
 			' A missing image is drawn as a black outline so the clickable area stays visible.
-			If _imageNormal Is Nothing Then
+			If _leftButtonImage Is Nothing Then
 				borderPen = New Pen(Color.Black, 1.0F)
 				canvas.DrawRectangle(borderPen, _leftButtonBounds)
 				borderPen.Dispose()
 				borderPen = Nothing
 			Else
-				If _isFiltering Then
+				If _leftButtonPressed Then
 					_colorManager.DrawButtonHighlight(canvas, _leftButtonBounds, False, VSColorManager.HighlightMode.Pushed)
 				End If
-				' _isDirty2 chooses between the image as is and its disabled rendering over
+				' _leftButtonEnabled chooses between the image as is and its disabled rendering over
 				' BackColor.
-				If _isDirty2 Then
-					canvas.DrawImage(_imageNormal, _leftButtonBounds,
-						New Rectangle(0, 0, _imageNormal.Width, _imageNormal.Height), GraphicsUnit.Pixel)
+				If _leftButtonEnabled Then
+					canvas.DrawImage(_leftButtonImage, _leftButtonBounds,
+						New Rectangle(0, 0, _leftButtonImage.Width, _leftButtonImage.Height), GraphicsUnit.Pixel)
 				Else
-					_colorManager.DrawImageDisabled(canvas, _imageNormal, _leftButtonBounds, Me.BackColor)
+					_colorManager.DrawImageDisabled(canvas, _leftButtonImage, _leftButtonBounds, Me.BackColor)
 				End If
 			End If
 		End If
 
 		' Bouton
-		If _isDirty Then
-			If _disabledImage Is Nothing Then
+		If _rightButtonVisible Then
+			If _rightButtonImage Is Nothing Then
 				borderPen = New Pen(Color.Black, 1.0F)
-				canvas.DrawRectangle(borderPen, _buttonBounds)
+				canvas.DrawRectangle(borderPen, _rightButtonBounds)
 				borderPen.Dispose()
 				borderPen = Nothing
 			Else
-				If _isMultiline Then
-					_colorManager.DrawButtonHighlight(canvas, _buttonBounds, False, VSColorManager.HighlightMode.Pushed)
+				If _rightButtonPressed Then
+					_colorManager.DrawButtonHighlight(canvas, _rightButtonBounds, False, VSColorManager.HighlightMode.Pushed)
 				End If
-				If _isAutoSize Then
-					canvas.DrawImage(_disabledImage, _buttonBounds,
-						New Rectangle(0, 0, _disabledImage.Width, _disabledImage.Height), GraphicsUnit.Pixel)
+				If _rightButtonEnabled Then
+					canvas.DrawImage(_rightButtonImage, _rightButtonBounds,
+						New Rectangle(0, 0, _rightButtonImage.Width, _rightButtonImage.Height), GraphicsUnit.Pixel)
 				Else
-					_colorManager.DrawImageDisabled(canvas, _disabledImage, _buttonBounds, Me.BackColor)
+					_colorManager.DrawImageDisabled(canvas, _rightButtonImage, _rightButtonBounds, Me.BackColor)
 				End If
 			End If
 		End If
 
 		' Icône ou couleur
-		If _isChecked AndAlso _checkedOnFocus Then
-			If _iconImage Is Nothing Then
+		If _selectionnable AndAlso _isSelected Then
+			If _rightButton2Image Is Nothing Then
 				borderPen = New Pen(Color.Black, 1.0F)
-				canvas.DrawRectangle(borderPen, _clientBounds)
+				canvas.DrawRectangle(borderPen, _rightButton2Bounds)
 				borderPen.Dispose()
 				borderPen = Nothing
 			Else
-				canvas.DrawImage(_iconImage, _clientBounds,
-					New Rectangle(0, 0, _iconImage.Width, _iconImage.Height), GraphicsUnit.Pixel)
+				canvas.DrawImage(_rightButton2Image, _rightButton2Bounds,
+					New Rectangle(0, 0, _rightButton2Image.Width, _rightButton2Image.Height), GraphicsUnit.Pixel)
 			End If
-		ElseIf _isEditable Then
+		ElseIf _afficheCouleur Then
 			Using swatchBrush As New SolidBrush(_colorValue)
-				canvas.FillRectangle(swatchBrush, _clientBounds)
+				canvas.FillRectangle(swatchBrush, _rightButton2Bounds)
 			End Using
-			canvas.DrawRectangle(Pens.Gray, _clientBounds)
+			canvas.DrawRectangle(Pens.Gray, _rightButton2Bounds)
 		End If
 
 	End Sub
@@ -417,34 +417,34 @@ Partial Public Class VsCodeLibellePicker
 		Select Case _dataType
 			Case eTextBoxDataType.[Integer]
 				_validationRegex = Nothing
-				If _isZeroPadded Then
+				If _thousandsVisible Then
 					_filterText = New String(CType(StringTable.cmj(36354), Char()))
 				Else
 					_filterText = New String(CType(StringTable.cmj(36382), Char()))
 				End If
-				' _codeValue and _labelValue must not be Nothing, since Length is read
+				' _leftUnit and _rightUnit must not be Nothing, since Length is read
 				' directly.
-				If _codeValue.Length > 0 Then
-					_filterText = StringTable.cmj(36380) & _codeValue & StringTable.cmj(36378) & _filterText
+				If _leftUnit.Length > 0 Then
+					_filterText = StringTable.cmj(36380) & _leftUnit & StringTable.cmj(36378) & _filterText
 				End If
-				If _labelValue.Length > 0 Then
-					_filterText &= StringTable.cmj(36375) & _labelValue & StringTable.cmj(36380)
+				If _rightUnit.Length > 0 Then
+					_filterText &= StringTable.cmj(36375) & _rightUnit & StringTable.cmj(36380)
 				End If
 				_filterText &= StringTable.cmj(36372)
 			Case eTextBoxDataType.[Decimal]
 				_validationRegex = Nothing
-				If _isZeroPadded Then
-					' PadRight sets the total length, so with _maxCodeLength 3 the mask
+				If _thousandsVisible Then
+					' PadRight sets the total length, so with _decimalDigits 3 the mask
 					' becomes 7 characters zero-padded, or 5 otherwise.
-					_filterText = New String(CType(StringTable.cmj(36370), Char())).PadRight(_maxCodeLength + 4, "0"c)
+					_filterText = New String(CType(StringTable.cmj(36370), Char())).PadRight(_decimalDigits + 4, "0"c)
 				Else
-					_filterText = New String(CType(StringTable.cmj(36845), Char())).PadRight(_maxCodeLength + 2, "0"c)
+					_filterText = New String(CType(StringTable.cmj(36845), Char())).PadRight(_decimalDigits + 2, "0"c)
 				End If
-				If _codeValue.Length > 0 Then
-					_filterText = StringTable.cmj(36380) & _codeValue & StringTable.cmj(36378) & _filterText
+				If _leftUnit.Length > 0 Then
+					_filterText = StringTable.cmj(36380) & _leftUnit & StringTable.cmj(36378) & _filterText
 				End If
-				If _labelValue.Length > 0 Then
-					_filterText &= StringTable.cmj(36375) & _labelValue & StringTable.cmj(36380)
+				If _rightUnit.Length > 0 Then
+					_filterText &= StringTable.cmj(36375) & _rightUnit & StringTable.cmj(36380)
 				End If
 				_filterText &= StringTable.cmj(36372)
 			Case eTextBoxDataType.MinTimeSpan
@@ -456,7 +456,7 @@ Partial Public Class VsCodeLibellePicker
 		End Select
 
 		' Set for every data type, including MinTimeSpan and the default case.
-		_isNumericOnly = True
+		_formatInitialized = True
 
 	End Sub
 

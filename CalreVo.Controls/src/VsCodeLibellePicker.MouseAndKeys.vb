@@ -13,10 +13,10 @@ Partial Public Class VsCodeLibellePicker
         ' Layout is recomputed on every paint. The resize handler only invalidates and relies on
         ' this.
         Call UpdateScaleFactors()
-        If _dirty = False Then
+        If _imagesLoaded = False Then
             Call LoadImages()
         End If
-        If _isNumericOnly = False Then
+        If _formatInitialized = False Then
             Call ApplyDataType()
         End If
         ' A single-line box sets the control's height. A multiline box is stretched to the
@@ -47,16 +47,16 @@ Partial Public Class VsCodeLibellePicker
     ''' LineColor when LabelUnderLine is set.
     ''' </summary>
     Private Sub AffichageDetail(ByVal g As Graphics)
-        If _isSelectionLocked Then Exit Sub
-        Dim right As Integer = If(_imageVisible, _leftButtonBounds.Left, CodeTextBox.Left)
-        Dim area As New Rectangle(If(_isChecked, SelectRadioButton.Right, 0), 0, 0, Me.Height)
+        If _libelleSeul Then Exit Sub
+        Dim right As Integer = If(_leftButtonVisible, _leftButtonBounds.Left, CodeTextBox.Left)
+        Dim area As New Rectangle(If(_selectionnable, SelectRadioButton.Right, 0), 0, 0, Me.Height)
         area.Width = Math.Max(0, right - area.X)
         _stringFormat.Alignment = _labelAlign
         Using brush As New SolidBrush(If(Me.Enabled, Me.ForeColor, SystemColors.GrayText))
             g.DrawString(_defaultText, Me.Font, brush, area, _stringFormat)
         End Using
-        If _hasHighlight Then
-            Using pen As New Pen(_backgroundColor)
+        If _labelUnderLine Then
+            Using pen As New Pen(_lineColor)
                 g.DrawLine(pen, area.Left, Me.Height - 1, area.Right, Me.Height - 1)
             End Using
         End If
@@ -76,32 +76,32 @@ Partial Public Class VsCodeLibellePicker
             If Not (Me.ActiveControl Is Nothing) Then
 
                 If _leftButtonBounds.Contains(e.X, e.Y) Then
-                    If _imageVisible = True Then
-                        If _isDirty2 = True Then
-                            _isFiltering = True
+                    If _leftButtonVisible = True Then
+                        If _leftButtonEnabled = True Then
+                            _leftButtonPressed = True
                             Me.Invalidate(_leftButtonBounds)
                             Exit Sub
                         End If
                     End If
                 End If
-                ' The right button only takes a press when _isDirty and _isAutoSize are set and
+                ' The right button only takes a press when _rightButtonVisible and _rightButtonEnabled are set and
                 ' the control is not in browse mode.
-                If _buttonBounds.Contains(e.X, e.Y) Then
-                    If _isDirty = True Then
-                        If _isAutoSize = True Then
-                            If _isBrowseMode = False Then
-                                _isMultiline = True
-                                Me.Invalidate(_buttonBounds)
+                If _rightButtonBounds.Contains(e.X, e.Y) Then
+                    If _rightButtonVisible = True Then
+                        If _rightButtonEnabled = True Then
+                            If _readOnly = False Then
+                                _rightButtonPressed = True
+                                Me.Invalidate(_rightButtonBounds)
                                 Exit Sub
                             End If
                         End If
                     End If
                 End If
-                If _clientBounds.Contains(e.X, e.Y) Then
-                    If _isEditable = True Then
-                        If _isBrowseMode = False Then
-                            _isButton2Pressed = True
-                            Me.Invalidate(_clientBounds)
+                If _rightButton2Bounds.Contains(e.X, e.Y) Then
+                    If _afficheCouleur = True Then
+                        If _readOnly = False Then
+                            _rightButton2Pressed = True
+                            Me.Invalidate(_rightButton2Bounds)
                         End If
                     End If
                 End If
@@ -129,10 +129,10 @@ Partial Public Class VsCodeLibellePicker
                 ' then the client area. Each is cleared and its area repainted before its action,
                 ' so a release fires at most one action. Only the flag is tested, so the action
                 ' runs wherever the pointer is released.
-                If _isFiltering = True Then
-                    _isFiltering = False
+                If _leftButtonPressed = True Then
+                    _leftButtonPressed = False
                     Me.Invalidate(_leftButtonBounds)
-                    If _isBrowseMode = True Then
+                    If _readOnly = True Then
                         If Not (LeftButtonClickEvent Is Nothing) Then
                             LeftButtonClickEvent.Invoke(Me, New EventArgs())
                         End If
@@ -159,10 +159,10 @@ Partial Public Class VsCodeLibellePicker
                     End If
                 Else
                     '   Bouton combo suggestion
-                    If _isMultiline = True Then
-                        _isMultiline = False
-                        Me.Invalidate(_buttonBounds)
-                        If _isBrowseMode = True Then
+                    If _rightButtonPressed = True Then
+                        _rightButtonPressed = False
+                        Me.Invalidate(_rightButtonBounds)
+                        If _readOnly = True Then
                             Call ShowPicker()
                         Else
                             If Me.f_Valider_Saisie(Me.CodeTextBox.Text) Then
@@ -175,10 +175,10 @@ Partial Public Class VsCodeLibellePicker
                     Else
 
                         ' Bouton déroulant droite du control de recherche
-                        If _isButton2Pressed = True Then
-                            _isButton2Pressed = False
-                            Me.Invalidate(_clientBounds)
-                            If _isBrowseMode = True Then
+                        If _rightButton2Pressed = True Then
+                            _rightButton2Pressed = False
+                            Me.Invalidate(_rightButton2Bounds)
+                            If _readOnly = True Then
                                 If Not (RightButton2ClickEvent Is Nothing) Then
                                     RightButton2ClickEvent.Invoke()
                                 End If
@@ -205,17 +205,17 @@ Partial Public Class VsCodeLibellePicker
 
         ' The hand cursor shows under the same conditions that let OnMouseDown record a press on
         ' each button, except that browse mode is not checked here.
-        If _imageVisible = True Then
-            If _isDirty2 = True Then
+        If _leftButtonVisible = True Then
+            If _leftButtonEnabled = True Then
                 If _leftButtonBounds.Contains(e.X, e.Y) Then
                     Me.Cursor = Cursors.Hand
                     Exit Sub
                 End If
             End If
         End If
-        If _isDirty = True Then
-            If _isAutoSize = True Then
-                If _buttonBounds.Contains(e.X, e.Y) Then
+        If _rightButtonVisible = True Then
+            If _rightButtonEnabled = True Then
+                If _rightButtonBounds.Contains(e.X, e.Y) Then
                     Me.Cursor = Cursors.Hand
                     Exit Sub
                 End If
@@ -243,7 +243,7 @@ Partial Public Class VsCodeLibellePicker
         _isCodeValid = False
         ' In browse mode the text is read-only from the keyboard. Every key is marked handled, and
         ' only Enter, Ctrl+A and Ctrl+C do anything.
-        If _isBrowseMode = True Then
+        If _readOnly = True Then
             Select Case e.KeyValue
                 Case 131072 'rien
                 Case System.Windows.Forms.Keys.Enter
@@ -294,7 +294,7 @@ Partial Public Class VsCodeLibellePicker
 
     Protected Overridable Sub txt_Code_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CodeTextBox.KeyPress
 
-        If _isBrowseMode = True Then
+        If _readOnly = True Then
             e.Handled = True
             Exit Sub
         End If
@@ -367,7 +367,7 @@ Partial Public Class VsCodeLibellePicker
         ' entry as unconfirmed.
         Me._entryValidated = False
         ' Browse mode skips validation, since its text cannot be typed.
-        If _isBrowseMode = False Then
+        If _readOnly = False Then
             If f_Valider_Saisie(Me.CodeTextBox.Text) Then
                 Call LookupLabel()
                 If _hasCustomValidation Then
@@ -448,7 +448,7 @@ Partial Public Class VsCodeLibellePicker
             ' With no typed text, the tooltip shows the stored code and label joined by a string
             ' from the string table. Otherwise it shows the typed text.
             If Me.CodeTextBox.Text.Length = 0 Then
-                Me._toolTip.SetToolTip(Me.CodeTextBox, Me._codeValue + StringTable.GetString(36661) + Me._labelValue)
+                Me._toolTip.SetToolTip(Me.CodeTextBox, Me._leftUnit + StringTable.GetString(36661) + Me._rightUnit)
             Else
                 Me._toolTip.SetToolTip(Me.CodeTextBox, Me.CodeTextBox.Text)
             End If
@@ -459,7 +459,7 @@ Partial Public Class VsCodeLibellePicker
     Private Sub SelectTextOnEnter(ByVal c As Object, ByVal e As EventArgs) Handles CodeTextBox.GotFocus
         Me._codeTextFocused = True
         If _autoCheck = True Then
-            Me._checkedOnFocus = True
+            Me._isSelected = True
             Me.SelectRadioButton.Checked = True
         End If
         ' For integer entry the caret goes to the end with nothing selected, so typing adds digits

@@ -76,12 +76,12 @@ Partial Public Class VsCodeLibellePicker
 			End If
 
 			' Transmettre le titre dans le KeyFinder.
-			_pickerForm.Titre = _hintText
+			_pickerForm.Titre = _titrePicker
 
 			_pickerForm.Formulaire_Configurer()
 			' The dialog's Location is in screen coordinates, so the button rectangle is converted
 			' from client coordinates first.
-			Dim v_ZoneEcran As Rectangle = Me.RectangleToScreen(_buttonBounds)
+			Dim v_ZoneEcran As Rectangle = Me.RectangleToScreen(_rightButtonBounds)
 
 			' Only a picker whose direct base type is Form is right-aligned with the button's
 			' right edge. Deeper subclasses keep the button's left edge as X.
@@ -126,17 +126,17 @@ Partial Public Class VsCodeLibellePicker
 	' Met à jour la couleur de fond.
 	Private Sub UpdateBackColor(ByVal value As Boolean)
 
-		' Nothing changes when _isChecked is false, so the current BackColor stays.
-		If Not _isChecked Then : Exit Sub : End If
+		' Nothing changes when _selectionnable is false, so the current BackColor stays.
+		If Not _selectionnable Then : Exit Sub : End If
 
 		If value Then
 			' Couleur de fond
 			BackColor = _hoverBackColor
-			_hasHighlight = False
+			_labelUnderLine = False
 		ElseIf Not (_codeTextFocused Or _isCodeChanged) Then
 			' Couleur de fond
 			BackColor = _activeBackColor
-			_hasHighlight = True
+			_labelUnderLine = True
 		End If
 
 	End Sub
@@ -152,10 +152,10 @@ Partial Public Class VsCodeLibellePicker
 
 			_isSelecting = True
 
-			_checkedOnFocus = value
+			_isSelected = value
 			UpdateBackColor(value)
 
-			If _checkedOnFocus Then
+			If _isSelected Then
 
 				For Each v_VsEdit As Control In Parent.Controls
 					If v_VsEdit.GetType Is GetType(VsCodeLibellePicker) Then
@@ -167,9 +167,9 @@ Partial Public Class VsCodeLibellePicker
 					End If
 				Next
 
-				' Selection is raised, and the radio button checked, only when _isChecked is set.
+				' Selection is raised, and the radio button checked, only when _selectionnable is set.
 				' Deselection always unchecks the radio button.
-				If _isChecked Then
+				If _selectionnable Then
 					RaiseEvent Selection(Me, New EventArgs)
 					SelectRadioButton.Checked = True
 				End If

@@ -23,12 +23,12 @@ Partial Public Class VsCodeLibellePicker
     <Description("Texte de l'unité à ajouter à gauche de la valeur (Type décimal ou entier.")> _
     Public Property LeftUnit() As String
         Get
-            Return _codeValue
+            Return _leftUnit
         End Get
         Set(ByVal Value As String)
-            ' Setting either unit, even to an empty string, turns _isNumericOnly off.
-            _codeValue = Value
-            _isNumericOnly = False
+            ' Setting either unit, even to an empty string, turns _formatInitialized off.
+            _leftUnit = Value
+            _formatInitialized = False
         End Set
     End Property
 
@@ -38,12 +38,12 @@ Partial Public Class VsCodeLibellePicker
     <Description("Texte de l'unité à ajouter à droite de la valeur (Type décimal ou entier.")> _
     Public Property RightUnit() As String
         Get
-            Return _labelValue
+            Return _rightUnit
         End Get
         Set(ByVal Value As String)
-            ' Same rule as LeftUnit: any assignment turns _isNumericOnly off.
-            _labelValue = Value
-            _isNumericOnly = False
+            ' Same rule as LeftUnit: any assignment turns _formatInitialized off.
+            _rightUnit = Value
+            _formatInitialized = False
         End Set
     End Property
 
@@ -71,10 +71,10 @@ Partial Public Class VsCodeLibellePicker
     <Description("Valeur minimale autorisée en saisie (type décimal ou entier).")> _
     Public Property MinValue() As Integer
         Get
-            Return _decimalPlaces
+            Return _minValue
         End Get
         Set(ByVal Value As Integer)
-            _decimalPlaces = Value
+            _minValue = Value
         End Set
     End Property
 
@@ -86,10 +86,10 @@ Partial Public Class VsCodeLibellePicker
     <Description("Valeur maximale autorisée en saisie (type décimal ou entier).")> _
     Public Property MaxValue() As Integer
         Get
-            Return _integerDigits
+            Return _maxValue
         End Get
         Set(ByVal Value As Integer)
-            _integerDigits = Value
+            _maxValue = Value
         End Set
     End Property
 
@@ -98,12 +98,12 @@ Partial Public Class VsCodeLibellePicker
     <Description("indique si la valeur est en lecture seule.")> _
     Public Shadows Property [ReadOnly]() As Boolean
         Get
-            Return _isBrowseMode
+            Return _readOnly
         End Get
         Set(ByVal Value As Boolean)
             ' Marking the control non-selectable while read-only keeps focus from landing on
             ' it. Setting False restores it.
-            Me._isBrowseMode = Value
+            Me._readOnly = Value
             Me.SetStyle(System.Windows.Forms.ControlStyles.Selectable, Not Value)
             If Value Then
                 CodeTextBox.BackColor = _boxRoBackColor
@@ -126,7 +126,7 @@ Partial Public Class VsCodeLibellePicker
                 ' Leaving read-only puts back the editable colours from BoxBackColor and
                 ' BoxForeColor. Those setters keep their values while read-only, so nothing
                 ' changed in the meantime is lost.
-                CodeTextBox.BackColor = _borderColor
+                CodeTextBox.BackColor = _boxBackColor
                 CodeTextBox.ForeColor = _boxForeColor
                 CodeTextBox.ContextMenuStrip = Nothing
             End If
@@ -156,10 +156,10 @@ Partial Public Class VsCodeLibellePicker
     <Description("Indique si le libellé doit être souligné.")> _
     Public Property LabelUnderLine() As Boolean
         Get
-            Return _hasHighlight
+            Return _labelUnderLine
         End Get
         Set(ByVal Value As Boolean)
-            _hasHighlight = Value
+            _labelUnderLine = Value
             Me.Invalidate()
         End Set
     End Property
@@ -186,13 +186,13 @@ Partial Public Class VsCodeLibellePicker
     <Description("Indique la couleur d'arrière-plan de la boite de saisie.")> _
     Public Property BoxBackColor() As System.Drawing.Color
         Get
-            Return _borderColor
+            Return _boxBackColor
         End Get
         Set(ByVal Value As System.Drawing.Color)
-            _borderColor = Value
+            _boxBackColor = Value
             ' The editable colour is only pushed to the text box outside read-only mode.
             ' Otherwise it is stored and applied when ReadOnly is set back to False.
-            If Not Me._isBrowseMode Then
+            If Not Me._readOnly Then
                 CodeTextBox.BackColor = Value
             End If
         End Set
@@ -207,7 +207,7 @@ Partial Public Class VsCodeLibellePicker
         End Get
         Set(ByVal Value As System.Drawing.Color)
             _boxForeColor = Value
-            If Not Me._isBrowseMode Then
+            If Not Me._readOnly Then
                 CodeTextBox.ForeColor = Value
             End If
         End Set
@@ -228,7 +228,7 @@ Partial Public Class VsCodeLibellePicker
             _boxRoBackColor = Value
             ' The read-only colour is only pushed to the text box while in read-only mode.
             ' Otherwise it waits for ReadOnly to be set to True.
-            If Me._isBrowseMode Then
+            If Me._readOnly Then
                 CodeTextBox.BackColor = Value
             End If
         End Set
@@ -243,7 +243,7 @@ Partial Public Class VsCodeLibellePicker
         End Get
         Set(ByVal Value As System.Drawing.Color)
             _boxRoForeColor = Value
-            If Me._isBrowseMode Then
+            If Me._readOnly Then
                 CodeTextBox.ForeColor = Value
             End If
         End Set
@@ -254,10 +254,10 @@ Partial Public Class VsCodeLibellePicker
     <Description("Indique la couleur de la ligne sous le libellé.")> _
     Public Property LineColor() As System.Drawing.Color
         Get
-            Return _backgroundColor
+            Return _lineColor
         End Get
         Set(ByVal Value As System.Drawing.Color)
-            _backgroundColor = Value
+            _lineColor = Value
             Me.Invalidate()
         End Set
     End Property
@@ -268,27 +268,27 @@ Partial Public Class VsCodeLibellePicker
     <Description("Image du bouton gauche.")> _
     Public Property LbtnImage() As System.Drawing.Image
         Get
-            Return _imageNormal
+            Return _leftButtonImage
         End Get
         Set(ByVal Value As System.Drawing.Image)
-            _imageNormal = Value
+            _leftButtonImage = Value
             ' The setters for button images, button visibility and enabled state,
-            ' KeepRbtnSpace and Selectionnable all clear _dirty before repainting. The label
+            ' KeepRbtnSpace and Selectionnable all clear _imagesLoaded before repainting. The label
             ' and colour setters only repaint.
-            _dirty = False
+            _imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
 
     ''' <summary>
-    ''' Read-only here, so the designer cannot assign it; its value comes from _disabledImage.
+    ''' Read-only here, so the designer cannot assign it; its value comes from _rightButtonImage.
     ''' </summary>
     <DefaultValue(GetType(System.Drawing.Image), "nothing")> _
     <Category("Boutons")> _
     <Description("Image du bouton droit.")> _
     Public ReadOnly Property RbtnImage() As System.Drawing.Image
         Get
-            Return _disabledImage
+            Return _rightButtonImage
         End Get
 
     End Property
@@ -298,11 +298,11 @@ Partial Public Class VsCodeLibellePicker
     <Description("Indique si l'espace du premier bouton droit est conservé.")> _
     Public Property KeepRbtnSpace() As Boolean
         Get
-            Return _isAutoFill
+            Return _keepRightButtonSpace
         End Get
         Set(ByVal value As Boolean)
-            _isAutoFill = value
-            _dirty = False
+            _keepRightButtonSpace = value
+            _imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
@@ -312,24 +312,24 @@ Partial Public Class VsCodeLibellePicker
     <Description("Indique si le bouton gauche doit etre visible.")> _
     Public Property LbtnVisible() As Boolean
         Get
-            Return _imageVisible
+            Return _leftButtonVisible
         End Get
         Set(ByVal Value As Boolean)
-            _imageVisible = Value
-            _dirty = False
+            _leftButtonVisible = Value
+            _imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
 
     ''' <summary>
-    ''' Read-only here; its value comes from _isDirty.
+    ''' Read-only here; its value comes from _rightButtonVisible.
     ''' </summary>
     <DefaultValue(False)> _
     <Category("Boutons")> _
     <Description("Indique si le bouton droit doit etre visible.")> _
     Public ReadOnly Property RbtnVisible() As Boolean
         Get
-            Return _isDirty
+            Return _rightButtonVisible
         End Get
 
     End Property
@@ -352,11 +352,11 @@ Partial Public Class VsCodeLibellePicker
     <Description("Indique si le bouton gauche doit etre Enabled.")> _
     Public Property LbtnEnabled() As Boolean
         Get
-            Return _isDirty2
+            Return _leftButtonEnabled
         End Get
         Set(ByVal Value As Boolean)
-            _isDirty2 = Value
-            _dirty = False
+            _leftButtonEnabled = Value
+            _imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
@@ -366,11 +366,11 @@ Partial Public Class VsCodeLibellePicker
     <Description("Indique si le bouton droit doit etre Enabled.")> _
     Public Property RbtnEnabled() As Boolean
         Get
-            Return _isAutoSize
+            Return _rightButtonEnabled
         End Get
         Set(ByVal Value As Boolean)
-            _isAutoSize = Value
-            _dirty = False
+            _rightButtonEnabled = Value
+            _imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
@@ -409,10 +409,10 @@ Partial Public Class VsCodeLibellePicker
     <DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
     Public Shared Property Msg_IncorrectValue() As String
         Get
-            Return _defaultCodeText
+            Return _msgIncorrectValue
         End Get
         Set(ByVal Value As String)
-            _defaultCodeText = Value
+            _msgIncorrectValue = Value
         End Set
     End Property
 
@@ -420,10 +420,10 @@ Partial Public Class VsCodeLibellePicker
     <DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
     Public Shared Property Msg_MinMax() As String
         Get
-            Return _defaultLabelText
+            Return _msgMinMax
         End Get
         Set(ByVal Value As String)
-            _defaultLabelText = Value
+            _msgMinMax = Value
         End Set
     End Property
 
@@ -448,10 +448,10 @@ Partial Public Class VsCodeLibellePicker
     Public Property SelectOnFocus() As Boolean
         Get
             ' Stored only; the setter does nothing else.
-            Return _isTabStop
+            Return _selectOnFocus
         End Get
         Set(ByVal Value As Boolean)
-            _isTabStop = Value
+            _selectOnFocus = Value
         End Set
     End Property
 
@@ -517,10 +517,10 @@ Partial Public Class VsCodeLibellePicker
     <DefaultValue("_#0000")> _
     Public Property Code_Localisation() As String
         Get
-            Return _errorText
+            Return _codeLocalisation
         End Get
         Set(ByVal Value As String)
-            _errorText = Value
+            _codeLocalisation = Value
         End Set
     End Property
 
@@ -532,7 +532,7 @@ Partial Public Class VsCodeLibellePicker
             ' In label-only mode the text goes to the radio button, and _defaultText is left
             ' alone. The getter and LabelText then still return the previous label, not this
             ' value.
-            If _isSelectionLocked Then
+            If _libelleSeul Then
                 SelectRadioButton.Text = Value
             Else
                 ' Outside label-only mode this writes the same field as LabelText, so the two
@@ -557,10 +557,10 @@ Partial Public Class VsCodeLibellePicker
 
     Public Property TitrePicker() As String
         Get
-            Return _hintText
+            Return _titrePicker
         End Get
         Set(ByVal Value As String)
-            _hintText = Value
+            _titrePicker = Value
         End Set
     End Property
 
@@ -578,11 +578,11 @@ Partial Public Class VsCodeLibellePicker
 
     Public Property Selectionnable() As Boolean
         Get
-            Return _isChecked
+            Return _selectionnable
         End Get
         Set(ByVal Value As Boolean)
-            _isChecked = Value
-            _dirty = False
+            _selectionnable = Value
+            _imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
@@ -601,14 +601,14 @@ Partial Public Class VsCodeLibellePicker
 
     Public Property Selectionner() As Boolean
         Get
-            Return _checkedOnFocus
+            Return _isSelected
         End Get
         Set(ByVal Value As Boolean)
             ' Ignored unless Selectionnable is True, and ignored when the value is unchanged.
-            ' This setter never writes _checkedOnFocus itself; the change is handed to
+            ' This setter never writes _isSelected itself; the change is handed to
             ' UpdateSelection.
-            If _isChecked Then
-                If _checkedOnFocus <> Value Then
+            If _selectionnable Then
+                If _isSelected <> Value Then
                     UpdateSelection(Value)
                 End If
             End If
@@ -616,18 +616,18 @@ Partial Public Class VsCodeLibellePicker
     End Property
 
     ''' <summary>
-    ''' Like the other button setters, this clears _dirty and repaints.
+    ''' Like the other button setters, this clears _imagesLoaded and repaints.
     ''' </summary>
     <Category("Boutons")> _
     <DefaultValue(GetType(System.Drawing.Image), "nothing")> _
     <Description("Image du deuxième bouton droit.")> _
     Public Property Image_Selection() As System.Drawing.Image
         Get
-            Return _iconImage
+            Return _rightButton2Image
         End Get
         Set(ByVal Value As System.Drawing.Image)
-            _iconImage = Value
-            _dirty = False
+            _rightButton2Image = Value
+            _imagesLoaded = False
             Me.Invalidate()
         End Set
     End Property
@@ -637,10 +637,10 @@ Partial Public Class VsCodeLibellePicker
     ''' </summary>
     Public Property LibelleSeul() As Boolean
         Get
-            Return _isSelectionLocked
+            Return _libelleSeul
         End Get
         Set(ByVal Value As Boolean)
-            _isSelectionLocked = Value
+            _libelleSeul = Value
             If Value Then
                 ' The width is taken from the control's width at the moment this is set. For
                 ' example, a 200-pixel control gives a 197-pixel radio button. A later resize
@@ -661,10 +661,10 @@ Partial Public Class VsCodeLibellePicker
     ''' </summary>
     Public Property Affiche_Couleur() As Boolean
         Get
-            Return _isEditable
+            Return _afficheCouleur
         End Get
         Set(ByVal Value As Boolean)
-            _isEditable = Value
+            _afficheCouleur = Value
             Me.Invalidate()
         End Set
     End Property

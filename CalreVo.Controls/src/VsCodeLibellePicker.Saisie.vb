@@ -131,7 +131,7 @@ Partial Public Class VsCodeLibellePicker
         Dim t_Valeur As Long = ParseLong(_BoxText)
         ' ApplyDataType runs before _filterText is used, so a change to DecimalDigits or
         ' ThousandsVisible shows up on the next display.
-        If Not _isNumericOnly Then ApplyDataType()
+        If Not _formatInitialized Then ApplyDataType()
         ' A zero is hidden only with ZeroYesHide. Other modes format it with _filterText like any
         ' other value.
         If (t_Valeur = 0) Then
@@ -154,7 +154,7 @@ Partial Public Class VsCodeLibellePicker
         Dim t_Valeur As Double = ParseDouble(_BoxText)
         ' ApplyDataType runs before _filterText is used, so a change to DecimalDigits or
         ' ThousandsVisible shows up on the next display.
-        If Not _isNumericOnly Then ApplyDataType()
+        If Not _formatInitialized Then ApplyDataType()
         ' A zero is hidden only with ZeroYesHide. Other modes format it with _filterText like any
         ' other value.
         If (t_Valeur = 0) Then
@@ -175,7 +175,7 @@ Partial Public Class VsCodeLibellePicker
 
         Dim t_Valeur As TimeSpan
 
-        If Not _isNumericOnly Then ApplyDataType()
+        If Not _formatInitialized Then ApplyDataType()
 
         ' The value is lower-cased and passed through fixed replacements before matching. The
         ' group names read below must exist in _validationRegex.
@@ -256,7 +256,7 @@ Partial Public Class VsCodeLibellePicker
             End Try
         End If
 
-        ' Non-zero values must lie between _decimalPlaces and _integerDigits, both ends included.
+        ' Non-zero values must lie between _minValue and _maxValue, both ends included.
         ' For example, with 1 and 100 the value 150 is rejected and 100 is accepted.
         If t_Valeur = 0 Then
             ' Comparing an enum with Nothing compares it with the enum value 0. A zero is
@@ -268,7 +268,7 @@ Partial Public Class VsCodeLibellePicker
                 ShowValidationError(1)
                 Return False
             End If
-        ElseIf t_Valeur < _decimalPlaces Or t_Valeur > _integerDigits Then
+        ElseIf t_Valeur < _minValue Or t_Valeur > _maxValue Then
             ' les nouvelles données présentes dans la zone de texte sont hors limites;
             t_Valide = False
         Else
@@ -309,7 +309,7 @@ Partial Public Class VsCodeLibellePicker
             End Try
         End If
 
-        ' Non-zero values must lie between _decimalPlaces and _integerDigits, both ends included.
+        ' Non-zero values must lie between _minValue and _maxValue, both ends included.
         ' The zero rule is the same as for integers.
         If t_Valeur = 0 Then
             If _zeroDisplay <> Nothing Then
@@ -319,7 +319,7 @@ Partial Public Class VsCodeLibellePicker
                 ShowValidationError(1)
                 Return False
             End If
-        ElseIf t_Valeur < _decimalPlaces Or t_Valeur > _integerDigits Then
+        ElseIf t_Valeur < _minValue Or t_Valeur > _maxValue Then
             ' les nouvelles données présentes dans la zone de texte sont hors limites;
             t_Valide = False
         Else
@@ -339,9 +339,9 @@ Partial Public Class VsCodeLibellePicker
     ''' number of the type. The shared Msg_MinMax and Msg_IncorrectValue texts are shown.
     ''' </summary>
     Private Sub ShowValidationError(ByVal p_Code As Integer)
-        Dim message As String = If(p_Code = 1 AndAlso _defaultLabelText.Length > 0, _defaultLabelText, _defaultCodeText)
+        Dim message As String = If(p_Code = 1 AndAlso _msgMinMax.Length > 0, _msgMinMax, _msgIncorrectValue)
         If message.Length = 0 Then
-            message = _decimalPlaces.ToString() & " - " & _integerDigits.ToString()
+            message = _minValue.ToString() & " - " & _maxValue.ToString()
         End If
         MsgBox(message, MsgBoxStyle.Exclamation, LabelText)
     End Sub
@@ -424,10 +424,10 @@ Partial Public Class VsCodeLibellePicker
     <Description("Position gauche de la partie 'boite' du controle.")> _
     Public Property BoxLeft() As Integer
         Get
-            Return _leftInset
+            Return _boxLeft
         End Get
         Set(ByVal value As Integer)
-            _leftInset = value
+            _boxLeft = value
             Invalidate()
         End Set
     End Property
@@ -437,10 +437,10 @@ Partial Public Class VsCodeLibellePicker
     <Description("Largeur de la partie 'boite' du controle.")> _
     Public Property BoxWidth() As Integer
         Get
-            Return _fixedWidth
+            Return _boxWidth
         End Get
         Set(ByVal value As Integer)
-            _fixedWidth = value
+            _boxWidth = value
             Invalidate()
         End Set
     End Property
@@ -448,10 +448,10 @@ Partial Public Class VsCodeLibellePicker
     <DefaultValue(150)> _
     Public Property LibelleBoxText_Width() As Integer
         Get
-            Return _dropDownWidth
+            Return _libelleBoxWidth
         End Get
         Set(ByVal value As Integer)
-            _dropDownWidth = value
+            _libelleBoxWidth = value
             Invalidate()
         End Set
     End Property
@@ -461,10 +461,10 @@ Partial Public Class VsCodeLibellePicker
     <Description("Active ou non la mise à l'échelle automatique par rapport aux propriétés d'affichage de l'ordinateur.")> _
     Public Property Autoscaling() As Boolean
         Get
-            Return _isSelectable
+            Return _autoscaling
         End Get
         Set(ByVal value As Boolean)
-            _isSelectable = value
+            _autoscaling = value
             MyBase.Invalidate()
         End Set
     End Property
@@ -604,17 +604,17 @@ Partial Public Class VsCodeLibellePicker
     <Description("Nombre de chiffres après la virgule (type décimal).")> _
     Public Property DecimalDigits As Integer
         Get
-            Return _maxCodeLength
+            Return _decimalDigits
         End Get
         Set(ByVal value As Integer)
             ' Only 0 to 10 digits are kept. Any other value, such as 12 or -1, becomes 0.
             If (value >= 0 And value <= 10) Then
-                _maxCodeLength = value
+                _decimalDigits = value
             Else
-                _maxCodeLength = 0
+                _decimalDigits = 0
             End If
             ' Forces ApplyDataType on the next display so the new digit count takes effect.
-            _isNumericOnly = False
+            _formatInitialized = False
         End Set
     End Property
 
@@ -640,12 +640,12 @@ Partial Public Class VsCodeLibellePicker
     <Description("Indique s'il faut afficher le caractère de séparation des milliers (Type décimal ou entier).")> _
     Public Property ThousandsVisible() As Boolean
         Get
-            Return _isZeroPadded
+            Return _thousandsVisible
         End Get
         Set(ByVal value As Boolean)
-            _isZeroPadded = value
+            _thousandsVisible = value
             ' Forces ApplyDataType on the next display so the separator setting takes effect.
-            _isNumericOnly = False
+            _formatInitialized = False
         End Set
     End Property
 

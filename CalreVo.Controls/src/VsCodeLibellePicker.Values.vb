@@ -55,7 +55,7 @@ Partial Public Class VsCodeLibellePicker
 
     Function Get_RightPopUp_Location(ByVal FormSize As Size) As Point
 
-        Return CalculatePopupLocation(FormSize, _buttonBounds)
+        Return CalculatePopupLocation(FormSize, _rightButtonBounds)
 
     End Function
 
@@ -80,7 +80,7 @@ Partial Public Class VsCodeLibellePicker
 
     Sub Paste()
 
-        If Not _isBrowseMode Then
+        If Not _readOnly Then
             ' Pasting is refused in browse mode and when the clipboard holds no text.
             If Clipboard.GetDataObject().GetDataPresent(DataFormats.Text) Then
                 CodeTextBox.Paste()
@@ -167,11 +167,11 @@ Partial Public Class VsCodeLibellePicker
 
         Else
 
-            If (Value < _decimalPlaces) Then
-                Value = _decimalPlaces
+            If (Value < _minValue) Then
+                Value = _minValue
             Else
-                If (Value > _integerDigits) Then
-                    Value = _integerDigits
+                If (Value > _maxValue) Then
+                    Value = _maxValue
                 End If
             End If
 
@@ -205,11 +205,11 @@ Partial Public Class VsCodeLibellePicker
 
         Else
 
-            If (Value < _decimalPlaces) Then
-                Value = _decimalPlaces
+            If (Value < _minValue) Then
+                Value = _minValue
             Else
-                If (Value > _integerDigits) Then
-                    Value = _integerDigits
+                If (Value > _maxValue) Then
+                    Value = _maxValue
                 End If
             End If
 
@@ -329,7 +329,7 @@ Partial Public Class VsCodeLibellePicker
     Sub SetCouleur(ByVal p_Couleur As Color)
 
         ' The colour request is ignored unless the control is editable and not checked.
-        If _isEditable And Not _isChecked Then
+        If _afficheCouleur And Not _selectionnable Then
 
             'on change la couleur d'affichage du libelle
             _colorValue = p_Couleur
@@ -440,7 +440,7 @@ Partial Public Class VsCodeLibellePicker
                     Me.BoxBackColor = System.Drawing.Color.Salmon
                     Me._labelText = String.Empty
                     LabelTextBox.Text = String.Empty
-                    _isDirty2 = False
+                    _leftButtonEnabled = False
 
                 Case Else 'yes
 
@@ -470,7 +470,7 @@ Partial Public Class VsCodeLibellePicker
 
                     Me.BoxBackColor = System.Drawing.Color.White
                     _hasCustomValidation = True
-                    _isDirty2 = True
+                    _leftButtonEnabled = True
 
             End Select
 
@@ -478,7 +478,7 @@ Partial Public Class VsCodeLibellePicker
 
             ' In browse mode, an empty code leaves the colour, the label and the validation flag
             ' as they were.
-            Select Case _isBrowseMode
+            Select Case _readOnly
 
                 Case False
 
@@ -491,7 +491,7 @@ Partial Public Class VsCodeLibellePicker
 
             End Select
 
-            _isDirty2 = False
+            _leftButtonEnabled = False
 
         End If
 

@@ -35,9 +35,9 @@ Partial Public Class VsCodeLibellePicker
     Private _colorManager As VSColorManager
     Private _numberFormat As NumberFormatInfo
 
-    Private _leftInset As Integer = -1
+    Private _boxLeft As Integer = -1
 
-    Private _fixedWidth As Integer = 100
+    Private _boxWidth As Integer = 100
 
     Private _filterText As String = ""
     Private _validationRegex As Regex
@@ -49,51 +49,51 @@ Partial Public Class VsCodeLibellePicker
 
     Private _labelAlign As StringAlignment
     Private _stringFormat As StringFormat
-    Private _hasHighlight As Boolean = True
+    Private _labelUnderLine As Boolean = True
 
-    Private _borderColor As Color
+    Private _boxBackColor As Color
     Private _boxForeColor As Color
     Private _boxRoBackColor As Color
     Private _boxRoForeColor As Color
-    Private _backgroundColor As Color
-    Private _codeValue As String = ""
-    Private _labelValue As String = ""
-    Private _dirty As Boolean = False
-    Private _imageNormal As Image = Nothing
-    Private _disabledImage As Image = Nothing
-    Private _imageVisible As Boolean = False
-    Private _isDirty As Boolean
-    Private _isDirty2 As Boolean = True
-    Private _isAutoSize As Boolean = True
+    Private _lineColor As Color
+    Private _leftUnit As String = ""
+    Private _rightUnit As String = ""
+    Private _imagesLoaded As Boolean = False
+    Private _leftButtonImage As Image = Nothing
+    Private _rightButtonImage As Image = Nothing
+    Private _leftButtonVisible As Boolean = False
+    Private _rightButtonVisible As Boolean
+    Private _leftButtonEnabled As Boolean = True
+    Private _rightButtonEnabled As Boolean = True
     Private _leftButtonBounds As Rectangle
-    Private _buttonBounds As Rectangle
-    Private _isFiltering As Boolean = False
-    Private _isMultiline As Boolean = False
+    Private _rightButtonBounds As Rectangle
+    Private _leftButtonPressed As Boolean = False
+    Private _rightButtonPressed As Boolean = False
     Private _dataType As eTextBoxDataType
-    Private _maxCodeLength As Integer
+    Private _decimalDigits As Integer
 
-    Private _isNumericOnly As Boolean = False
-    Private _decimalPlaces As Integer
-    Private _integerDigits As Integer
+    Private _formatInitialized As Boolean = False
+    Private _minValue As Integer
+    Private _maxValue As Integer
     Private _zeroDisplay As eTextBoxZero
-    Private _isZeroPadded As Boolean = False
+    Private _thousandsVisible As Boolean = False
     Private _toolTip As ToolTip
     Private _isCodeValid As Boolean = False
-    Private _isSelectable As Boolean = True
-    Private _isBrowseMode As Boolean = False
+    Private _autoscaling As Boolean = True
+    Private _readOnly As Boolean = False
     ''' <summary>
     ''' These Shared fields are common to every instance of the control.
     ''' </summary>
-    Private Shared _defaultCodeText As String = ""
-    Private Shared _defaultLabelText As String = ""
+    Private Shared _msgIncorrectValue As String = ""
+    Private Shared _msgMinMax As String = ""
     Private Shared _copyMessage As String = ""
     Private _dataBinding As Binding
-    Private _clientBounds As Rectangle
-    Private _isButton2Pressed As Boolean = False
-    Private _iconImage As Image
+    Private _rightButton2Bounds As Rectangle
+    Private _rightButton2Pressed As Boolean = False
+    Private _rightButton2Image As Image
     Private _buttonSpacing As Integer = 6
-    Private _isAutoFill As Boolean = False
-    Private _isTabStop As Boolean = False
+    Private _keepRightButtonSpace As Boolean = False
+    Private _selectOnFocus As Boolean = False
     Private _scaleX As Single = 1.0!
     Private _scaleY As Single = 1.0!
     Private _contextMenu As ContextMenuStrip
@@ -103,17 +103,17 @@ Partial Public Class VsCodeLibellePicker
     Private _codeColumnName As String = String.Empty
     Private _labelColumnName As String = String.Empty
     Private _colorColumn As String = "Libellé"
-    Private _errorText As String = String.Empty
+    Private _codeLocalisation As String = String.Empty
     Private _helpText As String = String.Empty
-    Private _hintText As String = ""
+    Private _titrePicker As String = ""
     Private _baseFilter As String = ""
-    Private _isChecked As Boolean = False
+    Private _selectionnable As Boolean = False
     Private _codeTextFocused As Boolean
     Private _isCodeChanged As Boolean = False
-    Private _checkedOnFocus As Boolean = False
-    Private _isSelectionLocked As Boolean = False
+    Private _isSelected As Boolean = False
+    Private _libelleSeul As Boolean = False
     Private _autoCheck As Boolean = False
-    Private _isEditable As Boolean = False
+    Private _afficheCouleur As Boolean = False
 
     ''' <summary>
     ''' Both lists are keyed by Integer and kept in key order. Adding a key that is already
@@ -125,7 +125,7 @@ Partial Public Class VsCodeLibellePicker
     Private _isLoading As Boolean = False
     Private _hasCustomValidation As Boolean = False
     Private _backgroundImage As Image = Nothing
-    Private _dropDownWidth As Integer = 150
+    Private _libelleBoxWidth As Integer = 150
 
     Private _colorValue As Color = Color.White
     Private _labelText As String = String.Empty
@@ -134,7 +134,7 @@ Partial Public Class VsCodeLibellePicker
     Private _checkBoxBounds As Rectangle = New Rectangle(0, 2, 150, 18)
     Private _lastCode As String = String.Empty
     Private _isSelecting As Boolean = False
-    Private _isEnabledState As Boolean = False
+    Private _selectionPressed As Boolean = False
 
 #End Region
 
@@ -234,16 +234,16 @@ Partial Public Class VsCodeLibellePicker
         nfi = _numberFormat
         _stringFormat = New StringFormat With {.LineAlignment = StringAlignment.Center, .Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
         _labelAlign = StringAlignment.Near
-        _borderColor = SystemColors.Window
+        _boxBackColor = SystemColors.Window
         _boxForeColor = SystemColors.WindowText
         _boxRoBackColor = Color.LemonChiffon
         _boxRoForeColor = Color.Black
-        _backgroundColor = SystemColors.Window
+        _lineColor = SystemColors.Window
         _dataType = eTextBoxDataType.String
         _zeroDisplay = eTextBoxZero.ZeroYesHide
-        _decimalPlaces = 0
-        _integerDigits = Int32.MaxValue
-        CodeTextBox.BackColor = _borderColor
+        _minValue = 0
+        _maxValue = Int32.MaxValue
+        CodeTextBox.BackColor = _boxBackColor
         CodeTextBox.ForeColor = _boxForeColor
         AddHandler SelectRadioButton.CheckedChanged, AddressOf OnCheckBoxCheckedChanged
         For Each child As Control In New Control() {CodeTextBox, LabelTextBox, SelectRadioButton}
