@@ -38,7 +38,7 @@ Partial Public Class VSDateTimeBox
                     If Me._boxLeft > -1 Then
                         .Left = scaledLeft
                     Else
-                        If Me._rightAligned = True Then
+                        If Me._timeBtnVisible = True Then
                             ' Right-aligned layout keeps the date image at the far right, so the
                             ' date box moves left by its width and 3 more pixels.
                             .Left = Me.Width - scaledDateWidth - Me._buttonBounds.Width - scaledTimeWidth - Me._dateImageBounds.Width - 9
@@ -57,7 +57,7 @@ Partial Public Class VSDateTimeBox
                         ' 100 + 20 + 6 gives 136.
                         .Left = scaledLeft + scaledDateWidth + Me._buttonBounds.Width + 6
                     Else
-                        If Me._rightAligned = True Then
+                        If Me._timeBtnVisible = True Then
                             ' TimeTextBox.Width was set to scaledTimeWidth just above, so that assignment
                             ' must come first.
                             .Left = Me.Width - Me.TimeTextBox.Width - Me._dateImageBounds.Width - 3
@@ -76,7 +76,7 @@ Partial Public Class VSDateTimeBox
                     If Me._boxLeft > -1 Then
                         .Left = scaledLeft
                     Else
-                        If Me._rightAligned = True Then
+                        If Me._timeBtnVisible = True Then
                             .Left = Me.Width - Me.TimeTextBox.Width - Me._dateImageBounds.Width - 3
                         Else
                             .Left = Me.Width - Me.TimeTextBox.Width
@@ -103,14 +103,14 @@ Partial Public Class VSDateTimeBox
             Me._stringFormat.Alignment = Me._captionAlignment
             Me._stringFormat.LineAlignment = StringAlignment.Center
 
-            ' The caption is drawn whatever _captionVisible is; that flag only adds the underline
+            ' The caption is drawn whatever _labelUnderLine is; that flag only adds the underline
             ' below.
-            g.DrawString(Me._caption, Me._baseFont, captionBrush, captionRect, Me._stringFormat)
+            g.DrawString(Me._caption, Me._labelFont, captionBrush, captionRect, Me._stringFormat)
 
-            If Me._captionVisible = True Then
+            If Me._labelUnderLine = True Then
                 Dim lineStart As Point = New Point(0, Me.Height - 1)
                 Dim lineEnd As Point = New Point(.Width, Me.Height - 1)
-                Using linePen As New Pen(Me._disabledTextColor)
+                Using linePen As New Pen(Me._lineColor)
                     g.DrawLine(linePen, lineStart, lineEnd)
                 End Using
             End If
@@ -140,7 +140,7 @@ Partial Public Class VSDateTimeBox
                 Me._stringFormat.Alignment = StringAlignment.Far
                 Me._stringFormat.LineAlignment = StringAlignment.Near
 
-                Using textBrush As New SolidBrush(Me._disabledBackColor)
+                Using textBrush As New SolidBrush(Me._leftTextForeColor)
                     g.DrawString(Me._displayText, Me.Font, textBrush, textRect, Me._stringFormat)
                 End Using
             End With
@@ -238,7 +238,7 @@ Partial Public Class VSDateTimeBox
             .TitleBackColor = Me._calTitleBackValue
             .TitleForeColor = Me._calTitleForeValue
             .TrailingForeColor = Me._calTrailingForeValue
-            .ButtonsVisible = Me._allowEmpty
+            .ButtonsVisible = Me._calButtonsVisible
             .ShowWeekNumbers = Me._calShowWeekNumbersValue
 
             ' _buttonBounds is in client coordinates; the popup needs screen coordinates.

@@ -33,7 +33,7 @@ Partial Public Class VSDateTimeBox
             ' focus skips ahead.
             ParentForm.SelectNextControl(Me, True, True, True, True)
             ParentForm.ActiveControl.Focus()
-        ElseIf _ignoreFocus Then
+        ElseIf _selectOnFocus Then
             TimeTextBox.SelectAll()
         End If
     End Sub

@@ -261,14 +261,14 @@ Partial Public Class VSDateTimeBox
 
 #Region " Evenements du controle "
     ''' <summary>
-    ''' When _ignoreFocus is set, the text is selected and the control's own Enter is not raised.
+    ''' When _selectOnFocus is set, the text is selected and the control's own Enter is not raised.
     ''' </summary>
     Private Sub OnEnterSelectPart(ByVal c As Object, ByVal e As EventArgs) Handles DateTextBox.Enter
 
         If (DateTextBox.ReadOnly) Then
             Exit Sub
         End If
-        If _ignoreFocus Then
+        If _selectOnFocus Then
             DateTextBox.Focus()
             DateTextBox.SelectAll()
             Exit Sub
@@ -289,7 +289,7 @@ Partial Public Class VSDateTimeBox
         If (TimeTextBox.ReadOnly) Then
             Exit Sub
         End If
-        If Not (_ignoreFocus) Then
+        If Not (_selectOnFocus) Then
             Exit Sub
         End If
         TimeTextBox.Focus()
@@ -314,7 +314,7 @@ Partial Public Class VSDateTimeBox
 
             End Try
         Else
-            If _ignoreFocus Then
+            If _selectOnFocus Then
                 DateTextBox.SelectAll()
             End If
         End If

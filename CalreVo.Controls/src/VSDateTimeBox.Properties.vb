@@ -50,12 +50,12 @@ Partial Public Class VSDateTimeBox
     <Category("Couleurs"), DefaultValue(GetType(Color), "WindowText"), Description("Indique la couleur du texte de la valeur dans la boite de saisie.")> _
     Public Property BoxForeColor() As Color
         Get
-            ' This property is backed by _backColor, which the ReadOnly setter uses as the normal
+            ' This property is backed by _boxForeColor, which the ReadOnly setter uses as the normal
             ' text colour.
-            Return _backColor
+            Return _boxForeColor
         End Get
         Set(ByVal value As Color)
-            _backColor = value
+            _boxForeColor = value
             If Not DateTextBox.ReadOnly Then
                 DateTextBox.ForeColor = value
                 TimeTextBox.ForeColor = value
@@ -66,12 +66,12 @@ Partial Public Class VSDateTimeBox
     <Category("Couleurs"), DefaultValue(GetType(Color), "248, 248, 248"), Description("Indique la couleur d'arrière-plan de la boite de saisie lorsque le controle est en lecture seule.")> _
     Public Property BoxRoBackColor() As Color
         Get
-            ' This property is backed by _borderColor, which the ReadOnly setter uses as the
+            ' This property is backed by _boxRoBackColor, which the ReadOnly setter uses as the
             ' read-only background.
-            Return _borderColor
+            Return _boxRoBackColor
         End Get
         Set(ByVal value As Color)
-            _borderColor = value
+            _boxRoBackColor = value
             ' In normal mode the value is only stored. The ReadOnly setter applies it when the box
             ' becomes read-only.
             If DateTextBox.ReadOnly Then
@@ -98,10 +98,10 @@ Partial Public Class VSDateTimeBox
     <Category("Couleurs"), DefaultValue(GetType(Color), "Window"), Description("Indique la couleur de la ligne sous le libellé.")> _
     Public Property LineColor() As Color
         Get
-            Return _disabledTextColor
+            Return _lineColor
         End Get
         Set(ByVal value As Color)
-            _disabledTextColor = value
+            _lineColor = value
         End Set
     End Property
 
@@ -158,10 +158,10 @@ Partial Public Class VSDateTimeBox
     <Category("Couleurs"), DefaultValue(GetType(Color), "RoyalBlue"), Description("Indique la couleur du texte affiché à gauche de la zone de saisie.")> _
     Public Property LeftTextForeColor() As Color
         Get
-            Return _disabledBackColor
+            Return _leftTextForeColor
         End Get
         Set(ByVal value As Color)
-            _disabledBackColor = value
+            _leftTextForeColor = value
         End Set
     End Property
 
@@ -180,15 +180,15 @@ Partial Public Class VSDateTimeBox
             ' change the text boxes when they match the current mode, so the stored values are
             ' applied here on each switch.
             If value Then
-                DateTextBox.BackColor = _borderColor
+                DateTextBox.BackColor = _boxRoBackColor
                 DateTextBox.ForeColor = _boxRoForeColorValue
-                TimeTextBox.BackColor = _borderColor
+                TimeTextBox.BackColor = _boxRoBackColor
                 TimeTextBox.ForeColor = _boxRoForeColorValue
             Else
                 DateTextBox.BackColor = _boxBackColorValue
-                DateTextBox.ForeColor = _backColor
+                DateTextBox.ForeColor = _boxForeColor
                 TimeTextBox.BackColor = _boxBackColorValue
-                TimeTextBox.ForeColor = _backColor
+                TimeTextBox.ForeColor = _boxForeColor
             End If
             Invalidate()
             Refresh()
@@ -209,10 +209,10 @@ Partial Public Class VSDateTimeBox
     <Category("Box"), DefaultValue(False), Description("Indique si le bouton de picker des heures est visible.")> _
     Public Property TimeBtnVisible() As Boolean
         Get
-            Return _rightAligned
+            Return _timeBtnVisible
         End Get
         Set(ByVal value As Boolean)
-            _rightAligned = value
+            _timeBtnVisible = value
             Invalidate()
         End Set
     End Property
@@ -220,10 +220,10 @@ Partial Public Class VSDateTimeBox
     <Category("Calendrier"), DefaultValue(False), Description("Indique si les boutons de raccourci seront affichés à coté du calendrier.")> _
     Public Property CalButtonsVisible() As Boolean
         Get
-            Return _allowEmpty
+            Return _calButtonsVisible
         End Get
         Set(ByVal value As Boolean)
-            _allowEmpty = value
+            _calButtonsVisible = value
             Invalidate()
         End Set
     End Property
@@ -252,60 +252,60 @@ Partial Public Class VSDateTimeBox
     <Browsable(False), Localizable(True), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Shared Property Txt_Heure_Singulier() As String
         Get
-            Return _dateTimeSeparator
+            Return _txtHeureSingulier
         End Get
         Set(ByVal value As String)
-            _dateTimeSeparator = value
+            _txtHeureSingulier = value
         End Set
     End Property
 
     <Browsable(False), Localizable(True), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Shared Property Txt_Heure_Pluriel() As String
         Get
-            Return _dateDisplayFormat
+            Return _txtHeurePluriel
         End Get
         Set(ByVal value As String)
-            _dateDisplayFormat = value
+            _txtHeurePluriel = value
         End Set
     End Property
 
     <Browsable(False), Localizable(True), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Shared Property Txt_Minute_Singulier() As String
         Get
-            Return _dateMaskPattern
+            Return _txtMinuteSingulier
         End Get
         Set(ByVal value As String)
-            _dateMaskPattern = value
+            _txtMinuteSingulier = value
         End Set
     End Property
 
     <Browsable(False), Localizable(True), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Shared Property Txt_Minute_Pluriel() As String
         Get
-            Return _secondsLabel
+            Return _txtMinutePluriel
         End Get
         Set(ByVal value As String)
-            _secondsLabel = value
+            _txtMinutePluriel = value
         End Set
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Shared Property Msg_IncorrectTime() As String
         Get
-            Return _clearText
+            Return _msgIncorrectTime
         End Get
         Set(ByVal value As String)
-            _clearText = value
+            _msgIncorrectTime = value
         End Set
     End Property
 
     <Browsable(False), Localizable(True), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Shared Property Msg_IncorrectValue() As String
         Get
-            Return _formatMessage
+            Return _msgIncorrectValue
         End Get
         Set(ByVal value As String)
-            _formatMessage = value
+            _msgIncorrectValue = value
         End Set
     End Property
 
@@ -335,30 +335,30 @@ Partial Public Class VSDateTimeBox
     <Category("Box"), DefaultValue(30), Description("Le creneau horaire dans la liste de sélection d'une heure.")> _
     Public Property Creneau() As Short
         Get
-            Return _dropDownWidth
+            Return _creneau
         End Get
         Set(ByVal value As Short)
-            _dropDownWidth = value
+            _creneau = value
         End Set
     End Property
 
     <Category("Box"), DefaultValue(False), Description("Sélection automatique des textes sur la prise de focus")> _
     Public Property SelectOnFocus() As Boolean
         Get
-            Return _ignoreFocus
+            Return _selectOnFocus
         End Get
         Set(ByVal value As Boolean)
-            _ignoreFocus = value
+            _selectOnFocus = value
         End Set
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Property Affiche_Ecart() As Boolean
         Get
-            Return _isSameDay
+            Return _afficheEcart
         End Get
         Set(ByVal value As Boolean)
-            _isSameDay = value
+            _afficheEcart = value
         End Set
     End Property
 
@@ -389,12 +389,12 @@ Partial Public Class VSDateTimeBox
                     ' The handler is added only when the box differs from the current one.
                     AddHandler value.Validated, AddressOf SyncWithReference
                 End If
-                _isSameDay = True
+                _afficheEcart = True
             Else
                 If _otherBox IsNot Nothing Then
                     RemoveHandler _otherBox.Validated, AddressOf SyncWithReference
                 End If
-                _isSameDay = False
+                _afficheEcart = False
             End If
             ' The field is assigned last so the handlers above are removed from the previous box,
             ' not the new one.
@@ -440,7 +440,7 @@ Partial Public Class VSDateTimeBox
         ' GDI / GDI+
         _stringFormat = New StringFormat()
         _captionAlignment = StringAlignment.Near
-        _baseFont = Font
+        _labelFont = Font
         With _stringFormat
             .Alignment = StringAlignment.Near
             .LineAlignment = StringAlignment.Center
@@ -455,15 +455,15 @@ Partial Public Class VSDateTimeBox
 
         ' Initialisation des couleurs
         _boxBackColorValue = SystemColors.Window
-        _backColor = SystemColors.WindowText
+        _boxForeColor = SystemColors.WindowText
         ' The read-only background starts as light grey (248, 248, 248).
-        _borderColor = Color.FromArgb(248, 248, 248)
+        _boxRoBackColor = Color.FromArgb(248, 248, 248)
         _boxRoForeColorValue = Color.Black
-        _disabledTextColor = SystemColors.Window
+        _lineColor = SystemColors.Window
         DateTextBox.BackColor = _boxBackColorValue
         TimeTextBox.BackColor = _boxBackColorValue
-        DateTextBox.ForeColor = _backColor
-        TimeTextBox.ForeColor = _backColor
+        DateTextBox.ForeColor = _boxForeColor
+        TimeTextBox.ForeColor = _boxForeColor
         ' The default data type is Date, so the time box starts hidden.
         TimeTextBox.Visible = False
         _calBackColorValue = Color.LemonChiffon
@@ -472,7 +472,7 @@ Partial Public Class VSDateTimeBox
         _calTitleForeValue = Color.Black
         _calTrailingForeValue = Color.PaleGoldenrod
         _calShowWeekNumbersValue = False
-        _disabledBackColor = Color.RoyalBlue
+        _leftTextForeColor = Color.RoyalBlue
 
         ' Classes annexes
         _colorManager = New VSColorManager()

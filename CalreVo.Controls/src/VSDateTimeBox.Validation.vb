@@ -7,20 +7,20 @@ Partial Public Class VSDateTimeBox
         Dim offset As Double
         Dim item As ToolStripMenuItem
 
-        ' The step between slots is _dropDownWidth minutes, and the loop includes ToTime itself.
-        interval = New TimeSpan(0, _dropDownWidth, 0)
+        ' The step between slots is _creneau minutes, and the loop includes ToTime itself.
+        interval = New TimeSpan(0, _creneau, 0)
         offset = 0
         ' Elapsed-time labels are shown only when a linked box exists and holds the same calendar
         ' day.
         If _otherBox IsNot Nothing Then
-            _isSameDay = (_otherBox.BoxDate.Date = BoxDate.Date)
+            _afficheEcart = (_otherBox.BoxDate.Date = BoxDate.Date)
         Else
-            _isSameDay = False
+            _afficheEcart = False
         End If
         slotTime = slot.FromTime
         Do While slotTime <= slot.ToTime
             itemText = slotTime.ToString(StringTable.cmj(35789))
-            If _isSameDay Then
+            If _afficheEcart Then
                 ' The offset is in minutes from _baseHour. Slots before the base are skipped, and
                 ' the time must still advance before Continue Do, or the loop would not move on.
                 offset = slotTime.TotalMinutes - _baseHour
@@ -29,17 +29,17 @@ Partial Public Class VSDateTimeBox
                         slotTime = slotTime.Add(interval)
                         Continue Do
                     Case Is < 2
-                        itemText = itemText & StringTable.cmj(35782) & offset & StringTable.cmj(35778) & _dateMaskPattern & StringTable.cmj(35776)
+                        itemText = itemText & StringTable.cmj(35782) & offset & StringTable.cmj(35778) & _txtMinuteSingulier & StringTable.cmj(35776)
                     Case Is < 60
-                        itemText = itemText & StringTable.cmj(35782) & offset & StringTable.cmj(35778) & _secondsLabel & StringTable.cmj(35776)
+                        itemText = itemText & StringTable.cmj(35782) & offset & StringTable.cmj(35778) & _txtMinutePluriel & StringTable.cmj(35776)
                     Case Else
                         ' From 60 minutes on, the offset is shown in hours, so 150 minutes becomes
                         ' 2.5. Below 120 minutes (under 2 hours) a different label text is used.
                         offset = offset / 60
                         If offset < 2 Then
-                            itemText = itemText & StringTable.cmj(35782) & offset & StringTable.cmj(35778) & _dateTimeSeparator & StringTable.cmj(35776)
+                            itemText = itemText & StringTable.cmj(35782) & offset & StringTable.cmj(35778) & _txtHeureSingulier & StringTable.cmj(35776)
                         Else
-                            itemText = itemText & StringTable.cmj(35782) & offset & StringTable.cmj(35778) & _dateDisplayFormat & StringTable.cmj(35776)
+                            itemText = itemText & StringTable.cmj(35782) & offset & StringTable.cmj(35778) & _txtHeurePluriel & StringTable.cmj(35776)
                         End If
                 End Select
             End If
@@ -269,14 +269,14 @@ Partial Public Class VSDateTimeBox
                     message = StringTable.cmj(35775) & _minDate.ToString(dateFormat) & StringTable.cmj(35737) & _maxDate.ToString(dateFormat) & StringTable.cmj(35729)
                 End If
             Case 2
-                If _clearText.Length > 0 Then
-                    message = _clearText
+                If _msgIncorrectTime.Length > 0 Then
+                    message = _msgIncorrectTime
                 Else
                     message = StringTable.cmj(35695)
                 End If
             Case Else
-                If _formatMessage.Length > 0 Then
-                    message = _formatMessage & StringTable.cmj(35667) & DateTextBox.Text
+                If _msgIncorrectValue.Length > 0 Then
+                    message = _msgIncorrectValue & StringTable.cmj(35667) & DateTextBox.Text
                 Else
                     message = StringTable.cmj(35631) & DateTextBox.Text
                 End If

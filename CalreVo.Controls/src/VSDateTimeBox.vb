@@ -51,23 +51,23 @@ Partial Public Class VSDateTimeBox
     Private _caption As String = ""
     Private _captionAlignment As StringAlignment
     Private _stringFormat As StringFormat
-    Private _captionVisible As Boolean = True
+    Private _labelUnderLine As Boolean = True
 
-    Private _baseFont As System.Drawing.Font
+    Private _labelFont As System.Drawing.Font
 #End Region
 
 #Region " Couleurs "
     Private _boxBackColorValue As Color
-    Private _backColor As Color
-    Private _borderColor As Color
+    Private _boxForeColor As Color
+    Private _boxRoBackColor As Color
     Private _boxRoForeColorValue As Color
-    Private _disabledBackColor As Color
-    Private _disabledTextColor As Color
+    Private _leftTextForeColor As Color
+    Private _lineColor As Color
 #End Region
 
     Private _calendar As VSPickerCalendar
 
-    Private _allowEmpty As Boolean = False
+    Private _calButtonsVisible As Boolean = False
     Private _calendarOpen As Boolean = False
 
 #Region " Couleurs du calendrier "
@@ -89,10 +89,10 @@ Partial Public Class VSDateTimeBox
 #End Region
 
     Private _showDropDown As Boolean = False
-    Private _rightAligned As Boolean = True
+    Private _timeBtnVisible As Boolean = True
     Private _dayNameShown As Boolean = False
     Private _displayText As String = ""
-    Private _ignoreFocus As Boolean = False
+    Private _selectOnFocus As Boolean = False
 
 #Region " Gestion de la plage de date acceptée "
     Private _minDate As Date
@@ -101,7 +101,7 @@ Partial Public Class VSDateTimeBox
 
 #Region " Time values "
     Private _timeSlots As List(Of VSTimeSlot) = New List(Of VSTimeSlot)()
-    Private _dropDownWidth As Int16 = 30
+    Private _creneau As Int16 = 30
 #End Region
 
 #Region "  Gestion du menu contextualisé  "
@@ -122,12 +122,12 @@ Partial Public Class VSDateTimeBox
 #End Region
 
 #Region " Textes partagés "
-    Private Shared _dateMaskPattern As String
-    Private Shared _secondsLabel As String
-    Private Shared _dateTimeSeparator As String
-    Private Shared _dateDisplayFormat As String
-    Private Shared _formatMessage As String
-    Private Shared _clearText As String
+    Private Shared _txtMinuteSingulier As String
+    Private Shared _txtMinutePluriel As String
+    Private Shared _txtHeureSingulier As String
+    Private Shared _txtHeurePluriel As String
+    Private Shared _msgIncorrectValue As String
+    Private Shared _msgIncorrectTime As String
     Private Shared _minMaxMessage As String
 #End Region
 
@@ -137,7 +137,7 @@ Partial Public Class VSDateTimeBox
     ''' </summary>
     Private Const _defaultDate As Date = #1/1/1900#
 
-    Private _isSameDay As Boolean
+    Private _afficheEcart As Boolean
     Private _baseHour As Integer
     Private _otherBox As VSDateTimeBox
 
@@ -353,10 +353,10 @@ Partial Public Class VSDateTimeBox
     <Category("Libellé"), DefaultValue(""), Description("Fonte du libellé.")>
     Public Property LabelFont() As System.Drawing.Font
         Get
-            Return _baseFont
+            Return _labelFont
         End Get
         Set(ByVal value As System.Drawing.Font)
-            _baseFont = value
+            _labelFont = value
             Me.Invalidate()
         End Set
     End Property
@@ -364,11 +364,10 @@ Partial Public Class VSDateTimeBox
     <Category("Libellé"), DefaultValue(True), Description("Indique si le libellé doit être souligné.")>
     Public Property LabelUnderLine() As Boolean
         Get
-            ' This property reads and writes the _captionVisible field.
-            Return _captionVisible
+            Return _labelUnderLine
         End Get
         Set(ByVal value As Boolean)
-            _captionVisible = value
+            _labelUnderLine = value
             Me.Invalidate()
         End Set
     End Property
