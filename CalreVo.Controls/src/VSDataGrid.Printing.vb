@@ -153,11 +153,11 @@ Partial Public Class VSDataGrid
         ' example, margins of 650 by 900 with a factor of 1.3 give 500 by 692.
         _printBounds = New Rectangle(prmRect.X, prmRect.Y, CInt(prmRect.Width / sgResizeFactor), CInt(prmRect.Height / sgResizeFactor))
 
-        ' A positive _printedRowCount is used as the starting Y on this page and is then cleared.
+        ' A positive _startYPrint is used as the starting Y on this page and is then cleared.
         ' The page number is not printed in this case.
-        If _printedRowCount > 0 Then
-            RowY = _printedRowCount
-            _printedRowCount = 0
+        If _startYPrint > 0 Then
+            RowY = _startYPrint
+            _startYPrint = 0
             bPrintPageNumber = False
 
             sgLineHeight = CaptionFont.GetHeight(PrintArgs.Graphics)

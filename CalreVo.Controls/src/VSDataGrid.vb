@@ -96,7 +96,7 @@ Partial Public Class VSDataGrid
     Private RowY As Integer
 
     '*** 40 >>>>>     Contient la position Y de depart de page 
-    Private _printedRowCount As Integer
+    Private _startYPrint As Integer
 
     Private _nextRowToPrint As Integer
 
@@ -174,7 +174,7 @@ Partial Public Class VSDataGrid
 
         Me._printColumnIndex = 0
         Me.RowY = 0
-        Me._printedRowCount = 0
+        Me._startYPrint = 0
 
         Me._nextRowToPrint = 0
 
@@ -343,10 +343,10 @@ Partial Public Class VSDataGrid
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Property StartYPrint() As Integer
         Get
-            Return Me._printedRowCount
+            Return Me._startYPrint
         End Get
         Set(ByVal Value As Integer)
-            Me._printedRowCount = Value
+            Me._startYPrint = Value
         End Set
     End Property
 
