@@ -18,14 +18,14 @@ Public Class VSToolStripAreaMenuItem
     ''' </summary>
     Public Sub New()
         MyBase.New()
-        Dim i, c As Integer
+        Dim i, lastIndex As Integer
 
         Me.m_Index = 0
         Me.m_DefaultIndex = 0
 
-        c = Me.m_Area.GetUpperBound(0)
+        lastIndex = Me.m_Area.GetUpperBound(0)
 
-        For i = 0 To c
+        For i = 0 To lastIndex
             'BEGIN
             Me.m_Area(i) = New VSToolStripArea(Me, i)
             'END
@@ -74,19 +74,19 @@ Public Class VSToolStripAreaMenuItem
 
     Friend ReadOnly Property MaxTextWidth() As Integer
         Get
-            Return Me.m_altLeftCtrl
+            Return Me.m_MaxTextWidth
         End Get
     End Property
 
     Friend ReadOnly Property MaxTextHeight() As Integer
         Get
-            Return Me.m_altHeightCtrl
+            Return Me.m_MaxTextHeight
         End Get
     End Property
 #End Region
 
 #Region " Private Properties "
-    Dim m_altLeftCtrl, m_altHeightCtrl As Integer
+    Dim m_MaxTextWidth, m_MaxTextHeight As Integer
 #End Region
 
 #Region " Méthodes "
@@ -96,7 +96,7 @@ Public Class VSToolStripAreaMenuItem
     ''' <param name="pe">Specifies the interaction between the area and the component.</param>
     Protected Overrides Sub OnPaint(ByVal pe As System.Windows.Forms.PaintEventArgs)
         Dim i As Integer
-        Dim c As Integer
+        Dim lastIndex As Integer
 
         Dim v_sf As SizeF
 
@@ -104,18 +104,18 @@ Public Class VSToolStripAreaMenuItem
 
         ' Reset, then take the largest text size over all areas. Draw reads these values, so they
         ' must be set before it.
-        Me.m_altLeftCtrl = 0
-        Me.m_altHeightCtrl = 0
+        Me.m_MaxTextWidth = 0
+        Me.m_MaxTextHeight = 0
 
-        c = Me.m_Area.GetUpperBound(0)
+        lastIndex = Me.m_Area.GetUpperBound(0)
 
-        For i = 0 To c
+        For i = 0 To lastIndex
             'BEGIN
             v_sf = pe.Graphics.MeasureString(Me.m_Area(i).Text, Me.m_Area(i).Font)
 
             ' The Single width is rounded to Integer on assignment. For example, 57.6 becomes 58.
-            Me.m_altLeftCtrl = Math.Max(Me.m_altLeftCtrl, v_sf.Width)
-            Me.m_altHeightCtrl = Math.Max(Me.m_altHeightCtrl, v_sf.Height)
+            Me.m_MaxTextWidth = Math.Max(Me.m_MaxTextWidth, v_sf.Width)
+            Me.m_MaxTextHeight = Math.Max(Me.m_MaxTextHeight, v_sf.Height)
             'END
         Next i
 
@@ -143,11 +143,11 @@ Public Class VSToolStripAreaMenuItem
                 Me.m_Index = Me.m_DefaultIndex
             End If
 
-            Dim i, c As Integer
+            Dim i, lastIndex As Integer
 
-            c = Me.m_Area.GetUpperBound(0)
+            lastIndex = Me.m_Area.GetUpperBound(0)
 
-            For i = 0 To c
+            For i = 0 To lastIndex
                 'BEGIN
                 v_r = Me.m_Area(i).Bounds
 
