@@ -79,7 +79,7 @@ Partial Public Class VSUniteTextBox
     ''' <summary>
     ''' False forces both scale ratios to 1.
     ''' </summary>
-    Private _re_Init As Boolean = True                          'Gestion de la mise à l'échelle automatique
+    Private _Autoscaling As Boolean = True                          'Gestion de la mise à l'échelle automatique
     Private _ReadOnly As Boolean = False                        'Valeur en lecture seule
     ''' <summary>
     ''' Consulted in KeyPress for durations, beyond digits and control keys.
@@ -315,10 +315,10 @@ Partial Public Class VSUniteTextBox
     System.ComponentModel.Description("Active ou non la mise à l'échelle automatique par rapport aux propriétés d'affichage de l'ordinateur.")> _
     Public Property Autoscaling() As Boolean
         Get
-            Return _re_Init
+            Return _Autoscaling
         End Get
         Set(ByVal Value As Boolean)
-            _re_Init = Value
+            _Autoscaling = Value
             Invalidate()
         End Set
     End Property
@@ -886,7 +886,7 @@ Partial Public Class VSUniteTextBox
     ''' <remarks></remarks>
     Private Sub f_Init_Ratio()
         ' With Autoscaling off, sizes are used unscaled.
-        If _re_Init = False Then
+        If _Autoscaling = False Then
             _ratioX = 1
             _ratioY = 1
             Return
