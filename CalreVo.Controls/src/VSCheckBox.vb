@@ -510,12 +510,12 @@ Public Property [ReadOnly]() As Boolean
     End Sub
 
 #Region " checkbox "
-    Private Sub Chk_ValeurBooleen_Enter(ByVal c As Object, ByVal e As System.EventArgs) Handles CheckBoxControl.Enter
+    Private Sub Chk_ValeurBooleen_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxControl.Enter
         m_Focus = True
         Me.Invalidate()
     End Sub
 
-    Private Sub Chk_ValeurBooleen_Leave(ByVal c As Object, ByVal e As System.EventArgs) Handles CheckBoxControl.Leave
+    Private Sub Chk_ValeurBooleen_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxControl.Leave
         ' Retrait du focus
         m_Focus = False
         Me.Invalidate()
@@ -563,7 +563,7 @@ Public Property [ReadOnly]() As Boolean
 
     End Sub
 
-    Private Sub Chk_ValeurBooleen_Click(ByVal c As Object, ByVal e As EventArgs) Handles CheckBoxControl.Click
+    Private Sub Chk_ValeurBooleen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CheckBoxControl.Click
         If Me.DesignMode Then Exit Sub
         If m_ReadOnly Then Exit Sub
         ' Flips only when the inner box is the active child, and never in design mode or when
@@ -573,7 +573,7 @@ Public Property [ReadOnly]() As Boolean
         End If
     End Sub
 
-    Private Sub Chk_ValeurBooleen_CheckedChanged(ByVal c As Object, ByVal e As System.EventArgs) Handles CheckBoxControl.CheckedChanged
+    Private Sub Chk_ValeurBooleen_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxControl.CheckedChanged
         ' While read-only, no CheckedChanged reaches subscribers, even when Checked is set from
         ' code.
         If m_ReadOnly Then Exit Sub
@@ -584,7 +584,7 @@ Public Property [ReadOnly]() As Boolean
 
 #Region " binding "
 
-    Private Sub CustomFormatFunction(ByVal c As Object, ByVal e As ConvertEventArgs)
+    Private Sub CustomFormatFunction(ByVal sender As Object, ByVal e As ConvertEventArgs)
         '------------------------------------------------------------------------------------
         'this converts from database value to display format
         '------------------------------------------------------------------------------------
@@ -609,7 +609,7 @@ Public Property [ReadOnly]() As Boolean
         End If
     End Sub
 
-    Private Sub CustomParseFunction(ByVal c As Object, ByVal e As ConvertEventArgs)
+    Private Sub CustomParseFunction(ByVal sender As Object, ByVal e As ConvertEventArgs)
         '------------------------------------------------------------------------------------
         'this converts from form value to database value
         'not guaranteed to work for oddball bindings but should be fine for Access and SQLServer 

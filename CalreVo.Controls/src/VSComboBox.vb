@@ -1042,7 +1042,7 @@ Public Class VSComboBox
     ''' Clearing the flag makes the next paint reload the button images, and Invalidate repaints
     ''' the items.
     ''' </summary>
-    Private Sub ImageListRecreateHandle(ByVal c As Object, ByVal e As EventArgs)
+    Private Sub ImageListRecreateHandle(ByVal sender As Object, ByVal e As EventArgs)
         'Re dessiner les éléments image
         _ButtonImages_Built = False
         Invalidate()
@@ -1134,7 +1134,7 @@ Public Class VSComboBox
     ''' When an Integer is wanted, a DBNull source value reaches the control as -1. Other values
     ''' pass through unchanged.
     ''' </summary>
-    Private Sub Bind_Format(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub Bind_Format(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
         If e.DesiredType Is GetType(Integer) Then
             If Not IsDBNull(e.Value) Then
             Else
@@ -1146,7 +1146,7 @@ Public Class VSComboBox
     ''' <summary>
     ''' A DBNull source value is shown as an empty string.
     ''' </summary>
-    Private Sub BindText_Format(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub BindText_Format(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
         If Not IsDBNull(e.Value) Then Return
         e.Value = ""
     End Sub
@@ -1157,7 +1157,7 @@ Public Class VSComboBox
     ''' turns "ABCDEFG" into "ABCDE". MaxLength is used only here, so it applies only to values
     ''' bound through BindData_Text.
     ''' </summary>
-    Private Sub BindText_Parse(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub BindText_Parse(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
         If e.Value.ToString.Length > _vsMaxLength Then
             e.Value = e.Value.ToString.Substring(0, _vsMaxLength)
         End If

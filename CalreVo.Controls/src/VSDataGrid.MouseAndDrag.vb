@@ -355,7 +355,7 @@ Partial Public Class VSDataGrid
         ResetColumnStyles()
     End Sub
 
-    Private Sub HandleNavigated(ByVal c As Object, ByVal e As System.Windows.Forms.NavigateEventArgs)
+    Private Sub HandleNavigated(ByVal sender As Object, ByVal e As System.Windows.Forms.NavigateEventArgs)
         UnSelectAllRows()
     End Sub
 

@@ -19,7 +19,7 @@ Partial Public Class VSDateTimeBox
 
 #Region " Événements "
 
-    Private Sub OnEditorEnter(ByVal c As Object, ByVal e As System.EventArgs) Handles TimeTextBox.GotFocus
+    Private Sub OnEditorEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimeTextBox.GotFocus
         If TimeTextBox.ReadOnly Then
             Try
                 ' A read-only time box never keeps focus. Errors while moving it are ignored.
@@ -38,7 +38,7 @@ Partial Public Class VSDateTimeBox
         End If
     End Sub
 
-    Private Sub RaiseValidatingText(ByVal c As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles DateTextBox.Validating
+    Private Sub RaiseValidatingText(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles DateTextBox.Validating
         Dim ei As VSCancelEventArgs
         Dim eh As VSCancelEventHandler
         Dim v As Object = Nothing
@@ -54,7 +54,7 @@ Partial Public Class VSDateTimeBox
             Dim validatingHandler As System.ComponentModel.CancelEventHandler = ValidatingEvent
             If validatingHandler Is Nothing Then
             Else
-                validatingHandler(c, e)
+                validatingHandler(sender, e)
             End If
             If e.Cancel = True Then
             Else
@@ -69,7 +69,7 @@ Partial Public Class VSDateTimeBox
         End If
     End Sub
 
-    Private Sub RaiseValidatingEndBox(ByVal c As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TimeTextBox.Validating
+    Private Sub RaiseValidatingEndBox(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TimeTextBox.Validating
         Dim ei As VSCancelEventArgs
         Dim eh As VSCancelEventHandler
         Dim v As Object = Nothing
@@ -82,7 +82,7 @@ Partial Public Class VSDateTimeBox
             Dim validatingHandler As System.ComponentModel.CancelEventHandler = ValidatingEvent
             If validatingHandler Is Nothing Then
             Else
-                validatingHandler(c, e)
+                validatingHandler(sender, e)
             End If
             If e.Cancel = True Then
             Else
@@ -97,7 +97,7 @@ Partial Public Class VSDateTimeBox
         End If
     End Sub
 
-    Private Sub NotifyFirstBoxLeave(ByVal c As Object, ByVal e As System.EventArgs) Handles DateTextBox.Validated
+    Private Sub NotifyFirstBoxLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles DateTextBox.Validated
         ' Validated is raised only when focus leaves the pair, not on a move to the time box.
         If Me.ActiveControl IsNot TimeTextBox Then
             Dim eh As EventHandler = ValidatedEvent
@@ -108,7 +108,7 @@ Partial Public Class VSDateTimeBox
         End If
     End Sub
 
-    Private Sub NotifySecondBoxLeave(ByVal c As Object, ByVal e As System.EventArgs) Handles TimeTextBox.Validated
+    Private Sub NotifySecondBoxLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimeTextBox.Validated
         If Me.ActiveControl IsNot DateTextBox Then
             Dim eh As EventHandler = ValidatedEvent
             If eh Is Nothing Then
@@ -118,7 +118,7 @@ Partial Public Class VSDateTimeBox
         End If
     End Sub
 
-    Private Sub HighlightPopupMenu(ByVal c As Object, ByVal e As EventArgs)
+    Private Sub HighlightPopupMenu(ByVal sender As Object, ByVal e As EventArgs)
         If _firstMenuItemBase Is Nothing Then
         Else
             Dim firstItem As ToolStripItem = _firstMenuItemBase
@@ -142,12 +142,12 @@ Partial Public Class VSDateTimeBox
         CType(ContextMenu.Renderer, cms_Renderer).cms_Ouvert = True
     End Sub
 
-    Private Sub OnBeforeValidate(ByVal c As Object, ByVal e As System.ComponentModel.CancelEventArgs)
-        RaiseValidatingEndBox(c, e)
+    Private Sub OnBeforeValidate(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+        RaiseValidatingEndBox(sender, e)
     End Sub
 
-    Private Sub OnMenuMouseWheel(ByVal c As Object, ByVal e As MouseEventArgs)
-        Dim cm As ContextMenuStrip = CType(c, ContextMenuStrip)
+    Private Sub OnMenuMouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs)
+        Dim cm As ContextMenuStrip = CType(sender, ContextMenuStrip)
         If cm IsNot Nothing Then
             ' Scrolling needs at least three items. Smaller menus ignore the wheel.
             Select Case cm.Items.Count
@@ -180,7 +180,7 @@ Partial Public Class VSDateTimeBox
         End If
     End Sub
 
-    Private Sub OnParseValue(ByVal c As Object, ByVal e As ConvertEventArgs)
+    Private Sub OnParseValue(ByVal sender As Object, ByVal e As ConvertEventArgs)
         If IsDBNull(e.Value) Then
             ' DBNull and text that is not a date both become the 1/1/1900 marker. Other values
             ' pass through unchanged.
@@ -194,7 +194,7 @@ Partial Public Class VSDateTimeBox
         End If
     End Sub
 
-    Private Sub OnFormatValue(ByVal c As Object, ByVal e As ConvertEventArgs)
+    Private Sub OnFormatValue(ByVal sender As Object, ByVal e As ConvertEventArgs)
         ' The marker must be the same date OnParseValue writes, so an empty date goes back to the
         ' database as null.
         If e.Value = #1/1/1900# Then
@@ -204,7 +204,7 @@ Partial Public Class VSDateTimeBox
         End If
     End Sub
 
-    Private Sub OnDateRangeChanged(ByVal c As Object, ByVal e As DateRangeEventArgs)
+    Private Sub OnDateRangeChanged(ByVal sender As Object, ByVal e As DateRangeEventArgs)
         Dim iMinutes As Integer = 0
         Dim dt As DateTime = e.Start
         Select Case _dataType

@@ -13,7 +13,7 @@ Partial Public Class VSDateTimeBox
 #End Region
 
 
-    Private Sub OnRedrawTick(ByVal c As Object, ByVal e As EventArgs)
+    Private Sub OnRedrawTick(ByVal sender As Object, ByVal e As EventArgs)
         ' Clearing the flag makes the next paint reload the images.
         _imagesLoaded = False
         Invalidate()
@@ -154,7 +154,7 @@ Partial Public Class VSDateTimeBox
 #Region "Evenements des Boutons"
 
 #Region "Saisie clavier sur la partie date"
-    Private Sub OnDateKeyDown(ByVal c As Object, ByVal e As KeyEventArgs) Handles DateTextBox.KeyDown
+    Private Sub OnDateKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles DateTextBox.KeyDown
         ' Subscribers see KeyDown first. If one sets Handled, the built-in Escape, Enter and
         ' Ctrl+A handling below is skipped.
         RaiseEvent KeyDown(Me, e)
@@ -185,7 +185,7 @@ Partial Public Class VSDateTimeBox
 #End Region
 
 #Region "Saisie clavier sur la partie heure"
-    Private Sub OnTimeKeyDown(ByVal c As Object, ByVal e As KeyEventArgs) Handles TimeTextBox.KeyDown
+    Private Sub OnTimeKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TimeTextBox.KeyDown
         RaiseEvent KeyDown(Me, e)
         If e.Handled Then Exit Sub
         Select Case e.KeyValue
@@ -210,7 +210,7 @@ Partial Public Class VSDateTimeBox
 #End Region
 
 #Region " Touches possibles pour la saisie de la date dans le element date du VSDateTimeBox "
-    Private Sub OnDateKeyPress(ByVal c As Object, ByVal e As KeyPressEventArgs) Handles DateTextBox.KeyPress
+    Private Sub OnDateKeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles DateTextBox.KeyPress
         Dim KeyDateIsNumber As Boolean
         KeyDateIsNumber = Char.IsDigit(e.KeyChar)
         ' Only digits, the culture's date separator and control characters such as Backspace get
@@ -227,7 +227,7 @@ Partial Public Class VSDateTimeBox
 #End Region
 
 #Region " Touches possibles pour la saisie de l'heure dans le element heure du VSDateTimeBox "
-    Private Sub OnTimeKeyPress(ByVal c As Object, ByVal e As KeyPressEventArgs) Handles TimeTextBox.KeyPress
+    Private Sub OnTimeKeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles TimeTextBox.KeyPress
         Dim KeyDateIsNumber As Boolean
         KeyDateIsNumber = Char.IsDigit(e.KeyChar)
         ' The time field also accepts ':' and 'h' or 'H' as separators, besides digits and control
@@ -250,7 +250,7 @@ Partial Public Class VSDateTimeBox
     ''' Despite its name, this handles KeyUp on the time field. Up and Down are swallowed and never
     ''' reach KeyUp subscribers; every other key is forwarded.
     ''' </summary>
-    Private Sub OnArrowKeyDown(ByVal c As Object, ByVal e As KeyEventArgs) Handles TimeTextBox.KeyUp
+    Private Sub OnArrowKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TimeTextBox.KeyUp
         Select Case e.KeyValue
             Case Keys.Up, Keys.Down
                 e.Handled = True
@@ -263,7 +263,7 @@ Partial Public Class VSDateTimeBox
     ''' <summary>
     ''' When _selectOnFocus is set, the text is selected and the control's own Enter is not raised.
     ''' </summary>
-    Private Sub OnEnterSelectPart(ByVal c As Object, ByVal e As EventArgs) Handles DateTextBox.Enter
+    Private Sub OnEnterSelectPart(ByVal sender As Object, ByVal e As EventArgs) Handles DateTextBox.Enter
 
         If (DateTextBox.ReadOnly) Then
             Exit Sub
@@ -279,12 +279,12 @@ Partial Public Class VSDateTimeBox
     ''' <summary>
     ''' Despite its name, this runs on Leave and clears the selection.
     ''' </summary>
-    Private Sub OnDateGotFocus(ByVal c As Object, ByVal e As EventArgs) Handles DateTextBox.Leave
+    Private Sub OnDateGotFocus(ByVal sender As Object, ByVal e As EventArgs) Handles DateTextBox.Leave
         DateTextBox.SelectionStart = 0
         DateTextBox.SelectionLength = 0
     End Sub
 
-    Private Sub OnTimeGotFocus(ByVal c As Object, ByVal e As EventArgs) Handles TimeTextBox.Enter
+    Private Sub OnTimeGotFocus(ByVal sender As Object, ByVal e As EventArgs) Handles TimeTextBox.Enter
 
         If (TimeTextBox.ReadOnly) Then
             Exit Sub
@@ -296,7 +296,7 @@ Partial Public Class VSDateTimeBox
         TimeTextBox.SelectAll()
     End Sub
 
-    Private Sub OnTimeGotFocusClear(ByVal c As Object, ByVal e As EventArgs) Handles TimeTextBox.Leave
+    Private Sub OnTimeGotFocusClear(ByVal sender As Object, ByVal e As EventArgs) Handles TimeTextBox.Leave
         TimeTextBox.SelectionStart = 0
         TimeTextBox.SelectionLength = 0
     End Sub
@@ -305,7 +305,7 @@ Partial Public Class VSDateTimeBox
     ''' Despite its name, this handles GotFocus. A read-only date field passes focus on to the next
     ''' control, and any exception raised while doing so is ignored.
     ''' </summary>
-    Private Sub OnLeaveFocusNext(ByVal c As Object, ByVal e As EventArgs) Handles DateTextBox.GotFocus
+    Private Sub OnLeaveFocusNext(ByVal sender As Object, ByVal e As EventArgs) Handles DateTextBox.GotFocus
         If (DateTextBox.ReadOnly) Then
             Try
                 Me.ParentForm.SelectNextControl(Me, True, True, True, True)

@@ -12,7 +12,7 @@ Partial Public Class VSTextBox
 
 #Region " Methods "
 
-    Private Sub FormatBinding(ByVal c As Object, ByVal e As ConvertEventArgs)
+    Private Sub FormatBinding(ByVal sender As Object, ByVal e As ConvertEventArgs)
         ' An empty value becomes 0 even when DesiredType is String, because this check runs before
         ' the type test.
         If e.Value = "" Then
@@ -26,7 +26,7 @@ Partial Public Class VSTextBox
         End If
     End Sub
 
-    Private Sub UpdateToolTip(ByVal c As Object, ByVal e As EventArgs) Handles InnerBox.MouseHover
+    Private Sub UpdateToolTip(ByVal sender As Object, ByVal e As EventArgs) Handles InnerBox.MouseHover
         If _toolTip Is Nothing Then
             Return
         End If
@@ -47,7 +47,7 @@ Partial Public Class VSTextBox
         End If
     End Sub
 
-    Private Sub MoveCaretToEnd(ByVal c As Object, ByVal e As EventArgs) Handles InnerBox.GotFocus
+    Private Sub MoveCaretToEnd(ByVal sender As Object, ByVal e As EventArgs) Handles InnerBox.GotFocus
         If _dataType = eTextBoxDataType.String Then
             InnerBox.SelectionStart = InnerBox.Text.Length
             InnerBox.SelectionLength = 0

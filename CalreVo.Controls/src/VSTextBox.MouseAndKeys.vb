@@ -14,7 +14,7 @@ Partial Public Class VSTextBox
     ''' </summary>
     Public Shadows Event TextChanged As System.EventHandler
 
-    Private Sub ResetRedrawFlag(ByVal c As Object, ByVal e As EventArgs)
+    Private Sub ResetRedrawFlag(ByVal sender As Object, ByVal e As EventArgs)
         _imagesLoaded = False
         Me.Invalidate()
     End Sub
@@ -114,7 +114,7 @@ Partial Public Class VSTextBox
         Me.Cursor = Cursors.Default
     End Sub
 
-    Private Sub RaiseKeyDown(ByVal c As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles InnerBox.KeyDown
+    Private Sub RaiseKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles InnerBox.KeyDown
         RaiseEvent KeyDown(Me, e)
         If Not e.Handled Then
             _decimalPointPressed = False
@@ -222,7 +222,7 @@ Partial Public Class VSTextBox
         RaiseEvent KeyPress(Me, e)
     End Sub
 
-    Private Sub RaiseKeyUp(ByVal c As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles InnerBox.KeyUp
+    Private Sub RaiseKeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles InnerBox.KeyUp
         ' Up and Down key releases are swallowed and never reach KeyUp subscribers.
         Select Case e.KeyValue
             Case Keys.Down
@@ -240,7 +240,7 @@ Partial Public Class VSTextBox
         RaiseEvent KeyUp(Me, e)
     End Sub
 
-    Private Sub RaiseValidating(ByVal c As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles InnerBox.Validating
+    Private Sub RaiseValidating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles InnerBox.Validating
         Dim r As VSCancelEventArgs
         Dim message As Object = Nothing
 
@@ -267,7 +267,7 @@ Partial Public Class VSTextBox
         End If
     End Sub
 
-    Private Sub RaiseValidated(ByVal c As Object, ByVal e As System.EventArgs) Handles InnerBox.Validated
+    Private Sub RaiseValidated(ByVal sender As Object, ByVal e As System.EventArgs) Handles InnerBox.Validated
         _dataEntryValidated = True
 
         ' ParseText runs even in read-only mode, and before Validated is raised.
@@ -279,25 +279,25 @@ Partial Public Class VSTextBox
         End If
     End Sub
 
-    Private Sub ConvertNullToEmpty(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub ConvertNullToEmpty(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
         ' DBNull from the data source is shown as empty text.
         If IsDBNull(e.Value) Then e.Value = ""
 
     End Sub
 
-    Private Sub MyIntegerConvert(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub MyIntegerConvert(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
         ' DBNull from the data source becomes 0, which then follows the zero display rule.
         If IsDBNull(e.Value) Then e.Value = 0
     End Sub
 
-    Private Sub MyDecimalConvert(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub MyDecimalConvert(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
         If IsDBNull(e.Value) Then e.Value = 0D
     End Sub
 
-    Private Sub IgnoreConvert(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub IgnoreConvert(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
     End Sub
 
-    Private Sub ParseValue(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub ParseValue(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
         ' Empty text becomes 0 even when DesiredType is String, because this test runs before the
         ' type check. Otherwise the text is read as ParseNumber reads it.
         If e.Value = "" Then

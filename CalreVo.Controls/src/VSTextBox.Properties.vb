@@ -823,7 +823,7 @@ system.ComponentModel.Description("Indique si le deuxième bouton droit doit êt
     ''' selection, or the whole text when nothing is selected. When the box is empty nothing is
     ''' written, because Clipboard.SetText rejects an empty string.
     ''' </summary>
-    Private Sub CopyToClipboard(ByVal c As Object, ByVal e As System.EventArgs)
+    Private Sub CopyToClipboard(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Dim LenSelection As Integer
         LenSelection = InnerBox.SelectionLength

@@ -16,7 +16,7 @@ Partial Public Class VsCodeLibellePicker
     ''' Its signature matches EventHandler so any event can trigger it; the flag clears first, then
     ''' Invalidate queues an asynchronous repaint.
     ''' </summary>
-    Private Sub ResetAndRepaint(ByVal c As Object, ByVal e As EventArgs)
+    Private Sub ResetAndRepaint(ByVal sender As Object, ByVal e As EventArgs)
         _imagesLoaded = False
         Me.Invalidate()
     End Sub

@@ -166,7 +166,7 @@ Partial Public Class VsCodeLibellePicker
 
 #Region " Evènements de la conception  "
 
-    Private Sub OnCheckBoxCheckedChanged(ByVal c As Object, ByVal e As EventArgs)
+    Private Sub OnCheckBoxCheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
         ' The selection follows the radio button's current Checked state on every change.
         Me.UpdateSelection(Me.SelectRadioButton.Checked)
     End Sub
@@ -186,7 +186,7 @@ Partial Public Class VsCodeLibellePicker
         End If
     End Sub
 
-    Private Sub HandleDataTypeChanged(ByVal c As Object, ByVal e As EventArgs) Handles CodeTextBox.TextChanged
+    Private Sub HandleDataTypeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CodeTextBox.TextChanged
 
         ' The handler is copied to a local before the null test, so a listener removed between the
         ' test and the call cannot leave a null reference. Only TypeString data triggers the
@@ -202,11 +202,11 @@ Partial Public Class VsCodeLibellePicker
 
     End Sub
 
-    Private Sub OnCodeTextLeave(ByVal c As Object, ByVal e As EventArgs) Handles CodeTextBox.Leave
+    Private Sub OnCodeTextLeave(ByVal sender As Object, ByVal e As EventArgs) Handles CodeTextBox.Leave
         Me._codeTextFocused = False
     End Sub
 
-    Private Sub ActivateCodeMode(ByVal c As Object, ByVal e As EventArgs) Handles LabelTextBox.GotFocus
+    Private Sub ActivateCodeMode(ByVal sender As Object, ByVal e As EventArgs) Handles LabelTextBox.GotFocus
         ' _isCodeChanged stays true only while the label box has focus; leaving it clears the
         ' flag.
         Me._isCodeChanged = True
@@ -216,7 +216,7 @@ Partial Public Class VsCodeLibellePicker
         End If
     End Sub
 
-    Private Sub ActivateLibelleMode(ByVal c As Object, ByVal e As EventArgs) Handles LabelTextBox.Click
+    Private Sub ActivateLibelleMode(ByVal sender As Object, ByVal e As EventArgs) Handles LabelTextBox.Click
         Me._isCodeChanged = True
         If Me._autoCheck Then
             Me._isSelected = True
@@ -224,11 +224,11 @@ Partial Public Class VsCodeLibellePicker
         End If
     End Sub
 
-    Private Sub OnLibelleLeave(ByVal c As Object, ByVal e As EventArgs) Handles LabelTextBox.Leave
+    Private Sub OnLibelleLeave(ByVal sender As Object, ByVal e As EventArgs) Handles LabelTextBox.Leave
         Me._isCodeChanged = False
     End Sub
 
-    Private Sub HandleKeyDown2(ByVal c As Object, ByVal e As KeyEventArgs) Handles CodeTextBox.KeyDown, LabelTextBox.KeyDown
+    Private Sub HandleKeyDown2(ByVal sender As Object, ByVal e As KeyEventArgs) Handles CodeTextBox.KeyDown, LabelTextBox.KeyDown
         Select Case e.KeyCode
 
             Case Keys.F7
@@ -269,7 +269,7 @@ Partial Public Class VsCodeLibellePicker
         End If
     End Sub
 
-    Private Sub HandleMouseDown(ByVal c As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub HandleMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         ' A press arms the check only when _selectionnable is set and the control is not loading.
         If Me._selectionnable Then
             If Not Me._isLoading Then
@@ -278,7 +278,7 @@ Partial Public Class VsCodeLibellePicker
         End If
     End Sub
 
-    Private Sub HandleMouseUp(ByVal c As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub HandleMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         If Me._selectionPressed Then
             ' The flag is cleared first, so each armed press checks the radio button at most once.
             Me._selectionPressed = False

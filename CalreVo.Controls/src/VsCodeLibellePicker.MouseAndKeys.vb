@@ -233,7 +233,7 @@ Partial Public Class VsCodeLibellePicker
     ''' below. _isCodeValid is cleared on every key, so the decimal-point flag only applies to the
     ''' KeyPress that follows this same key.
     ''' </summary>
-    Private Sub HandleKeyDown(ByVal c As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CodeTextBox.KeyDown
+    Private Sub HandleKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CodeTextBox.KeyDown
         If Not (KeyDownEvent Is Nothing) Then
             KeyDownEvent.Invoke(Me, e)
         End If
@@ -347,7 +347,7 @@ Partial Public Class VsCodeLibellePicker
         End If
     End Sub
 
-    Private Sub HandleKeyUp(ByVal c As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CodeTextBox.KeyUp
+    Private Sub HandleKeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CodeTextBox.KeyUp
         ' Up and Down are consumed here and never passed to the outside KeyUp handler.
         Select Case e.KeyValue
             Case System.Windows.Forms.Keys.Up
@@ -362,7 +362,7 @@ Partial Public Class VsCodeLibellePicker
         End If
     End Sub
 
-    Private Sub HandleValidating(ByVal c As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles CodeTextBox.Validating
+    Private Sub HandleValidating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles CodeTextBox.Validating
         ' The flag stays False until Validated runs, so code reading it mid-validation sees the
         ' entry as unconfirmed.
         Me._entryValidated = False
@@ -385,7 +385,7 @@ Partial Public Class VsCodeLibellePicker
 
     End Sub
 
-    Private Sub HandleEnter(ByVal c As Object, ByVal e As System.EventArgs) Handles CodeTextBox.Validated
+    Private Sub HandleEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles CodeTextBox.Validated
         ' The flag is set and the value is displayed and stored before the outside handler runs,
         ' so that handler sees the final value.
         _entryValidated = True
@@ -402,7 +402,7 @@ Partial Public Class VsCodeLibellePicker
 #Region "Events On nouvelle value"
 
     ' convert permet de lire la donnée
-    Private Sub FormatNullAsEmpty(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub FormatNullAsEmpty(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
         ' A DBNull from the data source shows as an empty box.
         If IsDBNull(e.Value) Then
             e.Value = ""
@@ -410,12 +410,12 @@ Partial Public Class VsCodeLibellePicker
     End Sub
 
     ' Convert permer d'ecrire la valeur 
-    Private Sub IgnoreConvert(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub IgnoreConvert(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
     End Sub
 
 #Region "Convert data"
 
-    Private Sub ParseFormattedValue(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub ParseFormattedValue(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
 
         ' Empty text returns 0 before the type check, even when the bound type is String.
         If e.Value = "" Then
@@ -431,9 +431,9 @@ Partial Public Class VsCodeLibellePicker
         e.Value = ParseNumber(CStr(e.Value), nfi)
     End Sub
 
-    Private Sub ParseBoundValue(ByVal c As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
+    Private Sub ParseBoundValue(ByVal sender As Object, ByVal e As System.Windows.Forms.ConvertEventArgs)
         ' Decimal boxes parse exactly as Integer boxes do.
-        ParseFormattedValue(c, e)
+        ParseFormattedValue(sender, e)
     End Sub
 
 #End Region
@@ -443,7 +443,7 @@ Partial Public Class VsCodeLibellePicker
 #Region "Margin"
 
     ' ToolTip : le code libellé
-    Private Sub UpdateToolTip(ByVal c As System.Object, ByVal e As System.EventArgs) Handles CodeTextBox.MouseHover
+    Private Sub UpdateToolTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CodeTextBox.MouseHover
         If Not (Me._toolTip Is Nothing) Then
             ' With no typed text, the tooltip shows the stored code and label joined by a string
             ' from the string table. Otherwise it shows the typed text.
@@ -456,7 +456,7 @@ Partial Public Class VsCodeLibellePicker
     End Sub
 
 
-    Private Sub SelectTextOnEnter(ByVal c As Object, ByVal e As EventArgs) Handles CodeTextBox.GotFocus
+    Private Sub SelectTextOnEnter(ByVal sender As Object, ByVal e As EventArgs) Handles CodeTextBox.GotFocus
         Me._codeTextFocused = True
         If _autoCheck = True Then
             Me._isSelected = True

@@ -39,11 +39,11 @@ Partial Public Class VsCodeLibellePicker
     ''' <summary>
     ''' A database null shows as zero, which then follows the zero display rule.
     ''' </summary>
-    Private Sub FormatIntegerValue(ByVal c As Object, ByVal e As ConvertEventArgs)
+    Private Sub FormatIntegerValue(ByVal sender As Object, ByVal e As ConvertEventArgs)
         If IsDBNull(e.Value) Then e.Value = 0
     End Sub
 
-    Private Sub FormatDecimalValue(ByVal c As Object, ByVal e As ConvertEventArgs)
+    Private Sub FormatDecimalValue(ByVal sender As Object, ByVal e As ConvertEventArgs)
         If IsDBNull(e.Value) Then e.Value = 0D
     End Sub
 
