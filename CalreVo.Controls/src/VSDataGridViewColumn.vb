@@ -818,11 +818,11 @@ Public Class VSDataGridViewColumn
 #Region "Fonctions de formatage"
     '********************************************************************************************
 
-    Private Function IntegerFormat(ByVal c As Object) As String
+    Private Function IntegerFormat(ByVal p_value As Object) As String
         ' Non-numeric input gives empty text. CInt rounds half to even, so 2.5 becomes 2 and
         ' 3.5 becomes 4, and values outside the Int32 range throw OverflowException.
-        If IsNumeric(c) Then
-            Dim tempint As Integer = CInt(c)
+        If IsNumeric(p_value) Then
+            Dim tempint As Integer = CInt(p_value)
             ' Zero is hidden only with ZeroYesHide. Every other ZeroValue shows it.
             Select Case tZeroValue
                 Case eTextBoxZero.ZeroYesHide
@@ -839,10 +839,10 @@ Public Class VSDataGridViewColumn
     ''' <summary>
     ''' Non-numeric input gives empty text. CDec converts the value before the zero check.
     ''' </summary>
-    Private Function DecimalFormat(ByVal c As Object) As String
-        If IsNumeric(c) Then
+    Private Function DecimalFormat(ByVal p_value As Object) As String
+        If IsNumeric(p_value) Then
             Dim tempdec As Decimal
-            tempdec = CDec(c)
+            tempdec = CDec(p_value)
             ' Zero is hidden only with ZeroYesHide. Every other ZeroValue shows it.
             Select Case tZeroValue
                 Case eTextBoxZero.ZeroYesHide
@@ -855,12 +855,12 @@ Public Class VSDataGridViewColumn
             Return ("")
         End If
     End Function
-    Private Function DateTimeFormat(ByVal c As Object) As String
+    Private Function DateTimeFormat(ByVal p_value As Object) As String
         ' IsDate and CDate parse strings with the current culture, so the same text can pass
         ' or fail depending on machine settings.
-        If IsDate(c) Then
+        If IsDate(p_value) Then
             Dim tempdate As Date
-            tempdate = CDate(c)
+            tempdate = CDate(p_value)
             ' A date equal to MinDate shows as empty text. MinDate defaults to the default
             ' Date value, so that value is hidden unless MinDate is changed.
             If (tempdate <> dtMinDate) Then
@@ -875,10 +875,10 @@ Public Class VSDataGridViewColumn
     ''' <summary>
     ''' Non-numeric input gives empty text.
     ''' </summary>
-    Private Function MinTimeSpanFormat(ByVal c As Object) As String
-        If IsNumeric(c) Then
+    Private Function MinTimeSpanFormat(ByVal p_value As Object) As String
+        If IsNumeric(p_value) Then
             Dim tempdec As Decimal
-            tempdec = CDec(c)
+            tempdec = CDec(p_value)
             ' Zero is hidden only with ZeroYesHide. Every other ZeroValue shows it.
             Select Case tZeroValue
                 Case eTextBoxZero.ZeroYesHide
