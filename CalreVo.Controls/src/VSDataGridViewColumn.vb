@@ -910,9 +910,7 @@ Public Class VSDataGridViewColumn
     ''' </summary>
     Private Sub ShowFormat()
 
-        Dim l As Integer
-        l = Me.DefaultCellStyle.Format.Length
-        If l > 0 Then
+        If Me.DefaultCellStyle.Format.Length > 0 Then
             strFormat = DefaultCellStyle.Format
             Return
         End If
