@@ -290,9 +290,9 @@ Partial Public Class VSCustomTabControl
     Protected Overrides Sub OnPaintBackground(ByVal pevent As PaintEventArgs)
 
         If Me.DesignMode Then
-            Dim c As LinearGradientBrush = New LinearGradientBrush(Me.Bounds, SystemColors.ControlLightLight, SystemColors.ControlLight, LinearGradientMode.Vertical)
-            pevent.Graphics.FillRectangle(c, Me.Bounds)
-            c.Dispose()
+            Dim backBrush As LinearGradientBrush = New LinearGradientBrush(Me.Bounds, SystemColors.ControlLightLight, SystemColors.ControlLight, LinearGradientMode.Vertical)
+            pevent.Graphics.FillRectangle(backBrush, Me.Bounds)
+            backBrush.Dispose()
         Else : Me.PaintTransparentBackground(pevent.Graphics, Me.ClientRectangle)
         End If
 
@@ -306,9 +306,9 @@ Partial Public Class VSCustomTabControl
     Protected Sub PaintTransparentBackground(ByVal g As Graphics, ByVal clipRect As Rectangle)
 
         If (Me.Parent Is Nothing) Then
-            Dim c As LinearGradientBrush = New LinearGradientBrush(Me.Bounds, SystemColors.ControlLightLight, SystemColors.ControlLight, LinearGradientMode.Vertical)
-            g.FillRectangle(c, Me.Bounds)
-            c.Dispose()
+            Dim backBrush As LinearGradientBrush = New LinearGradientBrush(Me.Bounds, SystemColors.ControlLightLight, SystemColors.ControlLight, LinearGradientMode.Vertical)
+            g.FillRectangle(backBrush, Me.Bounds)
+            backBrush.Dispose()
             Return
         End If
 
