@@ -180,7 +180,7 @@ Partial Public Class VSDataGrid
 
 #End Region
     Public Sub CalcAutosize()
-        Dim c As Windows.Forms.DataGridTableStyle
+        Dim tableStyle As Windows.Forms.DataGridTableStyle
         Dim tc As Windows.Forms.DataGridColumnStyle
         Dim myc_Autosize_List As List(Of VSDataGridTextBoxColumn)
         Dim myc_Autosize_List_Travail As List(Of VSDataGridTextBoxColumn)
@@ -189,7 +189,7 @@ Partial Public Class VSDataGrid
         Dim mTotalW As Integer = 0
         Dim myFixedColW As Integer = 0
         Dim myAutosizeColW As Integer = 0
-        For Each c In TableStyles
+        For Each tableStyle In TableStyles
 
             myc_Autosize_List = New List(Of VSDataGridTextBoxColumn)
 
@@ -200,12 +200,12 @@ Partial Public Class VSDataGrid
             mAutresize = True
 
             ' Row headers take space from the grid width before any column is sized.
-            If c.RowHeadersVisible Then
+            If tableStyle.RowHeadersVisible Then
                 mTotalW = RowHeaderWidth
             End If
 
             'CHECK MIN AND MAX WIDTH FIRST
-            For Each tc In c.GridColumnStyles
+            For Each tc In tableStyle.GridColumnStyles
                 ' In the first pass, widths are clamped to MinWidth and MaxWidth, but a zero width
                 ' is not raised to MinWidth, so hidden columns stay hidden.
                 If TypeOf (tc) Is VSDataGridTextBoxColumn Then
@@ -225,7 +225,7 @@ Partial Public Class VSDataGrid
                 End If
             Next
 
-            For Each tc In c.GridColumnStyles
+            For Each tc In tableStyle.GridColumnStyles
                 ' Autosize columns wait for the leftover space. Every other column, including
                 ' columns of other types, counts toward the fixed total.
                 If TypeOf (tc) Is VSDataGridTextBoxColumn Then 'Should be VSDataGridTextBoxColumn always
