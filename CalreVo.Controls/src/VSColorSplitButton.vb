@@ -277,11 +277,11 @@ Partial Public Class VSColorSplitButton
         Me.SelectedColor = CType(sender, VSToolStripColorMenuItem).ItemColor
 
         'lance un événement sur la couleur sélectionnée dans le menu
-        RaiseEvent ColorClick(Me, New VSColorSplitButtonEventArgs(CType(Me.SelectedColor, Color), False))
+        RaiseEvent ColorClick(Me, New VSColorSplitButtonEventArgs(Me.SelectedColor, False))
     End Sub
     Private Sub _mnuPaletteCouleur_clickCustom(ByVal sender As Object, ByVal e As EventArgs)
         'lance un événement sur une couleur choisie par l'utilisateur
-        Dim ea As New VSColorSplitButtonEventArgs(CType(Me.SelectedColor, Object), False)
+        Dim ea As New VSColorSplitButtonEventArgs(Me.SelectedColor, False)
 
         ' s'il y a un gestionnaire pour l'événement, lancer l'événement
         RaiseEvent CustomColorClick(Me, ea)
