@@ -192,7 +192,7 @@ Public Class VSDataGridViewColumn
 
         ' The template must be assigned before anything that reads CellTemplate.Style, such as
         ' ColumnType, Format or DefaultBackColor.
-        CellTemplate = CType(p_CellTemplate, DataGridViewCell)
+        CellTemplate = p_CellTemplate
 
         'This call is required by the Component Designer.
         InitializeComponent()
