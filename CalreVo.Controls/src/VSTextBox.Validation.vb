@@ -84,8 +84,8 @@ Partial Public Class VSTextBox
     'Formatage du premier champ (aucun format)
     Private Sub ApplyTextLimit()
         ' Display keeps at most 2500 characters, the same limit ValidateTextInput applies.
-        If _BoxText.Length > 2500 Then
-            InnerBox.Text = _BoxText.Substring(0, 2500)
+        If _BoxText.Length > _maxTextLength Then
+            InnerBox.Text = _BoxText.Substring(0, _maxTextLength)
         Else
             InnerBox.Text = _BoxText
         End If
@@ -239,8 +239,8 @@ Partial Public Class VSTextBox
     Private Function ValidateTextInput(ByVal p_Text As String, ByRef p_Value As Object) As Boolean
         ' Text over 2500 characters is cut silently and always accepted, the same limit
         ' ApplyTextLimit uses for display.
-        If p_Text.Length > 2500 Then
-            p_Text = p_Text.Substring(0, 2500)
+        If p_Text.Length > _maxTextLength Then
+            p_Text = p_Text.Substring(0, _maxTextLength)
         End If
         p_Value = (p_Text)
         Return True

@@ -72,7 +72,7 @@ Partial Public Class VSTextBox
     Private _scaleHeight As Single = 1.0F
     Private _contextMenu As ContextMenuStrip         ' Short cut menu
     Private _toolTipText As String = String.Empty
-    Private Const _defaultTimeout As Integer = 2500
+    Private Const _maxTextLength As Integer = 2500
     Private _keyPressHandler As KeyPressEventHandler
     Private _keyDownHandler As KeyEventHandler
     Private _keyUpHandler As KeyEventHandler
