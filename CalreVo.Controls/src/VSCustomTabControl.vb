@@ -244,8 +244,7 @@ Partial Public Class VSCustomTabControl
                 Case -1  ' nothing selected or being deleted
                 Case 0  ' Begining
                     Dim tb As Rectangle = Me.GetTabRect(SelectedIndex)
-                    Dim t As Integer = tb.Right
-                    e.Graphics.DrawLine(SystemPens.ControlLightLight, tb.Left + 2, tb.Bottom + 1, t - 1, tb.Bottom + 1)
+                    e.Graphics.DrawLine(SystemPens.ControlLightLight, tb.Left + 2, tb.Bottom + 1, tb.Right - 1, tb.Bottom + 1)
                 Case Else
                     ' Middle of the Tab Control
 
@@ -257,8 +256,7 @@ Partial Public Class VSCustomTabControl
                     End If
 
                     Dim tb As Rectangle = Me.GetTabRect(SelectedIndex)
-                    Dim t As Integer = tb.Right
-                    e.Graphics.DrawLine(SystemPens.ControlLightLight, tb.Left + 1, tb.Bottom + 1, t - 1, tb.Bottom + 1)
+                    e.Graphics.DrawLine(SystemPens.ControlLightLight, tb.Left + 1, tb.Bottom + 1, tb.Right - 1, tb.Bottom + 1)
             End Select
 
         Else
@@ -266,8 +264,7 @@ Partial Public Class VSCustomTabControl
                 Case -1  ' nothing selected or being deleted
                 Case 0  ' Beginning
                     Dim tb As Rectangle = Me.GetTabRect(SelectedIndex)
-                    Dim t As Integer = tb.Right
-                    e.Graphics.DrawLine(SystemPens.ControlLightLight, tb.Left + 2, tb.Bottom + 1, t - 2, tb.Bottom + 1)
+                    e.Graphics.DrawLine(SystemPens.ControlLightLight, tb.Left + 2, tb.Bottom + 1, tb.Right - 2, tb.Bottom + 1)
                 Case Else
                     ' Middle of the tab control
 
@@ -277,11 +274,10 @@ Partial Public Class VSCustomTabControl
                     End If
 
                     Dim tb As Rectangle = Me.GetTabRect(SelectedIndex)
-                    Dim t As Integer = tb.Right
                     ' Default and FloatLeft both take this branch. The start Left + 6 - Height
                     ' sits one pixel inside the slant that GetTabPathAnglePress draws from Left +
                     ' 5 - Height.
-                    e.Graphics.DrawLine(SystemPens.ControlLightLight, tb.Left + 6 - tb.Height, tb.Bottom + 1, t - 2, tb.Bottom + 1)
+                    e.Graphics.DrawLine(SystemPens.ControlLightLight, tb.Left + 6 - tb.Height, tb.Bottom + 1, tb.Right - 2, tb.Bottom + 1)
             End Select
         End If
 
