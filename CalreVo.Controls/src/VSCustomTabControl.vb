@@ -170,31 +170,31 @@ Partial Public Class VSCustomTabControl
     End Function
 
     ''' <summary>
-    ''' m is the width and height of each corner arc's bounding box, which gives a 4-pixel radius.
+    ''' arcSize is the width and height of each corner arc's bounding box, which gives a 4-pixel radius.
     ''' Unselected tabs start one pixel lower, so the selected tab stands taller.
     ''' </summary>
     Private Function GetTabPathArron(ByVal index As Integer, ByRef path As GraphicsPath) As GraphicsPath
-        Dim m As Integer = 8
+        Dim arcSize As Integer = 8
         Dim tabrect As Rectangle = Me.GetTabRect(index)
         If index = 0 Then
-            path.AddLine(tabrect.Left + 1, tabrect.Bottom + 1, tabrect.Left + 1, tabrect.Top + m)
-            path.AddArc(tabrect.Left + 1, tabrect.Top, m, m, 180, 90)
-            path.AddLine(tabrect.Left + 1 + m, tabrect.Top, tabrect.Right - 1 - m, tabrect.Top)
-            path.AddArc(tabrect.Right - m, tabrect.Top, m, m, 270, 90)
-            path.AddLine(tabrect.Right, tabrect.Top + m, tabrect.Right, tabrect.Bottom + 1)
+            path.AddLine(tabrect.Left + 1, tabrect.Bottom + 1, tabrect.Left + 1, tabrect.Top + arcSize)
+            path.AddArc(tabrect.Left + 1, tabrect.Top, arcSize, arcSize, 180, 90)
+            path.AddLine(tabrect.Left + 1 + arcSize, tabrect.Top, tabrect.Right - 1 - arcSize, tabrect.Top)
+            path.AddArc(tabrect.Right - arcSize, tabrect.Top, arcSize, arcSize, 270, 90)
+            path.AddLine(tabrect.Right, tabrect.Top + arcSize, tabrect.Right, tabrect.Bottom + 1)
         Else
             If index = Me.SelectedIndex Then
-                path.AddLine(tabrect.Left, tabrect.Bottom + 1, tabrect.Left, tabrect.Top + m)
-                path.AddArc(tabrect.Left, tabrect.Top, m, m, 180, 90)
-                path.AddLine(tabrect.Left + 1 + m, tabrect.Top, tabrect.Right - 1 - m, tabrect.Top)
-                path.AddArc(tabrect.Right - m, tabrect.Top, m, m, 270, 90)
-                path.AddLine(tabrect.Right, tabrect.Top + m, tabrect.Right, tabrect.Bottom + 1)
+                path.AddLine(tabrect.Left, tabrect.Bottom + 1, tabrect.Left, tabrect.Top + arcSize)
+                path.AddArc(tabrect.Left, tabrect.Top, arcSize, arcSize, 180, 90)
+                path.AddLine(tabrect.Left + 1 + arcSize, tabrect.Top, tabrect.Right - 1 - arcSize, tabrect.Top)
+                path.AddArc(tabrect.Right - arcSize, tabrect.Top, arcSize, arcSize, 270, 90)
+                path.AddLine(tabrect.Right, tabrect.Top + arcSize, tabrect.Right, tabrect.Bottom + 1)
             Else
-                path.AddLine(tabrect.Left + 1, tabrect.Bottom + 1, tabrect.Left + 1, tabrect.Top + 1 + m)
-                path.AddArc(tabrect.Left + 1, tabrect.Top + 1, m, m, 180, 90)
-                path.AddLine(tabrect.Left + 1 + m, tabrect.Top + 1, tabrect.Right - m, tabrect.Top + 1)
-                path.AddArc(tabrect.Right - m, tabrect.Top + 1, m, m, 270, 90)
-                path.AddLine(tabrect.Right, tabrect.Top + 1 + m, tabrect.Right, tabrect.Bottom + 1)
+                path.AddLine(tabrect.Left + 1, tabrect.Bottom + 1, tabrect.Left + 1, tabrect.Top + 1 + arcSize)
+                path.AddArc(tabrect.Left + 1, tabrect.Top + 1, arcSize, arcSize, 180, 90)
+                path.AddLine(tabrect.Left + 1 + arcSize, tabrect.Top + 1, tabrect.Right - arcSize, tabrect.Top + 1)
+                path.AddArc(tabrect.Right - arcSize, tabrect.Top + 1, arcSize, arcSize, 270, 90)
+                path.AddLine(tabrect.Right, tabrect.Top + 1 + arcSize, tabrect.Right, tabrect.Bottom + 1)
             End If
         End If
         Return path
