@@ -206,18 +206,18 @@ Partial Public Class VsCodeLibellePicker
         Me._codeTextFocused = False
     End Sub
 
-    Private Sub ActivateCodeMode(ByVal sender As Object, ByVal e As EventArgs) Handles LabelTextBox.GotFocus
-        ' _isCodeChanged stays true only while the label box has focus; leaving it clears the
+    Private Sub OnLibelleGotFocus(ByVal sender As Object, ByVal e As EventArgs) Handles LabelTextBox.GotFocus
+        ' _labelTextFocused stays true only while the label box has focus; leaving it clears the
         ' flag.
-        Me._isCodeChanged = True
+        Me._labelTextFocused = True
         If Me._autoCheck Then
             Me._isSelected = True
             Me.SelectRadioButton.Checked = True
         End If
     End Sub
 
-    Private Sub ActivateLibelleMode(ByVal sender As Object, ByVal e As EventArgs) Handles LabelTextBox.Click
-        Me._isCodeChanged = True
+    Private Sub OnLibelleClick(ByVal sender As Object, ByVal e As EventArgs) Handles LabelTextBox.Click
+        Me._labelTextFocused = True
         If Me._autoCheck Then
             Me._isSelected = True
             Me.SelectRadioButton.Checked = True
@@ -225,7 +225,7 @@ Partial Public Class VsCodeLibellePicker
     End Sub
 
     Private Sub OnLibelleLeave(ByVal sender As Object, ByVal e As EventArgs) Handles LabelTextBox.Leave
-        Me._isCodeChanged = False
+        Me._labelTextFocused = False
     End Sub
 
     Private Sub HandleKeyDown2(ByVal sender As Object, ByVal e As KeyEventArgs) Handles CodeTextBox.KeyDown, LabelTextBox.KeyDown

@@ -418,41 +418,41 @@ Partial Public Class VsCodeLibellePicker
 			Case eTextBoxDataType.[Integer]
 				_validationRegex = Nothing
 				If _thousandsVisible Then
-					_filterText = New String(CType(StringTable.cmj(36354), Char()))
+					_displayFormat = New String(CType(StringTable.cmj(36354), Char()))
 				Else
-					_filterText = New String(CType(StringTable.cmj(36382), Char()))
+					_displayFormat = New String(CType(StringTable.cmj(36382), Char()))
 				End If
 				' _leftUnit and _rightUnit must not be Nothing, since Length is read
 				' directly.
 				If _leftUnit.Length > 0 Then
-					_filterText = StringTable.cmj(36380) & _leftUnit & StringTable.cmj(36378) & _filterText
+					_displayFormat = StringTable.cmj(36380) & _leftUnit & StringTable.cmj(36378) & _displayFormat
 				End If
 				If _rightUnit.Length > 0 Then
-					_filterText &= StringTable.cmj(36375) & _rightUnit & StringTable.cmj(36380)
+					_displayFormat &= StringTable.cmj(36375) & _rightUnit & StringTable.cmj(36380)
 				End If
-				_filterText &= StringTable.cmj(36372)
+				_displayFormat &= StringTable.cmj(36372)
 			Case eTextBoxDataType.[Decimal]
 				_validationRegex = Nothing
 				If _thousandsVisible Then
 					' PadRight sets the total length, so with _decimalDigits 3 the mask
 					' becomes 7 characters zero-padded, or 5 otherwise.
-					_filterText = New String(CType(StringTable.cmj(36370), Char())).PadRight(_decimalDigits + 4, "0"c)
+					_displayFormat = New String(CType(StringTable.cmj(36370), Char())).PadRight(_decimalDigits + 4, "0"c)
 				Else
-					_filterText = New String(CType(StringTable.cmj(36845), Char())).PadRight(_decimalDigits + 2, "0"c)
+					_displayFormat = New String(CType(StringTable.cmj(36845), Char())).PadRight(_decimalDigits + 2, "0"c)
 				End If
 				If _leftUnit.Length > 0 Then
-					_filterText = StringTable.cmj(36380) & _leftUnit & StringTable.cmj(36378) & _filterText
+					_displayFormat = StringTable.cmj(36380) & _leftUnit & StringTable.cmj(36378) & _displayFormat
 				End If
 				If _rightUnit.Length > 0 Then
-					_filterText &= StringTable.cmj(36375) & _rightUnit & StringTable.cmj(36380)
+					_displayFormat &= StringTable.cmj(36375) & _rightUnit & StringTable.cmj(36380)
 				End If
-				_filterText &= StringTable.cmj(36372)
+				_displayFormat &= StringTable.cmj(36372)
 			Case eTextBoxDataType.MinTimeSpan
 				_validationRegex = New Regex(StringTable.cmj(36842), RegexOptions.IgnoreCase)
-				_filterText = ""
+				_displayFormat = ""
 			Case Else
 				_validationRegex = Nothing
-				_filterText = ""
+				_displayFormat = ""
 		End Select
 
 		' Set for every data type, including MinTimeSpan and the default case.

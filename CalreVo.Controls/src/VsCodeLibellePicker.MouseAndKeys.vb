@@ -230,7 +230,7 @@ Partial Public Class VsCodeLibellePicker
 
     ''' <summary>
     ''' The outside KeyDown handler runs first and can set Handled to stop all built-in key handling
-    ''' below. _isCodeValid is cleared on every key, so the decimal-point flag only applies to the
+    ''' below. _decimalKeyDown is cleared on every key, so the decimal-point flag only applies to the
     ''' KeyPress that follows this same key.
     ''' </summary>
     Private Sub HandleKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CodeTextBox.KeyDown
@@ -240,7 +240,7 @@ Partial Public Class VsCodeLibellePicker
         If e.Handled = True Then
             Exit Sub
         End If
-        _isCodeValid = False
+        _decimalKeyDown = False
         ' In browse mode the text is read-only from the keyboard. Every key is marked handled, and
         ' only Enter, Ctrl+A and Ctrl+C do anything.
         If _readOnly = True Then
@@ -282,7 +282,7 @@ Partial Public Class VsCodeLibellePicker
                 ' This marks the keypad decimal key, so KeyPress can swap its character for the
                 ' culture's decimal separator.
                 Case System.Windows.Forms.Keys.Decimal
-                    _isCodeValid = True
+                    _decimalKeyDown = True
                 Case System.Windows.Forms.Keys.A
                     If e.Control Then
                         Me.CodeTextBox.SelectAll()
@@ -328,7 +328,7 @@ Partial Public Class VsCodeLibellePicker
 
                     ' This only happens when the matching KeyDown came from the keypad decimal
                     ' key. Any other disallowed character is swallowed.
-                    If _isCodeValid Then
+                    If _decimalKeyDown Then
                         'Touche point du pavé numérique : on la remplace par le séparateur décimal
                         e.KeyChar = nfi.NumberDecimalSeparator
                     Else

@@ -133,7 +133,7 @@ Partial Public Class VsCodeLibellePicker
 			' Couleur de fond
 			BackColor = _hoverBackColor
 			_labelUnderLine = False
-		ElseIf Not (_codeTextFocused Or _isCodeChanged) Then
+		ElseIf Not (_codeTextFocused Or _labelTextFocused) Then
 			' Couleur de fond
 			BackColor = _activeBackColor
 			_labelUnderLine = True

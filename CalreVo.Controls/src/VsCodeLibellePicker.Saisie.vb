@@ -129,10 +129,10 @@ Partial Public Class VsCodeLibellePicker
             End If
         End If
         Dim t_Valeur As Long = ParseLong(_BoxText)
-        ' ApplyDataType runs before _filterText is used, so a change to DecimalDigits or
+        ' ApplyDataType runs before _displayFormat is used, so a change to DecimalDigits or
         ' ThousandsVisible shows up on the next display.
         If Not _formatInitialized Then ApplyDataType()
-        ' A zero is hidden only with ZeroYesHide. Other modes format it with _filterText like any
+        ' A zero is hidden only with ZeroYesHide. Other modes format it with _displayFormat like any
         ' other value.
         If (t_Valeur = 0) Then
             If _zeroDisplay = eTextBoxZero.ZeroYesHide Then
@@ -141,7 +141,7 @@ Partial Public Class VsCodeLibellePicker
             End If
         End If
 
-        CodeTextBox.Text = Format(t_Valeur, _filterText)
+        CodeTextBox.Text = Format(t_Valeur, _displayFormat)
     End Sub
     ''' <summary>Afficher la valeur de façon forcée pour le type décimal.</summary>
     Private Sub f_Afficher_Valeur_Decimal()
@@ -152,10 +152,10 @@ Partial Public Class VsCodeLibellePicker
             End If
         End If
         Dim t_Valeur As Double = ParseDouble(_BoxText)
-        ' ApplyDataType runs before _filterText is used, so a change to DecimalDigits or
+        ' ApplyDataType runs before _displayFormat is used, so a change to DecimalDigits or
         ' ThousandsVisible shows up on the next display.
         If Not _formatInitialized Then ApplyDataType()
-        ' A zero is hidden only with ZeroYesHide. Other modes format it with _filterText like any
+        ' A zero is hidden only with ZeroYesHide. Other modes format it with _displayFormat like any
         ' other value.
         If (t_Valeur = 0) Then
             If _zeroDisplay = eTextBoxZero.ZeroYesHide Then
@@ -164,7 +164,7 @@ Partial Public Class VsCodeLibellePicker
             End If
         End If
 
-        CodeTextBox.Text = Format(t_Valeur, _filterText)
+        CodeTextBox.Text = Format(t_Valeur, _displayFormat)
     End Sub
     ''' <summary>Afficher la valeur de façon forcée pour le type TimeSpan.</summary>
     Private Sub f_Afficher_Valeur_MinTimeSpan()

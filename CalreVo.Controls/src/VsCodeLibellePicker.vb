@@ -39,7 +39,7 @@ Partial Public Class VsCodeLibellePicker
 
     Private _boxWidth As Integer = 100
 
-    Private _filterText As String = ""
+    Private _displayFormat As String = ""
     Private _validationRegex As Regex
     Private _entryValidated As Boolean = True
 
@@ -78,7 +78,7 @@ Partial Public Class VsCodeLibellePicker
     Private _zeroDisplay As eTextBoxZero
     Private _thousandsVisible As Boolean = False
     Private _toolTip As ToolTip
-    Private _isCodeValid As Boolean = False
+    Private _decimalKeyDown As Boolean = False
     Private _autoscaling As Boolean = True
     Private _readOnly As Boolean = False
     ''' <summary>
@@ -109,7 +109,7 @@ Partial Public Class VsCodeLibellePicker
     Private _baseFilter As String = ""
     Private _selectionnable As Boolean = False
     Private _codeTextFocused As Boolean
-    Private _isCodeChanged As Boolean = False
+    Private _labelTextFocused As Boolean = False
     Private _isSelected As Boolean = False
     Private _libelleSeul As Boolean = False
     Private _autoCheck As Boolean = False
