@@ -8,11 +8,11 @@ Partial Public Class VSDateTimeBox
     Inherits UserControl
 
     Private Sub LayoutTextBoxes()
-        ' Horizontal sizes are scaled by _leftPadding; a _boxWidth of 80 with 1.25 gives 100. CInt
+        ' Horizontal sizes are scaled by _widthScale; a _boxWidth of 80 with 1.25 gives 100. CInt
         ' rounds to nearest, with .5 going to even.
-        Dim scaledLeft As Integer = CInt(Me._boxLeft * Me._leftPadding)
-        Dim scaledDateWidth As Integer = CInt(Me._boxWidth * Me._leftPadding)
-        Dim scaledTimeWidth As Integer = CInt(Me._timeBoxWidth * Me._leftPadding)
+        Dim scaledLeft As Integer = CInt(Me._boxLeft * Me._widthScale)
+        Dim scaledDateWidth As Integer = CInt(Me._boxWidth * Me._widthScale)
+        Dim scaledTimeWidth As Integer = CInt(Me._timeBoxWidth * Me._widthScale)
 
         Select Case Me._dataType
             Case eDateTimeBoxDataType.Date
@@ -39,9 +39,9 @@ Partial Public Class VSDateTimeBox
                         .Left = scaledLeft
                     Else
                         If Me._timeBtnVisible = True Then
-                            ' Right-aligned layout keeps the date image at the far right, so the
+                            ' A visible time button sits at the far right, so the
                             ' date box moves left by its width and 3 more pixels.
-                            .Left = Me.Width - scaledDateWidth - Me._buttonBounds.Width - scaledTimeWidth - Me._dateImageBounds.Width - 9
+                            .Left = Me.Width - scaledDateWidth - Me._buttonBounds.Width - scaledTimeWidth - Me._timeButtonBounds.Width - 9
                         Else
                             .Left = Me.Width - scaledDateWidth - Me._buttonBounds.Width - scaledTimeWidth - 6
                         End If
@@ -60,7 +60,7 @@ Partial Public Class VSDateTimeBox
                         If Me._timeBtnVisible = True Then
                             ' TimeTextBox.Width was set to scaledTimeWidth just above, so that assignment
                             ' must come first.
-                            .Left = Me.Width - Me.TimeTextBox.Width - Me._dateImageBounds.Width - 3
+                            .Left = Me.Width - Me.TimeTextBox.Width - Me._timeButtonBounds.Width - 3
                         Else
                             .Left = Me.Width - Me.TimeTextBox.Width
                         End If
@@ -77,7 +77,7 @@ Partial Public Class VSDateTimeBox
                         .Left = scaledLeft
                     Else
                         If Me._timeBtnVisible = True Then
-                            .Left = Me.Width - Me.TimeTextBox.Width - Me._dateImageBounds.Width - 3
+                            .Left = Me.Width - Me.TimeTextBox.Width - Me._timeButtonBounds.Width - 3
                         Else
                             .Left = Me.Width - Me.TimeTextBox.Width
                         End If
@@ -154,7 +154,7 @@ Partial Public Class VSDateTimeBox
                   New System.Drawing.Size(Me.Height - 2, Me.Height - 2), _
                   Me._buttonImage.Size)
 
-        buttonSize.Width = CInt(buttonSize.Width * Me._leftPadding)
+        buttonSize.Width = CInt(buttonSize.Width * Me._widthScale)
         buttonSize.Height = CInt(buttonSize.Height * Me._heightScale)
 
         ' Centred vertically and raised one pixel: with Height 22 and button 20, (22 - 20) \ 2 - 1
@@ -164,16 +164,16 @@ Partial Public Class VSDateTimeBox
         Me._buttonBounds.Height = buttonSize.Height
 
         Dim dateImageSize As Size = _
-               If(Me._altButtonImage Is Nothing, _
+               If(Me._timeButtonImage Is Nothing, _
                   New System.Drawing.Size(Me.Height - 2, Me.Height - 2), _
-                  Me._altButtonImage.Size)
+                  Me._timeButtonImage.Size)
 
-        dateImageSize.Width = CInt(dateImageSize.Width * Me._leftPadding)
+        dateImageSize.Width = CInt(dateImageSize.Width * Me._widthScale)
         dateImageSize.Height = CInt(dateImageSize.Height * Me._heightScale)
 
-        Me._dateImageBounds.Y = (Me.Height - dateImageSize.Height) \ 2 - 1
-        Me._dateImageBounds.Width = dateImageSize.Width
-        Me._dateImageBounds.Height = dateImageSize.Height
+        Me._timeButtonBounds.Y = (Me.Height - dateImageSize.Height) \ 2 - 1
+        Me._timeButtonBounds.Width = dateImageSize.Width
+        Me._timeButtonBounds.Height = dateImageSize.Height
     End Sub
 
     Private Sub SetDate(ByVal newDate As DateTime)
@@ -308,7 +308,7 @@ Partial Public Class VSDateTimeBox
             End With
 
             Me.ContextMenu.Visible = True
-            Me.ContextMenu.Show(Me, Me._dateImageBounds.X, Me._dateImageBounds.Y - 11)
+            Me.ContextMenu.Show(Me, Me._timeButtonBounds.X, Me._timeButtonBounds.Y - 11)
             Me.ContextMenu.Focus()
         End If
     End Sub

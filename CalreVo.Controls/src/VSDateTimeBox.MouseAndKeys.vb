@@ -49,10 +49,10 @@ Partial Public Class VSDateTimeBox
             _buttonBounds.X = -_buttonBounds.Width
         End If
         If _dataType <> eDateTimeBoxDataType.Date Then
-            _dateImageBounds.X = TimeTextBox.Right + 2
-            PaintButton(g, _altButtonImage, _dateImageBounds, _showDropDown, TimeTextBox.ReadOnly)
+            _timeButtonBounds.X = TimeTextBox.Right + 2
+            PaintButton(g, _timeButtonImage, _timeButtonBounds, _timeButtonPressed, TimeTextBox.ReadOnly)
         Else
-            _dateImageBounds.X = -_dateImageBounds.Width
+            _timeButtonBounds.X = -_timeButtonBounds.Width
         End If
     End Sub
 
@@ -93,11 +93,11 @@ Partial Public Class VSDateTimeBox
                 Exit Sub
             End If
         End If
-        If Not (_dateImageBounds.Contains(e.X, e.Y)) Then Exit Sub
+        If Not (_timeButtonBounds.Contains(e.X, e.Y)) Then Exit Sub
         If TimeTextBox.ReadOnly Then Exit Sub
         If _dataType = eDateTimeBoxDataType.Date Then Exit Sub
-        _showDropDown = True
-        Invalidate(_dateImageBounds)
+        _timeButtonPressed = True
+        Invalidate(_timeButtonBounds)
     End Sub
 
     Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -114,9 +114,9 @@ Partial Public Class VSDateTimeBox
             Exit Sub
         End If
 
-        If (_showDropDown) And Not TimeTextBox.ReadOnly Then
-            _showDropDown = False
-            Invalidate(_dateImageBounds)
+        If (_timeButtonPressed) And Not TimeTextBox.ReadOnly Then
+            _timeButtonPressed = False
+            Invalidate(_timeButtonBounds)
             ShowPopup()
         End If
     End Sub
@@ -139,7 +139,7 @@ Partial Public Class VSDateTimeBox
         End If
 
         If Not TimeTextBox.ReadOnly Then
-            If _dateImageBounds.Contains(e.X, e.Y) Then
+            If _timeButtonBounds.Contains(e.X, e.Y) Then
                 If _dataType <> eDateTimeBoxDataType.Date Then
                     Me.Cursor = Cursors.Hand
                     Exit Sub

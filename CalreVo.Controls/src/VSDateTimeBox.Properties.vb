@@ -451,7 +451,7 @@ Partial Public Class VSDateTimeBox
 
         ' Limites
         _buttonBounds = New Rectangle(0, 0, 0, 0)
-        _dateImageBounds = New Rectangle(0, 0, 0, 0)
+        _timeButtonBounds = New Rectangle(0, 0, 0, 0)
 
         ' Initialisation des couleurs
         _boxBackColorValue = SystemColors.Window
@@ -512,7 +512,7 @@ Partial Public Class VSDateTimeBox
     Private Sub ApplyBoxDataType()
         _dateFormat = "dd/MM/yyyy"
         _timeFormat = "HH:mm"
-        _dateFormat2 = _dateFormat & " " & _timeFormat
+        _dateTimeFormat = _dateFormat & " " & _timeFormat
         ' Hours and minutes, written 9:30, 930 or 9, or minutes alone after the separator.
         _inputPattern = New System.Text.RegularExpressions.Regex("^\s*(?<heures>\d{1,4}(:\d{0,2})?)?\s*(?<minutes>:\d{1,2})?\s*$")
     End Sub
@@ -561,30 +561,30 @@ Partial Public Class VSDateTimeBox
         If ParentForm IsNot Nothing Then
             If ParentForm.CurrentAutoScaleDimensions.IsEmpty = True Then
                 ' Dimensions non définies
-                _leftPadding = 1
+                _widthScale = 1
                 _heightScale = 1
             Else
                 If ParentForm.AutoScaleMode = AutoScaleMode.Font Then
                     ' Font mode divides by a 6 x 13 base. With dimensions of 7 x 15 this gives
                     ' about 1.167 and 1.154.
-                    _leftPadding = ParentForm.CurrentAutoScaleDimensions.Width / 6
+                    _widthScale = ParentForm.CurrentAutoScaleDimensions.Width / 6
                     _heightScale = ParentForm.CurrentAutoScaleDimensions.Height / 13
                 Else
                     If ParentForm.AutoScaleMode = AutoScaleMode.Dpi Then
 
                         ' Dpi mode divides by 96, so 120 DPI gives 1.25 on each axis.
-                        _leftPadding = ParentForm.CurrentAutoScaleDimensions.Width / 96
+                        _widthScale = ParentForm.CurrentAutoScaleDimensions.Width / 96
                         _heightScale = ParentForm.CurrentAutoScaleDimensions.Height / 96
                     Else
 
-                        _leftPadding = 1
+                        _widthScale = 1
                         _heightScale = 1
                     End If
                 End If
             End If
         Else
 
-            _leftPadding = 1
+            _widthScale = 1
             _heightScale = 1
         End If
     End Sub
@@ -610,9 +610,9 @@ Partial Public Class VSDateTimeBox
             If (resources Is Nothing) Then
                 resources = New ResourceManager("MelroRiocs.btbdn.ico", Me.[GetType]().Assembly)
             End If
-            _altButtonImage = DirectCast(resources.[GetObject]("GroupBy.gif"), Image)
+            _timeButtonImage = DirectCast(resources.[GetObject]("GroupBy.gif"), Image)
         Else
-            _altButtonImage = Nothing
+            _timeButtonImage = Nothing
         End If
 
         ' This is set only after both image fields are assigned.

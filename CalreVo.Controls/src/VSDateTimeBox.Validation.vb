@@ -257,7 +257,7 @@ Partial Public Class VSDateTimeBox
                 If _dataType = eDateTimeBoxDataType.DateTime Then
                     ' Limits are formatted with the format matching the box type, so DateTime
                     ' boxes also show the time.
-                    dateFormat = _dateFormat2
+                    dateFormat = _dateTimeFormat
                 Else
                     dateFormat = _dateFormat
                 End If
@@ -325,10 +325,10 @@ Partial Public Class VSDateTimeBox
         Return _dateValue = #1/1/1900#
     End Function
     Public Sub SetNewWidth(ByVal p_Width As Integer)
-        ' Scale factors are refreshed first so _leftPadding is current before the width is
+        ' Scale factors are refreshed first so _widthScale is current before the width is
         ' computed.
         UpdateScaleFactors()
-        Me.Width = CInt(p_Width * _leftPadding)
+        Me.Width = CInt(p_Width * _widthScale)
     End Sub
     Public Sub ClearPlages()
         _timeSlots.Clear()

@@ -40,7 +40,7 @@ Partial Public Class VSDateTimeBox
     Private _dataType As eDateTimeBoxDataType
     Private _dateFormat As String
     Private _timeFormat As String
-    Private _dateFormat2 As String
+    Private _dateTimeFormat As String
 
     Private _inputPattern As Regex
 
@@ -84,11 +84,11 @@ Partial Public Class VSDateTimeBox
     Private _buttonImage As Image
     Private _buttonBounds As Rectangle
     Private _dateClicked As Boolean = False
-    Private _altButtonImage As Image
-    Private _dateImageBounds As Rectangle
+    Private _timeButtonImage As Image
+    Private _timeButtonBounds As Rectangle
 #End Region
 
-    Private _showDropDown As Boolean = False
+    Private _timeButtonPressed As Boolean = False
     Private _timeBtnVisible As Boolean = True
     Private _dayNameShown As Boolean = False
     Private _displayText As String = ""
@@ -114,7 +114,7 @@ Partial Public Class VSDateTimeBox
 
     Private _hasFocus As Boolean = False
     Private _repeatCount As Integer = 0
-    Private _leftPadding As Single = 1.0F
+    Private _widthScale As Single = 1.0F
     Private _heightScale As Single = 1.0F
 
 #Region "  Variables de cache  "
