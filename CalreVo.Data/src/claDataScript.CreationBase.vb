@@ -47,7 +47,7 @@ Partial Public MustInherit Class claDataScript
                                                     For Each oXmlNodeEnfantType As XmlElement In oXmlNodeEnfantDomaine.ChildNodes
                                                         Select Case oXmlNodeEnfantType.Name
                                                             Case "DOMAINE_VAR_TYPE"
-                                                                If ParseEntry2(oXmlNodeEnfantType) = False Then
+                                                                If ParseTableEntry(oXmlNodeEnfantType) = False Then
                                                                     Return False
                                                                 End If
                                                             Case "DOMAINE_TABLE_TYPE"

@@ -343,7 +343,7 @@ Partial Public MustInherit Class claDataScript
 
             If NodePkgElement IsNot Nothing Then
 
-                If Not ParseEntry2(NodePkgElement) Then
+                If Not ParseTableEntry(NodePkgElement) Then
 
                     Return False
 

@@ -1,6 +1,6 @@
 Partial Public MustInherit Class claDataScript
 
-    Private Function ParseEntry2(ByVal e As Xml.XmlElement) As Boolean
+    Private Function ParseTableEntry(ByVal e As Xml.XmlElement) As Boolean
         Dim sNombre As String = String.Empty
         Dim sPK As String = String.Empty
         Dim sFK As String = String.Empty
