@@ -55,10 +55,9 @@ Partial Public MustInherit Class claDataScript
         '                                                                        SIZE -->4
         '                                                                      DEFAULT-->5
         Dim iSize As Integer = Tipo.Trim.Length
-        Dim imc As Integer = 0
         Dim sSQL As String
 
-        If iSize > imc Then
+        If iSize > 0 Then
             sSQL = ""
         Else
             sSQL = ""
