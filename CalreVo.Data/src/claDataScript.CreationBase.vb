@@ -10,11 +10,11 @@ Partial Public MustInherit Class claDataScript
 
     Private Function ValidateScriptXml(ByVal p_bControleProduits As Boolean) As Boolean
         Dim oDocumentMasterExistant As XmlDocument = New XmlDocument
-        Dim p_str_Repertoire_BASE As String
-        p_str_Repertoire_BASE = _directoryPath & gc_strSeparateurDossier & "Master.xml"
+        Dim str_Fichier_Master As String
+        str_Fichier_Master = _directoryPath & gc_strSeparateurDossier & "Master.xml"
 
         ' Récupération du XML de définition des données
-        oDocumentMasterExistant.Load(p_str_Repertoire_BASE)
+        oDocumentMasterExistant.Load(str_Fichier_Master)
 
         For Each oXmlNodeEnfant1 As XmlNode In oDocumentMasterExistant.ChildNodes
             Select Case oXmlNodeEnfant1.Name
@@ -129,27 +129,27 @@ Partial Public MustInherit Class claDataScript
 
     Private Sub CollectScriptPaths(ByVal p_strNomProduit As String)
 
-        Dim p_str_Repertoire_Base As String = String.Empty
-        Dim p_str_NomBase As String
-        Dim p_Str_Script As String
+        Dim str_Repertoire_Base As String = String.Empty
+        Dim str_NomBase As String
+        Dim str_Script As String
 
-        p_str_NomBase = "PRD_" & p_strNomProduit
+        str_NomBase = "PRD_" & p_strNomProduit
 
-        DetermineRepertoireBase(_oDataConnection, p_str_Repertoire_Base)
+        DetermineRepertoireBase(_oDataConnection, str_Repertoire_Base)
 
-        p_Str_Script = "IF NOT EXISTS (SELECT * FROM sys.databases WHERE name = " & EncadrerLitteralSql(p_str_NomBase) &
-                    ") CREATE DATABASE " & EncadrerIdentifiantSql(p_str_NomBase) &
-                    "; IF OBJECT_ID(" & EncadrerLitteralSql(p_str_Repertoire_Base & EncadrerIdentifiantSql(p_str_NomBase)) &
-                    ") IS NULL PRINT " & EncadrerLitteralSql(p_str_NomBase) &
-                    "; SELECT * FROM " & p_str_Repertoire_Base & EncadrerIdentifiantSql(p_str_NomBase) &
+        str_Script = "IF NOT EXISTS (SELECT * FROM sys.databases WHERE name = " & EncadrerLitteralSql(str_NomBase) &
+                    ") CREATE DATABASE " & EncadrerIdentifiantSql(str_NomBase) &
+                    "; IF OBJECT_ID(" & EncadrerLitteralSql(str_Repertoire_Base & EncadrerIdentifiantSql(str_NomBase)) &
+                    ") IS NULL PRINT " & EncadrerLitteralSql(str_NomBase) &
+                    "; SELECT * FROM " & str_Repertoire_Base & EncadrerIdentifiantSql(str_NomBase) &
                     ";"
-        Lines.Add(p_Str_Script)
+        Lines.Add(str_Script)
 
-        p_Str_Script = "ALTER DATABASE " & EncadrerIdentifiantSql(p_str_NomBase) & " SET RECOVERY SIMPLE;"
-        Lines.Add(p_Str_Script)
+        str_Script = "ALTER DATABASE " & EncadrerIdentifiantSql(str_NomBase) & " SET RECOVERY SIMPLE;"
+        Lines.Add(str_Script)
 
-        p_Str_Script = "USE " & EncadrerIdentifiantSql(p_str_NomBase)
-        Lines.Add(p_Str_Script)
+        str_Script = "USE " & EncadrerIdentifiantSql(str_NomBase)
+        Lines.Add(str_Script)
 
     End Sub
 
