@@ -76,7 +76,7 @@ Public Class claOraCommand
     ''' <returns>True si la commande a pu s'executer, False en cas de problème</returns>
     ''' <remarks></remarks>
     Public Overrides Function ExecuteScalar() As Boolean
-        Dim i As IDictionaryEnumerator
+        Dim selParam As IDictionaryEnumerator
 
         _ErrorMsg = ""
 
@@ -95,10 +95,10 @@ Public Class claOraCommand
 
         'Ajout des parametres de requete
         If _ValParameters.Count > 0 Then
-            i = _ValParameters.GetEnumerator
-            While i.MoveNext
+            selParam = _ValParameters.GetEnumerator
+            While selParam.MoveNext
                 ' Lookup outside the Try: a key without a matching parameter throws to the caller.
-                _oOracleCommand.Parameters.Item(i.Key.Replace("@", "")).value = i.Value
+                _oOracleCommand.Parameters.Item(selParam.Key.Replace("@", "")).value = selParam.Value
             End While
         End If
 
@@ -124,7 +124,7 @@ Public Class claOraCommand
     ''' <returns>True si la requete c'est bien passée, False en cas de problème</returns>
     ''' <remarks></remarks>
     Public Overrides Function ExecuteNonQuery() As Boolean
-        Dim i As IDictionaryEnumerator
+        Dim selParam As IDictionaryEnumerator
         Dim Key As String
 
         _ErrorMsg = ""
@@ -140,15 +140,15 @@ Public Class claOraCommand
 
         'Ajout des parametres de requete
         If _ValParameters.Count > 0 Then
-            i = _ValParameters.GetEnumerator
-            While i.MoveNext
-                Key = i.Key.Replace("@", "")
-                If TypeOf i.Value Is String AndAlso Not IsDBNull(i.Value) Then
+            selParam = _ValParameters.GetEnumerator
+            While selParam.MoveNext
+                Key = selParam.Key.Replace("@", "")
+                If TypeOf selParam.Value Is String AndAlso Not IsDBNull(selParam.Value) Then
                     ' An empty string is sent as a single space; other values, DBNull included, go
                     ' unchanged.
-                    If i.Value.ToString.Length = 0 Then _oOracleCommand.Parameters.Item(Key).value = " " Else _oOracleCommand.Parameters.Item(Key).value = i.Value
+                    If selParam.Value.ToString.Length = 0 Then _oOracleCommand.Parameters.Item(Key).value = " " Else _oOracleCommand.Parameters.Item(Key).value = selParam.Value
                 Else
-                    _oOracleCommand.Parameters.Item(Key).value = i.Value
+                    _oOracleCommand.Parameters.Item(Key).value = selParam.Value
                 End If
 
 

@@ -73,7 +73,7 @@ Public Class claOraReader
     ''' <returns>True si la lecture s'est bien réalisée, False en cas de problème</returns>
     ''' <remarks></remarks>
     Public Overrides Function ExecuteReader() As Boolean
-        Dim i As IDictionaryEnumerator
+        Dim selParam As IDictionaryEnumerator
 
         _ErrorMsg = ""
 
@@ -88,12 +88,12 @@ Public Class claOraReader
 
         'Ajout des parametres de requete
         If _ValParameters.Count > 0 Then
-            i = _ValParameters.GetEnumerator
-            While i.MoveNext
+            selParam = _ValParameters.GetEnumerator
+            While selParam.MoveNext
                 ' Each key, with "@" removed, must name a parameter added earlier; this lookup is
                 ' outside the Try, so a missing name throws to the caller instead of returning
                 ' False.
-                _oOracleCommand.Parameters.Item(i.Key.Replace("@", "")).value = i.Value
+                _oOracleCommand.Parameters.Item(selParam.Key.Replace("@", "")).value = selParam.Value
             End While
         End If
 
