@@ -195,9 +195,9 @@ Public Class claSQLAdapter
 
         If _ValSelectParameters.Count > 0 Then
 
-            Dim enum1 As IDictionaryEnumerator = _ValSelectParameters.GetEnumerator
-            While enum1.MoveNext
-                m_SelectCommand.Parameters(enum1.Key).Value = enum1.Value
+            Dim l_Enum As IDictionaryEnumerator = _ValSelectParameters.GetEnumerator
+            While l_Enum.MoveNext
+                m_SelectCommand.Parameters(l_Enum.Key).Value = l_Enum.Value
             End While
         End If
 
