@@ -209,8 +209,8 @@ Public Class claOraAdapter : Inherits claDataAdapter
         _IdxTableMappings += 1
 
         '-- inserto el maping del dataset y el resultado...
-        Dim index As String = IIf(_IdxTableMappings = 0, "Table", "Table" & _IdxTableMappings.ToString)
-        Me._oOracleAdapter.TableMappings.Add(index, DatasetTable)
+        Dim l_Alias As String = IIf(_IdxTableMappings = 0, "Table", "Table" & _IdxTableMappings.ToString)
+        Me._oOracleAdapter.TableMappings.Add(l_Alias, DatasetTable)
     End Sub
 
     Public Overrides Sub AddSelectParameter(ByVal Name As String, ByVal Column As String, ByVal Type As eDataType, Optional ByVal Original As Boolean = False)
