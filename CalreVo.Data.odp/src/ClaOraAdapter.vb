@@ -226,7 +226,7 @@ Public Class claOraAdapter : Inherits claDataAdapter
         _oOracleSelect.Parameters.Add(o_Pam)
         ' The key keeps its "@" and starts with an empty-string value, which Fill binds unless the
         ' caller replaces it.
-        _ValSelectParameters.Add(CObj(Name.Trim.ToLower), CObj(""))
+        _ValSelectParameters.Add(Name.Trim.ToLower, "")
     End Sub
 
     Public Overrides Sub AddUpdateParameter(ByVal Name As String, ByVal Column As String, ByVal Type As eDataType, Optional ByVal Original As Boolean = False)
@@ -290,7 +290,7 @@ Public Class claOraAdapter : Inherits claDataAdapter
             .Column = Column.Trim
             .Original = Original
         End With
-        _BagWhereParameters.Add(CObj(o_Whr))
+        _BagWhereParameters.Add(o_Whr)
     End Sub
 
     ''' <summary>

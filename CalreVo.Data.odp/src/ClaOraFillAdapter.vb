@@ -125,7 +125,7 @@ Public Class ClaOraFillAdapter
 
         _oOracleSelect.Parameters.Add(o_Pam)
         ' The key keeps "@" and starts as an empty string until the caller sets a value.
-        _ValSelectParameters.Add(CObj(Name.Trim.ToLower), CObj(""))
+        _ValSelectParameters.Add(Name.Trim.ToLower, "")
     End Sub
 
 End Class
