@@ -254,7 +254,7 @@ Partial Public Class frmAdminServeur
 
     Private Sub Reconstruction_Serveur_Lancement()
 
-        Dim err As Boolean, skipList As Boolean
+        Dim bSucces As Boolean, skipList As Boolean
 
         ' Two Yes answers are required before anything runs. A No at either prompt leaves the
         ' server untouched.
@@ -276,11 +276,9 @@ Partial Public Class frmAdminServeur
                 _frmSynchro.StartPosition = FormStartPosition.CenterScreen
                 _frmSynchro.Show()
 
-                ' Despite the variable name, a True result means the rebuild succeeded, as the
-                ' message choice below shows.
-                err = _AppSynchro.Reconstruction_Complete_du_Serveur(skipList)
+                bSucces = _AppSynchro.Reconstruction_Complete_du_Serveur(skipList)
 
-                If err Then
+                If bSucces Then
                     MsgBox(g_Local.GetText(Asy.IdRes, "_#0271", "La reconstruction du serveur s'est terminée avec succès."), MsgBoxStyle.Information, "")
                 Else
                     ' On failure, the session report from the synchro object is appended so the
@@ -329,15 +327,15 @@ Partial Public Class frmAdminServeur
 
     Private Sub Compacter_Lancement()
 
-        Dim err As Boolean
+        Dim bSucces As Boolean
 
         Me.Cursor = Cursors.WaitCursor
 
         ' True means the shrink and index pass succeeded. On False, the error text is taken from
         ' g_AppLayer.ErrorMsg.
-        err = _App_Serveur.ShrinkBase_and_Reorganize_Or_rebuild_All_Indexes(_App_Serveur.Srv_DataBaseName)
+        bSucces = _App_Serveur.ShrinkBase_and_Reorganize_Or_rebuild_All_Indexes(_App_Serveur.Srv_DataBaseName)
 
-        If err Then
+        If bSucces Then
             ' %1 in the resource text is replaced by the database name.
             MsgBox(g_Local.GetText(Asy.IdRes, "_#0210", "La compression et réorganisation de la base %1 s'est terminée avec succès.", _App_Serveur.Srv_DataBaseName), MsgBoxStyle.Information, "")
         Else
