@@ -480,16 +480,16 @@ Partial Public Class frmAdminServeur
 
 
     Private Sub Session_Charger_liste()
-        Dim dt As Date
-        Dim df As Date
+        Dim dDebut As Date
+        Dim dFin As Date
         Dim nbLignesMax As Integer
 
-        dt = dat_FiltreSessionDebut.BoxDate
+        dDebut = dat_FiltreSessionDebut.BoxDate
         ' An empty end date means up to today.
         If dat_FiltreSessionFin.IsNullDate Then
-            df = Today
+            dFin = Today
         Else
-            df = dat_FiltreSessionFin.BoxDate
+            dFin = dat_FiltreSessionFin.BoxDate
         End If
 
         ' -1 is passed when no row limit is requested.
@@ -505,7 +505,7 @@ Partial Public Class frmAdminServeur
         ' Val of an empty box gives 0 for the session id and base id filters.
         _App_Serveur.Fill_Liste_Session(ds_ListeSession, _
                                             CInt(Val(txt_FiltreSessionId.BoxText)), CInt(Val(txt_FiltreSessionBase.BoxText)), _
-                                            dt, df, nbLignesMax)
+                                            dDebut, dFin, nbLignesMax)
 
         ' The new view replaces the old one, so the filter bar must be re-attached and the filter
         ' reapplied.
