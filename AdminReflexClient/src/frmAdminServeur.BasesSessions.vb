@@ -199,7 +199,7 @@ Partial Public Class frmAdminServeur
         ' Switches to the sessions tab with the base id as its filter, then reloads from the
         ' server rather than filtering the loaded sessions.
         Me.Ongr_AdminServeur.SelectedTab = Me.ong_Sessions
-        Me.txt_FiltreSessionBase.BoxText = CStr(CInt(crmxBaseRow.id_base))
+        Me.txt_FiltreSessionBase.BoxText = CStr(crmxBaseRow.id_base)
         Cursor.Current = Cursors.WaitCursor
         Me.Session_Charger_liste()
         Cursor.Current = Cursors.Default
