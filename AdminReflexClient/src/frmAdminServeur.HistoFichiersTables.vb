@@ -442,8 +442,8 @@ Partial Public Class frmAdminServeur
     ''' and the two totals keep their previous contents.
     ''' </summary>
     Private Sub Fichier_Charger_liste()
-        Dim ds_Fichier_Total_Data As Integer = 0
-        Dim ds_Fichier_Total_Log As Integer = 0
+        Dim iTotal_Data As Integer = 0
+        Dim iTotal_Log As Integer = 0
         Dim drow As DataRow
 
         ' A new view is created on each load, so the sort set in Fichier_Filtrer_Liste is applied
@@ -468,17 +468,17 @@ Partial Public Class frmAdminServeur
                 If drow.Item("type").ToString.StartsWith("data") Then
                     ' Val returns a Double that is rounded into an Integer total. A sum above
                     ' 2,147,483,647 Ko raises an OverflowException.
-                    ds_Fichier_Total_Data += Val(drow.Item("size_base"))
+                    iTotal_Data += Val(drow.Item("size_base"))
                 Else
                     If drow.Item("type").ToString.StartsWith("log") Then
-                        ds_Fichier_Total_Log += Val(drow.Item("size_base"))
+                        iTotal_Log += Val(drow.Item("size_base"))
                     End If
                 End If
 
             Next
 
-            txt_InfoFileData.BoxText = ds_Fichier_Total_Data
-            txt_InfoFileLog.BoxText = ds_Fichier_Total_Log
+            txt_InfoFileData.BoxText = iTotal_Data
+            txt_InfoFileLog.BoxText = iTotal_Log
         End If
 
     End Sub
