@@ -220,8 +220,8 @@ Public Class frmDialogUserPrincipal
     ''' </summary>
     Private Function User_Saisie_Abandonner() As Boolean
 
-        Dim p_Title As String = g_Local.getText(Asy.idRes, "_#0231", "Création d'un utilisateur")
-        If MsgBox(g_Local.getText(Asy.idRes, "_#0230", "L'utilisateur principal ne sera pas créé.%/Confirmez-vous ?"), MsgBoxStyle.Question + MsgBoxStyle.YesNo, p_Title) = MsgBoxResult.No Then Return False
+        Dim sTitre As String = g_Local.getText(Asy.idRes, "_#0231", "Création d'un utilisateur")
+        If MsgBox(g_Local.getText(Asy.idRes, "_#0230", "L'utilisateur principal ne sera pas créé.%/Confirmez-vous ?"), MsgBoxStyle.Question + MsgBoxStyle.YesNo, sTitre) = MsgBoxResult.No Then Return False
 
         'Annule la saisie du User_courant
         Me.BindingContext(ds_DetailUser.crmp_user).CancelCurrentEdit()
@@ -243,60 +243,60 @@ Public Class frmDialogUserPrincipal
 
         'les droits sont sur tous les modules, toutes les fércénces, etc...
 
-        Dim p_Roles As Int64 = 0
-        Dim p_Roles_Cube As Int64 = 0
+        Dim iRoles As Int64 = 0
+        Dim iRoles_Cube As Int64 = 0
 
         'Donne  tous les droits sur les cubes
-        p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_Reflex, True)
+        iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_Reflex, True)
 
         'Donne  tous les droits les exports (pour l'instant)
-        p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexInterface, True)
-        p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexReference, True)
-        p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexExport, True)
+        iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexInterface, True)
+        iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexReference, True)
+        iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexExport, True)
 
-        p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexAdmin, True)
-        p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexAdmin_User, True)
-        p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexAdmin_DroitCube, True)
+        iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexAdmin, True)
+        iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexAdmin_User, True)
+        iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexAdmin_DroitCube, True)
 
         ' Exporting references is granted only when the server lists at least one cube.
         If g_AppLayer.Liste_Cube_Serveur.Count > 0 Then
-            p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexAdmin_ExportReference, True)
+            iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexAdmin_ExportReference, True)
         Else
-            p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexAdmin_ExportReference, False)
+            iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexAdmin_ExportReference, False)
         End If
 
-        p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexAdmin_ImportDimension, True)
-        p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexAdmin_Administrator, True)
+        iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexAdmin_ImportDimension, True)
+        iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexAdmin_Administrator, True)
 
         ' Sets one bit per cube type the server lists. With no cubes, roles_cube stays 0.
-        For Each p_TypeCube As eTypeCube In g_AppLayer.Liste_Cube_Serveur
-            p_Roles_Cube = claUserPrivilege.SetToRole(p_Roles_Cube, p_TypeCube, True)
+        For Each oTypeCube As eTypeCube In g_AppLayer.Liste_Cube_Serveur
+            iRoles_Cube = claUserPrivilege.SetToRole(iRoles_Cube, oTypeCube, True)
         Next
 
-        p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexAdmin_Import, False)
+        iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexAdmin_Import, False)
 
         ' Consolidation needs both a cube and the server consolidation option. Otherwise its bit
         ' stays clear.
         If g_AppLayer.Liste_Cube_Serveur.Count > 0 AndAlso g_AppLayer.Registry_Srv_Option_Consolidation Then
-            p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_Consolidation, True)
+            iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_Consolidation, True)
         Else
-            p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_Consolidation, False)
+            iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_Consolidation, False)
         End If
 
         'Donne  tous les droits sur le Scénario
 
-        p_Roles = claUserPrivilege.SetToRole(p_Roles, eSecurityAccess.Module_ReflexVersion_Tous, True)
+        iRoles = claUserPrivilege.SetToRole(iRoles, eSecurityAccess.Module_ReflexVersion_Tous, True)
 
-        row_DetailUser.roles = p_Roles
-        row_DetailUser.roles_cube = p_Roles_Cube
+        row_DetailUser.roles = iRoles
+        row_DetailUser.roles_cube = iRoles_Cube
         ' Confidential rights get the same cube mask as ordinary cube rights.
-        row_DetailUser.roles_confidentiel = p_Roles_Cube
+        row_DetailUser.roles_confidentiel = iRoles_Cube
 
         ' On failure the message carries the layer's error text. Returning False keeps the dialog
         ' open for another try.
         If Not _App_User.Add_Detail_User(ds_DetailUser) Then
-            Dim p_Title As String = g_Local.getText(Asy.idRes, "_#0231", "Création d'un utilisateur")
-            MsgBox(g_Local.getText(Asy.idRes, "_#0058", "Création impossible") & " : " & _App_User.ErrorMsg, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, p_Title)
+            Dim sTitre As String = g_Local.getText(Asy.idRes, "_#0231", "Création d'un utilisateur")
+            MsgBox(g_Local.getText(Asy.idRes, "_#0058", "Création impossible") & " : " & _App_User.ErrorMsg, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, sTitre)
             Return False
         End If
 
