@@ -62,7 +62,7 @@ Partial Public MustInherit Class claDataScript
         Xml.Load(p_strFichier)
 
         ' Vérification de la racine
-        If Xml.ChildNodes(1).Name <> "update" Then
+        If Xml.ChildNodes(1).Name <> gc_strBalisePatch Then
 
             _strLastError = "Bad structure script."
 
