@@ -359,7 +359,7 @@ Public Class frmDialogBaseERP
                 Case "ora"
                     ' Any driver name other than "odp", including an empty one, is shown as the
                     ' managed driver.
-                    If row_DetailBase.drivername = "odp" Then
+                    If row_DetailBase.drivername = CalreVo.Data.claDataObjectProvider.ctOracleDriver_ODP Then
                         Me.rad_Oracle_Driver_odp.Checked = True
                     Else
                         Me.rad_Oracle_Driver_omda.Checked = True
@@ -395,9 +395,9 @@ Public Class frmDialogBaseERP
             .type_moteur = CType(Me.cbo_Moteur.SelectedValueMember, String)
             If Me.cbo_Moteur.SelectedValueMember = "ora" Then
                 If Me.rad_Oracle_Driver_odp.Checked Then
-                    row_DetailBase.drivername = "odp"
+                    row_DetailBase.drivername = CalreVo.Data.claDataObjectProvider.ctOracleDriver_ODP
                 Else
-                    row_DetailBase.drivername = "omda"
+                    row_DetailBase.drivername = CalreVo.Data.claDataObjectProvider.ctOracleDriver_ManagedDataAccess
                 End If
             Else
                 ' A non-Oracle base always stores an empty driver name.
