@@ -70,7 +70,7 @@ Partial Public MustInherit Class claDataScript
 
     Private Function ParseRecordVariant(ByVal e As Xml.XmlElement) As Boolean
         Dim sNombre As String = String.Empty
-        Dim sPK As String = String.Empty
+        Dim sCampo As String = String.Empty
         Dim sFK As String = String.Empty
         Dim sTipoDato As String = String.Empty
         Dim sTamanno As String = String.Empty
@@ -93,12 +93,12 @@ Partial Public MustInherit Class claDataScript
                             sFK = ex.InnerText
                         Case "Field"
                             If ex.InnerText.Trim() <> String.Empty Then
-                                sPK = ex.InnerText
+                                sCampo = ex.InnerText
                             End If
                     End Select
                 Next
                 If sNombre <> String.Empty Then
-                    sEdiScript = FormatVariantEntry(sNombre, sTipoDato, sTamanno, sDefault, sFK, sPK)
+                    sEdiScript = FormatVariantEntry(sNombre, sTipoDato, sTamanno, sDefault, sFK, sCampo)
                     If RunJournalQuery(sEdiScript) = False Then Return False
                 End If
             End If
