@@ -742,7 +742,7 @@ Public Class frmDialogBaseERP
 #End Region
 
 #Region "Gestion des Evènements"
-    Private Sub btn_TesterConnexion_Click_1(ByVal P_Sender As Object, ByVal p_e As System.EventArgs) Handles btn_TesterConnexion.Click
+    Private Sub btn_TesterConnexion_Click(ByVal P_Sender As Object, ByVal p_e As System.EventArgs) Handles btn_TesterConnexion.Click
         ' Without this the row would still carry the engine and driver selected earlier.
         Base_Saisie_Completer()
         Base_Tester_Connexion(True)
