@@ -10,27 +10,27 @@ Partial Public MustInherit Class claDataScript
 
     Private Function ParseDefinition(ByVal InformationXML As XmlElement) As Boolean
         Dim InformationXMLChildNode As XmlElement, InformationXMLGrandChildNode As XmlElement
-        Dim sN As String = String.Empty
-        Dim sA As String = ""
-        Dim sD As String = String.Empty
-        Dim sV As String = String.Empty
-        Dim sT As String = String.Empty
+        Dim sName As String = String.Empty
+        Dim sAttribute As String = ""
+        Dim sDescription As String = String.Empty
+        Dim sValue As String = String.Empty
+        Dim sStatement As String = String.Empty
         '
         For Each InformationXMLChildNode In InformationXML.ChildNodes
             If InformationXMLChildNode.Name = "" Then
                 For Each InformationXMLGrandChildNode In InformationXMLChildNode.ChildNodes
                     Select Case InformationXMLGrandChildNode.Name
                         Case ""
-                            If InformationXMLGrandChildNode.InnerText.Trim <> String.Empty Then sA = InformationXMLGrandChildNode.InnerText
-                        Case "" : sN = InformationXMLGrandChildNode.InnerText
-                        Case "" : sV = InformationXMLGrandChildNode.InnerText
-                        Case "" : sD = InformationXMLGrandChildNode.InnerText
+                            If InformationXMLGrandChildNode.InnerText.Trim <> String.Empty Then sAttribute = InformationXMLGrandChildNode.InnerText
+                        Case "" : sName = InformationXMLGrandChildNode.InnerText
+                        Case "" : sValue = InformationXMLGrandChildNode.InnerText
+                        Case "" : sDescription = InformationXMLGrandChildNode.InnerText
                     End Select
                 Next InformationXMLGrandChildNode
-                If sV <> String.Empty Then
-                    If sD <> String.Empty Then
-                        sT = BuildAddClause(sA, sN, sV, sD)
-                        If Not RunJournalQuery(sT) Then Return False
+                If sValue <> String.Empty Then
+                    If sDescription <> String.Empty Then
+                        sStatement = BuildAddClause(sAttribute, sName, sValue, sDescription)
+                        If Not RunJournalQuery(sStatement) Then Return False
                     End If
                 End If
             End If
@@ -45,22 +45,22 @@ Partial Public MustInherit Class claDataScript
 
     Private Function ParseIndexes(ByVal InformationXML As XmlElement) As Boolean
         Dim InformationXMLChildNode As XmlElement, InformationXMLGrandChildNode As XmlElement
-        Dim sN As String = String.Empty
-        Dim sV As String = ""
-        Dim sT As String = String.Empty
+        Dim sName As String = String.Empty
+        Dim sDeclaration As String = ""
+        Dim sStatement As String = String.Empty
         '
         For Each InformationXMLChildNode In InformationXML.ChildNodes
             If InformationXMLChildNode.Name = "" Then
                 For Each InformationXMLGrandChildNode In InformationXMLChildNode.ChildNodes
                     Select Case InformationXMLGrandChildNode.Name
                         Case ""
-                            If InformationXMLGrandChildNode.InnerText.Trim <> String.Empty Then sV = InformationXMLGrandChildNode.InnerText
-                        Case "" : sN = InformationXMLGrandChildNode.InnerText
+                            If InformationXMLGrandChildNode.InnerText.Trim <> String.Empty Then sDeclaration = InformationXMLGrandChildNode.InnerText
+                        Case "" : sName = InformationXMLGrandChildNode.InnerText
                     End Select
                 Next InformationXMLGrandChildNode
-                If sN <> String.Empty Then
-                    sT = CStr(BuildIndexClause(sV, sN))
-                    If Not RunJournalQuery(sT) Then Return False
+                If sName <> String.Empty Then
+                    sStatement = CStr(BuildIndexClause(sDeclaration, sName))
+                    If Not RunJournalQuery(sStatement) Then Return False
                 End If
             End If
         Next InformationXMLChildNode
@@ -74,22 +74,22 @@ Partial Public MustInherit Class claDataScript
 
     Private Function ParseKeys(ByVal InformationXML As XmlElement) As Boolean
         Dim InformationXMLChildNode As XmlElement, InformationXMLGrandChildNode As XmlElement
-        Dim sN As String = String.Empty
-        Dim sV As String = ""
-        Dim sT As String = String.Empty
+        Dim sName As String = String.Empty
+        Dim sDeclaration As String = ""
+        Dim sStatement As String = String.Empty
         '
         For Each InformationXMLChildNode In InformationXML.ChildNodes
             If InformationXMLChildNode.Name = "" Then
                 For Each InformationXMLGrandChildNode In InformationXMLChildNode.ChildNodes
                     Select Case InformationXMLGrandChildNode.Name
                         Case ""
-                            If InformationXMLGrandChildNode.InnerText.Trim <> String.Empty Then sV = InformationXMLGrandChildNode.InnerText
-                        Case "" : sN = InformationXMLGrandChildNode.InnerText
+                            If InformationXMLGrandChildNode.InnerText.Trim <> String.Empty Then sDeclaration = InformationXMLGrandChildNode.InnerText
+                        Case "" : sName = InformationXMLGrandChildNode.InnerText
                     End Select
                 Next InformationXMLGrandChildNode
-                If sN <> String.Empty Then
-                    sT = CStr(BuildKeyClause(sV, sN))
-                    If Not RunJournalQuery(sT) Then Return False
+                If sName <> String.Empty Then
+                    sStatement = CStr(BuildKeyClause(sDeclaration, sName))
+                    If Not RunJournalQuery(sStatement) Then Return False
                 End If
             End If
         Next InformationXMLChildNode
@@ -103,22 +103,22 @@ Partial Public MustInherit Class claDataScript
 
     Private Function ParseConstraints(ByVal InformationXML As XmlElement) As Boolean
         Dim InformationXMLChildNode As XmlElement, InformationXMLGrandChildNode As XmlElement
-        Dim sN As String = String.Empty
-        Dim sV As String = ""
-        Dim sT As String = String.Empty
+        Dim sName As String = String.Empty
+        Dim sDeclaration As String = ""
+        Dim sStatement As String = String.Empty
         '
         For Each InformationXMLChildNode In InformationXML.ChildNodes
             If InformationXMLChildNode.Name = "" Then
                 For Each InformationXMLGrandChildNode In InformationXMLChildNode.ChildNodes
                     Select Case InformationXMLGrandChildNode.Name
                         Case ""
-                            If InformationXMLGrandChildNode.InnerText.Trim <> String.Empty Then sV = InformationXMLGrandChildNode.InnerText
-                        Case "" : sN = InformationXMLGrandChildNode.InnerText
+                            If InformationXMLGrandChildNode.InnerText.Trim <> String.Empty Then sDeclaration = InformationXMLGrandChildNode.InnerText
+                        Case "" : sName = InformationXMLGrandChildNode.InnerText
                     End Select
                 Next InformationXMLGrandChildNode
-                If sN <> String.Empty Then
-                    sT = BuildConstraintClause(sV, sN)
-                    If Not RunJournalQuery(sT) Then Return False
+                If sName <> String.Empty Then
+                    sStatement = BuildConstraintClause(sDeclaration, sName)
+                    If Not RunJournalQuery(sStatement) Then Return False
                 End If
             End If
         Next InformationXMLChildNode
