@@ -88,9 +88,9 @@ Public Class frmPopUp
         Dim g As Graphics = lbl_Texte.CreateGraphics
         Me.Height = 80
 
-        Dim _Size As SizeF = g.MeasureString(lbl_Texte.Text, lbl_Texte.Font, lbl_Texte.Width)
+        Dim oTaille As SizeF = g.MeasureString(lbl_Texte.Text, lbl_Texte.Font, lbl_Texte.Width)
 
-        Dim décalage As Integer = CInt(_Size.Height) - lbl_Texte.Height
+        Dim décalage As Integer = CInt(oTaille.Height) - lbl_Texte.Height
 
         If décalage > 0 Then
             Me.Height += décalage
