@@ -125,7 +125,7 @@ Partial Public Class frmPickerSauvegarde
                 New CalreVo.Controls.VSFormatCellEventHandler( _
                 AddressOf Sauvegarde_FormatterCellules)
         Next
-        With CType(gri_Liste, System.Windows.Forms.DataGrid)
+        With gri_Liste
             .CaptionText = ""
             .TableStyles.Add(ts)
         End With
