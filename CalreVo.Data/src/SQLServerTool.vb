@@ -138,7 +138,7 @@ Public Class SQLServerTool
     Public Shared Sub LoadScript_CreateJob_BackupBase(ByVal p_NomBase As String, ByVal p_RepertoireBackup As String, ByVal p_FichierBackup As String, ByVal p_FichierRapport As String, ByVal p_DayOfWeek As System.DayOfWeek, ByVal p_Heure As Byte, ByVal p_Minute As Byte)
         Dim str As String, JobName As String, ScheduleName As String, StepName As String
         Dim Cmd_TSQL As String
-        Dim freq_interval As Int16, colheure As String, SubPlameName As String
+        Dim freq_interval As Int16, colheure As String, SubPlanName As String
 
         'Repertoire de Backup toujours terminé par un \
         p_RepertoireBackup = Add_SeparatorFinalRep(p_RepertoireBackup)
@@ -147,7 +147,7 @@ Public Class SQLServerTool
         '  Traitement de la création d'un JOB de backup
         ' ---------------------------------------------------------------------
         JobName = Get_JobName(p_NomBase, p_DayOfWeek)
-        SubPlameName = p_DayOfWeek.ToString() + "_" + p_NomBase
+        SubPlanName = p_DayOfWeek.ToString() + "_" + p_NomBase
         ScheduleName = "Schedule_" + JobName
         StepName = "Step_" + JobName
 
@@ -158,7 +158,7 @@ Public Class SQLServerTool
             .Add(str)
 
             'Créer le Job
-            str = "exec dbo.sp_add_job @job_name='" + Escape_Literal(JobName) + "', @description='" + Escape_Literal(SubPlameName) + "'"
+            str = "exec dbo.sp_add_job @job_name='" + Escape_Literal(JobName) + "', @description='" + Escape_Literal(SubPlanName) + "'"
             .Add(str)
 
             'Créer un Schedule
