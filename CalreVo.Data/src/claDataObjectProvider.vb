@@ -280,7 +280,7 @@ Partial Public Class claDataObjectProvider
         Dim vl_Found As Boolean
         Dim vl_Type As System.Type
         Dim vl_ExceptionMessage As String
-        Dim vl_Exeption As System.Exception
+        Dim vl_Exception As System.Exception
         Dim vl_AssemblyFileShortName As String
 
         vl_AssemblyFileShortName = "CreateDriverObject from " & p_AssemblyFileShortName.ToLower & " " & p_ClassFullName.ToLower
@@ -313,14 +313,14 @@ Partial Public Class claDataObjectProvider
             Else
                 CreateDriverObject = Activator.CreateInstance(vl_Type, p_Parameter)
             End If
-        Catch flv_Exeption As System.Exception
-            vl_Exeption = flv_Exeption
-            vl_ExceptionMessage = "Error: " & vl_AssemblyFileShortName & vbNewLine & Me.svg_LoadedTypesMessage & vbNewLine & flv_Exeption.Message
-            Do Until vl_Exeption.InnerException Is Nothing
-                vl_ExceptionMessage = vl_ExceptionMessage & vbNewLine & vl_Exeption.InnerException.Message
-                vl_Exeption = vl_Exeption.InnerException
+        Catch flv_Exception As System.Exception
+            vl_Exception = flv_Exception
+            vl_ExceptionMessage = "Error: " & vl_AssemblyFileShortName & vbNewLine & Me.svg_LoadedTypesMessage & vbNewLine & flv_Exception.Message
+            Do Until vl_Exception.InnerException Is Nothing
+                vl_ExceptionMessage = vl_ExceptionMessage & vbNewLine & vl_Exception.InnerException.Message
+                vl_Exception = vl_Exception.InnerException
             Loop
-            Throw New System.Exception(vl_ExceptionMessage, flv_Exeption)
+            Throw New System.Exception(vl_ExceptionMessage, flv_Exception)
         End Try
     End Function
 
