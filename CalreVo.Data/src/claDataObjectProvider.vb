@@ -281,15 +281,15 @@ Partial Public Class claDataObjectProvider
         Dim vl_Type As System.Type
         Dim vl_ExceptionMessage As String
         Dim vl_Exception As System.Exception
-        Dim vl_AssemblyFileShortName As String
+        Dim vl_CallDescription As String
 
-        vl_AssemblyFileShortName = "CreateDriverObject from " & p_AssemblyFileShortName.ToLower & " " & p_ClassFullName.ToLower
+        vl_CallDescription = "CreateDriverObject from " & p_AssemblyFileShortName.ToLower & " " & p_ClassFullName.ToLower
         vl_Found = False
         vl_Type = Nothing
 
         If p_ClassFullName.ToLower <> "connection" Then
-            If _DataConnection Is Nothing Then Throw New System.Exception("Error: " & vl_AssemblyFileShortName & " - No DataConnection defined in claDataObjectProvider")
-            If Not _DataConnection.IsReady Then Throw New System.Exception("Error: " & vl_AssemblyFileShortName & " - DataConnection is not ready")
+            If _DataConnection Is Nothing Then Throw New System.Exception("Error: " & vl_CallDescription & " - No DataConnection defined in claDataObjectProvider")
+            If Not _DataConnection.IsReady Then Throw New System.Exception("Error: " & vl_CallDescription & " - DataConnection is not ready")
         End If
         If evg_AssemblyLoaded Is Nothing Then
             If LoadDriverAssembly(p_AssemblyFileShortName) = False Then
@@ -304,7 +304,7 @@ Partial Public Class claDataObjectProvider
             End If
         Next
         If Not vl_Found Then
-            Throw New System.Exception("Could not find Type: " & vl_AssemblyFileShortName & vbNewLine & Me.svg_LoadedTypesMessage)
+            Throw New System.Exception("Could not find Type: " & vl_CallDescription & vbNewLine & Me.svg_LoadedTypesMessage)
         End If
 
         Try
@@ -315,7 +315,7 @@ Partial Public Class claDataObjectProvider
             End If
         Catch flv_Exception As System.Exception
             vl_Exception = flv_Exception
-            vl_ExceptionMessage = "Error: " & vl_AssemblyFileShortName & vbNewLine & Me.svg_LoadedTypesMessage & vbNewLine & flv_Exception.Message
+            vl_ExceptionMessage = "Error: " & vl_CallDescription & vbNewLine & Me.svg_LoadedTypesMessage & vbNewLine & flv_Exception.Message
             Do Until vl_Exception.InnerException Is Nothing
                 vl_ExceptionMessage = vl_ExceptionMessage & vbNewLine & vl_Exception.InnerException.Message
                 vl_Exception = vl_Exception.InnerException
