@@ -23,9 +23,9 @@ Partial Public Class ClaAppLayer
        Private Function FillListeTables(x As eSchemaTable) As Boolean
            Dim d = New DataLayer.claDataGenerique(0, m_DataBase)
            Dim nom As String = "g_" & x
-           Dim Reflex_Nb_Enr_Tables As Integer = CInt(Val(CType(m_DataBase, DataLayer.claDataBaseReflex).Registre.ReadKey(nom, t.bdy("", 63017))))
+           Dim Reflex_Nb_Enr_Tables As Integer = CInt(Val(m_DataBase.Registre.ReadKey(nom, t.bdy("", 63017))))
 
-           If Not d.Count_NbEnr_Table(CType(m_DataBase, DataLayer.claDataBaseReflex).Schema.Get_NomTable(x)) Then
+           If Not d.Count_NbEnr_Table(m_DataBase.Schema.Get_NomTable(x)) Then
                Return False
            End If
 
@@ -39,24 +39,24 @@ Partial Public Class ClaAppLayer
 
        ' Retourne la liste de table
        Public Function Fill_Liste_Table(ByRef ds As DataSet) As Boolean
-           Return CType(m_DataBase, DataLayer.claDataBaseReflex).Fill_Liste_Table(ds)
+           Return m_DataBase.Fill_Liste_Table(ds)
        End Function
 
        ' Retourne la liste des colonnes
        Public Function Fill_Liste_Colonnes(p_nom_table As String) As ArrayList
            Dim Arbre As New ArrayList
-           If Not CType(m_DataBase, DataLayer.claDataBaseReflex).Fill_Liste_Colonnes(p_nom_table, Arbre) Then Return New ArrayList
+           If Not m_DataBase.Fill_Liste_Colonnes(p_nom_table, Arbre) Then Return New ArrayList
            Return Arbre
        End Function
 
        ' Retourne les infos de la base
        Public Function Fill_Infos_Base(ByRef ds As DataSet) As Boolean
-           Return CType(m_DataBase, DataLayer.claDataBaseReflex).Fill_Infos_Base(ds)
+           Return m_DataBase.Fill_Infos_Base(ds)
        End Function
 
        ' Retourne la liste des fichiers
        Public Function Fill_Liste_Fichier(ByRef ds As DataSet) As Boolean
-           Return CType(m_DataBase, DataLayer.claDataBaseReflex).Fill_Liste_Fichier(ds)
+           Return m_DataBase.Fill_Liste_Fichier(ds)
        End Function
 
 	Public Function Get_Lib_Env_Unique() As String
@@ -222,26 +222,26 @@ Partial Public Class ClaAppLayer
 #Region "Registre"
 
        Public Sub Registre_DeleteKeysLike(p_Racine As String)
-           CType(m_DataBase, DataLayer.claDataBaseReflex).Registre.DeleteKeysLike(p_Racine)
+           m_DataBase.Registre.DeleteKeysLike(p_Racine)
        End Sub
 
        Public Function Registre_Lire_Date_Derniere_Reorg() As DateTime
            Dim l_ValeurStocke As String
 
-           l_ValeurStocke = CType(m_DataBase, DataLayer.claDataBaseReflex).Registre.ReadKey(t.bdy("", 63446), CalreVo.Kernel.DateTimeTools.DateTimeToISO(System.DateTime.MinValue))
+           l_ValeurStocke = m_DataBase.Registre.ReadKey(t.bdy("", 63446), CalreVo.Kernel.DateTimeTools.DateTimeToISO(System.DateTime.MinValue))
            Return CDate(l_ValeurStocke)
        End Function
 
 	Public Function Registre_Lire_Cle(p_Key As String, p_ValeurDefaut As String) As String
 
-		Return CType(m_DataBase, DataLayer.claDataBaseReflex).Registre.ReadKey(p_Key, p_ValeurDefaut)
+		Return m_DataBase.Registre.ReadKey(p_Key, p_ValeurDefaut)
 
 	End Function
 
 	Public Function Registre_Lire_Cle_ENV(p_Key As String, p_ValeurDefaut As String) As String
 		Dim l_Key As String
 		l_Key = t.bdy("", 57440) & CStr(Me.m_oBag.UserInfo.Id_Env) & t.bdy("", 61590) & p_Key
-		Return CType(m_DataBase, DataLayer.claDataBaseReflex).Registre.ReadKey(l_Key, p_ValeurDefaut)
+		Return m_DataBase.Registre.ReadKey(l_Key, p_ValeurDefaut)
 	End Function
 
 #End Region

@@ -191,7 +191,7 @@ Partial Public Class ClaAppLayer
     ''' </summary>
     Public ReadOnly Property Schema() As Common.claSchemaBase
         Get
-            Return CType(m_DataBase, DataLayer.claDataBaseReflex).Schema
+            Return m_DataBase.Schema
         End Get
     End Property
 
@@ -358,18 +358,18 @@ Partial Public Class ClaAppLayer
     ''' </summary>
     Public ReadOnly Property SQLServer_IsExpress() As Boolean
         Get
-            Return CType(m_DataBase, DataLayer.claDataBaseReflex).SQLServer_IsExpress
+            Return m_DataBase.SQLServer_IsExpress
         End Get
     End Property
     Public ReadOnly Property CapaciteMax_Mo() As Integer
         Get
-            Return CType(m_DataBase, DataLayer.claDataBaseReflex).CapaciteMax_Mo
+            Return m_DataBase.CapaciteMax_Mo
         End Get
     End Property
 
     Public ReadOnly Property TailleMaxDoc_Mo() As Integer
         Get
-            Return CType(m_DataBase, DataLayer.claDataBaseReflex).TailleMaxDoc_Mo
+            Return m_DataBase.TailleMaxDoc_Mo
         End Get
     End Property
 
