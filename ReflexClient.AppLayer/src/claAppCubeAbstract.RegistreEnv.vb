@@ -127,11 +127,11 @@ Partial Public MustInherit Class claAppCubeAbstract
 
     Public Function Detecter_Modification_Codes_Consolides() As Boolean
 
-        Dim minisotime As String = CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.ReadKey(SYSTEM_V4_TABLES_CODES_STYPES_LAST_REFRESH, CalreVo.Kernel.DateTimeTools.DateTimeToISO(Date.MinValue))
+        Dim minisotime As String = oDataBase.Registre.ReadKey(SYSTEM_V4_TABLES_CODES_STYPES_LAST_REFRESH, CalreVo.Kernel.DateTimeTools.DateTimeToISO(Date.MinValue))
 
         Me._Date_Derniere_Maj_Codes_Consolides = CDate(minisotime)
 
-        Dim maxisotime As String = CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.ReadKey(SYSTEM_V4_TABLES_CODES_STYPES_LAST_MODIF, CalreVo.Kernel.DateTimeTools.DateTimeToISO(Now))
+        Dim maxisotime As String = oDataBase.Registre.ReadKey(SYSTEM_V4_TABLES_CODES_STYPES_LAST_MODIF, CalreVo.Kernel.DateTimeTools.DateTimeToISO(Now))
 
         Me._Date_Derniere_Modif_Codes_Consolides = CDate(maxisotime)
 
@@ -192,7 +192,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         ds.Clear()
 
-        CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.Fill_Liste_Registre(ds, p_KeyPrefixLocal)
+        oDataBase.Registre.Fill_Liste_Registre(ds, p_KeyPrefixLocal)
 
     End Sub
 
@@ -215,11 +215,11 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         If p_Decrypte Then
 
-            Registre_ReadKey_Env = DecrypteForRegistre(CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.ReadKey(p_KeyLocal, EncrypteForRegistre(p_ValeurDefaut)))
+            Registre_ReadKey_Env = DecrypteForRegistre(oDataBase.Registre.ReadKey(p_KeyLocal, EncrypteForRegistre(p_ValeurDefaut)))
 
         Else
 
-            Registre_ReadKey_Env = CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.ReadKey(p_KeyLocal, p_ValeurDefaut)
+            Registre_ReadKey_Env = oDataBase.Registre.ReadKey(p_KeyLocal, p_ValeurDefaut)
 
         End If
 
@@ -254,7 +254,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         End If
 
-        CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.WriteKey(p_KeyLocal, valeur)
+        oDataBase.Registre.WriteKey(p_KeyLocal, valeur)
 
     End Sub
 
@@ -278,7 +278,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         End If
 
-        Dim valeur As String = CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.ReadKey(p_KeyLocal, p_ValeurDefaut)
+        Dim valeur As String = oDataBase.Registre.ReadKey(p_KeyLocal, p_ValeurDefaut)
 
         Me.Registre_Export_Element_Env("variables_application", p_KeyLocal, valeur)
 
@@ -300,7 +300,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         Dim ds As New dsRegistre0
 
-        CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.Fill_Liste_Registre(ds, p_KeyLocal)
+        oDataBase.Registre.Fill_Liste_Registre(ds, p_KeyLocal)
 
         For Each dr As dsRegistre0.crms_registreRow In ds.crms_registre.Rows
 
@@ -348,7 +348,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         End If
 
-        CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.DeleteKey(p_KeyLocal)
+        oDataBase.Registre.DeleteKey(p_KeyLocal)
 
     End Sub
 
@@ -369,7 +369,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
         End If
 
-        CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Registre.DeleteKeysLike(p_KeyLocal)
+        oDataBase.Registre.DeleteKeysLike(p_KeyLocal)
 
     End Sub
 

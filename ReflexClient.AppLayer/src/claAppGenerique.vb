@@ -12,7 +12,7 @@ Public Class claAppGenerique
 
     Public Sub New(ByVal p_Id_env As Integer, ByVal p_Id_user As Integer)
         m_Id_env = p_Id_env
-        Me.m_DL_generique = New claDataGenerique(p_Id_env, CType(oDataBase, DataLayer.claDataBase))
+        Me.m_DL_generique = New claDataGenerique(p_Id_env, oDataBase)
         m_Id_user = p_Id_user
     End Sub
 
@@ -59,7 +59,7 @@ Public Class claAppGenerique
                 If dc.Ordinal = 0 Then
                     If dc.ColumnName.ToLower.StartsWith(claRefTableHelper.Champ_Id) Then
                         If p_NextId = -1 Then
-                            dr(0) = oDataBase.GetNextId(CType(oDataBase, DataLayer.claDataBaseReflex).Schema.Get_eSchemaTable(ds.Tables(0).TableName))
+                            dr(0) = oDataBase.GetNextId(oDataBase.Schema.Get_eSchemaTable(ds.Tables(0).TableName))
                         Else
                             dr(0) = p_NextId ' Id imposé
                         End If

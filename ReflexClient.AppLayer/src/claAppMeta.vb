@@ -23,7 +23,7 @@ Partial Public Class claAppMeta
 
         _dicType = New dicTypeMetaChamp(_oBag)
 
-        _oDona = New claDataMeta(CByte(_Id_env), p_Id_Table, CType(oDataBase, claDataBase))
+        _oDona = New claDataMeta(CByte(_Id_env), p_Id_Table, oDataBase)
         ' The block count is read once here and reused by every later call.
         _nombre_Blocs_Meta_data = _oDona.Get_Nb_Blocs_Data
 

@@ -15,11 +15,11 @@ Partial Public Class claAppModif
 #Region "New"
 
     Public Sub New()
-        m_DataModif = New DataLayer.claDataModif(DirectCast(oDataBase, DataLayer.claDataBase))
+        m_DataModif = New DataLayer.claDataModif(oDataBase)
     End Sub
 
     Public Sub New(ByVal p_Base As ClaAppLayer)
-        m_DataModif = New DataLayer.claDataModif(DirectCast(p_Base.DataBaseClient, DataLayer.claDataBase))
+        m_DataModif = New DataLayer.claDataModif(p_Base.DataBaseClient)
     End Sub
 
     Friend Sub New(ByVal p_db As DataLayer.claDataBase)
@@ -354,7 +354,7 @@ Partial Public Class claAppModif
                             Return retval
                         End If
 
-                        Dim l_TableDicoName As String = DirectCast(oDataBase, DataLayer.claDataBaseReflex).Schema.Get_NomTable(p_Id_Table)
+                        Dim l_TableDicoName As String = oDataBase.Schema.Get_NomTable(p_Id_Table)
 
                         If m_Dataset.Tables.Contains(l_TableDicoName) = False Then
 
@@ -641,7 +641,7 @@ Partial Public Class claAppModif
 
         For Each dr In dt.Rows
             If dr(DmColonne.I_FLD_ID_TABLE) > 0 Then
-                dr(DmColonne.S_FLD_LIB_TABLE) = DirectCast(oDataBase, DataLayer.claDataBaseReflex).Schema.Get_NomTable(dr(DmColonne.I_FLD_ID_TABLE))
+                dr(DmColonne.S_FLD_LIB_TABLE) = oDataBase.Schema.Get_NomTable(dr(DmColonne.I_FLD_ID_TABLE))
             End If
         Next
 
@@ -719,7 +719,7 @@ Partial Public Class claAppModif
         ds.Clear()
         m_DataModif.Fill_Liste_Modif(ds, p_id_table, p_id_colonne, p_id_cle_table)
         For Each drE As Common.dsModif2.crms_modif_eRow In ds.crms_modif_e.Rows
-            drE.lib_table = DirectCast(oDataBase, DataLayer.claDataBaseReflex).Schema.Get_NomTable(drE.id_table)
+            drE.lib_table = oDataBase.Schema.Get_NomTable(drE.id_table)
         Next
 
         For Each drD As Common.dsModif2.crms_modif_dRow In ds.crms_modif_d.Rows
@@ -743,7 +743,7 @@ Partial Public Class claAppModif
     ''' </summary>
     Public Function Get_TableIdValue(ByVal p_id_cle_table As Int32, ByVal p_id_table As Int32) As String
         Dim l_Avec_Id_Env As Boolean
-        Dim l_Schema As Common.claSchemaBase = DirectCast(oDataBase, DataLayer.claDataBaseReflex).Schema
+        Dim l_Schema As Common.claSchemaBase = oDataBase.Schema
         If Not l_Schema.Tables.ContainsKey(CType(p_id_table, eSchemaTable)) Then Return p_id_cle_table.ToString
         Return l_Schema.Get_PrimaryKeyTable(CType(p_id_table, eSchemaTable), l_Avec_Id_Env) & " = " & p_id_cle_table.ToString
     End Function
@@ -759,7 +759,7 @@ Partial Public Class claAppModif
         m_DataModif.Fill_Liste_ReferenceERP(ds)
 
         For Each drE As Common.dsReferenceERP1.crms_reference_erpRow In ds.crms_reference_erp.Rows
-            drE.lib_table = DirectCast(oDataBase, DataLayer.claDataBaseReflex).Schema.Get_NomTable(drE.id_table)
+            drE.lib_table = oDataBase.Schema.Get_NomTable(drE.id_table)
             drE.lib_colonne = IdColumn_2_ColumnName(drE.id_table, drE.id_colonne)
         Next
 

@@ -107,7 +107,7 @@ Public Class claAppSourceCube
         End If
 
         Dim oSchema As ReflexClient.Common.claSchemaTable
-        oSchema = CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex).Schema.Find_Schema(p_NomTable)
+        oSchema = oDataBase.Schema.Find_Schema(p_NomTable)
 
         _oSchemaTable = oSchema
 

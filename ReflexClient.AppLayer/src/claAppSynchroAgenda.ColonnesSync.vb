@@ -92,7 +92,7 @@ Partial Public Class claAppSynchroAgenda
         m_dataAgenda = New ReflexClient.DataLayer.claDataAgenda _
                         (CByte(_Id_env),
                          _oBag.UserInfo,
-                         CType(oDataBase, ReflexClient.DataLayer.claDataBaseReflex),
+                         oDataBase,
                          x)
 
         m_dataAgenda.RAZ_Config_Table()
