@@ -27,9 +27,9 @@ Partial Public Class claAppOpport
         MyBase.New(p_oBag)
         _oDataOpport = New claDataOpport(CType(Me._Id_env, Byte), p_oBag.UserInfo, oDataBase)
         '... initialise date récente pour les listes récentes
-        CType(Me._oDataOpport, claDataOpport).Date_Recent = Me._oBag.UserGlobalSettings.Date_Recent
+        Me._oDataOpport.Date_Recent = Me._oBag.UserGlobalSettings.Date_Recent
         '... initialise date nouveau pour les listes nouvelles
-        CType(Me._oDataOpport, claDataOpport).Date_Nouveau = Me._oBag.UserGlobalSettings.Date_Nouveau
+        Me._oDataOpport.Date_Nouveau = Me._oBag.UserGlobalSettings.Date_Nouveau
         _oDataMeta = New claDataGenerique(Me._Id_env, oDataBase)
         _oAppModif = New claAppModif
         _oAppCache = New claAppCache(Me._Id_env, p_oBag.UserInfo, False)

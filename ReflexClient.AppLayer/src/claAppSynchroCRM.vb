@@ -231,7 +231,7 @@ Partial Public Class claAppSynchroCRM
         ' Initialisation des DataLayers
         m_oReflexDbClientLocale = oDb_Cliente
         m_oReflexDbServeur = oDb_Serveur
-        m_Id_Base_Locale = CType(m_oReflexDbClientLocale, DataLayer.claDataBase).Id_Base
+        m_Id_Base_Locale = m_oReflexDbClientLocale.Id_Base
         m_Flag_Synchro_avec_CRM = p_SynchroAvecCRM
         m_Flag_Traitement_Synchro_Client_uniquement = True
     End Sub
