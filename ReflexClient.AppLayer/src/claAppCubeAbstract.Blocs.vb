@@ -141,7 +141,7 @@ Partial Public MustInherit Class claAppCubeAbstract
 
     Public Function Max_Date_Bloc_TableCube(p_CodeBloc As String) As Date
         If _oDataCube.Max_Date_Bloc_TableCube(p_CodeBloc) Then
-            Return DirectCast(_oDataCube, claDataAccess4).Result_Date
+            Return _oDataCube.Result_Date
         End If
         Return Nothing
     End Function
@@ -152,7 +152,7 @@ Partial Public MustInherit Class claAppCubeAbstract
     Public Function Count_NbEnr_Bloc_TableCube(p_CodeBloc As String) As Integer
 
         If _oDataCube.Count_NbEnr_Bloc_TableCube(p_CodeBloc) Then
-            Return DirectCast(_oDataCube, claDataAccess4).Result_Count
+            Return _oDataCube.Result_Count
         End If
         Return 0
     End Function
@@ -176,7 +176,7 @@ Partial Public MustInherit Class claAppCubeAbstract
             Return False
         End If
 
-        _Result_Count = DirectCast(_oDataCube, claDataAccess4).Result_Count
+        _Result_Count = _oDataCube.Result_Count
         Return True
     End Function
 
@@ -200,7 +200,7 @@ Partial Public MustInherit Class claAppCubeAbstract
             Return False
         End If
 
-        _Result_Count = DirectCast(_oDataCube, claDataAccess4).Result_Count
+        _Result_Count = _oDataCube.Result_Count
         Return True
     End Function
 

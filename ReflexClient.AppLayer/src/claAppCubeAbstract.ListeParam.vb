@@ -254,7 +254,7 @@ next_column:
         _dt_Champs = dt_Champs
         ListeCat_initFromTable(_dt_Champs)
         _oDataExtractor.ListParam_Fill_Cube(Nothing, dt_Champs, eDemandeRequeteSQL.CompterLignes)
-        Return CType(_oDataCube, claDataAccess4).Result_Count
+        Return _oDataCube.Result_Count
     End Function
 
     Public Overridable Sub ListeParam_Fill_Liste(ds_Liste As DataSet, dt_Champs As dsListeConfig.dtListeChampDataTable, p_Demande_Requete As eDemandeRequeteSQL)

@@ -220,7 +220,7 @@ Partial Public Class claAppCubeExternal
 
         ''*** Chargement des mesures
         'Chargement des mesures sélectionnées de la config du doc (avec sum)
-        For Each ocr_v4_g In CType(_AppCube.dt_MesureSelectFull, DataTable).Select("FieldValueSum Is Not NULL OR (FieldValueSum IS NULL AND FieldLabelSum IS NULL)", "FieldLabel ASC")
+        For Each ocr_v4_g In _AppCube.dt_MesureSelectFull.Select("FieldValueSum Is Not NULL OR (FieldValueSum IS NULL AND FieldLabelSum IS NULL)", "FieldLabel ASC")
             If Not ld_Mes_Lib.Contains(ocr_v4_g.FieldName_Typ.ToLower) Then
                 ld_Mes_Lib.Add(ocr_v4_g.FieldName_Typ.ToLower)
                 If Not Me._dsDatamart_isLoaded OrElse Not odt.Columns.Contains(ocr_v4_g.FieldName_Typ.ToLower) Then

@@ -64,7 +64,7 @@ Partial Public Class claAppGroupe
     Public ReadOnly Property LastRequest() As String Implements IAppListeParam.LastRequest
         Get
             If IsNothing(_Data) Then : Return ""
-            Else : Return CType(_Data, claDataRoot4).LastRequest : End If
+            Else : Return _Data.LastRequest : End If
         End Get
 
     End Property
