@@ -27,21 +27,21 @@ public class claAppChampsRestrictionEtablis : claAppListeParamRoot
 
     public override dtListeGroupeDataTable Get_table_Groupes()
     {
-        dtListeGroupeDataTable dtListeGroupeDataTable = new dtListeGroupeDataTable();
-        dtListeGroupeRow dtListeGroupeRow = null;
-        dtListeGroupeRow = dtListeGroupeDataTable.NewdtListeGroupeRow();
-        dtListeGroupeRow.GroupName = "DroitsPermis";
-        dtListeGroupeRow.LongName = _oLocal.GetText(Asy.IdRes, "CENTRALES", "Permissions d'accès");
-        dtListeGroupeRow.ParentName = "";
-        dtListeGroupeRow.Position = 1;
-        dtListeGroupeDataTable.Rows.Add(dtListeGroupeRow);
-        dtListeGroupeRow = dtListeGroupeDataTable.NewdtListeGroupeRow();
-        dtListeGroupeRow.GroupName = "Organisation";
-        dtListeGroupeRow.LongName = _oLocal.GetText(Asy.IdRes, "TITRE_PLNG_RES", "Organisation");
-        dtListeGroupeRow.ParentName = "";
-        dtListeGroupeRow.Position = 2;
-        dtListeGroupeDataTable.Rows.Add(dtListeGroupeRow);
-        return dtListeGroupeDataTable;
+        dtListeGroupeDataTable dtGroupes = new dtListeGroupeDataTable();
+        dtListeGroupeRow drGroupe = null;
+        drGroupe = dtGroupes.NewdtListeGroupeRow();
+        drGroupe.GroupName = "DroitsPermis";
+        drGroupe.LongName = _oLocal.GetText(Asy.IdRes, "CENTRALES", "Permissions d'accès");
+        drGroupe.ParentName = "";
+        drGroupe.Position = 1;
+        dtGroupes.Rows.Add(drGroupe);
+        drGroupe = dtGroupes.NewdtListeGroupeRow();
+        drGroupe.GroupName = "Organisation";
+        drGroupe.LongName = _oLocal.GetText(Asy.IdRes, "TITRE_PLNG_RES", "Organisation");
+        drGroupe.ParentName = "";
+        drGroupe.Position = 2;
+        dtGroupes.Rows.Add(drGroupe);
+        return dtGroupes;
     }
 
     protected override void Completer_Table_Categories()
