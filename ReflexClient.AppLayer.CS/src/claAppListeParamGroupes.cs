@@ -18,15 +18,15 @@ public class claAppListeParamGroupes : claAppListeParamRoot
 
     public override dtListeGroupeDataTable Get_table_Groupes()
     {
-        dtListeGroupeDataTable dtListeGroupeDataTable = new dtListeGroupeDataTable();
-        dtListeGroupeRow dtListeGroupeRow = null;
-        dtListeGroupeRow = dtListeGroupeDataTable.NewdtListeGroupeRow();
-        dtListeGroupeRow.GroupName = "Principal";
-        dtListeGroupeRow.LongName = _oLocal.GetText(Asy.IdRes, "PROPRIETES_GENERAL", "Principal");
-        dtListeGroupeRow.ParentName = "";
-        dtListeGroupeRow.Position = 1;
-        dtListeGroupeDataTable.Rows.Add(dtListeGroupeRow);
-        return dtListeGroupeDataTable;
+        dtListeGroupeDataTable dtGroupes = new dtListeGroupeDataTable();
+        dtListeGroupeRow drGroupe = null;
+        drGroupe = dtGroupes.NewdtListeGroupeRow();
+        drGroupe.GroupName = "Principal";
+        drGroupe.LongName = _oLocal.GetText(Asy.IdRes, "PROPRIETES_GENERAL", "Principal");
+        drGroupe.ParentName = "";
+        drGroupe.Position = 1;
+        dtGroupes.Rows.Add(drGroupe);
+        return dtGroupes;
     }
 
     protected override void Completer_Table_Categories()

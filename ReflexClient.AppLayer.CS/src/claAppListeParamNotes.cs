@@ -21,33 +21,33 @@ public class claAppListeParamNotes : claAppListeParamRoot
 
     public override claXMLListeParamRoot Get_New_ListeParam()
     {
-        claXMLListeParamNotes claXMLListeParamNotes = new claXMLListeParamNotes();
-        Ajouter_Champ_New_ListeParam(claXMLListeParamNotes, "Libelle");
-        Ajouter_Champ_New_ListeParam(claXMLListeParamNotes, "Commentaire");
-        Ajouter_Champ_New_ListeParam(claXMLListeParamNotes, "Code_Pays");
-        Ajouter_Champ_New_ListeParam(claXMLListeParamNotes, "Code_Langue");
-        Ajouter_Champ_New_ListeParam(claXMLListeParamNotes, "Id_P");
-        Ajouter_Champ_New_ListeParam(claXMLListeParamNotes, "Id_E");
-        Ajouter_Champ_New_ListeParam(claXMLListeParamNotes, "Id_Doc");
-        Ajouter_Champ_New_ListeParam(claXMLListeParamNotes, "Type");
-        Ajouter_Champ_New_ListeParam(claXMLListeParamNotes, "Id_L");
-        Ajouter_Champ_New_ListeParam(claXMLListeParamNotes, "Document");
-        Ajouter_Tri_New_ListeParam(claXMLListeParamNotes, "Commentaire", 0, p_Ascendant: false);
-        Ajouter_Tri_New_ListeParam(claXMLListeParamNotes, "Libelle", 1, p_Ascendant: true);
-        return claXMLListeParamNotes;
+        claXMLListeParamNotes oListeParam = new claXMLListeParamNotes();
+        Ajouter_Champ_New_ListeParam(oListeParam, "Libelle");
+        Ajouter_Champ_New_ListeParam(oListeParam, "Commentaire");
+        Ajouter_Champ_New_ListeParam(oListeParam, "Code_Pays");
+        Ajouter_Champ_New_ListeParam(oListeParam, "Code_Langue");
+        Ajouter_Champ_New_ListeParam(oListeParam, "Id_P");
+        Ajouter_Champ_New_ListeParam(oListeParam, "Id_E");
+        Ajouter_Champ_New_ListeParam(oListeParam, "Id_Doc");
+        Ajouter_Champ_New_ListeParam(oListeParam, "Type");
+        Ajouter_Champ_New_ListeParam(oListeParam, "Id_L");
+        Ajouter_Champ_New_ListeParam(oListeParam, "Document");
+        Ajouter_Tri_New_ListeParam(oListeParam, "Commentaire", 0, p_Ascendant: false);
+        Ajouter_Tri_New_ListeParam(oListeParam, "Libelle", 1, p_Ascendant: true);
+        return oListeParam;
     }
 
     public override dtListeGroupeDataTable Get_table_Groupes()
     {
-        dtListeGroupeDataTable dtListeGroupeDataTable = new dtListeGroupeDataTable();
-        dtListeGroupeRow dtListeGroupeRow = null;
-        dtListeGroupeRow = dtListeGroupeDataTable.NewdtListeGroupeRow();
-        dtListeGroupeRow.GroupName = "Principal";
-        dtListeGroupeRow.LongName = _oLocal.GetText(Asy.IdRes, "PROPRIETES_GENERAL", "Principal");
-        dtListeGroupeRow.ParentName = "";
-        dtListeGroupeRow.Position = 1;
-        dtListeGroupeDataTable.Rows.Add(dtListeGroupeRow);
-        return dtListeGroupeDataTable;
+        dtListeGroupeDataTable dtGroupes = new dtListeGroupeDataTable();
+        dtListeGroupeRow drGroupe = null;
+        drGroupe = dtGroupes.NewdtListeGroupeRow();
+        drGroupe.GroupName = "Principal";
+        drGroupe.LongName = _oLocal.GetText(Asy.IdRes, "PROPRIETES_GENERAL", "Principal");
+        drGroupe.ParentName = "";
+        drGroupe.Position = 1;
+        dtGroupes.Rows.Add(drGroupe);
+        return dtGroupes;
     }
 
     protected override void Completer_Table_Categories()
