@@ -95,7 +95,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         Next nChamp
     End Sub
 
-    Private Sub CreateNewChampSchema(ByRef dsRegistre0 As dsRegistre0, ByVal IsSpecif As Boolean, ByVal IsExternal As Boolean)
+    Private Sub CreateNewChampSchema(ByRef p_registre As dsRegistre0, ByVal IsSpecif As Boolean, ByVal IsExternal As Boolean)
         '----------------------------------------------------------------------------------
         ' Procédure qui ajoute les champs d'un cube lus dans le registre
         '----------------------------------------------------------------------------------
@@ -116,7 +116,7 @@ Partial Public MustInherit Class claAppCubeAbstract
             path = CubeChampCrmPath & _Id_env & CrmRegistreSeparateur & abrev & CrmRegistreSeparateur & _rowCubeInfo.Abreviation
         End If
 
-        tabReg = CType(dsRegistre0.crms_registre.Select(CrmRegistreSCle & " like '" & path & "%'"), dsRegistre0.crms_registreRow())
+        tabReg = CType(p_registre.crms_registre.Select(CrmRegistreSCle & " like '" & path & "%'"), dsRegistre0.crms_registreRow())
 
         If tabReg.Length > 0 Then
 
@@ -126,9 +126,9 @@ Partial Public MustInherit Class claAppCubeAbstract
                 Dim FullPath As String = tabReg(j).cle.Substring(0, tabReg(j).cle.Length - 3)
 
                 FieldName = FullPath & CrmsEnvironnementCubeRacineCle
-                racine_cle = abrev & CrmRegistreSeparateur & dsRegistre0.ReadKey(FieldName, "")
+                racine_cle = abrev & CrmRegistreSeparateur & p_registre.ReadKey(FieldName, "")
                 FieldName = FullPath & CrmsEnvironnementCubeChampId
-                old_id = CInt(dsRegistre0.ReadKey(FieldName, CrmsEnvironnementListDefaultValue))
+                old_id = CInt(p_registre.ReadKey(FieldName, CrmsEnvironnementListDefaultValue))
 
                 row = _dsCubeSchema.dtCubeChamp.AddNewRow(racine_cle, old_id)
                 If row Is Nothing Then
@@ -140,15 +140,15 @@ Partial Public MustInherit Class claAppCubeAbstract
                 row.Standard = False
                 row.External = IsExternal
 
-                row.Cube_LongName = dsRegistre0.ReadKey(FieldName, "")
+                row.Cube_LongName = p_registre.ReadKey(FieldName, "")
                 row.List_LongName = row.Cube_LongName
 
                 FieldName = FullPath & CrmsEnvironnementCubeShortName
-                row.ShortName = dsRegistre0.ReadKey(FieldName, row.Cube_LongName)
+                row.ShortName = p_registre.ReadKey(FieldName, row.Cube_LongName)
 
                 ' Nouveaux champs, historisé sous un autre groupe, rétro compatibilité 
                 FieldName = FullPath & CrmsEnvironnementCubeGroupName
-                row.GroupName = dsRegistre0.ReadKey(FieldName, "")
+                row.GroupName = p_registre.ReadKey(FieldName, "")
 
                 ' Champ inexistant
                 If Not _dsCubeSchema.dtCubeGroupe.ExistsGroupName(row.GroupName) Then
@@ -160,41 +160,41 @@ Partial Public MustInherit Class claAppCubeAbstract
                 End If
 
                 FieldName = FullPath & CrmsEnvironnementCubeConfidential
-                row.Confidentiel = CBool(dsRegistre0.ReadKey(FieldName, False))
+                row.Confidentiel = CBool(p_registre.ReadKey(FieldName, False))
 
                 ' 20130110 : Inversion du paramètre
                 FieldName = FullPath & CrmsEnvironnementCubeAxis
-                If CBool(dsRegistre0.ReadKey(FieldName, CrmsEnvironnementMeasureValChamp0)) Then
+                If CBool(p_registre.ReadKey(FieldName, CrmsEnvironnementMeasureValChamp0)) Then
                     row.Cube_Axis = CType(eCubeAxis.Rows, Short)
                 Else
                     row.Cube_Axis = CType(eCubeAxis.Columns, Short)
                 End If
 
                 FieldName = FullPath & CrmsEnvironnementCubeSelect_Requete_SQL
-                row.Cube_SQLSelect = dsRegistre0.ReadKey(FieldName, "")
+                row.Cube_SQLSelect = p_registre.ReadKey(FieldName, "")
 
                 FieldName = FullPath & CrmsEnvironnementListField
-                row.List_Field = CBool(dsRegistre0.ReadKey(FieldName, CrmsEnvironnementMeasureValChamp0))
+                row.List_Field = CBool(p_registre.ReadKey(FieldName, CrmsEnvironnementMeasureValChamp0))
 
                 FieldName = FullPath & CrmsEnvironnementCubeMeasureStyle
-                row.Cube_MeasureStyle = CShort(dsRegistre0.ReadKey(FieldName, CrmsEnvironnementCubeStyle))
+                row.Cube_MeasureStyle = CShort(p_registre.ReadKey(FieldName, CrmsEnvironnementCubeStyle))
 
                 FieldName = FullPath & CrmsEnvironnementCubeDecimalDigits
-                row.Cube_DecimalDigits = CSByte(dsRegistre0.ReadKey(FieldName, CrmsEnvironnementCubeDecimalDigitsDefaut))
+                row.Cube_DecimalDigits = CSByte(p_registre.ReadKey(FieldName, CrmsEnvironnementCubeDecimalDigitsDefaut))
 
                 FieldName = FullPath & CrmsEnvironnementCubeColorization
-                row.Cube_Colorization = CShort(Val(dsRegistre0.ReadKey(FieldName, CrmsEnvironnementCubeStyle)))
+                row.Cube_Colorization = CShort(Val(p_registre.ReadKey(FieldName, CrmsEnvironnementCubeStyle)))
 
                 FieldName = FullPath & CrmsEnvironnementListDecimalDigits
-                row.List_DecimalDigits = CByte(Val(dsRegistre0.ReadKey(FieldName, CrmsEnvironnementListDefaultValue)))
+                row.List_DecimalDigits = CByte(Val(p_registre.ReadKey(FieldName, CrmsEnvironnementListDefaultValue)))
 
                 row.List_Id_Style = Convert_CubeStyle_to_ListStyle(CType(row.Cube_MeasureStyle, eCubeStyleMesure), row.List_DecimalDigits)
 
                 FieldName = FullPath & CrmsEnvironnementListSumVisible
-                row.List_SumVisible = CBool(dsRegistre0.ReadKey(FieldName, CrmsEnvironnementMeasureValChamp0))
+                row.List_SumVisible = CBool(p_registre.ReadKey(FieldName, CrmsEnvironnementMeasureValChamp0))
 
                 FieldName = FullPath & CrmsEnvironnementListWidth
-                row.List_Width = CShort(Val(dsRegistre0.ReadKey(FieldName, CrmsEnvironnementCarLength)))
+                row.List_Width = CShort(Val(p_registre.ReadKey(FieldName, CrmsEnvironnementCarLength)))
 
                 row.List_FilterEnabled = True
                 row.List_GridEnabled = True

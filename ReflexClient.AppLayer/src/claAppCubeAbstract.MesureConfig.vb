@@ -46,14 +46,14 @@ Partial Public MustInherit Class claAppCubeAbstract
 
     Public Sub Mesure_Config_Charger_Depuis_Registre(ByRef p_dt As dsMesureConfig.dtMesureDataTable, p_RacineMesure As String, p_RacineFieldName As String)
 
-        Dim dsRegistre0 As New dsRegistre0
+        Dim w_dsRegistre As New dsRegistre0
         Dim w_Rows As dsRegistre0.crms_registreRow()
         Dim w_NewRow As dsMesureConfig.dtMesureRow
         Dim w_NbRecords As Integer
         Dim w_i As Integer
 
-        Call oDataBase.Registre.Fill_Liste_Registre(dsRegistre0, p_RacineMesure)
-        w_Rows = dsRegistre0.crms_registre.Select("")
+        Call oDataBase.Registre.Fill_Liste_Registre(w_dsRegistre, p_RacineMesure)
+        w_Rows = w_dsRegistre.crms_registre.Select("")
 
         If w_Rows.Length > 0 Then
             w_NbRecords = w_Rows.Length - 1
@@ -62,7 +62,7 @@ Partial Public MustInherit Class claAppCubeAbstract
                 w_NewRow.Index = Val(w_Rows(w_i).valeur)
                 w_NewRow.RacineCle = w_Rows(w_i).cle.Substring(0, w_Rows(w_i).cle.Length - 3)
                 w_NewRow.Standard = False
-                MesureRow_Charger(dsRegistre0, w_NewRow)
+                MesureRow_Charger(w_dsRegistre, w_NewRow)
 
                 Select Case p_RacineFieldName
                     Case "MES-Operand"
