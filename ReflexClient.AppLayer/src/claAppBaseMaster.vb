@@ -261,11 +261,7 @@ Sortie:
     End Function
     Function Get_Liste_Bases_Registre() As List(Of String)
 
-        Dim l_lstBases As List(Of String)
-
-        l_lstBases = _oRegistreApp.Get_Liste_SousChapitre_Dataset("")
-
-        Return l_lstBases
+        Return _oRegistreApp.Get_Liste_SousChapitre_Dataset("")
 
     End Function
     '-------------------------------------------------------------------------------

@@ -576,9 +576,7 @@ Partial Public Class claAppPJ
 
         Next
 
-        Dim l_OK As Boolean
-        l_OK = True
-        Return l_OK
+        Return True
     End Function
 
 #End Region

@@ -139,8 +139,6 @@ Partial Public Class claAppSynchroAgenda
 
     Private Function Synchronisation_Participant(pEvttSource1 As CalendarEvent, pMotifSynchro As eTypeEvt, lstparticipantEx As List(Of Tuple(Of Int32, String, Byte))) As Integer
 
-        Dim Retour As Integer
-
         '================================================
 
         ' Verifier si le type d'evènement doit etre synchrinisé : Evt principal ou creer par le user syncho
@@ -157,9 +155,7 @@ Partial Public Class claAppSynchroAgenda
 
         End If
 
-        Retour = ReccupererPerimetreEvt(pEvttSource1, pMotifSynchro, lstparticipantEx)
-
-        Return Retour
+        Return ReccupererPerimetreEvt(pEvttSource1, pMotifSynchro, lstparticipantEx)
 
 
     End Function

@@ -15,7 +15,6 @@ Partial Public Class claAppSynchroAgenda
 
   Private Function CreerEvtOutlook(x As ReflexClient.Common.dsAgendaEvt2.dtEvenementRow) As Boolean
 
-    Dim _succes As Boolean
     Dim detailLog As String = ""
 
     'DetailLog est passé par référence et contient les messages à ajouter au cas par cas par SourceSyncAgenda
@@ -34,9 +33,7 @@ Partial Public Class claAppSynchroAgenda
 
     If Not String.IsNullOrWhiteSpace(detailLog) Then m_Journal.AjouterInfo(detailLog)
 
-    _succes = _ModifierEvenementDansOutlook(x, _evt, "")
-
-    Return _succes
+    Return _ModifierEvenementDansOutlook(x, _evt, "")
 
   End Function
 

@@ -49,10 +49,7 @@ Partial Public Class claAppSynchroAgenda
     ''' </summary>
     Private Function ReccupererParticipant(ByVal x As CalreVo.Sync.CalendarEvent, ByVal strAdrMailParticipant As String) As CalreVo.Sync.claParticipant
 
-        Dim giObjet As CalreVo.Sync.claParticipant
-        giObjet = x.ListeParticipant.Find(Function(oObjet As CalreVo.Sync.claParticipant) oObjet.AdresseEmail.ToUpper = strAdrMailParticipant.ToUpper)
-
-        Return giObjet
+        Return x.ListeParticipant.Find(Function(oObjet As CalreVo.Sync.claParticipant) oObjet.AdresseEmail.ToUpper = strAdrMailParticipant.ToUpper)
 
     End Function
 

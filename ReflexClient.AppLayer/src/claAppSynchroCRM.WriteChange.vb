@@ -11,7 +11,6 @@ Partial Public Class claAppSynchroCRM
     Private m_NumModifSession As Integer
 
     Private Function Test_Create_Liste_Field_For_Attributes(ByVal ligne_modif As dsModif0.crms_modifRow) As String
-        Dim resultat As String
 
 
         ' Remplissage de la table ds_crms_modif_histo avec tous les modifs_histo associés à la table client
@@ -30,9 +29,7 @@ Partial Public Class claAppSynchroCRM
         rw = ds_histo.crmx_modif_histo_e.Rows(0)
         rw2 = ds_histo.crmx_modif_histo_d.Rows(0)
 
-        resultat = String.Format(T.bdy("Tough 31745642-31060 Session:{0}, Base:{1} Attribut: {2}, Date: {3}", 59303), rw2.id_session, rw.id_base, rw2.id_colonne, rw2.date_modif)
-
-        Return resultat
+        Return String.Format(T.bdy("Tough 31745642-31060 Session:{0}, Base:{1} Attribut: {2}, Date: {3}", 59303), rw2.id_session, rw.id_base, rw2.id_colonne, rw2.date_modif)
     End Function
 
     Private Function Write_Change_For_Attributes(ByVal ligne_modif As dsModif0.crms_modifRow) As Boolean
