@@ -169,9 +169,9 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnTouteJournee;
             
-            private dtEvenementRowChangeEventHandler hw;
+            private dtEvenementRowChangeEventHandler dtEvenementRowDeletingHandler;
             
-            private dtEvenementRowChangeEventHandler hx;
+            private dtEvenementRowChangeEventHandler dtEvenementRowDeletedHandler;
             
             public dtEvenementDataTable() {
                 this.TableName = "dtEvenement";
@@ -506,15 +506,15 @@ namespace ReflexClient.Common {
             
             protected override void OnRowDeleting(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowDeleting(e);
-                if ((this.hw != null)) {
-                    this.hw(this, new dtEvenementRowChangeEvent(((dtEvenementRow)(e.Row)), e.Action));
+                if ((this.dtEvenementRowDeletingHandler != null)) {
+                    this.dtEvenementRowDeletingHandler(this, new dtEvenementRowChangeEvent(((dtEvenementRow)(e.Row)), e.Action));
                 }
             }
             
             protected override void OnRowDeleted(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowDeleted(e);
-                if ((this.hx != null)) {
-                    this.hx(this, new dtEvenementRowChangeEvent(((dtEvenementRow)(e.Row)), e.Action));
+                if ((this.dtEvenementRowDeletedHandler != null)) {
+                    this.dtEvenementRowDeletedHandler(this, new dtEvenementRowChangeEvent(((dtEvenementRow)(e.Row)), e.Action));
                 }
             }
             

@@ -15,25 +15,25 @@ namespace ReflexClient.Common
             {
                 add
                 {
-                    dtEvenementRowChangeEventHandler current = this.hw;
+                    dtEvenementRowChangeEventHandler current = this.dtEvenementRowDeletingHandler;
                     dtEvenementRowChangeEventHandler original;
                     do
                     {
                         original = current;
                         dtEvenementRowChangeEventHandler combined = ((dtEvenementRowChangeEventHandler)(global::System.Delegate.Combine(original, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange(ref this.hw, combined, original);
+                        current = global::System.Threading.Interlocked.CompareExchange(ref this.dtEvenementRowDeletingHandler, combined, original);
                     }
                     while (current != original);
                 }
                 remove
                 {
-                    dtEvenementRowChangeEventHandler current = this.hw;
+                    dtEvenementRowChangeEventHandler current = this.dtEvenementRowDeletingHandler;
                     dtEvenementRowChangeEventHandler original;
                     do
                     {
                         original = current;
                         dtEvenementRowChangeEventHandler reduced = ((dtEvenementRowChangeEventHandler)(global::System.Delegate.Remove(original, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange(ref this.hw, reduced, original);
+                        current = global::System.Threading.Interlocked.CompareExchange(ref this.dtEvenementRowDeletingHandler, reduced, original);
                     }
                     while (current != original);
                 }
@@ -44,25 +44,25 @@ namespace ReflexClient.Common
             {
                 add
                 {
-                    dtEvenementRowChangeEventHandler current = this.hx;
+                    dtEvenementRowChangeEventHandler current = this.dtEvenementRowDeletedHandler;
                     dtEvenementRowChangeEventHandler original;
                     do
                     {
                         original = current;
                         dtEvenementRowChangeEventHandler combined = ((dtEvenementRowChangeEventHandler)(global::System.Delegate.Combine(original, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange(ref this.hx, combined, original);
+                        current = global::System.Threading.Interlocked.CompareExchange(ref this.dtEvenementRowDeletedHandler, combined, original);
                     }
                     while (current != original);
                 }
                 remove
                 {
-                    dtEvenementRowChangeEventHandler current = this.hx;
+                    dtEvenementRowChangeEventHandler current = this.dtEvenementRowDeletedHandler;
                     dtEvenementRowChangeEventHandler original;
                     do
                     {
                         original = current;
                         dtEvenementRowChangeEventHandler reduced = ((dtEvenementRowChangeEventHandler)(global::System.Delegate.Remove(original, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange(ref this.hx, reduced, original);
+                        current = global::System.Threading.Interlocked.CompareExchange(ref this.dtEvenementRowDeletedHandler, reduced, original);
                     }
                     while (current != original);
                 }

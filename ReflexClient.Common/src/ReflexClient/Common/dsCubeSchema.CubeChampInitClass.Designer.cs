@@ -267,8 +267,8 @@ namespace ReflexClient.Common {
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             protected override void OnRowDeleted(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowDeleted(e);
-                if ((this.ctg != null)) {
-                    this.ctg(this, new dtCubeChampRowChangeEvent(((dtCubeChampRow)(e.Row)), e.Action));
+                if ((this.dtCubeChampRowDeletedHandler != null)) {
+                    this.dtCubeChampRowDeletedHandler(this, new dtCubeChampRowChangeEvent(((dtCubeChampRow)(e.Row)), e.Action));
                 }
             }
             
@@ -276,8 +276,8 @@ namespace ReflexClient.Common {
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             protected override void OnRowDeleting(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowDeleting(e);
-                if ((this.ctf != null)) {
-                    this.ctf(this, new dtCubeChampRowChangeEvent(((dtCubeChampRow)(e.Row)), e.Action));
+                if ((this.dtCubeChampRowDeletingHandler != null)) {
+                    this.dtCubeChampRowDeletingHandler(this, new dtCubeChampRowChangeEvent(((dtCubeChampRow)(e.Row)), e.Action));
                 }
             }
             

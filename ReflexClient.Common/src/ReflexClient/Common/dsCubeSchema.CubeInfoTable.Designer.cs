@@ -37,66 +37,66 @@ namespace ReflexClient.Common {
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             public event dtCubeInfoRowChangeEventHandler dtCubeInfoRowChanged {
                 add {
-                    dtCubeInfoRowChangeEventHandler ra1 = null, ra2 = this.cuc;
+                    dtCubeInfoRowChangeEventHandler previous = null, current = this.dtCubeInfoRowChangedHandler;
                     do
                     {
-                        ra1 = ra2;
-                        ra2 = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.cuc, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Combine(ra1, value), ra1);
+                        previous = current;
+                        current = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.dtCubeInfoRowChangedHandler, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Combine(previous, value), previous);
                     }
-                    while (ra2 != ra1);
+                    while (current != previous);
                 }
                 remove {
-                    dtCubeInfoRowChangeEventHandler ra1 = null, ra2 = this.cuc;
+                    dtCubeInfoRowChangeEventHandler previous = null, current = this.dtCubeInfoRowChangedHandler;
                     do
                     {
-                        ra1 = ra2;
-                        ra2 = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.cuc, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Remove(ra1, value), ra1);
+                        previous = current;
+                        current = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.dtCubeInfoRowChangedHandler, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Remove(previous, value), previous);
                     }
-                    while (ra2 != ra1);
+                    while (current != previous);
                 }
             }
             
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             public event dtCubeInfoRowChangeEventHandler dtCubeInfoRowDeleting {
                 add {
-                    dtCubeInfoRowChangeEventHandler ra1 = null, ra2 = this.cud;
+                    dtCubeInfoRowChangeEventHandler previous = null, current = this.dtCubeInfoRowDeletingHandler;
                     do
                     {
-                        ra1 = ra2;
-                        ra2 = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.cud, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Combine(ra1, value), ra1);
+                        previous = current;
+                        current = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.dtCubeInfoRowDeletingHandler, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Combine(previous, value), previous);
                     }
-                    while (ra2 != ra1);
+                    while (current != previous);
                 }
                 remove {
-                    dtCubeInfoRowChangeEventHandler ra1 = null, ra2 = this.cud;
+                    dtCubeInfoRowChangeEventHandler previous = null, current = this.dtCubeInfoRowDeletingHandler;
                     do
                     {
-                        ra1 = ra2;
-                        ra2 = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.cud, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Remove(ra1, value), ra1);
+                        previous = current;
+                        current = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.dtCubeInfoRowDeletingHandler, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Remove(previous, value), previous);
                     }
-                    while (ra2 != ra1);
+                    while (current != previous);
                 }
             }
             
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             public event dtCubeInfoRowChangeEventHandler dtCubeInfoRowDeleted {
                 add {
-                    dtCubeInfoRowChangeEventHandler ra1 = null, ra2 = this.cue;
+                    dtCubeInfoRowChangeEventHandler previous = null, current = this.dtCubeInfoRowDeletedHandler;
                     do
                     {
-                        ra1 = ra2;
-                        ra2 = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.cue, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Combine(ra1, value), ra1);
+                        previous = current;
+                        current = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.dtCubeInfoRowDeletedHandler, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Combine(previous, value), previous);
                     }
-                    while (ra2 != ra1);
+                    while (current != previous);
                 }
                 remove {
-                    dtCubeInfoRowChangeEventHandler ra1 = null, ra2 = this.cue;
+                    dtCubeInfoRowChangeEventHandler previous = null, current = this.dtCubeInfoRowDeletedHandler;
                     do
                     {
-                        ra1 = ra2;
-                        ra2 = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.cue, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Remove(ra1, value), ra1);
+                        previous = current;
+                        current = global::System.Threading.Interlocked.CompareExchange<dtCubeInfoRowChangeEventHandler>(ref this.dtCubeInfoRowDeletedHandler, (dtCubeInfoRowChangeEventHandler)global::System.Delegate.Remove(previous, value), previous);
                     }
-                    while (ra2 != ra1);
+                    while (current != previous);
                 }
             }
             

@@ -11,21 +11,21 @@ namespace ReflexClient.Common {
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             public event dtCubeChampRowChangeEventHandler dtCubeChampRowDeleting {
                 add {
-                    dtCubeChampRowChangeEventHandler current = this.ctf;
+                    dtCubeChampRowChangeEventHandler current = this.dtCubeChampRowDeletingHandler;
                     dtCubeChampRowChangeEventHandler previous;
                     do {
                         previous = current;
                         dtCubeChampRowChangeEventHandler combined = ((dtCubeChampRowChangeEventHandler)(global::System.Delegate.Combine(previous, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange(ref this.ctf, combined, previous);
+                        current = global::System.Threading.Interlocked.CompareExchange(ref this.dtCubeChampRowDeletingHandler, combined, previous);
                     } while (((object)(current)) != ((object)(previous)));
                 }
                 remove {
-                    dtCubeChampRowChangeEventHandler current = this.ctf;
+                    dtCubeChampRowChangeEventHandler current = this.dtCubeChampRowDeletingHandler;
                     dtCubeChampRowChangeEventHandler previous;
                     do {
                         previous = current;
                         dtCubeChampRowChangeEventHandler reduced = ((dtCubeChampRowChangeEventHandler)(global::System.Delegate.Remove(previous, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange(ref this.ctf, reduced, previous);
+                        current = global::System.Threading.Interlocked.CompareExchange(ref this.dtCubeChampRowDeletingHandler, reduced, previous);
                     } while (((object)(current)) != ((object)(previous)));
                 }
             }
@@ -33,21 +33,21 @@ namespace ReflexClient.Common {
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             public event dtCubeChampRowChangeEventHandler dtCubeChampRowDeleted {
                 add {
-                    dtCubeChampRowChangeEventHandler current = this.ctg;
+                    dtCubeChampRowChangeEventHandler current = this.dtCubeChampRowDeletedHandler;
                     dtCubeChampRowChangeEventHandler previous;
                     do {
                         previous = current;
                         dtCubeChampRowChangeEventHandler combined = ((dtCubeChampRowChangeEventHandler)(global::System.Delegate.Combine(previous, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange(ref this.ctg, combined, previous);
+                        current = global::System.Threading.Interlocked.CompareExchange(ref this.dtCubeChampRowDeletedHandler, combined, previous);
                     } while (((object)(current)) != ((object)(previous)));
                 }
                 remove {
-                    dtCubeChampRowChangeEventHandler current = this.ctg;
+                    dtCubeChampRowChangeEventHandler current = this.dtCubeChampRowDeletedHandler;
                     dtCubeChampRowChangeEventHandler previous;
                     do {
                         previous = current;
                         dtCubeChampRowChangeEventHandler reduced = ((dtCubeChampRowChangeEventHandler)(global::System.Delegate.Remove(previous, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange(ref this.ctg, reduced, previous);
+                        current = global::System.Threading.Interlocked.CompareExchange(ref this.dtCubeChampRowDeletedHandler, reduced, previous);
                     } while (((object)(current)) != ((object)(previous)));
                 }
             }

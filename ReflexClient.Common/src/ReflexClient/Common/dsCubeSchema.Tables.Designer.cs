@@ -261,9 +261,9 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnStandard_Name;
             
-            private dtCubeChampRowChangeEventHandler ctg;
+            private dtCubeChampRowChangeEventHandler dtCubeChampRowDeletedHandler;
             
-            private dtCubeChampRowChangeEventHandler ctf;
+            private dtCubeChampRowChangeEventHandler dtCubeChampRowDeletingHandler;
             
             public event dtCubeChampRowChangeEventHandler dtCubeChampRowChanging;
             
@@ -1975,11 +1975,11 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnValuesArray;
             
-            private dtCubeInfoRowChangeEventHandler cuc;
+            private dtCubeInfoRowChangeEventHandler dtCubeInfoRowChangedHandler;
             
-            private dtCubeInfoRowChangeEventHandler cud;
+            private dtCubeInfoRowChangeEventHandler dtCubeInfoRowDeletingHandler;
             
-            private dtCubeInfoRowChangeEventHandler cue;
+            private dtCubeInfoRowChangeEventHandler dtCubeInfoRowDeletedHandler;
             
             public dtCubeInfoDataTable() {
                 this.TableName = "dtCubeInfo";
@@ -2181,22 +2181,22 @@ namespace ReflexClient.Common {
             
             protected override void OnRowChanged(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowChanged(e);
-                if ((this.cuc != null)) {
-                    this.cuc(this, new dtCubeInfoRowChangeEvent(((dtCubeInfoRow)(e.Row)), e.Action));
+                if ((this.dtCubeInfoRowChangedHandler != null)) {
+                    this.dtCubeInfoRowChangedHandler(this, new dtCubeInfoRowChangeEvent(((dtCubeInfoRow)(e.Row)), e.Action));
                 }
             }
             
             protected override void OnRowDeleting(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowDeleting(e);
-                if ((this.cud != null)) {
-                    this.cud(this, new dtCubeInfoRowChangeEvent(((dtCubeInfoRow)(e.Row)), e.Action));
+                if ((this.dtCubeInfoRowDeletingHandler != null)) {
+                    this.dtCubeInfoRowDeletingHandler(this, new dtCubeInfoRowChangeEvent(((dtCubeInfoRow)(e.Row)), e.Action));
                 }
             }
             
             protected override void OnRowDeleted(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowDeleted(e);
-                if ((this.cue != null)) {
-                    this.cue(this, new dtCubeInfoRowChangeEvent(((dtCubeInfoRow)(e.Row)), e.Action));
+                if ((this.dtCubeInfoRowDeletedHandler != null)) {
+                    this.dtCubeInfoRowDeletedHandler(this, new dtCubeInfoRowChangeEvent(((dtCubeInfoRow)(e.Row)), e.Action));
                 }
             }
             

@@ -11,21 +11,21 @@ namespace ReflexClient.Common {
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             public event dtMesureRowChangeEventHandler dtMesureRowDeleting {
                 add {
-                    dtMesureRowChangeEventHandler current = this.cxa;
+                    dtMesureRowChangeEventHandler current = this.dtMesureRowDeletingHandler;
                     dtMesureRowChangeEventHandler previous;
                     do {
                         previous = current;
                         dtMesureRowChangeEventHandler combined = ((dtMesureRowChangeEventHandler)(global::System.Delegate.Combine(previous, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange<dtMesureRowChangeEventHandler>(ref this.cxa, combined, previous);
+                        current = global::System.Threading.Interlocked.CompareExchange<dtMesureRowChangeEventHandler>(ref this.dtMesureRowDeletingHandler, combined, previous);
                     } while (!object.ReferenceEquals(current, previous));
                 }
                 remove {
-                    dtMesureRowChangeEventHandler current = this.cxa;
+                    dtMesureRowChangeEventHandler current = this.dtMesureRowDeletingHandler;
                     dtMesureRowChangeEventHandler previous;
                     do {
                         previous = current;
                         dtMesureRowChangeEventHandler reduced = ((dtMesureRowChangeEventHandler)(global::System.Delegate.Remove(previous, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange<dtMesureRowChangeEventHandler>(ref this.cxa, reduced, previous);
+                        current = global::System.Threading.Interlocked.CompareExchange<dtMesureRowChangeEventHandler>(ref this.dtMesureRowDeletingHandler, reduced, previous);
                     } while (!object.ReferenceEquals(current, previous));
                 }
             }
@@ -33,21 +33,21 @@ namespace ReflexClient.Common {
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             public event dtMesureRowChangeEventHandler dtMesureRowDeleted {
                 add {
-                    dtMesureRowChangeEventHandler current = this.cxb;
+                    dtMesureRowChangeEventHandler current = this.dtMesureRowDeletedHandler;
                     dtMesureRowChangeEventHandler previous;
                     do {
                         previous = current;
                         dtMesureRowChangeEventHandler combined = ((dtMesureRowChangeEventHandler)(global::System.Delegate.Combine(previous, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange<dtMesureRowChangeEventHandler>(ref this.cxb, combined, previous);
+                        current = global::System.Threading.Interlocked.CompareExchange<dtMesureRowChangeEventHandler>(ref this.dtMesureRowDeletedHandler, combined, previous);
                     } while (!object.ReferenceEquals(current, previous));
                 }
                 remove {
-                    dtMesureRowChangeEventHandler current = this.cxb;
+                    dtMesureRowChangeEventHandler current = this.dtMesureRowDeletedHandler;
                     dtMesureRowChangeEventHandler previous;
                     do {
                         previous = current;
                         dtMesureRowChangeEventHandler reduced = ((dtMesureRowChangeEventHandler)(global::System.Delegate.Remove(previous, value)));
-                        current = global::System.Threading.Interlocked.CompareExchange<dtMesureRowChangeEventHandler>(ref this.cxb, reduced, previous);
+                        current = global::System.Threading.Interlocked.CompareExchange<dtMesureRowChangeEventHandler>(ref this.dtMesureRowDeletedHandler, reduced, previous);
                     } while (!object.ReferenceEquals(current, previous));
                 }
             }

@@ -428,9 +428,9 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnExternal;
             
-            private dtMesureRowChangeEventHandler cxa;
+            private dtMesureRowChangeEventHandler dtMesureRowDeletingHandler;
             
-            private dtMesureRowChangeEventHandler cxb;
+            private dtMesureRowChangeEventHandler dtMesureRowDeletedHandler;
             
             public dtMesureDataTable() {
                 this.TableName = "dtMesure";
@@ -677,15 +677,15 @@ namespace ReflexClient.Common {
             
             protected override void OnRowDeleting(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowDeleting(e);
-                if ((this.cxa != null)) {
-                    this.cxa(this, new dtMesureRowChangeEvent(((dtMesureRow)(e.Row)), e.Action));
+                if ((this.dtMesureRowDeletingHandler != null)) {
+                    this.dtMesureRowDeletingHandler(this, new dtMesureRowChangeEvent(((dtMesureRow)(e.Row)), e.Action));
                 }
             }
             
             protected override void OnRowDeleted(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowDeleted(e);
-                if ((this.cxb != null)) {
-                    this.cxb(this, new dtMesureRowChangeEvent(((dtMesureRow)(e.Row)), e.Action));
+                if ((this.dtMesureRowDeletedHandler != null)) {
+                    this.dtMesureRowDeletedHandler(this, new dtMesureRowChangeEvent(((dtMesureRow)(e.Row)), e.Action));
                 }
             }
             

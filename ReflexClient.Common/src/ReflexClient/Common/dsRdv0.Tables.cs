@@ -321,11 +321,11 @@ namespace ReflexClient.Common {
             
             private global::System.Data.DataColumn columnData;
             
-            private crmd_rdvRowChangeEventHandler da;
+            private crmd_rdvRowChangeEventHandler crmd_rdvRowChangedHandler;
             
-            private crmd_rdvRowChangeEventHandler cz;
+            private crmd_rdvRowChangeEventHandler crmd_rdvRowChangingHandler;
             
-            private crmd_rdvRowChangeEventHandler dc;
+            private crmd_rdvRowChangeEventHandler crmd_rdvRowDeletedHandler;
             
             public crmd_rdvDataTable() {
                 this.TableName = "crmd_rdv";

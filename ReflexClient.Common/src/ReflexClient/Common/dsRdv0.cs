@@ -198,8 +198,8 @@ namespace ReflexClient.Common {
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             protected override void OnRowChanged(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowChanged(e);
-                if ((this.da != null)) {
-                    this.da(this, new crmd_rdvRowChangeEvent(((crmd_rdvRow)(e.Row)), e.Action));
+                if ((this.crmd_rdvRowChangedHandler != null)) {
+                    this.crmd_rdvRowChangedHandler(this, new crmd_rdvRowChangeEvent(((crmd_rdvRow)(e.Row)), e.Action));
                 }
             }
             
@@ -207,8 +207,8 @@ namespace ReflexClient.Common {
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             protected override void OnRowChanging(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowChanging(e);
-                if ((this.cz != null)) {
-                    this.cz(this, new crmd_rdvRowChangeEvent(((crmd_rdvRow)(e.Row)), e.Action));
+                if ((this.crmd_rdvRowChangingHandler != null)) {
+                    this.crmd_rdvRowChangingHandler(this, new crmd_rdvRowChangeEvent(((crmd_rdvRow)(e.Row)), e.Action));
                 }
             }
             
@@ -216,8 +216,8 @@ namespace ReflexClient.Common {
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "16.0.0.0")]
             protected override void OnRowDeleted(global::System.Data.DataRowChangeEventArgs e) {
                 base.OnRowDeleted(e);
-                if ((this.dc != null)) {
-                    this.dc(this, new crmd_rdvRowChangeEvent(((crmd_rdvRow)(e.Row)), e.Action));
+                if ((this.crmd_rdvRowDeletedHandler != null)) {
+                    this.crmd_rdvRowDeletedHandler(this, new crmd_rdvRowChangeEvent(((crmd_rdvRow)(e.Row)), e.Action));
                 }
             }
         }
