@@ -73,8 +73,8 @@ from commune_fr with (readpast)
 where commune_fr.cod_departement_fr = @Cod_Departement_Fr
 order by nom_commune
 ";
-			_oReaderDepartement.AddParameter("@Cod_Departement_Fr", (string)null, eDataType.String, false );
-			_oReaderDepartement.AddParameter("@Cod_Departement_Fr2", (string)null, eDataType.String, false );
+			_oReaderDepartement.AddParameter("@Cod_Departement_Fr", null, eDataType.String, false );
+			_oReaderDepartement.AddParameter("@Cod_Departement_Fr2", null, eDataType.String, false );
 		}
 		//************************************************************
 		private void Init_DataReaderDepartementsVoisins()

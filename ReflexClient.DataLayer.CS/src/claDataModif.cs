@@ -6,7 +6,7 @@ namespace  ReflexClient.DataLayer
   {
     private  claDataAdapter _Conseil_Ajout_Modif;
     private  claDataCommand _Cmd_Get_Id;
-		public  claDataModif(claDataBase p_Base):base((byte)0, p_Base)
+		public  claDataModif(claDataBase p_Base):base(0, p_Base)
 		{
             _Define_Ajout_Modif();
             _Define_Cmd_Get_Id();

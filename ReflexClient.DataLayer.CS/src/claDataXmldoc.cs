@@ -302,13 +302,13 @@ namespace ReflexClient.DataLayer
 		{
 			f_Raz_Result();
             m_oAdapterXmldoc.set_SelectParameters("@nid_xmldoc", p_id_Xmldoc);
-            if (!(bool)(m_oAdapterXmldoc.Fill(ds)))
+            if (!m_oAdapterXmldoc.Fill(ds))
 			{
                 f_Catch_Error(m_oAdapterXmldoc.ErrorMsg, m_oAdapterXmldoc.SelectText, "Fill_Detail_Xmldoc_et_Liste_part", p_id_Xmldoc.ToString());
 				return false;
 			}
 			m_oAdapterNiveauPart.set_SelectParameters("@nid_xmldoc", p_id_Xmldoc);
-			if (!(bool)(m_oAdapterNiveauPart.Fill(ds)))
+			if (!m_oAdapterNiveauPart.Fill(ds))
 			{
                 f_Throw_Error(m_oAdapterNiveauPart.ErrorMsg, m_oAdapterNiveauPart.SelectText, "Fill_Detail_Xmldoc_et_Liste_part::Niveau_part", p_id_Xmldoc.ToString());
 			}
@@ -330,7 +330,7 @@ namespace ReflexClient.DataLayer
 			claDataAdapter _oDataAdapter1= _oDataObjectProvider.NewFillAdapter();
             _oDataAdapter1.SelectText = "SELECT * FROM crmd_xmldoc_part where (id_env=" + _Id_env + " and id_xmldoc IN ( " + mSelect + "))";
 			_oDataAdapter1.AddTableMappings(ds.crmd_xmldoc_part.TableName);
-			if (!(bool)(_oDataAdapter1.Fill(ds)))
+			if (!_oDataAdapter1.Fill(ds))
 			{
                 f_Catch_Error(_oDataAdapter1.ErrorMsg, _oDataAdapter1.SelectText, "Fill_List_Detail_Xmldoc_et_Liste_part", mSelect);
 				return false;
@@ -345,7 +345,7 @@ namespace ReflexClient.DataLayer
 		{
 			f_Raz_Result();
             m_oAdapterXmldoc.set_SelectParameters("@nid_xmldoc", p_id_Xmldoc);
-            if (!(bool)(m_oAdapterXmldoc.Fill(ds)))
+            if (!m_oAdapterXmldoc.Fill(ds))
 			{
                 f_Catch_Error(m_oAdapterXmldoc.ErrorMsg, m_oAdapterXmldoc.SelectText, "Fill_Detail_Xmldoc", p_id_Xmldoc.ToString());
 				return false;
@@ -358,7 +358,7 @@ namespace ReflexClient.DataLayer
 		{
 			f_Raz_Result();
 			
-			if ((bool)(m_oAdapterXmldoc.Update(ds)))
+			if (m_oAdapterXmldoc.Update(ds))
 			{
 			}
 			else
@@ -368,7 +368,7 @@ namespace ReflexClient.DataLayer
 			}
 			
 			
-			if ((bool)(m_oAdapterNiveauPart.Update(ds)))
+			if (m_oAdapterNiveauPart.Update(ds))
 			{
 			}
 			else
@@ -383,7 +383,7 @@ namespace ReflexClient.DataLayer
 		public Boolean Update_Detail_xmldoc(ReflexClient.Common.dsXmldoc0 ds)
 		{
 			f_Raz_Result();
-			if ((bool)(m_oAdapterXmldoc.Update(ds)))
+			if (m_oAdapterXmldoc.Update(ds))
 			{
 			}
 			else
@@ -413,7 +413,7 @@ namespace ReflexClient.DataLayer
 		{
 			f_Raz_Result();
             m_oAdapterXmldocPart.set_SelectParameters("@id_xmldoc_part", p_id_Xmldoc_part);
-            if ((bool)(m_oAdapterXmldocPart.Fill(ds)))
+            if (m_oAdapterXmldocPart.Fill(ds))
 			{
 			}
 			else
@@ -428,7 +428,7 @@ namespace ReflexClient.DataLayer
 		public Boolean Update_Detail_xmldoc_part(ReflexClient.Common.dsXmldoc0 ds)
 		{
 			f_Raz_Result();
-			if ((bool)(m_oAdapterXmldocPart.Update(ds)))
+			if (m_oAdapterXmldocPart.Update(ds))
 			{
 			}
 			else

@@ -219,7 +219,7 @@ namespace ReflexClient.Common
             /// <summary>The document's shares still in force: (table, record) of each user or group.</summary>
             public System.Collections.Generic.List<System.Tuple<short, int>> ToList_active_users()
             {
-                return System.Linq.Enumerable.ToList(this.Where(r => r.RowState != DataRowState.Deleted && !r.annule).Select(r => System.Tuple.Create((short)r.id_table, r.id_enreg)));
+                return System.Linq.Enumerable.ToList(this.Where(r => r.RowState != DataRowState.Deleted && !r.annule).Select(r => System.Tuple.Create(r.id_table, r.id_enreg)));
             }
 
             /// <summary>Cancels every share of the document.</summary>

@@ -95,7 +95,7 @@ namespace ReflexClient.Common
             eSchemaTable t;
             if (p_Id_Table > byte.MaxValue)
             {
-                return eSchemaTableNominationToString((int)p_Id_Table);
+                return eSchemaTableNominationToString(p_Id_Table);
             }
             else
             if (Enum.TryParse(p_Id_Table.ToString(), out t))
