@@ -71,16 +71,14 @@ Partial Public Class claDataBaseClient
 		''Chargement de la table 
 		Dim dc As DataColumn
 		Dim dtb As DataTable
-		Dim dt(1) As DataColumn
-		Dim ca As claDataAdapter
+		Dim dcPrimaryKey(1) As DataColumn
 
 		FirstDataColumn = True
 
 		DefinirDataSchema()
 
-		ca = da
-		ca.SelectText = "select * from " & p_nom_table
-		ca.AddTableMappings(p_nom_table)
+		da.SelectText = "select * from " & p_nom_table
+		da.AddTableMappings(p_nom_table)
 
 		Dim nbre_Tables As Integer = ds.Tables.Count
 		If nbre_Tables <> 0 Then
@@ -89,30 +87,28 @@ Partial Public Class claDataBaseClient
 
 			For Each dc In dtb.Columns
 				If FirstDataColumn = False Then
-					ca.AddWriteParameter("@" & dc.ColumnName, dc.ColumnName, claDataObjectProvider.Get_eDataType_DataColumn(dc), False)
+					da.AddWriteParameter("@" & dc.ColumnName, dc.ColumnName, claDataObjectProvider.Get_eDataType_DataColumn(dc), False)
 					Continue For
 				Else
 					FirstDataColumn = False
 
-					ca.AddInsertParameter("@" & dc.ColumnName, dc.ColumnName, claDataObjectProvider.Get_eDataType_DataColumn(dc), False)
-					ca.AddWhereParameter("@" & dc.ColumnName, dc.ColumnName, claDataObjectProvider.Get_eDataType_DataColumn(dc), False)
-					ca.DeleteText = "delete from " & p_nom_table & " where " & dc.ColumnName & " = @" & dc.ColumnName
-					ca.AddDeleteParameter("@" & dc.ColumnName, dc.ColumnName, claDataObjectProvider.Get_eDataType_DataColumn(dc), False)
+					da.AddInsertParameter("@" & dc.ColumnName, dc.ColumnName, claDataObjectProvider.Get_eDataType_DataColumn(dc), False)
+					da.AddWhereParameter("@" & dc.ColumnName, dc.ColumnName, claDataObjectProvider.Get_eDataType_DataColumn(dc), False)
+					da.DeleteText = "delete from " & p_nom_table & " where " & dc.ColumnName & " = @" & dc.ColumnName
+					da.AddDeleteParameter("@" & dc.ColumnName, dc.ColumnName, claDataObjectProvider.Get_eDataType_DataColumn(dc), False)
 
 					''Initialisation des tables critiques, dont l'id
 					If p_nom_table.StartsWith("crmt_transaction") = True OrElse p_nom_table.StartsWith("crmt_ref") = True OrElse p_nom_table.StartsWith("") = True Then
 						dc.Unique = True
-						dt(0) = dc
-						ds.Tables.Item(0).PrimaryKey = dt
+						dcPrimaryKey(0) = dc
+						ds.Tables.Item(0).PrimaryKey = dcPrimaryKey
 					End If
 				End If
 
 			Next
-			ca.BuildWriteCommands()
+			da.BuildWriteCommands()
 
 		End If
-
-		ca = Nothing
 
 	End Sub
 #End Region
@@ -277,7 +273,7 @@ Partial Public Class claDataBaseClient
 	''' Effectue un BulkCopy de la table dont le nom est passé en paramètre
 	Public Function BulkCopy_DataTable(ByVal ds As DataSet, ByVal p_nom_table As String, Optional ByVal p_TimeOut As Integer = 180, Optional ByVal p_BatchSize As Integer = 1000) As Boolean
 
-		Dim dc As CalreVo.Data.claDataBulkCopy
+		Dim oBulkCopy As CalreVo.Data.claDataBulkCopy
 
 		DefinirDataSchema()
 
@@ -286,13 +282,13 @@ Partial Public Class claDataBaseClient
 
 		If nb_dataTables > cpt_table Then
 
-			dc = _oDataObjectProvider.NewBulkCopy
-			dc.TimeOut = p_TimeOut
-			dc.BatchSize = p_BatchSize
-			dc.Set_ColumnMapping_DataTable(ds.Tables(0), p_nom_table)
+			oBulkCopy = _oDataObjectProvider.NewBulkCopy
+			oBulkCopy.TimeOut = p_TimeOut
+			oBulkCopy.BatchSize = p_BatchSize
+			oBulkCopy.Set_ColumnMapping_DataTable(ds.Tables(0), p_nom_table)
 
-			If dc.Write(ds.Tables(0), p_nom_table) = False Then
-				f_Catch_Error(dc.ErrorMsg, "", "OBCH", "")
+			If oBulkCopy.Write(ds.Tables(0), p_nom_table) = False Then
+				f_Catch_Error(oBulkCopy.ErrorMsg, "", "OBCH", "")
 				BulkCopy_DataTable = False
 				Exit Function
 			End If
