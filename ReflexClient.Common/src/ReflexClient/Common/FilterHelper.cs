@@ -123,12 +123,12 @@ namespace ReflexClient.Common
         {
             p_ContainsUniqueValue = false;
             p_sql = "";
-            bool Tagada = false;
+            bool ChampTrouve = false;
             vswFilter Filter = new vswFilter();
             dsCubeConfig.dtCubeCategorieRow Item_FieldRef = (dsCubeConfig.dtCubeCategorieRow)p_dt_CatRef.Rows.Find(p_item_filtre.FieldName);
             if (Item_FieldRef != null) //Catégories
             {
-                Tagada = true;
+                ChampTrouve = true;
                 //Déduire le type du préfixe du nom de catégorie
                 if (Item_FieldRef.ColumnType == 1)
                 {
@@ -146,15 +146,15 @@ namespace ReflexClient.Common
                     }
                 }
             }
-            if (!Tagada) //Contrôler si c'est un axe temporel
+            if (!ChampTrouve) //Contrôler si c'est un axe temporel
             {
                 if ((dsCubeConfig.dtCubeAxeTemporelRow)p_dt_AxeTemporel.Rows.Find(p_item_filtre.FieldName) != null)
                 {
-                    Tagada = true; //On a trouvé le mot clé
+                    ChampTrouve = true; //On a trouvé le mot clé
                     Filter.ColumnType = CalreVo.Wpf.eVswDataType.Date;
                 }
             }
-            if (!Tagada) return false; //Erreur
+            if (!ChampTrouve) return false; //Erreur
 
             Filter.FieldName = p_item_filtre.FieldName;
             Filter.Engine = CalreVo.Wpf.eVswFilterEngine.SQL;
