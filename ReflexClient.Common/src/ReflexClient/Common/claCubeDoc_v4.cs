@@ -295,18 +295,18 @@ namespace ReflexClient.Common
         private void Fichier_XML_Ecrire_Tableau()
         {
             _Section = ctCstSectionTableau;
-            for (int _loopIdx2_ = 0; _loopIdx2_ <= 2; _loopIdx2_++)
+            for (int i = 0; i <= 2; i++)
             {
-                Fichier_XML_Sys_SetValue("ColField" + _loopIdx2_.ToString(), _AxeCol.Cat[_loopIdx2_].FieldName);
-                Fichier_XML_Sys_SetValue("RowField" + _loopIdx2_.ToString(), _AxeRow.Cat[_loopIdx2_].FieldName);
-                Fichier_XML_Sys_SetValue("ColSum" + _loopIdx2_.ToString(), _AxeCol.Cat[_loopIdx2_].chk_Sum.ToString());
-                Fichier_XML_Sys_SetValue("RowSum" + _loopIdx2_.ToString(), _AxeRow.Cat[_loopIdx2_].chk_Sum.ToString());
-                Fichier_XML_Sys_SetValue("RowScore" + _loopIdx2_.ToString(), _AxeRow.Cat[_loopIdx2_].chk_Score.ToString());
-                Fichier_XML_Sys_SetValue("RowHighlight" + _loopIdx2_.ToString(), _AxeRow.Cat[_loopIdx2_].chk_Highlight.ToString());
-                Fichier_XML_Sys_SetValue("RowSortName" + _loopIdx2_.ToString(), _AxeRow.Cat[_loopIdx2_].cbo_SortName);
-                Fichier_XML_Sys_SetValue("ColSortOrder" + _loopIdx2_.ToString(), _AxeCol.Cat[_loopIdx2_].cbo_SortOrder.ToString());
-                Fichier_XML_Sys_SetValue("RowSortOrder" + _loopIdx2_.ToString(), _AxeRow.Cat[_loopIdx2_].cbo_SortOrder.ToString());
-                Fichier_XML_Sys_SetValue("ColGap" + _loopIdx2_.ToString(), _AxeCol.Cat[_loopIdx2_].Gap.ToString());
+                Fichier_XML_Sys_SetValue("ColField" + i.ToString(), _AxeCol.Cat[i].FieldName);
+                Fichier_XML_Sys_SetValue("RowField" + i.ToString(), _AxeRow.Cat[i].FieldName);
+                Fichier_XML_Sys_SetValue("ColSum" + i.ToString(), _AxeCol.Cat[i].chk_Sum.ToString());
+                Fichier_XML_Sys_SetValue("RowSum" + i.ToString(), _AxeRow.Cat[i].chk_Sum.ToString());
+                Fichier_XML_Sys_SetValue("RowScore" + i.ToString(), _AxeRow.Cat[i].chk_Score.ToString());
+                Fichier_XML_Sys_SetValue("RowHighlight" + i.ToString(), _AxeRow.Cat[i].chk_Highlight.ToString());
+                Fichier_XML_Sys_SetValue("RowSortName" + i.ToString(), _AxeRow.Cat[i].cbo_SortName);
+                Fichier_XML_Sys_SetValue("ColSortOrder" + i.ToString(), _AxeCol.Cat[i].cbo_SortOrder.ToString());
+                Fichier_XML_Sys_SetValue("RowSortOrder" + i.ToString(), _AxeRow.Cat[i].cbo_SortOrder.ToString());
+                Fichier_XML_Sys_SetValue("ColGap" + i.ToString(), _AxeCol.Cat[i].Gap.ToString());
             }
 
             Fichier_XML_Sys_SetValue("SumReportColumns", _Tableau.chk_Sum_C_Report.ToString());
@@ -340,18 +340,18 @@ namespace ReflexClient.Common
         {
             /*Onglet Tableau*/
             _Section = ctCstSectionTableau;
-            for (int _loopIdx2_ = 0; _loopIdx2_ <= 2; _loopIdx2_++)
+            for (int i = 0; i <= 2; i++)
             {
-                _AxeCol.Cat[_loopIdx2_].FieldName = Fichier_XML_Sys_GetValue("ColField" + _loopIdx2_.ToString(), "");
-                _AxeRow.Cat[_loopIdx2_].FieldName = Fichier_XML_Sys_GetValue("RowField" + _loopIdx2_.ToString(), "");
-                _AxeCol.Cat[_loopIdx2_].chk_Sum = bool.Parse(Fichier_XML_Sys_GetValue("ColSum" + _loopIdx2_.ToString(), "False"));
-                _AxeRow.Cat[_loopIdx2_].chk_Sum = bool.Parse(Fichier_XML_Sys_GetValue("RowSum" + _loopIdx2_.ToString(), "False"));
-                _AxeRow.Cat[_loopIdx2_].chk_Score = bool.Parse(Fichier_XML_Sys_GetValue("RowScore" + _loopIdx2_.ToString(), "False"));
-                _AxeRow.Cat[_loopIdx2_].chk_Highlight = bool.Parse(Fichier_XML_Sys_GetValue("RowHighlight" + _loopIdx2_.ToString(), "False"));
-                _AxeRow.Cat[_loopIdx2_].cbo_SortName = Fichier_XML_Sys_GetValue("RowSortName" + _loopIdx2_.ToString(), "");
-                _AxeCol.Cat[_loopIdx2_].cbo_SortOrder = int.Parse(Fichier_XML_Sys_GetValue("ColSortOrder" + _loopIdx2_.ToString(), 0.ToString()));
-                _AxeRow.Cat[_loopIdx2_].cbo_SortOrder = int.Parse(Fichier_XML_Sys_GetValue("RowSortOrder" + _loopIdx2_.ToString(), 0.ToString()));
-                _AxeCol.Cat[_loopIdx2_].Gap = (short)NumericHelper.Val(Fichier_XML_Sys_GetValue("ColGap" + _loopIdx2_.ToString(), "0"));
+                _AxeCol.Cat[i].FieldName = Fichier_XML_Sys_GetValue("ColField" + i.ToString(), "");
+                _AxeRow.Cat[i].FieldName = Fichier_XML_Sys_GetValue("RowField" + i.ToString(), "");
+                _AxeCol.Cat[i].chk_Sum = bool.Parse(Fichier_XML_Sys_GetValue("ColSum" + i.ToString(), "False"));
+                _AxeRow.Cat[i].chk_Sum = bool.Parse(Fichier_XML_Sys_GetValue("RowSum" + i.ToString(), "False"));
+                _AxeRow.Cat[i].chk_Score = bool.Parse(Fichier_XML_Sys_GetValue("RowScore" + i.ToString(), "False"));
+                _AxeRow.Cat[i].chk_Highlight = bool.Parse(Fichier_XML_Sys_GetValue("RowHighlight" + i.ToString(), "False"));
+                _AxeRow.Cat[i].cbo_SortName = Fichier_XML_Sys_GetValue("RowSortName" + i.ToString(), "");
+                _AxeCol.Cat[i].cbo_SortOrder = int.Parse(Fichier_XML_Sys_GetValue("ColSortOrder" + i.ToString(), 0.ToString()));
+                _AxeRow.Cat[i].cbo_SortOrder = int.Parse(Fichier_XML_Sys_GetValue("RowSortOrder" + i.ToString(), 0.ToString()));
+                _AxeCol.Cat[i].Gap = (short)NumericHelper.Val(Fichier_XML_Sys_GetValue("ColGap" + i.ToString(), "0"));
             }
 
             _Tableau.chk_Sum_C_Report = bool.Parse(Fichier_XML_Sys_GetValue("SumReportColumns", "False"));
@@ -484,11 +484,11 @@ namespace ReflexClient.Common
         private void Fichier_XML_Ecrire_Filtres()
         {
             _Section = ctCstSectionTableau;
-            for (int _loopIdx2_ = 0; _loopIdx2_ <= _tab_kvp_txt_filtre.GetUpperBound(0); _loopIdx2_++)
+            for (int i = 0; i <= _tab_kvp_txt_filtre.GetUpperBound(0); i++)
             {
-                if (!string.IsNullOrEmpty(_tab_kvp_txt_filtre[_loopIdx2_].Key))
+                if (!string.IsNullOrEmpty(_tab_kvp_txt_filtre[i].Key))
                 {
-                    Fichier_XML_Sys_SetTriplet(_loopIdx2_.ToString(), _tab_kvp_txt_filtre[_loopIdx2_].Key, _tab_kvp_txt_filtre[_loopIdx2_].Value);
+                    Fichier_XML_Sys_SetTriplet(i.ToString(), _tab_kvp_txt_filtre[i].Key, _tab_kvp_txt_filtre[i].Value);
                 }
             }
         }
@@ -496,10 +496,10 @@ namespace ReflexClient.Common
         private void Fichier_XML_Lire_Filtres()
         {
             _Section = ctCstSectionTableau;
-            for (int _loopIdx2_ = 0; _loopIdx2_ <= _tab_kvp_txt_filtre.GetUpperBound(0); _loopIdx2_++)
+            for (int i = 0; i <= _tab_kvp_txt_filtre.GetUpperBound(0); i++)
             {
-                string[] l_Valeurs = Fichier_XML_Sys_GetTriplet(_loopIdx2_.ToString());
-                _tab_kvp_txt_filtre[_loopIdx2_] = string.IsNullOrEmpty(l_Valeurs[0])
+                string[] l_Valeurs = Fichier_XML_Sys_GetTriplet(i.ToString());
+                _tab_kvp_txt_filtre[i] = string.IsNullOrEmpty(l_Valeurs[0])
                     ? default(KeyValuePair<string, string>)
                     : new KeyValuePair<string, string>(l_Valeurs[0], l_Valeurs[1]);
             }
