@@ -37,7 +37,7 @@ namespace ReflexClient.Common
         /// <summary>
         /// Current Section.
         /// </summary>
-        private string Sectionsp;
+        private string isp_Section;
 
         #endregion
 
@@ -215,7 +215,7 @@ namespace ReflexClient.Common
 
             this.isp_Tableau = new claXMLCubeDocTableau();
 
-            this.Sectionsp = ctSection_Reglages;
+            this.isp_Section = ctSection_Reglages;
             this.isp_Date_Defaut_ISO = DateTimeTools.DateTimeToISO(new DateTime(1900, 1, 1));
 
             shared_cpt_Instance += 1;
@@ -632,7 +632,7 @@ namespace ReflexClient.Common
         private void Ecriture_XML_Info()
         {
             this.isp_Version_Fichier = ctVersionBase;
-            Sectionsp = ctSection_Reglages;
+            isp_Section = ctSection_Reglages;
 
             ReecrireXML_Tab("Version_Fichier", ctVersionBase.ToString());
             string typeDocument = "Cube";
@@ -646,7 +646,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Lecture_XML_Info()
         {
-            Sectionsp = ctSection_Reglages;
+            isp_Section = ctSection_Reglages;
         }
 
         /// <summary>
@@ -654,7 +654,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Ecriture_XML_Onglet_Ouvert()
         {
-            Sectionsp = ctSection_Tableau;
+            isp_Section = ctSection_Tableau;
             ReecrireXML_Tab("Onglet_Ouvert", isp_Onglet_Ouvert.ToString());
         }
 
@@ -663,7 +663,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Lecture_XML_Tableau()
         {
-            Sectionsp = ctSection_Tableau;
+            isp_Section = ctSection_Tableau;
 
             string cle = "Onglet_Ouvert";
             isp_Onglet_Ouvert = int.Parse(Lecture_XML(ref cle, "0"));
@@ -678,7 +678,7 @@ namespace ReflexClient.Common
 
             string cle = "";
 
-            Sectionsp = ctSection_Tableau;
+            isp_Section = ctSection_Tableau;
 
             for (int i = 0; i <= 2; i++)
             {
@@ -786,7 +786,7 @@ namespace ReflexClient.Common
         {
             #region Tableau_Cat_Axe_Base
 
-            Sectionsp = ctSection_Tableau;
+            isp_Section = ctSection_Tableau;
 
             for (int i = 0; i <= 2; i++)
             {
@@ -849,7 +849,7 @@ namespace ReflexClient.Common
         private void Lecture_XML_Graphique()
         {
             string cle = "";
-            Sectionsp = ctSection_Graphique;
+            isp_Section = ctSection_Graphique;
 
             cle = "Id_Type";
             isp_ConfigGraphique.Id_Graphique = (int) NumericHelper.Val(Lecture_XML(ref cle, "0"));
@@ -883,7 +883,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Ecriture_XML_Graphique()
         {
-            Sectionsp = ctSection_Graphique;
+            isp_Section = ctSection_Graphique;
 
             ReecrireXML_Tab("Id_Type", isp_ConfigGraphique.Id_Graphique.ToString());
             ReecrireXML_Tab("Axe_Abscisse", isp_ConfigGraphique.Axe_Abscisse.Code);
@@ -908,7 +908,7 @@ namespace ReflexClient.Common
         private void Ecriture_XML_Print_Settings_Tableau(claXMLCubePrintSettings p_PrintSettings, string prm_Section)
         {
             string cle = "";
-            Sectionsp = prm_Section;
+            isp_Section = prm_Section;
 
             cle = "Landscape";
             ReecrireXML_Tab(cle, p_PrintSettings.Landscape.ToString());
@@ -937,7 +937,7 @@ namespace ReflexClient.Common
         private void Lecture_XML_Print_Settings_Tableau(claXMLCubePrintSettings p_PrintSettings, string prm_Section)
         {
             string cle = "";
-            Sectionsp = prm_Section;
+            isp_Section = prm_Section;
 
             cle = "Landscape";
             p_PrintSettings.Landscape = bool.Parse(Lecture_XML(ref cle, "false"));
@@ -964,7 +964,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void ReecrireXML_Tab(string prm_Cle, string prm_Valeur)
         {
-            isp_XmlManager.SetValue(Sectionsp, prm_Cle, prm_Valeur);
+            isp_XmlManager.SetValue(isp_Section, prm_Cle, prm_Valeur);
         }
 
         /// <summary>
@@ -973,7 +973,7 @@ namespace ReflexClient.Common
         /// <param name="p_List">List of string to treat.</param>
         private void ReecrireXML_Section(ArrayList p_List)
         {
-            isp_XmlManager.SetDataInSection(Sectionsp, p_List);
+            isp_XmlManager.SetDataInSection(isp_Section, p_List);
         }
 
         /// <summary>
@@ -984,7 +984,7 @@ namespace ReflexClient.Common
         /// <param name="prm_Valeur">Second value.</param>
         private void ReecrireXML_Cat(string prm_NomCategorie, string prm_Sous, string prm_Valeur)
         {
-            isp_XmlManager.SetTriplet(Sectionsp, prm_NomCategorie, prm_Sous, prm_Valeur);
+            isp_XmlManager.SetTriplet(isp_Section, prm_NomCategorie, prm_Sous, prm_Valeur);
         }
 
             /// <summary>
@@ -995,7 +995,7 @@ namespace ReflexClient.Common
             /// <returns>value</returns>
             private string Lecture_XML(ref string prm_Cle, string prm_Valeur_Si_Inexistant = "")
         {
-            return isp_XmlManager.GetValue(Sectionsp, prm_Cle, prm_Valeur_Si_Inexistant);
+            return isp_XmlManager.GetValue(isp_Section, prm_Cle, prm_Valeur_Si_Inexistant);
         }
 
         /// <summary>
@@ -1014,7 +1014,7 @@ namespace ReflexClient.Common
             /// <returns>Keys of the section.</returns>
             private ArrayList Lecture_XML()
         {
-            return isp_XmlManager.GetKeysInSection(Sectionsp);
+            return isp_XmlManager.GetKeysInSection(isp_Section);
         }
 
         /// <summary>
@@ -1023,7 +1023,7 @@ namespace ReflexClient.Common
         /// <returns>Data of the section.</returns>
         private ArrayList Lecture_XML_Section()
         {
-            return isp_XmlManager.GetDataInSection(Sectionsp);
+            return isp_XmlManager.GetDataInSection(isp_Section);
         }
 
         /// <summary>
@@ -1033,7 +1033,7 @@ namespace ReflexClient.Common
         /// <returns>List of parameters ( asserted with 3 items )</returns>
         private string[] Lecture_XML_Triplet(ref string prm_Cle)
         {
-            return isp_XmlManager.GetTriplet(Sectionsp, prm_Cle);
+            return isp_XmlManager.GetTriplet(isp_Section, prm_Cle);
         }
 
         #region Methodes XML Instances
@@ -1051,7 +1051,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Ecriture_XML_Mesures()
         {
-            Sectionsp = ctSection_Mesures;
+            isp_Section = ctSection_Mesures;
             foreach (KeyValuePair<string, string> EltDic in ClesFiltres) ReecrireXML_Tab(EltDic.Key, EltDic.Value);
         }
 
@@ -1060,7 +1060,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Lecture_XML_MesuresSelect()
         {
-            Sectionsp = ctSection_MesuresSelect;
+            isp_Section = ctSection_MesuresSelect;
             isp_tab_Mesures = Lecture_XML_Section();
         }
 
@@ -1069,7 +1069,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Ecriture_XML_MesuresSelect()
         {
-            Sectionsp = ctSection_MesuresSelect;
+            isp_Section = ctSection_MesuresSelect;
             ReecrireXML_Section(isp_tab_Mesures);
         }
 
@@ -1078,7 +1078,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Lecture_XML_Sources()
         {
-            Sectionsp = ctSection_Sources;
+            isp_Section = ctSection_Sources;
             isp_tab_sources = Lecture_XML_Section();
         }
 
@@ -1087,7 +1087,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Ecriture_XML_Sources()
         {
-            Sectionsp = ctSection_Sources;
+            isp_Section = ctSection_Sources;
             ReecrireXML_Section(isp_tab_sources);
         }
 
@@ -1101,7 +1101,7 @@ namespace ReflexClient.Common
         private void Lecture_XML_Config_Onglets()
         {
             string cle = "";
-            Sectionsp = ctSection_Configuration;
+            isp_Section = ctSection_Configuration;
 
             switch (isp_TypeCube)
             {
@@ -1162,7 +1162,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Ecriture_XML_Config_Onglets()
         {
-            Sectionsp = ctSection_Configuration;
+            isp_Section = ctSection_Configuration;
 
             switch (isp_TypeCube)
             {
@@ -1211,7 +1211,7 @@ namespace ReflexClient.Common
                 isp_tab_txt_filtre[i] = default(KeyValuePair<string, string>);
             }
 
-            Sectionsp = ctSection_Configuration;
+            isp_Section = ctSection_Configuration;
 
             int Index;
             string Valeurs;
@@ -1237,7 +1237,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Ecriture_XML_Config_Onglets2()
         {
-            Sectionsp = ctSection_Configuration;
+            isp_Section = ctSection_Configuration;
 
             for (int i = 0; i <= tab_txt_filtre.GetUpperBound(0); i++)
             {
@@ -1255,7 +1255,7 @@ namespace ReflexClient.Common
         private void Lecture_XML_Config_Tableau()
         {
             string cle = "";
-            Sectionsp = ctSection_Selection;
+            isp_Section = ctSection_Selection;
 
             cle = "AxeTemporelName";
             isp_ConfigTableau.AxeTemporelName = Lecture_XML(ref cle, isp_ConfigTableau.AxeTemporelName);
@@ -1330,7 +1330,7 @@ namespace ReflexClient.Common
         /// </summary>
         private void Ecriture_XML_Config_Tableau()
         {
-            Sectionsp = ctSection_Selection;
+            isp_Section = ctSection_Selection;
 
             ReecrireXML_Tab("AxeTemporelName", isp_ConfigTableau.AxeTemporelName);
             ReecrireXML_Tab("Numerotation_Jours", isp_ConfigTableau.Numerotation_Jours.ToString());
