@@ -578,7 +578,7 @@ namespace ReflexClient.DataLayer
         public void Construire_SQL_Restriction_Mon_Agenda(ref claRequeteSQL p_requete)
         {
             // Construction de la requete permettant d'obtenir la liste des users accordés
-            string yGran = null;
+            string UsersAccordes = null;
             String Exp = String.Empty;
 
             // Si on a pas la condition de voir tous les agendas
@@ -587,11 +587,11 @@ namespace ReflexClient.DataLayer
                 Exp = String.Format("({0}.id_user_agenda = {1} or {2}.id_user_agenda IS NULL", _oSchemaTable.Alias_Table, _oUserInfo.Id_User, _oSchemaTable.Alias_Table, _oUserInfo.Id_User);
 
                 // construction de la liste
-                yGran = _oUserInfo.Construire_SQL_Users_Partage_Agenda();
+                UsersAccordes = _oUserInfo.Construire_SQL_Users_Partage_Agenda();
 
-                if (!String.IsNullOrWhiteSpace(yGran))
+                if (!String.IsNullOrWhiteSpace(UsersAccordes))
                 {
-                    Exp = Exp + " or " + _oSchemaTable.Alias_Table + ".id_user_agenda in " + yGran;
+                    Exp = Exp + " or " + _oSchemaTable.Alias_Table + ".id_user_agenda in " + UsersAccordes;
                 }
 
                 Exp += ")";
