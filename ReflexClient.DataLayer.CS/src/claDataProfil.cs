@@ -117,8 +117,7 @@ namespace ReflexClient.DataLayer
       }
       _oSQLAdapter_Profil_Champ.SelectText = c.ng("\0", 60742);
       _oSQLAdapter_Profil_Champ.SelectText += c.ng("\0", 62707);
-      CalreVo.Data.claDataAdapter obj2 = _oSQLAdapter_Profil_Champ;
-      obj2.SelectText = obj2.SelectText + c.ng("\0", 58713) + p_Id_Profil.ToString();
+      _oSQLAdapter_Profil_Champ.SelectText = _oSQLAdapter_Profil_Champ.SelectText + c.ng("\0", 58713) + p_Id_Profil.ToString();
       _oSQLAdapter_Profil_Champ.AddTableMappings(c.ng("\0", 63081));
       if (!_oSQLAdapter_Profil_Champ.Fill(p_ds))
       {
@@ -128,8 +127,7 @@ namespace ReflexClient.DataLayer
       p_ds.crmp_profil_champ.Initialise();
       _oSQLAdapter_Profil_Regis.SelectText = c.ng("\0", 60742);
       _oSQLAdapter_Profil_Regis.SelectText += c.ng("\0", 58738);
-      CalreVo.Data.claDataAdapter obj3 = _oSQLAdapter_Profil_Regis;
-      obj3.SelectText = obj3.SelectText + c.ng("\0", 58713) + p_Id_Profil.ToString();
+      _oSQLAdapter_Profil_Regis.SelectText = _oSQLAdapter_Profil_Regis.SelectText + c.ng("\0", 58713) + p_Id_Profil.ToString();
       _oSQLAdapter_Profil_Regis.AddTableMappings(c.ng("\0", 60903));
       if (!_oSQLAdapter_Profil_Regis.Fill(p_ds))
       {
