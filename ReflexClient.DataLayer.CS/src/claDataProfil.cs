@@ -139,7 +139,6 @@ namespace ReflexClient.DataLayer
 
     public bool Update(ref dsProfil1 p_ds)
     {
-      bool result = default(bool);
       f_Raz_Result();
       try
       {
@@ -158,12 +157,12 @@ namespace ReflexClient.DataLayer
           return false;
         }
         f_Catch_Error(_oSQLAdapter_Profil.ErrorMsg, "", c.ng("\0", 63064), "");
-        return result;
+        return false;
       }
       catch (Exception ex)
       {
         f_Catch_Error(ex.Message, "", c.ng("\0", 61995), "");
-        return result;
+        return false;
       }
     }
 
