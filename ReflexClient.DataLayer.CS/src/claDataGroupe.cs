@@ -24,7 +24,7 @@ namespace ReflexClient.DataLayer
     /// </summary>
     internal static class VSDbForeignKey
     {
-        public const string TableMappingssGroup = "crmd_groupe";
+        public const string TableMappingsGroup = "crmd_groupe";
     }
 
     public class claDataGroupe : claDataEntity 
@@ -121,7 +121,7 @@ namespace ReflexClient.DataLayer
             _Adapter_CRUD_Groupe.SelectText += VSDbConvert.DBCommand_From + "crmd_groupe" + " rgr ";
             _Adapter_CRUD_Groupe.SelectText += VSDbConvert.DBCommand_Where + " rgr.id_env = " + _Id_env.ToString();
 
-            _Adapter_CRUD_Groupe.AddTableMappings(VSDbForeignKey.TableMappingssGroup);
+            _Adapter_CRUD_Groupe.AddTableMappings(VSDbForeignKey.TableMappingsGroup);
         }
         #endregion List
 
