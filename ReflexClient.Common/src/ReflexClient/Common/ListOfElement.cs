@@ -38,7 +38,7 @@ namespace ReflexClient.Common
 
             for (lintIndex = 0; lintIndex < this.Count; lintIndex++)
             {
-                if (String.Compare(this[Convert.ToInt32(lintIndex)].Code, p_Code, true) == 0)
+                if (String.Compare(this[lintIndex].Code, p_Code, true) == 0)
                 {
                     lblnContains = true;
 
@@ -59,7 +59,7 @@ namespace ReflexClient.Common
 
             for (lintIndex = 0; lintIndex < this.Count; lintIndex++)
             {
-                if (String.Compare(this[Convert.ToInt32(lintIndex)].Code, p_Code, true) == 0 && String.Compare(this[Convert.ToInt32(lintIndex)].Libelle, p_Libelle, true) == 0)
+                if (String.Compare(this[lintIndex].Code, p_Code, true) == 0 && String.Compare(this[lintIndex].Libelle, p_Libelle, true) == 0)
                 {
                     lblnContains = true;
 
