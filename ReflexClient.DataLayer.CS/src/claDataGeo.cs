@@ -203,7 +203,6 @@ order by cod_departement";
 		public string Get_Libelle_Region(string p_code)
 		{
 			CalreVo.Data.claDataCommand cmd;
-			string code;
 
 			f_Raz_Result();
 
@@ -218,9 +217,7 @@ order by cod_departement";
 			if (cmd.NotFound)
 				return "";
 
-			code =(string) cmd.Result;
-
-			return code;
+			return (string)cmd.Result;
 		}
 
 
