@@ -108,7 +108,6 @@ Partial Public Class claDataERPPrileza
 
 	Public Overrides Function ControleVersionBaseERP(ByVal p_Version_ERP As String, ByRef p_Version_Minimale As String, ByRef p_Version_Maximale As String) As Integer
 
-		Dim CF_res As Integer
 		Dim CF_Version_minimale As String
 		Dim CF_Version_maximale As String
 
@@ -124,9 +123,7 @@ Partial Public Class claDataERPPrileza
 			p_Version_Minimale = cPREFIXE_VERSION_ERP_PRILEZA & p_Version_Minimale.Substring(3)
 		End If
 
-		CF_res = MyBase.ControleVersionBaseERP(p_Version_ERP, CF_Version_minimale, CF_Version_maximale)
-
-		Return CF_res
+		Return MyBase.ControleVersionBaseERP(p_Version_ERP, CF_Version_minimale, CF_Version_maximale)
 
 	End Function
 
