@@ -6,9 +6,9 @@ Partial Public Class VSCube
 
 
     'Calcul d'En-tête cumulatif
-    Private Function FillMeasureColumns(ByVal i As VSCubeHeader, ByVal n As Boolean) As Boolean
+    Private Function FillMeasureColumns(ByVal header As VSCubeHeader, ByVal isPercent As Boolean) As Boolean
 
-        Dim PrepareColumnName As String
+        Dim totalColumnName As String
         Dim InCubeName As String
         Dim idCalc As DataColumn
 
@@ -20,8 +20,8 @@ Partial Public Class VSCube
 
         Dim dictAllTotalSumme As Dictionary(Of String, Double)
 
-        Dim IdxCube As Integer
-        Dim IdxLongdCube As Integer
+        Dim IdxMeasure As Integer
+        Dim IdxRow As Integer
 
         Dim bRenvoi As Boolean
 
@@ -30,62 +30,62 @@ Partial Public Class VSCube
             dictAllTotalSumme = New Dictionary(Of String, Double)
             _filter = ""
 
-            If Not _columnAxis.ContainsHeaderForKeys(i.Calc.OperandA.OperandCodeArray) Then
-                MsgBox(StringCipher.Decode("Niveau inconnu:", 61215) & i.Calc.OperandA.ExtraCode)
+            If Not _columnAxis.ContainsHeaderForKeys(header.Calc.OperandA.OperandCodeArray) Then
+                MsgBox(StringCipher.Decode("Niveau inconnu:", 61215) & header.Calc.OperandA.ExtraCode)
                 bRenvoi = False
                 Exit Do
             End If
 
             'Nom de la colonne du Cube à Totaliser
-            PrepareColumnName = i.Calc.OperandA.ExtraCode
+            totalColumnName = header.Calc.OperandA.ExtraCode
 
-            idCalc = _dataTable2.Columns(i.GetDataColumnKey())
+            idCalc = _dataTable2.Columns(header.GetDataColumnKey())
 
             If _dimension = eCubeDimension.colonne_ Then
-                For IdxCube = 0 To _measures.Count - 1
-                    If Not _measures(IdxCube).IsCalc Then
-                        FilterColumnValue.Add(_measures(IdxCube).CubeName, 0)
+                For IdxMeasure = 0 To _measures.Count - 1
+                    If Not _measures(IdxMeasure).IsCalc Then
+                        FilterColumnValue.Add(_measures(IdxMeasure).CubeName, 0)
 
-                        If n Then
-                            _expression = StringCipher.Decode("", 62619) & CalreVo.Kernel.DatasetTools.PrepareColumnName(PrepareColumnName) & StringCipher.Decode("", 58988)
-                            _filter = StringCipher.Decode("", 63707) & WrapText(_measures(IdxCube).CubeName)
-                            dictAllTotalSumme.Add(_measures(IdxCube).CubeName, CDbl(BuildTable.Compute(_expression, _filter)))
+                        If isPercent Then
+                            _expression = StringCipher.Decode("", 62619) & CalreVo.Kernel.DatasetTools.PrepareColumnName(totalColumnName) & StringCipher.Decode("", 58988)
+                            _filter = StringCipher.Decode("", 63707) & WrapText(_measures(IdxMeasure).CubeName)
+                            dictAllTotalSumme.Add(_measures(IdxMeasure).CubeName, CDbl(BuildTable.Compute(_expression, _filter)))
                         End If
                     End If
                 Next
             Else
                 FilterColumnValue.Add(StringCipher.Decode("", 63239), 0)
 
-                If n Then
-                    _expression = StringCipher.Decode("", 62619) & CalreVo.Kernel.DatasetTools.PrepareColumnName(PrepareColumnName) & StringCipher.Decode("", 58988)
+                If isPercent Then
+                    _expression = StringCipher.Decode("", 62619) & CalreVo.Kernel.DatasetTools.PrepareColumnName(totalColumnName) & StringCipher.Decode("", 58988)
                     _filter = StringCipher.Decode("", 57704)
                     dictAllTotalSumme.Add(StringCipher.Decode("", 63239), CDbl(BuildTable.Compute(_expression, _filter)))
                 End If
             End If
 
-            For IdxLongdCube = 0 To _rowAxis.Count - 1
+            For IdxRow = 0 To _rowAxis.Count - 1
 
-                _DataRow = _dataTable2.Rows.Find(_rowAxis(IdxLongdCube).GetDataRowKey())
+                _DataRow = _dataTable2.Rows.Find(_rowAxis(IdxRow).GetDataRowKey())
 
                 If _DataRow Is Nothing Then
-                    MsgBox(StringCipher.Decode("", 60225) & _rowAxis(IdxLongdCube).GetDataColumnKey())
+                    MsgBox(StringCipher.Decode("", 60225) & _rowAxis(IdxRow).GetDataColumnKey())
                     bRenvoi = False
                     Exit Do
                 End If
 
                 If _dimension = eCubeDimension.colonne_ Then
-                    InCubeName = _rowAxis(IdxLongdCube).MeasureCubeName
+                    InCubeName = _rowAxis(IdxRow).MeasureCubeName
                 Else
                     InCubeName = StringCipher.Decode("", 63239)
                 End If
 
-                If Not _rowAxis(IdxLongdCube).IsCalc OrElse _rowAxis(IdxLongdCube).Calc.Operat = StringCipher.Decode("", 62525) Then
-                    If Not IsDBNull(_DataRow(PrepareColumnName)) Then
-                        FilterColumnValue(InCubeName) += _DataRow(PrepareColumnName)
+                If Not _rowAxis(IdxRow).IsCalc OrElse _rowAxis(IdxRow).Calc.Operat = StringCipher.Decode("", 62525) Then
+                    If Not IsDBNull(_DataRow(totalColumnName)) Then
+                        FilterColumnValue(InCubeName) += _DataRow(totalColumnName)
                     End If
                 End If
 
-                If n Then
+                If isPercent Then
                     If dictAllTotalSumme(InCubeName) = 0 Then
                         _DataRow(idCalc) = 0
                     Else
@@ -164,7 +164,7 @@ Partial Public Class VSCube
     End Sub
 
 
-    Private Function FillCalculatedColumns(ByVal i As VSCubeHeader) As Boolean
+    Private Function FillCalculatedColumns(ByVal header As VSCubeHeader) As Boolean
 
         Dim bRenvoi As Boolean
         Dim IndexColCalcul As Integer
@@ -174,13 +174,13 @@ Partial Public Class VSCube
 
         Do
 
-            If Not TryBuildGroupLabel(i.Index, Filtre) Then
+            If Not TryBuildGroupLabel(header.Index, Filtre) Then
                 bRenvoi = False
                 Exit Do
             End If
 
             ' Récupérer la ligne clef de OperandA
-            RowOperandA = _dataTable2.Rows.Find(i.GetDataRowKey())
+            RowOperandA = _dataTable2.Rows.Find(header.GetDataRowKey())
 
             If (RowOperandA Is Nothing) Then
                 MsgBox(StringCipher.Decode("Erreur de positionnement de la calculée lors du calcul de sous-total", 62534))
@@ -272,27 +272,27 @@ Partial Public Class VSCube
     End Function
 
     'Calcul par la méthode des 100%
-    Private Function ComputePercentChange(ByVal d As Decimal, ByVal f As Decimal) As Decimal
+    Private Function ComputePercentChange(ByVal referenceValue As Decimal, ByVal currentValue As Decimal) As Decimal
 
         Dim CellValue As Decimal
 
-        If d = 0 Then
-            If f = 0 Then
+        If referenceValue = 0 Then
+            If currentValue = 0 Then
                 CellValue = 0
-            ElseIf f >= 0 Then
+            ElseIf currentValue >= 0 Then
                 CellValue = 100
             Else
                 CellValue = -100
             End If
-        ElseIf f = 0 Then
-            If d >= 0 Then
+        ElseIf currentValue = 0 Then
+            If referenceValue >= 0 Then
                 CellValue = -100
             Else
                 CellValue = 100
             End If
         Else
-            CellValue = (f / d - 1) * 100
-            If d < 0 Then
+            CellValue = (currentValue / referenceValue - 1) * 100
+            If referenceValue < 0 Then
                 CellValue = CellValue * -1
             End If
         End If
