@@ -16,12 +16,12 @@ Partial Public Class VSCube
 
 #Region "Interface"
 
-    Private Function FindMeasure(ByVal e_allias As String) As VSCubeMeasure
+    Private Function FindMeasure(ByVal cubeName As String) As VSCubeMeasure
 
         Dim i As Integer
 
         For i = 0 To _measures.Count - 1
-            If _measures(i).CubeName = e_allias Then
+            If _measures(i).CubeName = cubeName Then
                 Return _measures(i)
             End If
         Next
@@ -37,18 +37,18 @@ Partial Public Class VSCube
     Private Function BuildCalcFilter() As String
 
         Dim i As Integer
-        Dim mp_as As String
+        Dim calcFilter As String
 
-        mp_as = ""
+        calcFilter = ""
 
         If _dimension <> Common.eCubeDimension.Row Then
             For i = 0 To _measures.Count - 1
                 If _measures(i).IsCalc = False Then
-                    SqlTools.addOr(mp_as, _measures(i).CubeName & "='X'")
+                    SqlTools.addOr(calcFilter, _measures(i).CubeName & "='X'")
                 End If
             Next
         End If
-        BuildCalcFilter = mp_as
+        BuildCalcFilter = calcFilter
 
     End Function
 
