@@ -17,7 +17,7 @@ Partial Public Class VSCube
 
 #Region "Méthodes privées"
 
-    Private Function ExportGrid(ByVal e As Boolean) As String(,)
+    Private Function ExportGrid(ByVal p_flag_repeter_libelle As Boolean) As String(,)
         Dim Tot_ColCount As Integer
         Dim Tot_RawCount As Integer
 
@@ -49,7 +49,7 @@ Partial Public Class VSCube
         Next
 
         'Libellés de colonnes
-        l_ColExport = _columnAxis.GetExportList(e)
+        l_ColExport = _columnAxis.GetExportList(p_flag_repeter_libelle)
         For i = 0 To l_ColExport.GetUpperBound(0)
             For j = 0 To l_ColExport.GetUpperBound(1)
                 l_Result(i, j + Tot_RawCount) = l_ColExport(i, j)
