@@ -125,7 +125,7 @@ Partial Public Class VSCube
         _dateFieldName = My.Resources.Strings.General_Value_05
         BackgroundColor = Color.FromArgb(&HFFFFDC75)
         TextColor = Color.Black
-        Score2 = New VSCubeScore
+        _score = New VSCubeScore
         DefaultDimension = Common.eCubeDimension.None
         IsLoaded = False
         IsDirty = False

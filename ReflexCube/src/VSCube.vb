@@ -47,7 +47,7 @@ Partial Public Class VSCube
     Private _verticalMargin As Integer ' Marge haute et basse
     Private _horizontalMargin As Integer ' Marge gauche et droite
     Private _dateFieldName As String ' Nom de la colonne "date" dans la cube
-    Private Score2 As VSCubeScore ' Paramètres pour le calcul des scores
+    Private _score As VSCubeScore ' Paramètres pour le calcul des scores
     Private DefaultDimension As eCubeDimension ' Dimension pour les scores
     Private IsLoaded As Boolean ' Scores visibles : Oui/Non
     Private IsDirty As Boolean ' Mise en évidence : Oui/Non
@@ -533,10 +533,10 @@ Partial Public Class VSCube
     <Browsable(False)> _
     Public Property Score() As VSCubeScore
         Get
-            Return Score2
+            Return _score
         End Get
         Set(ByVal value As VSCubeScore)
-            Score2 = value
+            _score = value
         End Set
     End Property
 
