@@ -54,7 +54,7 @@ Partial Public Class ClaAppCubeCommande
 
         '
         If Delete_Record_TableCube Then
-            _Result_Count = CType(_oDataCube, ReflexClient.DataLayer.claDataAccess4).Result_Count
+            _Result_Count = _oDataCube.Result_Count
         Else
             _Result_Count = -1
         End If

@@ -50,8 +50,7 @@ Public Class ClaAppCubePrixrevient
 
         ret = _oDataCube.Delete_Record_TableCube(SQL_, False)
         If ret Then
-            Me._Result_Count = CType(
-                Me._oDataCube, claDataAccess4).Result_Count
+            Me._Result_Count = Me._oDataCube.Result_Count
         Else
             Me._Result_Count = -1
         End If

@@ -164,7 +164,7 @@ Public Class ClaAppCubeProduction : Inherits claAppCubeAbstract
         If ok = False Then
             _Result_Count = -1
         Else
-            _Result_Count = CType(_oDataCube, ReflexClient.DataLayer.claDataAccess4).Result_Count
+            _Result_Count = _oDataCube.Result_Count
         End If
 
         Return ok

@@ -43,7 +43,7 @@ Public Class claAppCubeAchat
             _Result_Count = -1
             Return False
         End If
-        _Result_Count = CType(_oDataCube, ReflexClient.DataLayer.claDataAccess4).Result_Count
+        _Result_Count = _oDataCube.Result_Count
         Return True
     End Function
 

@@ -64,7 +64,7 @@ Public Class ClaAppCubeStacomfac
 			Me._Result_Count = -1			'Pas de lignes supprimees => erreur
 			Return bRet
 		Else
-			Me._Result_Count = CType(Me._oDataCube, claDataAccess4).Result_Count
+			Me._Result_Count = Me._oDataCube.Result_Count
 		End If
 
 		'---           010101010101010101     ---
