@@ -69,8 +69,7 @@ Partial Public Class VSCube
                 End If
             End If
         Next
-        Dim i2 As Integer = (_measures.Count - 1)
-        For i As Integer = 0 To i2
+        For i As Integer = 0 To _measures.Count - 1
             If (Not _measures(i).IsCalc) Then
                 If (Not _dataTable.Columns.Contains(_measures(i).Key.Code)) Then
                     MsgBox("" & _measures(i).Key.Code & "")

@@ -272,8 +272,7 @@ Public Class VSCubeAxisLevel
 #Region "Method"
 
 	Friend Sub InitializeSortState()
-		Dim sDisplayFieldName As String = ""
-		_sortDataColumnKey = sDisplayFieldName
+		_sortDataColumnKey = ""
 		For i As Integer = 0 To 2
 			_sortValue(i) = ""
 			_sortKey(i) = New VSCubeKey

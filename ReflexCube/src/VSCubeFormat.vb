@@ -127,8 +127,7 @@ Partial Public Class VSCubeFormat
     End Property
 
     Public Sub Set_FormatString()
-        Dim v_FCN As String = New String("".PadRight(m_DecimalDigits + 4, Chr(CInt("&H30"))).ToCharArray())
-        m_FormatString = v_FCN
+        m_FormatString = New String("".PadRight(m_DecimalDigits + 4, Chr(CInt("&H30"))).ToCharArray())
 
         '--- gère ici les unités
         If Not m_LeftUnit.Length = 0 Then
