@@ -43,7 +43,7 @@ Partial Public Class VSCube
 
         End With
 
-        If piAxis.Dimension = eCubeDimension.HORIZONTAL AndAlso ColumnLevels(2).IsMeasure Then
+        If piAxis.Dimension = eCubeDimension.Column AndAlso ColumnLevels(2).IsMeasure Then
 
             ' Decode the Calculation Label Source Code
             sSeg = pCalc.Get_CalcName_2Segments()
@@ -89,7 +89,7 @@ Partial Public Class VSCube
             .Group(2).Key.Text = ""
 
             ' Set Calculation Label Tooltip text
-            .Group(0).ToolTipText = .Group(0).Key.GetLabel(eCubeTitleDisplay.DISPLAY_CODE_DESC, False, StringCipher.zd("", 60213))
+            .Group(0).ToolTipText = .Group(0).Key.GetLabel(eCubeTitleDisplay.CodeAndName, False, StringCipher.zd("", 60213))
         End With
     End Sub
 
@@ -143,7 +143,7 @@ Partial Public Class VSCube
 
         End With
 
-        If piAxis.Dimension = eCubeDimension.HORIZONTAL AndAlso (ColumnLevels(2).IsMeasure OrElse ColumnLevels(1).IsMeasure) Then
+        If piAxis.Dimension = eCubeDimension.Column AndAlso (ColumnLevels(2).IsMeasure OrElse ColumnLevels(1).IsMeasure) Then
 
             sMsg = New String() {}
 
@@ -185,7 +185,7 @@ Partial Public Class VSCube
             .Group(0).Key.BuildText("", "", pCalc, pCalc.CalcName, sMsg)
             .Group(1).Key.Text = ""
             .Group(2).Key.Text = ""
-            .Group(0).ToolTipText = .Group(0).Key.GetLabel(eCubeTitleDisplay.DISPLAY_CODE_DESC, False, StringCipher.zd("", 60885))
+            .Group(0).ToolTipText = .Group(0).Key.GetLabel(eCubeTitleDisplay.CodeAndName, False, StringCipher.zd("", 60885))
         End With
     End Sub
 
@@ -233,7 +233,7 @@ Partial Public Class VSCube
 
         sMsg(0) = oCodeKey.Text
 
-        If piAxis.Dimension = eCubeDimension.HORIZONTAL AndAlso ColumnLevels(2).IsMeasure Then
+        If piAxis.Dimension = eCubeDimension.Column AndAlso ColumnLevels(2).IsMeasure Then
 
             ' Decode the Calculation Label Source Code
             sSeg = pMeasure.Get_CalcName_2Segments()
@@ -264,9 +264,9 @@ Partial Public Class VSCube
 
             ' Set the Calculation Label Tooltip
             If pMeasure.UpFieldName.ToUpper() = piAxis.ReportFieldName Then
-                .Group(1).ToolTipText = .Group(1).Key.GetLabel(eCubeTitleDisplay.DISPLAY_CODE_DESC, False, "messages")
+                .Group(1).ToolTipText = .Group(1).Key.GetLabel(eCubeTitleDisplay.CodeAndName, False, "messages")
             Else
-                .Group(1).ToolTipText = piAxis.Level(1).LongName + vbTab + oHeader(1).Key.GetLabel(eCubeTitleDisplay.DISPLAY_CODE_DESC, False, "messages")
+                .Group(1).ToolTipText = piAxis.Level(1).LongName + vbTab + oHeader(1).Key.GetLabel(eCubeTitleDisplay.CodeAndName, False, "messages")
             End If
         End With
     End Sub
@@ -318,7 +318,7 @@ Partial Public Class VSCube
 
         End With
 
-        If piAxis.Dimension = eCubeDimension.HORIZONTAL AndAlso ColumnLevels(2).IsMeasure Then
+        If piAxis.Dimension = eCubeDimension.Column AndAlso ColumnLevels(2).IsMeasure Then
 
             sMsg = New String() {}
 
@@ -350,9 +350,9 @@ Partial Public Class VSCube
             .Group(2).Key.Text = ""
 
             If pCalc.UpFieldName.ToUpper() = piAxis.ReportFieldName Then
-                .Group(1).ToolTipText = .Group(1).Key.GetLabel(eCubeTitleDisplay.DISPLAY_CODE_DESC, False, StringCipher.zd("", 57934))
+                .Group(1).ToolTipText = .Group(1).Key.GetLabel(eCubeTitleDisplay.CodeAndName, False, StringCipher.zd("", 57934))
             Else
-                .Group(1).ToolTipText = piAxis.Level(1).LongName + StringCipher.zd("", 59703) + oHeader(1).Key.GetLabel(eCubeTitleDisplay.DISPLAY_CODE_DESC, False, StringCipher.zd("", 57934))
+                .Group(1).ToolTipText = piAxis.Level(1).LongName + StringCipher.zd("", 59703) + oHeader(1).Key.GetLabel(eCubeTitleDisplay.CodeAndName, False, StringCipher.zd("", 57934))
             End If
         End With
     End Sub

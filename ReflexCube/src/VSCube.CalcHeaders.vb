@@ -264,7 +264,7 @@ nextColumn:
         End Select
 
         Select Case _dimension
-            Case CType(1, eCubeDimension)
+            Case eCubeDimension.Row
                 Select Case True
                     Case Not String.IsNullOrEmpty(_rowAxis(rowIndex).Calc.MeasureCubeName)
                         filter = filter _

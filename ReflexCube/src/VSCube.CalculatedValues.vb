@@ -41,7 +41,7 @@ Partial Public Class VSCube
 
             idCalc = _dataTable2.Columns(header.GetDataColumnKey())
 
-            If _dimension = eCubeDimension.colonne_ Then
+            If _dimension = eCubeDimension.Column Then
                 For IdxMeasure = 0 To _measures.Count - 1
                     If Not _measures(IdxMeasure).IsCalc Then
                         FilterColumnValue.Add(_measures(IdxMeasure).CubeName, 0)
@@ -73,7 +73,7 @@ Partial Public Class VSCube
                     Exit Do
                 End If
 
-                If _dimension = eCubeDimension.colonne_ Then
+                If _dimension = eCubeDimension.Column Then
                     InCubeName = _rowAxis(IdxRow).MeasureCubeName
                 Else
                     InCubeName = StringCipher.Decode("", 63239)

@@ -198,13 +198,13 @@ Partial Public Class VSCube
         With styleCell
             If _rowAxis(row).IsCalc Then
                 If _columnAxis(column).IsCalc Then
-                    useRowStyle = (FocusDimension = eCubeDimension.Rows)
+                    useRowStyle = (FocusDimension = eCubeDimension.Row)
                 Else
                     useRowStyle = True
                 End If
             ElseIf _columnAxis(column).IsCalc Then
                 useRowStyle = False
-            ElseIf _dimension = eCubeDimension.Rows Then
+            ElseIf _dimension = eCubeDimension.Row Then
                 useRowStyle = True
             Else
                 useRowStyle = False

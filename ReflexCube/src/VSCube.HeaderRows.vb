@@ -34,9 +34,9 @@ Partial Public Class VSCube
             bFirstHeaderCol = False
         End If
 
-        iHeaderPositiveCount = IIf(OtherAxis.Dimension = Common.eCubeDimension.Columns, Me._columnAxis.Count, 1)
+        iHeaderPositiveCount = IIf(OtherAxis.Dimension = Common.eCubeDimension.Column, Me._columnAxis.Count, 1)
 
-        iNextValue = IIf(OtherAxis.Dimension = Common.eCubeDimension.Columns, 65, 55)
+        iNextValue = IIf(OtherAxis.Dimension = Common.eCubeDimension.Column, 65, 55)
 
 
         If bPrintOtherRow Then
@@ -211,7 +211,7 @@ Partial Public Class VSCube
 
         If bAskConfirm Then
 
-            Me.BuildState = IIf(OtherAxis.Dimension = Common.eCubeDimension.Columns, 8, 7)
+            Me.BuildState = IIf(OtherAxis.Dimension = Common.eCubeDimension.Column, 8, 7)
 
             If Not ConfirmBuild(Me.BuildState) Then
                 Return False
@@ -278,7 +278,7 @@ Partial Public Class VSCube
             Case Common.eCubeDimension.None
 
 
-                If OtherAxis.Dimension = Common.eCubeDimension.Rows Then
+                If OtherAxis.Dimension = Common.eCubeDimension.Row Then
                     oNewHeader.CopyMeasureStyleAndScore(Me._measures(0))
                 End If
 

@@ -33,10 +33,10 @@ Partial Public Class VSCube
 		For value = 0 To _rowAxis.Count - 1
 
 			IsCalc = False
-			If DefaultDimension = ReflexClient.Common.eCubeDimension.eCubeDimension_row Then
+			If DefaultDimension = ReflexClient.Common.eCubeDimension.Row Then
 				'prevzeti overovaciho flagu, zda se ma scoreBar 
 				IsCalc = Me._rowAxis(value).ScoreVisible
-			ElseIf DefaultDimension = ReflexClient.Common.eCubeDimension.eCubeDimension_column Then
+			ElseIf DefaultDimension = ReflexClient.Common.eCubeDimension.Column Then
 				'jde o jedny data, proto overuji jen jeden zvoleny ukazatel vzhledem k fixnuti sloupce
 				IsCalc = True
 			End If
@@ -62,7 +62,7 @@ Partial Public Class VSCube
 						highlightIntensity = -1
 
 						If IsCalc Then
-							If DefaultDimension = ReflexClient.Common.eCubeDimension.eCubeDimension_column Then
+							If DefaultDimension = ReflexClient.Common.eCubeDimension.Column Then
 								scoreIndex = GetProgressionImageIndex(_rowAxis(value), row, colIndex)
 							Else
 								scoreIndex = GetScoreImageIndex(_columnAxis(colIndex), row)
@@ -78,7 +78,7 @@ Partial Public Class VSCube
 
 							If HighlightProgr Then
 
-								If _dimension = ReflexClient.Common.eCubeDimension.eCubeDimension_column Then
+								If _dimension = ReflexClient.Common.eCubeDimension.Column Then
 									dimName = _rowAxis(value).MeasureCubeName
 									MinusMax = CType(Me._columnAxis(colIndex).Highlight_NegativeMax(dimName), Single)
 									MinusMin = CType(Me._columnAxis(colIndex).Highlight_NegativeMin(dimName), Single)
@@ -93,14 +93,14 @@ Partial Public Class VSCube
 
 #Region "Prepocet hodnot"
 								HgrType = _highlightType
-								If HgrType = ReflexClient.Common.eCubeHighlightType.eCubeHighlightType_Min Then
+								If HgrType = ReflexClient.Common.eCubeHighlightType.BarChart Then
 									If PlusMax > 0 Then
 										ctIntensity = CType(row.Item(dimScoreProg) / PlusMax * 100, Single)
 									Else
 										ctIntensity = 0
 									End If
 
-								ElseIf HgrType = ReflexClient.Common.eCubeHighlightType.eCubeHighlightType_LMM Then
+								ElseIf HgrType = ReflexClient.Common.eCubeHighlightType.Colors Then
 									If row.Item(dimScoreProg) < 0 Then
 										If MinusMin = MinusMax Then
 											If MinusMin > -1 Then
@@ -165,7 +165,7 @@ Partial Public Class VSCube
 		Dim dimScoreProgIndex As Integer
 		Dim dataIndex As Integer
 
-		If header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.eCubeScoreType_progression Then
+		If header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.Progression Then
 
 			dimScoreProgIndex = header.ScoreProgressionIndex
 			If dimScoreProgIndex <= -1 Then
@@ -177,7 +177,7 @@ Partial Public Class VSCube
 
 				headerIndex = header.Score.GetImageIndex(ComputePercentChange(dimScoreProg, dimScore))
 			End If
-		ElseIf header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.eCubeScoreType_value Then
+		ElseIf header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.Value Then
 			dataIndex = header.Index + 12
 			headerIndex = header.Score.GetImageIndex(CType(datarow.Item(dataIndex), Decimal))
 		End If
@@ -198,7 +198,7 @@ Partial Public Class VSCube
 		Dim dataIndex As Integer
 		Dim isVisible As Boolean = Me._columnAxis(colIndex).ScoreVisible
 		If isVisible Then
-			If header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.eCubeScoreType_progression Then
+			If header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.Progression Then
 				dimScoreProgIndex = header.ScoreProgressionIndex
 				If dimScoreProgIndex > -1 Then
 					dataIndex = colIndex + 12
@@ -207,7 +207,7 @@ Partial Public Class VSCube
 					headerIndex = header.Score.GetImageIndex(ComputePercentChange(dimScoreProg, dimScore))
 				End If
 
-			ElseIf header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.eCubeScoreType_value Then
+			ElseIf header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.Value Then
 				dataIndex = colIndex + 12
 				headerIndex = header.Score.GetImageIndex(CType(datarow.Item(dataIndex), Decimal))
 			End If
@@ -238,7 +238,7 @@ Partial Public Class VSCube
 		Me._columnAxis.EditUpdateScoreIndexes()
 		If Me._columnAxis.Count > 1 Then
 
-			If _dimension = ReflexClient.Common.eCubeDimension.eCubeDimension_row Then
+			If _dimension = ReflexClient.Common.eCubeDimension.Row Then
 				Dim MaxIndex As Integer = _columnAxis.Count - 1
 				Dim counter As Integer = 0
 				While counter <= MaxIndex
@@ -281,7 +281,7 @@ Partial Public Class VSCube
 
 		Select Case Me._dimension
 
-			Case ReflexClient.Common.eCubeDimension.eCubeDimension_column
+			Case ReflexClient.Common.eCubeDimension.Column
 				For counter = 0 To Me._measures.Count - 1
 					If Not Me._measures.Item(counter).IsCalc Then
 						résultat = ComputeMeasureValues(header, operation, counter)

@@ -378,7 +378,7 @@ Public Class VSCubeAxisLevel
 
 		Dim sKeyDefinition As String = ""
 		GroupingDimension = Me._dimension
-		TargetDimension = eCubeDimension.Axis1
+		TargetDimension = eCubeDimension.Row
 
 		If GroupingDimension = TargetDimension Then
 

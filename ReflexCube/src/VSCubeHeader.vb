@@ -240,7 +240,7 @@ Partial Public Class VSCubeHeader
 			If p_Group.IsSubGroup = True AndAlso _Axis.NbLevels <= 2 Then
 				Me.Set_Default_Style_Box(p_Group)
 				p_Style = _Axis.Level(p_Group.StyleLevelIndex).Style
-			ElseIf p_Group.LevelIndex = 1 AndAlso _Axis.Dimension = eCubeDimension.row AndAlso _Axis.NbLevels = 2 AndAlso _Axis.Level(2).IsMeasure = True Then
+			ElseIf p_Group.LevelIndex = 1 AndAlso _Axis.Dimension = eCubeDimension.Row AndAlso _Axis.NbLevels = 2 AndAlso _Axis.Level(2).IsMeasure = True Then
 				p_Style = _Axis.Level(0).Style
 			Else
 				p_Style = _Axis.Level(p_Group.LevelIndex).Style
@@ -953,7 +953,7 @@ Partial Public Class VSCubeHeader
 			Else
 				If Me.List_Header(J).Span > 0 Then
 					DrawColumn_Header_Box(Me.List_Header(J).Box, J, LevelRank)
-					If _Axis.Dimension = eCubeDimension.row Then
+					If _Axis.Dimension = eCubeDimension.Row Then
 						If J = 2 Then
 							Me.List_Header(J).Box.BorderVisible = 15
 						Else
