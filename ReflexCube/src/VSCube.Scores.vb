@@ -11,8 +11,8 @@ Partial Public Class VSCube
 	''' </summary>
 	Private Sub BuildRowScores()
 
-		Dim value As Integer
-		Dim IsCalc As Boolean
+		Dim rowIndex As Integer
+		Dim ScoreRow As Boolean
 		Dim MinusMax As Single
 		Dim MinusMin As Single
 		Dim PlusMin As Single
@@ -28,42 +28,42 @@ Partial Public Class VSCube
 		Dim MaxIndex As Integer
 		Dim HgrType As ReflexClient.Common.eCubeHighlightType
 		Dim highlightIntensity As Integer
-		Dim dimScoreProg As Integer
+		Dim dataIndex As Integer
 
-		For value = 0 To _rowAxis.Count - 1
+		For rowIndex = 0 To _rowAxis.Count - 1
 
-			IsCalc = False
+			ScoreRow = False
 			If DefaultDimension = ReflexClient.Common.eCubeDimension.Row Then
 				'prevzeti overovaciho flagu, zda se ma scoreBar 
-				IsCalc = Me._rowAxis(value).ScoreVisible
+				ScoreRow = Me._rowAxis(rowIndex).ScoreVisible
 			ElseIf DefaultDimension = ReflexClient.Common.eCubeDimension.Column Then
 				'jde o jedny data, proto overuji jen jeden zvoleny ukazatel vzhledem k fixnuti sloupce
-				IsCalc = True
+				ScoreRow = True
 			End If
 
-			If Me._rowAxis(value).IsCalc Then
-				HighlightRow = Me._rowAxis(value).Calc.HighlightVisible
+			If Me._rowAxis(rowIndex).IsCalc Then
+				HighlightRow = Me._rowAxis(rowIndex).Calc.HighlightVisible
 			Else
 				HighlightRow = IsDirty
 			End If
 
 			'pokud neni zapnute skore, nebudu vubec zaznamy projizdet
-			If IsCalc OrElse HighlightRow Then
+			If ScoreRow OrElse HighlightRow Then
 				'dohledani aktualne projizdeneho radku
-				row = Me._dataTable2.Rows.Find(CType(_rowAxis(value).GetDataRowKey, Object()))
+				row = Me._dataTable2.Rows.Find(CType(_rowAxis(rowIndex).GetDataRowKey, Object()))
 
 				If row Is Nothing = False Then
 					MaxIndex = Me._columnAxis.Count - 1
 					For colIndex As Integer = 0 To MaxIndex
-						dimScoreProg = colIndex + 12
+						dataIndex = colIndex + 12
 
 						HighlightProgr = False
 						scoreIndex = -1
 						highlightIntensity = -1
 
-						If IsCalc Then
+						If ScoreRow Then
 							If DefaultDimension = ReflexClient.Common.eCubeDimension.Column Then
-								scoreIndex = GetProgressionImageIndex(_rowAxis(value), row, colIndex)
+								scoreIndex = GetProgressionImageIndex(_rowAxis(rowIndex), row, colIndex)
 							Else
 								scoreIndex = GetScoreImageIndex(_columnAxis(colIndex), row)
 							End If
@@ -79,7 +79,7 @@ Partial Public Class VSCube
 							If HighlightProgr Then
 
 								If _dimension = ReflexClient.Common.eCubeDimension.Column Then
-									dimName = _rowAxis(value).MeasureCubeName
+									dimName = _rowAxis(rowIndex).MeasureCubeName
 									MinusMax = CType(Me._columnAxis(colIndex).Highlight_NegativeMax(dimName), Single)
 									MinusMin = CType(Me._columnAxis(colIndex).Highlight_NegativeMin(dimName), Single)
 									PlusMin = CType(Me._columnAxis(colIndex).Highlight_PositiveMin(dimName), Single)
@@ -95,35 +95,35 @@ Partial Public Class VSCube
 								HgrType = _highlightType
 								If HgrType = ReflexClient.Common.eCubeHighlightType.BarChart Then
 									If PlusMax > 0 Then
-										ctIntensity = CType(row.Item(dimScoreProg) / PlusMax * 100, Single)
+										ctIntensity = CType(row.Item(dataIndex) / PlusMax * 100, Single)
 									Else
 										ctIntensity = 0
 									End If
 
 								ElseIf HgrType = ReflexClient.Common.eCubeHighlightType.Colors Then
-									If row.Item(dimScoreProg) < 0 Then
+									If row.Item(dataIndex) < 0 Then
 										If MinusMin = MinusMax Then
 											If MinusMin > -1 Then
 												ctIntensity = 0
-											ElseIf row.Item(dimScoreProg) = MinusMax Then
+											ElseIf row.Item(dataIndex) = MinusMax Then
 												ctIntensity = 100
 											Else
 												ctIntensity = 0
 											End If
 										Else
-											ctIntensity = CType((row.Item(dimScoreProg) - MinusMin) / (MinusMax - MinusMin) * 100, Single)
+											ctIntensity = CType((row.Item(dataIndex) - MinusMin) / (MinusMax - MinusMin) * 100, Single)
 										End If
 									Else
 										If PlusMin = PlusMax Then
 											If PlusMax < 1 Then
 												ctIntensity = 0
-											ElseIf row.Item(dimScoreProg) = PlusMax Then
+											ElseIf row.Item(dataIndex) = PlusMax Then
 												ctIntensity = 100
 											Else
 												ctIntensity = 0
 											End If
 										Else
-											ctIntensity = CType((row.Item(dimScoreProg) - PlusMin) / (PlusMax - PlusMin) * 100, Single)
+											ctIntensity = CType((row.Item(dataIndex) - PlusMin) / (PlusMax - PlusMin) * 100, Single)
 										End If
 									End If
 								Else
