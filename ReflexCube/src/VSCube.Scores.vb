@@ -158,62 +158,62 @@ Partial Public Class VSCube
 	''' </summary>
 	Private Function GetScoreImageIndex(header As VSCubeHeader, datarow As DataRow) As Integer
 
-		Dim headerIndex As Integer = -1
+		Dim imageIndex As Integer = -1
 
-		Dim dimScore As Decimal
-		Dim dimScoreProg As Decimal
-		Dim dimScoreProgIndex As Integer
+		Dim scoreValue As Decimal
+		Dim referenceValue As Decimal
+		Dim progressionIndex As Integer
 		Dim dataIndex As Integer
 
 		If header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.Progression Then
 
-			dimScoreProgIndex = header.ScoreProgressionIndex
-			If dimScoreProgIndex <= -1 Then
-				headerIndex = header.Score.BaseImageIndex
+			progressionIndex = header.ScoreProgressionIndex
+			If progressionIndex <= -1 Then
+				imageIndex = header.Score.BaseImageIndex
 			Else
 				dataIndex = header.Index + 12
-				dimScoreProg = CType(datarow.Item(12 + Me.ColumnAxis(header.Index).ScoreProgressionIndex), Decimal)
-				dimScore = CType(datarow.Item(dataIndex), Decimal)
+				referenceValue = CType(datarow.Item(12 + Me.ColumnAxis(header.Index).ScoreProgressionIndex), Decimal)
+				scoreValue = CType(datarow.Item(dataIndex), Decimal)
 
-				headerIndex = header.Score.GetImageIndex(ComputePercentChange(dimScoreProg, dimScore))
+				imageIndex = header.Score.GetImageIndex(ComputePercentChange(referenceValue, scoreValue))
 			End If
 		ElseIf header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.Value Then
 			dataIndex = header.Index + 12
-			headerIndex = header.Score.GetImageIndex(CType(datarow.Item(dataIndex), Decimal))
+			imageIndex = header.Score.GetImageIndex(CType(datarow.Item(dataIndex), Decimal))
 		End If
 
 
-		Return headerIndex
+		Return imageIndex
 	End Function
 	''' <summary>
 	''' Vyhleda nastavene skore v child axis
 	''' </summary>
 	Private Function GetProgressionImageIndex(header As VSCubeHeader, datarow As DataRow, ByVal colIndex As Integer) As Integer
 
-		Dim headerIndex As Integer = -1
+		Dim imageIndex As Integer = -1
 
-		Dim dimScore As Decimal
-		Dim dimScoreProg As Decimal
-		Dim dimScoreProgIndex As Integer
+		Dim scoreValue As Decimal
+		Dim referenceValue As Decimal
+		Dim progressionIndex As Integer
 		Dim dataIndex As Integer
 		Dim isVisible As Boolean = Me._columnAxis(colIndex).ScoreVisible
 		If isVisible Then
 			If header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.Progression Then
-				dimScoreProgIndex = header.ScoreProgressionIndex
-				If dimScoreProgIndex > -1 Then
+				progressionIndex = header.ScoreProgressionIndex
+				If progressionIndex > -1 Then
 					dataIndex = colIndex + 12
-					dimScoreProg = CType(_dataTable2.Rows(Me._rowAxis(header.Index).ScoreProgressionIndex).Item(dataIndex), Decimal)
-					dimScore = CType(datarow.Item(dataIndex), Decimal)
-					headerIndex = header.Score.GetImageIndex(ComputePercentChange(dimScoreProg, dimScore))
+					referenceValue = CType(_dataTable2.Rows(Me._rowAxis(header.Index).ScoreProgressionIndex).Item(dataIndex), Decimal)
+					scoreValue = CType(datarow.Item(dataIndex), Decimal)
+					imageIndex = header.Score.GetImageIndex(ComputePercentChange(referenceValue, scoreValue))
 				End If
 
 			ElseIf header.Score.ScoreType = ReflexClient.Common.eCubeScoreType.Value Then
 				dataIndex = colIndex + 12
-				headerIndex = header.Score.GetImageIndex(CType(datarow.Item(dataIndex), Decimal))
+				imageIndex = header.Score.GetImageIndex(CType(datarow.Item(dataIndex), Decimal))
 			End If
 		End If
 
-		Return headerIndex
+		Return imageIndex
 	End Function
 
 	''' <summary>
@@ -221,16 +221,16 @@ Partial Public Class VSCube
 	''' </summary>
 	Private Function ApplyHighlightGroups() As Boolean
 
-		Dim text As String = ""
+		Dim operation As String = ""
 
-		text = GetHighlightScope()
+		operation = GetHighlightScope()
 
 		For index As Integer = 0 To _columnAxis.Count - 1
 			If Not Me._columnAxis(index).IsCalc Then
-				SetHighlightBounds(Me._columnAxis(index), text)
+				SetHighlightBounds(Me._columnAxis(index), operation)
 			Else
 				If Me._columnAxis(index).Calc.HighlightVisible = True Then
-					SetHighlightBounds(Me._columnAxis(index), text)
+					SetHighlightBounds(Me._columnAxis(index), operation)
 				End If
 			End If
 		Next
