@@ -1358,7 +1358,7 @@ namespace CalreVo.Sync.Google
 			return CurrentService == p_contexteParam;
 		}
 
-		private bool ClEstInit()
+		private bool GrpContactEstInit()
 		{
 			return m_grpContactEnCours != null;
 		}
@@ -1481,7 +1481,7 @@ namespace CalreVo.Sync.Google
 
 			// Adding, changing and listing contacts require a current group chosen first through
 			// SetCurrentGroupeContact. Without one they return false.
-			if (!ClEstInit())
+			if (!GrpContactEstInit())
 				return c_retOk;
 
 			global::Google.Contacts.Contact c_new = new global::Google.Contacts.Contact();
@@ -1524,7 +1524,7 @@ namespace CalreVo.Sync.Google
 			if (!ContexteEst(eGoogleService.Contact))
 				return c_retOk;
 
-			if (!ClEstInit())
+			if (!GrpContactEstInit())
 				return c_retOk;
 
 			if (PbRecupContactOutDuGoogle(p_claContactModifie.Id, out c_contactTrv))
@@ -1587,7 +1587,7 @@ namespace CalreVo.Sync.Google
 			if (!ContexteEst(eGoogleService.Contact))
 				return false;
 
-			if (!ClEstInit())
+			if (!GrpContactEstInit())
 				return false;
 
 			try
@@ -1599,12 +1599,12 @@ namespace CalreVo.Sync.Google
 				// single request.
 				c_queryContact.NumberToRetrieve = 1000000;
 
-				foreach (global::Google.Contacts.Contact c_ctGg in m_cttRequest.Get<global::Google.Contacts.Contact>(c_queryContact).Entries)
+				foreach (global::Google.Contacts.Contact c_contactGoogle in m_cttRequest.Get<global::Google.Contacts.Contact>(c_queryContact).Entries)
 				{
 					claContact c_clacont;
 					// Contacts that fail to convert are skipped and logged. The method still
 					// returns true.
-					if (m_objConvert.TryReadContact(c_ctGg, out c_clacont, p_idSeulement))
+					if (m_objConvert.TryReadContact(c_contactGoogle, out c_clacont, p_idSeulement))
 						p_listContact.Add(c_clacont);
 					else
 						m_messageLog += m_objConvert.Log;
