@@ -352,7 +352,7 @@ namespace CalreVo.Sync.Outlook_Local
 
         private bool RecupererLevenementNonrecur(out List<CalendarEvent> p_ret_list,out int p_ret_nbErrConv)
         {
-            int v_numDispLoc;
+            int v_numItem;
             bool v_reussi=false;
             p_ret_list = new List<CalendarEvent>();
             p_ret_nbErrConv = 0;
@@ -363,9 +363,9 @@ namespace CalreVo.Sync.Outlook_Local
                 // from 1.
                 Items v_restrItems = this.mFolderCalendActuel.Items.Restrict(v_filtre);
                 Microsoft.Office.Interop.Outlook.AppointmentItem v_appointItem;
-                for (v_numDispLoc = 1; v_numDispLoc <= v_restrItems.Count; v_numDispLoc++)
+                for (v_numItem = 1; v_numItem <= v_restrItems.Count; v_numItem++)
                 {
-                    v_appointItem = (Microsoft.Office.Interop.Outlook.AppointmentItem)v_restrItems[v_numDispLoc];
+                    v_appointItem = (Microsoft.Office.Interop.Outlook.AppointmentItem)v_restrItems[v_numItem];
                     // A conversion failure only increments the error count. The item is skipped
                     // and the loop goes on.
                     this.ConvOutClaEvtEtAjouterEvtOuListeErr(v_appointItem, v_appointItem.GlobalAppointmentID, ref p_ret_list, ref p_ret_nbErrConv);
@@ -382,7 +382,7 @@ namespace CalreVo.Sync.Outlook_Local
 
         private bool RecupererLevenementRecur(out List<CalendarEvent> p_ret_list,out int p_ret_nbErrConv)
         {
-            int v_numDispLoc;
+            int v_numItem;
             bool v_reussi = false;
             p_ret_list = new List<CalendarEvent>();
             p_ret_nbErrConv = 0;
@@ -394,10 +394,10 @@ namespace CalreVo.Sync.Outlook_Local
             try
             {
                 Items v_restrItems = this.mFolderCalendActuel.Items.Restrict(v_filtre);
-                for (v_numDispLoc = 1; v_numDispLoc <= v_restrItems.Count; v_numDispLoc++)
+                for (v_numItem = 1; v_numItem <= v_restrItems.Count; v_numItem++)
                 {
                     
-                    Microsoft.Office.Interop.Outlook.AppointmentItem v_appointItem = (Microsoft.Office.Interop.Outlook.AppointmentItem)v_restrItems[v_numDispLoc];
+                    Microsoft.Office.Interop.Outlook.AppointmentItem v_appointItem = (Microsoft.Office.Interop.Outlook.AppointmentItem)v_restrItems[v_numItem];
                     // The horizon end is pushed one day forward so that the last day of the
                     // horizon is included in the occurrence calculation.
                     this.RecupererOccurrencesDansHorizon(v_appointItem, v_finHorizonLocal.AddDays(1.0), out List<Tuple<AppointmentItem, DateTime>> v_occurrences);
