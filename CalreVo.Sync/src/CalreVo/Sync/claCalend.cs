@@ -55,7 +55,7 @@ namespace CalreVo.Sync
         {
             // Format text comes from the string table; it takes identifier, name and principal
             // flag in that order.
-            return string.Format(StringTable.sj(6642), (object)m_id, (object)m_nom, (object)m_estPrincipal);
+            return string.Format(StringTable.sj(6642), m_id, m_nom, m_estPrincipal);
         }
     }
 }

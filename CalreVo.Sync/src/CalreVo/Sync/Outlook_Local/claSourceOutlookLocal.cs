@@ -195,7 +195,7 @@ namespace CalreVo.Sync.Outlook_Local
                         // Opening the configured calendar by its id can throw. Connection then
                         // fails, but the category check below still runs.
                         Folder v_folderCalend = (Microsoft.Office.Interop.Outlook.Folder)this.mApplication.GetNamespace("MAPI").GetFolderFromID(this.mCalendActuel.IdCalend, Type.Missing);
-                        this.mFolderCalendActuel = (Folder)v_folderCalend;
+                        this.mFolderCalendActuel = v_folderCalend;
                     }
                     catch (System.Exception v_ex)
                     {
@@ -2385,7 +2385,7 @@ namespace CalreVo.Sync.Outlook_Local
             try
             {
                 // Only user items of the current contacts folder are listed.
-                Table v_table = ((MAPIFolder)this.mFolderContactActuel).GetTable(null, OlTableContents.olUserItems);
+                Table v_table = this.mFolderContactActuel.GetTable(null, OlTableContents.olUserItems);
                 p_ret_table = v_table;
                 if (!p_idSeulement)
                 {
