@@ -1236,15 +1236,13 @@ internal class ContactCalendarSync
         if (!DateTypeOccurrence)
         {
 
-            var startDateTime = Convert.ToDateTime(DateDeb);
-            var endDateTime = Convert.ToDateTime(DateFin);
 
 
             //indique la date de début
 
 
             var DebutRDV = new EventDateTime();
-            DebutRDV.DateTime = startDateTime;
+            DebutRDV.DateTime = DateDeb;
             EvtGd.Start = DebutRDV;
 
 
@@ -1257,7 +1255,7 @@ internal class ContactCalendarSync
 
             var FinRDV = new EventDateTime();
             EvtGd.End = FinRDV;
-            FinRDV.DateTime = endDateTime;
+            FinRDV.DateTime = DateFin;
             EvtGd.End.TimeZone = "Europe/Paris";
 
 

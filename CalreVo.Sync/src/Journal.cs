@@ -245,7 +245,6 @@ internal class Journal
   {
     int _cptProps;
     string _indent;
-    object _objetColl;
 
     var _sRetour = new StringBuilder();
 
@@ -290,8 +289,7 @@ internal class Journal
             {
               int _iIndex = 0;
               string _sIndexItem = null;
-              foreach (var _objetColl_loopVariable in ((System.Collections.ICollection)_objet)) {
-                _objetColl = _objetColl_loopVariable;
+              foreach (var _objetColl in ((System.Collections.ICollection)_objet)) {
                 _sIndexItem = String.Format("{0}[{1}]", _propInfos[_cptProps].Name, _iIndex);
                 // Collection items are indented one level deeper than their property and described
                 // two levels deeper.
