@@ -36,9 +36,9 @@ Public Class claAppCubedevis
     Public Overrides Function Delete_Record_TableCube(ByVal p_datarow As DataRow,
                                                        Optional ByVal p_Delete_Aussi_Table_Jumelle As Boolean = False) As Boolean
 
-        Dim myLog As String = StringCipher.zd("", 63144) & p_datarow(StringCipher.zd("", 62954)) & StringCipher.zd("", 62263) & p_datarow(StringCipher.zd("", 57515))
+        Dim loWhere As String = StringCipher.zd("", 63144) & p_datarow(StringCipher.zd("", 62954)) & StringCipher.zd("", 62263) & p_datarow(StringCipher.zd("", 57515))
         Dim loSuccess As Boolean
-        loSuccess = _oDataCube.Delete_Record_TableCube(myLog, False)
+        loSuccess = _oDataCube.Delete_Record_TableCube(loWhere, False)
         If loSuccess = False Then
             _Result_Count = -1
             Return loSuccess
