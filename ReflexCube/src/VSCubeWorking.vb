@@ -309,7 +309,7 @@ Public Class VSCubeItemList
     Public Sub BuildText(ByVal p_FirstLevelIndex As Integer, ByVal p_LastLevelIndex As Integer)
 
         Dim refVal As String = ""
-        Dim l_test As Boolean
+        Dim l_LabelsDiffer As Boolean
         Dim l_index As New List(Of Integer)
 
         Dim l_FirstLabelSetted As Boolean = True
@@ -329,7 +329,7 @@ Public Class VSCubeItemList
             For i As Integer = 0 To l_LabelMaxCount
 
                 l_FirstLabelSetted = True
-                l_test = False
+                l_LabelsDiffer = False
 
                 '-------------------------------------------------
                 'cerca se c'è un'etichetta di inizio colonna
@@ -344,7 +344,7 @@ Public Class VSCubeItemList
                     End If
 
                     If Not refVal = l_item.Labels.Item(i) Then
-                        l_test = True
+                        l_LabelsDiffer = True
                         Exit For
                     End If
 
@@ -353,7 +353,7 @@ Public Class VSCubeItemList
                 '-------------------------------------------------
                 'se non è stata trovata un'etichetta comune (te pareva)...
                 '-------------------------------------------------
-                If l_test Then
+                If l_LabelsDiffer Then
                     l_index.Add(i)
                 End If
 
