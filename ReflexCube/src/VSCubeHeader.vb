@@ -171,30 +171,30 @@ Partial Public Class VSCubeHeader
 	End Sub
 
 	Private Sub BuildTitleValues(ByVal p_Collection As List(Of VSCubeHeaderGroup), ByVal p_Index As Integer, ByVal p_TitleDisplay As eCubeTitleDisplay, ByVal p_FlagDates As Boolean)
-		Dim FieldName As String
-		Dim FieldValue As String
+		Dim LineBreak As String
+		Dim SegmentText As String
 		Dim MinIndex As Integer
 		Dim SegmentIndex As Integer
-		Dim MaxIndexOfLabel As Boolean
+		Dim IsLastSegment As Boolean
 		SegmentIndex = -1
 		If _Axis.Dimension = eCubeDimension.Row Then
-			FieldName = " "
+			LineBreak = " "
 		Else
-			FieldName = vbNewLine
+			LineBreak = vbNewLine
 		End If
 		MinIndex = p_Collection.Item(p_Index).SplitLevelIndex
 		If MinIndex = -1 Then
-			p_Collection.Item(p_Index).Text = p_Collection.Item(p_Index).Key.GetLabel(p_TitleDisplay, p_FlagDates, FieldName)
+			p_Collection.Item(p_Index).Text = p_Collection.Item(p_Index).Key.GetLabel(p_TitleDisplay, p_FlagDates, LineBreak)
 			Return
 		End If
 		SegmentIndex = p_Index - MinIndex
 		If p_Index = p_Collection.Count - 1 Then
-			MaxIndexOfLabel = True
+			IsLastSegment = True
 		Else
-			MaxIndexOfLabel = p_Collection.Item(p_Index + 1).SplitLevelIndex = -1
+			IsLastSegment = p_Collection.Item(p_Index + 1).SplitLevelIndex = -1
 		End If
-		FieldValue = p_Collection.Item(MinIndex).Key.GetLabelSegment(p_TitleDisplay, p_FlagDates, FieldName, SegmentIndex, MaxIndexOfLabel)
-		p_Collection.Item(p_Index).Text = FieldValue
+		SegmentText = p_Collection.Item(MinIndex).Key.GetLabelSegment(p_TitleDisplay, p_FlagDates, LineBreak, SegmentIndex, IsLastSegment)
+		p_Collection.Item(p_Index).Text = SegmentText
 	End Sub
 
 	Private Sub DrawColumn_Header_Box(ByVal x_Box As VSCubeBox, ByVal p_groupIndex As Integer, ByVal p_rowIndex As Integer)
@@ -234,20 +234,20 @@ Partial Public Class VSCubeHeader
 	End Sub
 
 	Public Sub Set_Color_Box(ByRef p_Box As VSCubeHeaderBox, ByRef p_Group As VSCubeHeaderGroup)
-		Dim p_Style As VSCubeStyle
+		Dim LevelStyle As VSCubeStyle
 
 		If Me._IsLevelCalc = False OrElse Me._Calc.Level > p_Group.LevelIndex Then
 			If p_Group.IsSubGroup = True AndAlso _Axis.NbLevels <= 2 Then
 				Me.Set_Default_Style_Box(p_Group)
-				p_Style = _Axis.Level(p_Group.StyleLevelIndex).Style
+				LevelStyle = _Axis.Level(p_Group.StyleLevelIndex).Style
 			ElseIf p_Group.LevelIndex = 1 AndAlso _Axis.Dimension = eCubeDimension.Row AndAlso _Axis.NbLevels = 2 AndAlso _Axis.Level(2).IsMeasure = True Then
-				p_Style = _Axis.Level(0).Style
+				LevelStyle = _Axis.Level(0).Style
 			Else
-				p_Style = _Axis.Level(p_Group.LevelIndex).Style
+				LevelStyle = _Axis.Level(p_Group.LevelIndex).Style
 			End If
-			p_Box.BackColor = p_Style.BackColor
+			p_Box.BackColor = LevelStyle.BackColor
 			If _Axis.Level(p_Group.LevelIndex).IsFiltered = False Then
-				p_Box.ForeColor = p_Style.ForeColor
+				p_Box.ForeColor = LevelStyle.ForeColor
 			Else
 				p_Box.ForeColor = Color.Blue
 			End If
@@ -849,11 +849,11 @@ Partial Public Class VSCubeHeader
 	End Function
 
 	Friend Function FindBox(ByVal p_LevelIndex As Integer, ByVal p_RowIndex As Integer) As VSCubeHeaderBox
-		Dim FindHeader As VSCubeHeaderBox = Nothing
+		Dim FoundBox As VSCubeHeaderBox = Nothing
 		For Each h As VSCubeHeaderGroup In Me.List_Header
-			FindHeader = h.FindBox(p_LevelIndex, p_RowIndex)
-			If FindHeader Is Nothing = False Then
-				Return FindHeader
+			FoundBox = h.FindBox(p_LevelIndex, p_RowIndex)
+			If FoundBox Is Nothing = False Then
+				Return FoundBox
 			End If
 		Next
 		Return Nothing
