@@ -10,7 +10,7 @@ Partial Public Class VSCubeAxis
         Get
             Dim v_Count As Integer = 0
             For v_LevelIndex As Integer = FirstLevelndex To 2
-                v_Count += Math.Max(1, p_Level(v_LevelIndex).NbSubLevels)
+                v_Count += Math.Max(1, m_Level(v_LevelIndex).NbSubLevels)
             Next
             Return v_Count
         End Get
@@ -21,7 +21,7 @@ Partial Public Class VSCubeAxis
     ''' égalisé avec ceux de sa mesure ou de son groupe.
     ''' </summary>
     Friend Sub EditUpdateScoreIndexes()
-        For Each v_Header As VSCubeHeader In p_HeaderList
+        For Each v_Header As VSCubeHeader In m_HeaderList
             v_Header.Highlight_IsEqualized = False
         Next
     End Sub
@@ -37,13 +37,13 @@ Partial Public Class VSCubeAxis
         Dim v_Item As VSCubeItem
         Dim v_Keys As Dictionary(Of String, String) = BuildMeasureLabelMap(p_LastLevelIndex, p_MeasureList)
 
-        For Each v_Header As VSCubeHeader In p_HeaderList
+        For Each v_Header As VSCubeHeader In m_HeaderList
             If Not v_Header.Visible Then Continue For
             If v_Header.IsCalc AndAlso Not v_Header.Calc.IsVisibleInGraph Then Continue For
             For Each v_Key As KeyValuePair(Of String, String) In v_Keys
                 If v_Header.IsLevelCalc AndAlso v_Header.Calc.IsReportTotal AndAlso v_Header.MeasureCubeName = v_Key.Key Then
                     v_Item = New VSCubeItem
-                    v_Item.Text = p_Cube.GetCondensedMeasureName(v_Key.Key)
+                    v_Item.Text = m_Cube.GetCondensedMeasureName(v_Key.Key)
                     v_Item.Code = v_Header.Group(p_LastLevelIndex).Key.Code
                     v_List.Items.Add(v_Item)
                 End If
@@ -68,7 +68,7 @@ Partial Public Class VSCubeAxis
         Dim v_IgnoreMeasures As Boolean
         Dim v_Add As Boolean
 
-        If Not p_IgnorerAutres Then v_OtherIndex = p_OtherRowIndex
+        If Not p_IgnorerAutres Then v_OtherIndex = m_OtherRowIndex
 
         If p_Grouper AndAlso FirstLevelndex < 2 Then
             v_FirstLevel = FirstLevelndex + 1
@@ -80,8 +80,8 @@ Partial Public Class VSCubeAxis
         v_Keys = BuildMeasureLabelMap(p_LastLevelIndex, p_MeasureList)
         v_IgnoreMeasures = v_FirstLevel < p_LastLevelIndex AndAlso p_MeasureList.Count = 1
 
-        For v_r As Integer = 0 To p_HeaderList.Count - 1
-            With p_HeaderList(v_r)
+        For v_r As Integer = 0 To m_HeaderList.Count - 1
+            With m_HeaderList(v_r)
                 If Not .Visible Then Continue For
                 If .IsCalc AndAlso Not .Calc.IsVisibleInGraph Then Continue For
 
@@ -91,7 +91,7 @@ Partial Public Class VSCubeAxis
                     Else
                         v_Add = .Group(p_LastLevelIndex + 1).Key.Code = v_Key.Value OrElse v_r = v_OtherIndex
                     End If
-                    If v_Add AndAlso p_Cube.MeasureDimension = p_Dimension Then
+                    If v_Add AndAlso m_Cube.MeasureDimension = m_Dimension Then
                         v_Add = .MeasureCubeName = v_Key.Key
                     End If
                     If Not v_Add Then Continue For
@@ -121,13 +121,13 @@ Partial Public Class VSCubeAxis
     ''' <summary>Clés distinctes d'un niveau dans la table du cube, dans l'ordre des codes.</summary>
     Private Function GetLevelKeys(ByVal p_LevelIndex As Integer) As ArrayList
         Dim v_List As New ArrayList
-        Dim v_FieldName As String = p_Level(p_LevelIndex).FieldName
-        Dim v_DisplayFieldName As String = p_Level(p_LevelIndex).DisplayFieldName
+        Dim v_FieldName As String = m_Level(p_LevelIndex).FieldName
+        Dim v_DisplayFieldName As String = m_Level(p_LevelIndex).DisplayFieldName
         Dim v_Previous As Object = Nothing
         Dim v_First As Boolean = True
         Dim v_Key As VSCubeKey
 
-        For Each v_Row As DataRow In p_Cube.CubeTable.Select("", "[" & v_FieldName & "]")
+        For Each v_Row As DataRow In m_Cube.CubeTable.Select("", "[" & v_FieldName & "]")
             If v_First OrElse Not AreValuesEqual(v_Previous, v_Row(v_FieldName)) Then
                 v_Key = New VSCubeKey
                 If Not IsDBNull(v_Row(v_FieldName)) Then v_Key.Code = CStr(v_Row(v_FieldName)).TrimEnd()
@@ -151,15 +151,15 @@ Partial Public Class VSCubeAxis
         Dim v_Pair() As VSCubeKey
         Dim v_Levels() As Integer = {p_LevelIndex1, p_LevelIndex2}
 
-        For Each v_Row As DataRow In p_Cube.CubeTable.Select("", "[" & p_Level(p_LevelIndex1).FieldName & "], [" & p_Level(p_LevelIndex2).FieldName & "]")
+        For Each v_Row As DataRow In m_Cube.CubeTable.Select("", "[" & m_Level(p_LevelIndex1).FieldName & "], [" & m_Level(p_LevelIndex2).FieldName & "]")
             v_Pair = New VSCubeKey(1) {}
             For v_i As Integer = 0 To 1
                 v_Pair(v_i) = New VSCubeKey
-                If Not IsDBNull(v_Row(p_Level(v_Levels(v_i)).FieldName)) Then
-                    v_Pair(v_i).Code = CStr(v_Row(p_Level(v_Levels(v_i)).FieldName)).TrimEnd()
+                If Not IsDBNull(v_Row(m_Level(v_Levels(v_i)).FieldName)) Then
+                    v_Pair(v_i).Code = CStr(v_Row(m_Level(v_Levels(v_i)).FieldName)).TrimEnd()
                 End If
-                If p_Level(v_Levels(v_i)).DisplayFieldName.Length > 0 AndAlso Not IsDBNull(v_Row(p_Level(v_Levels(v_i)).DisplayFieldName)) Then
-                    v_Pair(v_i).Text = CStr(v_Row(p_Level(v_Levels(v_i)).DisplayFieldName)).TrimEnd()
+                If m_Level(v_Levels(v_i)).DisplayFieldName.Length > 0 AndAlso Not IsDBNull(v_Row(m_Level(v_Levels(v_i)).DisplayFieldName)) Then
+                    v_Pair(v_i).Text = CStr(v_Row(m_Level(v_Levels(v_i)).DisplayFieldName)).TrimEnd()
                 End If
             Next
             If v_Seen.Add(v_Pair(0).Code & vbNullChar & v_Pair(1).Code) Then
@@ -172,8 +172,8 @@ Partial Public Class VSCubeAxis
 
     ''' <summary>Ajoute une ligne par clé obligatoire du niveau 2, sous les clés des niveaux 0 et 1.</summary>
     Private Sub AddRowsFromRequiredLevel2Keys(ByVal p_Key0 As VSCubeKey, ByVal p_Key1 As VSCubeKey)
-        For v_i As Integer = 0 To p_Level(2).RequiredKeys.Count - 1
-            AddRequiredRow(p_Key0, p_Key1, CType(p_Level(2).RequiredKeys(v_i).Clone(), VSCubeKey))
+        For v_i As Integer = 0 To m_Level(2).RequiredKeys.Count - 1
+            AddRequiredRow(p_Key0, p_Key1, CType(m_Level(2).RequiredKeys(v_i).Clone(), VSCubeKey))
         Next
     End Sub
 

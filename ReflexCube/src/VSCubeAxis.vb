@@ -7,120 +7,120 @@ Imports VSKernel10
 ''' Classe définissant un axe du VSCube
 ''' </summary>
 Partial Public Class VSCubeAxis
-    Private p_Cube As VSCube
+    Private m_Cube As VSCube
 
 #Region "Variables de dimensionnement de l'axe (Valorisées par VSCubeAxisLevel)"
     ''' <summary>
     ''' Nombre de Colonnes visibles
     ''' </summary>
-    Private p_VisibleCount As Integer
+    Private m_VisibleCount As Integer
 
     ''' <summary>
     ''' Nombre maximum de colonnes visibles
     ''' </summary>
-    Private p_MaxCount As Integer
+    Private m_MaxCount As Integer
 
 #End Region
 
-    Private p_HeaderList As List(Of VSCubeHeader)
+    Private m_HeaderList As List(Of VSCubeHeader)
 
-    Private p_Level() As VSCubeAxisLevel
+    Private m_Level() As VSCubeAxisLevel
 
     ''' <summary>
     ''' Dimension à laquelle est associé l'axe
     ''' </summary>
-    Private p_Dimension As Common.eCubeDimension
+    Private m_Dimension As Common.eCubeDimension
 
     ''' <summary>
     ''' Abscisse du coin supérieur gauche de l'axe
     ''' </summary>
-    Private p_LeftX As Integer
+    Private m_LeftX As Integer
 
     ''' <summary>
     ''' Ordonnée du coin supérieur gauche de l'axe
     ''' </summary>
-    Private p_TopY As Integer
+    Private m_TopY As Integer
 
     ''' <summary>
     ''' Nombre de niveaux de l'axe
     ''' </summary>
-    Private p_NbLevels As Integer
+    Private m_NbLevels As Integer
 
     ''' <summary>
     ''' Hauteur de l'axe
     ''' </summary>
-    Private p_Height As Integer
+    Private m_Height As Integer
 
     ''' <summary>
     ''' Largeur de l'axe
     ''' </summary>
-    Private p_Width As Integer
+    Private m_Width As Integer
 
     ''' <summary>
     ''' Index de la colonne de classement
     ''' </summary>
-    Private p_RankingIndex As Integer
+    Private m_RankingIndex As Integer
 
     ''' <summary>
     ''' Index de la première colonne Somme
     ''' </summary>
-    Private p_ReportSumFirstIndex As Integer
+    Private m_ReportSumFirstIndex As Integer
 
     ''' <summary>
     ''' Index de la ligne supérieure
     ''' </summary>
-    Private p_TopRowIndex As Integer
+    Private m_TopRowIndex As Integer
 
     ''' <summary>
     ''' Index de la ligne des cumuls autres
     ''' </summary>
-    Private p_OtherRowIndex As Integer
+    Private m_OtherRowIndex As Integer
 
     ''' <summary>
     ''' Flag indiquant si les données autres doivent être affichés. Non sauvegardée.
     ''' </summary>
-    Private p_OtherRowVisible As Boolean
+    Private m_OtherRowVisible As Boolean
 
 #Region "Variables servant au détail de colonnes"
 
     ''' <summary>
     ''' Liste des zones affichant le texte (rectangles) sur chaque BackBuffer (0 = BackBuffer gauche, 1 = BackBuffer droit)
     ''' </summary>
-    Private p_CubeHeaderBoxes() As VSCubeHeaderBox = New VSCubeHeaderBox(1) {} 'Au maximum 2 BackBuffers
+    Private m_CubeHeaderBoxes() As VSCubeHeaderBox = New VSCubeHeaderBox(1) {} 'Au maximum 2 BackBuffers
 
-    Private p_NbVisibleBox() As Integer
+    Private m_NbVisibleBox() As Integer
 #End Region
 
     ''' <summary>
     ''' Nom de champ de reporting de l'axe
     ''' </summary>
-    Private p_ReportFieldName As String
+    Private m_ReportFieldName As String
 
     Friend Sub New(ByVal p_Cube As VSCube, ByVal p_Dimension As Common.eCubeDimension)
         MyBase.New()
 
-        p_NbVisibleBox = New Integer(1) {}
-        Me.p_Cube = p_Cube
-        Me.p_Dimension = p_Dimension
-        p_HeaderList = New List(Of VSCubeHeader)
-        p_Level = New VSCubeAxisLevel() {}  'Aucun niveau par défaut
-        p_NbLevels = 0
-        p_LeftX = 0
-        p_TopY = 0
-        p_Height = 0
-        p_Width = 0
-        p_VisibleCount = 0
-        p_MaxCount = 0
-        p_ReportSumFirstIndex = -1
-        p_TopRowIndex = -1
-        p_OtherRowIndex = -1
-        p_RankingIndex = -1
-        p_OtherRowVisible = True
+        m_NbVisibleBox = New Integer(1) {}
+        Me.m_Cube = p_Cube
+        Me.m_Dimension = p_Dimension
+        m_HeaderList = New List(Of VSCubeHeader)
+        m_Level = New VSCubeAxisLevel() {}  'Aucun niveau par défaut
+        m_NbLevels = 0
+        m_LeftX = 0
+        m_TopY = 0
+        m_Height = 0
+        m_Width = 0
+        m_VisibleCount = 0
+        m_MaxCount = 0
+        m_ReportSumFirstIndex = -1
+        m_TopRowIndex = -1
+        m_OtherRowIndex = -1
+        m_RankingIndex = -1
+        m_OtherRowVisible = True
 
         If p_Dimension = Common.eCubeDimension.Column Then
-            p_ReportFieldName = StringCipher.Decode("", 60254)
+            m_ReportFieldName = StringCipher.Decode("", 60254)
         Else
-            p_ReportFieldName = StringCipher.Decode("", 62774)
+            m_ReportFieldName = StringCipher.Decode("", 62774)
         End If
     End Sub
 
@@ -129,7 +129,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Default Public ReadOnly Property Items(ByVal p_intIndex As Integer) As VSCubeHeader
         Get
-            Return p_HeaderList(p_intIndex)
+            Return m_HeaderList(p_intIndex)
         End Get
     End Property
 
@@ -138,7 +138,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public ReadOnly Property Headers() As List(Of VSCubeHeader)
         Get
-            Return p_HeaderList
+            Return m_HeaderList
         End Get
     End Property
 
@@ -147,7 +147,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public ReadOnly Property Count() As Integer
         Get
-            Return p_HeaderList.Count
+            Return m_HeaderList.Count
         End Get
     End Property
 
@@ -157,7 +157,7 @@ Partial Public Class VSCubeAxis
     <Global.System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
     Public ReadOnly Property FirstLevelndex() As Integer
         Get
-            Return 3 - p_NbLevels
+            Return 3 - m_NbLevels
         End Get
     End Property
 
@@ -166,7 +166,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public ReadOnly Property Cube() As VSCube
         Get
-            Return p_Cube
+            Return m_Cube
         End Get
     End Property
 
@@ -175,7 +175,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public ReadOnly Property Dimension() As Common.eCubeDimension
         Get
-            Return p_Dimension
+            Return m_Dimension
         End Get
     End Property
 
@@ -184,7 +184,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public ReadOnly Property ReportFieldName() As String
         Get
-            Return p_ReportFieldName
+            Return m_ReportFieldName
         End Get
     End Property
 
@@ -193,7 +193,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public ReadOnly Property ReportSumFirstIndex() As Integer
         Get
-            Return p_ReportSumFirstIndex
+            Return m_ReportSumFirstIndex
         End Get
     End Property
 
@@ -202,7 +202,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public ReadOnly Property RankingColumnIndex() As Integer
         Get
-            Return p_RankingIndex
+            Return m_RankingIndex
         End Get
     End Property
 
@@ -211,7 +211,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public ReadOnly Property TopRowIndex() As Integer
         Get
-            Return p_TopRowIndex
+            Return m_TopRowIndex
         End Get
     End Property
 
@@ -220,7 +220,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public ReadOnly Property OtherRowIndex() As Integer
         Get
-            Return p_OtherRowIndex
+            Return m_OtherRowIndex
         End Get
     End Property
 
@@ -229,10 +229,10 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public Property OtherRowVisible() As Boolean
         Get
-            Return p_OtherRowVisible
+            Return m_OtherRowVisible
         End Get
         Set(ByVal value As Boolean)
-            p_OtherRowVisible = value
+            m_OtherRowVisible = value
         End Set
     End Property
 
@@ -241,10 +241,10 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public Property Level() As VSCubeAxisLevel()
         Get
-            Return p_Level
+            Return m_Level
         End Get
         Set(ByVal value() As VSCubeAxisLevel)
-            p_Level = value
+            m_Level = value
         End Set
     End Property
 
@@ -253,10 +253,10 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public Property LastLevel() As VSCubeAxisLevel
         Get
-            Return p_Level(p_Level.Count - 1)
+            Return m_Level(m_Level.Count - 1)
         End Get
         Set(ByVal value As VSCubeAxisLevel)
-            p_Level(p_Level.Count - 1) = value
+            m_Level(m_Level.Count - 1) = value
         End Set
     End Property
 
@@ -265,10 +265,10 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public Property NbLevels() As Integer
         Get
-            Return p_NbLevels
+            Return m_NbLevels
         End Get
         Set(ByVal value As Integer)
-            p_NbLevels = value
+            m_NbLevels = value
         End Set
     End Property
 
@@ -277,10 +277,10 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public Property X() As Integer
         Get
-            Return p_LeftX
+            Return m_LeftX
         End Get
         Set(ByVal value As Integer)
-            p_LeftX = value
+            m_LeftX = value
         End Set
     End Property
 
@@ -289,10 +289,10 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public Property Y() As Integer
         Get
-            Return p_TopY
+            Return m_TopY
         End Get
         Set(ByVal value As Integer)
-            p_TopY = value
+            m_TopY = value
         End Set
     End Property
 
@@ -301,7 +301,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public ReadOnly Property Height As Integer
         Get
-            Return p_Height
+            Return m_Height
         End Get
     End Property
 
@@ -310,7 +310,7 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public ReadOnly Property Width As Integer
         Get
-            Return p_Width
+            Return m_Width
         End Get
     End Property
 
@@ -320,10 +320,10 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public Property VisibleCount() As Integer
         Get
-            Return p_VisibleCount
+            Return m_VisibleCount
         End Get
         Set(ByVal value As Integer)
-            p_VisibleCount = value
+            m_VisibleCount = value
         End Set
     End Property
 
@@ -332,10 +332,10 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Public Property MaxCount() As Integer
         Get
-            Return p_MaxCount
+            Return m_MaxCount
         End Get
         Set(ByVal value As Integer)
-            p_MaxCount = value
+            m_MaxCount = value
         End Set
     End Property
 #End Region
@@ -343,10 +343,10 @@ Partial Public Class VSCubeAxis
     <Global.System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
     Friend Property HeaderBoxes() As VSCubeHeaderBox()
         Get
-            Return p_CubeHeaderBoxes
+            Return m_CubeHeaderBoxes
         End Get
         Set(ByVal value As VSCubeHeaderBox())
-            p_CubeHeaderBoxes = value
+            m_CubeHeaderBoxes = value
         End Set
     End Property
 
@@ -355,10 +355,10 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Friend Property BoxRowEnds() As Integer()
         Get
-            Return p_NbVisibleBox
+            Return m_NbVisibleBox
         End Get
         Set(ByVal value() As Integer)
-            p_NbVisibleBox = value
+            m_NbVisibleBox = value
         End Set
     End Property
 
@@ -377,13 +377,13 @@ Partial Public Class VSCubeAxis
             v_First = True
             v_Key = Nothing
 
-            For v_c As Integer = 0 To p_HeaderList.Count - 1   'Parcours de tous les objets de la liste
-                If p_HeaderList(v_c).Visible Then
-                    If Not p_HeaderList(v_c).IsCalc OrElse v_c = p_OtherRowIndex Then
+            For v_c As Integer = 0 To m_HeaderList.Count - 1   'Parcours de tous les objets de la liste
+                If m_HeaderList(v_c).Visible Then
+                    If Not m_HeaderList(v_c).IsCalc OrElse v_c = m_OtherRowIndex Then
                         If v_First Then
-                            v_Key = p_HeaderList(v_c).Group(v_LevelIndex).Key
+                            v_Key = m_HeaderList(v_c).Group(v_LevelIndex).Key
                             v_First = False
-                        ElseIf p_HeaderList(v_c).Group(v_LevelIndex).Key.Code <> v_Key.Code Then
+                        ElseIf m_HeaderList(v_c).Group(v_LevelIndex).Key.Code <> v_Key.Code Then
                             v_bIsKeyFound = True
                             Exit For
                         End If
@@ -406,10 +406,10 @@ Partial Public Class VSCubeAxis
         Dim v_Key As VSCubeKey
         Dim v_List As New List(Of Integer)
 
-        For v_c As Integer = 0 To p_HeaderList.Count - 1
-            If p_HeaderList(v_c).Visible AndAlso Not p_HeaderList(v_c).IsRanking Then
-                If p_HeaderList(v_c).Group(p_Level).Key.Code <> StringCipher.Decode("", 59709) Then
-                    v_Key = p_HeaderList(v_c).Group(p_Level).Key
+        For v_c As Integer = 0 To m_HeaderList.Count - 1
+            If m_HeaderList(v_c).Visible AndAlso Not m_HeaderList(v_c).IsRanking Then
+                If m_HeaderList(v_c).Group(p_Level).Key.Code <> StringCipher.Decode("", 59709) Then
+                    v_Key = m_HeaderList(v_c).Group(p_Level).Key
 
                     If v_GroupCode.Length = 0 Then v_GroupCode = v_Key.Code
 
@@ -433,11 +433,11 @@ Partial Public Class VSCubeAxis
         Get_Visible_DataColumnKey_List = New List(Of String)
 
         v_i = 0
-        v_intFirstIndex = p_HeaderList.Count - 1
+        v_intFirstIndex = m_HeaderList.Count - 1
 
         While v_i <= v_intFirstIndex
-            If p_HeaderList(v_i).Visible AndAlso v_i <> p_RankingIndex Then
-                Get_Visible_DataColumnKey_List.Add(p_HeaderList(v_i).GetDataColumnKey)
+            If m_HeaderList(v_i).Visible AndAlso v_i <> m_RankingIndex Then
+                Get_Visible_DataColumnKey_List.Add(m_HeaderList(v_i).GetDataColumnKey)
             End If
 
             v_i += 1
@@ -456,12 +456,12 @@ Partial Public Class VSCubeAxis
 
         Dim v_SearchOneSameKey As Boolean = False
 
-        If p_LevelIndex < FirstLevelndex OrElse p_LevelIndex > p_Level.GetUpperBound(0) Then
+        If p_LevelIndex < FirstLevelndex OrElse p_LevelIndex > m_Level.GetUpperBound(0) Then
             MsgBox(StringCipher.Decode("", 60886) & p_LevelIndex)
             Return New VSCubeItemList
         End If
 
-        If p_LevelIndex = 2 AndAlso p_NbLevels > 1 AndAlso p_Level(2).IsMeasure AndAlso Exists_Several_Keys_OnLevel(1) Then
+        If p_LevelIndex = 2 AndAlso m_NbLevels > 1 AndAlso m_Level(2).IsMeasure AndAlso Exists_Several_Keys_OnLevel(1) Then
             v_SearchOneSameKey = True
         End If
 
@@ -496,9 +496,9 @@ Partial Public Class VSCubeAxis
     End Function
 
     Friend Function ApplyRowSpans(ByVal p_Header As VSCubeHeader, ByVal p_LevelOneIndex As Integer, ByVal p_Extend As Boolean) As Integer
-        If p_NbLevels = 3 Then
+        If m_NbLevels = 3 Then
             If p_LevelOneIndex > -1 Then
-                p_HeaderList(p_LevelOneIndex).Group(0).Span += 1
+                m_HeaderList(p_LevelOneIndex).Group(0).Span += 1
             End If
         End If
 
@@ -520,14 +520,14 @@ Partial Public Class VSCubeAxis
     End Function
 
     Friend Function ApplyRowSpansWithOther(ByVal p_Header As VSCubeHeader, ByVal p_LevelOneIndex As Integer, ByVal p_LevelTwoIndex As Integer) As Integer
-        If p_NbLevels = 3 Then
+        If m_NbLevels = 3 Then
             If p_LevelOneIndex > -1 Then
-                p_HeaderList(p_LevelOneIndex).Group(0).Span += 1
+                m_HeaderList(p_LevelOneIndex).Group(0).Span += 1
             End If
         End If
 
-        If p_NbLevels >= 2 AndAlso p_LevelTwoIndex > -1 Then
-            p_HeaderList(p_LevelTwoIndex).Group(1).Span += 1
+        If m_NbLevels >= 2 AndAlso p_LevelTwoIndex > -1 Then
+            m_HeaderList(p_LevelTwoIndex).Group(1).Span += 1
         End If
 
         p_Header(0).Span = 0
@@ -542,7 +542,7 @@ Partial Public Class VSCubeAxis
 
     Friend Function ApplyColumnSpans(ByVal p_Header As VSCubeHeader, ByVal p_LevelOneIndex As Integer) As Integer
         If p_LevelOneIndex > -1 Then
-            p_HeaderList(p_LevelOneIndex).Group(0).Span += 1
+            m_HeaderList(p_LevelOneIndex).Group(0).Span += 1
             p_Header.Group(0).Span = 0
             p_Header.Group(0).Span_AcrossLevels = 0
         Else
@@ -559,9 +559,9 @@ Partial Public Class VSCubeAxis
     End Function
 
     Friend Function ApplyColumnSpansWithOther(ByVal p_Header As VSCubeHeader, ByVal p_LevelOneIndex As Integer, ByVal p_LevelTwoIndex As Integer) As Integer
-        If p_NbLevels = 3 Then
+        If m_NbLevels = 3 Then
             If p_LevelOneIndex > -1 Then
-                p_HeaderList(p_LevelOneIndex).Group(0).Span += 1
+                m_HeaderList(p_LevelOneIndex).Group(0).Span += 1
                 p_Header.Group(0).Span = 0
                 p_Header.Group(0).Span_AcrossLevels = 0
             Else
@@ -574,7 +574,7 @@ Partial Public Class VSCubeAxis
         End If
 
         If p_LevelTwoIndex > -1 Then
-            p_HeaderList(p_LevelTwoIndex).Group(1).Span += 1
+            m_HeaderList(p_LevelTwoIndex).Group(1).Span += 1
             p_Header.Group(1).Span = 0
             p_Header.Group(1).Span_AcrossLevels = 0
         Else
@@ -600,33 +600,33 @@ Partial Public Class VSCubeAxis
         End If
 
         If p_Header.Visible Then
-            v_VisibleIndex = p_VisibleCount
-            p_VisibleCount += 1
+            v_VisibleIndex = m_VisibleCount
+            m_VisibleCount += 1
         Else
             v_VisibleIndex = -1
         End If
 
-        p_Header.SetIndices(p_HeaderList.Count, v_VisibleIndex)
+        p_Header.SetIndices(m_HeaderList.Count, v_VisibleIndex)
 
-        p_HeaderList.Add(p_Header)
-        p_Header.CellHeight = p_Cube.CellHeight
+        m_HeaderList.Add(p_Header)
+        p_Header.CellHeight = m_Cube.CellHeight
 
         If p_Header.CellWidth = -1 Then
-            p_Header.CellWidth = p_Cube.CellWidth
+            p_Header.CellWidth = m_Cube.CellWidth
         End If
 
-        If p_Header.IsCalc AndAlso p_Header.Calc.UpFieldName.ToUpper() = p_ReportFieldName Then
+        If p_Header.IsCalc AndAlso p_Header.Calc.UpFieldName.ToUpper() = m_ReportFieldName Then
             Select Case p_Header.Calc.Operat
                 Case StringCipher.Decode("", 63119)
-                    If p_ReportSumFirstIndex = -1 Then
-                        p_ReportSumFirstIndex = p_Header.Index
+                    If m_ReportSumFirstIndex = -1 Then
+                        m_ReportSumFirstIndex = p_Header.Index
                     End If
                 Case StringCipher.Decode("", 60860)
-                    p_TopRowIndex = p_Header.Index
+                    m_TopRowIndex = p_Header.Index
                 Case StringCipher.Decode("", 57998)
-                    p_OtherRowIndex = p_Header.Index
+                    m_OtherRowIndex = p_Header.Index
                 Case StringCipher.Decode("", 59445)
-                    p_RankingIndex = p_Header.Index
+                    m_RankingIndex = p_Header.Index
             End Select
         End If
 
@@ -637,14 +637,14 @@ Partial Public Class VSCubeAxis
     ''' Réinitialise les indicateurs de visibilité des lignes
     ''' </summary>
     Friend Sub UpdateVisibleIndexes()
-        p_VisibleCount = 0
+        m_VisibleCount = 0
 
         Dim v_VisibilityIndex As Integer
 
-        For Each v_Header As VSCubeHeader In p_HeaderList
+        For Each v_Header As VSCubeHeader In m_HeaderList
             If v_Header.Visible Then
-                v_VisibilityIndex = p_VisibleCount
-                p_VisibleCount += 1
+                v_VisibilityIndex = m_VisibleCount
+                m_VisibleCount += 1
             Else
                 v_VisibilityIndex = -1
             End If
@@ -655,7 +655,7 @@ Partial Public Class VSCubeAxis
 
     Friend Function FindHeaderBox(ByVal p_intAxisPrintIndex As Integer, ByVal p_intControlPos As Integer) As VSCubeHeaderBox
 
-        For Each v_Header As VSCubeHeader In p_HeaderList
+        For Each v_Header As VSCubeHeader In m_HeaderList
             Dim v_CubeHeaderBox As VSCubeHeaderBox = v_Header.FindBox(p_intAxisPrintIndex, p_intControlPos)
 
             If v_CubeHeaderBox IsNot Nothing Then
@@ -668,14 +668,14 @@ Partial Public Class VSCubeAxis
 
     Friend Function FindHeaderByPosition(ByVal p_Position As Integer) As VSCubeHeader
 
-        If p_Dimension = Common.eCubeDimension.Row Then
-            For Each v_Header As VSCubeHeader In p_HeaderList
+        If m_Dimension = Common.eCubeDimension.Row Then
+            For Each v_Header As VSCubeHeader In m_HeaderList
                 If v_Header.HitTestY(p_Position) > -1 Then
                     Return v_Header
                 End If
             Next
         Else
-            For Each v_Header As VSCubeHeader In p_HeaderList
+            For Each v_Header As VSCubeHeader In m_HeaderList
                 If v_Header.HitTestX(p_Position) > -1 Then
                     Return v_Header
                 End If
@@ -686,7 +686,7 @@ Partial Public Class VSCubeAxis
     End Function
 
     Friend Function FindHeaderByDataColumnKey(ByVal p_KeyCode As String) As VSCubeHeader
-        For Each v_Header As VSCubeHeader In p_HeaderList
+        For Each v_Header As VSCubeHeader In m_HeaderList
             If v_Header.GetDataColumnKey = p_KeyCode Then
                 Return v_Header
             End If
@@ -697,7 +697,7 @@ Partial Public Class VSCubeAxis
 
     Friend Function FindHeaderByGroupKeys(ByVal p_codes() As String) As VSCubeHeader
 
-        For Each v_CubeHeader As VSCubeHeader In p_HeaderList
+        For Each v_CubeHeader As VSCubeHeader In m_HeaderList
             If v_CubeHeader.Group(0).Key.Code = p_codes(0) And v_CubeHeader.Group(1).Key.Code = p_codes(1) And v_CubeHeader.Group(2).Key.Code = p_codes(2) Then
                 Return v_CubeHeader
             End If
@@ -713,7 +713,7 @@ Partial Public Class VSCubeAxis
     ''' <returns>True si il y a une occurrence de la combinaison dans le cube</returns>
     Friend Function ContainsHeaderForKeys(ByVal p_codes() As String) As Boolean
 
-        For Each v_CubeHeader As VSCubeHeader In p_HeaderList
+        For Each v_CubeHeader As VSCubeHeader In m_HeaderList
             If v_CubeHeader.Group(0).Key.Code = p_codes(0) And v_CubeHeader.Group(1).Key.Code = p_codes(1) And v_CubeHeader.Group(2).Key.Code = p_codes(2) Then
                 Return True
             End If
@@ -724,7 +724,7 @@ Partial Public Class VSCubeAxis
     End Function
 
     Friend Function FindHeaderByVisibleIndex(ByVal p_VisibleIndex As Integer) As VSCubeHeader
-        For Each v_Header As VSCubeHeader In p_HeaderList
+        For Each v_Header As VSCubeHeader In m_HeaderList
             If v_Header.VisibleIndex = p_VisibleIndex Then
                 Return v_Header
             End If
@@ -737,7 +737,7 @@ Partial Public Class VSCubeAxis
     ''' Affecte la clé de colonne aux objets Calc
     ''' </summary>
     Public Sub SetCalcColumnKey()
-        For Each v_Header As VSCubeHeader In p_HeaderList
+        For Each v_Header As VSCubeHeader In m_HeaderList
             If v_Header.IsCalc Then
                 v_Header.MatchCalcOperands()
             End If
@@ -745,7 +745,7 @@ Partial Public Class VSCubeAxis
     End Sub
 
     Friend Sub BuildAllTexts()
-        For Each v_Header As VSCubeHeader In p_HeaderList
+        For Each v_Header As VSCubeHeader In m_HeaderList
             v_Header.Build_TextToWrite()
         Next
     End Sub
@@ -755,37 +755,37 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Friend Sub ComputeLayout()
 
-        If p_Dimension = Common.eCubeDimension.Row Then
+        If m_Dimension = Common.eCubeDimension.Row Then
             For v_LevelIndex As Integer = 0 To 2
-                p_Width += p_Level(v_LevelIndex).Width
+                m_Width += m_Level(v_LevelIndex).Width
             Next
 
-            p_Height = 0
+            m_Height = 0
 
-            For Each v_Header As VSCubeHeader In p_HeaderList
+            For Each v_Header As VSCubeHeader In m_HeaderList
                 v_Header.ResetLayout()
-                p_Height += v_Header.Height
+                m_Height += v_Header.Height
             Next
         Else
             For v_LevelIndex As Integer = 0 To 2
-                p_Height += p_Level(v_LevelIndex).Height
+                m_Height += m_Level(v_LevelIndex).Height
             Next
 
-            p_Height += 10
-            p_Width = 0
+            m_Height += 10
+            m_Width = 0
 
-            For Each v_Header As VSCubeHeader In p_HeaderList
+            For Each v_Header As VSCubeHeader In m_HeaderList
                 v_Header.ResetLayout()
-                p_Width += v_Header.Width
+                m_Width += v_Header.Width
             Next
         End If
 
-        For Each v_Header As VSCubeHeader In p_HeaderList
+        For Each v_Header As VSCubeHeader In m_HeaderList
             v_Header.BuildBoxes()
         Next
 
-        If p_Dimension = Common.eCubeDimension.Column Then
-            For Each v_Header As VSCubeHeader In p_HeaderList
+        If m_Dimension = Common.eCubeDimension.Column Then
+            For Each v_Header As VSCubeHeader In m_HeaderList
                 If v_Header.Visible Then
                     v_Header.LastBox.Padding_Bottom = 10
                     v_Header.LastBox.Height += 10
@@ -802,8 +802,8 @@ Partial Public Class VSCubeAxis
     ''' Construit la table des libellés en effectuant les fusions de cellules
     ''' </summary>
     Friend Sub DrawHeaders(ByVal p_Graphics As Graphics)
-        For v_c As Integer = 0 To p_HeaderList.Count - 1
-            p_HeaderList(v_c).Draw(p_Graphics)
+        For v_c As Integer = 0 To m_HeaderList.Count - 1
+            m_HeaderList(v_c).Draw(p_Graphics)
         Next v_c
     End Sub
 
@@ -811,8 +811,8 @@ Partial Public Class VSCubeAxis
     ''' Dessine les entêtes de colonne
     ''' </summary>
     Friend Sub PrintColumns(ByVal p_Graphics As Graphics, ByVal p_LeftTop As Point)
-        For v_c As Integer = 0 To p_HeaderList.Count - 1
-            p_HeaderList(v_c).PrintColumn(p_Graphics, p_LeftTop)
+        For v_c As Integer = 0 To m_HeaderList.Count - 1
+            m_HeaderList(v_c).PrintColumn(p_Graphics, p_LeftTop)
         Next v_c
     End Sub
 
@@ -821,28 +821,28 @@ Partial Public Class VSCubeAxis
     ''' </summary>
     Friend Sub PrintRows(ByVal p_Graphics As Graphics, ByVal p_LeftTop As Point, ByVal p_StartRowIndex As Integer, ByVal p_EndRowIndex As Integer)
 
-        Dim v_LastIndex As Integer = Math.Min(p_EndRowIndex, p_HeaderList.Count - 1)
+        Dim v_LastIndex As Integer = Math.Min(p_EndRowIndex, m_HeaderList.Count - 1)
 
         If p_StartRowIndex > 0 Then
             For v_BoxIndex As Integer = 0 To 1
                 If HeaderBoxes(v_BoxIndex) IsNot Nothing Then
-                    If p_NbVisibleBox(v_BoxIndex) > p_EndRowIndex Then
-                        p_CubeHeaderBoxes(v_BoxIndex).Height = p_Cube.CellHeight * (v_LastIndex - p_StartRowIndex + 1)
-                        p_CubeHeaderBoxes(v_BoxIndex).Print(p_Graphics, p_LeftTop, 0)
-                        p_CubeHeaderBoxes(v_BoxIndex).Height = p_Cube.CellHeight * (p_NbVisibleBox(v_BoxIndex) - v_LastIndex)
+                    If m_NbVisibleBox(v_BoxIndex) > p_EndRowIndex Then
+                        m_CubeHeaderBoxes(v_BoxIndex).Height = m_Cube.CellHeight * (v_LastIndex - p_StartRowIndex + 1)
+                        m_CubeHeaderBoxes(v_BoxIndex).Print(p_Graphics, p_LeftTop, 0)
+                        m_CubeHeaderBoxes(v_BoxIndex).Height = m_Cube.CellHeight * (m_NbVisibleBox(v_BoxIndex) - v_LastIndex)
                     Else
-                        p_CubeHeaderBoxes(v_BoxIndex).Print(p_Graphics, p_LeftTop, 0)
-                        p_CubeHeaderBoxes(v_BoxIndex) = Nothing
+                        m_CubeHeaderBoxes(v_BoxIndex).Print(p_Graphics, p_LeftTop, 0)
+                        m_CubeHeaderBoxes(v_BoxIndex) = Nothing
                     End If
                 End If
             Next
         Else
-            p_CubeHeaderBoxes(0) = Nothing
-            p_CubeHeaderBoxes(1) = Nothing
+            m_CubeHeaderBoxes(0) = Nothing
+            m_CubeHeaderBoxes(1) = Nothing
         End If
 
         For v_ScrollIndex As Integer = p_StartRowIndex To v_LastIndex
-            p_HeaderList(v_ScrollIndex).PrintRow(p_Graphics, p_LeftTop, p_StartRowIndex, p_EndRowIndex)
+            m_HeaderList(v_ScrollIndex).PrintRow(p_Graphics, p_LeftTop, p_StartRowIndex, p_EndRowIndex)
         Next
 
     End Sub
@@ -853,29 +853,29 @@ Partial Public Class VSCubeAxis
     ''' Actualise les clés par défaut des niveaux à partir des lignes de calcul
     ''' </summary>
     Friend Sub UpdateCalcKeys()
-        p_Level(0).DefaultKey = New VSCubeKey
-        p_Level(1).DefaultKey = New VSCubeKey
+        m_Level(0).DefaultKey = New VSCubeKey
+        m_Level(1).DefaultKey = New VSCubeKey
 
-        Select Case p_NbLevels
+        Select Case m_NbLevels
             Case 2
-                For v_i As Integer = 0 To p_HeaderList.Count - 1
-                    If p_HeaderList(v_i).IsCalc Then
-                        If p_HeaderList(v_i).Calc.Operat = StringCipher.Decode("", 60578) AndAlso _
-                            p_HeaderList(v_i).Calc.Level = 2 Then
-                            p_Level(1).DefaultKey.Code = p_HeaderList(v_i).Group(2).Key.Code
+                For v_i As Integer = 0 To m_HeaderList.Count - 1
+                    If m_HeaderList(v_i).IsCalc Then
+                        If m_HeaderList(v_i).Calc.Operat = StringCipher.Decode("", 60578) AndAlso _
+                            m_HeaderList(v_i).Calc.Level = 2 Then
+                            m_Level(1).DefaultKey.Code = m_HeaderList(v_i).Group(2).Key.Code
                             Exit Sub
                         End If
                     End If
                 Next
 
             Case 3
-                For v_i As Integer = 0 To p_HeaderList.Count - 1
-                    If p_HeaderList(v_i).IsCalc AndAlso p_HeaderList(v_i).Calc.Operat = StringCipher.Decode("", 60578) Then
-                        If p_HeaderList(v_i).Calc.Level = 1 Then
-                            p_Level(0).DefaultKey.Code = p_HeaderList(v_i).Group(1).Key.Code
+                For v_i As Integer = 0 To m_HeaderList.Count - 1
+                    If m_HeaderList(v_i).IsCalc AndAlso m_HeaderList(v_i).Calc.Operat = StringCipher.Decode("", 60578) Then
+                        If m_HeaderList(v_i).Calc.Level = 1 Then
+                            m_Level(0).DefaultKey.Code = m_HeaderList(v_i).Group(1).Key.Code
                             Exit Sub
-                        ElseIf p_HeaderList(v_i).Calc.Level = 2 Then
-                            p_Level(1).DefaultKey.Code = p_HeaderList(v_i).Group(2).Key.Code
+                        ElseIf m_HeaderList(v_i).Calc.Level = 2 Then
+                            m_Level(1).DefaultKey.Code = m_HeaderList(v_i).Group(2).Key.Code
                         End If
                     End If
                 Next
@@ -896,18 +896,18 @@ Partial Public Class VSCubeAxis
     Friend Function GetMeasureExpression(ByVal p_LevelIndex As Integer, ByVal p_MeasureKey As String) As String
         Dim v_Code As String = ""
 
-        If p_LevelIndex < FirstLevelndex OrElse p_LevelIndex > p_Level.GetUpperBound(0) Then
+        If p_LevelIndex < FirstLevelndex OrElse p_LevelIndex > m_Level.GetUpperBound(0) Then
             MsgBox(StringCipher.Decode("", 58113) & p_LevelIndex)
             Return v_Code
         End If
 
-        If p_LevelIndex = p_Level.GetUpperBound(0) Then Return v_Code
+        If p_LevelIndex = m_Level.GetUpperBound(0) Then Return v_Code
 
-        For v_i As Integer = 0 To p_HeaderList.Count - 1
-            If p_HeaderList(v_i).IsCalc Then
-                If p_HeaderList(v_i).Calc.IsTotal AndAlso p_HeaderList(v_i).Calc.Level = p_LevelIndex + 1 Then
-                    If p_Cube.MeasureDimension <> p_Dimension OrElse p_HeaderList(v_i).Calc.MeasureCubeName = p_MeasureKey Then
-                        v_Code = p_HeaderList(v_i).Group(p_LevelIndex + 1).Key.Code
+        For v_i As Integer = 0 To m_HeaderList.Count - 1
+            If m_HeaderList(v_i).IsCalc Then
+                If m_HeaderList(v_i).Calc.IsTotal AndAlso m_HeaderList(v_i).Calc.Level = p_LevelIndex + 1 Then
+                    If m_Cube.MeasureDimension <> m_Dimension OrElse m_HeaderList(v_i).Calc.MeasureCubeName = p_MeasureKey Then
+                        v_Code = m_HeaderList(v_i).Group(p_LevelIndex + 1).Key.Code
                         Exit For
                     End If
                 End If
@@ -921,9 +921,9 @@ Partial Public Class VSCubeAxis
     ''' Affecte le score du cube à chaque entête non calculée
     ''' </summary>
     Friend Sub AssignScores()
-        For v_i As Integer = 0 To p_HeaderList.Count - 1
-            If Not p_HeaderList(v_i).IsCalc Then
-                p_HeaderList(v_i).Score = CType(p_Cube.Score.Clone(), VSCubeScore)
+        For v_i As Integer = 0 To m_HeaderList.Count - 1
+            If Not m_HeaderList(v_i).IsCalc Then
+                m_HeaderList(v_i).Score = CType(m_Cube.Score.Clone(), VSCubeScore)
             End If
         Next
     End Sub
@@ -935,18 +935,18 @@ Partial Public Class VSCubeAxis
         Dim v_Descending As Boolean = False
 
         For v_LevelIndex As Integer = 0 To 2
-            If p_Level(v_LevelIndex).FieldName.StartsWith(StringCipher.Decode("", 58042)) Then
-                v_Descending = p_Level(v_LevelIndex).DescendingSort
+            If m_Level(v_LevelIndex).FieldName.StartsWith(StringCipher.Decode("", 58042)) Then
+                v_Descending = m_Level(v_LevelIndex).DescendingSort
                 Exit For
             End If
         Next
 
         If v_Descending Then
-            For v_c As Integer = p_HeaderList.Count - 1 To 0 Step -1
-                If p_HeaderList(v_c).Score.ScoreType = Common.eCubeScoreType.SCORECARD Then
-                    For v_d As Integer = v_c + 1 To p_HeaderList.Count - 1
+            For v_c As Integer = m_HeaderList.Count - 1 To 0 Step -1
+                If m_HeaderList(v_c).Score.ScoreType = Common.eCubeScoreType.SCORECARD Then
+                    For v_d As Integer = v_c + 1 To m_HeaderList.Count - 1
                         If IsSameScoreLine(v_c, v_d) Then
-                            p_HeaderList(v_c).ScoreProgressionIndex = v_d
+                            m_HeaderList(v_c).ScoreProgressionIndex = v_d
                             Exit For
                         End If
                     Next v_d
@@ -955,11 +955,11 @@ Partial Public Class VSCubeAxis
             Exit Sub
         End If
 
-        For v_c As Integer = 0 To p_HeaderList.Count - 1
-            If p_HeaderList(v_c).Score.ScoreType = Common.eCubeScoreType.SCORECARD Then
+        For v_c As Integer = 0 To m_HeaderList.Count - 1
+            If m_HeaderList(v_c).Score.ScoreType = Common.eCubeScoreType.SCORECARD Then
                 For v_d As Integer = v_c - 1 To 0 Step -1
                     If IsSameScoreLine(v_c, v_d) Then
-                        p_HeaderList(v_c).ScoreProgressionIndex = v_d
+                        m_HeaderList(v_c).ScoreProgressionIndex = v_d
                         Exit For
                     End If
                 Next v_d
@@ -973,26 +973,26 @@ Partial Public Class VSCubeAxis
     Private Function IsSameScoreLine(ByVal p_CompareIndex As Integer, ByVal p_ReportIndex As Integer) As Boolean
         Dim v_IsSameLine As Boolean = True
 
-        If p_NbLevels = 3 Then
-            If p_Level(0).IsScoreGroup Then
-                v_IsSameLine = p_HeaderList(p_ReportIndex).Group(0).Key.Code = p_HeaderList(p_CompareIndex).Group(0).Key.Code
+        If m_NbLevels = 3 Then
+            If m_Level(0).IsScoreGroup Then
+                v_IsSameLine = m_HeaderList(p_ReportIndex).Group(0).Key.Code = m_HeaderList(p_CompareIndex).Group(0).Key.Code
             End If
         End If
 
-        If v_IsSameLine AndAlso p_NbLevels >= 2 Then
-            If p_Level(1).IsScoreGroup Then
-                v_IsSameLine = p_HeaderList(p_ReportIndex).Group(1).Key.Code = p_HeaderList(p_CompareIndex).Group(1).Key.Code
-            End If
-        End If
-
-        If v_IsSameLine Then
-            If p_Level(2).IsScoreGroup Then
-                v_IsSameLine = p_HeaderList(p_ReportIndex).Group(2).Key.Code = p_HeaderList(p_CompareIndex).Group(2).Key.Code
+        If v_IsSameLine AndAlso m_NbLevels >= 2 Then
+            If m_Level(1).IsScoreGroup Then
+                v_IsSameLine = m_HeaderList(p_ReportIndex).Group(1).Key.Code = m_HeaderList(p_CompareIndex).Group(1).Key.Code
             End If
         End If
 
         If v_IsSameLine Then
-            v_IsSameLine = p_HeaderList(p_ReportIndex).Score.ScoreType = Common.eCubeScoreType.SCORECARD
+            If m_Level(2).IsScoreGroup Then
+                v_IsSameLine = m_HeaderList(p_ReportIndex).Group(2).Key.Code = m_HeaderList(p_CompareIndex).Group(2).Key.Code
+            End If
+        End If
+
+        If v_IsSameLine Then
+            v_IsSameLine = m_HeaderList(p_ReportIndex).Score.ScoreType = Common.eCubeScoreType.SCORECARD
         End If
 
         Return v_IsSameLine
@@ -1005,59 +1005,59 @@ Partial Public Class VSCubeAxis
         Dim v_Header As VSCubeHeader
 
         For v_LevelIndex As Integer = 0 To 2
-            p_Level(v_LevelIndex).Width = 0
-            p_Level(v_LevelIndex).Height = 0
-            p_Level(v_LevelIndex).NbLines = 0
+            m_Level(v_LevelIndex).Width = 0
+            m_Level(v_LevelIndex).Height = 0
+            m_Level(v_LevelIndex).NbLines = 0
         Next
 
-        For v_HeaderIndex As Integer = 0 To p_HeaderList.Count - 1
-            v_Header = p_HeaderList(v_HeaderIndex)
+        For v_HeaderIndex As Integer = 0 To m_HeaderList.Count - 1
+            v_Header = m_HeaderList(v_HeaderIndex)
 
             If v_Header.Visible Then
-                If (p_NbLevels = 3 AndAlso v_Header(0).Span > 0) And Not v_Header.IsCalc Then
-                    v_Header.MeasureLevelWidth(p_Level(0), p_Graphics)
+                If (m_NbLevels = 3 AndAlso v_Header(0).Span > 0) And Not v_Header.IsCalc Then
+                    v_Header.MeasureLevelWidth(m_Level(0), p_Graphics)
                 End If
 
-                If (p_NbLevels >= 2 AndAlso v_Header(1).Span > 0) And Not v_Header.IsCalc Then
-                    v_Header.MeasureLevelWidth(p_Level(1), p_Graphics)
+                If (m_NbLevels >= 2 AndAlso v_Header(1).Span > 0) And Not v_Header.IsCalc Then
+                    v_Header.MeasureLevelWidth(m_Level(1), p_Graphics)
                 End If
 
                 If v_Header(2).Span > 0 Then
-                    v_Header.MeasureLevelWidth(p_Level(2), p_Graphics)
+                    v_Header.MeasureLevelWidth(m_Level(2), p_Graphics)
                 End If
             End If
         Next
 
-        If p_NbLevels >= 2 Then
-            For v_HeaderIndex As Integer = 0 To p_HeaderList.Count - 1
-                v_Header = p_HeaderList(v_HeaderIndex)
+        If m_NbLevels >= 2 Then
+            For v_HeaderIndex As Integer = 0 To m_HeaderList.Count - 1
+                v_Header = m_HeaderList(v_HeaderIndex)
 
                 If v_Header.Visible Then
-                    If (p_NbLevels = 3 AndAlso v_Header(0).Span > 0) And v_Header.IsCalc Then
-                        v_Header.MeasureCalcLevelWidth(p_Level, 0, p_Graphics)
+                    If (m_NbLevels = 3 AndAlso v_Header(0).Span > 0) And v_Header.IsCalc Then
+                        v_Header.MeasureCalcLevelWidth(m_Level, 0, p_Graphics)
                     End If
 
                     If v_Header(1).Span > 0 And v_Header.IsCalc Then
-                        v_Header.MeasureCalcLevelWidth(p_Level, 1, p_Graphics)
+                        v_Header.MeasureCalcLevelWidth(m_Level, 1, p_Graphics)
                     End If
                 End If
             Next
         End If
 
-        If p_NbLevels = 3 Then
-            If p_Level(0).Width = 0 Then
-                p_Level(0).Width = p_Cube.CellWidth
+        If m_NbLevels = 3 Then
+            If m_Level(0).Width = 0 Then
+                m_Level(0).Width = m_Cube.CellWidth
             End If
         End If
 
-        If p_NbLevels >= 2 Then
-            If p_Level(1).Width = 0 Then
-                p_Level(1).Width = p_Cube.CellWidth
+        If m_NbLevels >= 2 Then
+            If m_Level(1).Width = 0 Then
+                m_Level(1).Width = m_Cube.CellWidth
             End If
         End If
 
-        If p_Level(2).Width = 0 Then
-            p_Level(2).Width = p_Cube.CellWidth
+        If m_Level(2).Width = 0 Then
+            m_Level(2).Width = m_Cube.CellWidth
         End If
     End Sub
 
@@ -1067,40 +1067,40 @@ Partial Public Class VSCubeAxis
     Friend Sub ComputeLineCounts(ByRef p_Graphics As Graphics)
 
         For v_LevelIndex As Integer = 0 To 2
-            p_Level(v_LevelIndex).RefreshSubLevels()
+            m_Level(v_LevelIndex).RefreshSubLevels()
         Next
 
         For v_LevelIndex As Integer = FirstLevelndex To 2
-            If p_Level(v_LevelIndex).NbSubLevels > 0 Then
-                For v_SubLevelIndex As Integer = 0 To p_Level(v_LevelIndex).NbSubLevels - 1
-                    For Each v_Header As VSCubeHeader In p_HeaderList
+            If m_Level(v_LevelIndex).NbSubLevels > 0 Then
+                For v_SubLevelIndex As Integer = 0 To m_Level(v_LevelIndex).NbSubLevels - 1
+                    For Each v_Header As VSCubeHeader In m_HeaderList
                         If v_Header.Visible AndAlso v_Header(v_LevelIndex).SubGroup(v_SubLevelIndex).Span > 0 Then
-                            v_Header(v_LevelIndex).SubGroup(v_SubLevelIndex).Calculate_NbLines(p_Graphics, p_Level(v_LevelIndex).Style.Font)
+                            v_Header(v_LevelIndex).SubGroup(v_SubLevelIndex).Calculate_NbLines(p_Graphics, m_Level(v_LevelIndex).Style.Font)
                         End If
                     Next
                 Next
             Else
-                For Each v_Header As VSCubeHeader In p_HeaderList
+                For Each v_Header As VSCubeHeader In m_HeaderList
                     If v_Header.Visible AndAlso v_Header(v_LevelIndex).Span > 0 Then
-                        v_Header(v_LevelIndex).Calculate_NbLines(p_Graphics, p_Level(v_LevelIndex).Style.Font)
+                        v_Header(v_LevelIndex).Calculate_NbLines(p_Graphics, m_Level(v_LevelIndex).Style.Font)
                     End If
                 Next
             End If
         Next
 
         For v_LevelIndex As Integer = FirstLevelndex To 2
-            If p_Level(v_LevelIndex).NbSubLevels > 0 Then
-                For v_SubLevelIndex As Integer = 0 To p_Level(v_LevelIndex).NbSubLevels - 1
-                    For Each v_Header As VSCubeHeader In p_HeaderList
+            If m_Level(v_LevelIndex).NbSubLevels > 0 Then
+                For v_SubLevelIndex As Integer = 0 To m_Level(v_LevelIndex).NbSubLevels - 1
+                    For Each v_Header As VSCubeHeader In m_HeaderList
                         If v_Header.Visible Then
                             v_Header(v_LevelIndex).SubGroup(v_SubLevelIndex).Calculate_NbLines_Level_SubGroup()
                         End If
                     Next
 
-                    p_Level(v_LevelIndex).NbLines += p_Level(v_LevelIndex).SubLevel(v_SubLevelIndex).NbLines
+                    m_Level(v_LevelIndex).NbLines += m_Level(v_LevelIndex).SubLevel(v_SubLevelIndex).NbLines
                 Next
             Else
-                For Each v_Header As VSCubeHeader In p_HeaderList
+                For Each v_Header As VSCubeHeader In m_HeaderList
                     If v_Header.Visible Then
                         v_Header(v_LevelIndex).Calculate_NbLines_Level_Group()
                     End If
@@ -1109,7 +1109,7 @@ Partial Public Class VSCubeAxis
         Next
 
         For v_LevelIndex As Integer = FirstLevelndex To 2
-            p_Level(v_LevelIndex).ComputeLayoutHeights()
+            m_Level(v_LevelIndex).ComputeLayoutHeights()
         Next
 
     End Sub
@@ -1119,11 +1119,11 @@ Partial Public Class VSCubeAxis
     ''' Initialisation des données relatives au tri.
     ''' </summary>
     Public Sub Init_SortArrows()
-        If p_Dimension = Common.eCubeDimension.Column Then
-            For v_r As Integer = 0 To p_HeaderList.Count - 1
+        If m_Dimension = Common.eCubeDimension.Column Then
+            For v_r As Integer = 0 To m_HeaderList.Count - 1
                 'Si la flèche est désactivée, ne pas changer les données...
-                If p_HeaderList(v_r).LastBox Is Nothing Then Continue For
-                p_HeaderList(v_r).LastBox.Init_SortArrows()
+                If m_HeaderList(v_r).LastBox Is Nothing Then Continue For
+                m_HeaderList(v_r).LastBox.Init_SortArrows()
             Next
         End If
     End Sub
@@ -1131,10 +1131,10 @@ Partial Public Class VSCubeAxis
 #End Region
 
     Public Function ExistTopRows() As Boolean
-        Dim v_c As Integer = p_Level.GetUpperBound(0)
+        Dim v_c As Integer = m_Level.GetUpperBound(0)
 
         For v_i As Integer = 0 To v_c
-            If p_Level(v_i).TopRows > 0 Then
+            If m_Level(v_i).TopRows > 0 Then
                 Return True
             End If
         Next
@@ -1149,7 +1149,7 @@ Partial Public Class VSCubeAxis
         Dim v_Keys As Dictionary(Of String, String)
         Dim v_HeaderList As New List(Of VSCubeHeader)
 
-        If p_LevelIndex < FirstLevelndex OrElse p_LevelIndex > p_Level.GetUpperBound(0) Then
+        If p_LevelIndex < FirstLevelndex OrElse p_LevelIndex > m_Level.GetUpperBound(0) Then
             MsgBox(StringCipher.Decode("", 60031) & p_LevelIndex)
             Return v_HeaderList
         End If
@@ -1157,21 +1157,21 @@ Partial Public Class VSCubeAxis
         If p_IgnorerAutres Then
             v_LastDrawedLine = -1
         Else
-            v_LastDrawedLine = p_OtherRowIndex
+            v_LastDrawedLine = m_OtherRowIndex
         End If
 
         v_Keys = BuildMeasureLabelMap(p_LevelIndex, p_MeasureList)
 
-        If p_LevelIndex = 2 AndAlso p_NbLevels > 1 Then
-            If p_Level(2).IsMeasure Then
+        If p_LevelIndex = 2 AndAlso m_NbLevels > 1 Then
+            If m_Level(2).IsMeasure Then
                 If Exists_Several_Keys_OnLevel(1) Then
                     v_SearchOneSameKey = True
                 End If
             End If
         End If
 
-        For v_r As Integer = 0 To p_HeaderList.Count - 1
-            With p_HeaderList(v_r)
+        For v_r As Integer = 0 To m_HeaderList.Count - 1
+            With m_HeaderList(v_r)
                 If Not .Visible Then Continue For
                 If .IsCalc AndAlso Not .Calc.IsVisibleInGraph Then Continue For
 
@@ -1180,20 +1180,20 @@ Partial Public Class VSCubeAxis
                         If .IsLevelCalc Then
                             If .Calc.IsReportTotal Then
                                 If .MeasureCubeName = v_Key.Key Then
-                                    v_HeaderList.Add(p_HeaderList(v_r))
+                                    v_HeaderList.Add(m_HeaderList(v_r))
                                 End If
                             End If
                         End If
                     ElseIf v_Key.Value.Length = 0 Then
                         If Not .IsLevelCalc OrElse v_r = v_LastDrawedLine Then
-                            If p_Cube.MeasureDimension <> p_Dimension OrElse .MeasureCubeName = v_Key.Key Then
-                                v_HeaderList.Add(p_HeaderList(v_r))
+                            If m_Cube.MeasureDimension <> m_Dimension OrElse .MeasureCubeName = v_Key.Key Then
+                                v_HeaderList.Add(m_HeaderList(v_r))
                             End If
                         End If
                     Else
                         If .Group(p_LevelIndex + 1).Key.Code = v_Key.Value OrElse v_r = v_LastDrawedLine Then
-                            If p_Cube.MeasureDimension <> p_Dimension OrElse .MeasureCubeName = v_Key.Key Then
-                                v_HeaderList.Add(p_HeaderList(v_r))
+                            If m_Cube.MeasureDimension <> m_Dimension OrElse .MeasureCubeName = v_Key.Key Then
+                                v_HeaderList.Add(m_HeaderList(v_r))
                             End If
                         End If
                     End If
@@ -1218,24 +1218,24 @@ Partial Public Class VSCubeAxis
 
         v_ColumnIndex = -1
 
-        Dim v_Title As String = CStr(IIf(p_Dimension = Common.eCubeDimension.Row, StringCipher.Decode("", 61324), StringCipher.Decode("", 57403)))
+        Dim v_Title As String = CStr(IIf(m_Dimension = Common.eCubeDimension.Row, StringCipher.Decode("", 61324), StringCipher.Decode("", 57403)))
 
         'Affectation d'un Tableau Double Dimension
-        v_Export = New String(NbLevels_AndSubLevels - 1, p_VisibleCount - 1) {}
+        v_Export = New String(NbLevels_AndSubLevels - 1, m_VisibleCount - 1) {}
 
-        For v_HeaderIndex As Integer = 0 To p_HeaderList.Count - 1
-            If Not p_HeaderList(v_HeaderIndex).Visible Then Continue For
+        For v_HeaderIndex As Integer = 0 To m_HeaderList.Count - 1
+            If Not m_HeaderList(v_HeaderIndex).Visible Then Continue For
 
             v_LineIndex = -1
             v_ColumnIndex += 1
 
             For v_Levelindex As Integer = FirstLevelndex To 2
-                If p_Level(v_Levelindex).NbSubLevels > 0 Then
-                    For v_SubLevelIndex As Integer = 0 To p_Level(v_Levelindex).NbSubLevels - 1
+                If m_Level(v_Levelindex).NbSubLevels > 0 Then
+                    For v_SubLevelIndex As Integer = 0 To m_Level(v_Levelindex).NbSubLevels - 1
                         v_LineIndex += 1
 
-                        If p_flag_repeter_libelle OrElse p_HeaderList(v_HeaderIndex).Group(v_Levelindex).SubGroup(v_SubLevelIndex).Span > 0 Then
-                            v_Export(v_LineIndex, v_ColumnIndex) = p_HeaderList(v_HeaderIndex).Group(v_Levelindex).SubGroup(v_SubLevelIndex).Text
+                        If p_flag_repeter_libelle OrElse m_HeaderList(v_HeaderIndex).Group(v_Levelindex).SubGroup(v_SubLevelIndex).Span > 0 Then
+                            v_Export(v_LineIndex, v_ColumnIndex) = m_HeaderList(v_HeaderIndex).Group(v_Levelindex).SubGroup(v_SubLevelIndex).Text
                         Else
                             v_Export(v_LineIndex, v_ColumnIndex) = ""
                         End If
@@ -1243,8 +1243,8 @@ Partial Public Class VSCubeAxis
                 Else
                     v_LineIndex += 1
 
-                    If p_flag_repeter_libelle OrElse p_HeaderList(v_HeaderIndex).Group(v_Levelindex).Span > 0 Then
-                        v_Export(v_LineIndex, v_ColumnIndex) = p_HeaderList(v_HeaderIndex).Group(v_Levelindex).Text
+                    If p_flag_repeter_libelle OrElse m_HeaderList(v_HeaderIndex).Group(v_Levelindex).Span > 0 Then
+                        v_Export(v_LineIndex, v_ColumnIndex) = m_HeaderList(v_HeaderIndex).Group(v_Levelindex).Text
                     Else
                         v_Export(v_LineIndex, v_ColumnIndex) = ""
                     End If
@@ -1267,13 +1267,13 @@ Partial Public Class VSCubeAxis
         Dim v_HeaderWidth As Integer
         Dim v_Colors(,) As Color
 
-        If p_Dimension = Common.eCubeDimension.Row Then
-            v_HeaderWidth = p_Cube.ColumnAxis.NbLevels_AndSubLevels
+        If m_Dimension = Common.eCubeDimension.Row Then
+            v_HeaderWidth = m_Cube.ColumnAxis.NbLevels_AndSubLevels
         Else
-            v_HeaderWidth = p_Cube.RowAxis.NbLevels_AndSubLevels
+            v_HeaderWidth = m_Cube.RowAxis.NbLevels_AndSubLevels
         End If
 
-        v_Colors = New Color(p_VisibleCount + v_HeaderWidth - 1, 1) {}
+        v_Colors = New Color(m_VisibleCount + v_HeaderWidth - 1, 1) {}
 
         For v_LineIndex As Integer = 0 To v_HeaderWidth - 1
             v_Colors(v_LineIndex, 0) = Color.White
@@ -1282,17 +1282,17 @@ Partial Public Class VSCubeAxis
 
         v_VisibleIndex = -1
 
-        For v_HeaderIndex As Integer = 0 To p_HeaderList.Count - 1
-            If Not p_HeaderList(v_HeaderIndex).Visible Then Continue For
+        For v_HeaderIndex As Integer = 0 To m_HeaderList.Count - 1
+            If Not m_HeaderList(v_HeaderIndex).Visible Then Continue For
 
             v_VisibleIndex += 1
 
-            If p_HeaderList(v_HeaderIndex).Style Is Nothing Then
+            If m_HeaderList(v_HeaderIndex).Style Is Nothing Then
                 v_Colors(v_VisibleIndex + v_HeaderWidth, 0) = Color.White
                 v_Colors(v_VisibleIndex + v_HeaderWidth, 1) = Color.Black
             Else
-                v_Colors(v_VisibleIndex + v_HeaderWidth, 0) = p_HeaderList(v_HeaderIndex).Style.BackColor
-                v_Colors(v_VisibleIndex + v_HeaderWidth, 1) = p_HeaderList(v_HeaderIndex).Style.ForeColor
+                v_Colors(v_VisibleIndex + v_HeaderWidth, 0) = m_HeaderList(v_HeaderIndex).Style.BackColor
+                v_Colors(v_VisibleIndex + v_HeaderWidth, 1) = m_HeaderList(v_HeaderIndex).Style.ForeColor
             End If
         Next
 
@@ -1307,17 +1307,17 @@ Partial Public Class VSCubeAxis
     ''' Réinitialise les fusions des entêtes masquées
     ''' </summary>
     Friend Sub ResetSpans()
-        For v_HeaderIndex As Integer = 0 To p_HeaderList.Count - 1
-            If Not p_HeaderList(v_HeaderIndex).Visible Then
-                If p_NbLevels = 3 Then
+        For v_HeaderIndex As Integer = 0 To m_HeaderList.Count - 1
+            If Not m_HeaderList(v_HeaderIndex).Visible Then
+                If m_NbLevels = 3 Then
                     TransferHiddenSpan(v_HeaderIndex, 0)
                 End If
 
-                If p_NbLevels >= 2 Then
+                If m_NbLevels >= 2 Then
                     TransferHiddenSpan(v_HeaderIndex, 1)
                 End If
 
-                For Each v_Group As VSCubeHeaderGroup In p_HeaderList(v_HeaderIndex).Group
+                For Each v_Group As VSCubeHeaderGroup In m_HeaderList(v_HeaderIndex).Group
                     v_Group.Span = 0
                     v_Group.Span_AcrossLevels = 0
                 Next
@@ -1326,14 +1326,14 @@ Partial Public Class VSCubeAxis
     End Sub
 
     Private Sub TransferHiddenSpan(ByVal p_HeaderIndex As Integer, ByVal p_LevelIndex As Integer)
-        If p_HeaderList(p_HeaderIndex).Group(p_LevelIndex).Span = 0 Then
-            Dim v_FirstHeader As VSCubeHeader = p_HeaderList(p_HeaderIndex).GetFirstHeaderOfBox(p_LevelIndex)
+        If m_HeaderList(p_HeaderIndex).Group(p_LevelIndex).Span = 0 Then
+            Dim v_FirstHeader As VSCubeHeader = m_HeaderList(p_HeaderIndex).GetFirstHeaderOfBox(p_LevelIndex)
 
             If v_FirstHeader IsNot Nothing Then
                 v_FirstHeader.Group(p_LevelIndex).Span -= 1
             End If
-        ElseIf p_HeaderList(p_HeaderIndex).Group(p_LevelIndex).Span > 1 Then
-            p_HeaderList(p_HeaderIndex + 1).Group(p_LevelIndex).Span = p_HeaderList(p_HeaderIndex).Group(p_LevelIndex).Span - 1
+        ElseIf m_HeaderList(p_HeaderIndex).Group(p_LevelIndex).Span > 1 Then
+            m_HeaderList(p_HeaderIndex + 1).Group(p_LevelIndex).Span = m_HeaderList(p_HeaderIndex).Group(p_LevelIndex).Span - 1
         End If
     End Sub
 
@@ -1341,10 +1341,10 @@ Partial Public Class VSCubeAxis
     ''' Découpe les libellés des niveaux non mesures
     ''' </summary>
     Friend Sub ApplySplitLevels()
-        If p_NbLevels = 1 Then Exit Sub
+        If m_NbLevels = 1 Then Exit Sub
 
         For v_LevelIndex As Integer = FirstLevelndex To 1
-            If Not p_Level(v_LevelIndex).IsMeasure Then
+            If Not m_Level(v_LevelIndex).IsMeasure Then
                 SplitLevel(v_LevelIndex)
             End If
         Next
@@ -1362,10 +1362,10 @@ Partial Public Class VSCubeAxis
         Dim v_SplitIndex As Integer = -1
         Dim v_Header As VSCubeHeader
 
-        For v_HeaderIndex As Integer = 0 To p_HeaderList.Count - 1
-            If Not p_HeaderList(v_HeaderIndex).Visible Then Continue For
+        For v_HeaderIndex As Integer = 0 To m_HeaderList.Count - 1
+            If Not m_HeaderList(v_HeaderIndex).Visible Then Continue For
 
-            If p_HeaderList(v_HeaderIndex).Group(p_LevelIndex).Span_AcrossLevels <= 1 Then
+            If m_HeaderList(v_HeaderIndex).Group(p_LevelIndex).Span_AcrossLevels <= 1 Then
                 If v_Merged Then
                     MarkSplitGroup(v_StartHeader.Group, p_LevelIndex, v_StartSplitIndex)
                 End If
@@ -1377,7 +1377,7 @@ Partial Public Class VSCubeAxis
                 Continue For
             End If
 
-            v_Header = p_HeaderList(v_HeaderIndex)
+            v_Header = m_HeaderList(v_HeaderIndex)
 
             If v_Header.Group(p_LevelIndex).SplitLevelIndex > -1 Then
                 v_SplitIndex = v_Header.Group(p_LevelIndex).SplitLevelIndex
@@ -1385,8 +1385,8 @@ Partial Public Class VSCubeAxis
                 v_SplitIndex = p_LevelIndex
             End If
 
-            v_WithDisplay = Not v_Header.IsCalc AndAlso p_Level(p_LevelIndex).DisplayFieldName.Length > 0
-            v_Segments = v_Header.Group(v_SplitIndex).Key.GetLabelSegmentTab(p_Level(v_SplitIndex).TitleDisplay, v_WithDisplay)
+            v_WithDisplay = Not v_Header.IsCalc AndAlso m_Level(p_LevelIndex).DisplayFieldName.Length > 0
+            v_Segments = v_Header.Group(v_SplitIndex).Key.GetLabelSegmentTab(m_Level(v_SplitIndex).TitleDisplay, v_WithDisplay)
             v_SegmentIndex = p_LevelIndex - v_SplitIndex
 
             If v_Segments.Length < 2 OrElse v_SegmentIndex > v_Segments.Length - 1 Then
@@ -1407,7 +1407,7 @@ Partial Public Class VSCubeAxis
                 End If
 
                 v_SegmentText = v_Segments(v_SegmentIndex)
-                v_StartHeader = p_HeaderList(v_HeaderIndex)
+                v_StartHeader = m_HeaderList(v_HeaderIndex)
                 v_StartSplitIndex = v_SplitIndex
                 v_Merged = False
             Else
@@ -1452,9 +1452,9 @@ Partial Public Class VSCubeAxis
         Dim v_LevelIndex As Integer = 2
         Dim v_SubLevelCount As Integer
 
-        If Not p_Level(v_LevelIndex).IsMeasure Then Exit Sub
+        If Not m_Level(v_LevelIndex).IsMeasure Then Exit Sub
 
-        v_SubLevelCount = p_Level(v_LevelIndex).SubLevel.Count
+        v_SubLevelCount = m_Level(v_LevelIndex).SubLevel.Count
 
         v_Changed = True
         While v_Changed
@@ -1465,7 +1465,7 @@ Partial Public Class VSCubeAxis
             End If
         End While
 
-        For Each v_Header As VSCubeHeader In p_HeaderList
+        For Each v_Header As VSCubeHeader In m_HeaderList
             v_Header.Group(v_LevelIndex).CreateSubGroups()
         Next
 
@@ -1476,10 +1476,10 @@ Partial Public Class VSCubeAxis
             v_NbSubLevels += 1
         Next
 
-        p_Level(v_LevelIndex).NbSubLevels = v_NbSubLevels
+        m_Level(v_LevelIndex).NbSubLevels = v_NbSubLevels
 
         If v_NbSubLevels < v_SubLevelCount Then
-            For Each v_Header As VSCubeHeader In p_HeaderList
+            For Each v_Header As VSCubeHeader In m_HeaderList
                 If v_Header.Visible Then
                     For v_SubLevelIndex As Integer = 0 To v_NbSubLevels - 1
                         If v_Header.Group(v_LevelIndex).SubGroup(v_SubLevelIndex).Span_AcrossLevels = v_SubLevelCount - v_SubLevelIndex Then
@@ -1502,16 +1502,16 @@ Partial Public Class VSCubeAxis
         Dim v_ParentText As String = ""
         Dim v_Segments() As String
 
-        For v_HeaderIndex = 0 To p_HeaderList.Count - 1
-            If Not p_HeaderList(v_HeaderIndex).Visible Then Continue For
+        For v_HeaderIndex = 0 To m_HeaderList.Count - 1
+            If Not m_HeaderList(v_HeaderIndex).Visible Then Continue For
 
-            If p_NbLevels >= 2 Then
-                v_ParentText = p_HeaderList(v_HeaderIndex).Group(v_LevelIndex - 1).Key.Text
+            If m_NbLevels >= 2 Then
+                v_ParentText = m_HeaderList(v_HeaderIndex).Group(v_LevelIndex - 1).Key.Text
             Else
                 v_ParentText = ""
             End If
 
-            v_Segments = p_HeaderList(v_HeaderIndex).Group(v_LevelIndex).Key.GetTextSegments()
+            v_Segments = m_HeaderList(v_HeaderIndex).Group(v_LevelIndex).Key.GetTextSegments()
 
             If v_Segments.Length < 2 Then
                 If PasteSegments(v_LevelIndex, v_StartIndex, v_HeaderIndex, p_CheckOnly) Then
@@ -1553,7 +1553,7 @@ Partial Public Class VSCubeAxis
 
         If Not p_CheckOnly Then
             For v_i As Integer = p_StartIndex To p_EndIndex - 1
-                p_HeaderList(v_i).Group(p_LevelIndex).Key.Paste2FirstSegments()
+                m_HeaderList(v_i).Group(p_LevelIndex).Key.Paste2FirstSegments()
             Next
         End If
 
@@ -1573,24 +1573,24 @@ Partial Public Class VSCubeAxis
         Dim v_SubGroup As VSCubeHeaderGroup
         Dim v_Segments() As String
 
-        For v_HeaderIndex As Integer = 0 To p_HeaderList.Count - 1
-            If Not p_HeaderList(v_HeaderIndex).Visible Then Continue For
+        For v_HeaderIndex As Integer = 0 To m_HeaderList.Count - 1
+            If Not m_HeaderList(v_HeaderIndex).Visible Then Continue For
 
-            v_WithDisplay = Not p_HeaderList(v_HeaderIndex).IsCalc AndAlso p_Level(v_LevelIndex).DisplayFieldName.Length > 0
+            v_WithDisplay = Not m_HeaderList(v_HeaderIndex).IsCalc AndAlso m_Level(v_LevelIndex).DisplayFieldName.Length > 0
 
-            If p_NbLevels = 3 Then
-                v_Labels(0) = p_HeaderList(v_HeaderIndex).Group(0).Key.GetLabel(p_Level(0).TitleDisplay, v_WithDisplay, StringCipher.Decode("", 58162))
+            If m_NbLevels = 3 Then
+                v_Labels(0) = m_HeaderList(v_HeaderIndex).Group(0).Key.GetLabel(m_Level(0).TitleDisplay, v_WithDisplay, StringCipher.Decode("", 58162))
             Else
                 v_Labels(0) = ""
             End If
 
-            If p_NbLevels >= 2 Then
-                v_Labels(1) = p_HeaderList(v_HeaderIndex).Group(1).Key.GetLabel(p_Level(1).TitleDisplay, v_WithDisplay, StringCipher.Decode("", 58162))
+            If m_NbLevels >= 2 Then
+                v_Labels(1) = m_HeaderList(v_HeaderIndex).Group(1).Key.GetLabel(m_Level(1).TitleDisplay, v_WithDisplay, StringCipher.Decode("", 58162))
             Else
                 v_Labels(1) = ""
             End If
 
-            v_Group = p_HeaderList(v_HeaderIndex).Group(v_LevelIndex)
+            v_Group = m_HeaderList(v_HeaderIndex).Group(v_LevelIndex)
             v_SubGroup = v_Group.SubGroup(p_SubLevelIndex)
 
             If v_SubGroup.Span <> 1 Then
@@ -1605,7 +1605,7 @@ Partial Public Class VSCubeAxis
                 v_SplitIndex = p_SubLevelIndex
             End If
 
-            v_Segments = v_Group.SubGroup(v_SplitIndex).Key.GetLabelSegmentTab(p_Level(v_SplitIndex).TitleDisplay, False)
+            v_Segments = v_Group.SubGroup(v_SplitIndex).Key.GetLabelSegmentTab(m_Level(v_SplitIndex).TitleDisplay, False)
             v_SegmentIndex = p_SubLevelIndex - v_SplitIndex
 
             If v_Segments.Length < 2 OrElse v_SegmentIndex > v_Segments.Length - 1 Then
@@ -1643,24 +1643,24 @@ Partial Public Class VSCubeAxis
         Dim v_Segments() As String
         Dim v_OldLength As Integer
 
-        For v_HeaderIndex As Integer = 0 To p_HeaderList.Count - 1
-            If Not p_HeaderList(v_HeaderIndex).Visible Then Continue For
+        For v_HeaderIndex As Integer = 0 To m_HeaderList.Count - 1
+            If Not m_HeaderList(v_HeaderIndex).Visible Then Continue For
 
-            v_WithDisplay = Not p_HeaderList(v_HeaderIndex).IsCalc AndAlso p_Level(v_LevelIndex).DisplayFieldName.Length > 0
+            v_WithDisplay = Not m_HeaderList(v_HeaderIndex).IsCalc AndAlso m_Level(v_LevelIndex).DisplayFieldName.Length > 0
 
-            If p_NbLevels = 3 Then
-                v_Labels(0) = p_HeaderList(v_HeaderIndex).Group(0).Key.GetLabel(p_Level(0).TitleDisplay, v_WithDisplay, StringCipher.Decode("", 60445))
+            If m_NbLevels = 3 Then
+                v_Labels(0) = m_HeaderList(v_HeaderIndex).Group(0).Key.GetLabel(m_Level(0).TitleDisplay, v_WithDisplay, StringCipher.Decode("", 60445))
             Else
                 v_Labels(0) = ""
             End If
 
-            If p_NbLevels >= 2 Then
-                v_Labels(1) = p_HeaderList(v_HeaderIndex).Group(1).Key.GetLabel(p_Level(1).TitleDisplay, v_WithDisplay, StringCipher.Decode("", 60445))
+            If m_NbLevels >= 2 Then
+                v_Labels(1) = m_HeaderList(v_HeaderIndex).Group(1).Key.GetLabel(m_Level(1).TitleDisplay, v_WithDisplay, StringCipher.Decode("", 60445))
             Else
                 v_Labels(1) = ""
             End If
 
-            v_Group = p_HeaderList(v_HeaderIndex).Group(v_LevelIndex)
+            v_Group = m_HeaderList(v_HeaderIndex).Group(v_LevelIndex)
             v_SubGroup = v_Group.SubGroup(p_SubLevelIndex)
 
             If v_SubGroup.Span <> 1 Then
@@ -1681,7 +1681,7 @@ Partial Public Class VSCubeAxis
                 v_SplitIndex = p_SubLevelIndex
             End If
 
-            v_Segments = v_Group.SubGroup(v_SplitIndex).Key.GetLabelSegmentTab(p_Level(v_SplitIndex).TitleDisplay, False)
+            v_Segments = v_Group.SubGroup(v_SplitIndex).Key.GetLabelSegmentTab(m_Level(v_SplitIndex).TitleDisplay, False)
             v_SegmentIndex = p_SubLevelIndex - v_SplitIndex
 
             If v_SegmentIndex > v_Segments.Length - 1 Then
@@ -1727,30 +1727,30 @@ Partial Public Class VSCubeAxis
     Friend Sub BuildRequiredKeyRows()
         Dim v_LevelCount As Integer = 0
 
-        If p_NbLevels = 0 Then
+        If m_NbLevels = 0 Then
             MsgBox(StringCipher.Decode("", 60931))
             Exit Sub
         End If
 
-        For v_i As Integer = 0 To p_Level.GetUpperBound(0)
-            If p_Level(v_i).RequiredKeys.Count > 0 Then
+        For v_i As Integer = 0 To m_Level.GetUpperBound(0)
+            If m_Level(v_i).RequiredKeys.Count > 0 Then
                 v_LevelCount += 1
             End If
         Next
 
         If v_LevelCount = 0 Then Exit Sub
-        If p_Cube.CubeTable.Rows.Count = 0 Then Exit Sub
+        If m_Cube.CubeTable.Rows.Count = 0 Then Exit Sub
 
-        If p_NbLevels = 3 Then
+        If m_NbLevels = 3 Then
             If v_LevelCount = 1 Then
                 AddRowsFromSingleRequiredLevel()
-            ElseIf p_Level(0).RequiredKeys.Count <> 0 Then
+            ElseIf m_Level(0).RequiredKeys.Count <> 0 Then
                 AddRowsFromRequiredLevel0Keys()
             Else
                 AddRowsFromLevel0Keys()
             End If
-        ElseIf p_NbLevels = 2 Then
-            If p_Level(1).RequiredKeys.Count <> 0 Then
+        ElseIf m_NbLevels = 2 Then
+            If m_Level(1).RequiredKeys.Count <> 0 Then
                 AddRowsFromRequiredLevel1Keys(New VSCubeKey)
             Else
                 AddRowsFromLevel1Keys(New VSCubeKey)
@@ -1763,7 +1763,7 @@ Partial Public Class VSCubeAxis
     Private Sub AddRowsFromLevel0Keys()
         Dim v_Keys As ArrayList = GetLevelKeys(0)
 
-        If p_Level(1).RequiredKeys.Count = 0 Then
+        If m_Level(1).RequiredKeys.Count = 0 Then
             For v_i As Integer = 0 To v_Keys.Count - 1
                 AddRowsFromLevel1Keys(CType(v_Keys(v_i), VSCubeKey))
             Next
@@ -1777,14 +1777,14 @@ Partial Public Class VSCubeAxis
     Private Sub AddRowsFromRequiredLevel0Keys()
         Dim v_Key As New VSCubeKey
 
-        If p_Level(1).RequiredKeys.Count = 0 Then
-            For v_i As Integer = 0 To p_Level(0).RequiredKeys.Count - 1
-                v_Key = CType(p_Level(0).RequiredKeys(v_i).Clone(), VSCubeKey)
+        If m_Level(1).RequiredKeys.Count = 0 Then
+            For v_i As Integer = 0 To m_Level(0).RequiredKeys.Count - 1
+                v_Key = CType(m_Level(0).RequiredKeys(v_i).Clone(), VSCubeKey)
                 AddRowsFromLevel1Keys(v_Key)
             Next
         Else
-            For v_i As Integer = 0 To p_Level(0).RequiredKeys.Count - 1
-                v_Key = CType(p_Level(0).RequiredKeys(v_i).Clone(), VSCubeKey)
+            For v_i As Integer = 0 To m_Level(0).RequiredKeys.Count - 1
+                v_Key = CType(m_Level(0).RequiredKeys(v_i).Clone(), VSCubeKey)
                 AddRowsFromRequiredLevel1Keys(v_Key)
             Next
         End If
@@ -1793,7 +1793,7 @@ Partial Public Class VSCubeAxis
     Private Sub AddRowsFromLevel1Keys(ByVal p_Key0 As VSCubeKey)
         Dim v_Keys As ArrayList = GetLevelKeys(1)
 
-        If p_Level(2).RequiredKeys.Count = 0 Then
+        If m_Level(2).RequiredKeys.Count = 0 Then
             For v_i As Integer = 0 To v_Keys.Count - 1
                 AddRowsFromLevel2Keys(p_Key0, CType(v_Keys(v_i), VSCubeKey))
             Next
@@ -1807,14 +1807,14 @@ Partial Public Class VSCubeAxis
     Private Sub AddRowsFromRequiredLevel1Keys(ByVal p_Key0 As VSCubeKey)
         Dim v_Key As VSCubeKey
 
-        If p_Level(2).RequiredKeys.Count = 0 Then
-            For v_i As Integer = 0 To p_Level(1).RequiredKeys.Count - 1
-                v_Key = CType(p_Level(1).RequiredKeys(v_i).Clone(), VSCubeKey)
+        If m_Level(2).RequiredKeys.Count = 0 Then
+            For v_i As Integer = 0 To m_Level(1).RequiredKeys.Count - 1
+                v_Key = CType(m_Level(1).RequiredKeys(v_i).Clone(), VSCubeKey)
                 AddRowsFromLevel2Keys(p_Key0, v_Key)
             Next
         Else
-            For v_i As Integer = 0 To p_Level(1).RequiredKeys.Count - 1
-                v_Key = CType(p_Level(1).RequiredKeys(v_i).Clone(), VSCubeKey)
+            For v_i As Integer = 0 To m_Level(1).RequiredKeys.Count - 1
+                v_Key = CType(m_Level(1).RequiredKeys(v_i).Clone(), VSCubeKey)
                 AddRowsFromRequiredLevel2Keys(p_Key0, v_Key)
             Next
         End If
@@ -1832,30 +1832,30 @@ Partial Public Class VSCubeAxis
         Dim v_Key As VSCubeKey
         Dim v_KeyPairs As New ArrayList
 
-        If p_Level(0).RequiredKeys.Count > 0 Then
+        If m_Level(0).RequiredKeys.Count > 0 Then
             v_KeyPairs = GetLevelKeyPairs(1, 2)
 
             For Each v_Pair As VSCubeKey() In v_KeyPairs
-                For v_i As Integer = 0 To p_Level(0).RequiredKeys.Count - 1
-                    v_Key = CType(p_Level(0).RequiredKeys(v_i).Clone(), VSCubeKey)
+                For v_i As Integer = 0 To m_Level(0).RequiredKeys.Count - 1
+                    v_Key = CType(m_Level(0).RequiredKeys(v_i).Clone(), VSCubeKey)
                     AddRequiredRow(v_Key, v_Pair(0), v_Pair(1))
                 Next
             Next
-        ElseIf p_Level(1).RequiredKeys.Count > 0 Then
+        ElseIf m_Level(1).RequiredKeys.Count > 0 Then
             v_KeyPairs = GetLevelKeyPairs(0, 2)
 
             For Each v_Pair As VSCubeKey() In v_KeyPairs
-                For v_i As Integer = 0 To p_Level(1).RequiredKeys.Count - 1
-                    v_Key = CType(p_Level(1).RequiredKeys(v_i).Clone(), VSCubeKey)
+                For v_i As Integer = 0 To m_Level(1).RequiredKeys.Count - 1
+                    v_Key = CType(m_Level(1).RequiredKeys(v_i).Clone(), VSCubeKey)
                     AddRequiredRow(v_Pair(0), v_Key, v_Pair(1))
                 Next
             Next
-        ElseIf p_Level(2).RequiredKeys.Count > 0 Then
+        ElseIf m_Level(2).RequiredKeys.Count > 0 Then
             v_KeyPairs = GetLevelKeyPairs(0, 1)
 
             For Each v_Pair As VSCubeKey() In v_KeyPairs
-                For v_i As Integer = 0 To p_Level(2).RequiredKeys.Count - 1
-                    v_Key = CType(p_Level(2).RequiredKeys(v_i).Clone(), VSCubeKey)
+                For v_i As Integer = 0 To m_Level(2).RequiredKeys.Count - 1
+                    v_Key = CType(m_Level(2).RequiredKeys(v_i).Clone(), VSCubeKey)
                     AddRequiredRow(v_Pair(0), v_Pair(1), v_Key)
                 Next
             Next
@@ -1863,42 +1863,42 @@ Partial Public Class VSCubeAxis
     End Sub
 
     Private Sub AddRequiredRow(ByVal p_Key0 As VSCubeKey, ByVal p_Key1 As VSCubeKey, ByVal p_Key2 As VSCubeKey)
-        Dim v_Row As DataRow = p_Cube.CubeTable.NewRow()
+        Dim v_Row As DataRow = m_Cube.CubeTable.NewRow()
 
         If Not IsValidCombination(p_Key0, p_Key1, p_Key2) Then Exit Sub
 
-        If p_NbLevels = 3 Then
-            v_Row(p_Level(0).FieldName) = p_Key0.Code
+        If m_NbLevels = 3 Then
+            v_Row(m_Level(0).FieldName) = p_Key0.Code
 
-            If p_Level(0).DisplayFieldName.Length > 0 Then
-                v_Row(p_Level(0).DisplayFieldName) = p_Key0.Text
+            If m_Level(0).DisplayFieldName.Length > 0 Then
+                v_Row(m_Level(0).DisplayFieldName) = p_Key0.Text
             End If
         End If
 
-        If p_NbLevels >= 2 Then
-            v_Row(p_Level(1).FieldName) = p_Key1.Code
+        If m_NbLevels >= 2 Then
+            v_Row(m_Level(1).FieldName) = p_Key1.Code
 
-            If p_Level(1).DisplayFieldName.Length > 0 Then
-                v_Row(p_Level(1).DisplayFieldName) = p_Key1.Text
+            If m_Level(1).DisplayFieldName.Length > 0 Then
+                v_Row(m_Level(1).DisplayFieldName) = p_Key1.Text
             End If
         End If
 
-        v_Row(p_Level(2).FieldName) = p_Key2.Code
+        v_Row(m_Level(2).FieldName) = p_Key2.Code
 
-        If p_Level(2).DisplayFieldName.Length > 0 Then
-            v_Row(p_Level(2).DisplayFieldName) = p_Key2.Text
+        If m_Level(2).DisplayFieldName.Length > 0 Then
+            v_Row(m_Level(2).DisplayFieldName) = p_Key2.Text
         End If
 
-        v_Row(StringCipher.Decode("", 58209)) = CInt(p_Dimension)
+        v_Row(StringCipher.Decode("", 58209)) = CInt(m_Dimension)
 
-        p_Cube.CubeTable.Rows.Add(v_Row)
+        m_Cube.CubeTable.Rows.Add(v_Row)
     End Sub
 
     Private Function IsValidCombination(ByVal p_Key0 As VSCubeKey, ByVal p_Key1 As VSCubeKey, ByVal p_Key2 As VSCubeKey) As Boolean
         Dim v_IsValid As Boolean = False
 
-        If p_Level(1).FieldName.StartsWith(StringCipher.Decode("", 57888)) Then
-            If p_Level(2).FieldName.StartsWith(StringCipher.Decode("", 60743)) Then
+        If m_Level(1).FieldName.StartsWith(StringCipher.Decode("", 57888)) Then
+            If m_Level(2).FieldName.StartsWith(StringCipher.Decode("", 60743)) Then
                 Select Case p_Key1.Code
                     Case StringCipher.Decode("", 63345)
                         Select Case p_Key2.Code
@@ -1926,7 +1926,7 @@ Partial Public Class VSCubeAxis
             End If
         End If
 
-        If p_Level(0).FieldName.StartsWith(StringCipher.Decode("", 57888)) AndAlso p_Level(1).FieldName.StartsWith(StringCipher.Decode("", 60743)) Then
+        If m_Level(0).FieldName.StartsWith(StringCipher.Decode("", 57888)) AndAlso m_Level(1).FieldName.StartsWith(StringCipher.Decode("", 60743)) Then
             Select Case p_Key0.Code
                 Case StringCipher.Decode("", 63345)
                     Select Case p_Key1.Code
