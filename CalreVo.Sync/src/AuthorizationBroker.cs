@@ -8,7 +8,7 @@ using Google.Apis.Util.Store;
 
 internal class AuthorizationBroker : GoogleWebAuthorizationBroker
 {
-  public async static Task<UserCredential> AuthorizeAsync2(ClientSecrets clientSecrets,
+  public async static Task<UserCredential> AuthorizeWithLoginHintAsync(ClientSecrets clientSecrets,
       IEnumerable<string> scopes, string srcEmail, CancellationToken cancellationToken,
       IDataStore dataStore = null)
   {

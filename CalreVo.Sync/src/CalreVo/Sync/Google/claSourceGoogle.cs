@@ -1193,7 +1193,7 @@ namespace CalreVo.Sync.Google
 				}
 
 				// On provoque la connexion
-				Task<UserCredential> autTask = AuthorizationBroker.AuthorizeAsync2(
+				Task<UserCredential> autTask = AuthorizationBroker.AuthorizeWithLoginHintAsync(
 				   new ClientSecrets
 				   {
 					   ClientId = IdAppCli,
