@@ -833,7 +833,7 @@ namespace CalreVo.Sync.Outlook_Local
         public bool ModifierDatesDebFinEvt(CalendarEvent p_evtModifiee,bool p_envMailPartic)
         {
             bool v_reussi = false;
-            AgendaEventWriter v_convCMinOutlook = new AgendaEventWriter(this.CurrentEmailAccount, this.mApplication);
+            AgendaEventWriter v_conv = new AgendaEventWriter(this.CurrentEmailAccount, this.mApplication);
             this.mLog.Clear();
             if (string.IsNullOrEmpty(p_evtModifiee.ICalUid))
             {
@@ -849,7 +849,7 @@ namespace CalreVo.Sync.Outlook_Local
                 {
                     // The converter writes the new start, end and all-day flag onto the item. Save
                     // then persists them.
-                    v_convCMinOutlook.SetAppointmentTimes(ref v_evt, p_evtModifiee.TouteJournee, p_evtModifiee.DateDebUtc, p_evtModifiee.DateFinUtc);
+                    v_conv.SetAppointmentTimes(ref v_evt, p_evtModifiee.TouteJournee, p_evtModifiee.DateDebUtc, p_evtModifiee.DateFinUtc);
                     v_evt.Save();
                     if (this.DoitEnvoyerAuxParticipants(p_envMailPartic, ref v_evt))
                     {
@@ -875,7 +875,7 @@ namespace CalreVo.Sync.Outlook_Local
             bool v_reussi = false;
             string v_log = "";
             this.mLog.Clear();
-            AgendaEventWriter v_convCMinOutlook = new AgendaEventWriter(this.CurrentEmailAccount, this.mApplication);
+            AgendaEventWriter v_conv = new AgendaEventWriter(this.CurrentEmailAccount, this.mApplication);
             if (string.IsNullOrEmpty(p_icalUID))
             {
                 throw new ArgumentNullException();
@@ -891,7 +891,7 @@ namespace CalreVo.Sync.Outlook_Local
                     // A reply is possible only when the current account is among the recipients.
                     if (this.RecupPositionParticipantDansRecipient(v_evenement, this.CurrentEmailAccount.AdrEmail) != -1)
                     {
-                        if (v_convCMinOutlook.TryGetMeetingResponse(p_nouvStatutReponsePartic, out OlMeetingResponse v_statutOutRep))
+                        if (v_conv.TryGetMeetingResponse(p_nouvStatutReponsePartic, out OlMeetingResponse v_statutOutRep))
                         {
                             // Respond is called without showing any dialog. The returned reply is
                             // saved, and it is sent only on request.
