@@ -1127,11 +1127,11 @@ internal class ContactCalendarSync
     /// </summary>
     /// <param name="Evt"></param>
     /// <returns></returns>
-    internal bool TryBuildEvent(CalendarEvent Evt, out Event EnrEventGdta)
+    internal bool TryBuildEvent(CalendarEvent Evt, out Event EvtGd)
     {
 
         var resultat = true;
-        EnrEventGdta = null;
+        EvtGd = null;
         string msg;
         List<EventAttendee> listParticipants = null;
 
@@ -1142,16 +1142,16 @@ internal class ContactCalendarSync
         {
 
 
-            EnrEventGdta = new Event();
+            EvtGd = new Event();
 
             // Guests of events created from local records are never allowed to invite others.
-            EnrEventGdta.GuestsCanInviteOthers = false;
+            EvtGd.GuestsCanInviteOthers = false;
 
 
                 //--------------------------
                 //spécifie le lieu du RDV
                 //--------------------------
-                EnrEventGdta.Location = Evt.Lieu;
+                EvtGd.Location = Evt.Lieu;
 
 
 
@@ -1159,7 +1159,7 @@ internal class ContactCalendarSync
                 //--------------------------
                 //spécifie la date de début et la date de fin du RDV
                 //-------------------------
-                SetEventTimes(ref EnrEventGdta, Evt.TouteJournee, Evt.DateDebUtc, Evt.DateFinUtc);
+                SetEventTimes(ref EvtGd, Evt.TouteJournee, Evt.DateDebUtc, Evt.DateFinUtc);
 
                 //--------------------------
                 //construit la liste des personnes concernées par le RDV
@@ -1189,14 +1189,14 @@ internal class ContactCalendarSync
               
                
 
-                EnrEventGdta.Attendees = listParticipants;
+                EvtGd.Attendees = listParticipants;
 
                 //--------------------------
                 //spécifie la description et le titre du RDV
                 //--------------------------
-                EnrEventGdta.Description = Evt.Description;
+                EvtGd.Description = Evt.Description;
 
-                EnrEventGdta.Summary = Evt.Titre; 
+                EvtGd.Summary = Evt.Titre; 
 
 
 
