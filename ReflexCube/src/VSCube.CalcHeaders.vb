@@ -104,7 +104,7 @@ nextLevel2:
                     keys(1) = _rowAxis.Headers(index).Group(1).Key.Code
                     keys(2) = _rowAxis.Headers(index).Group(2).Key.Code
 
-                    row = _dataTable2.Rows.Find(keys)
+                    row = _reportTable.Rows.Find(keys)
 
                     If row Is Nothing Then
                         MsgBox("code erreur 4K V1 ! L'application a un problème avec : " _
@@ -231,7 +231,7 @@ nextColumn:
 
             expression = "SUM([" & _columnAxis(index).GetDataColumnKey_ForExpression & "])"
 
-            row.Item(_columnAxis(index).GetDataColumnKey) = _dataTable2.Compute(expression, filter)
+            row.Item(_columnAxis(index).GetDataColumnKey) = _reportTable.Compute(expression, filter)
 nextColumn:
         Next
 

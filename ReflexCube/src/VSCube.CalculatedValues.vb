@@ -39,7 +39,7 @@ Partial Public Class VSCube
             'Nom de la colonne du Cube à Totaliser
             totalColumnName = header.Calc.OperandA.ExtraCode
 
-            idCalc = _dataTable2.Columns(header.GetDataColumnKey())
+            idCalc = _reportTable.Columns(header.GetDataColumnKey())
 
             If _dimension = eCubeDimension.Column Then
                 For IdxMeasure = 0 To _measures.Count - 1
@@ -65,7 +65,7 @@ Partial Public Class VSCube
 
             For IdxRow = 0 To _rowAxis.Count - 1
 
-                _DataRow = _dataTable2.Rows.Find(_rowAxis(IdxRow).GetDataRowKey())
+                _DataRow = _reportTable.Rows.Find(_rowAxis(IdxRow).GetDataRowKey())
 
                 If _DataRow Is Nothing Then
                     MsgBox(StringCipher.Decode("", 60225) & _rowAxis(IdxRow).GetDataColumnKey())
@@ -126,12 +126,12 @@ Partial Public Class VSCube
 
             If _rowAxis.NbLevels <= 1 Then
 
-                For IdxLigne = 0 To _dataTable2.Rows.Count - 1
-                    If CBool(_dataTable2.Rows(IdxLigne).Item(StringCipher.Decode("IsHidden", 61526))) Then
-                        _dataTable2.Rows(IdxLigne).Item(iCubeTotalIndex) = ""
+                For IdxLigne = 0 To _reportTable.Rows.Count - 1
+                    If CBool(_reportTable.Rows(IdxLigne).Item(StringCipher.Decode("IsHidden", 61526))) Then
+                        _reportTable.Rows(IdxLigne).Item(iCubeTotalIndex) = ""
                     Else
                         LastRowLevel_Index = LastRowLevel_Index + 1
-                        _dataTable2.Rows(IdxLigne).Item(iCubeTotalIndex) = LastRowLevel_Index
+                        _reportTable.Rows(IdxLigne).Item(iCubeTotalIndex) = LastRowLevel_Index
                     End If
                 Next
 
@@ -140,19 +140,19 @@ Partial Public Class VSCube
                 IdxLevel = 3 - _rowAxis.NbLevels
 
                 'Parcourir l'intégralité des lignes
-                For IdxRow = 0 To _dataTable2.Rows.Count - 1
+                For IdxRow = 0 To _reportTable.Rows.Count - 1
 
-                    If CBool(_dataTable2.Rows(IdxRow).Item(StringCipher.Decode("IsHidden", 61526))) Then
-                        If _dataTable2.Rows(IdxRow).Item(IdxLevel + 1) = _axisLevels(IdxLevel).DefaultKey.Code Then
-                            _dataTable2.Rows(IdxRow).Item(iCubeTotalIndex) = LastRowLevel_Index
+                    If CBool(_reportTable.Rows(IdxRow).Item(StringCipher.Decode("IsHidden", 61526))) Then
+                        If _reportTable.Rows(IdxRow).Item(IdxLevel + 1) = _axisLevels(IdxLevel).DefaultKey.Code Then
+                            _reportTable.Rows(IdxRow).Item(iCubeTotalIndex) = LastRowLevel_Index
                         Else
-                            _dataTable2.Rows(IdxRow).Item(iCubeTotalIndex) = ""
+                            _reportTable.Rows(IdxRow).Item(iCubeTotalIndex) = ""
                         End If
                     Else
-                        If _dataTable2.Rows(IdxRow).Item(IdxLevel) <> LastRowLevel_Code Then
+                        If _reportTable.Rows(IdxRow).Item(IdxLevel) <> LastRowLevel_Code Then
                             LastRowLevel_Index = LastRowLevel_Index + 1
                         End If
-                        LastRowLevel_Code = CStr(_dataTable2.Rows(IdxRow).Item(IdxLevel))
+                        LastRowLevel_Code = CStr(_reportTable.Rows(IdxRow).Item(IdxLevel))
                     End If
 
                 Next
@@ -180,7 +180,7 @@ Partial Public Class VSCube
             End If
 
             ' Récupérer la ligne clef de OperandA
-            RowOperandA = _dataTable2.Rows.Find(header.GetDataRowKey())
+            RowOperandA = _reportTable.Rows.Find(header.GetDataRowKey())
 
             If (RowOperandA Is Nothing) Then
                 MsgBox(StringCipher.Decode("Erreur de positionnement de la calculée lors du calcul de sous-total", 62534))
@@ -195,12 +195,12 @@ Partial Public Class VSCube
                     'Expression en cours d'évaluation
                     Expression = StringCipher.Decode("", 59161) & _columnAxis(IndexColCalcul).GetDataColumnKey_ForExpression() & StringCipher.Decode("", 63553)
                     'Assigner la valeur du calcul à la cellule
-                    RowOperandA.Item(_columnAxis(IndexColCalcul).GetDataColumnKey()) = _dataTable2.Compute(Expression, Filtre)
+                    RowOperandA.Item(_columnAxis(IndexColCalcul).GetDataColumnKey()) = _reportTable.Compute(Expression, Filtre)
                 Else
                     Select Case _columnAxis(IndexColCalcul).Calc.Operat
                         Case StringCipher.Decode("", 61473)
                             Expression = StringCipher.Decode("", 59161) & _columnAxis(IndexColCalcul).GetDataColumnKey_ForExpression() & StringCipher.Decode("", 63553)
-                            RowOperandA.Item(_columnAxis(IndexColCalcul).GetDataColumnKey()) = _dataTable2.Compute(Expression, Filtre)
+                            RowOperandA.Item(_columnAxis(IndexColCalcul).GetDataColumnKey()) = _reportTable.Compute(Expression, Filtre)
                     End Select
                 End If
             Next
@@ -233,7 +233,7 @@ Partial Public Class VSCube
             End If
 
             'Trouver la bonne ligne :
-            RowDetailByCode = _dataTable2.Rows.Find(h.GetDataRowKey())
+            RowDetailByCode = _reportTable.Rows.Find(h.GetDataRowKey())
             If RowDetailByCode Is Nothing Then
                 MsgBox(StringCipher.Decode("Identificateur de ligne inconnue", 62893))
                 bRenvoi = False
@@ -242,12 +242,12 @@ Partial Public Class VSCube
 
             If h.Calc.Level = h.Axis.FirstLevelndex Then
                 RowOperandB = _rowAxis(_rowAxis.ReportSumFirstIndex)
-                RowOperandA = _dataTable2.Rows.Find(RowOperandB.GetDataRowKey())
+                RowOperandA = _reportTable.Rows.Find(RowOperandB.GetDataRowKey())
             Else
                 matColCubeKey = h.GetDataRowKey()
                 ColOperandByName = _rowAxis.GetMeasureExpression(h.Calc.Level - 1, h.Calc.MeasureCubeName)
                 matColCubeKey(h.Calc.Level) = ColOperandByName
-                RowOperandA = _dataTable2.Rows.Find(matColCubeKey)
+                RowOperandA = _reportTable.Rows.Find(matColCubeKey)
             End If
 
             If RowOperandA Is Nothing Then
@@ -259,7 +259,7 @@ Partial Public Class VSCube
             For idxcol = 0 To _columnAxis.Count - 1
                 If Not _columnAxis(idxcol).IsCalc OrElse _columnAxis(idxcol).Calc.Operat = StringCipher.Decode("", 59603) Then
                     Expression = FormatDecimal(CDec(RowOperandA.Item(_columnAxis(idxcol).GetDataColumnKey()))) & StringCipher.Decode("", 59550) & _columnAxis(idxcol).GetDataColumnKey_ForExpression() & StringCipher.Decode("", 61700)
-                    RowDetailByCode.Item(_columnAxis(idxcol).GetDataColumnKey()) = _dataTable2.Compute(Expression, RowIndexByCode)
+                    RowDetailByCode.Item(_columnAxis(idxcol).GetDataColumnKey()) = _reportTable.Compute(Expression, RowIndexByCode)
                 End If
             Next
 

@@ -31,11 +31,11 @@ Partial Public Class VSCube
 
         leftHeaderPos = origin.X + _columnAxis.X
         rowPos = origin.Y + _rowAxis.Y
-        lastVisibleRow = Math.Min(lastRow, _dataTable2.Rows.Count - 1)
+        lastVisibleRow = Math.Min(lastRow, _reportTable.Rows.Count - 1)
 
         For barRow = firstRow To lastVisibleRow
             If _rowAxis(barRow).Visible Then
-                contentsRow = _dataTable2.Rows(barRow)
+                contentsRow = _reportTable.Rows(barRow)
                 _firstCell.Y = rowPos
                 _firstCell.Height = _rowAxis(barRow).Height
                 rowPos += _firstCell.Height
@@ -49,7 +49,7 @@ Partial Public Class VSCube
                     headersMaxIndex = headers.GetUpperBound(0)
                 End If
 
-                leftHeadersLevels = _dataTable2.Columns.Count - 1
+                leftHeadersLevels = _reportTable.Columns.Count - 1
                 For barColumn = 12 To leftHeadersLevels
                     headerIndex = barColumn - 12
                     If _columnAxis(headerIndex).Visible Then
@@ -98,7 +98,7 @@ Partial Public Class VSCube
         Dim headerIndex As Integer
         Dim colorization As Integer
 
-        contentsRow = _dataTable2.Rows(row)
+        contentsRow = _reportTable.Rows(row)
 
         headerIndex = column - 12
         rowHeader = _rowAxis(row)

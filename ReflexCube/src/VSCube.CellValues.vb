@@ -56,17 +56,17 @@ Partial Public Class VSCube
         Dim total As Double
         Dim index As Integer
         Dim sourceColumn As DataColumn
-        Dim targetColumn As DataColumn = _dataTable2.Columns(header.GetDataColumnKey())
+        Dim targetColumn As DataColumn = _reportTable.Columns(header.GetDataColumnKey())
 
         Select Case header.Calc.Level
             Case 0
-                For Each row As DataRow In _dataTable2.Select()
+                For Each row As DataRow In _reportTable.Select()
                     total = 0
                     If header.Calc.UpFieldName.ToUpper = _columnAxis.ReportFieldName Then
                         For index = 0 To header.Index - 1
                             If Not _columnAxis(index).IsCalc Then
                                 If header.Calc.MeasureCubeName = "" OrElse header.Calc.MeasureCubeName = _columnAxis(index).MeasureCubeName Then
-                                    sourceColumn = _dataTable2.Columns(_columnAxis(index).GetDataColumnKey())
+                                    sourceColumn = _reportTable.Columns(_columnAxis(index).GetDataColumnKey())
                                     If IsDBNull(row(sourceColumn)) = False Then
                                         total = total + row(sourceColumn)
                                     End If
@@ -78,13 +78,13 @@ Partial Public Class VSCube
                 Next row
 
             Case 1
-                For Each row As DataRow In _dataTable2.Select()
+                For Each row As DataRow In _reportTable.Select()
                     total = 0
                     For index = 0 To header.Index - 1
                         If Not _columnAxis(index).IsCalc Then
                             If _columnAxis(index).Group(0).Key.Code = header.Group(0).Key.Code Then
                                 If header.Calc.MeasureCubeName = "" OrElse header.Calc.MeasureCubeName = _columnAxis(index).MeasureCubeName Then
-                                    sourceColumn = _dataTable2.Columns(_columnAxis(index).GetDataColumnKey())
+                                    sourceColumn = _reportTable.Columns(_columnAxis(index).GetDataColumnKey())
                                     If IsDBNull(row(sourceColumn)) = False Then
                                         total = total + row(sourceColumn)
                                     End If
@@ -96,13 +96,13 @@ Partial Public Class VSCube
                 Next row
 
             Case Else
-                For Each row As DataRow In _dataTable2.Select()
+                For Each row As DataRow In _reportTable.Select()
                     total = 0
                     For index = 0 To header.Index - 1
                         If Not _columnAxis(index).IsCalc Then
                             If _columnAxis(index).Group(0).Key.Code = header.Group(0).Key.Code And _columnAxis(index).Group(1).Key.Code = header.Group(1).Key.Code Then
                                 If header.Calc.MeasureCubeName = "" OrElse header.Calc.MeasureCubeName = _columnAxis(index).MeasureCubeName Then
-                                    sourceColumn = _dataTable2.Columns(_columnAxis(index).GetDataColumnKey())
+                                    sourceColumn = _reportTable.Columns(_columnAxis(index).GetDataColumnKey())
                                     If IsDBNull(row(sourceColumn)) = False Then
                                         total = total + row(sourceColumn)
                                     End If
@@ -139,13 +139,13 @@ Partial Public Class VSCube
         End If
 
         sourceName = header.Calc.OperandA.ExtraCode
-        targetColumn = _dataTable2.Columns(header.GetDataColumnKey())
+        targetColumn = _reportTable.Columns(header.GetDataColumnKey())
         If _dimension = ReflexClient.Common.eCubeDimension.vscdSecondMain Then
             For measureIndex = 0 To _measures.Count - 1    'create expression on primary cubes
                 If _measures(measureIndex).IsCalc = False Then
                     expression = "sum([" & DatasetTools.PrepareColumnName(sourceName) & "])"
                     filter = "[CubeName]=" & Me.WrapText(_measures(measureIndex).CubeName)
-                    cubeTotals.Add(_measures(measureIndex).CubeName, CDbl(_dataTable2.Compute(expression, filter)))
+                    cubeTotals.Add(_measures(measureIndex).CubeName, CDbl(_reportTable.Compute(expression, filter)))
                 End If
             Next measureIndex
             filter = ""
@@ -153,7 +153,7 @@ Partial Public Class VSCube
                 keys(0) = _rowAxis(headerIndex).Group(0).Key.Code
                 keys(1) = _rowAxis(headerIndex).Group(1).Key.Code
                 keys(2) = _rowAxis(headerIndex).Group(2).Key.Code
-                row = _dataTable2.Rows.Find(keys)
+                row = _reportTable.Rows.Find(keys)
                 If row Is Nothing Then
                     MsgBox("Cube ID is missing for divisor " & keys(0) & ", " & keys(1) & ", " & keys(2))
                     result = False
@@ -175,8 +175,8 @@ Partial Public Class VSCube
         Else
             expression = "sum([" & DatasetTools.PrepareColumnName(sourceName) & "])"
             filter = ""
-            divisor = CDbl(_dataTable2.Compute(expression, filter))
-            For Each row In _dataTable2.Select()
+            divisor = CDbl(_reportTable.Compute(expression, filter))
+            For Each row In _reportTable.Select()
                 If divisor <> 0 AndAlso Not IsDBNull(row(sourceName)) Then
                     row(targetColumn) = row(sourceName) / divisor * 100
                 Else

@@ -46,29 +46,29 @@ Partial Public Class VSCube
         Dim keyColumns(2) As DataColumn
         Dim column As DataColumn
 
-        _dataTable2 = New DataTable("ReportTable")
+        _reportTable = New DataTable("ReportTable")
         For i As Integer = 0 To 2
             keyColumns(i) = New DataColumn(If(_axisLevels(i).FieldName.Length = 0, "Key" & i, _axisLevels(i).FieldName), GetType(String))
         Next
-        _dataTable2.Columns.AddRange(keyColumns)
+        _reportTable.Columns.AddRange(keyColumns)
         For i As Integer = 0 To 2
-            _dataTable2.Columns.Add(If(_axisLevels(i).DisplayFieldName.Length = 0 OrElse _dataTable2.Columns.Contains(_axisLevels(i).DisplayFieldName),
+            _reportTable.Columns.Add(If(_axisLevels(i).DisplayFieldName.Length = 0 OrElse _reportTable.Columns.Contains(_axisLevels(i).DisplayFieldName),
                                        "sKey" & i, _axisLevels(i).DisplayFieldName), GetType(String))
         Next
-        _dataTable2.Columns.Add("IsHidden", GetType(Boolean))
-        _dataTable2.Columns.Add("CalcSum", GetType(Boolean))
-        _dataTable2.Columns.Add("CubeName", GetType(String))
-        _dataTable2.Columns.Add("RankCheck", GetType(Double))
-        _dataTable2.Columns.Add("RankIndex", GetType(Double))
-        _dataTable2.Columns.Add("Graph", GetType(String))
+        _reportTable.Columns.Add("IsHidden", GetType(Boolean))
+        _reportTable.Columns.Add("CalcSum", GetType(Boolean))
+        _reportTable.Columns.Add("CubeName", GetType(String))
+        _reportTable.Columns.Add("RankCheck", GetType(Double))
+        _reportTable.Columns.Add("RankIndex", GetType(Double))
+        _reportTable.Columns.Add("Graph", GetType(String))
 
         For i As Integer = 0 To _columnAxis.Count - 1
-            _dataTable2.Columns.Add(_columnAxis(i).GetDataColumnKey(), If(i = _columnAxis.RankingColumnIndex, GetType(String), GetType(Double)))
+            _reportTable.Columns.Add(_columnAxis(i).GetDataColumnKey(), If(i = _columnAxis.RankingColumnIndex, GetType(String), GetType(Double)))
         Next
 
         For i As Integer = 0 To _columnAxis.Count - 1
             If Not _columnAxis(i).IsCalc OrElse i = _columnAxis.RankingColumnIndex Then Continue For
-            column = _dataTable2.Columns(_columnAxis(i).GetDataColumnKey())
+            column = _reportTable.Columns(_columnAxis(i).GetDataColumnKey())
             Dim expression As String = BuildCalcExpression(_columnAxis(i))
             Try
                 column.Expression = expression
@@ -79,8 +79,8 @@ Partial Public Class VSCube
             _columnAxis(i).Expression = column.Expression
         Next
 
-        _dataTable2.PrimaryKey = keyColumns
-        _dataTable2.CaseSensitive = True
+        _reportTable.PrimaryKey = keyColumns
+        _reportTable.CaseSensitive = True
         Return True
     End Function
 
@@ -101,7 +101,7 @@ Partial Public Class VSCube
             Else
                 zeroKeys.Add(key, True)
             End If
-            row = _dataTable2.Rows.Find(_rowAxis(i).GetDataRowKey())
+            row = _reportTable.Rows.Find(_rowAxis(i).GetDataRowKey())
             If row Is Nothing Then Continue For
             For Each columnKey As String In columnKeys
                 If Not IsDBNull(row(columnKey)) AndAlso CDec(row(columnKey)) <> 0 Then
@@ -113,12 +113,12 @@ Partial Public Class VSCube
 
         For i As Integer = 0 To _rowAxis.Count - 1
             If Not zeroKeys(_rowAxis(i).GetDataColumnKey_WithoutMeasure()) Then Continue For
-            row = _dataTable2.Rows.Find(_rowAxis(i).GetDataRowKey())
+            row = _reportTable.Rows.Find(_rowAxis(i).GetDataRowKey())
             If row Is Nothing Then Continue For
             row.Delete()
             IsExpanded = True
         Next
-        _dataTable2.AcceptChanges()
+        _reportTable.AcceptChanges()
     End Sub
 
 #End Region
@@ -266,7 +266,7 @@ Partial Public Class VSCube
             lastRow = _rowAxis.ReportSumFirstIndex - 1
             keys = _rowAxis(_rowAxis.ReportSumFirstIndex).GetDataRowKey()
             level = _rowAxis(_rowAxis.ReportSumFirstIndex).Calc.Level
-            query = "[" & _dataTable2.Columns(level).ColumnName & "] = " & WrapText(keys(level))
+            query = "[" & _reportTable.Columns(level).ColumnName & "] = " & WrapText(keys(level))
         Else
             lastRow = _rowAxis.Count - 1
         End If
@@ -275,7 +275,7 @@ Partial Public Class VSCube
             If _rowAxis(i).IsCalc AndAlso Not _rowAxis(i).Calc.HighlightVisible Then
                 keys = _rowAxis(i).GetDataRowKey()
                 level = _rowAxis(i).Calc.Level
-                condition = "[" & _dataTable2.Columns(level).ColumnName & "] = " & WrapText(keys(level))
+                condition = "[" & _reportTable.Columns(level).ColumnName & "] = " & WrapText(keys(level))
                 If Not query.Contains(condition) Then
                     If query.Length > 0 Then query &= " OR "
                     query &= condition

@@ -111,7 +111,7 @@ Partial Public Class VSCube
     ''' <summary>Cellule de données touchée, avec sa valeur, son format et son style.</summary>
     Private Function GetHitCell(ByVal hit As VSCubeHittedCell) As VSCubeCell
         Dim cell As VSCubeCell = CType(_firstCell.Clone(), VSCubeCell)
-        Dim row As DataRow = _dataTable2.Rows(hit.RowHeader.Index)
+        Dim row As DataRow = _reportTable.Rows(hit.RowHeader.Index)
         Dim value As Object = row(hit.ColumnHeader.GetDataColumnKey())
 
         cell.RowHeader = hit.RowHeader

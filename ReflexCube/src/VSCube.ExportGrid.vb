@@ -30,7 +30,7 @@ Partial Public Class VSCube
         Dim l_Value As Decimal
         Dim l_Format As VSCubeFormat
 
-        If _dataTable2.Rows.Count = 0 Then
+        If _reportTable.Rows.Count = 0 Then
             Return New String(-1, -1) {}
         End If
 
@@ -84,9 +84,9 @@ Partial Public Class VSCube
                         If j = _columnAxis.RankingColumnIndex Then
                             ' Data columns start at offset 12; the ranking column is copied as
                             ' text without rescaling.
-                            l_Result(l_TargetRow, l_TargetCol) = CStr(_dataTable2.Rows(i)(j + 12))
+                            l_Result(l_TargetRow, l_TargetCol) = CStr(_reportTable.Rows(i)(j + 12))
                         Else
-                            l_Value = CDec(_dataTable2.Rows(i)(j + 12))
+                            l_Value = CDec(_reportTable.Rows(i)(j + 12))
                             l_Format = Me.GetCellFormat(i, j)
                             If l_Format IsNot Nothing Then
                                 If l_Format.StyleMesure = ReflexClient.Common.eCubeStyleMesure.Pourcentage Then

@@ -257,7 +257,7 @@ Partial Public Class VSCube
     End Sub 'DrawTitles
 
     Private Sub DrawAxisLabels(ByVal g As Graphics, ByVal p As Point)
-        Me.DrawCells(g, p, 0, Me._dataTable2.Rows.Count - 1)
+        Me.DrawCells(g, p, 0, Me._reportTable.Rows.Count - 1)
     End Sub 'DrawAxisLabels
 
 End Class

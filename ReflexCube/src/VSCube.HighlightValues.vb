@@ -26,7 +26,7 @@ Partial Public Class VSCube : Inherits System.Windows.Forms.UserControl
             Next index
         End If
         For index As Int32 = 0 To 3
-            Dim result As Object = _dataTable2.Compute(expressions(index), filters(index))
+            Dim result As Object = _reportTable.Compute(expressions(index), filters(index))
             If IsDBNull(result) = True Then
                 values(index) = 0.0F
             Else
@@ -58,7 +58,7 @@ Partial Public Class VSCube : Inherits System.Windows.Forms.UserControl
             Next index
         End If
         For index As Int32 = 0 To 3
-            Dim result As Object = _dataTable2.Compute(expressions(index), filters(index))
+            Dim result As Object = _reportTable.Compute(expressions(index), filters(index))
             If IsDBNull(result) = True Then
                 values(index) = 0.0F
             Else
@@ -80,7 +80,7 @@ Partial Public Class VSCube : Inherits System.Windows.Forms.UserControl
             If header.Calc.OperandA.ExtraCode.Length > 0 Then
                 expression = "PercentOf(" & CalreVo.Kernel.DatasetTools.PrepareColumnName(header.Calc.OperandA.ExtraCode) & ")"
                 filter = ""
-                result = _dataTable2.Compute(expression, filter)
+                result = _reportTable.Compute(expression, filter)
                 If IsDBNull(result) = False Then
                     values(3) = CType(result, Single)
                 Else

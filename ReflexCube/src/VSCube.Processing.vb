@@ -52,7 +52,7 @@ Partial Public Class VSCube
         If Not ApplyHighlightGroups() Then Return False
 
         'Copy the data result to the canvas
-        BuildTable = _dataTable2.Copy()
+        BuildTable = _reportTable.Copy()
 
         InitializeCells()
 
@@ -95,7 +95,7 @@ Partial Public Class VSCube
 
         If Not RaiseProcessingStep(85, "", False) Then Return False
 
-        _dataTable = _dataTable2.Copy()
+        _dataTable = _reportTable.Copy()
 
         If Not BuildCube() Then Return False
         If Not ApplyDimensionLayout() Then Return False

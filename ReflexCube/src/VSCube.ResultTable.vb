@@ -25,12 +25,12 @@ Partial Public Class VSCube
         Dim drNewCubeRow As DataRow
         Dim j As Integer
         For i = 0 To _rowAxis.Count - 1
-            drNewCubeRow = _dataTable2.Rows.Find(New String() {_rowAxis.Headers(i).Group(0).Key.Code, _rowAxis.Headers(i).Group(1).Key.Code, _rowAxis.Headers(i).Group(2).Key.Code})
+            drNewCubeRow = _reportTable.Rows.Find(New String() {_rowAxis.Headers(i).Group(0).Key.Code, _rowAxis.Headers(i).Group(1).Key.Code, _rowAxis.Headers(i).Group(2).Key.Code})
             If drNewCubeRow IsNot Nothing Then
                 MsgBox(cResources.Chaine(1020) & _rowAxis.Headers(i).GetDataColumnKey & cResources.Chaine(1022))
                 Return False
             End If
-            drNewCubeRow = _dataTable2.NewRow()
+            drNewCubeRow = _reportTable.NewRow()
             drNewCubeRow.Item(0) = _rowAxis.Headers(i).Group(0).Key.Code
             drNewCubeRow.Item(1) = _rowAxis.Headers(i).Group(1).Key.Code
             drNewCubeRow.Item(2) = _rowAxis.Headers(i).Group(2).Key.Code
@@ -43,12 +43,12 @@ Partial Public Class VSCube
             drNewCubeRow.Item(9) = 0
             drNewCubeRow.Item(10) = 0
             drNewCubeRow.Item(11) = ""
-            For j = 12 To _dataTable2.Columns.Count - 1
+            For j = 12 To _reportTable.Columns.Count - 1
                 drNewCubeRow.Item(j) = 0
             Next
-            _dataTable2.Rows.Add(drNewCubeRow)
+            _reportTable.Rows.Add(drNewCubeRow)
         Next
-        _dataTable2.AcceptChanges()
+        _reportTable.AcceptChanges()
         Return True
     End Function
 
@@ -85,9 +85,9 @@ Partial Public Class VSCube
                     sKey(1) & cResources.Chaine(1026) & sKey(2) & cResources.Chaine(967))
                 Return False
             End If
-            _dataTable2.ImportRow(drCub)
+            _reportTable.ImportRow(drCub)
         Next
-        _dataTable2.AcceptChanges()
+        _reportTable.AcceptChanges()
         Return True
     End Function
 
@@ -201,12 +201,12 @@ Partial Public Class VSCube
                     Return False
                 End If
                 If IsDBNull(row(AxisRef_Libelle)) = False AndAlso row(AxisRef_Libelle) <> 0 Then
-                    Dim rowTarget As DataRow = _dataTable2.Rows.Find(TmpCubeKey)
+                    Dim rowTarget As DataRow = _reportTable.Rows.Find(TmpCubeKey)
                     If rowTarget Is Nothing Then
                         MsgBox(cResources.Chaine(1051) & TmpCubeKey(0) & cArraySeparator & TmpCubeKey(1) & cArraySeparator & TmpCubeKey(2) & cResources.Chaine(1045))
                         Return False
                     End If
-                    If _dataTable2.Columns.Contains(calcVar) = False Then
+                    If _reportTable.Columns.Contains(calcVar) = False Then
                         MsgBox(cResources.Chaine(1031) & calcVar & cResources.Chaine(1045))
                         Return False
                     End If
@@ -236,7 +236,7 @@ Partial Public Class VSCube
             If HCel.Visible = False Then Continue For
             If HCel.IsLevelCalc Then Continue For
             If IsLoaded AndAlso HCel.Score.ScoreType <> eCubeScoreType.ByCode Then Continue For
-            If _dataTable2.Compute(String.Format(cResources.Chaine(1059), HCel.GetDataColumnKey_ForExpression), "") = 0 Then
+            If _reportTable.Compute(String.Format(cResources.Chaine(1059), HCel.GetDataColumnKey_ForExpression), "") = 0 Then
                 HCel.Visible = False
             End If
         Next
@@ -246,7 +246,7 @@ Partial Public Class VSCube
         Dim drCube As DataRow
         Dim key As List(Of String) = _columnAxis.Get_Visible_DataColumnKey_List()
         Dim bAddLine As Boolean
-        For Each drCube In _dataTable2.Rows
+        For Each drCube In _reportTable.Rows
             bAddLine = True
             For Each sKey As String In key
                 If drCube.Item(sKey) <> 0 Then
@@ -259,7 +259,7 @@ Partial Public Class VSCube
                 IsExpanded = True
             End If
         Next
-        _dataTable2.AcceptChanges()
+        _reportTable.AcceptChanges()
     End Sub
 
 End Class

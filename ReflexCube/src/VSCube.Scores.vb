@@ -17,7 +17,7 @@ Partial Public Class VSCube
 		Dim MinusMin As Single
 		Dim PlusMin As Single
 		Dim PlusMax As Single
-		Dim headerIndexes(_dataTable2.Columns.Count - 12 - 1) As String
+		Dim headerIndexes(_reportTable.Columns.Count - 12 - 1) As String
 
 		Dim HighlightRow As Boolean
 		Dim HighlightProgr As Boolean
@@ -50,7 +50,7 @@ Partial Public Class VSCube
 			'pokud neni zapnute skore, nebudu vubec zaznamy projizdet
 			If ScoreRow OrElse HighlightRow Then
 				'dohledani aktualne projizdeneho radku
-				row = Me._dataTable2.Rows.Find(CType(_rowAxis(rowIndex).GetDataRowKey, Object()))
+				row = Me._reportTable.Rows.Find(CType(_rowAxis(rowIndex).GetDataRowKey, Object()))
 
 				If row Is Nothing = False Then
 					MaxIndex = Me._columnAxis.Count - 1
@@ -202,7 +202,7 @@ Partial Public Class VSCube
 				progressionIndex = header.ScoreProgressionIndex
 				If progressionIndex > -1 Then
 					dataIndex = colIndex + 12
-					referenceValue = CType(_dataTable2.Rows(Me._rowAxis(header.Index).ScoreProgressionIndex).Item(dataIndex), Decimal)
+					referenceValue = CType(_reportTable.Rows(Me._rowAxis(header.Index).ScoreProgressionIndex).Item(dataIndex), Decimal)
 					scoreValue = CType(datarow.Item(dataIndex), Decimal)
 					imageIndex = header.Score.GetImageIndex(ComputePercentChange(referenceValue, scoreValue))
 				End If

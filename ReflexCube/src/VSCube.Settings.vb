@@ -147,7 +147,7 @@ Partial Public Class VSCube
         _calcs.Clear()
         _measures.Clear()
         BuildTable = New DataTable
-        _dataTable2 = New DataTable
+        _reportTable = New DataTable
         _rowAxis = New VSCubeAxis(Me, Common.eCubeDimension.Row)
         _columnAxis = New VSCubeAxis(Me, Common.eCubeDimension.Column)
         For i As Integer = 0 To 2

@@ -93,7 +93,7 @@ Partial Public Class VSCube
             Return CType(ValueArray.ToArray(Type.GetType(StringCipher.zd("", 61803))), Double())
         End If
 
-        LineDataRow = Me._dataTable2.Rows.Find(p_Header.GetDataRowKey)
+        LineDataRow = Me._reportTable.Rows.Find(p_Header.GetDataRowKey)
         If LineDataRow Is Nothing Then
             MsgBox(StringCipher.zd("", 61872) & p_Header.GetDataColumnKey & StringCipher.zd("", 59553))
             Return CType(ValueArray.ToArray(Type.GetType(StringCipher.zd("", 61803))), Double())
@@ -220,7 +220,7 @@ Partial Public Class VSCube
                         IsValid = True
                     End If
                     If IsValid Then
-                        ColDataRow = Me._dataTable2.Rows.Find(Me._rowAxis.Headers(RowIndex).GetDataRowKey)
+                        ColDataRow = Me._reportTable.Rows.Find(Me._rowAxis.Headers(RowIndex).GetDataRowKey)
                         If ColDataRow Is Nothing Then
                             MsgBox(StringCipher.zd("", 58649) & Me._rowAxis.Headers(RowIndex).GetDataColumnKey & StringCipher.zd("", 62362))
                             Exit For

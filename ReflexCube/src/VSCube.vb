@@ -19,7 +19,7 @@ Partial Public Class VSCube
 
     Private _components As System.ComponentModel.IContainer
     Private _dataTable As DataTable ' La Datatable du cube
-    Private _dataTable2 As DataTable ' La Datatable du rapport
+    Private _reportTable As DataTable ' La Datatable du rapport
     Private BuildTable As DataTable
     Private _rowAxis As VSCubeAxis ' L'axe-lignes
     Private _columnAxis As VSCubeAxis ' L'axe-colonnes
@@ -232,7 +232,7 @@ Partial Public Class VSCube
     <Browsable(False)> _
     Public ReadOnly Property ReportTable() As DataTable
         Get
-            Return _dataTable2
+            Return _reportTable
         End Get
     End Property
 
