@@ -19,7 +19,7 @@ Partial Public Class VSCube
 
     Private Function ExportGrid(ByVal p_flag_repeter_libelle As Boolean) As String(,)
         Dim Tot_ColCount As Integer
-        Dim Tot_RawCount As Integer
+        Dim Tot_RowCount As Integer
 
         Dim l_Result As String(,)
         Dim l_ColExport, l_RowExport As String(,)
@@ -35,11 +35,11 @@ Partial Public Class VSCube
         End If
 
         Tot_ColCount = _columnAxis.NbLevels_AndSubLevels
-        Tot_RawCount = _rowAxis.NbLevels_AndSubLevels
+        Tot_RowCount = _rowAxis.NbLevels_AndSubLevels
 
         ' Size is (visible rows + column-header levels) by (visible columns + row-header levels),
         ' e.g. 10 rows, 5 columns, 3 and 2 levels give 13 x 7.
-        l_Result = New String(_rowAxis.VisibleCount + Tot_ColCount - 1, _columnAxis.VisibleCount + Tot_RawCount - 1) {}
+        l_Result = New String(_rowAxis.VisibleCount + Tot_ColCount - 1, _columnAxis.VisibleCount + Tot_RowCount - 1) {}
         For i = 0 To l_Result.GetUpperBound(0)
             For j = 0 To l_Result.GetUpperBound(1)
                 ' Header corners, and cells left unfilled when the export is cancelled, stay ""
@@ -52,7 +52,7 @@ Partial Public Class VSCube
         l_ColExport = _columnAxis.GetExportList(p_flag_repeter_libelle)
         For i = 0 To l_ColExport.GetUpperBound(0)
             For j = 0 To l_ColExport.GetUpperBound(1)
-                l_Result(i, j + Tot_RawCount) = l_ColExport(i, j)
+                l_Result(i, j + Tot_RowCount) = l_ColExport(i, j)
             Next
         Next
 
@@ -80,7 +80,7 @@ Partial Public Class VSCube
                     If _rowAxis(i).Visible Then
                         l_VisibleRow += 1
                         l_TargetRow = l_VisibleRow + Tot_ColCount
-                        l_TargetCol = l_VisibleCol + Tot_RawCount
+                        l_TargetCol = l_VisibleCol + Tot_RowCount
                         If j = _columnAxis.RankingColumnIndex Then
                             ' Data columns start at offset 12; the ranking column is copied as
                             ' text without rescaling.
