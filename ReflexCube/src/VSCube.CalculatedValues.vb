@@ -213,7 +213,7 @@ Partial Public Class VSCube
 
     End Function
 
-    Private Function FillCalculatedRows(ByVal h As VSCubeHeader) As Boolean
+    Private Function FillCalculatedRows(ByVal header As VSCubeHeader) As Boolean
 
         Dim RowOperandA As DataRow
         Dim RowOperandB As VSCubeHeader
@@ -221,32 +221,32 @@ Partial Public Class VSCube
         Dim matColCubeKey As String()
         Dim RowDetailByCode As DataRow
         Dim bRenvoi As Boolean
-        Dim RowIndexByCode As String = ""
+        Dim Filtre As String = ""
         Dim Expression As String
         Dim idxcol As Integer
 
         Do
 
-            If Not TryBuildGroupLabel(h.Index, RowIndexByCode) Then
+            If Not TryBuildGroupLabel(header.Index, Filtre) Then
                 bRenvoi = False
                 Exit Do
             End If
 
             'Trouver la bonne ligne :
-            RowDetailByCode = _reportTable.Rows.Find(h.GetDataRowKey())
+            RowDetailByCode = _reportTable.Rows.Find(header.GetDataRowKey())
             If RowDetailByCode Is Nothing Then
                 MsgBox(StringCipher.Decode("Identificateur de ligne inconnue", 62893))
                 bRenvoi = False
                 Exit Do
             End If
 
-            If h.Calc.Level = h.Axis.FirstLevelndex Then
+            If header.Calc.Level = header.Axis.FirstLevelndex Then
                 RowOperandB = _rowAxis(_rowAxis.ReportSumFirstIndex)
                 RowOperandA = _reportTable.Rows.Find(RowOperandB.GetDataRowKey())
             Else
-                matColCubeKey = h.GetDataRowKey()
-                ColOperandByName = _rowAxis.GetMeasureExpression(h.Calc.Level - 1, h.Calc.MeasureCubeName)
-                matColCubeKey(h.Calc.Level) = ColOperandByName
+                matColCubeKey = header.GetDataRowKey()
+                ColOperandByName = _rowAxis.GetMeasureExpression(header.Calc.Level - 1, header.Calc.MeasureCubeName)
+                matColCubeKey(header.Calc.Level) = ColOperandByName
                 RowOperandA = _reportTable.Rows.Find(matColCubeKey)
             End If
 
@@ -259,7 +259,7 @@ Partial Public Class VSCube
             For idxcol = 0 To _columnAxis.Count - 1
                 If Not _columnAxis(idxcol).IsCalc OrElse _columnAxis(idxcol).Calc.Operat = StringCipher.Decode("", 59603) Then
                     Expression = FormatDecimal(CDec(RowOperandA.Item(_columnAxis(idxcol).GetDataColumnKey()))) & StringCipher.Decode("", 59550) & _columnAxis(idxcol).GetDataColumnKey_ForExpression() & StringCipher.Decode("", 61700)
-                    RowDetailByCode.Item(_columnAxis(idxcol).GetDataColumnKey()) = _reportTable.Compute(Expression, RowIndexByCode)
+                    RowDetailByCode.Item(_columnAxis(idxcol).GetDataColumnKey()) = _reportTable.Compute(Expression, Filtre)
                 End If
             Next
 
