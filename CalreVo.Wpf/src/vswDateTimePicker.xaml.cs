@@ -84,9 +84,9 @@ namespace CalreVo.Wpf
         public static readonly DependencyProperty TimeZoneProperty =
             DependencyProperty.Register("TimeZoneId", typeof(string), typeof(vswDateTimePicker), new FrameworkPropertyMetadata(string.Empty, FrameworkPropertyMetadataOptions.AffectsRender | FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, TimeZoneCollection_DependancyPropertyChanged));
 
-        private static void TimeZoneCollection_DependancyPropertyChanged(DependencyObject a, DependencyPropertyChangedEventArgs b)
+        private static void TimeZoneCollection_DependancyPropertyChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            var TsPicker = a as vswDateTimePicker;
+            var TsPicker = d as vswDateTimePicker;
             TsPicker.Set_TimeZoneInfo();
             TsPicker.SetBinding();
         }
@@ -109,9 +109,9 @@ namespace CalreVo.Wpf
         public static readonly DependencyProperty SelectedDateTimeProperty =
             DependencyProperty.Register("SelectedDateTime", typeof(DateTime), typeof(vswDateTimePicker), new FrameworkPropertyMetadata(DateTime.MinValue, FrameworkPropertyMetadataOptions.AffectsRender | FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, DateTimeCollection_DependancyPropertyChanged));
 
-        private static void DateTimeCollection_DependancyPropertyChanged(DependencyObject a, DependencyPropertyChangedEventArgs b)
+        private static void DateTimeCollection_DependancyPropertyChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            var tsPicker = a as vswDateTimePicker;
+            var tsPicker = d as vswDateTimePicker;
             tsPicker.Binding_OK = true;
                tsPicker.SetBinding();
         }
@@ -138,9 +138,9 @@ namespace CalreVo.Wpf
         public static readonly DependencyProperty InsideDateValueProperty =
             DependencyProperty.Register("InsideDateValue", typeof(DateTime?), typeof(vswDateTimePicker), new FrameworkPropertyMetadata(DateTime.MinValue, FrameworkPropertyMetadataOptions.AffectsRender | FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, InsideDateValueCollection_DependancyPropertyChanged));
 
-        private static void InsideDateValueCollection_DependancyPropertyChanged(DependencyObject a, DependencyPropertyChangedEventArgs b)
+        private static void InsideDateValueCollection_DependancyPropertyChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            var tsPicker = a as vswDateTimePicker;
+            var tsPicker = d as vswDateTimePicker;
             tsPicker.Set_TimeControl();
             tsPicker.SetControle_de_dates();
         }
@@ -168,9 +168,9 @@ namespace CalreVo.Wpf
         public static readonly DependencyProperty InsideTimeValueProperty =
             DependencyProperty.Register("InsideTimeValue", typeof(TimeSpan), typeof(vswDateTimePicker), new FrameworkPropertyMetadata(TimeSpan.Zero, FrameworkPropertyMetadataOptions.AffectsRender | FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, InsideTimeValueCollection_DependancyPropertyChanged));
 
-        private static void InsideTimeValueCollection_DependancyPropertyChanged(DependencyObject a, DependencyPropertyChangedEventArgs b)
+        private static void InsideTimeValueCollection_DependancyPropertyChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            var tsPicker = a as vswDateTimePicker;
+            var tsPicker = d as vswDateTimePicker;
             tsPicker.Set_TimeControl();
         }
 
@@ -197,9 +197,9 @@ namespace CalreVo.Wpf
         public static readonly DependencyProperty IsAllDayProperty =
             DependencyProperty.Register("IsAllDay", typeof(bool), typeof(vswDateTimePicker), new FrameworkPropertyMetadata(true, FrameworkPropertyMetadataOptions.AffectsRender | FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, IsAllDayCollection_DependancyPropertyChanged));
 
-        private static void IsAllDayCollection_DependancyPropertyChanged(DependencyObject a, DependencyPropertyChangedEventArgs b)
+        private static void IsAllDayCollection_DependancyPropertyChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            var tsPicker = a as vswDateTimePicker;
+            var tsPicker = d as vswDateTimePicker;
             tsPicker.Set_IsAllDay();
         }
 
