@@ -365,19 +365,19 @@ namespace ReflexClient
       }
     }
 
-    private void CurrentDomain_UnhandledException(object a, UnhandledExceptionEventArgs b)
+    private void CurrentDomain_UnhandledException(object sender, UnhandledExceptionEventArgs e)
     {
-      this.OnApplicationError((Exception) b.ExceptionObject, "AppDomain.CurrentDomain.UnhandledException");
+      this.OnApplicationError((Exception) e.ExceptionObject, "AppDomain.CurrentDomain.UnhandledException");
     }
 
-    private void Current_DispatcherUnhandledException(object a, DispatcherUnhandledExceptionEventArgs b)
+    private void Current_DispatcherUnhandledException(object sender, DispatcherUnhandledExceptionEventArgs e)
     {
-      this.OnApplicationError(b.Exception, "Current_DispatcherUnhandledException");
+      this.OnApplicationError(e.Exception, "Current_DispatcherUnhandledException");
     }
 
-    private void TaskScheduler_UnobservedTaskException(object a, UnobservedTaskExceptionEventArgs b)
+    private void TaskScheduler_UnobservedTaskException(object sender, UnobservedTaskExceptionEventArgs e)
     {
-      this.OnTaskError(b.Exception);
+      this.OnTaskError(e.Exception);
     }
   }
 }

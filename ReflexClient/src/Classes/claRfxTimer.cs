@@ -131,11 +131,11 @@ namespace ReflexClient.Classes
             }
         }
 
-        private void On_Declencheur_Synchro_CRM(RequestEventArgs a)
+        private void On_Declencheur_Synchro_CRM(RequestEventArgs e)
         {
             RequestEventHandler handler                         = this.m_ev_Needed_CRM_Synchronisation;
             if (handler == null) { return; }
-            handler(this, a);
+            handler(this, e);
         }
 
         /// <summary>
@@ -169,11 +169,11 @@ namespace ReflexClient.Classes
             }
             }
 
-        private void On_Declencheur_Synchro_Agenda(RequestEventArgs a)
+        private void On_Declencheur_Synchro_Agenda(RequestEventArgs e)
         {
             RequestEventHandler handler                         = this.m_ev_Needed_Agenda_Synchronisation;
             if (handler == null) { return; }
-            handler(this, a);
+            handler(this, e);
         }
 
         /// <summary>
@@ -207,11 +207,11 @@ namespace ReflexClient.Classes
                 }
           }
 
-        private void On_Declencheur_Synchro_Contact(RequestEventArgs a)
+        private void On_Declencheur_Synchro_Contact(RequestEventArgs e)
         {
             RequestEventHandler handler                         = this.m_ev_Needed_Contact_Synchronisation;
             if (handler == null) { return; }
-            handler(this, a);
+            handler(this, e);
         }
 
         public void Demarrer(bool p_Declencher_maintenant)
@@ -287,7 +287,7 @@ namespace ReflexClient.Classes
             }
         }
 
-        private void Evenement_Timer(object a, EventArgs b)
+        private void Evenement_Timer(object sender, EventArgs e)
         {
             m_oBag.AddTrace("", 0);
             if (m_oTimer != null)
@@ -300,7 +300,7 @@ namespace ReflexClient.Classes
             bw.RunWorkerAsync();
         }
 
-        private void Traitement_DoWork(object a, System.ComponentModel.DoWorkEventArgs b)
+        private void Traitement_DoWork(object sender, System.ComponentModel.DoWorkEventArgs e)
         {
             m_Compteur_Tempo                                  ++;
             m_Compteur_Tempo_Derniere_Synchro_CRM             ++;
@@ -443,7 +443,7 @@ namespace ReflexClient.Classes
         /// <summary>
         /// Fin domaine asynchrone
         /// </summary>
-        private void Traitement_RunWorkerCompleted(object a, System.ComponentModel.RunWorkerCompletedEventArgs b)
+        private void Traitement_RunWorkerCompleted(object sender, System.ComponentModel.RunWorkerCompletedEventArgs e)
         {
             Demarrer_Timer();
         }

@@ -192,7 +192,7 @@ namespace ReflexClient.Controles
         ////
 
         /* [Method] Occurs when an adder is clicked (see class ctlSlotAjouter) */
-        private void ev_AddButtonClick(object a, GenericEventArgs<bool> p_or)
+        private void ev_AddButtonClick(object sender, GenericEventArgs<bool> p_or)
         {
             // On récupère les valeurs choisies
             ctlSlotFiltre _slot = this.PickerDisplay(p_or.value);
@@ -208,15 +208,15 @@ namespace ReflexClient.Controles
         }
 
         /* [Method] Occurs when an expert button is clicked (see class ctlSlotAjouter) */
-        private void ev_ExpertButtonClick(object a, System.EventArgs b)
+        private void ev_ExpertButtonClick(object sender, System.EventArgs e)
         {
             this.Raise_ExpertButtonClick();
         }
 
         /* [Method] Occurs when a filter is selected */
-        private void ev_SelectionChanged(object a, System.EventArgs b)
+        private void ev_SelectionChanged(object sender, System.EventArgs e)
         {
-            ctlSlotFiltre _slot = a as ctlSlotFiltre;
+            ctlSlotFiltre _slot = sender as ctlSlotFiltre;
 
             m_SelectedSlot = _slot;
             if (null == m_SelectedSlot) return;
@@ -241,16 +241,16 @@ namespace ReflexClient.Controles
         }
 
         /* [Method] Occurs when the move button has been pressed on a slot
-         * "a" contains the current ctlSlotLogique control.
-         * "p_m" indicates a move down action */
-        private void ev_MoveButtonClick(object a, GenericEventArgs<bool> p_m)
+         * "sender" contains the current ctlSlotLogique control.
+         * "e" indicates a move down action */
+        private void ev_MoveButtonClick(object sender, GenericEventArgs<bool> e)
         {
-            ctlSlotLogique _slot = a as ctlSlotLogique;
+            ctlSlotLogique _slot = sender as ctlSlotLogique;
             if (null == _slot) return;
 
             // En cas de move down
             //
-            Boolean down = p_m.value;
+            Boolean down = e.value;
 
             int _index = this.Items.IndexOf(_slot);
 
@@ -277,11 +277,11 @@ namespace ReflexClient.Controles
         }
 
         /* [Method] Occurs when the remove button has been pressed on a slot
-         * "a" contains the current ctlSlotFiltre control. */
+         * "sender" contains the current ctlSlotFiltre control. */
 
-        private void ev_RemoveButtonClick(object a, System.EventArgs b)
+        private void ev_RemoveButtonClick(object sender, System.EventArgs e)
         {
-            ctlSlotFiltre _slot = a as ctlSlotFiltre;
+            ctlSlotFiltre _slot = sender as ctlSlotFiltre;
             if (null == _slot) return;
 
             ctlSlotLogique _slg = WpfHelper.FindParent<ctlSlotLogique>(_slot);
@@ -303,17 +303,17 @@ namespace ReflexClient.Controles
             this.UpdateAllSlots();
         }
 
-        private void ev_OpenPickerButtonClick(object a, GenericEventArgs<System.Windows.Point> b)
+        private void ev_OpenPickerButtonClick(object sender, GenericEventArgs<System.Windows.Point> e)
         {
-            ctlSlotFiltre _slot = a as ctlSlotFiltre;
+            ctlSlotFiltre _slot = sender as ctlSlotFiltre;
             if (null == _slot) return;
 
-            this.GetPickerPosition(_slot, b.value);
+            this.GetPickerPosition(_slot, e.value);
 
             this.UpdateAllSlots();
         }
 
-        private void ev_Loaded( object a, RoutedEventArgs b )
+        private void ev_Loaded( object sender, RoutedEventArgs e )
         {
             m_rrepWindow = Window.GetWindow(this) as WindowBase;
         }

@@ -64,13 +64,13 @@ namespace ReflexClient.Fenetres
                     break;
             }
         }
-        private void ActionEditer(ActionRequestEventArgs a)
+        private void ActionEditer(ActionRequestEventArgs e)
         {
             WinAdminDetailProfil l_win = new WinAdminDetailProfil(this._oBag, this._oVM.BaseCliente);
             l_win.Top = this.Top + 32;
             l_win.Left = this.Left + 32;
             l_win.Owner = this.Owner;
-            l_win.Charger(a);
+            l_win.Charger(e);
 
             var l_retour = l_win.ShowDialog();
 
@@ -80,15 +80,15 @@ namespace ReflexClient.Fenetres
             {
                 case true:
                     this._oVM.Charger_vue();
-                    Grille_Positionner((short)a.Id_Selected);
+                    Grille_Positionner((short)e.Id_Selected);
                     this.Flag_Recharger_Profil = true;
                     break;
             }
 
         }
-        private void ActionSupprimer(ActionRequestEventArgs a)
+        private void ActionSupprimer(ActionRequestEventArgs e)
         {
-            bool l_retour = _oVM.Action_Desactiver_Profil(a.Id_Selected, a.Name_Selected);
+            bool l_retour = _oVM.Action_Desactiver_Profil(e.Id_Selected, e.Name_Selected);
             
             
             if (l_retour)

@@ -69,7 +69,7 @@ namespace ReflexClient.Fenetres
             }
         }
 
-        private void btn_OK_Click(object a, RoutedEventArgs b)
+        private void btn_OK_Click(object sender, RoutedEventArgs e)
         {
             DialogResult = new bool?(true);
             Close();

@@ -233,9 +233,9 @@ namespace ReflexClient.Views
             _calendarView.Update();
         }
 
-        private void vm_Contact_TacheNonPlanifRightClicked(object a, EventArgs b)
+        private void vm_Contact_TacheNonPlanifRightClicked(object sender, EventArgs e)
         {
-            ctlSlotActivite oCtl = a as ctlSlotActivite;
+            ctlSlotActivite oCtl = sender as ctlSlotActivite;
 
             if (oCtl == null)
                 return;
