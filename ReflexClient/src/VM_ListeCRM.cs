@@ -327,7 +327,7 @@ namespace ReflexClient
             foreach (dsXmldoc0.crmd_xmldocRow lk_crmd_xmldoc in _ds_Xmldoc.crmd_xmldoc)
             {
                 if (_oAppXmldoc.Peut_modifier_document(
-                    (Int16)lk_crmd_xmldoc.id_user_prop,
+                    lk_crmd_xmldoc.id_user_prop,
                     (eNiveauPartageDoc)lk_crmd_xmldoc.niveau_part_enum) == false ||
                     !(_Id_Page == ePage.Opportunites_liste ||
                     _oBag.UserInfo.Modification_CUBE_Autorisee))

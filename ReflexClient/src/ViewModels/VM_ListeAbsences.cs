@@ -127,7 +127,7 @@ namespace ReflexClient.ViewModels
 
         public override claXMLListeParamRoot Creer_Document_Debug()
         {
-            return (claXMLListeParamRoot)new claXMLListeParamAbsences();
+            return new claXMLListeParamAbsences();
         }
 
         /// <summary>Charge le XMLdoc dans le Model.</summary>
@@ -156,21 +156,21 @@ namespace ReflexClient.ViewModels
 
             Model_Charger_elements_commun(Model.Config, _oXmlListeParam);
             Model.Config.id_user_agenda = _oXmlListeParam.Selection.id_user_agenda;
-            Model.Config.chk_init_filtre1 = ((claXMLListeParamInitBase)_oXmlListeParam.Initialisation).chk_mes; //Affichage des enregistrements créés par l'utilisateur
+            Model.Config.chk_init_filtre1 = _oXmlListeParam.Initialisation.chk_mes; //Affichage des enregistrements créés par l'utilisateur
             Model.Config.id_motif_absence = _oXmlListeParam.Selection.id_motif_absence;
             Model.Config.chk_init_filtre2 = false; //Affichage des enregistrements associés à mes sociétés
-            Model.Config.chk_init_nouveaux = ((claXMLListeParamInitBase)_oXmlListeParam.Initialisation).chk_nouveaux; //Affichage des enregistrements enregistrés à ne pas traiter (maintenance)
+            Model.Config.chk_init_nouveaux = _oXmlListeParam.Initialisation.chk_nouveaux; //Affichage des enregistrements enregistrés à ne pas traiter (maintenance)
             Model.Config.chk_passe = _oXmlListeParam.Selection.chk_passe;
 
             if (_oBag.UserInfo.Voir_Enregistrements_Annules)
-                Model.Config.chk_annules = ((claXMLListeParamSelectionBase)_oXmlListeParam.Selection).chk_annules;
+                Model.Config.chk_annules = _oXmlListeParam.Selection.chk_annules;
             else
                 Model.Config.chk_annules = false;
 
-            Model.Config.chk_init_recents = ((claXMLListeParamInitBase)_oXmlListeParam.Initialisation).chk_recents; //Affichage des enregistrements récents
+            Model.Config.chk_init_recents = _oXmlListeParam.Initialisation.chk_recents; //Affichage des enregistrements récents
 
-            Model.Config.filtre_avance = ((claXMLListeParamSelectionBase)_oXmlListeParam.Selection).filtreavance;
-            Model.Config.activer_filtre_avance = ((claXMLListeParamSelectionBase)_oXmlListeParam.Selection).activerfiltreavance;
+            Model.Config.filtre_avance = _oXmlListeParam.Selection.filtreavance;
+            Model.Config.activer_filtre_avance = _oXmlListeParam.Selection.activerfiltreavance;
 
             _oVM_Config.Model_Charger();
 
@@ -185,24 +185,24 @@ namespace ReflexClient.ViewModels
 
             _oVM_Config.Model_Decharger();
 
-            ((claXMLListeParamRoot)_oXmlListeParam).Header.Version = 4;
+            _oXmlListeParam.Header.Version = 4;
 
-            ((claXMLListeParamInitBase)_oXmlListeParam.Initialisation).chk_mes = Model.Config.chk_init_filtre1; //Affichage des enregistrements créés par l'utilisateur
+            _oXmlListeParam.Initialisation.chk_mes = Model.Config.chk_init_filtre1; //Affichage des enregistrements créés par l'utilisateur
             _oXmlListeParam.Initialisation.chk_mes_societes = Model.Config.chk_init_filtre2; //Affichage des enregistrements associés à mes sociétés
-            ((claXMLListeParamInitBase)_oXmlListeParam.Initialisation).chk_recents = Model.Config.chk_init_recents; //Affichage des enregistrements récents
-            ((claXMLListeParamInitBase)_oXmlListeParam.Initialisation).chk_nouveaux = Model.Config.chk_init_nouveaux; //Affichage des enregistrements enregistrés à ne pas traiter (maintenance)
+            _oXmlListeParam.Initialisation.chk_recents = Model.Config.chk_init_recents; //Affichage des enregistrements récents
+            _oXmlListeParam.Initialisation.chk_nouveaux = Model.Config.chk_init_nouveaux; //Affichage des enregistrements enregistrés à ne pas traiter (maintenance)
 
             _oXmlListeParam.Selection.id_user_agenda = (short)Model.Config.id_user_agenda;
             _oXmlListeParam.Selection.id_motif_absence = Model.Config.id_motif_absence;
 
             _oXmlListeParam.Selection.chk_passe = Model.Config.chk_passe; //Afficher les absences passées
 
-            ((claXMLListeParamSelectionBase)_oXmlListeParam.Selection).chk_annules = Model.Config.chk_annules;
+            _oXmlListeParam.Selection.chk_annules = Model.Config.chk_annules;
 
-            ((claXMLListeParamSelectionBase)_oXmlListeParam.Selection).activerfiltreavance = Model.Config.activer_filtre_avance;
-            ((claXMLListeParamSelectionBase)_oXmlListeParam.Selection).filtreavance = Model.Config.filtre_avance;
+            _oXmlListeParam.Selection.activerfiltreavance = Model.Config.activer_filtre_avance;
+            _oXmlListeParam.Selection.filtreavance = Model.Config.filtre_avance;
 
-            _Colonnes_sont_Modifiees = _App_ListeParam.Liste_Recuperer_Champs(dt_ChampRef, ((claXMLListeParamRoot)_oXmlListeParam).Tableau_Champs);
+            _Colonnes_sont_Modifiees = _App_ListeParam.Liste_Recuperer_Champs(dt_ChampRef, _oXmlListeParam.Tableau_Champs);
 
             Model_Decharger_elements_commun(Model.Config, _oXmlListeParam);
 

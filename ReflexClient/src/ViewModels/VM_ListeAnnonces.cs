@@ -233,7 +233,7 @@ namespace ReflexClient.ViewModels
 
         public override Common.claXMLListeParamRoot Creer_Document_Debug()
         {
-            return (Common.claXMLListeParamRoot)new claXMLListeParamAnnonces();
+            return new claXMLListeParamAnnonces();
         }
 		
 

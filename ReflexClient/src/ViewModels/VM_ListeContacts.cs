@@ -176,14 +176,14 @@ namespace ReflexClient.ViewModels
             this.Model.Config.chk_partenaires = this._ListeParam.Selection.chk_partenaires;
             this.Model.Config.chk_sans_societe = this._ListeParam.Selection.chk_sans_societe;
             this.Model.Config.chk_concurrents = this._ListeParam.Selection.chk_concurrents;
-            this.Model.Config.chk_annules = this._oBag.UserInfo.Voir_Enregistrements_Annules ? ((claXMLListeParamSelectionBase)this._ListeParam.Selection).chk_annules : false;
+            this.Model.Config.chk_annules = this._oBag.UserInfo.Voir_Enregistrements_Annules ? this._ListeParam.Selection.chk_annules : false;
             this.Model.Config.chk_init_nouveaux = this._ListeParam.Initialisation.chk_nouveaux;
             this.Model.Config.chk_init_recents = this._ListeParam.Initialisation.chk_recents;
             this.Model.Config.chk_prospects = this._ListeParam.Selection.chk_prospects;
             this.Model.Config.chk_clients = this._ListeParam.Selection.chk_clients;
             this.Model.Config.chk_suspects = this._ListeParam.Selection.chk_suspects;
-            this.Model.Config.activer_filtre_avance = ((claXMLListeParamSelectionBase)this._ListeParam.Selection).activerfiltreavance;
-            this.Model.Config.filtre_avance = ((claXMLListeParamSelectionBase)this._ListeParam.Selection).filtreavance;
+            this.Model.Config.activer_filtre_avance = this._ListeParam.Selection.activerfiltreavance;
+            this.Model.Config.filtre_avance = this._ListeParam.Selection.filtreavance;
             this._SubVM_Config.Model_Charger();
             _OriginalValues_Config = Model.Config.GetActualValues();
             this.Model.AcceptChanges();
@@ -193,7 +193,7 @@ namespace ReflexClient.ViewModels
         {
             this.Raise_Demande_Liste_Colonnes(new EventArgs());
             this._SubVM_Config.Model_Decharger();
-            ((claXMLListeParamRoot)this._ListeParam).Header.Version = 4;
+            this._ListeParam.Header.Version = 4;
             this._ListeParam.Initialisation.chk_mes = this.Model.Config.chk_init_filtre1;
             this._ListeParam.Initialisation.chk_favoris = this.Model.Config.chk_init_favoris;
             this._ListeParam.Initialisation.chk_recents = this.Model.Config.chk_init_recents;
@@ -205,12 +205,12 @@ namespace ReflexClient.ViewModels
             this._ListeParam.Selection.chk_partenaires = this.Model.Config.chk_partenaires;
             this._ListeParam.Selection.chk_concurrents = this.Model.Config.chk_concurrents;
             this._ListeParam.Selection.chk_sans_societe = this.Model.Config.chk_sans_societe;
-            ((claXMLListeParamSelectionBase)this._ListeParam.Selection).chk_annules = this.Model.Config.chk_annules;
-            ((claXMLListeParamSelectionBase)this._ListeParam.Selection).activerfiltreavance = this.Model.Config.activer_filtre_avance;
-            ((claXMLListeParamSelectionBase)this._ListeParam.Selection).filtreavance = this.Model.Config.filtre_avance;
-            this._Colonnes_sont_Modifiees = this._App_ListeParam.Liste_Recuperer_Champs(this.dt_ChampRef, ((claXMLListeParamRoot)this._ListeParam).Tableau_Champs);
+            this._ListeParam.Selection.chk_annules = this.Model.Config.chk_annules;
+            this._ListeParam.Selection.activerfiltreavance = this.Model.Config.activer_filtre_avance;
+            this._ListeParam.Selection.filtreavance = this.Model.Config.filtre_avance;
+            this._Colonnes_sont_Modifiees = this._App_ListeParam.Liste_Recuperer_Champs(this.dt_ChampRef, this._ListeParam.Tableau_Champs);
             this.Model_Decharger_elements_commun(this.Model.Config, this._ListeParam);
-            this.row_DetailDoc.serial = new claXmlStream().Serialiser_brut((object)this._ListeParam);
+            this.row_DetailDoc.serial = new claXmlStream().Serialiser_brut(this._ListeParam);
             this.row_DetailDoc.version = (byte)4;
             this._App_Doc.Update_Datatable_Detail_Partage(this._ds_DetailDoc, this.Model.list_users_partage);
         }

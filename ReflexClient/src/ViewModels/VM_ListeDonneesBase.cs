@@ -280,7 +280,7 @@ namespace ReflexClient.ViewModels
             _Model.niveau_part = (eNiveauPartageDoc)row_DetailDoc.niveau_part;
             _Model.list_users_partage = _ds_DetailDoc.crmd_xmldoc_part
                 .Where(r => r.RowState != DataRowState.Deleted && !r.annule)
-                .Select(r => Tuple.Create((short)r.id_table, r.id_enreg)).ToList();
+                .Select(r => Tuple.Create(r.id_table, r.id_enreg)).ToList();
 
             Model_Heritage_Charger();
             Model_Initialiser_Filtres_Selection();

@@ -128,7 +128,7 @@ namespace ReflexClient.ViewModels
         /// <summary>
         /// Indique que la configuration a été modifiée par l'utilisateur
         /// </summary>
-        public override bool Configuration_est_Modifiee { get { return ((modelListeNotesConfig)Model.Config).HasChanges(); } }
+        public override bool Configuration_est_Modifiee { get { return Model.Config.HasChanges(); } }
 
         /// <summary>
         /// Appelée par le contrôle parent pour créer un nouveau document
@@ -184,7 +184,7 @@ namespace ReflexClient.ViewModels
 
             if (p_voir_config == true)
             {
-                _OriginalValues_Config = ((modelListeNotesConfig)Model.Config).GetActualValues();
+                _OriginalValues_Config = Model.Config.GetActualValues();
                 return;
             }
             else
@@ -193,7 +193,7 @@ namespace ReflexClient.ViewModels
                 _VM_Config.Model_Decharger();
 
                 // Recharger la liste uniquement si la configuration a été modifiée
-                if (((modelListeNotesConfig)Model.Config).HasChanges(_OriginalValues_Config))
+                if (Model.Config.HasChanges(_OriginalValues_Config))
                     Action_Recharger_Liste();
             }
         }
@@ -276,13 +276,13 @@ namespace ReflexClient.ViewModels
             _ListeParam_Notes.Header.Version = 4;
 
             // Remplir les données initialisation
-            ((claXMLListeParamInitBase)_ListeParam_Notes.Initialisation).chk_mes = Model.Config.chk_init_filtre1;
+            _ListeParam_Notes.Initialisation.chk_mes = Model.Config.chk_init_filtre1;
             _ListeParam_Notes.Initialisation.chk_concerne = Model.Config.chk_init_filtre2;
-            ((claXMLListeParamInitBase)_ListeParam_Notes.Initialisation).chk_recents = Model.Config.chk_init_recents;
-            ((claXMLListeParamInitBase)_ListeParam_Notes.Initialisation).chk_nouveaux = Model.Config.chk_init_nouveaux;
+            _ListeParam_Notes.Initialisation.chk_recents = Model.Config.chk_init_recents;
+            _ListeParam_Notes.Initialisation.chk_nouveaux = Model.Config.chk_init_nouveaux;
 
             // Remplir les données sélection
-            ((claXMLListeParamSelectionBase)_ListeParam_Notes.Selection).chk_annules = false;
+            _ListeParam_Notes.Selection.chk_annules = false;
             _ListeParam_Notes.Selection.txt_rechercher_notes = Model.Config.txt_rechercher_notes;
             _ListeParam_Notes.Selection.txt_rechercher_fiches = Model.Config.txt_rechercher_fiches;
             _ListeParam_Notes.Selection.id_user = (short)Model.Config.id_user;
@@ -295,8 +295,8 @@ namespace ReflexClient.ViewModels
             _ListeParam_Notes.Selection.chk_fiche_activite = Model.Config.chk_fiche_activite;
             _ListeParam_Notes.Selection.horizon_creation_min = WpfHelper.Convert_Slider_Index_To_Value(Model.Config.sld_horizon_creation_min, _VM_Config.tab_Slider_Horizon);
             _ListeParam_Notes.Selection.horizon_creation_max = WpfHelper.Convert_Slider_Index_To_Value(Model.Config.sld_horizon_creation_max, _VM_Config.tab_Slider_Horizon);
-            ((claXMLListeParamSelectionBase)_ListeParam_Notes.Selection).activerfiltreavance = Model.Config.activer_filtre_avance;
-            ((claXMLListeParamSelectionBase)_ListeParam_Notes.Selection).filtreavance = Model.Config.filtre_avance;
+            _ListeParam_Notes.Selection.activerfiltreavance = Model.Config.activer_filtre_avance;
+            _ListeParam_Notes.Selection.filtreavance = Model.Config.filtre_avance;
 
             // Colonnes déjà agencées par swap
             _Colonnes_sont_Modifiees = _App_ListeParam.Liste_Recuperer_Champs(dt_ChampRef, _ListeParam_Notes.Tableau_Champs);

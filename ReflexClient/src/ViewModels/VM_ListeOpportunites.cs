@@ -79,7 +79,7 @@ namespace ReflexClient.ViewModels
         public modelListeOpportunites Model
         {
             get { return (modelListeOpportunites)_Model; }
-            set { SetProperty(ref _Model, (modelListeBase)value, "Model"); }
+            set { SetProperty(ref _Model, value, "Model"); }
         }
 
         #endregion
@@ -197,7 +197,7 @@ namespace ReflexClient.ViewModels
             Model.Config.etape_vente_min = tList.Selection.etape_vente_min;
             Model.Config.chk_clotures = tList.Selection.chk_clotures;
             if (_oBag.UserInfo.Voir_Enregistrements_Annules)
-                Model.Config.chk_annules = ((claXMLListeParamSelectionBase)tList.Selection).chk_annules;
+                Model.Config.chk_annules = tList.Selection.chk_annules;
             else
                 Model.Config.chk_annules = false;
             Model.Config.chk_priorite_normale = tList.Selection.chk_priorite_normale;
@@ -206,8 +206,8 @@ namespace ReflexClient.ViewModels
             Model.Config.sld_horizon_sign_min = WpfHelper.Convert_Value_To_Slider_Index(tList.Selection.horizon_sign_min, _VM_Config.tab_Slider_Horizon);
             Model.Config.sld_probabilite_max = tList.Selection.probabilite_max;
             Model.Config.sld_horizon_sign_max = WpfHelper.Convert_Value_To_Slider_Index(tList.Selection.horizon_sign_max, _VM_Config.tab_Slider_Horizon);
-            Model.Config.activer_filtre_avance = ((claXMLListeParamSelectionBase)tList.Selection).activerfiltreavance;
-            Model.Config.filtre_avance = ((claXMLListeParamSelectionBase)tList.Selection).filtreavance;
+            Model.Config.activer_filtre_avance = tList.Selection.activerfiltreavance;
+            Model.Config.filtre_avance = tList.Selection.filtreavance;
             _VM_Config.Model_Charger();            // propager vers le sous-modele.
 
             _OriginalValues_Config = Model.Config.GetActualValues();
@@ -222,7 +222,7 @@ namespace ReflexClient.ViewModels
             Raise_Demande_Liste_Colonnes(EventArgs.Empty);
 
             _VM_Config.Model_Decharger();            // propager vers le sous-modele.
-            ((claXMLListeParamRoot)tList).Header.Version = 4;
+            tList.Header.Version = 4;
 
             tList.Initialisation.chk_mes = Model.Config.chk_init_filtre1;
             tList.Initialisation.chk_mes_societes = Model.Config.chk_init_filtre2;
@@ -240,16 +240,16 @@ namespace ReflexClient.ViewModels
             tList.Selection.chk_priorite_haute = Model.Config.chk_priorite_haute;
 
             tList.Selection.chk_clotures = Model.Config.chk_clotures;
-            ((claXMLListeParamSelectionBase)tList.Selection).chk_annules = Model.Config.chk_annules;
+            tList.Selection.chk_annules = Model.Config.chk_annules;
 
             tList.Selection.probabilite_min = Model.Config.sld_probabilite_min;
             tList.Selection.horizon_sign_min = WpfHelper.Convert_Slider_Index_To_Value(Model.Config.sld_horizon_sign_min, _VM_Config.tab_Slider_Horizon);
             tList.Selection.probabilite_max = Model.Config.sld_probabilite_max;
             tList.Selection.horizon_sign_max = WpfHelper.Convert_Slider_Index_To_Value(Model.Config.sld_horizon_sign_max, _VM_Config.tab_Slider_Horizon);
-            ((claXMLListeParamSelectionBase)tList.Selection).activerfiltreavance = Model.Config.activer_filtre_avance;
-            ((claXMLListeParamSelectionBase)tList.Selection).filtreavance = Model.Config.filtre_avance;
+            tList.Selection.activerfiltreavance = Model.Config.activer_filtre_avance;
+            tList.Selection.filtreavance = Model.Config.filtre_avance;
 
-            _Colonnes_sont_Modifiees = _App_ListeParam.Liste_Recuperer_Champs(dt_ChampRef, ((claXMLListeParamRoot)tList).Tableau_Champs);
+            _Colonnes_sont_Modifiees = _App_ListeParam.Liste_Recuperer_Champs(dt_ChampRef, tList.Tableau_Champs);
             Model_Decharger_elements_commun(Model.Config, tList);
 
             //Serialisation apres creation complete de la v4  !!!

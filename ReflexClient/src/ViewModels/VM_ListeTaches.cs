@@ -79,7 +79,7 @@ namespace ReflexClient.ViewModels
         public modelListeTaches Model
         {
             get { return (modelListeTaches)this._Model; }
-            set { SetProperty(ref this._Model, (modelListeBase)value); }
+            set { SetProperty(ref this._Model, value); }
         }
 
         public VM_ListeTachesConfig SubVM_Config
