@@ -256,7 +256,7 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
         Changer_ModeSaisie(Mode);
 
         if ((m_oAppTache.Fill_Detail_Tache(m_DS_Tache, Id) ? 1 : 0) == 0) {
-            MessageBox_Show_Error(((ReflexClient.AppLayer.claAppRoot)m_oAppTache).ErrorMsg, ReflexClient.Localizer.ERR_ID_Caption);
+            MessageBox_Show_Error(m_oAppTache.ErrorMsg, ReflexClient.Localizer.ERR_ID_Caption);
             return;
         }
 
@@ -344,7 +344,7 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
         Changer_ModeSaisie(Mode);
 
         if ((m_oAppTache.Fill_Detail_Tache(m_DS_Tache, Id) ? 1 : 0) == 0) {
-            MessageBox_Show_Error(((ReflexClient.AppLayer.claAppRoot)m_oAppTache).ErrorMsg, "Ouverture Détail Tâche");
+            MessageBox_Show_Error(m_oAppTache.ErrorMsg, "Ouverture Détail Tâche");
             return false;
         }
 
@@ -500,9 +500,9 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
     private void InitializeModel() {
         m_drv_tache.id_user_agenda = m_Id_User;
 
-        m_drv_tache.id_type_tache = System.Linq.Enumerable.First<ReflexClient.Common.dsTypeTache0.crmp_type_tacheRow>((System.Collections.Generic.IEnumerable<ReflexClient.Common.dsTypeTache0.crmp_type_tacheRow>)_oBaseCliente.Cache.ds_TypeTache.crmp_type_tache).id_type_tache;
+        m_drv_tache.id_type_tache = System.Linq.Enumerable.First<ReflexClient.Common.dsTypeTache0.crmp_type_tacheRow>(_oBaseCliente.Cache.ds_TypeTache.crmp_type_tache).id_type_tache;
 
-        m_drv_tache.id_societe = ((ReflexClient.Common.claElement)Societe).Id;
+        m_drv_tache.id_societe = Societe.Id;
         m_drv_tache.id_opport = Opport.Id;
 
         m_drv_tache.date_echeance = Constantes.ctDATE_MIN;
@@ -511,7 +511,7 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
 
         m_drv_tache.id_priorite = 3;
         //normal
-        m_drv_complement.lib_societe = ((ReflexClient.Common.claElement)Societe).Libelle;
+        m_drv_complement.lib_societe = Societe.Libelle;
 
         m_drv_tache.id_user_creation = _oBag.UserInfo.Id_User;
 
@@ -560,7 +560,7 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
     //--------------------------------------------
     private bool Save_InsertNew() {
         if ((m_oAppTache.Add_Detail_Tache(m_DS_Tache) ? 1 : 0) == 0) {
-            MessageBox_Show_Error(((ReflexClient.AppLayer.claAppRoot)m_oAppTache).ErrorMsg, ReflexClient.Localizer.ERR_ID_Caption);
+            MessageBox_Show_Error(m_oAppTache.ErrorMsg, ReflexClient.Localizer.ERR_ID_Caption);
             return false;
         }
 
@@ -585,7 +585,7 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
     //--------------------------------------------
     private bool Save_Update() {
         if ((m_oAppTache.Update_Detail_Tache(m_DS_Tache) ? 1 : 0) == 0) {
-            MessageBox_Show_Error(((ReflexClient.AppLayer.claAppRoot)m_oAppTache).ErrorMsg, ReflexClient.Localizer.ERR_ID_Caption);
+            MessageBox_Show_Error(m_oAppTache.ErrorMsg, ReflexClient.Localizer.ERR_ID_Caption);
             return false;
         }
 
@@ -608,7 +608,7 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
 
     private bool Anonymiser(int id_tache) {
         if ((m_oAppTache.Remove_Tache(id_tache, false) ? 1 : 0) == 0) {
-            MessageBox_Show_Error(((ReflexClient.AppLayer.claAppRoot)m_oAppTache).ErrorMsg, ReflexClient.Localizer.VM_DetailTache_Message_TacheAnonymiserImpossible_Caption);
+            MessageBox_Show_Error(m_oAppTache.ErrorMsg, ReflexClient.Localizer.VM_DetailTache_Message_TacheAnonymiserImpossible_Caption);
             return false;
         }
 
@@ -623,7 +623,7 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
 
     private bool ReactivateTache(int id_tache) {
         if ((m_oAppTache.Reactivate_Tache(id_tache, false) ? 1 : 0) == 0) {
-            MessageBox_Show_Error(((ReflexClient.AppLayer.claAppRoot)m_oAppTache).ErrorMsg, ReflexClient.Localizer.VM_DetailTache_Message_TacheReactiverImpossible_Caption);
+            MessageBox_Show_Error(m_oAppTache.ErrorMsg, ReflexClient.Localizer.VM_DetailTache_Message_TacheReactiverImpossible_Caption);
             return false;
         }
 
@@ -661,7 +661,7 @@ internal partial class VM_DetailTache : ReflexClient.ViewModels.ViewModelBase {
     private void fill_Statut() {
         string Libelle_Statut = "";
 
-        if (_oBaseCliente.Cache.LibFix_StatutTache.TryGetValue((eStatutTache)(int)m_drv_tache.id_statut_tache, out Libelle_Statut)) {
+        if (_oBaseCliente.Cache.LibFix_StatutTache.TryGetValue((eStatutTache)m_drv_tache.id_statut_tache, out Libelle_Statut)) {
             Model.lib_statut = Libelle_Statut;
         } else {
             Model.lib_statut = string.Format(ReflexClient.Localizer.VM_DetailTache_Statut, m_drv_tache.id_statut_tache);

@@ -546,7 +546,7 @@ partial class VM_detailMemo : ViewModelBase
 	private void Format_Champs_De_Saisie()
 	{
 		this.oDr.id_categorie_memo = Enumerable.First<dsCategorieMem0.crmp_categorie_memRow>
-			((IEnumerable<dsCategorieMem0.crmp_categorie_memRow>)_oBaseCliente.Cache.ds_CategorieMem.crmp_categorie_mem).id_categorie_memo;
+			(_oBaseCliente.Cache.ds_CategorieMem.crmp_categorie_mem).id_categorie_memo;
 	}
 	#endregion
 

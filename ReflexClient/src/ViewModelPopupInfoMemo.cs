@@ -125,7 +125,7 @@ class ViewModelPopupInfoMemo : ViewModelBase
 
         Model.id_env = _Row.id_env;
         Model.id_table = _Row.id_table;
-        Model.lib_table = _appMemo.GetLibTable((short)_Row.id_table);
+        Model.lib_table = _appMemo.GetLibTable(_Row.id_table);
 
         if (_Row.id_table == (int)eSchemaTable.crmd_societe && _Row.id_cle_table > 0)
         {

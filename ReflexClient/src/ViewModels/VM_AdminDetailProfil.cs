@@ -195,7 +195,7 @@ namespace ReflexClient.ViewModels
 
             //Créer l'enregistrement du profil
             this.appAdmProfil.New_Profil(ref this.cmp_DetailProfil);
-            this.cmp_CurProfil = (dsProfil1.crmp_profilRow)cmp_DetailProfil.crmp_profil[0];
+            this.cmp_CurProfil = cmp_DetailProfil.crmp_profil[0];
             //Créer l'enregistrement du détail du profil (enregistrement des privilèges)
             fp_Action_InitialiserPrivilegeDefaultDetail();
             fp_Charger_Model();
@@ -214,7 +214,7 @@ namespace ReflexClient.ViewModels
             this.appAdmProfil.Fill_Detail_Profil(ref this.cmp_DetailProfil, p_id_profil);
 
             //Récupérer l'enregistrement du profil
-            this.cmp_CurProfil = (dsProfil1.crmp_profilRow)cmp_DetailProfil.crmp_profil[0];
+            this.cmp_CurProfil = cmp_DetailProfil.crmp_profil[0];
             fp_Appliquer_ModeSaisie(eModeSaisie.Consultation);
 
             if (!p_bDuplication)
@@ -302,7 +302,7 @@ namespace ReflexClient.ViewModels
                 return false;
             }
 
-            ((System.Data.DataSet)(this.cmp_DetailProfil)).AcceptChanges();
+            this.cmp_DetailProfil.AcceptChanges();
 
             this._Model.AcceptChanges();
 
@@ -322,7 +322,7 @@ namespace ReflexClient.ViewModels
             }
             try
             {
-                ((System.Data.DataSet)(this.cmp_DetailProfil)).AcceptChanges();
+                this.cmp_DetailProfil.AcceptChanges();
                 _Model.AcceptChanges();
                 Toaster_Send_Success(_oLocal.GetText(Asy.IdRes, cst.La_mise_a_jour_du_profil_a_ete_realisee, "La mise a jour du profil a ete reailse"));
 

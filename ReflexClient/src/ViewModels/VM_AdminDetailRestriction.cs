@@ -167,7 +167,7 @@ namespace ReflexClient.ViewModels
             if (!_App_Restriction.Add_Detail_Restriction(_ds_DetailRestriction))
             {
                 titre = _oLocal.GetText(Asy.IdRes, 61225, 59237);
-                txt = _oLocal.GetText(Asy.IdRes, 63061, 57769) + _oLocal.GetText(Asy.IdRes, 58451) + ((claAppRoot)_App_Restriction).ErrorMsg;
+                txt = _oLocal.GetText(Asy.IdRes, 63061, 57769) + _oLocal.GetText(Asy.IdRes, 58451) + _App_Restriction.ErrorMsg;
                 MessageBox_Show_Error(txt, titre);
                 return false;
             }
@@ -323,7 +323,7 @@ namespace ReflexClient.ViewModels
     if (!_App_Restriction.Update_Detail_Restriction(_ds_DetailRestriction))
     {
         msg = _oLocal.GetText(Asy.IdRes, 62661, 61860);
-        msg2 = _oLocal.GetText(Asy.IdRes, 60781, 59842) + _oLocal.GetText(Asy.IdRes, 57451) + ((claAppRoot)_App_Restriction).ErrorMsg;
+        msg2 = _oLocal.GetText(Asy.IdRes, 60781, 59842) + _oLocal.GetText(Asy.IdRes, 57451) + _App_Restriction.ErrorMsg;
         MessageBox_Show_Error(msg2, msg);
         bRes = false;
     }

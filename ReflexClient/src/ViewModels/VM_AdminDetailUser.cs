@@ -875,7 +875,7 @@ public class VM_AdminDetailUser : ViewModelBase, INotifyDataErrorInfo
         foreach (Tuple<Int16, int> aEntry in p_list_groupes_et_users)
         {
             if (
-                ! this.dsU0.crmp_user_part.Exists(this.drUser.id_user, (Int16)aEntry.Item1, (Int32)aEntry.Item2, (byte)p_module)
+                ! this.dsU0.crmp_user_part.Exists(this.drUser.id_user, aEntry.Item1, aEntry.Item2, (byte)p_module)
             )
             {
                 ReflexClient.Common.dsUser0.crmp_user_partRow new_row = this.dsU0.crmp_user_part.AddNewRow();

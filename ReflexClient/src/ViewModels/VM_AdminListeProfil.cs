@@ -69,7 +69,7 @@ namespace ReflexClient.ViewModels
 				_oAppLayer.Fill_Liste_Profil(ds_Liste, false);
 				_ViewModel_est_Initialise = true;
 
-				_dv_Liste = new DataView((DataTable)ds_Liste.crmp_profil);
+				_dv_Liste = new DataView(ds_Liste.crmp_profil);
 				_dv_Liste.Sort = "";
 				_dv_Liste.RowFilter = "";
 			}

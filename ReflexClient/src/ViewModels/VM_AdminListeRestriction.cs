@@ -103,7 +103,7 @@ namespace ReflexClient.ViewModels
 				_oAppLayer.Fill_Liste_Restriction_Admin(ds_Liste);
 				_ViewModel_est_Initialise = true;
 
-				_dv_Liste = new DataView((DataTable)ds_Liste.crmp_restriction);
+				_dv_Liste = new DataView(ds_Liste.crmp_restriction);
 				_dv_Liste.Sort = "num_ordre ASC";
 				_dv_Liste.RowFilter = "";
 				

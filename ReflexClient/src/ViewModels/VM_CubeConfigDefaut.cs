@@ -321,9 +321,9 @@ namespace ReflexClient.ViewModels
       }
       Model.Doc.Id_Doc = row_DetailDoc.id_xmldoc;
       Model.Doc.Nom_Doc = row_DetailDoc.lib_xmldoc;
-      Model.Doc.Version_Fichier = (Int32)row_DetailDoc.version;
+      Model.Doc.Version_Fichier = row_DetailDoc.version;
       Model.Doc.Serial_Data = row_DetailDoc.serial_data;
-      Model.Doc.Version_data = (Int32)row_DetailDoc.version_data;
+      Model.Doc.Version_data = row_DetailDoc.version_data;
       if (Convert.IsDBNull(row_DetailDoc[_ds_DetailDoc.crmd_xmldoc.date_maj_dataColumn.ColumnName]))
       {
         Model.Doc.Date_maj_data = DateTime.MinValue;

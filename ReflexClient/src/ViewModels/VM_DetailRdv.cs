@@ -432,7 +432,7 @@ namespace ReflexClient.ViewModels
                     this.Model.Personne_Invitation_Est_Identifie = true;
                     this.Model.Nom_Personne_Invitation = personne_par_email.nom_prenom;
                     this.Model.Id_Personne_Invitation = personne_par_email.id_enreg;
-                    this.Model.Id_Table_Personne_Invitation = (short)personne_par_email.id_table;
+                    this.Model.Id_Table_Personne_Invitation = personne_par_email.id_table;
                     this.Model.Image_Personne_Invitation = ReflexHelper.Get_Avatar_Defaut();
                     return;
                 }
@@ -719,7 +719,7 @@ namespace ReflexClient.ViewModels
                     this.Model.Personne_Invitation_Est_Identifie = true;
                     this.Model.Nom_Personne_Invitation = _p.nom_prenom;
                     this.Model.Id_Personne_Invitation = _p.id_enreg;
-                    this.Model.Id_Table_Personne_Invitation = (short)_p.id_table;
+                    this.Model.Id_Table_Personne_Invitation = _p.id_table;
                     this.Model.Image_Personne_Invitation = ReflexHelper.Get_Avatar_Defaut();
                 }
             }
