@@ -82,7 +82,7 @@ internal partial class ConsoleViewLib
       l_LogViewerWin.Width = 1400d;
 
       if(p_Owner != null)
-        l_LogViewerWin.Owner = (System.Windows.Window) p_Owner;
+        l_LogViewerWin.Owner = p_Owner;
 
       else
         l_LogViewerWin.WindowState = System.Windows.WindowState.Maximized;

@@ -256,7 +256,7 @@ namespace ReflexClient
             // WPF units, so a value of 300 at a coefficient of 1.5 becomes 200. The screen is
             // cached on first use.
             if (_CurrentScreen == null)
-                _CurrentScreen = WpfScreen.GetScreenFrom((Window)this);
+                _CurrentScreen = WpfScreen.GetScreenFrom(this);
 
             var pWindowPosition = p_element.PointToScreen(new Point(0, 0));
             return new Point(pWindowPosition.X / _CurrentScreen.coef_dpiX, pWindowPosition.Y / _CurrentScreen.coef_dpiY);
@@ -273,7 +273,7 @@ namespace ReflexClient
             Point pScreenPoint = this.PointToScreen(pPoint);
 
             if (_CurrentScreen == null)
-                _CurrentScreen = WpfScreen.GetScreenFrom((Window)this);
+                _CurrentScreen = WpfScreen.GetScreenFrom(this);
 
             return new Point(pScreenPoint.X / _CurrentScreen.coef_dpiX, pScreenPoint.Y / _CurrentScreen.coef_dpiY);
         }

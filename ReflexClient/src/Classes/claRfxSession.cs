@@ -211,7 +211,7 @@ namespace ReflexClient.Classes
             v_Form.Charger();
 
             // Afficher la boîte de dialogue WinDialogLogin
-            bool? v_result = ((Window)v_Form).ShowDialog();
+            bool? v_result = v_Form.ShowDialog();
 
             // En cas d'annulation
             if (!v_result.HasValue || !v_result.Value)
@@ -288,7 +288,7 @@ namespace ReflexClient.Classes
                 mProposerMajBase = false;
                 WinDialogChoixBase v_frm = new WinDialogChoixBase(mBag);
                 v_frm.Charger(v_DtBase);
-                bool? v_Result = ((Window)v_frm).ShowDialog();
+                bool? v_Result = v_frm.ShowDialog();
 
                 // Annulation utilisateur
                 if (!v_Result.HasValue || !v_Result.Value)
@@ -735,7 +735,7 @@ namespace ReflexClient.Classes
             {
                 mAppLayer.Terminer();
 
-                str_Message = mBag.Local.GetText(Asy.IdRes, "Msg_Version_Serveur_Incorrecte", "La version du serveur de la base {0} est incorrecte.", new string[] { p_Id }) + " :" + Environment.NewLine + ((claAppRoot)v_App).ErrorMsg;
+                str_Message = mBag.Local.GetText(Asy.IdRes, "Msg_Version_Serveur_Incorrecte", "La version du serveur de la base {0} est incorrecte.", new string[] { p_Id }) + " :" + Environment.NewLine + v_App.ErrorMsg;
                 Afficher_Message(str_Message, str_Titre, MessageBoxImage.Exclamation);
                 return false;
             }
@@ -949,7 +949,7 @@ namespace ReflexClient.Classes
             if (v_Verrouiller && !mAppLayer.Lock.Poser_Lock_Acces_CRM_Local())
             {
                 str_Titre = mBag.Local.GetText(Asy.IdRes, "Titre_Verrouillage", "Accès au CRM", new string[] { });
-                Afficher_Message(((claAppRoot)mAppLayer.Lock).ErrorMsg, str_Titre, MessageBoxImage.Hand);
+                Afficher_Message(mAppLayer.Lock.ErrorMsg, str_Titre, MessageBoxImage.Hand);
                 mAppLayer.Terminer();
                 return false;
             }

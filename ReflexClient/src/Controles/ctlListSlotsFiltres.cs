@@ -556,7 +556,7 @@ namespace ReflexClient.Controles
             WinPickerChamp _dlgDefChampFiltre = new WinPickerChamp(m_Bag, WinPickerChamp.eContexte.ListeParametrable, WinPickerChamp.eCible.Filtre) ;
 
             // Gestion de l'windowsowner
-            WindowBase _winOwner = m_rrepWindow as WindowBase;
+            WindowBase _winOwner = m_rrepWindow;
             Point _maPosition = new Point(0d, 0d);
 
             if (null != _winOwner)

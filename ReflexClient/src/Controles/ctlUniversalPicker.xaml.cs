@@ -776,7 +776,7 @@ namespace ReflexClient.Controles
             myRowCorrespondant = null;
 
             Filter = Constantes.ctColIdTable + Constantes.ctEgal + RowSearch + Constantes.ctET + Constantes.ctColIdEnreg + Constantes.ctEgal + IdOccur;
-            DataRow[] myRows = ((DataTable)BaseCliente.Cache.ds_Personne.dtPersonne).Select(Filter);
+            DataRow[] myRows = BaseCliente.Cache.ds_Personne.dtPersonne.Select(Filter);
 
             if (myRows.Length != 1)
             {
@@ -1182,7 +1182,7 @@ namespace ReflexClient.Controles
                 Filter = Filter + " OR " + strMotCle;
 
             Sort = Constantes.ctColNom_prenom;
-            myrows = ((DataTable)BaseCliente.Cache.ds_Personne.dtPersonne).Select(Filter, Sort);
+            myrows = BaseCliente.Cache.ds_Personne.dtPersonne.Select(Filter, Sort);
 
             for (i = 0; i < myrows.Length; i++)
             {
@@ -1227,7 +1227,7 @@ namespace ReflexClient.Controles
             }
 
             Sort = Constantes.ctColNom_prenom;
-            myrows = ((DataTable)BaseCliente.Cache.ds_Personne.dtPersonne).Select(Filter, Sort);
+            myrows = BaseCliente.Cache.ds_Personne.dtPersonne.Select(Filter, Sort);
 
             for (i = 0; i < myrows.Length; i++)
             {
@@ -1292,7 +1292,7 @@ namespace ReflexClient.Controles
             }
 
             Sort = Constantes.ctColNom_prenom;
-            myrows = ((DataTable)BaseCliente.Cache.ds_Personne.dtPersonne).Select(Filter, Sort);
+            myrows = BaseCliente.Cache.ds_Personne.dtPersonne.Select(Filter, Sort);
 
             for (int i = 0; i < myrows.Length; i++)
             {

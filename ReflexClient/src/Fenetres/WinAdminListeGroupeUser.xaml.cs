@@ -136,7 +136,7 @@ namespace ReflexClient.Fenetres
 
             cbo_Env.SelectedIndex = 0;
 
-            ((System.Windows.Controls.ItemsControl)_Grid).ItemsSource = _oVM.dv_Liste;
+            _Grid.ItemsSource = _oVM.dv_Liste;
 
             Grille_Filtrer_Liste();
         }

@@ -185,12 +185,12 @@ namespace ReflexClient.Fenetres
         {
             _Grid.Columns.Clear();
             {
-                System.Windows.Controls.DataGridColumn oColonneCoche = (System.Windows.Controls.DataGridColumn)_Grid.AddCheckBoxColumn(ar.a("", 57494));
+                System.Windows.Controls.DataGridColumn oColonneCoche = _Grid.AddCheckBoxColumn(ar.a("", 57494));
                 oColonneCoche.Header = _oLocal.GetText(Asy.IdRes, ar.a("", 57437), ar.a("", 59771));
                 oColonneCoche.Width = new System.Windows.Controls.DataGridLength(50, System.Windows.Controls.DataGridLengthUnitType.Auto);
             }
             {
-                System.Windows.Controls.DataGridColumn oColonneTexte = (System.Windows.Controls.DataGridColumn)_Grid.AddTextColumn(ar.a("", 62977));
+                System.Windows.Controls.DataGridColumn oColonneTexte = _Grid.AddTextColumn(ar.a("", 62977));
                 oColonneTexte.Header = _oLocal.GetText(Asy.IdRes, ar.a("", 59123), ar.a("", 61009));
                 oColonneTexte.Width = new System.Windows.Controls.DataGridLength(50, System.Windows.Controls.DataGridLengthUnitType.Star);
             }

@@ -155,7 +155,7 @@ namespace ReflexClient.Fenetres
 
                 if (AppLayer.claAppSynchroAgenda.Initialiser_Source_Syncronisation_Agenda(eAgendaSource.Google, o_AppSynAgenda, ref o_SynSourceAgenda, ref szSource, null, null, null, null))
                 {
-                    _oSourceSynAgenda = (ISourceSyncAgenda)o_SynSourceAgenda;
+                    _oSourceSynAgenda = o_SynSourceAgenda;
 
                     bReturn = _oSourceSynAgenda.SeConnecter(true);
                     if (bReturn == false)

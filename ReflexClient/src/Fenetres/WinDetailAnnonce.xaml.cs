@@ -163,7 +163,7 @@ namespace ReflexClient.Fenetres
 
         void _ViewModel_Model_Charge(object sender, EventArgs e)
         {
-            TextBlock txt = txt_message1 as TextBlock;
+            TextBlock txt = txt_message1;
             txt.Text = "";
 
             if (_ViewModel.Model.chk_uid_non_trouve)

@@ -133,12 +133,12 @@ namespace ReflexClient.Fenetres
                 if (v == null)
                     return;
 
-                var vmItem = ((FrameworkElement)v).DataContext as vswColonneItem;
+                var vmItem = v.DataContext as vswColonneItem;
                 if (vmItem == null)
                     return;
 
-                strCode_Choisi = ((vswTreeviewItem)vmItem).Name;
-                strLibelle_Choisi = ((vswTreeviewItem)vmItem).Label;
+                strCode_Choisi = vmItem.Name;
+                strLibelle_Choisi = vmItem.Label;
                 e.Handled = true;
                 base.DialogResult = true;
 
@@ -190,13 +190,13 @@ namespace ReflexClient.Fenetres
                 return;
             }
 
-            CalreVo.Wpf.vswColonneItem vmItem = ((TreeView)tvw_champs).SelectedItem as vswColonneItem;
+            CalreVo.Wpf.vswColonneItem vmItem = tvw_champs.SelectedItem as vswColonneItem;
 
             if (vmItem == null)
                 return;
 
-            strCode_Choisi = ((vswTreeviewItem)vmItem).Name;
-            strLibelle_Choisi = ((vswTreeviewItem)vmItem).Label;
+            strCode_Choisi = vmItem.Name;
+            strLibelle_Choisi = vmItem.Label;
             base.DialogResult = true;
 
             base.Close();
@@ -334,10 +334,10 @@ namespace ReflexClient.Fenetres
             dttDelai = DateTime.Now;
             strDerniereTouche += text;
 
-            foreach (vswTreeviewItem index in (System.Collections.IEnumerable)((ItemsControl)tvw_champs).Items)
+            foreach (vswTreeviewItem index in tvw_champs.Items)
             {
-                TreeViewItem tvw = ((ItemsControl)tvw_champs).ItemContainerGenerator.ContainerFromItem((object)index) as TreeViewItem;
-                if (tvw != null && Rechercher_Item(tvw, ((vswTreeviewItem)index).Enfants, strDerniereTouche.ToLower()))
+                TreeViewItem tvw = tvw_champs.ItemContainerGenerator.ContainerFromItem(index) as TreeViewItem;
+                if (tvw != null && Rechercher_Item(tvw, index.Enfants, strDerniereTouche.ToLower()))
                     break;
                     
             }
@@ -349,7 +349,7 @@ namespace ReflexClient.Fenetres
             {
                 foreach (vswTreeviewItem index in enfants)
                 {
-                    TreeViewItem tvw = ((ItemsControl)tvw_champs).ItemContainerGenerator.ContainerFromItem((object)index) as TreeViewItem;
+                    TreeViewItem tvw = tvw_champs.ItemContainerGenerator.ContainerFromItem(index) as TreeViewItem;
                     if (tvw != null && Rechercher_Item(tvw, index.Enfants, recherche))
                         return true;
                 }
@@ -360,7 +360,7 @@ namespace ReflexClient.Fenetres
                 {
                     if (index.Name.ToLower().StartsWith(recherche))
                     {
-                        TreeViewItem tvw = tvwParent.ItemContainerGenerator.ContainerFromItem((object)index) as TreeViewItem;
+                        TreeViewItem tvw = tvwParent.ItemContainerGenerator.ContainerFromItem(index) as TreeViewItem;
                         if (tvw != null && tvw.Visibility == Visibility.Visible)
                         {
                             tvw.IsSelected = true;

@@ -473,7 +473,7 @@ namespace ReflexClient.Fenetres
 			}
 			foreach (DataRowView row in DrVw)
 			{
-				((DataRowView)row).Row["Coche"] = IsTrue;
+				row.Row["Coche"] = IsTrue;
 			}
 		}
 
@@ -532,10 +532,10 @@ namespace ReflexClient.Fenetres
 		private void _Grid_MouseLeftButtonUp(object sender, MouseButtonEventArgs e)
 		{
 			DataGridCellInfo curCell = _Grid.CurrentCell;
-			if ((!(((DataGridCellInfo)curCell).Item is DataRowView)) )
+			if ((!(curCell.Item is DataRowView)) )
 				return;
 
-			DataRowView dv = (DataRowView)(((DataGridCellInfo)curCell).Item);
+			DataRowView dv = (DataRowView)(curCell.Item);
 			if (dv == null)
 				return;
 			dv.Row["Coche"] = !(bool)(dv.Row["Coche"]);

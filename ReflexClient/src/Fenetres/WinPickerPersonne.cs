@@ -498,7 +498,7 @@ namespace ReflexClient.Fenetres
       private void Charger_Groupe_User()
       {
          Id_groupe_user = -1;
-         this.dv_Groupe_User = new DataView(this.ds_ListePersonne.crmp_groupe_user as DataTable);
+         this.dv_Groupe_User = new DataView(this.ds_ListePersonne.crmp_groupe_user);
          this.dv_Groupe_User.Sort = "cgu_NOM";
       }
 

@@ -39,9 +39,9 @@ namespace ReflexClient.Panels
         {
             m_oVM = new global::ViewModelPopupInfoOpport(_oBag, p_oBag);
             m_oVM.Init_DataSet();
-            m_oVM.Fill_Opport(((ActionRequestEventArgs)p_args).Id_Selected);
+            m_oVM.Fill_Opport(p_args.Id_Selected);
 
-            OpportEstFavoris = ((global::ViewModelPopupInfoOpport)m_oVM).Model.est_favoris;
+            OpportEstFavoris = m_oVM.Model.est_favoris;
 
             MemoEtapeEstVisible = false;
             DataContext = m_oVM;

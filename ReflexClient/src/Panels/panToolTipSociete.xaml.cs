@@ -39,9 +39,9 @@ namespace ReflexClient.Panels
             m_oVM = new ReflexClient.ViewModels.VM_ToolTipSocie(_oBag, p_oBag);
             m_oVM.PostChargement();
 
-          ((ReflexClient.ViewModels.VM_ToolTipSocie)m_oVM).Charger(((ActionRequestEventArgs)p_args).Id_Selected);
+          m_oVM.Charger(p_args.Id_Selected);
 
-            SocieteEstFavoris = ((ReflexClient.ViewModels.VM_ToolTipSocie)m_oVM).Model.est_favoris;
+            SocieteEstFavoris = m_oVM.Model.est_favoris;
             DataContext = m_oVM;
 
             Charger();
@@ -94,14 +94,14 @@ namespace ReflexClient.Panels
         private void GestLiens()
         {
             
-            if (!string.IsNullOrEmpty(((ReflexClient.ViewModels.VM_ToolTipSocie)m_oVM).Model.site_web))
+            if (!string.IsNullOrEmpty(m_oVM.Model.site_web))
             {
                 String Url_site_web;
 
-                if ((((ReflexClient.ViewModels.VM_ToolTipSocie)m_oVM).Model.site_web.Contains("http://")) || (((ReflexClient.ViewModels.VM_ToolTipSocie)m_oVM).Model.site_web.Contains("https://")))
-                    Url_site_web = ((ReflexClient.ViewModels.VM_ToolTipSocie)m_oVM).Model.site_web;
+                if ((m_oVM.Model.site_web.Contains("http://")) || (m_oVM.Model.site_web.Contains("https://")))
+                    Url_site_web = m_oVM.Model.site_web;
                 else
-                    Url_site_web = "http://"+((ReflexClient.ViewModels.VM_ToolTipSocie)m_oVM).Model.site_web;
+                    Url_site_web = "http://"+m_oVM.Model.site_web;
 
                 if (StringTools.Est_URL(Url_site_web, true))
                 {
@@ -118,13 +118,13 @@ namespace ReflexClient.Panels
             }
 
             
-            if (!string.IsNullOrEmpty(((ReflexClient.ViewModels.VM_ToolTipSocie)m_oVM).Model.email))
+            if (!string.IsNullOrEmpty(m_oVM.Model.email))
             {
-                if (StringTools.Est_Adresse_Email(((ReflexClient.ViewModels.VM_ToolTipSocie)m_oVM).Model.email))
+                if (StringTools.Est_Adresse_Email(m_oVM.Model.email))
                 {
                     try
                     {
-                        url_email.NavigateUri = GetMail(((ReflexClient.ViewModels.VM_ToolTipSocie)m_oVM).Model.email);
+                        url_email.NavigateUri = GetMail(m_oVM.Model.email);
                     }
                     catch
                     {
