@@ -225,13 +225,13 @@ namespace ReflexClient
           string str3 = lower.Substring(6);
           if (str3.IndexOf(',') == -1)
           {
-            arrayList.Add((object) str3);
+            arrayList.Add(str3);
           }
           else
           {
             string[] strArray = str3.Split(',');
             for (int index1 = 0; index1 <= strArray.Length - 1; ++index1)
-              arrayList.Add((object) strArray[index1]);
+              arrayList.Add(strArray[index1]);
           }
         }
         ++index;

@@ -28,7 +28,7 @@ namespace ReflexClient
 				Societe_show_formulaire_detail();
 				return;
 			}
-			List<ReflexClient.Common.claElement> items = (List<ReflexClient.Common.claElement>)p_Selection.ItemList;
+			List<ReflexClient.Common.claElement> items = p_Selection.ItemList;
 			frmDetailSociete.DefInstance._oNavigation.Reset(items.Count);
 			int num = -1;
 			if (items.Count <= 0)
@@ -67,7 +67,7 @@ namespace ReflexClient
 				frmDetailSociete.UnloadDefInstance(true);
 			}
 			_appSociete = new ReflexClient.AppLayer.claAppSociete(_oBag);
-			using (List<ReflexClient.Common.claElement>.Enumerator enumerator = ((List<ReflexClient.Common.claElement>)p_Selection.ItemList).GetEnumerator())
+			using (List<ReflexClient.Common.claElement>.Enumerator enumerator = p_Selection.ItemList.GetEnumerator())
 			{
 				while (enumerator.MoveNext())
 				{
@@ -164,7 +164,7 @@ namespace ReflexClient
 				Contact_show_formulaire_detail();
 				return;
 			}
-			List<ReflexClient.Common.claElement> items = (List<ReflexClient.Common.claElement>)p_Selection.ItemList;
+			List<ReflexClient.Common.claElement> items = p_Selection.ItemList;
 			ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Reset(items.Count);
 			int num = -1;
 			if (items.Count <= 0)
@@ -210,7 +210,7 @@ namespace ReflexClient
 			_appContact = new ReflexClient.AppLayer.claAppContact(_oBag);
 			_appSociete = new ReflexClient.AppLayer.claAppSociete(_oBag);
 			ReflexClient.Common.claElement a;
-			using (List<ReflexClient.Common.claElement>.Enumerator enumerator = ((List<ReflexClient.Common.claElement>)p_Selection.ItemList).GetEnumerator())
+			using (List<ReflexClient.Common.claElement>.Enumerator enumerator = p_Selection.ItemList.GetEnumerator())
 			{
 				while (enumerator.MoveNext())
 				{

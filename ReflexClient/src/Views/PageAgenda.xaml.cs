@@ -376,7 +376,7 @@ namespace ReflexClient.Views
             if (dr == null)
                 return;
 
-            ActionRequestEventArgs evt = new ActionRequestEventArgs(eActionRequest.Modify, (eSchemaTable)dr.id_table, (int)dr.id_enreg);
+            ActionRequestEventArgs evt = new ActionRequestEventArgs(eActionRequest.Modify, (eSchemaTable)dr.id_table, dr.id_enreg);
 
             _vmPage_Agenda.Action_Modifier_Dates_Evenement(evt, myCalendarMonthDay.DayDate, myCalendarMonthDay.DayDate, true);
         }

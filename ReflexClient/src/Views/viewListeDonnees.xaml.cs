@@ -166,7 +166,7 @@ namespace ReflexClient.Views {
         /// Mise a jour des boutons
         /// </summary>
         private void Controle_MAJ_Libelles() {
-            _ToolBar1.SetText((object)global::ar.a("", 62383), (_oLocal.GetText(Asy.IdRes, global::ar.a("", 60947), global::ar.a("", 62896), Array.Empty<string>()) + global::ar.a("", 59464)));
+            _ToolBar1.SetText(global::ar.a("", 62383), (_oLocal.GetText(Asy.IdRes, global::ar.a("", 60947), global::ar.a("", 62896), Array.Empty<string>()) + global::ar.a("", 59464)));
 
 
             lbl_recents.Text = _oLocal.GetText(Asy.IdRes, global::ar.a("", 59505), global::ar.a("", 62912), Array.Empty<string>());
@@ -174,9 +174,9 @@ namespace ReflexClient.Views {
             lbl_nouveaux.Text = _oLocal.GetText(Asy.IdRes, global::ar.a("", 58337), global::ar.a("", 62345), Array.Empty<string>());
 
             txt_Rechercher.Watermark = _oVM_Document.Lib_Watermark_Recherche + global::ar.a("", 58980);
-            _ToolBar1.SetText((object)global::ar.a("", 58301), _oLocal.GetText(Asy.IdRes, global::ar.a("", 60122), global::ar.a("", 60978), Array.Empty<string>()));
+            _ToolBar1.SetText(global::ar.a("", 58301), _oLocal.GetText(Asy.IdRes, global::ar.a("", 60122), global::ar.a("", 60978), Array.Empty<string>()));
 
-            _ToolBar1.SetText((object)global::ar.a("", 63299), _oLocal.GetText(Asy.IdRes, global::ar.a("", 60312), global::ar.a("", 57489), Array.Empty<string>()));
+            _ToolBar1.SetText(global::ar.a("", 63299), _oLocal.GetText(Asy.IdRes, global::ar.a("", 60312), global::ar.a("", 57489), Array.Empty<string>()));
         }
 
         /// <summary>
@@ -184,7 +184,7 @@ namespace ReflexClient.Views {
         /// Basculer le panneau de config
         /// </summary>
         public void Controle_Basculer_Switch_Config() {
-            _ToolBar1.SwitchButton((object)global::ar.a("", 61618));
+            _ToolBar1.SwitchButton(global::ar.a("", 61618));
             Config_Basculer_Affichage();
         }
 
@@ -216,7 +216,7 @@ namespace ReflexClient.Views {
         public void Controle_Fermer_Saisie_Nom_Liste() {
             if (NomListe_est_en_Saisie) {
                 NomListe_est_en_Saisie = false;
-                _ToolBar1.UncheckButton((object)global::ar.a("", 59665));
+                _ToolBar1.UncheckButton(global::ar.a("", 59665));
                 _oVM_Document.Action_MAJ_Nom_Liste();
             }
         }
@@ -291,7 +291,7 @@ namespace ReflexClient.Views {
                 return;
             }
 
-            ((ItemsControl)_Grid).ItemsSource = null;
+            _Grid.ItemsSource = null;
         }
 
         /// <summary>
@@ -337,7 +337,7 @@ namespace ReflexClient.Views {
             pan_ListeStandard.dt_ChampRef = _oVM_Document.dt_ChampRef;
             pan_ListeStandard.Grille_Generer_Colonnes();
             Filtrer_Liste();
-            ((ItemsControl)_Grid).ItemsSource = _oVM_Document.dv_Liste;
+            _Grid.ItemsSource = _oVM_Document.dv_Liste;
         }
 
         #endregion
@@ -357,7 +357,7 @@ namespace ReflexClient.Views {
                 case Key.Escape: {
                         //Echap : Fermer la configuration des listes
                         //------------------------------
-                        if (_ToolBar1.IsChecked((object)global::ar.a("", 60091))) {
+                        if (_ToolBar1.IsChecked(global::ar.a("", 60091))) {
                             Controle_Basculer_Switch_Config();
                         }
                         break;
@@ -421,14 +421,14 @@ namespace ReflexClient.Views {
         /// Si la souris est hors de la boite de config, on ferme la configuration
         /// </summary>
         private void UserControl_PreviewMouseDown(object sender, MouseButtonEventArgs args) {
-            if (!(_ToolBar1.IsMouseOverControl((object)global::ar.a("", 57973)) || _ToolBar1.IsMouseOverControl((object)global::ar.a("", 60949)))) {
+            if (!(_ToolBar1.IsMouseOverControl(global::ar.a("", 57973)) || _ToolBar1.IsMouseOverControl(global::ar.a("", 60949)))) {
                 Controle_Fermer_Saisie_Nom_Liste();
             }
             if ((_Boite_Config.IsMouseOver)) {
                 return;
             }
             if (!(_ToolBar1.IsMouseOverControl(global::ar.a("", 63000)))) {
-                if (_ToolBar1.IsChecked((object)global::ar.a("", 63000))) {
+                if (_ToolBar1.IsChecked(global::ar.a("", 63000))) {
                     Controle_Basculer_Switch_Config();
                 }
             }

@@ -149,7 +149,7 @@ namespace ReflexClient.Views
 
         private void Controle_Basculer_Switch_Config()
         {
-            viewListeDonnees ctlListView = CalreVo.Wpf.WpfHelper.FindParent<viewListeDonnees>(this) as viewListeDonnees;
+            viewListeDonnees ctlListView = CalreVo.Wpf.WpfHelper.FindParent<viewListeDonnees>(this);
             if (ctlListView == null) return;
             ctlListView.Controle_Basculer_Switch_Config();
         }

@@ -22,7 +22,7 @@ namespace ReflexClient.Views
         {
             if (pan_ListeStandard.Grid.IsMouseOverRow(e))
             {
-                IvswDataGridColumn oColonne = ((DataGrid)pan_ListeStandard.Grid).CurrentColumn as IvswDataGridColumn;
+                IvswDataGridColumn oColonne = pan_ListeStandard.Grid.CurrentColumn as IvswDataGridColumn;
 
                 if (oColonne != null)
                 {
