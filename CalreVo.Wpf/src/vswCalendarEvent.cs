@@ -290,9 +290,7 @@ namespace CalreVo.Wpf
         private bool f_Is_Overlapping(DateTime _startA, DateTime _endA, DateTime _startB, DateTime _endB)
         {
             // Both ranges are closed, so ranges that only touch at an end count as overlapping.
-            bool ret = _startA <= _endB && _startB <= _endA;
-
-            return ret;
+            return _startA <= _endB && _startB <= _endA;
         }
 
         public void f_SetDateTimeLocal(DateTime p_StartDate, DateTime p_EndDate)
