@@ -802,8 +802,7 @@ public partial class viewListeModelesCube : viewBase
 
         if (drv == null) return -1;
         
-        int lid_enreg = (int)drv["id_xmldoc"];
-        return lid_enreg;
+        return (int)drv["id_xmldoc"];
     }  
 #endregion
 

@@ -273,9 +273,7 @@ namespace ReflexClient.Controles.Cube
 
         public static string CondenseText(string p_Texte)
         {
-            string rText = p_Texte.Replace(" ", " ").Replace(Environment.NewLine, " ").Replace(Environment.NewLine, " ");
-
-            return rText;
+            return p_Texte.Replace(" ", " ").Replace(Environment.NewLine, " ").Replace(Environment.NewLine, " ");
         }
 
         public static string GetDisplayTextFromRow(DataRow p_row, vswCubeAxisLevel p_Level)
