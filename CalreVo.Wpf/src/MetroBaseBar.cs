@@ -139,9 +139,9 @@ namespace CalreVo.Wpf
 			var left = buttonFilter(p_ButtonKey, LeftItems);
 			if (left != null)
 				return left;
-			var center = buttonFilter(p_ButtonKey, RightItems);
-			if (center != null)
-				return center;
+			var right = buttonFilter(p_ButtonKey, RightItems);
+			if (right != null)
+				return right;
 			return buttonFilter(p_ButtonKey, CenterItems);
 		}
 
