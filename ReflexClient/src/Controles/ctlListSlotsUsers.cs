@@ -116,14 +116,14 @@ namespace ReflexClient.Controles
         public void Charger(short p_id_user_prop, List<Tuple<Int16, Int32>> p_liste_users)
         {
             id_user_prop = p_id_user_prop;
-            List<Tuple<Int16, Int32, String>> oq = new List<Tuple<short, int, string>>();
+            List<Tuple<Int16, Int32, String>> liste_slots = new List<Tuple<short, int, string>>();
 
-            foreach (Tuple<Int16, Int32> cpt in p_liste_users)
+            foreach (Tuple<Int16, Int32> id_slot in p_liste_users)
             {
                 String u;
-                var or = ds_ListeGroupeUser.groupes_et_users.FindByid_enregid_table(cpt.Item2, cpt.Item1);
+                var or = ds_ListeGroupeUser.groupes_et_users.FindByid_enregid_table(id_slot.Item2, id_slot.Item1);
                 if (or == null)
-                    u = String.Format("Code ({0}) user inconnu", cpt.Item2);
+                    u = String.Format("Code ({0}) user inconnu", id_slot.Item2);
                 else
                 {
                     if (or.actif == true)
@@ -132,13 +132,13 @@ namespace ReflexClient.Controles
                         u = or.libelle + " " + oBag.Local.GetText(Asy.IdRes, "egsmallG", "désactivé");
                 }
 
-                oq.Add(new Tuple<Int16, Int32, String>(cpt.Item1, cpt.Item2, u));
+                liste_slots.Add(new Tuple<Int16, Int32, String>(id_slot.Item1, id_slot.Item2, u));
             }
             // mise en ordre alphatique des lettres
 
-            oq.Sort((a, b) => a.Item3.CompareTo(b.Item3));
+            liste_slots.Sort((a, b) => a.Item3.CompareTo(b.Item3));
 
-            foreach (var u in oq)
+            foreach (var u in liste_slots)
             {
                 Ajouter_Slot(new Tuple<Int16, Int32>(u.Item1, u.Item2), u.Item3);
             }
@@ -241,15 +241,15 @@ namespace ReflexClient.Controles
 
                 // comparaison avec les users sélectionnés dans le picker et les slot affichés
                 // dans la listbox
-                foreach (var qp in copie_dsGroupeUser.groupes_et_users.Where(p => p.selected == true))
+                foreach (var row_user in copie_dsGroupeUser.groupes_et_users.Where(p => p.selected == true))
                 {
-                    var t = new Tuple<Int16, Int32>((short)qp.id_table, qp.id_enreg);
+                    var t = new Tuple<Int16, Int32>((short)row_user.id_table, row_user.id_enreg);
 
                     // test du contenu des slots affichés
                     var r = rechercher_slot(t);
                     if (r != null)
                         continue;
-                    Ajouter_Slot(t, qp.libelle);
+                    Ajouter_Slot(t, row_user.libelle);
                 }
 
             }
@@ -299,15 +299,15 @@ namespace ReflexClient.Controles
         ctlSlotLabel rechercher_slot(Tuple<Int16, int> p_id)
         {
             // test du contenu des slots affichés
-            foreach (ctlSlotLabel toto in this.Items)
+            foreach (ctlSlotLabel slot in this.Items)
             {
-                if (toto.Id_table_et_enreg.Item1 != p_id.Item1)
+                if (slot.Id_table_et_enreg.Item1 != p_id.Item1)
                     continue;
-                if (toto.Id_table_et_enreg.Item2 != p_id.Item2)
+                if (slot.Id_table_et_enreg.Item2 != p_id.Item2)
                     continue;
 
                 // trouvé : on retourne le slot
-                return toto;
+                return slot;
             }
             return null;
         }
