@@ -162,19 +162,17 @@ namespace ReflexClient.ViewModels
         /// </summary>
         protected override void Model_Heritage_Charger()
         {
-            bool p = string.IsNullOrWhiteSpace(row_DetailDoc.serial);
-
-            if (p)
+            if (string.IsNullOrWhiteSpace(row_DetailDoc.serial))
                 tList = (claXMLListeParamOpportunites)_App_ListeParam.Get_New_ListeParam();
             else
             {
-                claXmlStream x1 = new claXmlStream();
-                object x2 = new claXMLListeParamOpportunites();
+                claXmlStream oStream = new claXmlStream();
+                object oListeParam = new claXMLListeParamOpportunites();
 
                 try
                 {
-                    x1.Deserialiser(row_DetailDoc.serial, ref x2);
-                    tList = (claXMLListeParamOpportunites)x2;
+                    oStream.Deserialiser(row_DetailDoc.serial, ref oListeParam);
+                    tList = (claXMLListeParamOpportunites)oListeParam;
                 }
                 catch (Exception ex)
                 {
@@ -308,17 +306,17 @@ namespace ReflexClient.ViewModels
 
             if (p_ChargerListeVide)
             {
-                string t = _iAppListeParam.Filtre_DataBase;
+                string strFiltre = _iAppListeParam.Filtre_DataBase;
 
-                SqlTools.addAnd(ref t, " Opportunite.historique=0");
+                SqlTools.addAnd(ref strFiltre, " Opportunite.historique=0");
 
-                _iAppListeParam.Filtre_DataBase = t;
+                _iAppListeParam.Filtre_DataBase = strFiltre;
             }
 
-            string p1 = _iAppListeParam.Filtre_DataBase;
+            string sFiltre = _iAppListeParam.Filtre_DataBase;
 
-            _VM_Config.Construire_SQL_Filtres_rapides(ref p1);
-            _iAppListeParam.Filtre_DataBase = p1;
+            _VM_Config.Construire_SQL_Filtres_rapides(ref sFiltre);
+            _iAppListeParam.Filtre_DataBase = sFiltre;
             _iAppListeParam.InclureAnnules = Model.Config.chk_annules;
 
             if (!_VM_Config.Filtres_Construire_SQL_Filtres())
@@ -329,9 +327,9 @@ namespace ReflexClient.ViewModels
 
             if (_VM_Config.Model.activer_filtre_avance)
             {
-                var v = _iAppListeParam.Filtre_DataBase;
-                SqlTools.addAnd(ref v, StringTools.Retirer_Lignes_Commentaire(_VM_Config.Model.filtre_avance, ""));
-                _iAppListeParam.Filtre_DataBase = v;
+                var strFiltre = _iAppListeParam.Filtre_DataBase;
+                SqlTools.addAnd(ref strFiltre, StringTools.Retirer_Lignes_Commentaire(_VM_Config.Model.filtre_avance, ""));
+                _iAppListeParam.Filtre_DataBase = strFiltre;
             }
 
             _VM_Config.Selectionner_Colonnes_Tri();
