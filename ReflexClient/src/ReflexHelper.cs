@@ -33,34 +33,33 @@ namespace ReflexClient
         public static string GetTextRangeDate(ReflexClient.Common.claBag p_bag, DateTime p_dateDeb, DateTime p_dateFin, bool p_journeeEntiere)
         {
             string str = "";
-            DateTime date = p_dateDeb;
-            DateTime p = !p_journeeEntiere ? p_dateFin : p_dateFin.AddDays(-1.0);
-            DateTime time = date.ToLocalTime();
-            p = p.ToLocalTime();
-            if (p_journeeEntiere && (time == p))
+            DateTime dateFin = !p_journeeEntiere ? p_dateFin : p_dateFin.AddDays(-1.0);
+            DateTime dateDeb = p_dateDeb.ToLocalTime();
+            dateFin = dateFin.ToLocalTime();
+            if (p_journeeEntiere && (dateDeb == dateFin))
             {
-                str = StringTools.FirstLetterToUpper(time.ToString("dddd d MMMM yyyy"));
+                str = StringTools.FirstLetterToUpper(dateDeb.ToString("dddd d MMMM yyyy"));
             }
-            if (p_journeeEntiere && (time != p))
+            if (p_journeeEntiere && (dateDeb != dateFin))
             {
-                if (time.Month != p.Month)
+                if (dateDeb.Month != dateFin.Month)
                 {
-                    str = time.ToString("%d") + " " + time.ToString("MMMM") + " et " + p.ToString("%d") + " " + p.ToString("MMMM") + " " + p.ToString("yyyy");
+                    str = dateDeb.ToString("%d") + " " + dateDeb.ToString("MMMM") + " et " + dateFin.ToString("%d") + " " + dateFin.ToString("MMMM") + " " + dateFin.ToString("yyyy");
                 }
                 else
                 {
-                    str = time.ToString("%d") + " et " + p.ToString("%d") + " " + p.ToString("MMMM") + " " + p.ToString("yyyy");
+                    str = dateDeb.ToString("%d") + " et " + dateFin.ToString("%d") + " " + dateFin.ToString("MMMM") + " " + dateFin.ToString("yyyy");
                 }
             }
-            if (!p_journeeEntiere && (time.Date == p.Date))
+            if (!p_journeeEntiere && (dateDeb.Date == dateFin.Date))
             {
-                str = StringTools.FirstLetterToUpper(time.ToString("dddd d MMMM yyyy")) + " " + time.ToString("HH:mm") + " et " + p.ToString("HH:mm");
+                str = StringTools.FirstLetterToUpper(dateDeb.ToString("dddd d MMMM yyyy")) + " " + dateDeb.ToString("HH:mm") + " et " + dateFin.ToString("HH:mm");
             }
-            if (p_journeeEntiere || (time.Date == p.Date))
+            if (p_journeeEntiere || (dateDeb.Date == dateFin.Date))
             {
                 return str;
             }
-            return (time.ToString("dd/MM/yyyy") + " et " + p.ToString("dd/MM/yyyy"));
+            return (dateDeb.ToString("dd/MM/yyyy") + " et " + dateFin.ToString("dd/MM/yyyy"));
         }
     }
 }
