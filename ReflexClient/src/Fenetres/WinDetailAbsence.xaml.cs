@@ -127,11 +127,11 @@ namespace ReflexClient.Fenetres
             return true;
         }
 
-        private void Montrer_Absence(int p)
+        private void Montrer_Absence(int p_Id_Absence)
         {
             _abo_mess = true;
 
-            claMessengerSelection oSelection = new claMessengerSelection(eSchemaTable.crmd_absence, p);
+            claMessengerSelection oSelection = new claMessengerSelection(eSchemaTable.crmd_absence, p_Id_Absence);
             oSelection.Checked = true;
             Messenger.Default.Send<claMessengerSelection>(oSelection, eMessengerContext.Tri);
         }

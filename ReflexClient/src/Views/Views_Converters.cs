@@ -162,11 +162,11 @@ namespace ReflexClient.Views
                 DataRowView drv = (DataRowView)value;
                 try
                 {
-                    var n = (dsAgendaEvt3.dtEvenementRow)drv.Row;
-                    if (n.nouveau)
+                    var row_Evt = (dsAgendaEvt3.dtEvenementRow)drv.Row;
+                    if (row_Evt.nouveau)
                         bi = new System.Windows.Media.Imaging.BitmapImage(new Uri(Constantes.ctTableImageINSERT, UriKind.Relative));
                     else
-                        bi = VM_DetailTache.Get_Image_From_Id_Statut((eStatutTache)n.id_statut_tache);
+                        bi = VM_DetailTache.Get_Image_From_Id_Statut((eStatutTache)row_Evt.id_statut_tache);
                 }
                 catch (Exception)
                 {

@@ -130,7 +130,7 @@ namespace ReflexClient.Fenetres.Cube
         //-------------------
         private bool Construire_Graphique()
         {
-            List<vswCubeHeader> h1;
+            List<vswCubeHeader> detailHeaders;
             string[] labelsAbscisse;
             string[] headers;
             eCubeDimension abscisse, detail;
@@ -149,7 +149,7 @@ namespace ReflexClient.Fenetres.Cube
 
             int detailCount;
 
-            h1 = null;
+            detailHeaders = null;
             headers = null;
             labelsAbscisse = null;
             serie1 = null;
@@ -179,7 +179,7 @@ namespace ReflexClient.Fenetres.Cube
                 detailIndex = _oVM.Model.Doc.AxeCol.Convert_CatIndex_2_LevelIndex(_oVM.Model.Doc.ConfigGraphique.Axe_Detaille.CatIndex);
             }
 
-            Get_DataForGraph(ref labelsAbscisse, ref headers, ref h1);
+            Get_DataForGraph(ref labelsAbscisse, ref headers, ref detailHeaders);
 
             // On set les paramètres du graph*
             axe_x.Title = "Presse";
@@ -196,9 +196,9 @@ namespace ReflexClient.Fenetres.Cube
 
             mesures = new List<string> { _oVM.Model.Doc.ConfigGraphique.Mesure1 };
 
-            for (int serieCount = 0; serieCount < h1.Count; serieCount++)
+            for (int serieCount = 0; serieCount < detailHeaders.Count; serieCount++)
             {
-                serie1 = Get_Values_For_Colonne(abscisseIndex, mesures, h1[serieCount]);
+                serie1 = Get_Values_For_Colonne(abscisseIndex, mesures, detailHeaders[serieCount]);
 
                 colSerie = new StackedColumnSeries() { StackMode = StackMode.Values };
                 colSerie.DataLabels = false;
@@ -222,7 +222,7 @@ namespace ReflexClient.Fenetres.Cube
                 pSeries.Add(colSerie);
             }
 
-            totalSerie = Get_Values_For_Colonne(abscisseIndex, mesures, h1.ToList());
+            totalSerie = Get_Values_For_Colonne(abscisseIndex, mesures, detailHeaders.ToList());
 
             colTotalSerie = new ColumnSeries
             {
@@ -252,7 +252,7 @@ namespace ReflexClient.Fenetres.Cube
             return true;
         }
 
-        private void Get_DataForGraph(ref string[] p_Labels, ref string[] headers, ref List<vswCubeHeader> h1)
+        private void Get_DataForGraph(ref string[] p_Labels, ref string[] headers, ref List<vswCubeHeader> p_DetailHeaders)
         {
             eCubeDimension abscisse = _oVM.Model.Doc.ConfigGraphique.Axe_Abscisse.CubeDimension;
             eCubeDimension detail = _oVM.Model.Doc.ConfigGraphique.Axe_Detaille.CubeDimension;
@@ -300,7 +300,7 @@ namespace ReflexClient.Fenetres.Cube
                 // Ok, les labels c'est bon pour les colonnes, on récupère les headers pour l'axe de détail -------
                 if (detail == eCubeDimension.eColumn)
                 {
-                    h1 = _oCube.ColumnAxis.GetHeaderList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
+                    p_DetailHeaders = _oCube.ColumnAxis.GetHeaderList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
                     headers = _oCube.ColumnAxis.GetLabelList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
                     return;
                 }
@@ -308,7 +308,7 @@ namespace ReflexClient.Fenetres.Cube
                 else
                 {
                     headers = _oCube.RowAxis.GetLabelList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
-                    h1 = _oCube.RowAxis.GetHeaderList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
+                    p_DetailHeaders = _oCube.RowAxis.GetHeaderList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
                     return;
                 }
             }
@@ -335,7 +335,7 @@ namespace ReflexClient.Fenetres.Cube
             // On récupère les headers de l'axe de détail
             if (detail == eCubeDimension.eColumn)
             {
-                h1 = _oCube.ColumnAxis.GetHeaderList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
+                p_DetailHeaders = _oCube.ColumnAxis.GetHeaderList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
                 headers = _oCube.ColumnAxis.GetLabelList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
                 return;
             }
@@ -343,35 +343,35 @@ namespace ReflexClient.Fenetres.Cube
             else
             {
                 headers = _oCube.RowAxis.GetLabelList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
-                h1 = _oCube.RowAxis.GetHeaderList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
+                p_DetailHeaders = _oCube.RowAxis.GetHeaderList(detailIndex, mesures, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
                 return;
             }
         }
 
-        private double[] Get_Values_For_Colonne(int p_ColAbscisseIndex, List<String> p_MesureList, vswCubeHeader h1)
+        private double[] Get_Values_For_Colonne(int p_ColAbscisseIndex, List<String> p_MesureList, vswCubeHeader p_Header)
         {
             if (_oVM.Model.Doc.ConfigGraphique.Axe_Abscisse.CubeDimension == eCubeDimension.eRow)
             {
-                return _oCube.GetValues_ColumnAxis(p_ColAbscisseIndex, p_MesureList, h1, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
+                return _oCube.GetValues_ColumnAxis(p_ColAbscisseIndex, p_MesureList, p_Header, _oVM.Model.Doc.ConfigGraphique.IgnorerAutres);
             }
             else
             {
-                return _oCube.GetValues_RowAxis(p_ColAbscisseIndex, p_MesureList, h1);
+                return _oCube.GetValues_RowAxis(p_ColAbscisseIndex, p_MesureList, p_Header);
             }
         }
 
-        private double[] Get_Values_For_Colonne(int p_ColAbscisseIndex, List<String> p_MesureList, List<vswCubeHeader> h1)
+        private double[] Get_Values_For_Colonne(int p_ColAbscisseIndex, List<String> p_MesureList, List<vswCubeHeader> p_Headers)
         {
             double[] totalSerie;
             int i = 0;
             double[] serieToAdd;
             int j = 0;
 
-            totalSerie = Get_Values_For_Colonne(p_ColAbscisseIndex, p_MesureList, h1[0]);
+            totalSerie = Get_Values_For_Colonne(p_ColAbscisseIndex, p_MesureList, p_Headers[0]);
 
-            for (i = 1; i < h1.Count; i++)
+            for (i = 1; i < p_Headers.Count; i++)
             {
-                serieToAdd = Get_Values_For_Colonne(p_ColAbscisseIndex, p_MesureList, h1[i]);
+                serieToAdd = Get_Values_For_Colonne(p_ColAbscisseIndex, p_MesureList, p_Headers[i]);
 
                 for (j = 0; j < serieToAdd.Length; j++)
                 {
