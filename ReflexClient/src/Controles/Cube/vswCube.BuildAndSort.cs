@@ -25,26 +25,21 @@ namespace ReflexClient.Controles.Cube
                     this._RowLevels[0].ResetSort();
                 }
             }
-            bool flag3 = this._RowLevels[1].FieldName.Length <= 0 || this._RowLevels[1].SortDataColumnKey.Length <= 0;
-            if (!flag3)
+            if (this._RowLevels[1].FieldName.Length > 0 && this._RowLevels[1].SortDataColumnKey.Length > 0)
             {
-                bool flag4 = this._RowLevels[1].PerformanceKey.Code.Length == 0;
-                if (flag4)
+                if (this._RowLevels[1].PerformanceKey.Code.Length == 0)
                 {
                     MessageBox.Show(ar.a("", 62271));
                     return false;
                 }
-                bool flag5 = !this._CubeTable.Columns.Contains(this._RowLevels[1].SortDataColumnKey);
-                if (flag5)
+                if (!this._CubeTable.Columns.Contains(this._RowLevels[1].SortDataColumnKey))
                 {
                     this._RowLevels[1].ResetSort();
                 }
             }
-            bool flag6 = this._RowLevels[2].SortDataColumnKey.Length <= 0;
-            if (!flag6)
+            if (this._RowLevels[2].SortDataColumnKey.Length > 0)
             {
-                bool flag7 = !this._CubeTable.Columns.Contains(this._RowLevels[2].SortDataColumnKey);
-                if (flag7)
+                if (!this._CubeTable.Columns.Contains(this._RowLevels[2].SortDataColumnKey))
                 {
                     this._RowLevels[2].ResetSort();
                 }
@@ -350,8 +345,7 @@ namespace ReflexClient.Controles.Cube
         /// </summary>
         public void Refresh()
         {
-            bool flag = this._ReportOK;
-            if (!flag)
+            if (!this._ReportOK)
             {
                 return;
             }
