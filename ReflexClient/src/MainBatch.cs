@@ -222,16 +222,16 @@ namespace ReflexClient
           login = lower.Substring(3);
         else if (lower.StartsWith("-cltr") && lower.Length > 6)
         {
-          string str3 = lower.Substring(6);
-          if (str3.IndexOf(',') == -1)
+          string fonctions = lower.Substring(6);
+          if (fonctions.IndexOf(',') == -1)
           {
-            arrayList.Add(str3);
+            arrayList.Add(fonctions);
           }
           else
           {
-            string[] strArray = str3.Split(',');
-            for (int index1 = 0; index1 <= strArray.Length - 1; ++index1)
-              arrayList.Add(strArray[index1]);
+            string[] strArray = fonctions.Split(',');
+            for (int i = 0; i <= strArray.Length - 1; ++i)
+              arrayList.Add(strArray[i]);
           }
         }
         ++index;
@@ -244,8 +244,8 @@ namespace ReflexClient
       {
         while (enumerator.MoveNext())
         {
-          string str1 = (string) enumerator.Current;
-          switch (str1)
+          string fonction = (string) enumerator.Current;
+          switch (fonction)
           {
             case "appli0":
               this.bag.Batch.Synchronisation_CRM = true;

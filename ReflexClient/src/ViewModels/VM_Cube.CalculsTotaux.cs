@@ -64,32 +64,32 @@ namespace ReflexClient.ViewModels
           dtCubeMesureRow dr_MesureRefCalc,
           string FieldName)
         {
-            bool flag1 = false;
-            string str = null;
-            string str1 = null;
+            bool bAvecMesures = false;
+            string sMesures = null;
+            string sTitre = null;
             if (FieldName == R.M57)
             {
-                str1 = _oLocal.GetText(Asy.IdRes, R.Mesures, R.M316);
-                flag1 = true;
+                sTitre = _oLocal.GetText(Asy.IdRes, R.Mesures, R.M316);
+                bAvecMesures = true;
             }
             else
             {
-                str1 = _oLocal.GetText(Asy.IdRes, R.Totaux, R.von);
+                sTitre = _oLocal.GetText(Asy.IdRes, R.Totaux, R.von);
                 if ((this._Model.Doc.AxeCol.Derniere_Categorie != null && this._Model.Doc.AxeCol.Derniere_Categorie.IsMeasureField)
                     || this._Model.Doc.AxeRow.Existe_Categorie_Mesure())
                 {
-                    flag1 = true;
+                    bAvecMesures = true;
                 }
             }
 
-            if (!flag1)
-                return str1;
+            if (!bAvecMesures)
+                return sTitre;
 
             if (dr_Mesures.Generic && !this._dt_MesureSelectFull.Contains_OnlyGen_WithSameTyp())
-                str = dr_Mesures.MeasureName + "/" + dr_MesureRefCalc.MeasureName;
+                sMesures = dr_Mesures.MeasureName + "/" + dr_MesureRefCalc.MeasureName;
             else
-                str = dr_Mesures.MeasureName;
-            return str1 + "/" + str;
+                sMesures = dr_Mesures.MeasureName;
+            return sTitre + "/" + sMesures;
         }
 
         private void AddMeasureStyleCalc()

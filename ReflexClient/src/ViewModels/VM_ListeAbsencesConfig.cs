@@ -20,20 +20,20 @@ namespace ReflexClient.ViewModels
             ClaAppLayer oBaseCliente = _oBaseCliente;
             //Utilisateur
             dv_User = new DataView(oBaseCliente.Cache.ds_Personne.dtPersonne);
-            string str1 = string.Format("(IsProducteur = True and Supprime = False and EstExterne = False and STATUT={0} and ID_USER <> {1}", 42, (object)_oBag.UserInfo.Id_User);
-            string str2;
+            string sFiltreUsers = string.Format("(IsProducteur = True and Supprime = False and EstExterne = False and STATUT={0} and ID_USER <> {1}", 42, (object)_oBag.UserInfo.Id_User);
+            string sUsersPartage;
             if (_oBag.UserInfo.Voir_Tous_les_Agendas)
             {
-                str1 += ")";
+                sFiltreUsers += ")";
             }
             else
             {
-                str2 = _oBag.UserInfo.Construire_SQL_Users_Partage_Agenda();
-                if (!string.IsNullOrWhiteSpace(str2))
-                    str1 = str1 + ") or ID_USER IN (" + str2;
-                str1 += ")";
+                sUsersPartage = _oBag.UserInfo.Construire_SQL_Users_Partage_Agenda();
+                if (!string.IsNullOrWhiteSpace(sUsersPartage))
+                    sFiltreUsers = sFiltreUsers + ") or ID_USER IN (" + sUsersPartage;
+                sFiltreUsers += ")";
             }
-            dv_User.RowFilter = str1;
+            dv_User.RowFilter = sFiltreUsers;
             dv_User.Sort = "LABEL";
 
             dsMotifAbsence0.crmp_motif_absenceDataTable oMotifAbsenceDataTable = (dsMotifAbsence0.crmp_motif_absenceDataTable)oBaseCliente.Cache.ds_MotifAbsence.crmp_motif_absence.Copy();
