@@ -132,8 +132,7 @@ namespace ReflexClient.Fenetres
 
         private void btn_OK_Click(object sender, RoutedEventArgs e)
         {
-            bool flag = _oVM.Saisie_Enregistrer(false);
-            if (!flag)
+            if (!_oVM.Saisie_Enregistrer(false))
                 return;
             base.DialogResult = (bool?)true;
             this.Close();

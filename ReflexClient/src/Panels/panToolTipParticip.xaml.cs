@@ -76,10 +76,9 @@ namespace ReflexClient.Panels {
         private void ChargerParticipant(ReflexClient.AppLayer.ClaAppLayer p_baseCliente, ReflexClient.Common.ToolTipRequestEventArgs p_args)
         {
             eSchemaTable id_SchemaTable = p_args.Id_SchemaTable;
-            bool flag = id_SchemaTable == eSchemaTable.AUTRE;
             this._oViewModel = new ViewModelPopupInfoParticip(this._oBag, p_baseCliente);
             this._oViewModel.Init_DataSet();
-            this._oViewModel.Fill_Participant(p_args.Id_Selected, flag);
+            this._oViewModel.Fill_Participant(p_args.Id_Selected, id_SchemaTable == eSchemaTable.AUTRE);
             ParticipEstFavoris = this._oViewModel.Model.est_favoris;
             this.DataContext = this._oViewModel;
             this.Charger();
