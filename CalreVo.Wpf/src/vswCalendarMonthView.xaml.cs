@@ -712,8 +712,7 @@ namespace CalreVo.Wpf
         {
             foreach (UIElement item in this.stack_Weeks.Children)
             {
-                bool flag = (item as vswCalendarMonthWeekSlot).Select_Day(p_date, true);
-                if (flag)
+                if ((item as vswCalendarMonthWeekSlot).Select_Day(p_date, true))
                 {
                     this.mSelectedDatesSet.Add(p_date);
                     break;
