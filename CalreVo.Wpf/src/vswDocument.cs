@@ -389,8 +389,7 @@ namespace CalreVo.Wpf
             try
             {
                 MD5CryptoServiceProvider mD5 = new MD5CryptoServiceProvider();
-                int num = p_Data.Length;
-                if (num != 0)
+                if (p_Data.Length != 0)
                     array = mD5.ComputeHash(p_Data);
             }
             catch
