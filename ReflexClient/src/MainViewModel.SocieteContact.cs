@@ -30,7 +30,7 @@ namespace ReflexClient
 			}
 			List<ReflexClient.Common.claElement> items = p_Selection.ItemList;
 			frmDetailSociete.DefInstance._oNavigation.Reset(items.Count);
-			int num = -1;
+			int index = -1;
 			if (items.Count <= 0)
 			{
 				frmDetailSociete.DefInstance._oNavigation.Add(p_Selection.Id_Selected);
@@ -41,10 +41,10 @@ namespace ReflexClient
 				foreach (ReflexClient.Common.claElement claElement in items)
 				{
 					frmDetailSociete.DefInstance._oNavigation.Add(claElement.Id);
-					num++;
+					index++;
 					if (claElement.Id == p_Selection.Id_Selected)
 					{
-						frmDetailSociete.DefInstance._oNavigation.Index = num;
+						frmDetailSociete.DefInstance._oNavigation.Index = index;
 					}
 				}
 			}
@@ -61,8 +61,7 @@ namespace ReflexClient
 			{
 				return;
 			}
-			ReflexClient.WinForm.frmDetailSociete defInstance = frmDetailSociete.DefInstance;
-			if (defInstance != null && p_Selection.ItemList.Contains(frmDetailSociete.DefInstance.Id_Societe_Courant))
+			if (frmDetailSociete.DefInstance != null && p_Selection.ItemList.Contains(frmDetailSociete.DefInstance.Id_Societe_Courant))
 			{
 				frmDetailSociete.UnloadDefInstance(true);
 			}
@@ -79,35 +78,35 @@ namespace ReflexClient
 			Societe_Charger_Liste();
 		}
 
-		private bool Societe_Supprimer_Element(ReflexClient.Common.claElement a)
+		private bool Societe_Supprimer_Element(ReflexClient.Common.claElement p_Element)
 		{
-			string p_Txt;
+			string strMessage;
 			string caption;
-			eSchemaTypeRelation typeRelation = _appSociete.Get_Type_Relation(a.Id);
+			eSchemaTypeRelation typeRelation = _appSociete.Get_Type_Relation(p_Element.Id);
 			if (!WinUser.Profil.TestRegistre_Suppression_Societe(typeRelation))
 			{
 				caption = _oLocal.GetText(Asy.IdRes, ar.a("", 58469), ar.a("", 61275));
-				p_Txt = _oLocal.GetText(Asy.IdRes, ar.a("", 57999), ar.a("", 62862), a.Libelle) + ar.a("", 59280);
-				StringTools.ConcatNewLine(ref p_Txt, _oLocal.GetText(Asy.IdRes, ar.a("", 61419), ar.a("", 58257)));
-				MessageBox_Show(p_Txt, caption, MessageBoxImage.Hand, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+				strMessage = _oLocal.GetText(Asy.IdRes, ar.a("", 57999), ar.a("", 62862), p_Element.Libelle) + ar.a("", 59280);
+				StringTools.ConcatNewLine(ref strMessage, _oLocal.GetText(Asy.IdRes, ar.a("", 61419), ar.a("", 58257)));
+				MessageBox_Show(strMessage, caption, MessageBoxImage.Hand, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
 				return false;
 			}
 			caption = _oLocal.GetText(Asy.IdRes, ar.a("", 58469), ar.a("", 61275));
-			p_Txt = _oLocal.GetText(Asy.IdRes, ar.a("", 63404), ar.a("", 62382), a.Libelle);
-			StringTools.ConcatNewLine(ref p_Txt, _oLocal.GetText(Asy.IdRes, ar.a("", 58934), ar.a("", 61373)));
-			if (MessageBox_Show(p_Txt, caption, MessageBoxImage.Exclamation, MessageBoxButton.YesNo, MessageBoxResult.None, MessageBoxOptions.None) == MessageBoxResult.No)
+			strMessage = _oLocal.GetText(Asy.IdRes, ar.a("", 63404), ar.a("", 62382), p_Element.Libelle);
+			StringTools.ConcatNewLine(ref strMessage, _oLocal.GetText(Asy.IdRes, ar.a("", 58934), ar.a("", 61373)));
+			if (MessageBox_Show(strMessage, caption, MessageBoxImage.Exclamation, MessageBoxButton.YesNo, MessageBoxResult.None, MessageBoxOptions.None) == MessageBoxResult.No)
 			{
 				return false;
 			}
-			if (!_appSociete.Remove_Societe(a.Id))
+			if (!_appSociete.Remove_Societe(p_Element.Id))
 			{
 				caption = _oLocal.GetText(Asy.IdRes, ar.a("", 58469), ar.a("", 61275));
-				p_Txt = _oLocal.GetText(Asy.IdRes, ar.a("", 57999), ar.a("", 62862), a.Libelle) + ar.a("", 59280);
-				StringTools.ConcatNewLine(ref p_Txt, _appSociete.ErrorMsg);
-				MessageBox_Show(p_Txt, caption, MessageBoxImage.Hand, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+				strMessage = _oLocal.GetText(Asy.IdRes, ar.a("", 57999), ar.a("", 62862), p_Element.Libelle) + ar.a("", 59280);
+				StringTools.ConcatNewLine(ref strMessage, _appSociete.ErrorMsg);
+				MessageBox_Show(strMessage, caption, MessageBoxImage.Hand, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
 				return false;
 			}
-			Messenger.Default.Send<ReflexClient.Common.claMessengerSelection>(new ReflexClient.Common.claMessengerSelection(eSchemaTable.COL_1, a.Id), ReflexClient.Common.eMessengerContext.const_Fiche_Societe);
+			Messenger.Default.Send<ReflexClient.Common.claMessengerSelection>(new ReflexClient.Common.claMessengerSelection(eSchemaTable.COL_1, p_Element.Id), ReflexClient.Common.eMessengerContext.const_Fiche_Societe);
 			return true;
 		}
 
@@ -118,8 +117,7 @@ namespace ReflexClient
 
 		public void Contact_plug_formulaire_detail()
 		{
-			ReflexClient.WinForm.frmDetailContact defInstance = frmDetailContact.DefInstance;
-			if (defInstance == null)
+			if (frmDetailContact.DefInstance == null)
 			{
 				new frmDetailContact().Formulaire_Initialiser(_oBag, WinUser, _oBaseCliente);
 			}
@@ -157,16 +155,16 @@ namespace ReflexClient
 				}
 				if (p_Selection.ItemList.Contains(ar.a("", 58231)))
 				{
-					string p_Value = string.Empty;
-					p_Selection.ItemList.TryGetLibelle(ar.a("", 58231), ref p_Value);
-					ReflexClient.WinForm.frmDetailContact.DefInstance.Formulaire_Pre_Renseigner_Par_Email(p_Value);
+					string strEmail = string.Empty;
+					p_Selection.ItemList.TryGetLibelle(ar.a("", 58231), ref strEmail);
+					ReflexClient.WinForm.frmDetailContact.DefInstance.Formulaire_Pre_Renseigner_Par_Email(strEmail);
 				}
 				Contact_show_formulaire_detail();
 				return;
 			}
 			List<ReflexClient.Common.claElement> items = p_Selection.ItemList;
 			ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Reset(items.Count);
-			int num = -1;
+			int index = -1;
 			if (items.Count <= 0)
 			{
 				ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Add(p_Selection.Id_Selected);
@@ -177,10 +175,10 @@ namespace ReflexClient
 				foreach (ReflexClient.Common.claElement claElement in items)
 				{
 					ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Add(claElement.Id);
-					num++;
+					index++;
 					if (claElement.Id == p_Selection.Id_Selected)
 					{
-						ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Index = num;
+						ReflexClient.WinForm.frmDetailContact.DefInstance._oNavigation.Index = index;
 					}
 				}
 			}
@@ -202,20 +200,19 @@ namespace ReflexClient
 				return;
 			}
 			_synchroContact.Verrouiller_Operation_en_cours();
-			ReflexClient.WinForm.frmDetailContact defInstance = frmDetailContact.DefInstance;
-			if (defInstance != null && p_Selection.ItemList.Contains(frmDetailContact.DefInstance.Id_Contact_Courant))
+			if (frmDetailContact.DefInstance != null && p_Selection.ItemList.Contains(frmDetailContact.DefInstance.Id_Contact_Courant))
 			{
 				frmDetailContact.UnloadDefInstance(true);
 			}
 			_appContact = new ReflexClient.AppLayer.claAppContact(_oBag);
 			_appSociete = new ReflexClient.AppLayer.claAppSociete(_oBag);
-			ReflexClient.Common.claElement a;
+			ReflexClient.Common.claElement element;
 			using (List<ReflexClient.Common.claElement>.Enumerator enumerator = p_Selection.ItemList.GetEnumerator())
 			{
 				while (enumerator.MoveNext())
 				{
-					a = enumerator.Current;
-					this.Supprimer_Contact(a);
+					element = enumerator.Current;
+					this.Supprimer_Contact(element);
 				}
 			}
 			_appContact = null;
