@@ -12,13 +12,13 @@ using ReflexClient.Common;
 /// </summary>
 internal partial class ConsoleViewLib
 {
-  private claBag p_Fram;
-  private ClaAppLayer p_AppAll;
+  private claBag m_oBag;
+  private ClaAppLayer m_oAppLayer;
 
-  public ConsoleViewLib(claBag p_Fram, ClaAppLayer p_AppAll)
+  public ConsoleViewLib(claBag p_Bag, ClaAppLayer p_AppLayer)
   {
-    this.p_Fram = p_Fram;
-    this.p_AppAll = p_AppAll;
+    this.m_oBag = p_Bag;
+    this.m_oAppLayer = p_AppLayer;
   }
 
   public void m_OpenErrorLogFile(ReflexClient.WindowBase p_Owner = null)
@@ -27,9 +27,9 @@ internal partial class ConsoleViewLib
     {
       string l_FullFileName = claXmlIniManager.Get_UserAppData_Path();
 
-      l_FullFileName = Path.Combine(l_FullFileName, this.p_AppAll.Nom_BaseClient.Replace(".exe", "") + "_ClientErrorLog.txt");
+      l_FullFileName = Path.Combine(l_FullFileName, this.m_oAppLayer.Nom_BaseClient.Replace(".exe", "") + "_ClientErrorLog.txt");
 
-      string l_Titre = this.p_Fram.Local.GetText(ReflexClient.Asy.IdRes, "Cliquez CTRL + F pour lancer une recherche", "Cliquez CTRL + F pour lancer une recherche", new string[] {});
+      string l_Titre = this.m_oBag.Local.GetText(ReflexClient.Asy.IdRes, "Cliquez CTRL + F pour lancer une recherche", "Cliquez CTRL + F pour lancer une recherche", new string[] {});
 
       this.m_OpenLogFile(l_FullFileName, l_Titre, false, false, true, p_Owner);
     }
@@ -42,9 +42,9 @@ internal partial class ConsoleViewLib
     {
       string l_FullFileName = claXmlIniManager.Get_UserAppData_Path();
 
-      l_FullFileName = Path.Combine(l_FullFileName, $"Old{this.p_AppAll.Nom_BaseClient.Substring("Reflex".Length)}File65001_ClientLog.rtx");
+      l_FullFileName = Path.Combine(l_FullFileName, $"Old{this.m_oAppLayer.Nom_BaseClient.Substring("Reflex".Length)}File65001_ClientLog.rtx");
 
-      string l_Titre = this.p_Fram.Local.GetText(ReflexClient.Asy.IdRes, "Cliquez CTRL + F pour lancer une recherche", "Cliquez CTRL + F pour lancer une recherche", new string[] {});
+      string l_Titre = this.m_oBag.Local.GetText(ReflexClient.Asy.IdRes, "Cliquez CTRL + F pour lancer une recherche", "Cliquez CTRL + F pour lancer une recherche", new string[] {});
 
       this.m_OpenLogFile(l_FullFileName, l_Titre, false, false, true, p_Owner);
     }
@@ -62,7 +62,7 @@ internal partial class ConsoleViewLib
   /// </summary>
   internal void m_OpenCurrentLogFile(bool p_IsModal, ReflexClient.WindowBase p_Owner)
   {
-    string l_Nom = this.p_AppAll.Nom_BaseClient ?? "";
+    string l_Nom = this.m_oAppLayer.Nom_BaseClient ?? "";
     if (!l_Nom.StartsWith(ct.ReflexBaseName)) return;
 
     string l_FullFileName = Path.Combine(dicTypeExportFichier.claTypeExportFichier.ObtenirCheminDossierExportVS2015("LOG"), l_Nom.Substring(ct.ReflexBaseName.Length) + "_Appli.log");
