@@ -216,10 +216,10 @@ namespace ReflexClient.Fenetres
 
         private void btn_OK_Click(object sender, RoutedEventArgs e)
         {
-            if (See() == false)
+            if (Controler_Password() == false)
                 return;
 
-            if (See_Courriel() == false)
+            if (Controler_Courriel() == false)
                 return;
 
             if (_oVM.Saisie_Enregistrer(false))
@@ -229,7 +229,7 @@ namespace ReflexClient.Fenetres
             }
         }
 
-        private bool See()
+        private bool Controler_Password()
         {
             // - On s'occupe ici des mots de passes.
             //   Si changement, et le nouveau mot de passe fait moins de 3 caractères, 
@@ -274,7 +274,7 @@ namespace ReflexClient.Fenetres
             return true;
         }
 
-        private bool See_Courriel()
+        private bool Controler_Courriel()
         {
             if (string.IsNullOrWhiteSpace(txt_Email.Text))
                 return true;
