@@ -24,40 +24,40 @@ namespace ReflexClient.ViewModels
     {
         private string GetMeasureDetails(dsCubeConfig.dtCubeMesureSelectDataTable dt)
         {
-            string v = "";
+            string sDetails = "";
             int i = 0;
             dsCubeConfig.dtCubeMesureRow m1 = null;
             dsCubeConfig.dtCubeMesureRow m2 = null;
-            v += Environment.NewLine + "*****" + Environment.NewLine;
+            sDetails += Environment.NewLine + "*****" + Environment.NewLine;
             DataRow[] rows = dt.Select("", dt.PositionColumn.ColumnName);
             while (i < rows.Length)
             {
                 dsCubeConfig.dtCubeMesureSelectRow r = (dsCubeConfig.dtCubeMesureSelectRow)rows[i];
 
-                v += Environment.NewLine + new string('-', 30) + Environment.NewLine;
-                v += "CubeName : " + r.CubeName + Environment.NewLine;
-                v += "Visible : " + r.Visible.ToString() + Environment.NewLine;
-                v += "FieldName_Gen : " + r.FieldName_Gen + Environment.NewLine;
-                v += "FieldName_Typ : " + r.FieldName_Typ + Environment.NewLine;
+                sDetails += Environment.NewLine + new string('-', 30) + Environment.NewLine;
+                sDetails += "CubeName : " + r.CubeName + Environment.NewLine;
+                sDetails += "Visible : " + r.Visible.ToString() + Environment.NewLine;
+                sDetails += "FieldName_Gen : " + r.FieldName_Gen + Environment.NewLine;
+                sDetails += "FieldName_Typ : " + r.FieldName_Typ + Environment.NewLine;
                 if (r.CubeName_OperandA.Length > 0)
                 {
-                    v += "CubeName_OperandA : " + r.CubeName_OperandA;
-                    v += "CubeName_OperandB : " + r.CubeName_OperandB + Environment.NewLine;
+                    sDetails += "CubeName_OperandA : " + r.CubeName_OperandA;
+                    sDetails += "CubeName_OperandB : " + r.CubeName_OperandB + Environment.NewLine;
                 }
                 _dt_MesureRef.FindSelectedMeasures(r, out m1, out m2);
-                v += Environment.NewLine + "measureRef : " + m1.LongName;
+                sDetails += Environment.NewLine + "measureRef : " + m1.LongName;
                 if (m1.Operat.Length > 0)
-                    v += " ; " + m1.Operat + " ; " + m1.Expression;
-                v += Environment.NewLine;
+                    sDetails += " ; " + m1.Operat + " ; " + m1.Expression;
+                sDetails += Environment.NewLine;
                 if (m2 != null)
                 {
-                    v += "measureRef sup : " + m2.LongName;
+                    sDetails += "measureRef sup : " + m2.LongName;
                     if (m2.Operat.Length > 0)
-                        v += " ; " + m2.Operat + " ; " + m2.Expression;
+                        sDetails += " ; " + m2.Operat + " ; " + m2.Expression;
                 }
                 i++;
             }
-            return v;
+            return sDetails;
         }
 
         /// <summary>
@@ -67,12 +67,12 @@ namespace ReflexClient.ViewModels
         /// <returns>false si la version du document n'est pas prise en charge</returns>
         private bool ControlLayoutAndOrChargerMoCube()
         {
-            string w = null;
+            string sMessage = null;
             if (row_DetailDoc.version < 4)
             {
-                w = _oLocal.GetText(Asy.IdRes, ar.a("", 59811), ar.a("", 62721), new string[] { })
+                sMessage = _oLocal.GetText(Asy.IdRes, ar.a("", 59811), ar.a("", 62721), new string[] { })
                 + System.Environment.NewLine + _oLocal.GetText(Asy.IdRes, ar.a("", 61626), ar.a("", 61580), new string[] { row_DetailDoc.version.ToString() });
-                MessageBox_Show(w, _App_Cube.Info.TitreCube, MessageBoxImage.Error, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
+                MessageBox_Show(sMessage, _App_Cube.Info.TitreCube, MessageBoxImage.Error, MessageBoxButton.OK, MessageBoxResult.None, MessageBoxOptions.None);
                 return false;
             }
             return true;
