@@ -141,8 +141,7 @@ namespace ReflexClient.ViewModels
         {
             string filtresFinal = string.Empty;
             string formattedfilter = string.Empty;
-            bool flag = ReflexClient.Common.FilterHelper.BuildFilterExpression_List(this._VM_Document.Model.ConfigBase.list_filtres.ToList<claXMLListeFiltre>(), this._VM_Document.dt_ChampRef, this._VM_Document.SchemaTable.Alias_Table, out formattedfilter);
-            if (!flag)
+            if (!ReflexClient.Common.FilterHelper.BuildFilterExpression_List(this._VM_Document.Model.ConfigBase.list_filtres.ToList<claXMLListeFiltre>(), this._VM_Document.dt_ChampRef, this._VM_Document.SchemaTable.Alias_Table, out formattedfilter))
             {
                 this._VM_Document.App_ListeParam.Filtre_DataBase = "";
                 return false;
