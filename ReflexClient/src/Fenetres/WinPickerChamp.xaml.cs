@@ -334,10 +334,10 @@ namespace ReflexClient.Fenetres
             dttDelai = DateTime.Now;
             strDerniereTouche += text;
 
-            foreach (vswTreeviewItem index in tvw_champs.Items)
+            foreach (vswTreeviewItem item in tvw_champs.Items)
             {
-                TreeViewItem tvw = tvw_champs.ItemContainerGenerator.ContainerFromItem(index) as TreeViewItem;
-                if (tvw != null && Rechercher_Item(tvw, index.Enfants, strDerniereTouche.ToLower()))
+                TreeViewItem tvw = tvw_champs.ItemContainerGenerator.ContainerFromItem(item) as TreeViewItem;
+                if (tvw != null && Rechercher_Item(tvw, item.Enfants, strDerniereTouche.ToLower()))
                     break;
                     
             }
@@ -347,20 +347,20 @@ namespace ReflexClient.Fenetres
         {
             if (enfants.Count > 0)
             {
-                foreach (vswTreeviewItem index in enfants)
+                foreach (vswTreeviewItem item in enfants)
                 {
-                    TreeViewItem tvw = tvw_champs.ItemContainerGenerator.ContainerFromItem(index) as TreeViewItem;
-                    if (tvw != null && Rechercher_Item(tvw, index.Enfants, recherche))
+                    TreeViewItem tvw = tvw_champs.ItemContainerGenerator.ContainerFromItem(item) as TreeViewItem;
+                    if (tvw != null && Rechercher_Item(tvw, item.Enfants, recherche))
                         return true;
                 }
             }
             else
             {
-                foreach (vswTreeviewItem index in enfants)
+                foreach (vswTreeviewItem item in enfants)
                 {
-                    if (index.Name.ToLower().StartsWith(recherche))
+                    if (item.Name.ToLower().StartsWith(recherche))
                     {
-                        TreeViewItem tvw = tvwParent.ItemContainerGenerator.ContainerFromItem(index) as TreeViewItem;
+                        TreeViewItem tvw = tvwParent.ItemContainerGenerator.ContainerFromItem(item) as TreeViewItem;
                         if (tvw != null && tvw.Visibility == Visibility.Visible)
                         {
                             tvw.IsSelected = true;
