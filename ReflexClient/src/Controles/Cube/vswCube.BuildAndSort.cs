@@ -78,7 +78,7 @@ namespace ReflexClient.Controles.Cube
             this._AxisTitle = new vswCubeTitle();
             this._EmptyCubeText = new vswCubeTitle();
             this._Typeface = new Typeface(new FontFamily(ar.a("", 60222)), FontStyles.Normal, FontWeights.Regular, FontStretches.Normal);
-            this._FontSize = 12.0;
+            this._FontSize = ct_StyleFontSize;
             this._CellWidth = 80;
             this._LevelMargin = 6;
             this._RowHeadersCount = 8;

@@ -53,7 +53,7 @@ namespace ReflexClient.Controles.Cube
 			this.vRowHeader = null;
 			this.vColumnHeader = null;
 			this.vTypeface = new Typeface(new System.Windows.Media.FontFamily("Lucida Console"), System.Windows.FontStyles.Normal, System.Windows.FontWeights.Regular, System.Windows.FontStretches.Normal);
-			this.vFontSize = 12;
+			this.vFontSize = vswCube.ct_StyleFontSize;
 			this.vAlignmentX = System.Windows.Media.AlignmentX.Left;
 			this.vAlignmentY = System.Windows.Media.AlignmentY.Top;
 			this.vForeColor = System.Windows.Media.Colors.Black;
