@@ -272,7 +272,7 @@ namespace ReflexClient.ViewModels
 				catch (Exception e) 
 				{
 					this._Param_Actif = new ReflexClient.Common.claXMLListeParamSocietes();
-					this.MessageBox_Show_Error(e.Message, ReflexClient.Common.claLangue.a(ReflexClient.Common.eCode.NS06302_Erreur_deserialisation_fichier_vehicule));
+					this.MessageBox_Show_Error(e.Message, ReflexClient.Common.claLangue.GetText(ReflexClient.Common.eCode.NS06302_Erreur_deserialisation_fichier_vehicule));
 				}
 			}
 			this.Model_Charger_elements_commun(this.Model.Config, this._Param_Actif);

@@ -6,7 +6,7 @@ namespace ReflexClient.Common
         public static int IdRes { get; set; } = 0;
     }
 
-    /// <summary>Codes of the messages shown through claLangue.a.</summary>
+    /// <summary>Codes of the messages shown through claLangue.GetText.</summary>
     public enum eCode
     {
         NS06302_Erreur_deserialisation_fichier_vehicule
@@ -18,7 +18,7 @@ namespace ReflexClient.Common
         public static CalreVo.Kernel.ClaLocalisation Instance { get; set; } = new CalreVo.Kernel.ClaLocalisation();
 
         /// <summary>Text of a message code (no translation table in the sources: the code's own name, underscores as spaces, without its number).</summary>
-        public static string a(eCode p_Code)
+        public static string GetText(eCode p_Code)
         {
             string v_Name = p_Code.ToString();
             int v_Pos = v_Name.IndexOf('_');
