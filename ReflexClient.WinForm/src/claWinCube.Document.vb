@@ -271,7 +271,7 @@ Partial Public Class claWinCube
             ' In the company-card context, form box 0 holds the company filter set by
             ' Document_Lire_Filtres, so it is not saved. Boxes 1 to n are shifted down into
             ' document slots 0 to n-1: with an upper bound of 9, boxes 1..9 go to slots 0..8.
-            For i As Integer = 1 To CInt(_oDoc.tab_txt_filtre.GetUpperBound(0))
+            For i As Integer = 1 To _oDoc.tab_txt_filtre.GetUpperBound(0)
                 If Not String.IsNullOrEmpty(CStr(DirectCast(_frmCube._tab_txt_Filtre(i), Control).Tag)) Then
                     _oDoc.tab_txt_filtre(i - 1) = New KeyValuePair(Of String, String)(CStr(DirectCast(_frmCube._tab_txt_Filtre(i), Control).Tag), _frmCube._tab_txt_Filtre(i).BoxText)
                 Else
@@ -287,7 +287,7 @@ Partial Public Class claWinCube
         ' Indexes the form's boxes with the document's bound, so _tab_txt_Filtre must be at
         ' least as long as tab_txt_filtre. Boxes without a Tag are stored as an empty pair,
         ' which Document_Lire_Filtres skips.
-        For i As Integer = 0 To CInt(_oDoc.tab_txt_filtre.GetUpperBound(0))
+        For i As Integer = 0 To _oDoc.tab_txt_filtre.GetUpperBound(0)
             If Not String.IsNullOrEmpty(CStr(DirectCast(_frmCube._tab_txt_Filtre(i), Control).Tag)) Then
                 _oDoc.tab_txt_filtre(i) = New KeyValuePair(Of String, String)(CStr(DirectCast(_frmCube._tab_txt_Filtre(i), Control).Tag), _frmCube._tab_txt_Filtre(i).BoxText)
             Else
@@ -316,7 +316,7 @@ Partial Public Class claWinCube
             End If
         End With
 
-        For i As Integer = 0 To CInt(_oDoc.tab_txt_filtre.GetUpperBound(0))
+        For i As Integer = 0 To _oDoc.tab_txt_filtre.GetUpperBound(0)
             If Not String.IsNullOrEmpty(_oDoc.tab_txt_filtre(i).Key) Then
 
                 ' capture is never set back to True. In the company-card context, once slot 0

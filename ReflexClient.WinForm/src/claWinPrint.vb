@@ -466,7 +466,7 @@ Public Class claWinPrint
       End With
 
       texte = p_Texte_Gauche
-      If CStr(texte).Length > 0 Then
+      If texte.Length > 0 Then
          e.Graphics.DrawString(texte, oFont, oBrush, rt, _StringFormat)
       End If
 
@@ -479,7 +479,7 @@ Public Class claWinPrint
       End With
 
       texte = p_Texte_Droite
-      If CStr(texte).Length > 0 Then
+      If texte.Length > 0 Then
          e.Graphics.DrawString(texte, oFont, oBrush, rt, _StringFormat)
       End If
 

@@ -720,7 +720,7 @@ Partial Public Class frmCube
                 ' In portrait, the chart height is width × width / height of the margin box.
                 ' Example: 700 × 1000 gives a 700 × 490 panel. Landscape uses the margin box as
                 ' is.
-                _Pan_Graph_Impression.Height = CInt(_WinPrint.MarginBounds.Width * CDbl(_WinPrint.MarginBounds.Width / _WinPrint.MarginBounds.Height))
+                _Pan_Graph_Impression.Height = CInt(_WinPrint.MarginBounds.Width * (_WinPrint.MarginBounds.Width / _WinPrint.MarginBounds.Height))
             End If
 
             'Recalculer le graphique et ajuster les options (taille du texte, police de l'aire de dessin (positionnement))

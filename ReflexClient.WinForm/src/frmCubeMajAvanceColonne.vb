@@ -865,7 +865,7 @@ Public Class frmCubeMajAvanceColonne
         l_Data_View = _dvReq
         ' CurrentRowIndex is a position in the sorted view, so the table row is taken through
         ' _dvReq rather than _dtReq.Rows.
-        l_Data_SourceRow = CType(_dvReq.Item(gri_Req.CurrentRowIndex).Row, DataRow)
+        l_Data_SourceRow = _dvReq.Item(gri_Req.CurrentRowIndex).Row
 
         ' Charger le formulaire
         frmSaisie.txt_Valeur.Text = CStr(l_Data_SourceRow("val"))
@@ -907,7 +907,7 @@ Public Class frmCubeMajAvanceColonne
 
         ' Etape 1 : saisie des données requete (Le forcage permet de select la ligne sur laquelle on a cliqué à la fin)
         l_Data_View = _dvReq
-        l_Data_SourceRow = CType(_dvReq.Item(gri_Req.CurrentRowIndex).Row, DataRow)
+        l_Data_SourceRow = _dvReq.Item(gri_Req.CurrentRowIndex).Row
 
         ' Charger le formulaire
         frmSaisie.txt_Valeur.Text = CStr(l_Data_SourceRow("val"))
@@ -940,7 +940,7 @@ Public Class frmCubeMajAvanceColonne
     Private Sub Action_Supprimer_Requete()
         Dim l_Data_SourceRow As DataRow
         If gri_Req.CurrentRowIndex = -1 Then Exit Sub
-        l_Data_SourceRow = CType(_dvReq.Item(gri_Req.CurrentRowIndex).Row, DataRow)
+        l_Data_SourceRow = _dvReq.Item(gri_Req.CurrentRowIndex).Row
         ' Removes the row immediately, without confirmation, and leaves a gap in num_ordre.
         _dtReq.Rows.Remove(l_Data_SourceRow)
     End Sub
@@ -1004,10 +1004,10 @@ Public Class frmCubeMajAvanceColonne
         ' recupérer les données
 
         l_ind_src = gri_Req.CurrentRowIndex
-        l_row_src = CType(_dvReq.Item(l_ind_src).Row, DataRow)
+        l_row_src = _dvReq.Item(l_ind_src).Row
 
         l_ind_dest = CInt(IIf(p_Descendre, l_ind_src + 1, l_ind_src - 1))
-        l_row_dest = CType(_dvReq.Item(l_ind_dest).Row, DataRow)
+        l_row_dest = _dvReq.Item(l_ind_dest).Row
 
         ' Echanger les valeurs
         lNumOrdre = CType(l_row_src("num_ordre"), Integer)

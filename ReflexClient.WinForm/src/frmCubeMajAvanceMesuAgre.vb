@@ -191,11 +191,11 @@ Public Class frmCubeMajAvanceMesuAgre
     Private Sub Formulaire_Changer_Style_Cube()
         ' Get_Default_DecimalDigits is called with False for the cube and True for the list.
         ' SelectedValue is the Int32 Id of _dt_Style cast to eCubeStyleMesure.
-        pan_ConfigMesure.upd_Cube_DecimalDigits.Value = CInt(_App_cube.Get_Default_DecimalDigits(CType(cbo_Style.SelectedValue, eCubeStyleMesure), False))
+        pan_ConfigMesure.upd_Cube_DecimalDigits.Value = _App_cube.Get_Default_DecimalDigits(CType(cbo_Style.SelectedValue, eCubeStyleMesure), False)
     End Sub
 
     Private Sub Formulaire_Changer_Style_List()
-        pan_ConfigMesure.upd_List_DecimalDigits.Value = CInt(_App_cube.Get_Default_DecimalDigits(CType(cbo_Style.SelectedValue, eCubeStyleMesure), True))
+        pan_ConfigMesure.upd_List_DecimalDigits.Value = _App_cube.Get_Default_DecimalDigits(CType(cbo_Style.SelectedValue, eCubeStyleMesure), True)
     End Sub
 
     Private Sub Formulaire_Agencer()

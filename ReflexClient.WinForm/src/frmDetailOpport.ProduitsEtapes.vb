@@ -449,7 +449,7 @@ Partial Public Class frmDetailOpport
 			' allows sorting.
 			.AllowSorting = False
 		End With
-		With DirectCast(aCol(eTableOpportEtape.Courante), CalreVo.Controls.VSDataGridTextBoxColumn)
+		With aCol(eTableOpportEtape.Courante)
 			.HeaderText = ""
 			.MappingName = "etape_courante"
 			.ImageList = ima_Boutons
@@ -460,7 +460,7 @@ Partial Public Class frmDetailOpport
 			.MappingName = "num_ordre"
 			.Width = 25
 		End With
-		With DirectCast(aCol(eTableOpportEtape.DateDeb), CalreVo.Controls.VSDataGridTextBoxColumn)
+		With aCol(eTableOpportEtape.DateDeb)
 			.HeaderText = _oLocal.GetText(Asy.IdRes, "_#0164", "Début")
 			.MappingName = "date_deb_etape"
 			.ColumnType = CalreVo.Controls.eTextBoxColumnType.DateTime
@@ -468,7 +468,7 @@ Partial Public Class frmDetailOpport
 			.Format = "dd/MM/yy"
 			.Width = 55
 		End With
-		With DirectCast(aCol(eTableOpportEtape.DateEcheance), CalreVo.Controls.VSDataGridTextBoxColumn)
+		With aCol(eTableOpportEtape.DateEcheance)
 			.HeaderText = _oLocal.GetText(Asy.IdRes, "_#0362", "Echéance")
 			.MappingName = "date_echean_etape"
 			.ColumnType = CalreVo.Controls.eTextBoxColumnType.DateTime
@@ -480,7 +480,7 @@ Partial Public Class frmDetailOpport
 			.MappingName = "lib_etape_vente"
 			.Width = 120
 		End With
-		With DirectCast(aCol(eTableOpportEtape.Montant), CalreVo.Controls.VSDataGridTextBoxColumn)
+		With aCol(eTableOpportEtape.Montant)
 			.HeaderText = _oLocal.GetText(Asy.IdRes, "_#0165", "Montant")
 			.MappingName = "montant"
 			.ColumnType = CalreVo.Controls.eTextBoxColumnType.Decimal
@@ -490,7 +490,7 @@ Partial Public Class frmDetailOpport
 			.ThousandsVisible = True
 			.Width = 67
 		End With
-		With DirectCast(aCol(eTableOpportEtape.Probabilite), CalreVo.Controls.VSDataGridTextBoxColumn)
+		With aCol(eTableOpportEtape.Probabilite)
 			.HeaderText = "%"
 			.MappingName = "probabilite"
 			.ColumnType = CalreVo.Controls.eTextBoxColumnType.Decimal
@@ -499,7 +499,7 @@ Partial Public Class frmDetailOpport
 			.ZeroValue = CalreVo.Controls.eTextBoxZero.ZeroYesHide
 			.Width = 40
 		End With
-		With DirectCast(aCol(eTableOpportEtape.MontantPondere), CalreVo.Controls.VSDataGridTextBoxColumn)
+		With aCol(eTableOpportEtape.MontantPondere)
 			.HeaderText = _oLocal.GetText(Asy.IdRes, "_#0131", "Mt pondéré")
 			.MappingName = "montant_pondere"
 			.ColumnType = CalreVo.Controls.eTextBoxColumnType.Decimal
@@ -508,7 +508,7 @@ Partial Public Class frmDetailOpport
 			.ThousandsVisible = True
 			.Width = 67
 		End With
-		With DirectCast(aCol(eTableOpportEtape.DateSignature), CalreVo.Controls.VSDataGridTextBoxColumn)
+		With aCol(eTableOpportEtape.DateSignature)
 			.HeaderText = _oLocal.GetText(Asy.IdRes, "_#0133", "Signature")
 			.MappingName = "date_sign_prevue"
 			.ColumnType = CalreVo.Controls.eTextBoxColumnType.DateTime

@@ -695,7 +695,7 @@ Public Class frmDialogOpportEtape
         If _Indicateur_visible Then
             v_Indic_Pondere_DBL = v_Indicateur_DBL / 100 * row_DetailOpportEtape.probabilite
             ' Truncates to three decimals rather than rounding, so 1.23456 becomes 1.234.
-            v_Indic_Pondere_DBL = CDbl(Int(v_Indic_Pondere_DBL * 1000)) / 1000
+            v_Indic_Pondere_DBL = Int(v_Indic_Pondere_DBL * 1000) / 1000
         Else
             v_Indic_Pondere_DBL = 0
         End If

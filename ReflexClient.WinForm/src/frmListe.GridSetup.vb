@@ -64,7 +64,7 @@ Partial Public Class frmListe
                     ' i ends on the highest Order written, so the unpositioned columns below
                     ' continue after it. With Orders 0, 1 and 4 checked, the first unpositioned
                     ' column is saved as Col_5.
-                    If oRowChamp.Order > i Then i = CInt(oRowChamp.Order)
+                    If oRowChamp.Order > i Then i = oRowChamp.Order
 
                     sKey = "Col_" & oRowChamp.Order
                     _oControlXML.Sauver_Valeur(sKey, oRowChamp.FieldName)

@@ -1133,7 +1133,7 @@ Public Class frmPickerStandard
         Dim oRow As DataRow
 
         If gri_Liste.CurrentRowIndex <> -1 Then
-            oRow = CType(dv_Liste.Item(gri_Liste.CurrentRowIndex).Row, DataRow)
+            oRow = dv_Liste.Item(gri_Liste.CurrentRowIndex).Row
             Me._Code_Choisi = oRow.Item("code")
             Me._Lib_Choisi = oRow.Item("libelle")
 
