@@ -137,9 +137,9 @@ Public Class CtlTreemapCube
         Me._Unite1 = New claWinCubeChartUnit(p_Id_Style1, p_SymboleDevise)
         Me._Unite2 = New claWinCubeChartUnit(p_Id_Style2, p_SymboleDevise)
         ' The delays are in milliseconds: the tip appears after 2 s and stays for 8 s.
-        DirectCast(Me.Tooltip, ToolTip).AutoPopDelay = 8000
-        DirectCast(Me.Tooltip, ToolTip).InitialDelay = 2000
-        DirectCast(Me.Tooltip, ToolTip).ReshowDelay = 1000
+        Me.Tooltip.AutoPopDelay = 8000
+        Me.Tooltip.InitialDelay = 2000
+        Me.Tooltip.ReshowDelay = 1000
         ' Clearing lets Initialiser be called again without piling up levels. Call one
         ' Ajouter_Level method after it.
         Me.Levels.Clear()
@@ -265,7 +265,7 @@ Public Class CtlTreemapCube
 
     Public Sub Cacher_Tooltip() Implements IChartCube.Cacher_Tooltip
 
-        DirectCast(MyBase.Tooltip, ToolTip).RemoveAll()
+        MyBase.Tooltip.RemoveAll()
 
     End Sub
 

@@ -272,8 +272,8 @@ Partial Public Class claWinCube
             ' Document_Lire_Filtres, so it is not saved. Boxes 1 to n are shifted down into
             ' document slots 0 to n-1: with an upper bound of 9, boxes 1..9 go to slots 0..8.
             For i As Integer = 1 To _oDoc.tab_txt_filtre.GetUpperBound(0)
-                If Not String.IsNullOrEmpty(CStr(DirectCast(_frmCube._tab_txt_Filtre(i), Control).Tag)) Then
-                    _oDoc.tab_txt_filtre(i - 1) = New KeyValuePair(Of String, String)(CStr(DirectCast(_frmCube._tab_txt_Filtre(i), Control).Tag), _frmCube._tab_txt_Filtre(i).BoxText)
+                If Not String.IsNullOrEmpty(CStr(_frmCube._tab_txt_Filtre(i).Tag)) Then
+                    _oDoc.tab_txt_filtre(i - 1) = New KeyValuePair(Of String, String)(CStr(_frmCube._tab_txt_Filtre(i).Tag), _frmCube._tab_txt_Filtre(i).BoxText)
                 Else
                     _oDoc.tab_txt_filtre(i - 1) = New KeyValuePair(Of String, String)(String.Empty, String.Empty)
                 End If
@@ -288,8 +288,8 @@ Partial Public Class claWinCube
         ' least as long as tab_txt_filtre. Boxes without a Tag are stored as an empty pair,
         ' which Document_Lire_Filtres skips.
         For i As Integer = 0 To _oDoc.tab_txt_filtre.GetUpperBound(0)
-            If Not String.IsNullOrEmpty(CStr(DirectCast(_frmCube._tab_txt_Filtre(i), Control).Tag)) Then
-                _oDoc.tab_txt_filtre(i) = New KeyValuePair(Of String, String)(CStr(DirectCast(_frmCube._tab_txt_Filtre(i), Control).Tag), _frmCube._tab_txt_Filtre(i).BoxText)
+            If Not String.IsNullOrEmpty(CStr(_frmCube._tab_txt_Filtre(i).Tag)) Then
+                _oDoc.tab_txt_filtre(i) = New KeyValuePair(Of String, String)(CStr(_frmCube._tab_txt_Filtre(i).Tag), _frmCube._tab_txt_Filtre(i).BoxText)
             Else
                 _oDoc.tab_txt_filtre(i) = New KeyValuePair(Of String, String)(String.Empty, String.Empty)
             End If
@@ -303,7 +303,7 @@ Partial Public Class claWinCube
             ' Clears ten filter boxes (0 to 9) so filters from a previously loaded analysis do
             ' not survive. _tab_txt_Filtre needs at least ten entries.
             For i As Integer = 0 To frmCube._ctMaxFiltre
-                DirectCast(._tab_txt_Filtre(i), Control).Tag = ""
+                ._tab_txt_Filtre(i).Tag = ""
                 ._tab_txt_Filtre(i).LabelText = ""
                 ._tab_txt_Filtre(i).BoxText = ""
             Next

@@ -197,7 +197,7 @@ Partial Public Class claWinCube
                         _Phase_Tableur = "Formating Row Header Level " & oExportController.NumLevel
                         RangeAddress = f_Excel_GetRangeText_RowHeader_Span_Droit_Bas(oExportController, iLigAxe, iColAxe)
                         oRange = oST.range(RangeAddress)
-                        oColor = CType(_oCube.RowAxis.Items(iLigAxe).Group(iColAxe).Box, VSCubeBox).BackColor
+                        oColor = _oCube.RowAxis.Items(iLigAxe).Group(iColAxe).Box.BackColor
                         ' RGB packs red in the low byte (R + G*256 + B*65536), which is the order
                         ' Interior.Color expects. ToArgb would swap red and blue.
                         oRange.interior.color = RGB(oColor.R, oColor.G, oColor.B)

@@ -34,7 +34,7 @@ Partial Public Class claWinCube
 
 
         objExcelCubeBox = p_ExcelSheet.range(strExcelCube)
-        MsCube = CType(p_Group.Box, VSCubeBox)
+        MsCube = p_Group.Box
 
         ' RGB takes only the red, green and blue parts, so any alpha in the box colour is dropped.
         objExcelCubeBox.Interior.color = RGB(MsCube.BackColor.R, MsCube.BackColor.G, MsCube.BackColor.B)

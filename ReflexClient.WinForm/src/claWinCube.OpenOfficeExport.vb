@@ -304,7 +304,7 @@ Partial Public Class claWinCube
               style_choix = Kernel.OoCalcTools.GetRangeText(OpenOffice_Export_Controle.Prem_lig + OpenOffice_Export_Controle.IdxRow_Visible, OpenOffice_Export_Controle.NumLevel, OpenOffice_Export_Controle.Prem_lig + OpenOffice_Export_Controle.IdxRow_Visible + taille_span - 1, OpenOffice_Export_Controle.NumLevel + 2 - idx_lev)
               oCellRange = oSheet.getCellRangeByName(style_choix)
 
-              oCellRange.CellBackColor = Kernel.OoCalcTools.Color_to_Integer(CType(_oCube.RowAxis.Items(idx_item).Group(idx_lev).Box, VSCubeBox).BackColor)
+              oCellRange.CellBackColor = Kernel.OoCalcTools.Color_to_Integer(_oCube.RowAxis.Items(idx_item).Group(idx_lev).Box.BackColor)
               oCellRange.NumberFormat = OO_Params.FormatId_String
 
               ' A group whose span reaches the last visible row closes the table with a medium

@@ -45,7 +45,7 @@ Public Class claWinCubeConvert_v3_v4
     ''' <summary>Les filtres v3 (triplets de la section CONFIGURATION) remplissent les zones de filtre du cube.</summary>
     Public Sub Filtres_DeSerialiser_v3()
         For i As Integer = 0 To _oDoc.tab_txt_filtre.GetUpperBound(0)
-            DirectCast(_frmCube._tab_txt_Filtre(i), Control).Tag = ""
+            _frmCube._tab_txt_Filtre(i).Tag = ""
             _frmCube._tab_txt_Filtre(i).LabelText = ""
             _frmCube._tab_txt_Filtre(i).BoxText = ""
             If Not String.IsNullOrEmpty(_oDoc.tab_txt_filtre(i).Key) Then

@@ -643,7 +643,7 @@ Public Partial Class claWinCubeSynchro
                 f_Progression_Raffraichir_Action(_MsgAction & g_Local.GetText(Asy.IdRes, "_#1021", "Mémorisation des colonnes non renseignées"))
                 _App_Cube.Memoriser_Colonnes_Non_Renseignees()
                 ' Enfants (si calculés)
-                For Each vp_Row_Cube_Infos As dsCubeSchema.dtCubeInfoRow In DirectCast(claAppCubeProvider.dt_CubeInfoLicence, DataTable).Rows
+                For Each vp_Row_Cube_Infos As dsCubeSchema.dtCubeInfoRow In claAppCubeProvider.dt_CubeInfoLicence.Rows
                     ' Computed child cubes of this cube have their unfilled columns memorised as
                     ' well. If a child cannot be instantiated, the whole cube fails.
                     If vp_Row_Cube_Infos.TypeCubeParent = p_TypeCube Then

@@ -154,7 +154,7 @@ Public Class claWinMemo
          AddHandler c(i).CellFormat, AddressOf f_Memo_FormatterCellules
       Next
 
-      With CType(_gri_ListeMemo, DataGrid)
+      With _gri_ListeMemo
          .TableStyles.Clear()
          .TableStyles.Add(t)
          .RowHeaderWidth = 16
@@ -258,9 +258,9 @@ Public Class claWinMemo
       Dim cst As DataGridColumnStyle
 
       Try
-         If CType(_gri_ListeMemo, DataGrid).TableStyles.Count > 0 Then
+         If _gri_ListeMemo.TableStyles.Count > 0 Then
 
-            For Each cst In CType(_gri_ListeMemo, DataGrid).TableStyles(0).GridColumnStyles
+            For Each cst In _gri_ListeMemo.TableStyles(0).GridColumnStyles
 
                If TypeOf cst Is VSDataGridTextBoxColumn Then
                   RemoveHandler CType(cst, VSDataGridTextBoxColumn).CellFormat, AddressOf f_Memo_FormatterCellules
@@ -281,7 +281,7 @@ Public Class claWinMemo
       Dim col As System.Drawing.Color
 
       _gri_ListeMemo.SetRowBrushes(e)
-      col = Color.FromArgb(CInt(CType(_gri_ListeMemo, DataGrid).Item(e.Row, 6)))
+      col = Color.FromArgb(CInt(_gri_ListeMemo.Item(e.Row, 6)))
       e.BackBrush = New SolidBrush(col)
       e.ForeBrush = New SolidBrush(IIf(col.GetBrightness() > 0.4, Color.Black, Color.White))
 
@@ -289,14 +289,14 @@ Public Class claWinMemo
 
          Case 0
             If (e.RowState = eDataGridRowState.Selected) AndAlso _VisuOK Then
-               _Txt_VisuMemo.Rtf = CType(_gri_ListeMemo, DataGrid).Item(e.Row, 7)
+               _Txt_VisuMemo.Rtf = _gri_ListeMemo.Item(e.Row, 7)
                _Txt_VisuMemo.BackColor = CType(e.BackBrush, SolidBrush).Color
                PJ_Remplir_Listview(e.Row)
             End If
 
          Case 4
 
-            If CType(_gri_ListeMemo, DataGrid).Item(e.Row, 4) = 0 Then
+            If _gri_ListeMemo.Item(e.Row, 4) = 0 Then
                e.ImageIndex = _ImageList1.Images.IndexOfKey("vide")
             Else
                e.ImageIndex = _ImageList1.Images.IndexOfKey("trombone")
@@ -532,7 +532,7 @@ liSortir:
 
       ' Delegue pour gerer le click sur un lien hypertexte
 
-      AddHandler CType(_Txt_VisuMemo, Windows.Forms.RichTextBox).LinkClicked, AddressOf Txt_VisuMemo_LinkClicked
+      AddHandler _Txt_VisuMemo.LinkClicked, AddressOf Txt_VisuMemo_LinkClicked
 
    End Sub
 
