@@ -102,7 +102,7 @@ Partial Public Class frmCube
             ' The entry matching the current sort is checked, and its area is set to the
             ' current order index.
             If i1 = p_cbo_SortName.SelectedIndex Then
-                DirectCast(it, ToolStripMenuItem).Checked = True
+                it.Checked = True
                 it.AreaIndex = p_Order_Index
             End If
 

@@ -298,75 +298,75 @@ Partial Public Class frmCube
     End Sub
 
     Private Sub Graph_Charger_TreeView()
-        CType(tvw_Graph, TreeView).BeginUpdate()
+        tvw_Graph.BeginUpdate()
 
-        CType(tvw_Graph, TreeView).Nodes.Clear()
-        CType(tvw_Graph, TreeView).Sorted = False
-        CType(tvw_Graph, TreeView).ItemHeight = 22
+        tvw_Graph.Nodes.Clear()
+        tvw_Graph.Sorted = False
+        tvw_Graph.ItemHeight = 22
 
         _tvw_Graph_DefaultNode = Nothing
 
         Dim oTn0 As TreeNode
-        oTn0 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1681", "Histogrammes"))
+        oTn0 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1681", "Histogrammes"))
         ' Tags hold the graph type, which Graph_Positionner_Type_Graphique matches through
         ' SelectNodeByTag.
         oTn0.Tag = dicGraphGroupCube.eGraphTypeCube.Histo
         oTn0.ImageKey = "Histogramme_16.png"
 
         Dim oTn2 As TreeNode
-        oTn2 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1682", "Barres"))
+        oTn2 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1682", "Barres"))
         oTn2.Tag = dicGraphGroupCube.eGraphTypeCube.Barre
         oTn2.ImageKey = "Barre_16.png"
 
         Dim oTn3 As TreeNode
-        oTn3 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1683", "Courbes"))
+        oTn3 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1683", "Courbes"))
         oTn3.Tag = dicGraphGroupCube.eGraphTypeCube.Courbe
         oTn3.ImageKey = "Courbe_16.png"
         oTn3.SelectedImageKey = oTn3.ImageKey
 
         Dim oTn5 As TreeNode
-        oTn5 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1684", "Aires"))
+        oTn5 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1684", "Aires"))
         oTn5.Tag = dicGraphGroupCube.eGraphTypeCube.Aire
         oTn5.ImageKey = "Aire_16.png"
 
         Dim oTn7 As TreeNode
-        oTn7 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1536", "Secteurs"))
+        oTn7 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1536", "Secteurs"))
         oTn7.Tag = dicGraphGroupCube.eGraphTypeCube.Secteur
         oTn7.ImageKey = "Secteur_16.png"
 
         Dim oTn8 As TreeNode
-        oTn8 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#2038", "Treemap"))
+        oTn8 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#2038", "Treemap"))
         oTn8.Tag = dicGraphGroupCube.eGraphTypeCube.Treemap
         oTn8.ImageKey = "Treemap_16.png"
 
         Dim oTn9 As TreeNode
-        oTn9 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1676", "Pyramides"))
+        oTn9 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1676", "Pyramides"))
         oTn9.Tag = dicGraphGroupCube.eGraphTypeCube.Pyramide
         oTn9.ImageKey = "Pyramide_16.png"
 
         Dim oTn10 As TreeNode
-        oTn10 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1677", "Radars"))
+        oTn10 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1677", "Radars"))
         oTn10.Tag = dicGraphGroupCube.eGraphTypeCube.Radar
         oTn10.ImageKey = "Radar_16_2.png"
 
         Dim oTn11 As TreeNode
-        oTn11 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1679", "Nuages de points"))
+        oTn11 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1679", "Nuages de points"))
         oTn11.Tag = dicGraphGroupCube.eGraphTypeCube.Nuage
         oTn11.ImageKey = "Nuage_16.png"
 
         Dim oTn12 As TreeNode
-        oTn12 = CType(tvw_Graph, TreeView).Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1665", "Bulles"))
+        oTn12 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1665", "Bulles"))
         oTn12.Tag = dicGraphGroupCube.eGraphTypeCube.Bulle
         oTn12.ImageKey = "Bulle_16.png"
 
         ' Same key for the selected state, so a node keeps its icon when selected.
-        For Each oTn As TreeNode In CType(tvw_Graph, TreeView).Nodes
+        For Each oTn As TreeNode In tvw_Graph.Nodes
             oTn.SelectedImageKey = oTn.ImageKey
         Next
 
-        CType(tvw_Graph, TreeView).ExpandAll()
+        tvw_Graph.ExpandAll()
 
-        CType(tvw_Graph, TreeView).EndUpdate()
+        tvw_Graph.EndUpdate()
     End Sub
 
     Private Sub Graph_Charger_Panel_Boutons()

@@ -287,7 +287,7 @@ Partial Public Class frmCube
             ' Indices 0 to 9 rely on Formulaire_Grouper_Controles having filled
             ' _tab_txt_Filtre.
             For i = 0 To _ctMaxFiltre
-                CType(_tab_txt_Filtre(i), VSTextBox).LbtnVisible = False
+                _tab_txt_Filtre(i).LbtnVisible = False
             Next
 
             mnu_SepConstruction.Visible = False
@@ -323,7 +323,7 @@ Partial Public Class frmCube
             btn_ts_ChoixPanel_FiltresTemporels.Visible = True
             btn_FiltreAvance.Visible = True
             For i = 0 To _ctMaxFiltre
-                CType(_tab_txt_Filtre(i), VSTextBox).LbtnVisible = True
+                _tab_txt_Filtre(i).LbtnVisible = True
             Next
 
             mnu_SepConstruction.Visible = True
@@ -410,7 +410,7 @@ Partial Public Class frmCube
     ''' </summary>
     Private Sub Formulaire_Charger_Images()
         For i = 0 To _ctMaxFiltre
-            CType(_tab_txt_Filtre(i), VSTextBox).LbtnImage = CType(_tab_txt_Filtre(i), VSTextBox).RbtnImage
+            _tab_txt_Filtre(i).LbtnImage = _tab_txt_Filtre(i).RbtnImage
         Next
 
         txt_FiltreJourFin.RbtnImage = iml_Textbox.Images(0)
