@@ -88,7 +88,7 @@ Partial Public Class frmDetailEtablis
 
     Private Sub Option_Afficher_BarreOutlook()
         mnu_BarreOutlook.Checked = _AfficherBarreOutlook
-        CType(ts_bar_Outlook, Control).Visible = _AfficherBarreOutlook
+        ts_bar_Outlook.Visible = _AfficherBarreOutlook
     End Sub
 
     Private Sub Option_Afficher_BarreOutils()
@@ -415,8 +415,8 @@ Partial Public Class frmDetailEtablis
                 e.Handled = True
             ElseIf e.KeyCode = Keys.Return Then
                 f_Communes_Choisir_Ville()
-                CType(txt_Ville, Control).Select()
-                CType(txt_Ville, Control).Focus()
+                txt_Ville.Select()
+                txt_Ville.Focus()
                 e.Handled = True
             ElseIf e.KeyCode = Keys.Escape AndAlso lis_Commune.Visible Then
                 lis_Commune.Visible = False
@@ -450,12 +450,12 @@ Partial Public Class frmDetailEtablis
                     txt_Code_postal.BoxText = tabCommune(0).Trim()
                     txt_Ville.BoxText = tabCommune(1).Trim()
                     lis_Commune.Visible = False
-                    CType(txt_Ville, Control).Select()
-                    CType(txt_Ville, Control).Focus()
+                    txt_Ville.Select()
+                    txt_Ville.Focus()
                 ElseIf dv_ListeCommune.Count = 0 Then
                     lis_Commune.Visible = False
-                    CType(txt_Ville, Control).Select()
-                    CType(txt_Ville, Control).Focus()
+                    txt_Ville.Select()
+                    txt_Ville.Focus()
                 Else
                     f_Communes_Chercher_Code_Postal()
                 End If
@@ -494,8 +494,8 @@ Partial Public Class frmDetailEtablis
                 e.Handled = True
             ElseIf e.KeyCode = Keys.Return Then
                 f_Communes_Choisir_Ville()
-                CType(cbo_Pays, Control).Select()
-                CType(cbo_Pays, Control).Focus()
+                cbo_Pays.Select()
+                cbo_Pays.Focus()
                 e.Handled = True
             ElseIf e.KeyCode = Keys.Escape AndAlso lis_Commune.Visible Then
                 lis_Commune.Visible = False
@@ -595,8 +595,8 @@ Partial Public Class frmDetailEtablis
 
     Private Sub lis_Commune_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lis_Commune.DoubleClick
         f_Communes_Choisir_Ville()
-        CType(cbo_Pays, Control).Select()
-        CType(cbo_Pays, Control).Focus()
+        cbo_Pays.Select()
+        cbo_Pays.Focus()
     End Sub
 
     Private Sub lis_Commune_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles lis_Commune.Leave
@@ -629,17 +629,17 @@ Partial Public Class frmDetailEtablis
             Case 3
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
-                CType(gri_ListeContact, DataGrid).CaptionText = _Formulaire_Titre_Court & " - " & _oLocal.GetText(Asy.IdRes, "_#0024", "Liste des contacts", New String() {})
+                gri_ListeContact.CaptionText = _Formulaire_Titre_Court & " - " & _oLocal.GetText(Asy.IdRes, "_#0024", "Liste des contacts", New String() {})
                 gri_ListeContact.InitPrint()
             Case 12
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
-                CType(gri_ListeOpport, DataGrid).CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Opport_Titre.Text
+                gri_ListeOpport.CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Opport_Titre.Text
                 gri_ListeOpport.InitPrint()
             Case 13
                 _WinPrint.AdjustmentVisible = True
                 _WinPrint.PageSettings.Landscape = True
-                CType(gri_ListeAction, DataGrid).CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Action_Titre.Text
+                gri_ListeAction.CaptionText = _Formulaire_Titre_Court & " - " & lbl_ts_Action_Titre.Text
                 gri_ListeAction.InitPrint()
             Case Else
                 _WinPrint.AdjustmentVisible = False
@@ -683,8 +683,8 @@ Partial Public Class frmDetailEtablis
             ongr_Etablis.SelectedTab = ong_General
             ' Shifts every control so txt_Lib_Societe lands on the left margin and 50 units below
             ' the top margin. A margin X of 100 with the control at Left 20 gives an offset of 80.
-            decalage.X = e.MarginBounds.X - CType(txt_Lib_Societe, Control).Left
-            decalage.Y = e.MarginBounds.Y - CType(txt_Lib_Societe, Control).Top + 50
+            decalage.X = e.MarginBounds.X - txt_Lib_Societe.Left
+            decalage.Y = e.MarginBounds.Y - txt_Lib_Societe.Top + 50
             _oVSCtlManager.Imprimer_Controles_DataBox(e, ong_General.Controls, decalage, False)
             ' Notes are printed only when the user preference asks for them and there is at least
             ' one note. They start on the next page.

@@ -179,7 +179,7 @@ Partial Public Class frmDetailGroupe
 
 		' The width is 0, so the favori column is hidden but its value stays readable by the cell
 		' formatter.
-		With CType(vColStyle(1), DataGridColumnStyle)
+		With vColStyle(1)
 			.HeaderText = ""
 			.MappingName = "favori"
 			.Width = 0
@@ -612,7 +612,7 @@ Partial Public Class frmDetailGroupe
 			.Width = 10 * 7
 		End With
 
-		With CType(vColStyle(8), DataGridColumnStyle)
+		With vColStyle(8)
 			.HeaderText = ""
 			.MappingName = "id_etat_opport"
 			' The width is 0, so the state id is hidden; the visible label is in column 9.
@@ -632,7 +632,7 @@ Partial Public Class frmDetailGroupe
             .Width = 10 * 7
         End With
 
-        With CType(vColStyle(11), DataGridColumnStyle)
+        With vColStyle(11)
             .HeaderText = ""
             .MappingName = "retard"
             ' The retard column is hidden in the same way.

@@ -76,7 +76,7 @@ Partial Public Class frmDetailOpport
 
         ' Copie de la liste des champs afin de ne pas altérer la liste de ref
         ' lors du positionnement.
-        oTabChamp = CType(_App_ListeParam_Rdv.dsListeConfig.dtListeChamp, DataTable).Copy
+        oTabChamp = _App_ListeParam_Rdv.dsListeConfig.dtListeChamp.Copy
         ' The copy keeps DeselectField and the positioning below from changing the shared
         ' dsListeConfig table.
         dt_ChampRef_Rdv = CType(oTabChamp, dsListeConfig.dtListeChampDataTable)
@@ -442,7 +442,7 @@ Partial Public Class frmDetailOpport
 
         ' Copie de la liste des champs afin de ne pas altérer la liste de ref
         ' lors du positionnement.
-        oTabChamp = CType(_App_ListeParam_Tache.dsListeConfig.dtListeChamp, DataTable).Copy
+        oTabChamp = _App_ListeParam_Tache.dsListeConfig.dtListeChamp.Copy
         ' The copy keeps deselection and positioning from touching the shared configuration table.
         dt_ChampRef_Tache = CType(oTabChamp, dsListeConfig.dtListeChampDataTable)
         dt_ChampRef_Tache.DeselectField("lib_societe")

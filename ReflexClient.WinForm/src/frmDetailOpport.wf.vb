@@ -108,7 +108,7 @@ Partial Public Class frmDetailOpport
             For intPage As Integer = 1 To 2
                 'Imprimer les onglets
                 If IndexPage < _WinMeta.Onglets.Count Then
-                    ItemTab = CType(_WinMeta.Onglets.Item(IndexPage), TabPage)
+                    ItemTab = _WinMeta.Onglets.Item(IndexPage)
                     ongr_Opport.SelectedTab = ItemTab
                     Curseur.X = e.MarginBounds.X
                     If intPage = 1 Then

@@ -347,7 +347,7 @@ Partial Public Class frmDetailSociete
         '-----------------------------------------------
         ' Format Grille Rdv
         '-----------------------------------------------
-        DirectCast(gri_ListeRdv, System.Windows.Forms.DataGrid).TableStyles.Add(style_grille_Rdv)
+        gri_ListeRdv.TableStyles.Add(style_grille_Rdv)
         With style_grille_Rdv
             .GridColumnStyles.AddRange(CType(maCol_Rdv, System.Windows.Forms.DataGridColumnStyle()))
             .GridLineStyle = System.Windows.Forms.DataGridLineStyle.None
@@ -411,10 +411,10 @@ Partial Public Class frmDetailSociete
     Private Sub Rdv_Deconnecter_Evenements()
         Try
             'Deconnecter le format des colonnes et cellules
-            If DirectCast(gri_ListeRdv, System.Windows.Forms.DataGrid).TableStyles.Count > 0 Then
+            If gri_ListeRdv.TableStyles.Count > 0 Then
                 ' Only the first table style is unhooked, which matches the single style added in
                 ' Rdv_Init_Grille. Errors are ignored so the form can still close.
-                For Each c As DataGridColumnStyle In DirectCast(gri_ListeRdv, System.Windows.Forms.DataGrid).TableStyles.Item(0).GridColumnStyles
+                For Each c As DataGridColumnStyle In gri_ListeRdv.TableStyles.Item(0).GridColumnStyles
                     If TypeOf c Is VSDataGridTextBoxColumn Then
                         RemoveHandler DirectCast(c, VSDataGridTextBoxColumn).CellFormat, AddressOf Rdv_Formatter_Cellules
                     End If
@@ -686,7 +686,7 @@ Partial Public Class frmDetailSociete
         '-----------------------------------------------
         ' Format Grille Tache
         '-----------------------------------------------
-        DirectCast(gri_ListeTache, System.Windows.Forms.DataGrid).TableStyles.Add(style_grille_Tache)
+        gri_ListeTache.TableStyles.Add(style_grille_Tache)
         With style_grille_Tache
             .GridColumnStyles.AddRange(CType(maCol_Tache, System.Windows.Forms.DataGridColumnStyle()))
             .GridLineStyle = System.Windows.Forms.DataGridLineStyle.None
@@ -751,8 +751,8 @@ Partial Public Class frmDetailSociete
     Private Sub Tache_Deconnecter_Evenements()
         Try
             'Deconnecter le format des colonnes et cellules
-            If DirectCast(gri_ListeTache, System.Windows.Forms.DataGrid).TableStyles.Count > 0 Then
-                For Each c As DataGridColumnStyle In DirectCast(gri_ListeTache, System.Windows.Forms.DataGrid).TableStyles.Item(0).GridColumnStyles
+            If gri_ListeTache.TableStyles.Count > 0 Then
+                For Each c As DataGridColumnStyle In gri_ListeTache.TableStyles.Item(0).GridColumnStyles
                     If TypeOf c Is VSDataGridTextBoxColumn Then
                         RemoveHandler DirectCast(c, VSDataGridTextBoxColumn).CellFormat, AddressOf Tache_Formatter_Cellules
                     End If
