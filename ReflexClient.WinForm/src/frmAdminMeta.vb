@@ -866,7 +866,7 @@ Public Class frmAdminMeta
       .Width = 0
     End With
 
-    With DirectCast(l_ColStyle(_iCol_couleur), DataGridColumnStyle)
+    With l_ColStyle(_iCol_couleur)
       .HeaderText = "couleur"
       .MappingName = "cod_couleur"
       .Width = 0

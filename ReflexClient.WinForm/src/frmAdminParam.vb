@@ -778,7 +778,7 @@ Partial Public Class frmAdminParam
         Next i_NbColAffichees
 
         ' Initialiser la table de colonne avec le style des colonnes lst_colGrille
-        With CType(gri_Param, DataGrid)
+        With gri_Param
             .TableStyles.Clear()
             .TableStyles.Add(Vtb_TableStyle)
         End With
@@ -871,7 +871,7 @@ Partial Public Class frmAdminParam
             End If
         Next dtc_ColData
         gri_Param.CalcAutosize()
-        CType(gri_Param, DataGrid).DataSource = ds_ListeParam.Tables(0)
+        gri_Param.DataSource = ds_ListeParam.Tables(0)
 
     End Sub
 
@@ -1592,7 +1592,7 @@ Partial Public Class frmAdminParam
         Next i_numColonne
 
         ' Initialiser la table de colonne avec le style des colonnes lst_colGrille
-        With CType(gri_Param, DataGrid)
+        With gri_Param
             .TableStyles.Clear()
             .TableStyles.Add(grid_TableStyle)
         End With
@@ -1635,7 +1635,7 @@ Partial Public Class frmAdminParam
         End With
         gri_Param.CalcAutosize()
         ' Initialiser la table de données 
-        CType(gri_Param, DataGrid).DataSource = Me.dv_ListeTraitement
+        gri_Param.DataSource = Me.dv_ListeTraitement
 
     End Sub
 

@@ -215,7 +215,7 @@ Partial Public Class frmListe
         loc_Value = _oControlXML.Lire_Valeur(_tab_FieldName_Select(loc_NumOrdre), "")
         ' Stored criteria carry '=' as "&equal;", so it is turned back before display.
         loc_Value = loc_Value.Replace("&equal;", "=")
-        CType(_tab_txt_Select(loc_NumOrdre), VSTextBox).BoxText = loc_Value
+        _tab_txt_Select(loc_NumOrdre).BoxText = loc_Value
       End If
     Next
     ' Context filters are applied after the stored criteria, so they override whatever the file
@@ -361,9 +361,9 @@ Partial Public Class frmListe
     ' Purger les titres de Boites.
     '-----------------------------
     For loc_NumCol = 0 To _ctMaxFiltre
-      CType(_tab_txt_Filtre(loc_NumCol), VSTextBox).Tag = ""
-      CType(_tab_txt_Filtre(loc_NumCol), VSTextBox).LabelText = ""
-      CType(_tab_txt_Filtre(loc_NumCol), VSTextBox).BoxText = ""
+      _tab_txt_Filtre(loc_NumCol).Tag = ""
+      _tab_txt_Filtre(loc_NumCol).LabelText = ""
+      _tab_txt_Filtre(loc_NumCol).BoxText = ""
     Next
 
     ' Lire les critères.

@@ -138,7 +138,7 @@ Partial Public Class frmListe
         _ModeSaisie = eModeSaisie.ReadOnly
 
         ' The scale factors are computed once here, before any control is grouped or laid out.
-        SystemTools.SetScaleFactor(DirectCast(Me, Form), _XScaleFactor, _YScaleFactor)
+        SystemTools.SetScaleFactor(Me, _XScaleFactor, _YScaleFactor)
         Formulaire_Grouper_Controles()
 
         'Pousse l'image des boutons au niveau de l'image des liens
