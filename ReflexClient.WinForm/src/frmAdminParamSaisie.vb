@@ -1114,7 +1114,6 @@ Public Class frmAdminParamSaisie
         'Valide définitivement la saisie dans le DataSet en cours avant l'update.
         Me.BindingContext(ds_ListeParam, ds_ListeParam.Tables(0).TableName).EndCurrentEdit()
 
-        Dim Creation_OK As Boolean
         If _ModeSaisie = eModeSaisie.MODE_CREATION Then
 
             'Message de confirmation pour validation utilisateur
@@ -1128,9 +1127,7 @@ Public Class frmAdminParamSaisie
             End If
 
             'Enregistre les modifications.
-            Creation_OK = Param_Data_Creer()
-
-            Return Creation_OK
+            Return Param_Data_Creer()
         Else
 
             'On sort s'il n'y a rien à enregistrer
@@ -1146,9 +1143,7 @@ Public Class frmAdminParamSaisie
             End If
 
             'Enregistre les modifications.
-            Dim Modification_OK As Boolean = Param_Data_Modifier()
-
-            Return Modification_OK
+            Return Param_Data_Modifier()
 
         End If
     End Function
