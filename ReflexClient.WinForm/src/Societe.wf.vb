@@ -529,7 +529,7 @@ Partial Public Class frmDetailSociete
 		' Only value 1 narrows the list to rows flagged filtre_mes. Any other value adds no
 		' condition.
 		Select Case CType(cbo_VoirOpport.SelectedValueMember, Int16)
-			Case 1
+			Case _iVoirOpport_Mes
 				SqlTools.addAnd(strFiltreTotal, " filtre_mes = true")
 		End Select
 

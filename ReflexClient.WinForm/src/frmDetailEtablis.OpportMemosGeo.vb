@@ -93,7 +93,7 @@ Partial Public Class frmDetailEtablis
         ' Only value 1 ("my opportunities") adds a clause. Any other value shows the opportunities
         ' of all users.
         Select Case v_id_util
-            Case 1 'Mes opportunites
+            Case _iVoirOpport_Mes 'Mes opportunites
                 SqlTools.addAnd(v_Filtre, " filtre_mes = true")
         End Select
 

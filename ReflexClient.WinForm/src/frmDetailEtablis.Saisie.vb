@@ -130,8 +130,8 @@ Partial Public Class frmDetailEtablis
         End With
 
         ' --------------------------------------------------------------------------------------------
-        _LibelleVoirAction(0) = _oLocal.GetText(IdRes, "_#1132", "Les actions accessibles")
-        _LibelleVoirAction(1) = _oLocal.GetText(IdRes, "_#0330", "Mes actions")
+        _LibelleVoirAction(_iVoirAction_Tous) = _oLocal.GetText(IdRes, "_#1132", "Les actions accessibles")
+        _LibelleVoirAction(_iVoirAction_Mes) = _oLocal.GetText(IdRes, "_#0330", "Mes actions")
 
         _dt_VoirAction = New DataTable
 
@@ -166,8 +166,8 @@ Partial Public Class frmDetailEtablis
         ' Les opportunités....
 
         ' Mise à jour du libellé dans la combo
-        _LibelleVoirOpport(0) = _oLocal.GetText(IdRes, "_#0139", "Toutes les opportunités")
-        _LibelleVoirOpport(1) = _oLocal.GetText(IdRes, "_#0140", "Mes opportunités")
+        _LibelleVoirOpport(_iVoirOpport_Tous) = _oLocal.GetText(IdRes, "_#0139", "Toutes les opportunités")
+        _LibelleVoirOpport(_iVoirOpport_Mes) = _oLocal.GetText(IdRes, "_#0140", "Mes opportunités")
 
 
         _dt_VoirOpport = New DataTable
@@ -183,15 +183,15 @@ Partial Public Class frmDetailEtablis
             l_dr = _dt_VoirOpport.NewRow
             ' The value is stored in the Byte column declared above, so ids must stay within 0 to
             ' 255.
-            l_dr("id") = CShort(0)
-            l_dr("libelle") = _LibelleVoirOpport(0)
+            l_dr("id") = _iVoirOpport_Tous
+            l_dr("libelle") = _LibelleVoirOpport(_iVoirOpport_Tous)
             _dt_VoirOpport.Rows.Add(l_dr)
 
         End If
 
         l_dr = _dt_VoirOpport.NewRow
-        l_dr("id") = CShort(1)
-        l_dr("libelle") = _LibelleVoirOpport(1)
+        l_dr("id") = _iVoirOpport_Mes
+        l_dr("libelle") = _LibelleVoirOpport(_iVoirOpport_Mes)
         _dt_VoirOpport.Rows.Add(l_dr)
 
         With cbo_VoirOpport

@@ -324,7 +324,7 @@ Partial Public Class frmDetailGroupe
         End With
 
         ' Voir Actions (Toutes/Miennes)
-        Me._LibelleVoirAction(1) = Me._oLocal.GetText(Asy.IdRes, "_#0330", "Mes actions")
+        Me._LibelleVoirAction(_iVoirAction_Mes) = Me._oLocal.GetText(Asy.IdRes, "_#0330", "Mes actions")
 
         Me._dt_VoirAction = New DataTable()
         With Me._dt_VoirAction
@@ -354,8 +354,8 @@ Partial Public Class frmDetailGroupe
         End With
 
         ' Voir Opportunites (Toutes/Miennes)
-        Me._LibelleVoirOpport(0) = Me._oLocal.GetText(Asy.IdRes, "_#0139", "Toutes les opportunités")
-        Me._LibelleVoirOpport(1) = Me._oLocal.GetText(Asy.IdRes, "_#0140", "Mes opportunités")
+        Me._LibelleVoirOpport(_iVoirOpport_Tous) = Me._oLocal.GetText(Asy.IdRes, "_#0139", "Toutes les opportunités")
+        Me._LibelleVoirOpport(_iVoirOpport_Mes) = Me._oLocal.GetText(Asy.IdRes, "_#0140", "Mes opportunités")
 
         Me._dt_VoirOpport = New DataTable()
         With Me._dt_VoirOpport
@@ -370,15 +370,15 @@ Partial Public Class frmDetailGroupe
                 drNew = .NewRow()
                 ' The value is stored as a Byte because of the column type, whatever integer type
                 ' is assigned.
-                drNew("id") = CType(0, Int16)
-                drNew("libelle") = Me._LibelleVoirOpport(0)
+                drNew("id") = _iVoirOpport_Tous
+                drNew("libelle") = Me._LibelleVoirOpport(_iVoirOpport_Tous)
                 .Rows.Add(drNew)
             End If
 
             ' Add item 1
             drNew = .NewRow()
-            drNew("id") = CType(1, Int16)
-            drNew("libelle") = Me._LibelleVoirOpport(1)
+            drNew("id") = _iVoirOpport_Mes
+            drNew("libelle") = Me._LibelleVoirOpport(_iVoirOpport_Mes)
             .Rows.Add(drNew)
         End With
         With Me.cbo_VoirOpport

@@ -71,7 +71,7 @@ Partial Public Class frmDetailGroupe
     If chk_FiltreOpport_Cloture.Checked = False Then SqlTools.addAnd(sFiltre, " id_etat_opport = 0")
     ' Value 1 adds the "mine" condition. Any other value adds nothing.
     Select Case CShort(cbo_VoirOpport.SelectedValueMember)
-      Case 1
+      Case _iVoirOpport_Mes
         SqlTools.addAnd(sFiltre, " filtre_mes = true")
     End Select
     Try

@@ -339,8 +339,8 @@ Partial Public Class frmDetailSociete
 
         '--------------
         '------- Mes opportunités / Toutes les opportunités
-        _LibelleVoirOpport(0) = _oLocal.GetText(Asy.IdRes, "_#0139", "Toutes les opportunités")
-        _LibelleVoirOpport(1) = _oLocal.GetText(Asy.IdRes, "_#0140", "Mes opportunités")
+        _LibelleVoirOpport(_iVoirOpport_Tous) = _oLocal.GetText(Asy.IdRes, "_#0139", "Toutes les opportunités")
+        _LibelleVoirOpport(_iVoirOpport_Mes) = _oLocal.GetText(Asy.IdRes, "_#0140", "Mes opportunités")
 
         _dt_VoirOpport = New DataTable()
         _dt_VoirOpport.Columns.Add("id", Type.GetType("System.Byte"))
@@ -351,13 +351,13 @@ Partial Public Class frmDetailSociete
         ' combo is enabled only with both rows.
         If _oBag.UserInfo.Liste_Users_Partage_Opport.Count > 0 OrElse _oBag.UserInfo.Voir_Toutes_les_Opportunites Then
             dr = _dt_VoirOpport.NewRow()
-            dr("id") = 0S
-            dr("libelle") = _LibelleVoirOpport(0)
+            dr("id") = _iVoirOpport_Tous
+            dr("libelle") = _LibelleVoirOpport(_iVoirOpport_Tous)
             _dt_VoirOpport.Rows.Add(dr)
         End If
         dr = _dt_VoirOpport.NewRow()
-        dr("id") = 1S
-        dr("libelle") = _LibelleVoirOpport(1)
+        dr("id") = _iVoirOpport_Mes
+        dr("libelle") = _LibelleVoirOpport(_iVoirOpport_Mes)
         _dt_VoirOpport.Rows.Add(dr)
 
         With Me.cbo_VoirOpport
