@@ -126,7 +126,7 @@ Partial Public Class frmDetailEtablis
             .IntegralHeight = True
             ' This shows nine rows plus 2 pixels. For example, an ItemHeight of 13 gives 13 * 9 +
             ' 2 = 119.
-            .Height = (.ItemHeight * 9) + 2
+            .Height = (.ItemHeight * _cListeCommune_NbLignes) + 2
         End With
 
         ' --------------------------------------------------------------------------------------------

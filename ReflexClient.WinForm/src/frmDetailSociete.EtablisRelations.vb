@@ -635,11 +635,11 @@ Partial Public Class frmDetailSociete
                 oDiagramBox.MaxLinksIn = 1
                 oDiagramBox.MaxLinksOut = 0
 
-                oDiagramLink = .AddBottomStackLink(-9, p_row.id_societe, _Id_relation_groupe)
+                oDiagramLink = .AddBottomStackLink(_cId_link_groupe, p_row.id_societe, _Id_relation_groupe)
                 If Not oDiagramLink Is Nothing Then
                     oDiagramLink.Selectable = False
                     oDiagramLink.LabelText = _oLocal.GetText(Asy.IdRes, "_#0722", "Dans le même groupe")
-                    oDiagramLink.LabelImageIndex = 9
+                    oDiagramLink.LabelImageIndex = _cIdx_image_groupe
                 End If
 
             End If

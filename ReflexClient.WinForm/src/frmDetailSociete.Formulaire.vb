@@ -334,7 +334,7 @@ Partial Public Class frmDetailSociete
             .ValueMember = "ligne"
             .IntegralHeight = True
             ' Nine rows visible. With ItemHeight 13 the height is 13 * 9 + 2 = 119.
-            .Height = .ItemHeight * 9 + 2
+            .Height = .ItemHeight * _cListeCommune_NbLignes + 2
         End With
 
         '--------------
