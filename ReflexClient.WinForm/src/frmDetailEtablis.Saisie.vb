@@ -432,40 +432,40 @@ Partial Public Class frmDetailEtablis
     End Sub
 
     ' --------------------------------------------------------------------------------
-    Private Sub EtatCheckBoxesAction_Memoriser(_iVoirAction As Int16)
+    Private Sub EtatCheckBoxesAction_Memoriser(p_iVoirAction As Int16)
 
-        _EtatCheckBoxesAction(_iVoirAction).Etat0_Checked = chk_FiltreAction_Etat0.Checked
-        _EtatCheckBoxesAction(_iVoirAction).Etat1_Checked = chk_FiltreAction_Etat1.Checked
-        _EtatCheckBoxesAction(_iVoirAction).Etat2_Checked = chk_FiltreAction_Etat2.Checked
-        _EtatCheckBoxesAction(_iVoirAction).Etat3_Checked = chk_FiltreAction_Etat3.Checked
+        _EtatCheckBoxesAction(p_iVoirAction).Etat0_Checked = chk_FiltreAction_Etat0.Checked
+        _EtatCheckBoxesAction(p_iVoirAction).Etat1_Checked = chk_FiltreAction_Etat1.Checked
+        _EtatCheckBoxesAction(p_iVoirAction).Etat2_Checked = chk_FiltreAction_Etat2.Checked
+        _EtatCheckBoxesAction(p_iVoirAction).Etat3_Checked = chk_FiltreAction_Etat3.Checked
 
-        _EtatCheckBoxesAction(_iVoirAction).Famille1_Checked = chk_FiltreAction_Famille1.Checked
-        _EtatCheckBoxesAction(_iVoirAction).Famille2_Checked = chk_FiltreAction_Famille2.Checked
-        _EtatCheckBoxesAction(_iVoirAction).Famille3_Checked = chk_FiltreAction_Famille3.Checked
-        _EtatCheckBoxesAction(_iVoirAction).Famille4_Checked = chk_FiltreAction_Famille4.Checked
-        _EtatCheckBoxesAction(_iVoirAction).Famille5_Checked = chk_FiltreAction_Famille5.Checked
-        _EtatCheckBoxesAction(_iVoirAction).Famille6_Checked = chk_FiltreAction_Famille6.Checked
+        _EtatCheckBoxesAction(p_iVoirAction).Famille1_Checked = chk_FiltreAction_Famille1.Checked
+        _EtatCheckBoxesAction(p_iVoirAction).Famille2_Checked = chk_FiltreAction_Famille2.Checked
+        _EtatCheckBoxesAction(p_iVoirAction).Famille3_Checked = chk_FiltreAction_Famille3.Checked
+        _EtatCheckBoxesAction(p_iVoirAction).Famille4_Checked = chk_FiltreAction_Famille4.Checked
+        _EtatCheckBoxesAction(p_iVoirAction).Famille5_Checked = chk_FiltreAction_Famille5.Checked
+        _EtatCheckBoxesAction(p_iVoirAction).Famille6_Checked = chk_FiltreAction_Famille6.Checked
 
-        _EtatCheckBoxesAction(_iVoirAction).Retard_Checked = chk_FiltreAction_Retard.Checked
+        _EtatCheckBoxesAction(p_iVoirAction).Retard_Checked = chk_FiltreAction_Retard.Checked
 
     End Sub
 
     ' --------------------------------------------------------------------------------
-    Private Sub EtatCheckBoxesAction_Restaurer(_iVoirAction As Int16)
+    Private Sub EtatCheckBoxesAction_Restaurer(p_iVoirAction As Int16)
 
-        chk_FiltreAction_Etat0.Checked = _EtatCheckBoxesAction(_iVoirAction).Etat0_Checked
-        chk_FiltreAction_Etat1.Checked = _EtatCheckBoxesAction(_iVoirAction).Etat1_Checked
-        chk_FiltreAction_Etat2.Checked = _EtatCheckBoxesAction(_iVoirAction).Etat2_Checked
-        chk_FiltreAction_Etat3.Checked = _EtatCheckBoxesAction(_iVoirAction).Etat3_Checked
+        chk_FiltreAction_Etat0.Checked = _EtatCheckBoxesAction(p_iVoirAction).Etat0_Checked
+        chk_FiltreAction_Etat1.Checked = _EtatCheckBoxesAction(p_iVoirAction).Etat1_Checked
+        chk_FiltreAction_Etat2.Checked = _EtatCheckBoxesAction(p_iVoirAction).Etat2_Checked
+        chk_FiltreAction_Etat3.Checked = _EtatCheckBoxesAction(p_iVoirAction).Etat3_Checked
 
-        chk_FiltreAction_Famille1.Checked = _EtatCheckBoxesAction(_iVoirAction).Famille1_Checked
-        chk_FiltreAction_Famille2.Checked = _EtatCheckBoxesAction(_iVoirAction).Famille2_Checked
-        chk_FiltreAction_Famille3.Checked = _EtatCheckBoxesAction(_iVoirAction).Famille3_Checked
-        chk_FiltreAction_Famille4.Checked = _EtatCheckBoxesAction(_iVoirAction).Famille4_Checked
-        chk_FiltreAction_Famille5.Checked = _EtatCheckBoxesAction(_iVoirAction).Famille5_Checked
-        chk_FiltreAction_Famille6.Checked = _EtatCheckBoxesAction(_iVoirAction).Famille6_Checked
+        chk_FiltreAction_Famille1.Checked = _EtatCheckBoxesAction(p_iVoirAction).Famille1_Checked
+        chk_FiltreAction_Famille2.Checked = _EtatCheckBoxesAction(p_iVoirAction).Famille2_Checked
+        chk_FiltreAction_Famille3.Checked = _EtatCheckBoxesAction(p_iVoirAction).Famille3_Checked
+        chk_FiltreAction_Famille4.Checked = _EtatCheckBoxesAction(p_iVoirAction).Famille4_Checked
+        chk_FiltreAction_Famille5.Checked = _EtatCheckBoxesAction(p_iVoirAction).Famille5_Checked
+        chk_FiltreAction_Famille6.Checked = _EtatCheckBoxesAction(p_iVoirAction).Famille6_Checked
 
-        chk_FiltreAction_Retard.Checked = _EtatCheckBoxesAction(_iVoirAction).Retard_Checked
+        chk_FiltreAction_Retard.Checked = _EtatCheckBoxesAction(p_iVoirAction).Retard_Checked
 
     End Sub
 

@@ -614,11 +614,11 @@ Partial Public Class frmDetailGroupe
     ''' <summary>
     ''' Mémoriser l'état des checkboxes dans le tableau _EtatCheckBoxesAction.
     ''' </summary>
-    ''' <param name="_iVoirAction">Voir Action Mes/Toutes</param>
-    Private Sub EtatCheckBoxesAction_Memoriser(ByVal _iVoirAction As Int16)
+    ''' <param name="p_iVoirAction">Voir Action Mes/Toutes</param>
+    Private Sub EtatCheckBoxesAction_Memoriser(ByVal p_iVoirAction As Int16)
         ' One filter set is kept per view value, so switching between "mine" and "all" keeps
-        ' separate checkbox states. _iVoirAction must be a valid index of _EtatCheckBoxesAction.
-        With Me._EtatCheckBoxesAction(_iVoirAction)
+        ' separate checkbox states. p_iVoirAction must be a valid index of _EtatCheckBoxesAction.
+        With Me._EtatCheckBoxesAction(p_iVoirAction)
             .Etat0_Checked = Me.chk_FiltreAction_Etat0.Checked
             .Etat1_Checked = Me.chk_FiltreAction_Etat1.Checked
             .Etat2_Checked = Me.chk_FiltreAction_Etat2.Checked
@@ -636,11 +636,11 @@ Partial Public Class frmDetailGroupe
     ''' <summary>
     ''' Restaurer l'état des checkboxes, à partir du tableau _EtatCheckBoxesAction.
     ''' </summary>
-    ''' <param name="_iVoirAction">Voir Action Mes/Toutes</param>
-    Private Sub EtatCheckBoxesAction_Restaurer(ByVal _iVoirAction As Int16)
+    ''' <param name="p_iVoirAction">Voir Action Mes/Toutes</param>
+    Private Sub EtatCheckBoxesAction_Restaurer(ByVal p_iVoirAction As Int16)
         ' Setting Checked raises each checkbox's CheckedChanged event in turn, once per changed
         ' value.
-        With Me._EtatCheckBoxesAction(_iVoirAction)
+        With Me._EtatCheckBoxesAction(p_iVoirAction)
             Me.chk_FiltreAction_Etat0.Checked = .Etat0_Checked
             Me.chk_FiltreAction_Etat1.Checked = .Etat1_Checked
             Me.chk_FiltreAction_Etat2.Checked = .Etat2_Checked

@@ -710,9 +710,9 @@ Partial Public Class frmDetailSociete
 
     End Sub
 
-    Private Sub EtatCheckBoxesAction_Memoriser(ByVal _iVoirAction As Short)
+    Private Sub EtatCheckBoxesAction_Memoriser(ByVal p_iVoirAction As Short)
     End Sub
-    Private Sub EtatCheckBoxesAction_Restaurer(ByVal _iVoirAction As Short)
+    Private Sub EtatCheckBoxesAction_Restaurer(ByVal p_iVoirAction As Short)
     End Sub
 
 End Class
