@@ -1056,9 +1056,9 @@ Partial Public Class frmAdminParam
 
     Private Sub Param_Nouveau()
         Dim id_FiltreIndex As Integer
-        Dim ds_Selection As frmAdminParamSaisie = New frmAdminParamSaisie
+        Dim FormAdminParamSaisie As frmAdminParamSaisie = New frmAdminParamSaisie
 
-        With ds_Selection
+        With FormAdminParamSaisie
             .StartPosition = FormStartPosition.CenterParent
             .ds_ListeParam = Me.ds_ListeParam
             ._Titre = lbl_ts_Param_Titre.Text
@@ -1088,7 +1088,7 @@ Partial Public Class frmAdminParam
             End If
             .Dispose()
         End With
-        ds_Selection = Nothing
+        FormAdminParamSaisie = Nothing
 
     End Sub
 
