@@ -517,16 +517,16 @@ Public Class claWinUser
 		Dim p_XmlBloc As Object = New claXMLBlocFiltres
 		Dim p_XmlBlocFiltre As claXMLBlocFiltres
 		Dim p_dsRestriction As New dsRestriction0
-		Dim p_dtRestriction As dsRestriction0.crmp_restrictionRow
+		Dim p_drRestriction As dsRestriction0.crmp_restrictionRow
 		Dim p_Filtre_Sql As String = ""
 		Dim p_Filtre_SqlOr As String = ""
 		Dim p_Filtre_SqlAnd As String = ""
 		p_App.Fill_Detail_Restriction(p_dsRestriction, p_Restriction.Id)
 		' If no restriction row is found, SQL stays as the caller reset it.
 		If p_dsRestriction.crmp_restriction.Count <> 0 Then
-			p_dtRestriction = p_dsRestriction.crmp_restriction(0)
+			p_drRestriction = p_dsRestriction.crmp_restriction(0)
 			Try
-				p_XmlStream.Deserialiser(p_dtRestriction.serial, p_XmlBloc)
+				p_XmlStream.Deserialiser(p_drRestriction.serial, p_XmlBloc)
 				p_XmlBlocFiltre = CType(p_XmlBloc, claXMLBlocFiltres)
 			Catch ex As Exception
 				MsgBox(ex.Message, , "Internal Error - Deserialisation XmlStream Restriction " & p_Restriction.Id.ToString)
