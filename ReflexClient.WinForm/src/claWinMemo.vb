@@ -466,7 +466,7 @@ liSortir:
 
    Public Sub Init_Combobox_Categorie(ByRef p_cbo_CategorieMemo As VSComboBox)
 
-      Dim u As Common.dsCategorieMem0.crmp_categorie_memRow
+      Dim categ_row As Common.dsCategorieMem0.crmp_categorie_memRow
       Dim row As DataRow
 
       _dt_CategorieMemo = New DataTable
@@ -480,10 +480,10 @@ liSortir:
          row("libelle") = _oLocal.GetText(Asy.IdRes, "_#0278", "Toutes les catégories")
          .Rows.Add(row)
 
-         For Each u In _oCache.ds_CategorieMem.crmp_categorie_mem.Rows
+         For Each categ_row In _oCache.ds_CategorieMem.crmp_categorie_mem.Rows
             row = .NewRow
-            row("id") = u.id_categorie_memo
-            row("libelle") = u.lib_categorie_memo
+            row("id") = categ_row.id_categorie_memo
+            row("libelle") = categ_row.lib_categorie_memo
             .Rows.Add(row)
          Next
 
@@ -710,16 +710,16 @@ liSortir:
 
    Public Sub Preparer_impression_Liste(ByVal p_Win_Print As claWinPrint)
 
-      Dim u As Common.dsMemo1.crmd_memoRow
+      Dim Memo_row As Common.dsMemo1.crmd_memoRow
       Dim drv1 As DataRowView
 
       p_Win_Print.Nouveau_Rtf("")  ' On vide le document
       For Each drv1 In _dv_ListeMemo
-         u = CType(drv1.Row, Common.dsMemo1.crmd_memoRow)
+         Memo_row = CType(drv1.Row, Common.dsMemo1.crmd_memoRow)
          p_Win_Print.Ajouter_Texte_Fin(New String("-"c, 150))
-         p_Win_Print.Ajouter_Texte_Fin("Note créée le : " & u.date_creation.ToShortDateString & "        par : " & u.lib_user_creation & "                   Catégorie : " & u.lib_categorie_memo)
+         p_Win_Print.Ajouter_Texte_Fin("Note créée le : " & Memo_row.date_creation.ToShortDateString & "        par : " & Memo_row.lib_user_creation & "                   Catégorie : " & Memo_row.lib_categorie_memo)
          p_Win_Print.Ajouter_Texte_Fin(New String("-"c, 150) & ControlChars.NewLine)
-         p_Win_Print.Ajouter_Rtf_Fin(u.memo)
+         p_Win_Print.Ajouter_Rtf_Fin(Memo_row.memo)
          p_Win_Print.Ajouter_Texte_Fin(ControlChars.NewLine)
       Next
 
