@@ -442,14 +442,14 @@ Partial Public Class frmDetailEtablis
 
     End Sub
     Private Sub Champs_Charger_DepartementRegion(ByVal p_Chargement_Etablis As Boolean)
-        Dim v As claAppGeo = _App_Geo
+        Dim v_Geo As claAppGeo = _App_Geo
         If Not (IsDBNull(row_DetailEtablis.cod_pays)) AndAlso claAppGeo.EstUnPaysFrancais(row_DetailEtablis.cod_pays) Then
-            v.Get_DepartementRegion(row_DetailEtablis.code_postal)
-            v.Get_DepartementsVoisins(row_DetailEtablis.code_postal)
+            v_Geo.Get_DepartementRegion(row_DetailEtablis.code_postal)
+            v_Geo.Get_DepartementsVoisins(row_DetailEtablis.code_postal)
         Else
-            v.Clear_DepartementRegion()
+            v_Geo.Clear_DepartementRegion()
         End If
-        With v
+        With v_Geo
             ' Values are written only when they differ, so unchanged row fields and boxes are not
             ' reassigned.
             If row_DetailEtablis.code_departem_fr <> .Cod_departem_fr Then row_DetailEtablis.code_departem_fr = .Cod_departem_fr
@@ -457,7 +457,7 @@ Partial Public Class frmDetailEtablis
             If Me.txt_Departement.Text <> .Lib_departem_fr Then Me.txt_Departement.BoxText = .Lib_departem_fr
             If Me.txt_Region.Text <> .Lib_region_fr Then Me.txt_Region.BoxText = .Lib_region_fr
         End With
-        v = Nothing
+        v_Geo = Nothing
 
         'Mise a jour de l'affichage des controles Picker
         Champs_Verrouiller_Picker()
@@ -477,19 +477,19 @@ Partial Public Class frmDetailEtablis
         ' There is no contact to open when the id is 0 or less.
         If row_ComplementEtablis.id_contact_societe <= 0 Then Exit Sub
 
-        Dim v As frmDetailContact = frmDetailContact.DefInstance
-        v._oNavigation.Reset(0)
-        v._oNavigation.Add(row_ComplementEtablis.id_contact_societe)
-        If v.Formulaire_Configurer(eModeSaisie.eModif, False) = False Then Exit Sub
+        Dim v_Form As frmDetailContact = frmDetailContact.DefInstance
+        v_Form._oNavigation.Reset(0)
+        v_Form._oNavigation.Add(row_ComplementEtablis.id_contact_societe)
+        If v_Form.Formulaire_Configurer(eModeSaisie.eModif, False) = False Then Exit Sub
     End Sub
     Private Sub txt_Contact_Principal_Etablis_LeftButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_Contact_Principal_Etablis.LeftButtonClick
         If Not _FormulaireCharge Then Exit Sub
         If row_ComplementEtablis.id_contact_etablis <= 0 Then Exit Sub
 
-        Dim v As frmDetailContact = frmDetailContact.DefInstance
-        v._oNavigation.Reset(0)
-        v._oNavigation.Add(row_ComplementEtablis.id_contact_etablis)
-        If v.Formulaire_Configurer(eModeSaisie.eModif, False) = False Then Exit Sub
+        Dim v_Form As frmDetailContact = frmDetailContact.DefInstance
+        v_Form._oNavigation.Reset(0)
+        v_Form._oNavigation.Add(row_ComplementEtablis.id_contact_etablis)
+        If v_Form.Formulaire_Configurer(eModeSaisie.eModif, False) = False Then Exit Sub
     End Sub
     Private Sub txt_email_LeftButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_email.LeftButtonClick
         If Not _FormulaireCharge Then Exit Sub
@@ -629,15 +629,15 @@ Partial Public Class frmDetailEtablis
 #Region "ACCUEIL - GEOLOCALISATION"
     Public Sub Geo_plug_formulaire()
         If frmGeoProxi.DefInstance Is Nothing Then
-            Dim v As frmGeoProxi = New frmGeoProxi
-            v.Formulaire_Initialiser(_oBag, _oUser, _oBaseCliente)
+            Dim v_Nouveau As frmGeoProxi = New frmGeoProxi
+            v_Nouveau.Formulaire_Initialiser(_oBag, _oUser, _oBaseCliente)
         End If
 
-        ' The form is read back through DefInstance, not through the local v created above.
-        Dim f As frmGeoProxi = frmGeoProxi.DefInstance
+        ' The form is read back through DefInstance, not through the local v_Nouveau created above.
+        Dim v_Form As frmGeoProxi = frmGeoProxi.DefInstance
 
-        f.ds_ListeSociete = ds_ListeSociete
-        f.ds_ListeContact = ds_ListeContact
+        v_Form.ds_ListeSociete = ds_ListeSociete
+        v_Form.ds_ListeContact = ds_ListeContact
     End Sub
 
     Public Sub Geo_show_formulaire()
