@@ -94,19 +94,19 @@ Public Class CtlPanelListeMesures
             rad_Annees.Visible = True
             rad_Exercices.Visible = True
 
-            lbl_ts_Icone.Image = tvw2.iml_Treeview.Images(6)
+            lbl_ts_Icone.Image = tvw2.iml_Treeview.Images(CtlTreeviewMesures.ctIndex_Mesure_Gen_Std)
 
-            ima_Ajouter_1.Image = tvw2.iml_Treeview.Images(4)
-            ima_Ajouter_3.Image = tvw2.iml_Treeview.Images(6)
+            ima_Ajouter_1.Image = tvw2.iml_Treeview.Images(CtlTreeviewMesures.ctIndex_Mesure_Typ_Std)
+            ima_Ajouter_3.Image = tvw2.iml_Treeview.Images(CtlTreeviewMesures.ctIndex_Mesure_Gen_Std)
         Else
             rad_Annees.Visible = False
             rad_Exercices.Visible = False
 
-            lbl_ts_Icone.Image = tvw2.iml_Treeview.Images(4)
+            lbl_ts_Icone.Image = tvw2.iml_Treeview.Images(CtlTreeviewMesures.ctIndex_Mesure_Typ_Std)
 
             ima_Ajouter_1.Visible = False
             ima_Ajouter_2.Visible = False
-            ima_Ajouter_3.Image = tvw2.iml_Treeview.Images(4)
+            ima_Ajouter_3.Image = tvw2.iml_Treeview.Images(CtlTreeviewMesures.ctIndex_Mesure_Typ_Std)
         End If
 
         ' These Checked changes reload nothing unless Actif is already True, so the domains are
