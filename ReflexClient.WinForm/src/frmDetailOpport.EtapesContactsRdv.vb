@@ -96,10 +96,10 @@ Partial Public Class frmDetailOpport
 
     Public Function Opport_Etape_Nouveau(ByVal p_Row_ListeOpportEtape As dsOpportEtape1.crmd_opport_etapeRow) As Boolean
 
-        Dim frmDialogOpportEtape As New frmDialogOpportEtape
+        Dim l_Frm As New frmDialogOpportEtape
         Dim blnReussi As Boolean = False
 
-        With frmDialogOpportEtape
+        With l_Frm
             ._Id_Opport = row_DetailOpport.id_opport
             ._Row_ListeOpportEtape = p_Row_ListeOpportEtape
             ._Lib_Scenario_vente = CStr(cbo_scenario_vente.SelectedDisplayMember)
@@ -122,10 +122,10 @@ Partial Public Class frmDetailOpport
 
     Public Function Opport_Etape_Activer(ByVal p_Row_ListeOpportEtape As dsOpportEtape1.crmd_opport_etapeRow) As Boolean
 
-        Dim frmDialogOpportEtape As New frmDialogOpportEtape
+        Dim l_Frm As New frmDialogOpportEtape
         Dim blnReussi As Boolean = False
 
-        With frmDialogOpportEtape
+        With l_Frm
             ._Id_Opport = row_DetailOpport.id_opport
             ._Row_ListeOpportEtape = p_Row_ListeOpportEtape
             ._Lib_Scenario_vente = CStr(cbo_scenario_vente.SelectedDisplayMember)
@@ -288,8 +288,8 @@ Partial Public Class frmDetailOpport
 
         If frmDetailContact.DefInstance Is Nothing Then  ' je ne crois pas que ce cas arrivera
             'ok, gros hack, je donne une valeur à un form qui est UNIQUE
-            Dim frmDetailContact As New frmDetailContact
-            frmDetailContact.Formulaire_Initialiser(_oBag, _oUser, _oBaseCliente)
+            Dim l_Frm As New frmDetailContact
+            l_Frm.Formulaire_Initialiser(_oBag, _oUser, _oBaseCliente)
         End If
 
         ' The detail form shares this form's datasets, so its edits show in this form's lists.
