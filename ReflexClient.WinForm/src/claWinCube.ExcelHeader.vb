@@ -66,14 +66,14 @@ Partial Public Class claWinCube
 #Region "Format"
     Private Sub f_OpenOffice_Initialiser_Format()
         Dim strLocale As String
-        Dim CultureInfo As System.Globalization.CultureInfo
+        Dim oCulture As System.Globalization.CultureInfo
         _Nom_Tableur = "OpenOffice"
         strLocale = System.Globalization.CultureInfo.CurrentCulture.Name
         ' With useUserOverride set to False, the separators are the culture defaults, not the
         ' user's customised settings.
-        CultureInfo = New System.Globalization.CultureInfo(strLocale, False)
-        _Export_PointDecimal = CultureInfo.NumberFormat.NumberDecimalSeparator
-        _Export_SepMilliers = CultureInfo.NumberFormat.NumberGroupSeparator
+        oCulture = New System.Globalization.CultureInfo(strLocale, False)
+        _Export_PointDecimal = oCulture.NumberFormat.NumberDecimalSeparator
+        _Export_SepMilliers = oCulture.NumberFormat.NumberGroupSeparator
     End Sub
 #End Region
 #End Region

@@ -354,12 +354,12 @@ Public Class frmAdminMetaSaisie
       .Columns.Add("id", Type.GetType("System.Byte"))
       .Columns.Add("libelle", Type.GetType("System.String"))
       Dim row As DataRow
-      For Each claTypeMetaChamp As dicTypeMetaChamp.claTypeMetaChamp In _dic_TypeMetaChamp.Values
+      For Each oTypeMetaChamp As dicTypeMetaChamp.claTypeMetaChamp In _dic_TypeMetaChamp.Values
         ' Separator types are left out, so the combo can never turn a field into a separator.
-        If claTypeMetaChamp.EstSeparateur = False Then
+        If oTypeMetaChamp.EstSeparateur = False Then
           row = .NewRow
-          row.Item("id") = claTypeMetaChamp.Id
-          row.Item("libelle") = claTypeMetaChamp.Description
+          row.Item("id") = oTypeMetaChamp.Id
+          row.Item("libelle") = oTypeMetaChamp.Description
           .Rows.Add(row)
         End If
       Next

@@ -140,11 +140,11 @@ Partial Public Class frmCube
 
         ' Only clicks on a data point show a tooltip. Clicks on other chart elements do nothing.
         If Graph.HitTestResult.ChartElementType = System.Windows.Forms.DataVisualization.Charting.ChartElementType.DataPoint Then
-            Dim DataPoint As System.Windows.Forms.DataVisualization.Charting.DataPoint = sender.HitTestResult.Series.Points(Graph.HitTestResult.PointIndex)
+            Dim oDataPoint As System.Windows.Forms.DataVisualization.Charting.DataPoint = sender.HitTestResult.Series.Points(Graph.HitTestResult.PointIndex)
             Dim Etiquette As String
 
             'Recalcule les macro-symboles si dispo, sinon affiche les valeurs non formatées
-            Etiquette = CtlChartCube.Remplacer_MotsCles(DataPoint.ToolTip, DataPoint)
+            Etiquette = CtlChartCube.Remplacer_MotsCles(oDataPoint.ToolTip, oDataPoint)
             'Afficher la bulle d'info du point cliqué
             _Graph_ToolTip.Show(Etiquette, Graph, e.Location, 2000)
         End If
