@@ -613,9 +613,9 @@ Partial Public Class frmDetailSociete
         ' Modification acts on the current row only, even when several rows are selected.
         If gri_ListeRdv.CurrentRowIndex = -1 Then Exit Sub
 
-        Dim drv As DataRow = dv_ListeRdv.Item(gri_ListeRdv.CurrentRowIndex).Row
+        Dim dr As DataRow = dv_ListeRdv.Item(gri_ListeRdv.CurrentRowIndex).Row
 
-        Dim ar As New ActionRequestEventArgs(eActionRequest.Modify, CInt(drv("id_rdv")), CStr(drv("titre")))
+        Dim ar As New ActionRequestEventArgs(eActionRequest.Modify, CInt(dr("id_rdv")), CStr(dr("titre")))
         ar.Id_SchemaTable = eSchemaTable.crmd_rdv
         ar.Parent_Window = Me
         Messenger.Default.Send(ar, eMessengerContext.AgendaEvent)
@@ -626,7 +626,7 @@ Partial Public Class frmDetailSociete
 
         If gri_ListeRdv.CurrentRowIndex = -1 Then Exit Sub
 
-        Dim drv As System.Data.DataRow
+        Dim dr As System.Data.DataRow
         Dim RowIndex As Integer
 
         Dim ar As New ActionRequestEventArgs(eActionRequest.Delete, -1, "")
@@ -636,8 +636,8 @@ Partial Public Class frmDetailSociete
 
         '----------- Création de la liste ----------
         While RowIndex > -1
-            drv = dv_ListeRdv.Item(RowIndex).Row
-            ar.ItemList.Add(drv("id_rdv"), drv("titre"), False)
+            dr = dv_ListeRdv.Item(RowIndex).Row
+            ar.ItemList.Add(dr("id_rdv"), dr("titre"), False)
             RowIndex = gri_ListeRdv.GetSelection_NextRowIndex(RowIndex)
         End While
 
