@@ -117,7 +117,7 @@ Partial Public Class frmListe
 
     _Version_Fichier = row_DetailDoc.version
     ' Documents below version 3 are refused. Saving always writes version 3.
-    If _Version_Fichier < 3 Then
+    If _Version_Fichier < _ctVersionFichier Then
       MsgBox(_oLocal.GetText(Asy.IdRes, "_#2128", "Echec à l'ouverture du modèle : ") & vbCrLf & _oLocal.GetText(Asy.IdRes, "_#2129", "La version du modèle (%1) est trop ancienne.", CStr(_Version_Fichier)), MsgBoxStyle.Critical, "")
       _ChargementListeEnCours = False
       Return False
@@ -436,7 +436,7 @@ Partial Public Class frmListe
     ' Préparer l'enregistrement à sauver.
     '------------------------------------
     row_DetailDoc.lib_xmldoc = _Nom_Liste
-    row_DetailDoc.version = 3
+    row_DetailDoc.version = _ctVersionFichier
     row_DetailDoc.serial = _oXmlManager.Serialiser
     ' Visibility is reset to 1 on every save.
     row_DetailDoc.visibilite = 1

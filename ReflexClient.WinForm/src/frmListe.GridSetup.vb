@@ -16,7 +16,7 @@ Partial Public Class frmListe
 
         _oControlXML.Section = _ctSection_Document
         ' The version number is rewritten on every save.
-        _oControlXML.Sauver_Valeur("Version", 3)
+        _oControlXML.Sauver_Valeur("Version", _ctVersionFichier)
 
         'Garder a jour la liste d'affecations par defaut, 
         'ce qui permet de toujours juste lire la cle "affectation" du fichier XML
