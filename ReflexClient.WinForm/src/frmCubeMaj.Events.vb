@@ -357,7 +357,7 @@ Partial Public Class frmCubeMaj
     End Sub
 
     Private Sub btn_ImporterConfigXML_Click(sender As Object, e As EventArgs) Handles btn_ImporterConfigXML.Click
-        Importer_Config_XML(999) ' Tous les cubes sauf screen (0)
+        Importer_Config_XML(claWinCubeImportExport.TousLesCubes) ' Tous les cubes sauf screen (0)
         ' After an import the checked cube list is read from the registry, then the form is
         ' reloaded from it.
         Charger_Liste_Cubes_Coches_depuis_Registre()
@@ -367,7 +367,7 @@ Partial Public Class frmCubeMaj
     Private Sub btn_ExporterConfigXML_Click(sender As Object, e As EventArgs) Handles btn_ExporterConfigXML.Click
         ' Entries are saved before export so the file holds the current form values.
         Formulaire_Saisie_Enregistrer(False)
-        Exporter_Config_XML(999)
+        Exporter_Config_XML(claWinCubeImportExport.TousLesCubes)
     End Sub
 
     Private Sub btn_ImporterConfigCube_Click(sender As Object, e As EventArgs) Handles btn_ImporterConfigCube.Click
