@@ -428,16 +428,16 @@ Public Class CtlTreeviewMesures : Inherits CalreVo.Controls.VSTreeView
     End Sub
 
     Public Sub Selectionner_Mesure(ByVal p_FieldName As String)
-        Dim l_DrTab() As TreeNode
-        Dim l_DrMes As TreeNode
+        Dim l_Tab() As TreeNode
+        Dim l_Node As TreeNode
 
-        l_DrTab = Me.Nodes.Find(p_FieldName, True)
-        If l_DrTab.Length > 0 Then
-            l_DrMes = l_DrTab(0)
+        l_Tab = Me.Nodes.Find(p_FieldName, True)
+        If l_Tab.Length > 0 Then
+            l_Node = l_Tab(0)
 
-            Me.SelectedNode = l_DrMes
-            If l_DrMes.Parent IsNot Nothing Then
-                l_DrMes.Parent.Expand()
+            Me.SelectedNode = l_Node
+            If l_Node.Parent IsNot Nothing Then
+                l_Node.Parent.Expand()
             End If
         End If
     End Sub
