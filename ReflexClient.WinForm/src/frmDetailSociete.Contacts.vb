@@ -228,12 +228,12 @@ Partial Public Class frmDetailSociete
            End Try
        End Sub
        Private Sub Favoris_Basculer(ByVal p_Id_Societe As Integer, ByVal p_Ajouter As Boolean)
-           Dim v_Flag As New ReflexClient.Common.claMessengerSelection(eSchemaTable.Manuel, -1)
-           v_Flag.Id_Table = eSchemaTable.Societe
+           Dim v_Msg As New ReflexClient.Common.claMessengerSelection(eSchemaTable.Manuel, -1)
+           v_Msg.Id_Table = eSchemaTable.Societe
            ' Checked True adds the company to favourites and False removes it.
-           v_Flag.Checked = p_Ajouter
-           v_Flag.ItemList.Add(p_Id_Societe, "", False)
-           CalreVo.Wpf.Messenger.Default.Send(v_Flag, eMessengerContext.SetFavori)
+           v_Msg.Checked = p_Ajouter
+           v_Msg.ItemList.Add(p_Id_Societe, "", False)
+           CalreVo.Wpf.Messenger.Default.Send(v_Msg, eMessengerContext.SetFavori)
        End Sub
        Private Sub Recents_Basculer()
 
@@ -241,11 +241,11 @@ Partial Public Class frmDetailSociete
            ' selected item.
            _App_Societe.Update_Date_consultation(Row_DetailSociete.id_societe)
 
-           Dim v_Flag As New ReflexClient.Common.claMessengerSelection(eSchemaTable.Manuel, -1)
-           v_Flag.Id_Table = eSchemaTable.Societe
-           v_Flag.Checked = True
-           v_Flag.ItemList.Add(Row_DetailSociete.id_societe, "", False)
-           CalreVo.Wpf.Messenger.Default.Send(v_Flag, eMessengerContext.SetLastSelectedItem)
+           Dim v_Msg As New ReflexClient.Common.claMessengerSelection(eSchemaTable.Manuel, -1)
+           v_Msg.Id_Table = eSchemaTable.Societe
+           v_Msg.Checked = True
+           v_Msg.ItemList.Add(Row_DetailSociete.id_societe, "", False)
+           CalreVo.Wpf.Messenger.Default.Send(v_Msg, eMessengerContext.SetLastSelectedItem)
        End Sub
 
        Private Sub Contact_Init_Grille()
