@@ -306,58 +306,58 @@ Partial Public Class frmCube
 
         _tvw_Graph_DefaultNode = Nothing
 
-        Dim oTn0 As TreeNode
-        oTn0 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1681", "Histogrammes"))
+        Dim oTn_Histo As TreeNode
+        oTn_Histo = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1681", "Histogrammes"))
         ' Tags hold the graph type, which Graph_Positionner_Type_Graphique matches through
         ' SelectNodeByTag.
-        oTn0.Tag = dicGraphGroupCube.eGraphTypeCube.Histo
-        oTn0.ImageKey = "Histogramme_16.png"
+        oTn_Histo.Tag = dicGraphGroupCube.eGraphTypeCube.Histo
+        oTn_Histo.ImageKey = "Histogramme_16.png"
 
-        Dim oTn2 As TreeNode
-        oTn2 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1682", "Barres"))
-        oTn2.Tag = dicGraphGroupCube.eGraphTypeCube.Barre
-        oTn2.ImageKey = "Barre_16.png"
+        Dim oTn_Barre As TreeNode
+        oTn_Barre = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1682", "Barres"))
+        oTn_Barre.Tag = dicGraphGroupCube.eGraphTypeCube.Barre
+        oTn_Barre.ImageKey = "Barre_16.png"
 
-        Dim oTn3 As TreeNode
-        oTn3 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1683", "Courbes"))
-        oTn3.Tag = dicGraphGroupCube.eGraphTypeCube.Courbe
-        oTn3.ImageKey = "Courbe_16.png"
-        oTn3.SelectedImageKey = oTn3.ImageKey
+        Dim oTn_Courbe As TreeNode
+        oTn_Courbe = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1683", "Courbes"))
+        oTn_Courbe.Tag = dicGraphGroupCube.eGraphTypeCube.Courbe
+        oTn_Courbe.ImageKey = "Courbe_16.png"
+        oTn_Courbe.SelectedImageKey = oTn_Courbe.ImageKey
 
-        Dim oTn5 As TreeNode
-        oTn5 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1684", "Aires"))
-        oTn5.Tag = dicGraphGroupCube.eGraphTypeCube.Aire
-        oTn5.ImageKey = "Aire_16.png"
+        Dim oTn_Aire As TreeNode
+        oTn_Aire = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1684", "Aires"))
+        oTn_Aire.Tag = dicGraphGroupCube.eGraphTypeCube.Aire
+        oTn_Aire.ImageKey = "Aire_16.png"
 
-        Dim oTn7 As TreeNode
-        oTn7 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1536", "Secteurs"))
-        oTn7.Tag = dicGraphGroupCube.eGraphTypeCube.Secteur
-        oTn7.ImageKey = "Secteur_16.png"
+        Dim oTn_Secteur As TreeNode
+        oTn_Secteur = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1536", "Secteurs"))
+        oTn_Secteur.Tag = dicGraphGroupCube.eGraphTypeCube.Secteur
+        oTn_Secteur.ImageKey = "Secteur_16.png"
 
-        Dim oTn8 As TreeNode
-        oTn8 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#2038", "Treemap"))
-        oTn8.Tag = dicGraphGroupCube.eGraphTypeCube.Treemap
-        oTn8.ImageKey = "Treemap_16.png"
+        Dim oTn_Treemap As TreeNode
+        oTn_Treemap = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#2038", "Treemap"))
+        oTn_Treemap.Tag = dicGraphGroupCube.eGraphTypeCube.Treemap
+        oTn_Treemap.ImageKey = "Treemap_16.png"
 
-        Dim oTn9 As TreeNode
-        oTn9 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1676", "Pyramides"))
-        oTn9.Tag = dicGraphGroupCube.eGraphTypeCube.Pyramide
-        oTn9.ImageKey = "Pyramide_16.png"
+        Dim oTn_Pyramide As TreeNode
+        oTn_Pyramide = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1676", "Pyramides"))
+        oTn_Pyramide.Tag = dicGraphGroupCube.eGraphTypeCube.Pyramide
+        oTn_Pyramide.ImageKey = "Pyramide_16.png"
 
-        Dim oTn10 As TreeNode
-        oTn10 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1677", "Radars"))
-        oTn10.Tag = dicGraphGroupCube.eGraphTypeCube.Radar
-        oTn10.ImageKey = "Radar_16_2.png"
+        Dim oTn_Radar As TreeNode
+        oTn_Radar = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1677", "Radars"))
+        oTn_Radar.Tag = dicGraphGroupCube.eGraphTypeCube.Radar
+        oTn_Radar.ImageKey = "Radar_16_2.png"
 
-        Dim oTn11 As TreeNode
-        oTn11 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1679", "Nuages de points"))
-        oTn11.Tag = dicGraphGroupCube.eGraphTypeCube.Nuage
-        oTn11.ImageKey = "Nuage_16.png"
+        Dim oTn_Nuage As TreeNode
+        oTn_Nuage = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1679", "Nuages de points"))
+        oTn_Nuage.Tag = dicGraphGroupCube.eGraphTypeCube.Nuage
+        oTn_Nuage.ImageKey = "Nuage_16.png"
 
-        Dim oTn12 As TreeNode
-        oTn12 = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1665", "Bulles"))
-        oTn12.Tag = dicGraphGroupCube.eGraphTypeCube.Bulle
-        oTn12.ImageKey = "Bulle_16.png"
+        Dim oTn_Bulle As TreeNode
+        oTn_Bulle = tvw_Graph.Nodes.Add(_oLocal.GetText(Asy.IdRes, "_#1665", "Bulles"))
+        oTn_Bulle.Tag = dicGraphGroupCube.eGraphTypeCube.Bulle
+        oTn_Bulle.ImageKey = "Bulle_16.png"
 
         ' Same key for the selected state, so a node keeps its icon when selected.
         For Each oTn As TreeNode In tvw_Graph.Nodes
