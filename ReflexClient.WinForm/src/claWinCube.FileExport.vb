@@ -21,7 +21,7 @@ Partial Public Class claWinCube
         Dim x_fichier As String
         Dim x_res As DialogResult
 
-        Dim SaveFileDialog_001 As New SaveFileDialog()
+        Dim dlg As New SaveFileDialog()
         Dim b_confirm As Boolean
         Dim b_Classeur_Pret As Boolean = False
 
@@ -48,7 +48,7 @@ Partial Public Class claWinCube
 
         'Valeurs par défaut de la boite de dialogue
         'Liste des types 
-        With SaveFileDialog_001
+        With dlg
             .Title = _oLocal.GetText(Asy.IdRes, "_#1727", "Exporter dans un fichier")
             .FileName = Convert_String_to_FileName(_oDoc.Nom_Doc) & "." & _dicTypeExportFichier.SelectedItem.Extension
             .DefaultExt = _dicTypeExportFichier.SelectedItem.Extension
