@@ -946,6 +946,9 @@ namespace ReflexClient.Controles
         private void _Choice_Participant_BySearch()
         {
             int iIdGroupe = Constantes.ctNonInitialise;
+
+            _ClearResult();
+
             if (_UseAdditionnalResearch() == true)
             {
                 var RowSearch = Convert.ToInt32(AdditionalResearch);
