@@ -587,7 +587,7 @@ namespace ReflexClient.Controles
                 {
                     strBuilder.Append(" AND ");
                 }
-                strBuilder.Append("( dev_societe.lib_societe LIKE '%" + ArrayString[i] + "%') ");
+                strBuilder.Append("( lib_societe LIKE '%" + ArrayString[i] + "%') ");
             }
             return strBuilder.ToString();
         }
