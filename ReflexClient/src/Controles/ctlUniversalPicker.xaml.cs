@@ -953,7 +953,7 @@ namespace ReflexClient.Controles
             {
                 var RowSearch = Convert.ToInt32(AdditionalResearch);
 
-                _Fill_ListSearch_PersonneDe_90(RowSearch, ref this._ListOccurRech, out iIdGroupe, _CleanStringBySpaceToPercent());
+                _Fill_ListSearch_PersonneDe_90(RowSearch, ref this._ListOccurRech, out iIdGroupe, _CleanString());
 
                 if (_ListOccurRech.Count < 5)
                 {
@@ -1182,7 +1182,7 @@ namespace ReflexClient.Controles
             Filter += Constantes.cFiltreContact + Constantes.cFiltreDoublonsEmail;
 
             if (!String.IsNullOrEmpty(strMotCle))
-                Filter = Filter + " OR " + strMotCle;
+                Filter = Filter + " AND " + strMotCle;
 
             Sort = Constantes.ctColNom_prenom;
             myrows = BaseCliente.Cache.ds_Personne.dtPersonne.Select(Filter, Sort);
