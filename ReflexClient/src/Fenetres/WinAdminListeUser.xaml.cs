@@ -202,7 +202,7 @@ namespace ReflexClient.Fenetres
             flag_Voir_Annules_est_Ok = chk_voir_annules.IsChecked;
             if (flag_Voir_Annules_est_Ok == false)
             {
-                SqlTools.addAnd(ref rtn_string, /*_M*/"ID_USER not in (select ID_USER from User where > 0)");
+                SqlTools.addAnd(ref rtn_string, /*_M*/"actif = true");
             }
             return rtn_string;
         }   //-- Fin du calcul du filtre
