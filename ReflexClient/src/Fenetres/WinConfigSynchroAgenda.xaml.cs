@@ -120,9 +120,9 @@ namespace ReflexClient.Fenetres
 			if (typeevt == eTypeEvt.Inconnu)
 				typeevt = eTypeEvt.Rdv | eTypeEvt.Tache | eTypeEvt.Absence;
 
-			chk_Rdv.IsChecked = true;
+			chk_Rdv.IsChecked = typeevt.HasFlag(eTypeEvt.Rdv);
 			chk_Taches.IsChecked = typeevt.HasFlag(eTypeEvt.Tache);
-			chk_Absences.IsChecked = true;
+			chk_Absences.IsChecked = typeevt.HasFlag(eTypeEvt.Absence);
 			chk_Annonces.IsChecked = typeevt.HasFlag(eTypeEvt.Annonce);
 			chk_Rdv_Rec.IsChecked = this._oBaseCliente.Config_Synchro_Agenda.Synchroniser_Rdv_Rec;
 
