@@ -18,6 +18,7 @@ namespace ReflexClient.Fenetres
 		{
 			InitializeComponent();
 
+			_oAppCourante = new claAppSynchroAgenda(_oBag, _oBaseCliente);
 			_Initialiser();
 		}
 		#endregion
