@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
+using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
@@ -345,11 +346,11 @@ namespace ReflexClient.Fenetres
 
         private bool Rechercher_Item(TreeViewItem tvwParent, ObservableCollection<vswTreeviewItem> enfants, string recherche)
         {
-            if (enfants.Count > 0)
+            if (enfants.Any(x => x.Enfants.Count > 0))
             {
                 foreach (vswTreeviewItem item in enfants)
                 {
-                    TreeViewItem tvw = tvw_champs.ItemContainerGenerator.ContainerFromItem(item) as TreeViewItem;
+                    TreeViewItem tvw = tvwParent.ItemContainerGenerator.ContainerFromItem(item) as TreeViewItem;
                     if (tvw != null && Rechercher_Item(tvw, item.Enfants, recherche))
                         return true;
                 }
