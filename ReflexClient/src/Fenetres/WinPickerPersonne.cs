@@ -193,7 +193,7 @@ namespace ReflexClient.Fenetres
       private void rad_contact_tous_Checked(object sender, EventArgs e)
       {
          if (!this._Fenetre_est_Initialisee) return;
-         this.faire_triage_user();
+         this.faire_triage_contact();
       }
 
       protected virtual void _Grid_User_MouseDoubleClick(object sender, MouseButtonEventArgs e)
