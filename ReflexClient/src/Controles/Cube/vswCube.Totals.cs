@@ -286,7 +286,7 @@ namespace ReflexClient.Controles.Cube
                         continue;
                     }
                     sExpression = "[" + CalreVo.Kernel.DatasetTools.PrepareColumnName(sSourceColumn) + "]";
-                    sFilter = "[" + QuoteText(_MeasureList[lMeasure].CubeName);
+                    sFilter = "[CubeName]=" + QuoteText(_MeasureList[lMeasure].CubeName);
                     totals.Add(_MeasureList[lMeasure].CubeName, Convert.ToDouble(_ReportTable.Compute(sExpression, sFilter)));
                 }
 
