@@ -285,7 +285,7 @@ namespace ReflexClient.Controles.Cube
                     {
                         continue;
                     }
-                    sExpression = "[" + CalreVo.Kernel.DatasetTools.PrepareColumnName(sSourceColumn) + "]";
+                    sExpression = "sum([" + CalreVo.Kernel.DatasetTools.PrepareColumnName(sSourceColumn) + "])";
                     sFilter = "[CubeName]=" + QuoteText(_MeasureList[lMeasure].CubeName);
                     totals.Add(_MeasureList[lMeasure].CubeName, Convert.ToDouble(_ReportTable.Compute(sExpression, sFilter)));
                 }
@@ -321,7 +321,7 @@ namespace ReflexClient.Controles.Cube
             }
             else
             {
-                sExpression = "[" + CalreVo.Kernel.DatasetTools.PrepareColumnName(sSourceColumn) + "]";
+                sExpression = "sum([" + CalreVo.Kernel.DatasetTools.PrepareColumnName(sSourceColumn) + "])";
                 sFilter = "1=1";
                 dTotal = Convert.ToDouble(_ReportTable.Compute(sExpression, sFilter));
                 rows = _ReportTable.Select();
