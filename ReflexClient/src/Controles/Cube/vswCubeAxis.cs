@@ -1511,7 +1511,7 @@ namespace ReflexClient.Controles.Cube
                 else
                     vSpliter = p_SubLevel;
 
-                vTextSegments = vGroup.SubGroup[vSpliter].Key.GetLabelSegmentTab(m_Level[vSpliter].TitleDisplay, false);
+                vTextSegments = vGroup.SubGroup[vSpliter].Key.GetLabelSegmentTab(m_Level[vLevel].TitleDisplay, false);
                 vSegmentIndex = p_SubLevel - vSpliter;
 
                 if (vSegmentIndex > vTextSegments.Length - 1)
