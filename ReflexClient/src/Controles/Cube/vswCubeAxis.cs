@@ -1354,7 +1354,7 @@ namespace ReflexClient.Controles.Cube
                 }
 
                 vSpliter = vSubGroup.SplitLevelIndex > -1 ? vSubGroup.SplitLevelIndex : p_SubLevel;
-                vTextSegments = vGroup.SubGroup[vSpliter].Key.GetLabelSegmentTab(m_Level[vSpliter].TitleDisplay, false);
+                vTextSegments = vGroup.SubGroup[vSpliter].Key.GetLabelSegmentTab(m_Level[vLevel].TitleDisplay, false);
                 vSegmentIndex = p_SubLevel - vSpliter;
 
                 if (vTextSegments.Length < 2 || vSegmentIndex > vTextSegments.Length - 1)
