@@ -1605,7 +1605,7 @@ Partial Public Class VSCubeAxis
                 v_SplitIndex = p_SubLevelIndex
             End If
 
-            v_Segments = v_Group.SubGroup(v_SplitIndex).Key.GetLabelSegmentTab(m_Level(v_SplitIndex).TitleDisplay, False)
+            v_Segments = v_Group.SubGroup(v_SplitIndex).Key.GetLabelSegmentTab(m_Level(v_LevelIndex).TitleDisplay, False)
             v_SegmentIndex = p_SubLevelIndex - v_SplitIndex
 
             If v_Segments.Length < 2 OrElse v_SegmentIndex > v_Segments.Length - 1 Then
@@ -1681,7 +1681,7 @@ Partial Public Class VSCubeAxis
                 v_SplitIndex = p_SubLevelIndex
             End If
 
-            v_Segments = v_Group.SubGroup(v_SplitIndex).Key.GetLabelSegmentTab(m_Level(v_SplitIndex).TitleDisplay, False)
+            v_Segments = v_Group.SubGroup(v_SplitIndex).Key.GetLabelSegmentTab(m_Level(v_LevelIndex).TitleDisplay, False)
             v_SegmentIndex = p_SubLevelIndex - v_SplitIndex
 
             If v_SegmentIndex > v_Segments.Length - 1 Then
