@@ -460,7 +460,7 @@ namespace ReflexClient.Controles.Cube
 				}
 				else
 				{
-					retS = "(" + retS;
+					retS = "-" + retS;
 					if (this.vColorization != -1)
 					{
 						if (this.vFormat.Sign == eCubeSign.Red)
