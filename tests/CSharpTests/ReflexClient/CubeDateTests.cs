@@ -17,5 +17,13 @@ namespace ReflexClient.Tests
             Assert.Equal("2019-MM11", l_Date.Extract_DatePart(new DateTime(2020, 2, 15), "code_yyyymm", ref l_Libelle));
             Assert.Equal("2019-11", l_Libelle);
         }
+
+        [Fact]
+        public void AYearCodeFollowedByAnOffsetGivesTheFiscalYearLessTheOffset()
+        {
+            string l_Libelle = "";
+
+            Assert.Equal("2018", new vswCubeDate().Extract_DatePart(new DateTime(2020, 2, 15), "_CODE_DEBUT_2", ref l_Libelle));
+        }
     }
 }

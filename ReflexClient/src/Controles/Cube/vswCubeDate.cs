@@ -135,11 +135,11 @@ namespace ReflexClient.Controles.Cube
                 DateFiscale = this.Get_FiscalDate(p_Date);
                 return DateFiscale.Year.ToString();
             }
-            // Ensuite regardons s'il s'agit de calculer l'année en cours -2 ou autre valeur négative (_CODE_FIN_MOINS_1)
+            // Ensuite regardons s'il s'agit de calculer l'année en cours -2 ou autre valeur négative (_CODE_DEBUT_2)
             if (string.CompareOrdinal(p_WantedCode.ToUpper(), "_CODE_DEBUT_") >= 0 && string.CompareOrdinal(p_WantedCode.ToUpper(), "_CODE_FIN_") <= 0)
             {
                 DateFiscale = this.Get_FiscalDate(p_Date);
-                return (DateFiscale.Year - int.Parse(p_WantedCode.TrimStart('Y'))).ToString();
+                return (DateFiscale.Year - int.Parse(p_WantedCode.ToUpper().Replace("_CODE_DEBUT_", ""))).ToString();
             }
             if (p_WantedCode.ToUpper() == "CODE_YQ")
             {
