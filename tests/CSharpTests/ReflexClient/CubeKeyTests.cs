@@ -36,6 +36,12 @@ namespace ReflexClient.Tests
         }
 
         [Fact]
+        public void AKeyWithoutGroupIsLabelledByItsText()
+        {
+            Assert.Equal("Montant", new vswCubeKey("M1", "Montant").GetLabel());
+        }
+
+        [Fact]
         public void ACopiedKeyTakesTheCodeTextAndGroupOfItsSource()
         {
             vswCubeKey l_Source = NewKey("C1", "Paris");

@@ -91,7 +91,7 @@ namespace ReflexClient.Controles.Cube
     {
       string l_Res = "";
 
-      if(this.m_Group.Header.IsLevelCalc)
+      if(this.m_Group != null && this.m_Group.Header.IsLevelCalc)
         p_TitleDisplay = eCubeTitleDisplay.Empty;
 
       if(p_TitleDisplay == eCubeTitleDisplay.Empty)
