@@ -181,7 +181,7 @@ namespace ReflexClient.Controles.Cube {
                     l_DataRow = m_Cube.ReportTable.Rows[rowindex];
                     m_Cell.Y = vl_Y;
                     m_Cell.Height = m_Cube.RowAxis[rowindex].Height;
-                    vl_Images = (string)l_DataRow["__IMAGES"];
+                    vl_Images = l_DataRow["__IMAGES"] as string;
                     if(vl_Images == null || vl_Images.Length == 0) {
                         vl_ImagesList = new string[] { }; ;
                         vl_LastImageIndex = -1;
