@@ -181,7 +181,7 @@ namespace ReflexClient.Controles.Cube {
                     l_DataRow = m_Cube.ReportTable.Rows[rowindex];
                     m_Cell.Y = vl_Y;
                     m_Cell.Height = m_Cube.RowAxis[rowindex].Height;
-                    vl_Images = l_DataRow["__IMAGES"] as string;
+                    vl_Images = l_DataRow["Graph"] as string;
                     if(vl_Images == null || vl_Images.Length == 0) {
                         vl_ImagesList = new string[] { }; ;
                         vl_LastImageIndex = -1;
@@ -190,7 +190,7 @@ namespace ReflexClient.Controles.Cube {
                         vl_ImagesList = vl_Images.Split('!');
                         vl_LastImageIndex = vl_ImagesList.GetUpperBound(0);
                     }
-                    /* Affichage des données d'une ligne sauf __Images */
+                    /* Affichage des données d'une ligne sauf Graph */
                     for(col = 12; col < m_Cube.ReportTable.Columns.Count; col++) {
                         valindex = col - 12;
                         if(m_Cube.ColumnAxis[valindex].Visible) {
