@@ -212,7 +212,6 @@ namespace ReflexClient
                 case ePage.Page_CRM_Champs_Socie:
                 case ePage.Page_CRM_Opportunite_List:
                 case ePage.Page_CRM_Opportunite:
-                case ePage.Page_Adm_CRM_Champs_param:
                 case ePage.GROUPES:
                 case ePage.NOTES:
                 case ePage.AGENDA:
@@ -221,6 +220,10 @@ namespace ReflexClient
                 case ePage.ABSENCES:
                 case ePage.ANNONCES:
                     _IsPageAutorisee = Model.Acces_CRM;
+                    break;
+
+                case ePage.Page_Adm_CRM_Champs_param:
+                    _IsPageAutorisee = Model.Acces_CRM && Model.Acces_Admin_Champs_param;
                     break;
 
                 case ePage.Page_Opportunite:
