@@ -210,8 +210,6 @@ namespace ReflexClient
                 case ePage.Page_CRM_Contact_List:
                 case ePage.Page_CRM_Contact:
                 case ePage.Page_CRM_Champs_Socie:
-                case ePage.Page_CRM_Opportunite_List:
-                case ePage.Page_CRM_Opportunite:
                 case ePage.GROUPES:
                 case ePage.NOTES:
                 case ePage.AGENDA:
@@ -226,6 +224,8 @@ namespace ReflexClient
                     _IsPageAutorisee = Model.Acces_CRM && Model.Acces_Admin_Champs_param;
                     break;
 
+                case ePage.Page_CRM_Opportunite_List:
+                case ePage.Page_CRM_Opportunite:
                 case ePage.Page_Opportunite:
                     _IsPageAutorisee = Model.Acces_CRM && Model.Acces_Module_Opportunites;
                     break;
