@@ -16,6 +16,7 @@ namespace ReflexClient.Classes
         private ClaAppLayer             m_oBaseCliente;
         private WinForm.claWinUser      m_oUser;
         private DispatcherTimer         m_oTimer;                   // Déclenchement tous les x mn
+        private BackgroundWorker        m_oWorker;                  // Traitement en cours (un seul à la fois)
         private int                     m_Tempo_Minimal;            // Tempo Minimal entre 2 déclenchements
         private int                     m_Compteur_Tempo;           // Comptage des tempos Minimal
         private int                     m_Nb_Tempo_Minimal_Reset;   // nb Tempos avant Reset
@@ -292,7 +293,8 @@ namespace ReflexClient.Classes
             m_oBag.AddTrace("", 0);
             if (m_oTimer != null)
                 m_oTimer.IsEnabled = false;
-            System.ComponentModel.BackgroundWorker bw           = new System.ComponentModel.BackgroundWorker();
+            if (m_oWorker != null && m_oWorker.IsBusy) { return; }  // Relancé à sa fin (Traitement_RunWorkerCompleted)
+            System.ComponentModel.BackgroundWorker bw           = m_oWorker = new System.ComponentModel.BackgroundWorker();
             bw.WorkerSupportsCancellation                       = true;
             bw.WorkerReportsProgress                            = false;
             bw.DoWork                                           += new System.ComponentModel.DoWorkEventHandler(Traitement_DoWork);
