@@ -289,8 +289,8 @@ Partial Public MustInherit Class claDataScript
     <System.Runtime.InteropServices.ComVisible(False)> _
     Private Function BuildConnectionString(ByVal ServerName As String, ByVal InstanceName As String) As String
         If UserName = String.Empty Then
-            UserName = "USER_ID_PLACEHOLDER"
-            Password = "PASSWORD_PLACEHOLDER"
+            UserName = My.MySettings.Default.ScriptUserId
+            Password = My.MySettings.Default.ScriptPassword
         End If
         Return "Server=" & ServerName & _
         "\" & InstanceName & "; Database=master; " & "user id=" & UserName & "; " & "password=" & Password & ";"

@@ -43,6 +43,24 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("USER_ID_PLACEHOLDER")>  _
+        Public ReadOnly Property ScriptUserId() As String
+            Get
+                Return CType(Me("ScriptUserId"),String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("PASSWORD_PLACEHOLDER")>  _
+        Public ReadOnly Property ScriptPassword() As String
+            Get
+                Return CType(Me("ScriptPassword"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 

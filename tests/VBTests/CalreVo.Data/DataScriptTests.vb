@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports CalreVo.Data
 
 Public Class DataScriptTests
@@ -118,6 +119,16 @@ Public Class DataScriptTests
         File.WriteAllText(parse.Fichier_Source, "")
         Assert.False(parse.Parse())
         Assert.Equal("Erreur, le fichier est vide", parse.Message_Erreur)
+    End Sub
+
+    <Fact>
+    Public Sub TheScriptMasterLoginIsReadFromTheSettings()
+        ' With no user name set, the login of the part's settings is taken.
+        Dim chaine As String = Nothing
+        AvecReglages(GetType(claDataScript), Sub() chaine = CStr(GetType(claDataScript).GetMethod("BuildConnectionString", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New Script(), {"serveur", "instance"})),
+                     "ScriptUserId", "script_essai", "ScriptPassword", "secret_script")
+
+        Assert.Contains("user id=script_essai; password=secret_script;", chaine)
     End Sub
 
 End Class
