@@ -89,8 +89,8 @@ Public Class claCollectionBasesSQLSERVER
     Private ReadOnly Property Strconnexion() As String
         Get
             If _strNom = String.Empty Then
-                _strNom = "nomutil"
-                _strPassword = "pass"
+                _strNom = My.MySettings.Default.DatabaseListUserId
+                _strPassword = My.MySettings.Default.DatabaseListPassword
             End If
             Return ("Data Source=" & _Instance.Serveur_Instance & ";Initial Catalog=master;Persist Security Info=True;User ID=" & _strNom & ";Password=" & _strPassword & ";")
         End Get

@@ -61,6 +61,24 @@ Namespace My
                 Return CType(Me("ScriptPassword"),String)
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("nomutil")>  _
+        Public ReadOnly Property DatabaseListUserId() As String
+            Get
+                Return CType(Me("DatabaseListUserId"),String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("pass")>  _
+        Public ReadOnly Property DatabaseListPassword() As String
+            Get
+                Return CType(Me("DatabaseListPassword"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 

@@ -131,4 +131,15 @@ Public Class DataScriptTests
         Assert.Contains("user id=script_essai; password=secret_script;", chaine)
     End Sub
 
+    <Fact>
+    Public Sub TheBaseListLoginIsReadFromTheSettings()
+        ' No server answers there: the list stays empty, and its connection keeps the login of the settings.
+        Dim liste As claCollectionBasesSQLSERVER = Nothing
+        AvecReglages(GetType(claDataScript), Sub() liste = New claCollectionBasesSQLSERVER(New claInstanceSQLSERVER With {.NomServeur = "127.0.0.1,1"}, "ReflexClient_"),
+                     "DatabaseListUserId", "liste_essai", "DatabaseListPassword", "secret_liste")
+
+        Assert.Empty(liste.ListeBases)
+        Assert.Contains("User ID=liste_essai;Password=secret_liste;", CStr(GetType(claCollectionBasesSQLSERVER).GetProperty("Strconnexion", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(liste)))
+    End Sub
+
 End Class
