@@ -24,8 +24,8 @@ Public Class claDataERPProsper
             With _oDataConnection
                 .DataSourceName = p_DataSource
                 .DataBaseName = p_DataBase
-                .UserId = "Prosper"
-                .UserPassword = "Prosper"
+                .UserId = My.Settings.ProsperUserId
+                .UserPassword = My.Settings.ProsperPassword
             End With
 
             Try

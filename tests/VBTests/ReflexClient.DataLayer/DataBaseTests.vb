@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports ReflexClient.Common
 Imports ReflexClient.DataLayer
 
@@ -89,6 +90,17 @@ Public Class DataBaseTests
         Assert.Contains("ACCES_CRM", oLock.ErrorMsg)
         Assert.False(oLock.Lecture_Lock_Serveur(claDataLock.eTypeLock.ACCES_CRM))
         Assert.False(oLock.Suppression_Lock_Serveur(claDataLock.eTypeLock.ACCES_CRM))
+    End Sub
+
+    <Fact>
+    Public Sub TheProsperLoginIsReadFromTheSettings()
+        ' The ERP base is opened with the login of the part's settings.
+        Dim oErp As New claDataERPProsper(1)
+        AvecReglages(GetType(claDataERPProsper), Sub() GetType(claDataERPProsper).GetMethod("OpenConnection", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oErp, {"127.0.0.1,1", "prosper"}),
+                     "ProsperUserId", "prosper_essai", "ProsperPassword", "secret_prosper")
+
+        Dim oConnexion = CType(GetType(claDataERPProsper).GetField("_oDataConnection", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oErp), CalreVo.Data.claDataConnection)
+        Assert.Equal({"prosper_essai", "secret_prosper"}, {oConnexion.UserId, oConnexion.UserPassword})
     End Sub
 
 End Class
