@@ -82,15 +82,15 @@ Partial Public Class claAppSynchroCRM
         If Not Me.m_oReflexDbServeur.Initialize() Then
             _ErrorMsg = Me.m_oReflexDbServeur.ErrorMsg
             _oBag.AddTrace(String.Format("ERREUR SQL : {0}", Me.m_oReflexDbServeur.ErrorMsg), 1)
-            Me.m_oReflexDbServeur.Srv_Login = "SA"
-            Me.m_oReflexDbServeur.Srv_Password = "REFLEX"
+            Me.m_oReflexDbServeur.Srv_Login = My.Settings.ServerFallbackUserId
+            Me.m_oReflexDbServeur.Srv_Password = My.Settings.ServerFallbackPassword
             _oBag.AddTrace(String.Format("Connexion au serveur SQL {0} base {1} avec l'utilisateur {2} : Echec {3}", Me.m_oReflexDbServeur.Srv_Host, Me.m_oReflexDbServeur.Srv_DataBaseName, Me.m_oReflexDbServeur.Srv_Login, StrTimeOutCnx), 1)
 
             If Not Me.m_oReflexDbServeur.Initialize() Then
                 _ErrorMsg &= "ERREUR SQL : " & Me.m_oReflexDbServeur.ErrorMsg
                 _oBag.AddTrace(String.Format("ERREUR SQL : {0}", Me.m_oReflexDbServeur.ErrorMsg), 1)
-                Me.m_oReflexDbServeur.Srv_Login = "SA"
-                Me.m_oReflexDbServeur.Srv_Password = "REFLEX_2013"
+                Me.m_oReflexDbServeur.Srv_Login = My.Settings.ServerFallbackUserId
+                Me.m_oReflexDbServeur.Srv_Password = My.Settings.ServerFallbackPassword2
                 _oBag.AddTrace(String.Format("Connexion au serveur SQL {0} base {1} avec l'utilisateur {2} : Echec {3}", Me.m_oReflexDbServeur.Srv_Host, Me.m_oReflexDbServeur.Srv_DataBaseName, Me.m_oReflexDbServeur.Srv_Login, StrTimeOutCnx), 1)
 
                 If Not Me.m_oReflexDbServeur.Initialize() Then

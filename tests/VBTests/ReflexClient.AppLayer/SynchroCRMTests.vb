@@ -67,4 +67,20 @@ Public Class SynchroCRMTests
         Assert.Equal("Fin de session", l_Synchro.EtatProgression)
     End Sub
 
+    <Fact>
+    Public Sub TheServerFallbackLoginIsReadFromTheSettings()
+        ' No server answers: the configured login fails, then both fallback accounts of the part's
+        ' settings, and the last one tried stays on the base.
+        Dim l_Synchro As claAppSynchroCRM = Synchro()
+        Dim l_Base As New ReflexClient.DataLayer.claDataBaseServeur With {.Srv_Host = "localhost", .Srv_DataBaseName = "ReflexServeur",
+                                                                          .Srv_Login = "reflex", .Srv_Password = "reflex", .Srv_Connection_TimeOut = 1}
+        GetType(claAppSynchroCRM).GetField("m_oReflexDbServeur", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(l_Synchro, l_Base)
+        GetType(claAppRoot).GetField("_oBag", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(l_Synchro, New claBag(False))
+
+        AvecReglages(GetType(claAppSynchroCRM), Sub() Assert.False(CBool(Appeler(l_Synchro, "Connecter_Serveur"))),
+                     "ServerFallbackUserId", "sa_essai", "ServerFallbackPassword2", "secret_secours")
+
+        Assert.Equal({"sa_essai", "secret_secours"}, {l_Base.Srv_Login, l_Base.Srv_Password})
+    End Sub
+
 End Class
