@@ -371,8 +371,8 @@ Partial Public Class frmCubeConso
             .Moteur = "sql"
             .DataSourceName = p_DataSourceName
             .DataBaseName = p_DataBaseName
-            .Login = "user_reflexclient"
-            .Password = "<DB_PASSWORD>"
+            .Login = My.Settings.PasserelleUserId
+            .Password = My.Settings.PasserellePassword
         End With
 
         ' In batch mode no control or cursor is touched.

@@ -12,6 +12,24 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("user_reflexclient")>  _
+        Public ReadOnly Property PasserelleUserId() As String
+            Get
+                Return CType(Me("PasserelleUserId"),String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("<DB_PASSWORD>")>  _
+        Public ReadOnly Property PasserellePassword() As String
+            Get
+                Return CType(Me("PasserellePassword"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
