@@ -2930,8 +2930,8 @@ Public Class frmCubeMajAvance
         BaseInfo.Moteur = "sql"
         BaseInfo.DataSourceName = _Passerelle_Datasourcename
         BaseInfo.DataBaseName = _Passerelle_Databasename
-        BaseInfo.Login = "user_reflexclient"
-        BaseInfo.Password = "<PASSERELLE_PASSWORD>"
+        BaseInfo.Login = My.Settings.PasserelleUserId
+        BaseInfo.Password = My.Settings.PasserelleMajAvancePassword
 
         Creer_Objet_Base_Source(BaseInfo, _Passerelle_Id_Env)
 

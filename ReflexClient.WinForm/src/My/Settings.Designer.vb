@@ -30,6 +30,15 @@ Namespace My
                 Return CType(Me("PasserellePassword"),String)
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("<PASSERELLE_PASSWORD>")>  _
+        Public ReadOnly Property PasserelleMajAvancePassword() As String
+            Get
+                Return CType(Me("PasserelleMajAvancePassword"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
