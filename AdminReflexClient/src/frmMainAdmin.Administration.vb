@@ -147,7 +147,9 @@ Partial Public Class frmMainAdmin
         AddHandler _AppSynchro.ev_RafraichirFenetreProgression, AddressOf RafraichirFenetreSynchro
 
         ' The progress window and the model copies exist only in automatic mode. In other modes
-        ' only a failure is reported.
+        ' only a failure is reported. The caller's progress window (the demo base creation) is
+        ' given back once this one is closed.
+        Dim frmAppelant As frmSynchro = _frmSynchro
         If p_ModeExecution = _eModeExecution.Automatique Then
             _frmSynchro = New frmSynchro
 
@@ -181,6 +183,7 @@ Partial Public Class frmMainAdmin
         If p_ModeExecution = _eModeExecution.Automatique Then
             _frmSynchro.Close()
             _frmSynchro.Dispose()
+            _frmSynchro = frmAppelant
         End If
 
         ' This lets the closed progress window repaint away before a message box appears.
