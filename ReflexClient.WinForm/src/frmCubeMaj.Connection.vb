@@ -39,8 +39,8 @@ Partial Public Class frmCubeMaj
           .Moteur = "sql"
           .DataSourceName = txt_Datasourcename.BoxText
           .DataBaseName = txt_Databasename.BoxText
-          .Login = "user_reflexclient"
-          .Password = "<password>"
+          .Login = My.Settings.PasserelleUserId
+          .Password = My.Settings.PasserelleConsoPassword
 
         Case Else
           .Moteur = xMoteur
@@ -344,8 +344,8 @@ Partial Public Class frmCubeMaj
     xBaseInfo.Moteur = "sql"
     xBaseInfo.DataSourceName = _App_cube.Registre_ReadKey_Env("DataSourceName", "", False)
     xBaseInfo.DataBaseName = _App_cube.Registre_ReadKey_Env("DataBaseName", "atlas", False)
-    xBaseInfo.Login = "user_reflexclient"
-    xBaseInfo.Password = "<password>"
+    xBaseInfo.Login = My.Settings.PasserelleUserId
+    xBaseInfo.Password = My.Settings.PasserelleConsoPassword
 
     Connexion_Initialiser_Base_Source(xBaseInfo, 1)
 

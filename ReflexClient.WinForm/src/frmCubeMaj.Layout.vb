@@ -137,8 +137,8 @@ Partial Public Class frmCubeMaj
                     ' environment is set to -1.
                     txt_IdEnvERP.BoxText = "-1"
                 End If
-                txt_Login.BoxText = "user_reflexclient"
-                txt_Password.BoxText = "<password>"
+                txt_Login.BoxText = My.Settings.PasserelleUserId
+                txt_Password.BoxText = My.Settings.PasserelleConsoPassword
 
                 txt_Datasourcename.Focus()
 

@@ -39,6 +39,15 @@ Namespace My
                 Return CType(Me("PasserelleMajAvancePassword"),String)
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("<password>")>  _
+        Public ReadOnly Property PasserelleConsoPassword() As String
+            Get
+                Return CType(Me("PasserelleConsoPassword"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
