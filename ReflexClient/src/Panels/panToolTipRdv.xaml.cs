@@ -84,10 +84,10 @@ namespace ReflexClient.Panels
             //*******************************
             Localiser();
 
-            Charger();
-
             _oViewModel.Charger_Participant_User_Agenda = false;
             _oViewModel.Action_Afficher_ToolTip(p_args.Id_Selected);
+
+            Charger();
         }
 
         //*******************************
