@@ -524,6 +524,7 @@ public partial class viewListeModelesCube : viewBase
         if (documents.Count <= 0) return;
 
         bool retour = _ViewModel.Action_Charger_List_Docs(documents);
+        if (!retour) return;
 
         string message = String.Empty;
 
