@@ -514,7 +514,8 @@ namespace ReflexClient.Fenetres
 
         private void txt_Num_Port_VMC_PreviewTextInput(object sender, TextCompositionEventArgs e)
         {
-            e.Handled = !Controler_saisie_Num_port(((TextBox)sender).Text + e.Text);
+            int port;
+            e.Handled = !int.TryParse(((TextBox)sender).Text + e.Text, out port) || port > 65535;
         }
 
         /// <summary>
