@@ -213,10 +213,8 @@ namespace ReflexClient
 
         public void Positionner(Point p_Location)
         {
-            // Manual startup placement is forced only for the origin point. Any other location
-            // keeps the current WindowStartupLocation.
-            if (p_Location.X == 0 && p_Location.Y == 0)
-                this.WindowStartupLocation = WindowStartupLocation.Manual;
+            // Manual startup placement, so that Left and Top are kept when the window shows.
+            this.WindowStartupLocation = WindowStartupLocation.Manual;
             this.Left = p_Location.X;
             this.Top = p_Location.Y;
             // Marks the window so that on_Fenetre_Chargee reframes it on load.
