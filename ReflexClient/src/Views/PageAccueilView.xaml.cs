@@ -7,6 +7,7 @@ namespace ReflexClient.Views
 	{
 		public PageAccueilView()
 		{
+			InitializeComponent();
 		}
 	}
 }
