@@ -150,7 +150,7 @@ namespace ReflexClient.ViewModels
 			{
 				string strSQL = row_DetailRestriction.requete_sql;
 
-				SqlTools.addAnd(ref strSQL, _Model.filtre_avance);
+				SqlTools.addAnd(ref strSQL, StringTools.Retirer_Lignes_Commentaire(_Model.filtre_avance));
 
 				row_DetailRestriction.requete_sql = strSQL;
 			}
