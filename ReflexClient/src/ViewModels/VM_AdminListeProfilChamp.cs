@@ -276,7 +276,7 @@ namespace ReflexClient.ViewModels
 
             _Filtre_soundex = string.Empty;
 
-            string[] _Champ_Mot = new string[] { "Prenom_Nom" };
+            string[] _Champ_Mot = new string[] { "lib_champ" };
 
             SqlTools.addLikeMidFilter(ref _Filtre_soundex, p_oSoundex.Ref_Exactly, 
                                         _Champ_Mot);
