@@ -338,6 +338,7 @@ namespace ReflexClient.ViewModels
                         v_date_debut = DateTimeTools.GetFirstDayOfYear(v_date_base);
                         if (_Model.Doc.ConfigTableau.Exercice_Mois != 0)
                             v_date_debut = v_date_debut.AddMonths(_Model.Doc.ConfigTableau.Exercice_Mois);
+                        if (v_date_debut > v_date_base) v_date_debut = v_date_debut.AddYears(-1);
                         v_date_debut = v_date_debut.AddYears(v_Nb_Periodes);
                         break;
                     case 1: // Trimestres
@@ -366,6 +367,7 @@ namespace ReflexClient.ViewModels
                             v_date_debut = DateTimeTools.GetFirstDayOfYear(v_date_base);
                             if (_Model.Doc.ConfigTableau.Exercice_Mois != 0)
                                 v_date_debut = v_date_debut.AddMonths(_Model.Doc.ConfigTableau.Exercice_Mois);
+                            if (v_date_debut > v_date_base) v_date_debut = v_date_debut.AddYears(-1);
                             break;
                         case 1: // Trimestres
                             v_date_debut = DateTimeTools.GetFirstDayOfQuarter(v_date_base);
