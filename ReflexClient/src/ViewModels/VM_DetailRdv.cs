@@ -1294,7 +1294,7 @@ namespace ReflexClient.ViewModels
         private modelDetailRdvParticip m_Get_Itm_Particip_Email(string p_email)
         {
             string email = p_email.Trim().ToLower();
-            return this.Model.List_Particip.FirstOrDefault(p => p.Email == email);
+            return this.Model.List_Particip.FirstOrDefault(p => p.Email?.Trim().ToLower() == email);
         }
 
 
