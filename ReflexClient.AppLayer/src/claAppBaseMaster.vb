@@ -306,6 +306,8 @@ Sortie:
 
         End If
 
+        Return True
+
 Erreur:
 
         Return False
