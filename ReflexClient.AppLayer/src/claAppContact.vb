@@ -514,7 +514,7 @@ Partial Public Class claAppContact
         'Recherche libre par nom
         SqlTools.addLikeMidFilter(Filtre, p_oSoundex.Ref_Exactly, p_Nom_colonne_soundex)
         SqlTools.addLikeMidFilter(Filtre, p_oSoundex.Ref_Spelling, csCrmd_Contact_Prenom)
-        SqlTools.addLikeMidFilter(Filtre, p_oSoundex.Ref_Soundex, csCrmd_Contact_Prenom)
+        SqlTools.addLikeMidFilter(Filtre, p_oSoundex.Ref_Soundex, p_Nom_colonne_soundex)
         Return Filtre
     End Function
 
