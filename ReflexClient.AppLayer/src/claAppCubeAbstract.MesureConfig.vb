@@ -116,7 +116,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         Dim w_Rows As DataRow()
         Dim w_Where As String = ""
 
-        w_Where = p_dt.SchemaShortNameColumn.ColumnName + " like '{*}' or " + p_dt.SchemaLongNameColumn.ColumnName + " like '{*}'"
+        w_Where = p_dt.SchemaShortNameColumn.ColumnName + " like '*{*' or " + p_dt.SchemaLongNameColumn.ColumnName + " like '*{*'"
 
         w_Rows = p_dt.Select(w_Where)
         For Each w_NewRow In w_Rows
@@ -131,7 +131,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         Dim w_Rows As DataRow()
         Dim w_Where As String = ""
 
-        w_Where = p_dt.LongNameColumn.ColumnName + " like '{*}'"
+        w_Where = p_dt.LongNameColumn.ColumnName + " like '*{*'"
 
         w_Rows = p_dt.Select(w_Where)
         For Each w_NewRow In w_Rows
@@ -145,7 +145,7 @@ Partial Public MustInherit Class claAppCubeAbstract
         Dim w_Rows As DataRow()
         Dim w_Where As String = ""
 
-        w_Where = _dsCubeSchema.dtCubeGroupe.LongNameColumn.ColumnName + " like '{*}'"
+        w_Where = _dsCubeSchema.dtCubeGroupe.LongNameColumn.ColumnName + " like '*{*'"
 
         w_Rows = p_dt.Select(w_Where)
         For Each w_NewRow In w_Rows
