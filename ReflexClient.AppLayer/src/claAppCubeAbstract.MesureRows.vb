@@ -40,7 +40,7 @@ Partial Public MustInherit Class claAppCubeAbstract
                 ' Classement par numero de champ
                 rowGroupe.Index = CInt(Val(Rows(idx3).valeur))
 
-                rowGroupe.RacineCle = Rows(idx3).cle.Substring(0, Rows(idx3).cle.Length - 3)
+                rowGroupe.RacineCle = Rows(idx3).cle.Substring(0, Rows(idx3).cle.Length - 6)
 
                 ' Standard
                 rowGroupe.Standard = False
