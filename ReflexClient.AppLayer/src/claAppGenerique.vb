@@ -36,8 +36,8 @@ Public Class claAppGenerique
     Private Function Get_Next_Id_Local(ByVal ds As DataSet) As Integer
         Dim intId As Integer = 0
         For Each dr As DataRow In ds.Tables(0).Rows
-            If dr(claRefTableHelper.Champ_Id) > intId Then
-                intId = CType(dr(claRefTableHelper.Champ_Id), Integer)
+            If dr(0) > intId Then
+                intId = CType(dr(0), Integer)
             End If
         Next
 
