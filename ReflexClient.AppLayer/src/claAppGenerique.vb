@@ -36,7 +36,7 @@ Public Class claAppGenerique
     Private Function Get_Next_Id_Local(ByVal ds As DataSet) As Integer
         Dim intId As Integer = 0
         For Each dr As DataRow In ds.Tables(0).Rows
-            If dr(0) > intId Then
+            If dr.RowState <> DataRowState.Deleted AndAlso dr(0) > intId Then
                 intId = CType(dr(0), Integer)
             End If
         Next

@@ -27,4 +27,11 @@ Public Class AppGeneriqueTests
         Assert.Equal(8, Suivant(Liste()))
     End Sub
 
+    <Fact>
+    Public Sub DeletedRowIsSkipped()
+        Dim l_ds As DataSet = Liste()
+        l_ds.Tables(0).Rows(1).Delete()
+        Assert.Equal(4, Suivant(l_ds))
+    End Sub
+
 End Class
