@@ -483,7 +483,7 @@ Partial Public Class claAppGroupe
 
         If p_Texte_saisi.StartsWith("Id=") AndAlso p_Texte_saisi.Length > 1 Then
             l_Id = -1
-            If Not Integer.TryParse(p_Texte_saisi.Substring(1), l_Id) Then
+            If Not Integer.TryParse(p_Texte_saisi.Substring(3), l_Id) Then
                 l_Id = -1
             End If
             CalreVo.Kernel.SqlTools.addAnd(results, String.Format("", l_Id))
