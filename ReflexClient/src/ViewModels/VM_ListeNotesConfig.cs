@@ -152,7 +152,7 @@ namespace ReflexClient.ViewModels
 
                 v_date = DateTime.Now;
                 v_date_fin = DateTimeTools.DateToSQLServer(v_date.AddMonths(-v_horizon_max));
-                SqlTools.addAnd(ref p_filtre, " (DT_CREAT >=  " + v_date_fin + "  and  DT_CREAT <=  " + v_date_fin + " ) ");
+                SqlTools.addAnd(ref p_filtre, " DT_CREAT >= " + v_date_fin);
             }
 
 
