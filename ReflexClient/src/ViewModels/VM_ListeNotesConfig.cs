@@ -143,8 +143,8 @@ namespace ReflexClient.ViewModels
             {
                 v_date = DateTime.Now;
                 v_date_fin = DateTimeTools.DateToSQLServer(v_date.AddMonths(-v_horizon_min).AddDays(1));
-                SqlTools.addAnd(ref p_filtre, " DT_CREAT >= " + v_date_fin);
-                SqlTools.addAnd(ref p_filtre, " DT_CREAT >= " + v_date_fin);
+                SqlTools.addAnd(ref p_filtre, " DT_CREAT <= " + v_date_fin);
+                SqlTools.addAnd(ref p_filtre, " DT_CREAT <= " + v_date_fin);
             }
 
             if (v_horizon_max < 99)

@@ -40,9 +40,18 @@ namespace ReflexClient.Tests
         [Fact]
         public void TheNotesCreatedWithinTheMaximumHorizonAreKept()
         {
-            // upper step 6: notes of the last 3 months
+            // upper step 3: notes of the last 3 months
             var l_Vue = new DataView(Notes(1, 2, 6)) { RowFilter = Filtre(new modelListeNotesConfig { sld_horizon_creation_max = 3 }) };
             Assert.Equal(2, l_Vue.Count);
+        }
+
+        [Fact]
+        public void ARangeOfCreationHorizonsKeepsTheNotesCreatedWithinIt()
+        {
+            // steps 3 and 6: notes created between 12 and 3 months ago
+            var l_Vue = new DataView(Notes(1, 6, 18)) { RowFilter = Filtre(new modelListeNotesConfig { sld_horizon_creation_min = 3, sld_horizon_creation_max = 6 }) };
+            Assert.Equal(1, l_Vue.Count);
+            Assert.Equal(DateTime.Now.AddMonths(-6).ToString("yyyyMMdd", CultureInfo.InvariantCulture), l_Vue[0]["DT_CREAT"]);
         }
     }
 }
