@@ -158,7 +158,7 @@ namespace ReflexClient.ViewModels
 
             if (oMo.chk_pj_uniquement)
             {
-                SqlTools.addAnd(ref p_filtre, "ASC_PATH_FILE IS NULL");
+                SqlTools.addAnd(ref p_filtre, "ASC_PATH_FILE IS NOT NULL");
             }
 
         }

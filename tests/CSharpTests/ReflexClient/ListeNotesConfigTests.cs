@@ -53,5 +53,15 @@ namespace ReflexClient.Tests
             Assert.Equal(1, l_Vue.Count);
             Assert.Equal(DateTime.Now.AddMonths(-6).ToString("yyyyMMdd", CultureInfo.InvariantCulture), l_Vue[0]["DT_CREAT"]);
         }
+
+        [Fact]
+        public void AttachmentsOnlyKeepsTheNotesWithAnAttachment()
+        {
+            DataTable l_Table = Notes(1, 2);
+            l_Table.Rows[0]["ASC_PATH_FILE"] = "offre.pdf";
+            var l_Vue = new DataView(l_Table) { RowFilter = Filtre(new modelListeNotesConfig { sld_horizon_creation_max = 9, chk_pj_uniquement = true }) };
+            Assert.Equal(1, l_Vue.Count);
+            Assert.Equal("offre.pdf", l_Vue[0]["ASC_PATH_FILE"]);
+        }
     }
 }
