@@ -101,13 +101,13 @@ namespace ReflexClient.ViewModels
 
             if (false == lModel.chk_sans_echeance)
             {
-                SqlTools.addAnd(ref p_filtre, "xtgi.Date_Echeance<="
+                SqlTools.addAnd(ref p_filtre, "xtgi.Date_Echeance>"
                     + DateTimeTools.DateToSQLServer(Constantes.ctDATE_MIN));
             }
 
             if (false == lModel.chk_non_planifie)
             {
-                SqlTools.addAnd(ref p_filtre, "xtgi.Date_Echeance = '1900-01-01'");
+                SqlTools.addAnd(ref p_filtre, "xtgi.Date_Planification > '1900-01-01'");
             }
 
             if (lModel.id_type_tache > -1)
