@@ -219,8 +219,8 @@ namespace ReflexClient.ViewModels
          set
          {
             // ATTENTION : LA DATE PEUT ETRE REIMPOSEE SELON CE QUI A ETE SELECTIONNE DANS LE DROPDOWN VIEW TYPE
-            Rafraichir_Evenements_Selon_Filtres();
             SetProperty<DateTime>(ref _viewStartDate, value);
+            Rafraichir_Evenements_Selon_Filtres();
          }
       }
 
