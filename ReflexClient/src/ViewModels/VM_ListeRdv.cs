@@ -276,7 +276,7 @@ namespace ReflexClient.ViewModels
 			if (p_ChargerListeVide)
 			{
 				string strFiltre = _iAppListeParam.Filtre_DataBase;
-				SqlTools.addAnd(ref strFiltre, "ID_REF IS NOT NULL");
+				SqlTools.addAnd(ref strFiltre, "1=0");
 				_iAppListeParam.Filtre_DataBase = strFiltre;
 			}
 
