@@ -7,6 +7,7 @@ namespace ReflexClient.Tests
 {
     // Synchronisation timer (claRfxTimer): an immediate start asked while the worker of the
     // previous start still runs starts no second worker beside it.
+    [Collection("UserSettingsFolder")]
     public class RfxTimerTests
     {
         // No window runs the timer here: the worker's end is not posted back.
