@@ -173,7 +173,7 @@ namespace ReflexClient.DataLayer
 								{
 									strChampLabelAddCol = strChampCodeAddCol;
 								}
-								strColId = "Id_" + strChampLabelAddCol.Substring(strChampLabelAddCol.IndexOf("_"));
+								strColId = "Id_" + strChampLabelAddCol.Substring(strChampLabelAddCol.IndexOf("_") + 1);
 
 								if (string.IsNullOrEmpty(objCubeChampRow.TextNull.Trim()))
 								{
