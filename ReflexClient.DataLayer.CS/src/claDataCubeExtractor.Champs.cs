@@ -187,7 +187,7 @@ namespace ReflexClient.DataLayer
                     NomChamp_Custo = cheminComplet;
                   }
 
-                  strChampGlobal = "[" + NomChamp_Custo.Substring(NomChamp_Custo.IndexOf("."));
+                  strChampGlobal = "[" + NomChamp_Custo.Substring(NomChamp_Custo.IndexOf(".") + 1) + "]";
 
                   // SELECT
                   if ((!string.IsNullOrEmpty(dtChampsRow.Cube_SQLSelect.Trim())))
