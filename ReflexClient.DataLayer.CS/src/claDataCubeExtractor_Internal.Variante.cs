@@ -201,7 +201,7 @@ namespace ReflexClient.DataLayer
             k = p_ChaineSQL.IndexOf("%#");
             while (k > 0)
             {
-                iend = p_ChaineSQL.IndexOf("%", k);
+                iend = p_ChaineSQL.IndexOf("%", k + 1);
                 if ((iend > 0))
                 {
                     motcle = p_ChaineSQL.Substring(k, iend - k + 1);
