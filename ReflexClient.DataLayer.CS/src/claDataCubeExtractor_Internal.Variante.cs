@@ -199,7 +199,7 @@ namespace ReflexClient.DataLayer
             string motcle = null;
 
             k = p_ChaineSQL.IndexOf("%#");
-            while (k > 0)
+            while (k >= 0)
             {
                 iend = p_ChaineSQL.IndexOf("%", k + 1);
                 if ((iend > 0))
