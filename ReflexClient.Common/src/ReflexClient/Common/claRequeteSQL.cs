@@ -161,13 +161,19 @@ namespace ReflexClient.Common
             {
                 n_Command = "Select count(*) from " + p_SchemaTable.Nom_Table + " " + p_SchemaTable.Alias_Table + " ";
                 n_Command += n_Join;
-                n_Command += " where " + n_Where;
+                if (!string.IsNullOrWhiteSpace(n_Where))
+                {
+                    n_Command += " where " + n_Where;
+                }
                 return;
             }
 
             n_Command = "Select " + n_Select + " from " + p_SchemaTable.Nom_Table + " " + p_SchemaTable.Alias_Table + " ";
             n_Command += n_Join;
-            n_Command += " where " + n_Where;
+            if (!string.IsNullOrWhiteSpace(n_Where))
+            {
+                n_Command += " where " + n_Where;
+            }
             if (p_Avec_GroupBy)
             {
                 n_Command += " Group by " + n_GroupBy;
