@@ -74,7 +74,7 @@ namespace ReflexClient.AppLayer
             dt_Groupes.Rows.Add(drGroupeBase);
 
             _oMetaConfigRdv.ListeParam_Get_table_Groupes(ref dt_Groupes, "", "ARDV");
-            position = (int)dt_Groupes.Compute("", "");
+            position = (int)dt_Groupes.Compute("MAX(Position)", "");
 
             drGroupeBase = dt_Groupes.NewdtListeGroupeRow();
             drGroupeBase.GroupName = "";
