@@ -12,7 +12,7 @@ namespace ReflexClient.AppLayer
         public claAppListeParamSocietes(Common.claBag p_oBag, ClaAppLayer p_oBaseCliente) : base(p_oBag, p_oBaseCliente)
         {
             _oAppMeta = new claAppMeta(_oBag, eSchemaTable.SOCIETE);
-            _Nom_Fichier = @"Param\Param_Listes_Societes.xml";
+            _Nom_Fichier = @"Param\Param_Listes_Societes";
             _oAppMeta_Config = new claAppMetaConfig(_oBag, _Id_env, eSchemaTable.SOCIETE);
         }
 
