@@ -7,7 +7,7 @@ namespace ReflexClient.AppLayer
 	{
 		public claAppListeParamAbsences(claBag p_oBag, ClaAppLayer p_oBaseCliente) : base(p_oBag, p_oBaseCliente)
 		{
-			_Nom_Fichier = "ListesConfig.xml";
+			_Nom_Fichier = "ListesConfig";
 		}
 
 		public override void Initialiser()

@@ -7,7 +7,7 @@ namespace ReflexClient.AppLayer
 	{
 		public claAppListeParamAnnonces(claBag p_oBag, ClaAppLayer p_oBaseCliente) : base(p_oBag, p_oBaseCliente)
 		{
-			_Nom_Fichier = "ListesAnnonces.xml";
+			_Nom_Fichier = "ListesAnnonces";
 		}
 
 		public override void Initialiser()

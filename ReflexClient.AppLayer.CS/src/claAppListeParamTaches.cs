@@ -18,7 +18,7 @@ namespace ReflexClient.AppLayer
         {
             _oAppMeta_Config = new claAppMetaConfig(_oBag, _Id_env, eSchemaTable.TACHE);
             _oAppMeta_Config_Servitudes = new claAppMetaConfig(_oBag, _Id_env, eSchemaTable.TACHE_SERVITUDE);
-            _Nom_Fichier = @"Param\Param_Listes_Taches.xml";
+            _Nom_Fichier = @"Param\Param_Listes_Taches";
         }
 
         public override void Initialiser()

@@ -121,6 +121,24 @@ namespace ReflexClient.Tests
         }
 
         [Fact]
+        public void TheAbsenceListReadsItsConfigurationFileInTheUsersLanguage()
+        {
+            Directory.CreateDirectory(_Config);
+            string l_Fichier = Path.Combine(_Config, "ListesConfigfr.xml");
+            Config(("titre", true, 1, "Info_bulle")).WriteXml(l_Fichier);
+            try
+            {
+                claAppListeParamAbsences l_Liste = new claAppListeParamAbsences(_Bag, null);
+                l_Liste.Initialiser();
+                Assert.NotNull(l_Liste.dsListeConfig.dtListeChamp.FindByFieldName("titre"));
+            }
+            finally
+            {
+                File.Delete(l_Fichier);
+            }
+        }
+
+        [Fact]
         public void TheShownFieldsAreReadBackFromTheConfigurationAndAChangeIsReported()
         {
             claAppListeParamGroupes l_Liste = new claAppListeParamGroupes(_Bag, null);
