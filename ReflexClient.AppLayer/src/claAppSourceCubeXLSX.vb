@@ -249,7 +249,7 @@ Partial Public Class claAppSourceCubeXLSX
 		End Try
 
 		If String.IsNullOrWhiteSpace(s) Then
-			s = "null"
+			s = String.Empty
 		End If
 
 		If s.Length > maxlength AndAlso maxlength > 0 Then Call f_Generer_Exception(Loc.GetText(Asy.IdRes, cst_ValeurPlusLongueQueTailleChamp, cst_ValeurPlusLongueQueTailleChamp, s, CStr(maxlength)))

@@ -60,6 +60,7 @@ Public Class CubeSourceImportTests
         t.Columns.Add("montant", GetType(Decimal))
         t.Columns.Add("date_piece", GetType(Date))
         t.Columns.Add("actif", GetType(Boolean))
+        t.Columns.Add("region", GetType(String)).MaxLength = 3
         For i As Integer = 1 To 100
             t.Columns.Add("VAL" & i.ToString("00"), GetType(Decimal))
         Next
@@ -113,6 +114,21 @@ Public Class CubeSourceImportTests
             wb.SaveAs(l_Chemin)
         End Using
         VerifierVentes(Importer(New claAppSourceCubeXLSX(_Bag, _Fichier, True), l_Chemin))
+    End Sub
+
+    <Fact>
+    Public Sub BlankXlsxCellOfATextColumnIsLoadedEmpty()
+        Dim l_Chemin As String = Path.Combine(_Dossier, "regions.xlsx")
+        Using wb As New XLWorkbook
+            Dim ws = wb.Worksheets.Add(NomTable)
+            ws.Cell(1, 1).Value = "id_bag" : ws.Cell(1, 2).Value = "code" : ws.Cell(1, 3).Value = "region"
+            ws.Cell(2, 1).Value = "B1" : ws.Cell(2, 2).Value = "C001"
+            ws.Cell(3, 1).Value = "B1" : ws.Cell(3, 2).Value = "C002" : ws.Cell(3, 3).Value = "IDF"
+            wb.SaveAs(l_Chemin)
+        End Using
+        Dim t As DataTable = Importer(New claAppSourceCubeXLSX(_Bag, _Fichier, True), l_Chemin)
+        Assert.Equal("", t.Rows.Find({0, "B1", "C001"})("region"))
+        Assert.Equal("IDF", t.Rows.Find({0, "B1", "C002"})("region"))
     End Sub
 
     <Fact>
