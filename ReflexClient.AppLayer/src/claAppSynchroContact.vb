@@ -915,21 +915,22 @@ Partial Public Class claAppSynchroContact
     ''' <summary>
     ''' Liste de colonnes obligatoires dans le dataset lié au document.
     ''' </summary>
-    Private Shared s_colsObligatoires As String() = New String() {"_ID ",
-    "CONTACT_1 ",
-    "CONTACT_2 ",
-    "CONTACT_3 ",
-    "PRENOM ",
-    "FAX_PERSO ",
-    "FAX_PRO ",
-    "TELEGRAPHE ",
-    "TELEX ",
-    "ADR_POSTE ",
-    "TEL_PRO ",
-    "TEL_PERSO ",
-    "REPONDRE_A ",
-    "TITRE ",
-    "INITIALES "
+    Private Shared s_colsObligatoires As String() = New String() {"ID_CONTACT",
+    "UID_SYNC",
+    "DATE_MODIF",
+    "DATE_SYNC",
+    "NOM",
+    "PRENOM",
+    "EMAIL_PERSO",
+    "EMAIL_PRO",
+    "FONCTION",
+    "TEL_PRINCIPAL",
+    "TEL_PRO",
+    "TEL_PERSO",
+    "TEL_CELLULAIRE",
+    "TEL_AUTRE",
+    "FAX_PRO",
+    "SOCIETE"
     }
 
     ''' <summary>
