@@ -102,10 +102,11 @@ Public Class claAppXmldoc
         If ds.Tables(0).Columns.Contains(Consts_col_Xmldoc.G_B_EXIST_DOC) AndAlso
             ds.Tables(0).Columns.Contains(Consts_col_Xmldoc.G_COL_ID_ETAT) AndAlso
             ds.Tables(0).Columns.Contains(Consts_col_Xmldoc.G_COL_STR_ICONE_ETAT) AndAlso
-            ds.Tables(0).Columns.Contains(Consts_col_Xmldoc.G_COL_URGENT) Then
+            ds.Tables(0).Columns.Contains(Consts_col_Xmldoc.G_COL_URGENT) AndAlso
+            ds.Tables(0).Columns.Contains("Imgetat_selection") Then
 
             'ajout de la colonne dans le dataset
-            VARimgstate = New DataColumn("IMG_ETAT", Type.GetType("DevExpress.XtraEditors.Controls.ImageComboBoxItem"))
+            VARimgstate = New DataColumn("IMG_ETAT", Type.GetType("System.String"))
             VARimgstate.Expression = "IIF(ETAT_DOC> 0, Imgetat_selection , Imgetat )"
 
             ds.Tables(0).Columns.Add(VARimgstate)
