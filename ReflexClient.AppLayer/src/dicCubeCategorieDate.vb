@@ -280,13 +280,13 @@ Public Class dicCubeCategorieDate
         oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_113", "Travail fourni")
         Add(sCode, oValue)
 
-        sCode = "Id_116"
+        sCode = "ID_116"
         oValue = New claCubeCategorieDate
         oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_117", "Contacts Connexes")
         oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_117", "Contacts Connexes")
         Add(sCode, oValue)
 
-        sCode = "Id_118"
+        sCode = "ID_118"
         oValue = New claCubeCategorieDate
         oValue.Libelle_Civil = Loc.GetText(Asy.IdRes, "id_119", "Habilitations")
         oValue.Libelle_Exercice = Loc.GetText(Asy.IdRes, "id_119", "Habilitations")
