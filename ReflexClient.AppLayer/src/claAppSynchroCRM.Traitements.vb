@@ -109,7 +109,7 @@ Partial Public Class claAppSynchroCRM
 
         Dim Row As dsTraitement0.crmx_traitementRow
         For Each Row In l_dsTraitement.crmx_traitement.Rows
-            If Row.code_traitement.StartsWith("BC_") Then
+            If Row.code_traitement.StartsWith("RJ_") Then
                 If ExecuterDOC_RUN(Row.code_traitement) Then
                 Else
                     Return False
@@ -165,13 +165,13 @@ Partial Public Class claAppSynchroCRM
     End Function
     Private Function ExecuterDOC_RUN(p_code_traitement As String) As Boolean
         Dim l_BC_manuel As Boolean
-        If p_code_traitement.StartsWith("DOC_") Then
+        If p_code_traitement.StartsWith("RJ_") Then
             l_BC_manuel = True
         Else
             l_BC_manuel = False
         End If
         If l_BC_manuel = False Then
-            _ErrorMsg = "L'exécution de ce traitement DOC_ n'est pas autorisée : " & p_code_traitement
+            _ErrorMsg = "L'exécution de ce traitement RJ_ n'est pas autorisée : " & p_code_traitement
             Return False
         End If
 
