@@ -754,7 +754,7 @@ Public Class claAppSociete
     ' Trace les modifications puis met à jour la société en base.
     Private Function Update_Detail_Societe_Trace(ByVal ds As dsSociete0, ByVal p_Id_Societe As Integer) As Boolean
 
-        If _AppModif.Extract_Changes(ds, eSchemaTable.crmd_societe, p_Id_Societe, CrmdSociete.Col.lib_societe.Name, "") = False Then
+        If _AppModif.Extract_Changes(ds, eSchemaTable.crmd_societe, p_Id_Societe, ds.crmd_societe.TableName, "") = False Then
             _ErrorMsg = _AppModif.ErrorMsg
             Return False
         End If
