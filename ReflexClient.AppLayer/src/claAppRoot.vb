@@ -52,7 +52,7 @@ Public MustInherit Class claAppRoot
   ''' </summary>
   Protected Function f_Dump_Dataset(ByVal ds As DataSet, ByVal p_Name As String) As String
 
-    Dim nomDump As String = "\" & p_Name
+    Dim nomDump As String = p_Name
     Dim rtn As String
 
     'Effacer les tous les dumps précédent de ce dataset
