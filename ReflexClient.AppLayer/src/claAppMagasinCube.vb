@@ -145,7 +145,7 @@ Public Class claAppMagasinCube
             Exit Sub
         End If
 
-        If p_FieldName = "Date" Then
+        If p_FieldName = "date" Then
             'OK 
         Else
             Dim myCubeChamp = _AppExternal.AppCube.dsCubeSchema.dtCubeChamp.FindByFieldName(p_FieldName)
