@@ -691,7 +691,7 @@ Partial Public Class claAppModif
 
                 End If
 
-                Dim oTable As DataTable = ds.Tables(0)
+                Dim oTable As DataTable = ds.Tables(p_id_table.ToString)
 
                 For Each colonne As DataColumn In oTable.Columns
                     Dim l_id_column As Int32 = CType(colonne.ExtendedProperties(DmColonne.I_PROP_IDCOLONNE), Int32)
