@@ -835,7 +835,7 @@ Public Class claAppProfil
         Dim _Rows As dsProfil1.crmp_profil_champRow()
         Dim _Filter As String
 
-        _Filter = String.Format("not (id_type_relation = 0 and id_table = {0} and num_champ = {1})", p_id_table, p_num_champ)
+        _Filter = String.Format("id_type_relation = 0 and id_table = {0} and num_champ = {1}", p_id_table, p_num_champ)
 
         _Rows = _dsProfil.crmp_profil_champ.Select(_Filter, "", DataViewRowState.CurrentRows)
 
