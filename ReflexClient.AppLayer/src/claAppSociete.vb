@@ -1101,7 +1101,7 @@ Public Class claAppSociete
         Dim sw_filtre As String = String.Empty
         Dim i_Num_Id As Integer
 
-        If p_Texte_saisi.StartsWith("#") AndAlso p_Texte_saisi.Length > 2 Then
+        If p_Texte_saisi.StartsWith("#") AndAlso p_Texte_saisi.Length > 2 AndAlso Not Integer.TryParse(p_Texte_saisi.Substring(1), i_Num_Id) Then
             SqlTools.addAnd(sw_filtre, String.Format(" upper(soundex) LIKE '%{0}%'", p_Texte_saisi.Substring(2).ToUpper.Replace("'", "''")))
 
         ElseIf p_Texte_saisi.StartsWith("#") AndAlso p_Texte_saisi.Length > 1 Then
