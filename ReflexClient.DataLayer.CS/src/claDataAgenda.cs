@@ -67,12 +67,12 @@ namespace ReflexClient.DataLayer
 
             f_Raz_Result ();
 
-            oCommand.CommandText = "DELETE FROM " + _oSchemaTable.Nom_Table + "ColSync";
+            oCommand.CommandText = "DELETE FROM " + _oSchemaTable.Nom_Table + "ColSync WHERE";
 
             if (m_merge)
-                oCommand.CommandText += " WHERE COLLEC_r_db2_origine=";
+                oCommand.CommandText += string.Format (" COLLEC_r_db2_origine={0} AND", _Id_env);
 
-            oCommand.CommandText += string.Format (" AND {0}={1}", _oSchemaTable.Col_Cle, p_id_enreg);
+            oCommand.CommandText += string.Format (" {0}={1}", _oSchemaTable.Col_Cle, p_id_enreg);
 
             if (oCommand.ExecuteNonQuery() == false)
                 f_Throw_Error (oCommand.ErrorMsg, oCommand.CommandText, MethodInfo.GetCurrentMethod ().Name, p_id_enreg.ToString ());
