@@ -157,9 +157,7 @@ namespace ReflexClient.DataLayer
             // Mettre à jour la table historique des synchronisations réalisées sur l'agenda
             da2.SelectText = string.Format("SELECT id_user, gfo_dernier_horodate_agenda, "
                 + " '' AS libelle_agenda "
-                + " FROM crmv_user WHERE id_user={0}", v_Table_Absence)
-                + " AND date_fin >= " + v_date_debut_SQL
-                + " AND date_debut <= " + v_date_fin_SQL;
+                + " FROM crmv_user WHERE id_user={0}", _Id_User);
             da2.AddTableMappings(ds.dtEvtSynchronise.TableName);
             if (!da2.Fill(ds))
                 f_Throw_Error(da2.ErrorMsg, da2.SelectText, MethodBase.GetCurrentMethod().Name, "");
