@@ -495,7 +495,7 @@ namespace ReflexClient.DataLayer
             claDataCommand _ocmd;
             f_Raz_Result();
             _ocmd = _oDataObjectProvider.NewDataCommand();
-            _ocmd.CommandText = "Update " + _NomTableBase + " Set " + p_nom_colonne + "=" + p_valeur + "  From " + _NomTableBase + " With (paramno)  WHERE ";
+            _ocmd.CommandText = "Update " + _NomTableBase + " Set " + p_nom_colonne + "=" + p_valeur + "  From " + _NomTableBase + "  WHERE ";
 
             if (p_valeur.ToLower().Contains("setnull"))
                         p_condition = p_condition.Trim();             //--> p_condition peut avoir des blancs ou $Distinct
