@@ -463,7 +463,7 @@ namespace ReflexClient.DataLayer
             }
 
 
-            _Result_Count = (int)oCommand.Result;
+            _Result_Count = oCommand.NotFound ? 0 : (int)oCommand.Result;
 
             return true;
         }
