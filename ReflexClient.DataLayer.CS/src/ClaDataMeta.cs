@@ -41,8 +41,9 @@ namespace ReflexClient.DataLayer
 		{
 			_Adapter_Detail = _oDataObjectProvider.NewDataAdapter();
 			_Adapter_Detail.AddTableMappings("VUE_CRMD_META_DATA");
+			_Adapter_Detail.AddSelectParameter("RID", "RID", eDataType.Integer);
 			_Adapter_Detail.AddSelectParameter("ID_ENV", "ID_ENV", eDataType.Tinyint);
-			_Adapter_Detail.SelectText = "select * from VUE_CRMD_META_DATA where RID = ? and ID_ENV = ?";
+			_Adapter_Detail.SelectText = "select * from VUE_CRMD_META_DATA where RID = @rid and ID_ENV = @id_env";
 
 			_Adapter_Detail.AddWriteParameter("rid", "id_meta_data", eDataType.Integer);
 
@@ -91,7 +92,8 @@ namespace ReflexClient.DataLayer
 		{
 			f_Raz_Result();
 
-			_Adapter_Detail.set_SelectParameters("RID", p_id_meta_data);
+			_Adapter_Detail.set_SelectParameters("rid", p_id_meta_data);
+			_Adapter_Detail.set_SelectParameters("id_env", _Id_env);
 
 			if(!_Adapter_Detail.Fill(ds))
 			{
