@@ -423,6 +423,7 @@ namespace ReflexClient.DataLayer
             claDataCommand oCommand = null;
 
             f_Raz_Result();
+            _Result_Id = 0;
 
             oCommand = _oDataObjectProvider.NewDataCommand();
             oCommand.CommandText = "SELECT TOP 1 id_contact FROM crmd_contact WHERE UPPER(nom) = "+_oDataObjectProvider.SQLvalue_String(p_Nom.ToUpper())+" and id_env ="+_Id_env+" and annule = 0 order by date_modif desc";
