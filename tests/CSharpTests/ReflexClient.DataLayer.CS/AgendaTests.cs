@@ -11,13 +11,7 @@ namespace ReflexClient.Tests.DataLayer
         [Fact]
         public void ResettingTheSyncColumnsDeletesTheRowsOfTheRecord()
         {
-            // A server base whose connection is built from its settings; no server answers on localhost.
-            var oBase = new claDataBaseServeur
-            {
-                Srv_Host = "localhost", Srv_DataBaseName = "ReflexServeur", Srv_Login = "reflex", Srv_Password = "reflex",
-                Srv_Connection_TimeOut = 2
-            };
-            Assert.False(oBase.Initialize());
+            var oBase = CubeExtractorTests.BaseSansServeur();
             oBase.Schema.Tables[eSchemaTable.crmd_absence] = new claSchemaTable { Nom_Table = "crmd_absence", Col_Cle = "id_absence" };
             oBase.Schema.Tables[eSchemaTable.AGENDA_MergeClientMod] = new claSchemaTable { Nom_Table = "AGENDA_MergeClientMod", Col_Cle = "id_enreg" };
 

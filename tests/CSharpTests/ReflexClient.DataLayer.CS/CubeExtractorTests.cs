@@ -11,7 +11,7 @@ namespace ReflexClient.Tests.DataLayer
     public class CubeExtractorTests
     {
         // A server base whose connection is built from its settings; no server answers on localhost.
-        private static claDataBaseServeur BaseSansServeur()
+        internal static claDataBaseServeur BaseSansServeur()
         {
             var oBase = new claDataBaseServeur
             {

@@ -12,13 +12,7 @@ namespace ReflexClient.Tests.DataLayer
         [Fact]
         public void ConfigurableColumnUpdateSendsAPlainUpdateOfTheCubeTable()
         {
-            // A server base whose connection is built from its settings; no server answers on localhost.
-            var oBase = new claDataBaseServeur
-            {
-                Srv_Host = "localhost", Srv_DataBaseName = "ReflexServeur", Srv_Login = "reflex", Srv_Password = "reflex",
-                Srv_Connection_TimeOut = 2
-            };
-            Assert.False(oBase.Initialize());
+            var oBase = CubeExtractorTests.BaseSansServeur();
             var ds = new dsCubeSchema();
             var info = ds.dtCubeInfo.NewdtCubeInfoRow();
             foreach (DataColumn c in ds.dtCubeInfo.Columns)

@@ -10,13 +10,7 @@ namespace ReflexClient.Tests.DataLayer
         [Fact]
         public void DetailFillByIdBindsTheIdAndReportsTheServerError()
         {
-            // A server base whose connection is built from its settings; no server answers on localhost.
-            var oBase = new claDataBaseServeur
-            {
-                Srv_Host = "localhost", Srv_DataBaseName = "ReflexServeur", Srv_Login = "reflex", Srv_Password = "reflex",
-                Srv_Connection_TimeOut = 2
-            };
-            Assert.False(oBase.Initialize());
+            var oBase = CubeExtractorTests.BaseSansServeur();
             var oMeta = new claDataMeta(3, eSchemaTable.crmd_contact, oBase);
 
             Assert.False(oMeta.Fill_Detail_Meta_Data_ById(new dsMetaData0(), 12));
