@@ -93,11 +93,11 @@ Partial Public Class claDataCubeExtractor
                                 oCubeChampBoolRow = _oSchemaCube.dtCubeChamp.FindByFieldName(oCubeChampRow.BoolFieldName)
                                 If Not oCubeChampBoolRow Is Nothing Then
                                     If Not String.IsNullOrEmpty(oCubeChampBoolRow.List_SQLSelect.Trim) Then
-                                        _SelectText += oCubeChampRow.FieldName + " = CASE " + oCubeChampBoolRow.List_SQLSelect + " WHEN 1 THEN " + oCubeChampRow.TextTrue + " WHEN 0 THEN " + oCubeChampRow.TextFalse + " END,"
+                                        _SelectText += oCubeChampRow.FieldName + " = CASE " + oCubeChampBoolRow.List_SQLSelect + " WHEN 1 THEN '" + oCubeChampRow.TextTrue.Replace("'", "''") + "' WHEN 0 THEN '" + oCubeChampRow.TextFalse.Replace("'", "''") + "' END,"
                                     ElseIf Not String.IsNullOrEmpty(oCubeChampBoolRow.Cube_SQLSelect.Trim) Then
-                                        _SelectText += oCubeChampRow.FieldName + " = CASE " + oCubeChampBoolRow.Cube_SQLSelect + " WHEN 1 THEN " + oCubeChampRow.TextTrue + " WHEN 0 THEN " + oCubeChampRow.TextFalse + " END,"
+                                        _SelectText += oCubeChampRow.FieldName + " = CASE " + oCubeChampBoolRow.Cube_SQLSelect + " WHEN 1 THEN '" + oCubeChampRow.TextTrue.Replace("'", "''") + "' WHEN 0 THEN '" + oCubeChampRow.TextFalse.Replace("'", "''") + "' END,"
                                     Else
-                                        _SelectText += oCubeChampRow.FieldName + " = CASE " + strAlias + "." + oCubeChampRow.BoolFieldName + " WHEN 1 THEN " + oCubeChampRow.TextTrue + " WHEN 0 THEN " + oCubeChampRow.TextFalse + " END,"
+                                        _SelectText += oCubeChampRow.FieldName + " = CASE " + strAlias + "." + oCubeChampRow.BoolFieldName + " WHEN 1 THEN '" + oCubeChampRow.TextTrue.Replace("'", "''") + "' WHEN 0 THEN '" + oCubeChampRow.TextFalse.Replace("'", "''") + "' END,"
                                     End If
 
                                 End If
