@@ -146,7 +146,7 @@ Partial Public Class claDataCubeExtractor
                         dtSource.HS_SQLSelect = String.Format("{0}.del_Libelle as AxeCalque{0}", iaxe, gstrServerFieldSysDateBD)
                         dtSource.HS_SQLGroupBy = String.Format("{0}.del_Libelle", iaxe)
                     End If
-                    mCubeReq = mCubeReq & String.Format(", aCalque{0}", iaxe)
+                    mCubeReq = mCubeReq & String.Format(", AxeCalque{0}", iaxe)
                 End If
             ElseIf mCubeArtifFieldInSelect.Contains("Axe" & iaxe) OrElse mCubeArtifFieldInSelect.Contains("AxeCalque" & iaxe) Then
                 mCubeReq = mCubeReq & String.Format(", Axe{0}", iaxe)
