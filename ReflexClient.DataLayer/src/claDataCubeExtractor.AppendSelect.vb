@@ -114,7 +114,7 @@ Partial Public Class claDataCubeExtractor
                                         m_claSchemaBase.Get_PrimaryKeyTable(m_dtCubeChampRow.DisplayTableId, IsPrimaryKey)
                                     End If
                                     If IsPrimaryKey Then
-                                        m_FuncJoin &= " " & nomAlias & ".DateDeleteRecord IS NULL "
+                                        m_FuncJoin &= " AND " & nomAlias & ".DateDeleteRecord IS NULL "
                                     Else
                                         m_FuncJoin &= " AND 1=1 "
                                     End If
