@@ -193,7 +193,7 @@ Partial Public Class claDataCubeExtractor
 
         IndiceDeb = FilterWhere.IndexOf(Signe_Dollar)
         While IndiceDeb > -1
-            IndiceFin = FilterWhere.IndexOf(Signe_Dollar, IndiceDeb)
+            IndiceFin = FilterWhere.IndexOf(Signe_Dollar, IndiceDeb + 1)
 
             If IndiceFin > IndiceDeb + 1 Then
                 NomChampsZERP = FilterWhere.Substring(IndiceDeb + 1, (IndiceFin - IndiceDeb - 1))
