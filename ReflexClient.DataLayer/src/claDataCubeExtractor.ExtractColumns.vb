@@ -319,11 +319,11 @@ Partial Public Class claDataCubeExtractor
                             End If
 
                             If Not String.IsNullOrEmpty(dtRow.Cube_SQLSelect.Trim) Then
-                                Me._selectSQL &= ", " & dtRow.Cube_SQLSelect & " & " & sKey & "." & dtRow.BoolFieldName & " & " & dtRow.Cube_SQLSelect & " & " & dtRow.TextTrue & " & " & dtRow.TextFalse & cProjectInfos.sAutoCrLf
-                                Me._groupBySQL &= ", " & dtRow.Cube_SQLSelect & " & " & dtRow.Cube_SQLSelect & cProjectInfos.sAutoCrLf
+                                Me._selectSQL &= ", CASE WHEN " & dtRow.Cube_SQLSelect & " = 1 THEN '" & dtRow.TextTrue.Replace("'", "''") & "' ELSE '" & dtRow.TextFalse.Replace("'", "''") & "' END As [" & sKey & "]" & cProjectInfos.sAutoCrLf
+                                Me._groupBySQL &= ", " & dtRow.Cube_SQLSelect & cProjectInfos.sAutoCrLf
                             Else
-                                Me._selectSQL &= ", " & sKey & " & " & sKey & "." & dtRow.BoolFieldName & " & " & sAliasTablePrincipale & "." & sKey & " & " & dtRow.TextTrue & " & " & dtRow.TextFalse & cProjectInfos.sAutoCrLf
-                                Me._groupBySQL &= ", " & sKey & " & " & sKey & cProjectInfos.sAutoCrLf
+                                Me._selectSQL &= ", CASE WHEN " & sAliasTablePrincipale & "." & dtRow.BoolFieldName & " = 1 THEN '" & dtRow.TextTrue.Replace("'", "''") & "' ELSE '" & dtRow.TextFalse.Replace("'", "''") & "' END As [" & sKey & "]" & cProjectInfos.sAutoCrLf
+                                Me._groupBySQL &= ", " & sAliasTablePrincipale & "." & dtRow.BoolFieldName & cProjectInfos.sAutoCrLf
                             End If
 
                         Case Else
