@@ -35,7 +35,7 @@ Partial Public Class claDataCubeDateFactory
         f_TextNull_AxeTemporel = ""
         f_CStrCriteresDate = New claStrCriteresDate
         f_regex = New Regex(
-            "(?<aggr>\(@.*\))[T]\((?<champ>.*)[,](?<periode>day|week|month|quarter|year)[,](?<dec>[-]?\d+)[,]?(?<ref>\d+)?\)"
+            "(?<aggr>\(@.*\))[T]\((?<champ>.*)[,](?<periode>day|week|month|quarter|year)[,](?<dec>[-]?\d+)[,]?(?<ref>\d+)?\)", RegexOptions.IgnoreCase
         )
         f_DataProvider = New CalreVo.Data.claDataObjectProvider(p_Base.Cnx)
     End Sub
@@ -516,7 +516,7 @@ Partial Public Class claDataCubeDateFactory
             _valoRef = 0
         End If
 
-        _period = getPeriodRef(_ReponseMatch.Groups(5).ToString)
+        _period = getPeriodRef(_ReponseMatch.Groups("periode").ToString.ToLower)
     End Sub
 
     Private Function ValeurNumeriqueSQL(ByVal p_Valeur As String) As String
