@@ -506,13 +506,13 @@ Partial Public Class claDataCubeDateFactory
 
         VtoString = _ReponseMatch.Groups(1).ToString
 
-        If Not (Integer.TryParse(_ReponseMatch.Groups(2).ToString, valoDecay)) Then
+        If Not (Integer.TryParse(_ReponseMatch.Groups("dec").ToString, valoDecay)) Then
             valoDecay = 0
         End If
 
         _ReponseMatch.Groups(3).ToString()
 
-        If Not Integer.TryParse(_ReponseMatch.Groups(4).ToString, _valoRef) Then
+        If Not Integer.TryParse(_ReponseMatch.Groups("ref").ToString, _valoRef) Then
             _valoRef = 0
         End If
 
