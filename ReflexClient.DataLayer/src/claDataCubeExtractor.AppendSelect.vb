@@ -133,7 +133,7 @@ Partial Public Class claDataCubeExtractor
                                         f_Throw_Error("Le champ " & m_dtCubeChampRow.FieldName & " sans titre pour le booleen = false", "", "AppendSelect", "")
                                         Exit Sub
                                     Else
-                                        m_FuncSelect &= "," & strBuff & "," & m_dtCubeChampRow.BoolFieldName & ",CASE WHEN " & strBuff & "=1 THEN '" & m_dtCubeChampRow.TextTrue & "' ELSE '" & m_dtCubeChampRow.TextFalse & "' END,"
+                                        m_FuncSelect &= "," & strBuff & "," & m_dtCubeChampRow.BoolFieldName & ",CASE WHEN " & strBuff & "=1 THEN '" & m_dtCubeChampRow.TextTrue.Replace("'", "''") & "' ELSE '" & m_dtCubeChampRow.TextFalse.Replace("'", "''") & "' END,"
                                         m_FuncGroupBy &= strBuff & "," & strBuff & ","
                                     End If
                                 End If
