@@ -225,7 +225,7 @@ Partial Public Class claDataCubeExtractor
                                     If String.IsNullOrEmpty(dtRow.TextNull.Trim) Then
                                         Me._selectSQL &= sAliasTableAssoc & "." & sAliasChampAssoc & " As [" & dtRow.Cube_DisplayFieldName & "]" & cProjectInfos.sAutoCrLf
                                     Else
-                                        Me._selectSQL &= cProjectInfos.sAutoCrLf & "IsNull ( " & sAliasTableAssoc & "." & sAliasChampAssoc & "," & dtRow.TextNull & ") As [" & dtRow.Cube_DisplayFieldName & "]" & cProjectInfos.sAutoCrLf
+                                        Me._selectSQL &= cProjectInfos.sAutoCrLf & "IsNull ( " & sAliasTableAssoc & "." & sAliasChampAssoc & ",'" & dtRow.TextNull.Replace("'", "''") & "') As [" & dtRow.Cube_DisplayFieldName & "]" & cProjectInfos.sAutoCrLf
                                     End If
 
                                     If Not String.IsNullOrEmpty(dtRow.Cube_SQLSelect.Trim) Then
