@@ -246,7 +246,7 @@ Partial Public Class claDataBaseServeur
         ' @p1 Id_base
         ' @p2 Cle
         With _registryReadCommand
-            .CommandText = "if exists (select 1 from sysobjects where name='sp_base_registre' and type='P') drop procedure sp_base_registre"
+            .CommandText = "exec sp_base_registre @p1, @p2"
             .AddParameter("@p1", "@p2", eDataType.Integer, False)
             .AddParameter("@p2", "@p3", eDataType.String, False)
         End With
@@ -255,7 +255,7 @@ Partial Public Class claDataBaseServeur
         ' @p2 Cle
         ' @p3 Valeur
         With _registryWriteCommand
-            .CommandText = "if exists (select 1 from sysobjects where name='sp_base_registrew' and type='P') drop procedure sp_base_registrew "
+            .CommandText = "exec sp_base_registrew @p1, @p2, @p3"
             .AddParameter("@p1", "@p2", eDataType.Integer, False)
             .AddParameter("@p2", "@p3", eDataType.String, False)
             .AddParameter("@p3", "@p4", eDataType.String, False)
@@ -265,7 +265,7 @@ Partial Public Class claDataBaseServeur
         ' @p2 Cle
         ' @p3 Valeur
         With _registryDeleteCommand
-            .CommandText = "if exists (select 1 from sysobjects where name='sp_base_registredel' and type='P') drop procedure sp_base_registredel "
+            .CommandText = "exec sp_base_registredel @p1, @p2, @p3"
             .AddParameter("@p1", "@p2", eDataType.Integer, False)
             .AddParameter("@p2", "@p3", eDataType.String, False)
             .AddParameter("@p3", "@p4", eDataType.String, False)

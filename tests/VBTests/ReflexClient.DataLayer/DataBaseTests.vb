@@ -61,6 +61,15 @@ Public Class DataBaseTests
     End Sub
 
     <Fact>
+    Public Sub TheServerBaseRegistryCallsItsProcedure()
+        Dim oBase = BaseSansServeur("ReflexServeur")
+        GetType(claDataBaseServeur).GetMethod("CreateRegistryCommands", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oBase, Nothing)
+
+        Dim ex = Assert.ThrowsAny(Of Exception)(Function() oBase.ReadBaseRegistry(4, "Name", ""))
+        Assert.Contains("exec sp_base_registre @p1, @p2", ex.Message)
+    End Sub
+
+    <Fact>
     Public Sub TheRegistryReadsItsDefaultAndWritesThroughItsCommands()
         Dim oRegistre As New claDataRegistre(BaseSansServeur("crm_1").Connection)
 
