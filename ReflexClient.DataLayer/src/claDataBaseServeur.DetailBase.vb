@@ -108,7 +108,7 @@ Partial Public Class claDataBaseServeur
             .type_moteur = ""
             .date_dern_sync_cube = Constantes.ctDATE_MIN
             .host_sync_cube = ""
-            .num_version_rfx = ""
+            .num_version_rfx = 0
         End With
     End Sub
 

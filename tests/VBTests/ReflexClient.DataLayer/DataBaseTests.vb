@@ -70,6 +70,15 @@ Public Class DataBaseTests
     End Sub
 
     <Fact>
+    Public Sub ANewServerBaseRowIsInitialised()
+        Dim oRow = New dsBase0().crmx_base.Newcrmx_baseRow()
+
+        Call New claDataBaseServeur().Init_Row_Base(oRow)
+
+        Assert.Equal(0, oRow.num_version_rfx)
+    End Sub
+
+    <Fact>
     Public Sub TheRegistryReadsItsDefaultAndWritesThroughItsCommands()
         Dim oRegistre As New claDataRegistre(BaseSansServeur("crm_1").Connection)
 
