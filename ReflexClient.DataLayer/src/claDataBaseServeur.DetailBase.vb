@@ -63,13 +63,13 @@ Partial Public Class claDataBaseServeur
             ' Command : Write sur la TABLE crmx_base
             .AddWriteParameter("nom_base", "nom_base", eDataType.String, False)
             .AddWriteParameter("type_client", "type_client", eDataType.String, False)
-            .AddWriteParameter("date_dern_sync_cube", "date_dern_sync_cube", eDataType.String, False)
-            .AddWriteParameter("host_sync_cube", "host_sync_cube", eDataType.Date, False)
+            .AddWriteParameter("date_dern_sync_cube", "date_dern_sync_cube", eDataType.Date, False)
+            .AddWriteParameter("host_sync_cube", "host_sync_cube", eDataType.String, False)
             .AddWriteParameter("last_synchronization", "last_synchronization", eDataType.Integer, False)
 
             .AddWriteParameter("actif", "actif", eDataType.Smallint, False)
 
-            .AddWriteParameter("nom_machine", "nom_machine", eDataType.Date, False)
+            .AddWriteParameter("nom_machine", "nom_machine", eDataType.String, False)
             .AddWriteParameter("nom_proprietaire", "nom_proprietaire", eDataType.String, False)
             .AddWriteParameter("id_utilisateur", "id_utilisateur", eDataType.String, False)
             .AddWriteParameter("date_derniere_synchro", "date_derniere_synchro", eDataType.String, False)
