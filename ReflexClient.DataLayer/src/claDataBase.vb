@@ -169,7 +169,7 @@ Public Class claDataBase
 
                 With _connection
                     .DataSourceName = _InfoBase.DataSourceName
-                    If (.DataSourceName.IndexOf("tcp:") = -1) Then
+                    If (.DataSourceName.IndexOf("tcp:") = -1) AndAlso (.DataSourceName.IndexOfAny({"\"c, ","c}) = -1) Then
                         .DataSourceName = .DataSourceName & ",1433"
                     End If
                     .DataBaseName = _InfoBase.DataBaseName

@@ -41,6 +41,19 @@ Public Class DataBaseTests
     End Sub
 
     <Fact>
+    Public Sub ANamedInstanceOrAGivenPortKeepsItsDataSource()
+        For Each sSource In {"localhost\SQLEXPRESS", "127.0.0.1,1"}
+            Dim oRow = LigneBase("sql", "crm_1")
+            oRow("datasourcename") = sSource
+            Dim oBase As New claDataBaseMaster
+
+            Assert.False(oBase.Initialize(oRow))
+
+            Assert.Equal(sSource, oBase.Connection.DataSourceName)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownEngineOpensNothing()
         Dim oBase As New claDataBaseMaster
 
