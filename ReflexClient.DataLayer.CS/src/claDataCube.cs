@@ -823,7 +823,7 @@ namespace ReflexClient.DataLayer
                 if (_col.StartsWith("mesureerp") || _col.StartsWith("mesuresco")) continue;
                 if (_col == "mesureerp_libevt" && !p_Contexte_Passerelle_Consolidation) continue;
 
-                if (_col == "mesureerp_Id_env")
+                if (_col == "id_env")
                     Result += ", " + p_id_env_local + "";
                 else
                     Result += ", " + _col;

@@ -585,7 +585,7 @@ Public Class claDataCube
 
                 End If
 
-                If _col = "mesureerp_Id_env" Then
+                If _col = "id_env" Then
                     Result &= ", " & p_id_env_local & ""
                 Else
                     Result &= ", " & _col
