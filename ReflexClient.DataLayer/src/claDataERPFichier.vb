@@ -91,7 +91,7 @@ Partial Public Class claDataERPFichier
 		End If
 
 		Sql = _oDataObjectProvider.NewDataCommand()
-		Sql.CommandText = "Select max(numero) from " & _idEnvDistant.ToString().Trim() & "_voe where code" & p_SuffixeMesureERP_DansRegistre & "%'"
+		Sql.CommandText = "Select max(numero) from " & _idEnvDistant.ToString().Trim() & "_voe where code like '" & p_SuffixeMesureERP_DansRegistre & "%'"
 		If Sql.ExecuteScalar() Then
 
 			If Not IsDBNull(Sql.Result) Then

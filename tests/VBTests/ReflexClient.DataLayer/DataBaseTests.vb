@@ -124,6 +124,17 @@ Public Class DataBaseTests
     End Sub
 
     <Fact>
+    Public Sub TheHighestErpMeasureNumberIsSearchedByItsSuffix()
+        Dim oErp As New claDataERPFichier(3)
+        Dim oInfo = LigneBase("sql", "crm_1").ToDataBaseInfo()
+        oInfo.ConnectionTimeOut = 1
+        Assert.False(oErp.Initialize_Cube(oInfo))
+
+        Dim ex = Assert.ThrowsAny(Of Exception)(Sub() oErp.GetNumeroMesureERP_Max("CA"))
+        Assert.Contains("from 3_voe where code like 'CA%'", ex.Message)
+    End Sub
+
+    <Fact>
     Public Sub TheProsperLoginIsReadFromTheSettings()
         ' The ERP base is opened with the login of the part's settings.
         Dim oErp As New claDataERPProsper(1)
