@@ -399,7 +399,7 @@ namespace ReflexClient.DataLayer
             oAdapter.AddTableMappings(p_NomTable);
             if (p_AvecSchema)
             {
-                if (!oAdapter.FillSchema(ref ds, NomTable))
+                if (!oAdapter.FillSchema(ref ds, p_NomTable))
                 {
                     base.f_Catch_Error(c.ng("", 62288) + oAdapter.ErrorMsg, "", c.ng("", 58497), p_NomTable);
                     return false;
