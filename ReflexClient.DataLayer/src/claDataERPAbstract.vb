@@ -576,7 +576,7 @@ Partial Public Class claDataERPAbstract
 
             If p_AvecSchema Then
                 ' Récupération du schema
-                If Not .FillSchema(ds, NomTable) Then
+                If Not .FillSchema(ds, p_NomTable) Then
                     f_Catch_Error(TextLookup.hd("", 59139) & .ErrorMsg, "", TextLookup.hd("", 58188), p_NomTable)
                     Return False
                 End If
