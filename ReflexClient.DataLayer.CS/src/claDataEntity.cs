@@ -96,7 +96,7 @@ namespace ReflexClient.DataLayer
         /// <returns>Liste des lignes à ajouter au WHERE</returns>
         protected string fa_Construire_SQL_Recent(string p_alias)
         {
-            return "(" + p_alias + "._Debut < " + _oDataObjectProvider.SQLvalue_Date(_Date_Recent) + " AND " + p_alias + "._Fin > " + _oDataObjectProvider.SQLvalue_Date(Constantes.ctDATE_MAX) + ")";
+            return "(" + p_alias + "._Debut < " + _oDataObjectProvider.SQLvalue_Date(_Date_Recent) + " AND " + p_alias + "._Fin > " + _oDataObjectProvider.SQLvalue_Date(_Date_Recent) + ")";
         }
 
         /// <summary>

@@ -35,5 +35,21 @@ namespace ReflexClient.Tests.DataLayer
             Assert.ThrowsAny<Exception>(() => oSociete.Fill_Liste_Parametrable_Societes(new DataSet(), eDemandeRequeteSQL.Count));
             Assert.Contains("(soc.id_societe = 12)", oSociete.LastRequest);
         }
+
+        [Fact]
+        public void ParametrableListMarksRecentTheCompaniesValidAtTheRecentDate()
+        {
+            var oBase = CubeExtractorTests.BaseSansServeur();
+            oBase.Schema.Tables[eSchemaTable.crmd_societe] = new claSchemaTable { Nom_Table = "crmd_societe", Alias_Table = "soc", Col_Cle = "id_societe" };
+            var oSociete = new claDataSociete(3, new claUserInfo(), oBase)
+            {
+                dt_Champs = new dsListeConfig.dtListeChampDataTable(),
+                Date_Recent = new DateTime(2024, 3, 15)
+            };
+
+            oSociete.Fill_Liste_Parametrable_Societes(new DataSet(), eDemandeRequeteSQL.Prepare);
+
+            Assert.Contains("(soc._Debut < '2024-03-15' AND soc._Fin > '2024-03-15') as CPS_RECENT", oSociete.LastRequest);
+        }
     }
 }
