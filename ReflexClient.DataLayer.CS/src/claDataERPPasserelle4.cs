@@ -161,7 +161,7 @@ namespace ReflexClient.DataLayer
                     lRow.Index = Convert.ToInt16(lchsList[i].valeur);
 
                     //chargement de l'enregistrement Column]
-                    lRow.RacineCle = lchsList[i].cle.Substring(0, lchsList[i].cle.Length - 3);    // tronquer la clé pour supprimer la rubrique d'accès "valeur"
+                    lRow.RacineCle = lchsList[i].cle.Substring(0, lchsList[i].cle.Length - 4);    // tronquer la clé pour supprimer la rubrique d'accès "valeur"
                     f_MesureRow_Charger(ref lds, ref lRow);
                     lRow.SetFieldName_Mesure_ERP();
                     dt.Rows.Add(lRow);
