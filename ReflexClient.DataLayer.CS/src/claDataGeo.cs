@@ -122,10 +122,10 @@ from commune_fr with (readpast)
 
 			_cod_departement_voisins.Clear();
 
-			if (p_Code_Postal==null) return true;
+			if (p_Code_Postal==null || p_Code_Postal.Trim().Length < 2) return true;
 
-			_oReaderDepartementsVoisins.set_Parameters("@Cod_Departement_Fr",_Cod_Departement_Fr);
-			_oReaderDepartementsVoisins.set_Parameters("@Cod_Departement_Fr2",_Cod_Departement_Fr);
+			_oReaderDepartementsVoisins.set_Parameters("@Cod_Departement_Fr",p_Code_Postal.Trim().Substring(0, 2));
+			_oReaderDepartementsVoisins.set_Parameters("@Cod_Departement_Fr2",p_Code_Postal.Trim().Substring(0, 2));
 
 			if (_oReaderDepartementsVoisins.ExecuteReader()==false) 
 			{
