@@ -56,7 +56,7 @@ namespace ReflexClient.DataLayer
 
             m_oAdapterXmldoc = _oDataObjectProvider.NewDataAdapter();
             m_oAdapterXmldoc.AddTableMappings(ocrmd_xmldocDataTable.TableName);
-            m_oAdapterXmldoc.SelectText = "SELECT 0 annule,0 confidentiel,0 id_enreg,0 id_tag,0 id_xmldoc,0 id_browser FROM crmd_xmldoc WHERE (id_xmldoc = 0)";
+            m_oAdapterXmldoc.SelectText = "SELECT * FROM crmd_xmldoc WHERE (id_xmldoc = @nid_xmldoc)";
 
             m_oAdapterXmldoc.AddInsertParameter(ocrmd_xmldocDataTable.id_xmldocColumn, false);
             m_oAdapterXmldoc.AddInsertParameter(ocrmd_xmldocDataTable.id_envColumn, false);
@@ -86,7 +86,7 @@ namespace ReflexClient.DataLayer
             m_oAdapterXmldoc.AddWriteParameter(ocrmd_xmldocDataTable.serialColumn, false);
             m_oAdapterXmldoc.AddWriteParameter(ocrmd_xmldocDataTable.versionColumn, false);
 
-            m_oAdapterXmldoc.AddSelectParameter(ocrmd_xmldocDataTable.id_xmldocColumn, false);
+            m_oAdapterXmldoc.AddSelectParameter("@nid_xmldoc", "id_xmldoc", eDataType.Integer, false);
 
             m_oAdapterXmldoc.AddWriteParameter(ocrmd_xmldocDataTable.favoriColumn, false);
             m_oAdapterXmldoc.AddWriteParameter(ocrmd_xmldocDataTable.date_consultationColumn, false);
