@@ -102,7 +102,7 @@ namespace ReflexClient.DataLayer
 
             m_oAdapterXmldocPart = _oDataObjectProvider.NewDataAdapter();
             m_oAdapterXmldocPart.AddTableMappings(ocrmd_xmldoc_partDataTable.TableName);
-            m_oAdapterXmldocPart.SelectText = "SELECT * FROM crmd_xmldoc_part WHERE (id_xmldoc_part = 0)";
+            m_oAdapterXmldocPart.SelectText = "SELECT * FROM crmd_xmldoc_part WHERE (id_xmldoc_part = @id_xmldoc_part)";
 
             m_oAdapterXmldocPart.AddInsertParameter(ocrmd_xmldoc_partDataTable.id_xmldoc_partColumn, false);
             m_oAdapterXmldocPart.AddInsertParameter(ocrmd_xmldoc_partDataTable.id_xmldocColumn, false);
