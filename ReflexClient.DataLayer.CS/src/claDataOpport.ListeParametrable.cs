@@ -193,7 +193,7 @@ namespace ReflexClient.DataLayer
             foreach (string sCol in tBeltaro_autres)
                 if (_dt_Champs.FieldChecked(sCol + ""))
                 {
-                    SQLHeader = SQLHeader + "" + sCol + " as " + sCol + "";
+                    SQLHeader = SQLHeader + "" + sCol + " as " + sCol + "" + ",";
                     bOppt_Join_Societe = true;
                 }
 
@@ -239,7 +239,7 @@ namespace ReflexClient.DataLayer
             foreach (string sCol in tChampsMiseEnforme)
                 if (_dt_Champs.FieldChecked(sCol + ""))
                 {
-                    SQLHeader = SQLHeader + "" + sCol + " as " + sCol + "";
+                    SQLHeader = SQLHeader + "" + sCol + " as " + sCol + "" + ",";
                     OppCreez_Average90yes = true;
                 }
 
