@@ -236,7 +236,7 @@ namespace ReflexClient.DataLayer
             foreach (KeyValuePair<eSchemaTable, string> kvp in _ListeParam_Liste_Tables)
             {
                 if (bHasCriteria)
-                    sSQL += " UNION ";
+                    sSQL += p_Demande_Requete == eDemandeRequeteSQL.Count ? " UNION ALL " : " UNION ";
 
                 sSQL += "" + f_Construire_Requete_Parametrable(p_Demande_Requete, kvp.Key, kvp.Value) + "";
 
@@ -247,7 +247,7 @@ namespace ReflexClient.DataLayer
             if (p_Demande_Requete == eDemandeRequeteSQL.Count)
             {
                 odc = _oDataObjectProvider.NewDataCommand();
-                odc.CommandText = sSQL;
+                odc.CommandText = "SELECT SUM(nb) FROM (" + sSQL + ") t(nb)";
 
                 _LastRequest = odc.CommandText;
 
