@@ -133,7 +133,7 @@ namespace ReflexClient.DataLayer
             //Select Détail mémo
             _daWrite.AddSelectParameter(dtMemo.id_memoColumn, false);
             _daWrite.SelectText = "SELECT [id_memo], [id_user_creation], [date_creation], [date_modif], [id_user_modif], [id_env], [id_cle_table], [titre], [memo]" +
-                     ", [id_categorie_memo], [date_consultation], [annule] FROM [crmd_memo]";
+                     ", [id_categorie_memo], [date_consultation], [annule] FROM [crmd_memo] WHERE [id_memo] = @id_memo";
 
             //Infos génériques:
             _daWrite.AddInsertParameter(dtMemo.id_tableColumn, false);
@@ -167,7 +167,7 @@ namespace ReflexClient.DataLayer
             f_Raz_Result();
 
             //Remplissage du dataset avec la requête de sélection
-            _daWrite.set_SelectParameters("id_memo", p_id_memo);
+            _daWrite.set_SelectParameters("@id_memo", p_id_memo);
             if (!_daWrite.Fill(ds))
             {
                 //Erreur
