@@ -22,7 +22,7 @@ namespace ReflexClient.DataLayer
             this.oAG_UpdateData = this._oDataObjectProvider.NewDataAdapter();
             this.oAG_UpdateData.AddTableMappings("opport_prod");
             this.oAG_UpdateData.AddSelectParameter("@id_opport_prod", "id_opport_prod", eDataType.Decimal, false);
-            this.oAG_UpdateData.SelectText = "SELECT id_opport_prod, id_opport, id_product, valeur1, commentaire, valeur2, valeur3, ordre FROM opport_prod WHERE id_opport_prod = ?";
+            this.oAG_UpdateData.SelectText = "SELECT id_opport_prod, id_opport, id_product, valeur1, commentaire, valeur2, valeur3, ordre FROM opport_prod WHERE id_opport_prod = @id_opport_prod";
             this.oAG_UpdateData.AddWriteParameter("@id_product", "id_product", eDataType.Bigint, false);
             this.oAG_UpdateData.AddWriteParameter("@valeur1", "valeur1", eDataType.Integer, false);
             this.oAG_UpdateData.AddWriteParameter("@commentaire", "commentaire", eDataType.Text, false);

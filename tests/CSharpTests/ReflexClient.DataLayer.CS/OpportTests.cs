@@ -23,5 +23,16 @@ namespace ReflexClient.Tests.DataLayer
             Assert.Contains("For_Budget_ID_CDA as For_Budget_ID_CDA,", oOpport.LastRequest);
             Assert.Contains("ccl_number as ccl_number,", oOpport.LastRequest);
         }
+
+        [Fact]
+        public void TheProductLineDetailReadsTheValuesItsUpdateWritesByTheGivenId()
+        {
+            var oProd = new claDataOpportProd(3, CubeExtractorTests.BaseSansServeur());
+
+            Assert.False(oProd.Fill_Detail_opport_prod(new dsOpportProd0(), 42));
+
+            Assert.Equal("SELECT id_opport_prod, id_opport, id_product, valeur1, commentaire, valeur2, valeur3, ordre FROM opport_prod" +
+                " WHERE id_opport_prod = @id_opport_prod", oProd.LastRequest);
+        }
     }
 }
