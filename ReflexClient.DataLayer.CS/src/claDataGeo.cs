@@ -124,8 +124,9 @@ from commune_fr with (readpast)
 
 			if (p_Code_Postal==null || p_Code_Postal.Trim().Length < 2) return true;
 
-			_oReaderDepartementsVoisins.set_Parameters("@Cod_Departement_Fr",p_Code_Postal.Trim().Substring(0, 2));
-			_oReaderDepartementsVoisins.set_Parameters("@Cod_Departement_Fr2",p_Code_Postal.Trim().Substring(0, 2));
+			string sCod_Departement = p_Code_Postal.Trim().Substring(0, 2);
+			_oReaderDepartementsVoisins.set_Parameters("@Cod_Departement_Fr",sCod_Departement);
+			_oReaderDepartementsVoisins.set_Parameters("@Cod_Departement_Fr2",sCod_Departement);
 
 			if (_oReaderDepartementsVoisins.ExecuteReader()==false) 
 			{
