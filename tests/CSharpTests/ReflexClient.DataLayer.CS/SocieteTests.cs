@@ -9,22 +9,18 @@ namespace ReflexClient.Tests.DataLayer
     [Collection("Base sans serveur")]
     public class SocieteTests
     {
+        private static claDataSociete Societe()
+        {
+            var oBase = CubeExtractorTests.BaseSansServeur();
+            oBase.Schema.Tables[eSchemaTable.crmd_societe] = new claSchemaTable { Nom_Table = "crmd_societe", Alias_Table = "soc", Col_Cle = "id_societe" };
+            return new claDataSociete(3, new claUserInfo(), oBase) { dt_Champs = new dsListeConfig.dtListeChampDataTable() };
+        }
+
         [Fact]
         public void ParametrableListKeepsOneCompanyOnlyWhenAsked()
         {
-            // A server base whose connection is built from its settings; no server answers on localhost.
-            var oBase = new claDataBaseServeur
-            {
-                Srv_Host = "localhost", Srv_DataBaseName = "ReflexServeur", Srv_Login = "reflex", Srv_Password = "reflex",
-                Srv_Connection_TimeOut = 2
-            };
-            Assert.False(oBase.Initialize());
-            oBase.Schema.Tables[eSchemaTable.crmd_societe] = new claSchemaTable { Nom_Table = "crmd_societe", Alias_Table = "soc", Col_Cle = "id_societe" };
-            var oSociete = new claDataSociete(3, new claUserInfo(), oBase)
-            {
-                dt_Champs = new dsListeConfig.dtListeChampDataTable(),
-                ListeParam_Filtre = "(soc.ville = 'Lyon')"
-            };
+            var oSociete = Societe();
+            oSociete.ListeParam_Filtre = "(soc.ville = 'Lyon')";
 
             Assert.ThrowsAny<Exception>(() => oSociete.Fill_Liste_Parametrable_Societes(new DataSet(), eDemandeRequeteSQL.Count));
             Assert.StartsWith("Select count(*) from crmd_societe soc ", oSociete.LastRequest);
@@ -39,13 +35,8 @@ namespace ReflexClient.Tests.DataLayer
         [Fact]
         public void ParametrableListMarksRecentTheCompaniesValidAtTheRecentDate()
         {
-            var oBase = CubeExtractorTests.BaseSansServeur();
-            oBase.Schema.Tables[eSchemaTable.crmd_societe] = new claSchemaTable { Nom_Table = "crmd_societe", Alias_Table = "soc", Col_Cle = "id_societe" };
-            var oSociete = new claDataSociete(3, new claUserInfo(), oBase)
-            {
-                dt_Champs = new dsListeConfig.dtListeChampDataTable(),
-                Date_Recent = new DateTime(2024, 3, 15)
-            };
+            var oSociete = Societe();
+            oSociete.Date_Recent = new DateTime(2024, 3, 15);
 
             oSociete.Fill_Liste_Parametrable_Societes(new DataSet(), eDemandeRequeteSQL.Prepare);
 
